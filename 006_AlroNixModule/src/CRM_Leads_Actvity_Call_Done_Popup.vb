@@ -1,0 +1,88 @@
+#Region "Namespace Imports"
+
+Imports System
+Imports System.ComponentModel
+Imports DevExpress.Xpo
+Imports DevExpress.ExpressApp.DC
+Imports DevExpress.Persistent.BaseImpl
+Imports DevExpress.Persistent.Base
+
+Imports DevExpress.ExpressApp
+Imports DevExpress.ExpressApp.Model
+Imports DevExpress.ExpressApp.Utils
+Imports System.Windows.Forms
+#End Region
+
+''' <summary>
+''' Non-persistent pop-up that records a finished call. Like the meeting pop-up, its setters
+''' write fields directly and raise no change notification.
+''' </summary>
+<DefaultClassOptions, NavigationItem(False), CreatableItem(False)>
+<NonPersistent()>
+Public Class CRM_Leads_Actvity_Call_Done_Popup
+    Inherits BaseObject
+
+    Public Sub New(ByVal session As Session)
+        MyBase.New(session)
+    End Sub
+    Public Overrides Sub AfterConstruction()
+        MyBase.AfterConstruction()
+    End Sub
+    ' Fields...
+    Private _HRPerson As HRPerson
+    Private _Subject As String
+    Private _lkpContacts As Contacts
+    Private _enumPhoneStatus As eEventStatus
+    Private _Description As String
+
+    Public Property HRPerson() As HRPerson
+        Get
+            Return _HRPerson
+        End Get
+        Set(ByVal value As HRPerson)
+            _HRPerson = value
+        End Set
+    End Property
+    Public Property [Subject]() As String
+        Get
+            Return _Subject
+        End Get
+        Set(ByVal value As String)
+            _Subject = value
+        End Set
+    End Property
+    Public Property Contacts() As Contacts
+        Get
+            Return _lkpContacts
+        End Get
+        Set(ByVal value As Contacts)
+            _lkpContacts = value
+        End Set
+    End Property
+
+
+    ''' <summary>
+    ''' Without a selection this holds the zero member of eEventStatus, which is a real status
+    ''' and not an empty value.
+    ''' </summary>
+    Public Property PhoneStatus() As eEventStatus
+        Get
+            Return _enumPhoneStatus
+        End Get
+        Set(ByVal value As eEventStatus)
+            _enumPhoneStatus = value
+        End Set
+    End Property
+    ''' <summary>
+    ''' Unlimited size removes the default string length limit, so long call notes are not cut.
+    ''' </summary>
+    <Size(SizeAttribute.Unlimited)>
+    Public Property Description() As String
+        Get
+            Return _Description
+        End Get
+        Set(ByVal value As String)
+            _Description = value
+        End Set
+    End Property
+End Class

@@ -1,0 +1,3 @@
+Imports Microsoft.VisualBasic
+Imports DevExpress.ExpressApp
+Imports DevExpress.ExpressApp.Editors

@@ -1,0 +1,6 @@
+Imports DevExpress.ExpressApp
+Imports DevExpress.ExpressApp.Xpo
+Imports DevExpress.Persistent.BaseImpl
+Imports DevExpress.Persistent.Base
+Imports DevExpress.ExpressApp.ConditionalAppearance
+Imports DevExpress.Xpo

@@ -1,0 +1,69 @@
+Imports DevExpress.ExpressApp
+Imports DevExpress.Data.Filtering
+Imports DevExpress.Utils
+
+''' <summary>
+''' Win-side subclass of the shared ledger open/close controller. It only adds the wait form
+''' around the base class's work events.
+''' </summary>
+Public Class GLOpenCloseVC
+    Inherits AlroNix.Module.GLOpenCloseVC
+
+    Private components As System.ComponentModel.IContainer
+
+    <System.Diagnostics.DebuggerNonUserCode()> _
+    Public Sub New(ByVal Container As System.ComponentModel.IContainer)
+        Me.New()
+        Container.Add(Me)
+    End Sub
+
+    <System.Diagnostics.DebuggerNonUserCode()> _
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        If disposing AndAlso (Not components Is Nothing) Then
+            components.Dispose()
+        End If
+        MyBase.Dispose(disposing)
+    End Sub
+
+#Region "Component Designer generated code"
+
+    '''<summary>
+    '''Required method for Designer support - do not modify
+    '''the contents of this method with the code editor.
+    '''</summary>
+    <System.Diagnostics.DebuggerStepThrough()> _
+    Private Sub InitializeComponent()
+        components = New System.ComponentModel.Container()
+    End Sub
+
+#End Region
+
+    Private _WaitFormClass As WaitFormClass
+    ''' <summary>
+    ''' The helper must exist before OnActivated runs, because the handlers are bound to this
+    ''' instance's methods.
+    ''' </summary>
+    Public Sub New()
+        _WaitFormClass = New WaitFormClass
+
+        InitializeComponent()
+        ' Target required Views (via the TargetXXX properties) and create their Actions.
+        RegisterActions(components)
+    End Sub
+    Protected Overrides Sub OnActivated()
+        MyBase.OnActivated()
+        AddHandler DoWork, AddressOf _WaitFormClass.DoWork
+        AddHandler InitWork, AddressOf _WaitFormClass.Initwork
+        AddHandler FinalWork, AddressOf _WaitFormClass.FinalWork
+    End Sub
+    ''' <summary>
+    ''' Pairs with OnActivated. Leaving a handler attached would make it run again after the
+    ''' next activation adds it a second time.
+    ''' </summary>
+    Protected Overrides Sub OnDeactivated()
+        MyBase.OnDeactivated()
+        RemoveHandler DoWork, AddressOf _WaitFormClass.DoWork
+        RemoveHandler InitWork, AddressOf _WaitFormClass.Initwork
+        RemoveHandler FinalWork, AddressOf _WaitFormClass.FinalWork
+    End Sub
+End Class

@@ -1,0 +1,39 @@
+Imports DevExpress.ExpressApp
+Imports DevExpress.Persistent.Base
+Imports DevExpress.XtraEditors
+
+Partial Public Class StorageMoveEventsVC
+    Inherits AlroNix.Module.StorageMoveEventsVC
+    Sub New()
+        MyBase.New()
+        InitializeComponent()
+        ' Register the actions in this controller in the Outlook Inspired and Pers-Action UI Elements 
+        ' You can override this behavior by moving controllers into arbitrary XtraTabPages in the DesignTimeTabs.xml file. 
+        ' For more information, follow the URL:
+        ' http://documentation.devexpress.com/#Xaf/CustomDocument3078
+        Me.RegisterActions(components)
+    End Sub 
+    ''' <summary>
+    ''' One progress helper serves the controller for its whole life and shows progress for the base
+    ''' class work events.
+    ''' </summary>
+    Private _WaitFormClass As New WaitFormClass
+    Protected Overrides Sub OnActivated()
+        MyBase.OnActivated()
+        ' Removed again in OnDeactivated, before the base deactivation, so the events never hold
+        ' duplicate handlers.
+        AddHandler MyBase.DoWork, AddressOf _WaitFormClass.DoWork
+        AddHandler MyBase.InitWork, AddressOf _WaitFormClass.Initwork
+        AddHandler MyBase.FinalWork, AddressOf _WaitFormClass.FinalWork
+    End Sub
+    Protected Overrides Sub OnViewControlsCreated()
+        MyBase.OnViewControlsCreated()
+    End Sub
+    Protected Overrides Sub OnDeactivated()
+        RemoveHandler MyBase.DoWork, AddressOf _WaitFormClass.DoWork
+        RemoveHandler MyBase.InitWork, AddressOf _WaitFormClass.Initwork
+        RemoveHandler MyBase.FinalWork, AddressOf _WaitFormClass.FinalWork
+        ' Perform various tasks depending on the target View.
+        MyBase.OnDeactivated()
+    End Sub
+End Class
