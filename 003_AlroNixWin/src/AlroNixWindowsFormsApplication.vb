@@ -85,7 +85,11 @@ Public Class AlroNixWindowsFormsApplication
     Return MyBase.OnLogonFailed(logonParameters, e)
   End Function
 
-  Private Function CreateApplication() As WinApplication Implements IApplicationFactory.CreateApplication
+  Public Shared Function CreateApplication() As AlroNixWindowsFormsApplication
+    Return New AlroNixWindowsFormsApplication()
+  End Function
+
+  Private Function CreateNewApplication() As WinApplication Implements IApplicationFactory.CreateApplication
     Return Me.CreateApplication
   End Function
 
@@ -202,7 +206,7 @@ Public Class AlroNixWindowsFormsApplication
     '
     'AuthenticationStandard1
     '
-    Me.AuthenticationStandard1.LogonParametersType = GetType(DevExpress.ExpressApp.Security.AuthenticationStandardLogonParameters)
+    Me.AuthenticationStandard1.LogonParametersType = GetType(ChangeLogon)
     '
     'PivotChartModuleBase1
     '

@@ -10,7 +10,7 @@ Imports DevExpress.Persistent.Base
 Imports DevExpress.Persistent.BaseImpl
 Imports DevExpress.Persistent.Validation
 
-Module EncryptDecrypt
+Public Module EncryptDecrypt
 
     Public Function AESEncrypt(ByVal PlainText As String, ByVal Password As String, ByVal salt As String) As String
         If String.IsNullOrEmpty(PlainText) Then Return ""

@@ -184,7 +184,7 @@ namespace DevExpress.ExpressApp.Actions
         public PopupWindowShowAction Action { get; }
         public XafApplication Application { get; }
         public View View { get; set; }
-        public DialogController DialogController { get; set; }
+        public SystemModule.DialogController DialogController { get; set; }
         public bool IsSizeable { get; set; } = true;
         public System.Drawing.Size Size { get; set; }
     }

@@ -11,6 +11,7 @@ using DevExpress.ExpressApp.Utils;
 namespace DevExpress.ExpressApp
 {
     public enum ViewType { Any, ListView, DetailView, DashboardView }
+    public enum WindowType { Any, Main, Child }
     public enum Nesting { Any, Root, Nested }
     public enum TemplateContext { Undefined, ApplicationWindow, View, PopupWindow, LookupWindow, LogonWindow, NestedFrame }
 
@@ -85,7 +86,7 @@ namespace DevExpress.ExpressApp
         public string Name { get { return GetType().FullName; } }
         public Frame Frame { get { return frame; } }
         public XafApplication Application { get { return frame?.Application; } }
-        public string TargetWindowType { get; set; }
+        public WindowType TargetWindowType { get; set; }
 
         public event EventHandler Activated;
         public event EventHandler Deactivated;
@@ -136,7 +137,7 @@ namespace DevExpress.ExpressApp
         protected override void OnFrameAssigned()
         {
             base.OnFrameAssigned();
-            Activate(Window != null && (TargetWindowType == null || TargetWindowType == "Any" || (TargetWindowType == "Main") == Window.IsMain));
+            Activate(Window != null && (TargetWindowType == WindowType.Any || (TargetWindowType == WindowType.Main) == Window.IsMain));
         }
     }
 

@@ -85,3 +85,28 @@ namespace DevExpress.Data.Filtering
         }
     }
 }
+
+namespace DevExpress.Xpo
+{
+    public partial class XPBaseObject : PersistentBase
+    {
+        public XPBaseObject() { }
+        public XPBaseObject(Session session) : base(session) { }
+        protected bool SetPropertyValue<T>(string propertyName, ref T holder, T value) { holder = value; return true; }
+    }
+    public partial class XPCustomObject : XPBaseObject
+    {
+        public XPCustomObject() { }
+        public XPCustomObject(Session session) : base(session) { }
+    }
+}
+
+namespace DevExpress.Persistent.BaseImpl
+{
+    public partial class BaseObject : DevExpress.Xpo.XPCustomObject
+    {
+        public BaseObject() { }
+        public BaseObject(DevExpress.Xpo.Session session) : base(session) { Oid = Guid.NewGuid(); }
+        public Guid Oid { get; set; }
+    }
+}

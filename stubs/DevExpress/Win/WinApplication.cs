@@ -1,0 +1,177 @@
+// Stand-in for the vendor application framework's Windows side (DevExpress.ExpressApp.Win): the
+// Windows application, its logon window built from the logon parameters type, and its main window.
+using System;
+using System.Collections.Generic;
+using System.Drawing;
+using System.Linq;
+using System.Windows.Forms;
+using DevExpress.ExpressApp.SystemModule;
+
+namespace DevExpress.ExpressApp.Win
+{
+    public interface ISplash
+    {
+        void Start();
+        void Stop();
+        void SetDisplayText(string displayText);
+        bool IsStarted { get; }
+    }
+
+    public partial class WinApplication : XafApplication
+    {
+        public ISplash SplashScreen { get; set; }
+
+        /// <summary>
+        /// Shows the logon window until a logon succeeds or the user cancels, then the main window
+        /// until it is closed.
+        /// </summary>
+        public virtual void Start()
+        {
+            Setup();
+            SplashScreen?.Start();
+            SplashScreen?.Stop();
+            if (!IsLoggedOn && Security?.Authentication != null && !ShowLogonWindow()) return;
+            ShowMainWindow();
+        }
+
+        /// <summary>Shows the logon window; true when the user logged on.</summary>
+        protected virtual bool ShowLogonWindow()
+        {
+            Type parametersType = Security.Authentication.LogonParametersType ?? typeof(Security.AuthenticationStandardLogonParameters);
+            object parameters = Activator.CreateInstance(parametersType);
+            Security.Authentication.LogonParameters = parameters;
+            ReadLastLogonParameters(parameters);
+
+            var dialog = new DialogController();
+            var controllers = new List<Controller> { dialog };
+            controllers.AddRange(CreateLogonWindowControllers());
+            using (var form = new LogonForm(parameters, ApplicationName))
+            {
+                bool loggedOn = false;
+                dialog.AcceptAction.Execute += (s, e) =>
+                {
+                    form.ApplyEditors();
+                    try
+                    {
+                        loggedOn = Logon(parameters);
+                        if (loggedOn) { form.DialogResult = DialogResult.OK; form.Close(); }
+                        else if (form.Visible) form.Close();
+                    }
+                    catch (Exception ex)
+                    {
+                        if (form.Visible) MessageBox.Show(form, ex.Message, ApplicationName, MessageBoxButtons.OK, MessageBoxIcon.Error);
+                        else throw;
+                    }
+                };
+                dialog.CancelAction.Execute += (s, e) => form.Close();
+                form.AcceptButton.Click += (s, e) => dialog.AcceptAction.DoExecute();
+                form.CancelButtonControl.Click += (s, e) => dialog.CancelAction.DoExecute();
+                form.RefreshEditors();
+                using (new Window(this, TemplateContext.LogonWindow, false, controllers.ToArray()) { Template = form })
+                {
+                    if (loggedOn) return true;
+                    Application.Run(form);
+                }
+                return loggedOn;
+            }
+        }
+
+        protected virtual void ShowMainWindow()
+        {
+            using (var form = new Form { Text = ApplicationName, Size = new Size(1000, 700), StartPosition = FormStartPosition.CenterScreen })
+            {
+                MainWindow = new Window(this, TemplateContext.ApplicationWindow, true) { Template = form };
+                form.FormClosed += (s, e) => LogOff();
+                Application.Run(form);
+            }
+        }
+    }
+
+    /// <summary>A form with an editor for each writable property of the logon parameters.</summary>
+    internal class LogonForm : Form
+    {
+        private readonly object parameters;
+        private readonly Dictionary<System.Reflection.PropertyInfo, Control> editors = new Dictionary<System.Reflection.PropertyInfo, Control>();
+
+        public LogonForm(object parameters, string caption)
+        {
+            this.parameters = parameters;
+            Text = "Log On - " + caption;
+            FormBorderStyle = FormBorderStyle.FixedDialog;
+            StartPosition = FormStartPosition.CenterScreen;
+            MaximizeBox = MinimizeBox = false;
+            var table = new TableLayoutPanel { Dock = DockStyle.Fill, ColumnCount = 2, Padding = new Padding(10), AutoSize = true };
+            table.ColumnStyles.Add(new ColumnStyle(SizeType.Absolute, 110));
+            table.ColumnStyles.Add(new ColumnStyle(SizeType.Absolute, 240));
+            var props = parameters.GetType().GetProperties().Where(p => p.CanWrite && p.GetSetMethod() != null)
+                .OrderBy(p => p.DeclaringType == parameters.GetType() ? 1 : 0).ToList();
+            foreach (var p in props)
+            {
+                Control editor;
+                if (p.PropertyType.IsEnum)
+                {
+                    var combo = new ComboBox { DropDownStyle = ComboBoxStyle.DropDownList, Width = 230 };
+                    combo.Items.AddRange(Enum.GetNames(p.PropertyType));
+                    editor = combo;
+                }
+                else editor = new TextBox { Width = 230, UseSystemPasswordChar = p.Name == "Password" };
+                editor.Name = p.Name;
+                editors[p] = editor;
+                table.Controls.Add(new Label { Text = p.Name + ":", AutoSize = true, Anchor = AnchorStyles.Left });
+                table.Controls.Add(editor);
+            }
+            var ok = new Button { Text = "Log On", Name = "LogOn" };
+            var cancel = new Button { Text = "Cancel", Name = "Cancel" };
+            var buttons = new FlowLayoutPanel { FlowDirection = FlowDirection.RightToLeft, Dock = DockStyle.Bottom, Height = 40 };
+            buttons.Controls.Add(cancel);
+            buttons.Controls.Add(ok);
+            AcceptButton = ok;
+            CancelButtonControl = cancel;
+            Controls.Add(table);
+            Controls.Add(buttons);
+            ClientSize = new Size(380, 40 * props.Count + 70);
+        }
+
+        public new Button AcceptButton { get { return (Button)base.AcceptButton; } set { base.AcceptButton = value; } }
+        public Button CancelButtonControl { get; }
+
+        public void RefreshEditors()
+        {
+            foreach (var kv in editors)
+            {
+                object v = kv.Key.GetValue(parameters, null);
+                if (kv.Value is ComboBox c) c.SelectedItem = v?.ToString(); else kv.Value.Text = v?.ToString() ?? "";
+            }
+        }
+
+        public void ApplyEditors()
+        {
+            if (!IsHandleCreated) return;
+            foreach (var kv in editors)
+            {
+                string text = kv.Value is ComboBox c ? c.SelectedItem as string : kv.Value.Text;
+                if (kv.Key.PropertyType.IsEnum) { if (text != null) kv.Key.SetValue(parameters, Enum.Parse(kv.Key.PropertyType, text), null); }
+                else kv.Key.SetValue(parameters, Convert.ChangeType(text, kv.Key.PropertyType), null);
+            }
+        }
+    }
+}
+
+namespace DevExpress.ExpressApp.Win.Utils
+{
+    /// <summary>A small window shown while the application starts.</summary>
+    public class DXSplashScreen : ISplash
+    {
+        private Form form;
+        public bool IsStarted { get { return form != null; } }
+        public void Start()
+        {
+            form = new Form { FormBorderStyle = FormBorderStyle.None, StartPosition = FormStartPosition.CenterScreen, Size = new Size(300, 80) };
+            form.Controls.Add(new Label { Text = "Loading...", Dock = DockStyle.Fill, TextAlign = ContentAlignment.MiddleCenter });
+            form.Show();
+            Application.DoEvents();
+        }
+        public void Stop() { form?.Close(); form = null; }
+        public void SetDisplayText(string displayText) { if (form != null) form.Controls[0].Text = displayText; }
+    }
+}
