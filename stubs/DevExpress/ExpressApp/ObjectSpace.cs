@@ -28,6 +28,10 @@ namespace DevExpress.ExpressApp
         bool IsModified { get; }
         bool IsNewObject(object obj);
         object GetKeyValue(object obj);
+        /// <summary>The objects of a class satisfying the criteria, as a live collection (added for the ORM stand-in).</summary>
+        IList CreateCollection(Type objectType);
+        IList CreateCollection(Type objectType, CriteriaOperator criteria);
+        CriteriaOperator ParseCriteria(string criteria);
         event EventHandler Committed;
         event EventHandler<ObjectChangedEventArgs> ObjectChanged;
     }
