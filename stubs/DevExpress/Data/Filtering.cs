@@ -516,7 +516,19 @@ namespace DevExpress.Data.Filtering
                     while (i < s.Length) { if (s[i] == '\'') { if (i + 1 < s.Length && s[i + 1] == '\'') { sb.Append('\''); i += 2; continue; } break; } sb.Append(s[i]); i++; }
                     i++; Add(sb.ToString(), 2); continue;
                 }
+                if (c == '#' && i + 5 < s.Length && s.Substring(i, 6) == "##Enum")
+                {
+                    // ##Enum#Type.Name,Value# : the enum value (its name; comparisons match names)
+                    int j = s.IndexOf('#', i + 6 + 1); string body = s.Substring(i + 7, j - i - 7); i = j + 1;
+                    int comma = body.LastIndexOf(',');
+                    string typeName = body.Substring(0, comma), valueName = body.Substring(comma + 1);
+                    Type et = AppDomain.CurrentDomain.GetAssemblies().Select(a => { try { return a.GetType(typeName, false); } catch { return null; } }).FirstOrDefault(x => x != null && x.IsEnum);
+                    AddValue(et != null ? Enum.Parse(et, valueName) : (object)valueName); continue;
+                }
                 if (c == '#') { int j = s.IndexOf('#', i + 1); Add(s.Substring(i + 1, j - i - 1), 5); i = j + 1; continue; }
+                bool glued = i > 0 && !char.IsWhiteSpace(s[i - 1]) && tokens.Count > 0 && ((kinds[kinds.Count - 1] == 0 && !IsKeyword(tokens[tokens.Count - 1])) || (kinds[kinds.Count - 1] == 3 && tokens[tokens.Count - 1] == "]"));
+                if (c == '[' && glued) { Add("[", 3); i++; continue; }
+                if (c == ']') { Add("]", 3); i++; continue; }
                 if (c == '[') { int j = s.IndexOf(']', i); string name = s.Substring(i + 1, j - i - 1); i = j + 1;
                     while (i < s.Length && s[i] == '.') { int k = i + 1; if (k < s.Length && s[k] == '[') { int e = s.IndexOf(']', k); name += "." + s.Substring(k + 1, e - k - 1); i = e + 1; } else { int e = k; while (e < s.Length && (char.IsLetterOrDigit(s[e]) || s[e] == '_')) e++; name += "." + s.Substring(k, e - k); i = e; } }
                     Add(name, 0); continue; }
@@ -539,7 +551,11 @@ namespace DevExpress.Data.Filtering
                 Add(c.ToString(), 3); i++;
             }
         }
-        private void Add(string t, int k) { tokens.Add(t); kinds.Add(k); }
+        private void Add(string t, int k) { tokens.Add(t); kinds.Add(k); values.Add(null); }
+        private void AddValue(object v) { tokens.Add("value"); kinds.Add(7); values.Add(v); }
+        private readonly List<object> values = new List<object>();
+        private static readonly string[] keywords = { "and", "or", "not", "in", "like", "between", "is", "null" };
+        private static bool IsKeyword(string t) { return keywords.Contains(t, StringComparer.OrdinalIgnoreCase); }
 
         private bool AtEnd => pos >= tokens.Count;
         private string Peek(int ahead = 0) => pos + ahead < tokens.Count ? tokens[pos + ahead] : null;
@@ -660,6 +676,7 @@ namespace DevExpress.Data.Filtering
                 case 4: pos++; if (paramIndex >= parameters.Length) throw Error("too few parameters"); return new OperandValue(parameters[paramIndex++]);
                 case 5: pos++; return new OperandValue(DateTime.Parse(t, CultureInfo.InvariantCulture));
                 case 6: pos++; return new OperandValue(Guid.Parse(t));
+                case 7: pos++; return new OperandValue(values[pos - 1]);
                 case 3:
                     if (t == "(") { pos++; var inner = ParseOr(); Expect(")"); return inner; }
                     throw Error("unexpected '" + t + "'");
@@ -671,12 +688,40 @@ namespace DevExpress.Data.Filtering
             pos++;
             if (IsSym("("))
             {
+                int dot = t.LastIndexOf('.');
+                Aggregate agg;
+                if (dot > 0 && Enum.TryParse(t.Substring(dot + 1), true, out agg))
+                {
+                    // Collection.Sum(expr) / Collection.Count()
+                    var aargs = ParseList();
+                    return new AggregateOperand(t.Substring(0, dot), agg, aargs.FirstOrDefault(), null);
+                }
                 var args = ParseList();
                 FunctionOperatorType f;
                 if (!Enum.TryParse(t, true, out f)) throw Error("unknown function " + t);
                 return new FunctionOperator(f, args);
             }
+            if (IsSym("[")) return ParseCollectionCondition(t);
             return new OperandProperty(t);
+        }
+
+        /// <summary>Collection[condition] optionally followed by .Count() / .Exists() / .Sum(expr) / .Min / .Max / .Avg.</summary>
+        private CriteriaOperator ParseCollectionCondition(string collection)
+        {
+            Expect("[");
+            CriteriaOperator cond = null;
+            if (!IsSym("]")) cond = ParseOr();
+            Expect("]");
+            Aggregate type = Aggregate.Exists; CriteriaOperator expr = null;
+            if (IsSym(".") && pos + 1 < tokens.Count && kinds[pos + 1] == 0)
+            {
+                pos++;
+                string fn = tokens[pos++];
+                if (!Enum.TryParse(fn, true, out type)) throw Error("unknown aggregate " + fn);
+                var args = ParseList();
+                if (args.Count > 0) expr = args[0];
+            }
+            return new AggregateOperand(collection, type, expr, cond);
         }
     }
 }

@@ -63,6 +63,8 @@ namespace DevExpress.Xpo
         public bool SelectDeleted { get; set; }
         public int TopReturnedObjects { get; set; }
         public bool DeleteObjectOnRemove { get; set; }
+        /// <summary>InTransaction: the session's new objects count too and its deleted ones don't.</summary>
+        internal bool InTransaction { get; set; }
         public bool IsLoaded => items != null;
         public event ListChangedEventHandler ListChanged;
         public event EventHandler CollectionChanged;
@@ -103,7 +105,7 @@ namespace DevExpress.Xpo
             if (items != null) return items;
             if (!LoadingEnabled) return items = new List<object>(added);
             if (owner != null) items = Session.LoadAssociation(owner, AssociationMap);
-            else items = Session.GetObjectsInternal(ObjectType, criteria, null, TopReturnedObjects, SelectDeleted, false);
+            else items = Session.GetObjectsInternal(ObjectType, criteria, null, TopReturnedObjects, SelectDeleted, InTransaction);
             foreach (var a in added) if (!items.Contains(a)) items.Add(a);
             return items;
         }
@@ -207,6 +209,8 @@ namespace DevExpress.Xpo
         public XPCollection(Session session, Type objType, CriteriaOperator criteria, params SortProperty[] sortProperties) : base(session, objType, criteria, sortProperties) { }
         public XPCollection(Type objType) : base(null, objType, null, null) { }
         public XPCollection(Type objType, CriteriaOperator criteria, params SortProperty[] sortProperties) : base(null, objType, criteria, sortProperties) { }
+        public XPCollection(PersistentCriteriaEvaluationBehavior behavior, Session session, Type objType, CriteriaOperator criteria, params SortProperty[] sortProperties)
+            : base(session, objType, criteria, sortProperties) { InTransaction = behavior == PersistentCriteriaEvaluationBehavior.InTransaction; }
         public XPCollection(Session session, Type objType, bool loadingEnabled) : base(session, objType, null, null) { LoadingEnabled = loadingEnabled; }
         public XPCollection(Session session, IEnumerable originalCollection, CriteriaOperator criteria) : base(session, ElementOf(originalCollection), criteria, null)
         {
@@ -222,6 +226,8 @@ namespace DevExpress.Xpo
         public XPCollection() : base(null, typeof(T), null, null) { }
         public XPCollection(Session session) : base(session, typeof(T), null, null) { }
         public XPCollection(Session session, CriteriaOperator criteria, params SortProperty[] sortProperties) : base(session, typeof(T), criteria, sortProperties) { }
+        public XPCollection(PersistentCriteriaEvaluationBehavior behavior, Session session, CriteriaOperator criteria, params SortProperty[] sortProperties)
+            : base(session, typeof(T), criteria, sortProperties) { InTransaction = behavior == PersistentCriteriaEvaluationBehavior.InTransaction; }
         public XPCollection(Session session, bool loadingEnabled) : base(session, typeof(T), null, null) { LoadingEnabled = loadingEnabled; }
         public XPCollection(CriteriaOperator criteria, params SortProperty[] sortProperties) : base(null, typeof(T), criteria, sortProperties) { }
         public XPCollection(Session session, IEnumerable originalCollection) : this(session, originalCollection, null) { }

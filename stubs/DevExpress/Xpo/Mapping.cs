@@ -333,7 +333,19 @@ namespace DevExpress.Xpo
         /// <summary>Creates the missing tables and columns of the given classes.</summary>
         public static void Update(SimpleDataLayer layer, IEnumerable<Type> types)
         {
-            var maps = types.Where(t => ClassMap.IsPersistentType(t)).Select(ClassMap.Get).Where(m => m.IsMapped).ToList();
+            // the given classes plus the persistent classes they reference (transitively)
+            var all = new List<Type>();
+            var todo = new Queue<Type>(types.Where(ClassMap.IsPersistentType));
+            while (todo.Count > 0)
+            {
+                var t = todo.Dequeue();
+                if (all.Contains(t)) continue;
+                all.Add(t);
+                var m = ClassMap.Get(t);
+                foreach (var mm in m.Members.Where(x => x.IsReference)) todo.Enqueue(mm.MemberType);
+                foreach (var cm in m.Collections) if (ClassMap.IsPersistentType(cm.ElementType)) todo.Enqueue(cm.ElementType);
+            }
+            var maps = all.Select(ClassMap.Get).Where(m => m.IsMapped).ToList();
             using (var c = layer.Open())
             {
                 EnsureObjectTypeTable(c);
