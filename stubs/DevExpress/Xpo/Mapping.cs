@@ -49,6 +49,9 @@ namespace DevExpress.Xpo
         public string Association;
         public bool Aggregated;
         public bool Indexed, Unique;
+        /// <summary>A [Persistent] read-only property: stored from its getter, not set on load.</summary>
+        public bool ReadOnly;
+        public bool Explicit;
 
         public object Get(object o) { return Property != null ? Property.GetValue(o, null) : Field.GetValue(o); }
         public void Set(object o, object v)
@@ -172,15 +175,20 @@ namespace DevExpress.Xpo
                 if (!(p.CanRead && p.CanWrite && p.GetSetMethod() != null) && !explicitPersistent) continue;
                 if (p.DeclaringType == typeof(PersistentBase) || p.DeclaringType == typeof(XPBaseObject)) continue;
                 var mm = MakeMember(p.Name, p.PropertyType, p);
-                if (mm != null) { mm.Property = p; AddMember(mm); }
+                if (mm != null) { mm.Property = p; mm.ReadOnly = p.GetSetMethod() == null; AddMember(mm); }
             }
-            foreach (var f in Type.GetFields(pub))
-            {
-                if (!f.IsDefined(typeof(PersistentAttribute), true) && !f.IsDefined(typeof(KeyAttribute), true)) continue;
-                if (!seen.Add(f.Name)) continue;
-                var mm = MakeMember(f.Name, f.FieldType, f);
-                if (mm != null) { mm.Field = f; AddMember(mm); }
-            }
+            // fields marked [Persistent] or [Key], public or private, of the class and its ancestors
+            for (Type d = Type; d != null && d != typeof(PersistentBase); d = d.BaseType)
+                foreach (var f in d.GetFields(BindingFlags.Public | BindingFlags.NonPublic | BindingFlags.Instance | BindingFlags.DeclaredOnly))
+                {
+                    if (!f.IsDefined(typeof(PersistentAttribute), true) && !f.IsDefined(typeof(KeyAttribute), true)) continue;
+                    if (!seen.Add(f.Name)) continue;
+                    var mm = MakeMember(f.Name, f.FieldType, f);
+                    if (mm != null) { mm.Field = f; AddMember(mm); }
+                }
+            // one member per column: an explicitly [Persistent] member wins over a plain property
+            Members = Members.GroupBy(x => x.Column, StringComparer.OrdinalIgnoreCase)
+                .Select(g => g.FirstOrDefault(x => x.Explicit) ?? g.First()).ToList();
             if (Key == null)
             {
                 Key = Members.FirstOrDefault(x => x.Name == "Oid");
@@ -223,6 +231,7 @@ namespace DevExpress.Xpo
             var mm = new MemberMap { Name = name, MemberType = type };
             var pa = (PersistentAttribute)mi.GetCustomAttributes(typeof(PersistentAttribute), true).FirstOrDefault();
             mm.Column = pa?.MapTo ?? name;
+            mm.Explicit = pa != null;
             var sa = (SizeAttribute)mi.GetCustomAttributes(typeof(SizeAttribute), true).FirstOrDefault();
             if (sa != null) mm.Size = sa.Size;
             var va = (ValueConverterAttribute)mi.GetCustomAttributes(typeof(ValueConverterAttribute), true).FirstOrDefault();

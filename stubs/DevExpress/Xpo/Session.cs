@@ -247,7 +247,7 @@ namespace DevExpress.Xpo
             if (values.TryGetValue("OptimisticLockField", out v)) obj.lockField = v == null ? 0 : Convert.ToInt32(v);
             foreach (var mm in map.Members)
             {
-                if (mm.IsReference != references || !values.TryGetValue(mm.Column, out v)) continue;
+                if (mm.IsReference != references || mm.ReadOnly || !values.TryGetValue(mm.Column, out v)) continue;
                 if (references)
                 {
                     object key = NormalizeKey(v, mm.RefMap.Root.Key?.MemberType ?? typeof(Guid));
@@ -752,6 +752,49 @@ namespace DevExpress.Xpo
             if (o.collections != null) foreach (var c in o.collections.Values) c.Invalidate();
             changed.Remove(o); changedSet.Remove(o);
             o.RaiseChanged(ObjectChangeReason.Reset);
+        }
+
+        /// <summary>Reads the values of all loaded objects again (after dropping the changes).</summary>
+        public void RefreshAll()
+        {
+            Rollback();
+            var raws = new List<RawRow>();
+            loadingDepth++;
+            try
+            {
+                foreach (var group in identity.Values.Distinct().GroupBy(o => ClassMap.Get(o.GetType()).Root).ToList())
+                {
+                    var root = group.Key;
+                    var byKey = group.ToDictionary(o => IdentityKey(root, NormalizeKey(KeyValueOf(o), root.Key.MemberType)));
+                    var keys = group.Select(o => ToDbKey(KeyValueOf(o))).ToList();
+                    for (int i = 0; i < keys.Count; i += 500)
+                    {
+                        var chunk = keys.Skip(i).Take(500).ToList();
+                        string sql = "SELECT * FROM " + Sql.Q(root.TableName) + " WHERE " + Sql.Q(root.Key.Column) + " IN (" + string.Join(",", chunk.Select((k, j) => "@p" + j)) + ")";
+                        using (var c = Layer.Open())
+                        using (var cmd = Sql.Command(c, null, sql, chunk))
+                        using (var r = cmd.ExecuteReader())
+                            while (r.Read())
+                            {
+                                var values = new Dictionary<string, object>(StringComparer.OrdinalIgnoreCase);
+                                for (int f = 0; f < r.FieldCount; f++) values[r.GetName(f)] = r.IsDBNull(f) ? null : r.GetValue(f);
+                                PersistentBase o;
+                                if (!byKey.TryGetValue(IdentityKey(root, NormalizeKey(values[root.Key.Column], root.Key.MemberType)), out o)) continue;
+                                var m = ClassMap.Get(o.GetType());
+                                o.loading = true;
+                                ApplyValues(o, m, values, false);
+                                raws.Add(new RawRow { Obj = o, Map = m, Values = values });
+                            }
+                    }
+                }
+                ResolveReferences(raws);
+            }
+            finally { loadingDepth--; foreach (var raw in raws) raw.Obj.loading = false; }
+            foreach (var raw in raws)
+            {
+                if (raw.Obj.collections != null) foreach (var c in raw.Obj.collections.Values) c.Invalidate();
+                raw.Obj.RaiseChanged(ObjectChangeReason.Reset);
+            }
         }
 
         /// <summary>Forgets all loaded objects so later queries read fresh rows.</summary>

@@ -77,7 +77,7 @@ namespace DevExpress.ExpressApp.Xpo
         }
         public void Rollback() { Session.Rollback(); }
         /// <summary>Drops the changes and reads the objects again.</summary>
-        public void Refresh() { Session.Rollback(); Session.DropIdentityMap(); }
+        public void Refresh() { Session.RefreshAll(); }
         public bool IsModified => Session.HasChanges;
         public bool IsNewObject(object obj) { return Session.IsNewObject(obj); }
         public object GetKeyValue(object obj) { return Session.GetKeyValue(obj); }
