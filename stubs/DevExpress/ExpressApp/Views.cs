@@ -161,7 +161,7 @@ namespace DevExpress.ExpressApp.DC
         public Type Type { get; }
         public string Name { get { return Type.Name; } }
         public string FullName { get { return Type.FullName; } }
-        public bool IsPersistent { get { return typeof(Xpo.PersistentBase).IsAssignableFrom(Type) && !Type.IsDefined(typeof(Xpo.NonPersistentAttribute), true); } }
+        public bool IsPersistent { get { return typeof(DevExpress.Xpo.PersistentBase).IsAssignableFrom(Type) && !Type.IsDefined(typeof(DevExpress.Xpo.NonPersistentAttribute), true); } }
         public IEnumerable<IMemberInfo> Members
         {
             get
@@ -186,7 +186,7 @@ namespace DevExpress.ExpressApp.DC
         public ITypeInfo Owner { get; }
         public bool IsPublic { get { return true; } }
         public bool IsReadOnly { get { return !property.CanWrite || property.GetSetMethod() == null; } }
-        public bool IsPersistent { get { return !IsReadOnly && property.GetCustomAttributes(typeof(Xpo.NonPersistentAttribute), true).Length == 0; } }
+        public bool IsPersistent { get { return !IsReadOnly && property.GetCustomAttributes(typeof(DevExpress.Xpo.NonPersistentAttribute), true).Length == 0; } }
         public bool IsList { get { return typeof(IList).IsAssignableFrom(MemberType) || (MemberType.IsGenericType && MemberType.Name.StartsWith("XPCollection")); } }
         public object GetValue(object obj) { return property.GetValue(obj, null); }
         public void SetValue(object obj, object value) { property.SetValue(obj, value, null); }
