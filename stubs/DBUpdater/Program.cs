@@ -1,0 +1,39 @@
+// Stand-in for the framework's separate database update tool: loads an application assembly (the
+// Windows program or a web site), creates its application class with the modules it registers,
+// and brings the database up to them: the schema of every exported class, then each module's
+// updaters. Usage: DBUpdater <application assembly> <connection string>
+using System;
+using System.Linq;
+using System.Reflection;
+using DevExpress.ExpressApp;
+
+namespace DBUpdater
+{
+    public static class Program
+    {
+        public static int Main(string[] args)
+        {
+            if (args.Length != 2)
+            {
+                Console.Error.WriteLine("usage: DBUpdater <application assembly> <connection string>");
+                return 2;
+            }
+            Assembly assembly = Assembly.LoadFrom(args[0]);
+            Type appType = assembly.GetTypes().First(t => typeof(XafApplication).IsAssignableFrom(t) && !t.IsAbstract);
+            using (var application = (XafApplication)Activator.CreateInstance(appType, true))
+            {
+                application.ConnectionString = args[1];
+                application.Setup();
+                var updater = new DatabaseUpdater(application);
+                if (updater.IsUpToDate())
+                {
+                    Console.WriteLine("The database is up to date.");
+                    return 0;
+                }
+                updater.Update();
+                Console.WriteLine("The database has been updated.");
+            }
+            return 0;
+        }
+    }
+}

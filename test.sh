@@ -1,0 +1,14 @@
+#!/usr/bin/env bash
+# Builds and runs the tests: starts the local MariaDB they use, then `dotnet test` (net48 under Mono),
+# and closes with one plain "N passed, N failed" line.
+set -uo pipefail
+cd "$(dirname "$0")"
+export MONO_IOMAP=all
+./db.sh alronix_test || exit 1
+log=$(mktemp)
+dotnet test tests/AlroNix.Tests/AlroNix.Tests.vbproj 2>&1 | tee "$log"
+rc=${PIPESTATUS[0]}
+passed=$(grep -oE 'Passed: +[0-9]+' "$log" | awk '{s+=$2} END {print s+0}')
+failed=$(grep -oE 'Failed: +[0-9]+' "$log" | awk '{s+=$2} END {print s+0}')
+echo "${passed:-0} passed, ${failed:-0} failed"
+exit $rc
