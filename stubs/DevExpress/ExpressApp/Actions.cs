@@ -10,6 +10,9 @@ namespace DevExpress.ExpressApp.Actions
 {
     public enum SelectionDependencyType { Independent, RequireSingleObject, RequireMultipleObjects }
     public enum ActionItemPaintStyle { Default, Caption, Image, CaptionAndImage }
+    public enum TargetObjectsCriteriaMode { TrueAtLeastForOne, TrueForAll }
+    public enum ActionMeaning { Unknown, Accept, Cancel }
+    public enum SingleChoiceActionItemType { ItemIsMode, ItemIsOperation }
 
     public class ActionList : List<ActionBase> { }
 
@@ -30,6 +33,13 @@ namespace DevExpress.ExpressApp.Actions
         public string ImageName { get; set; }
         public string ConfirmationMessage { get; set; }
         public string TargetViewId { get; set; }
+        public string Shortcut { get; set; }
+        /// <summary>The class of view the action is shown on (a View subclass), or null for any.</summary>
+        public Type TypeOfView { get; set; }
+        /// <summary>Criteria the selected objects must fit for the action to be enabled.</summary>
+        public string TargetObjectsCriteria { get; set; }
+        public TargetObjectsCriteriaMode TargetObjectsCriteriaMode { get; set; }
+        public ActionMeaning ActionMeaning { get; set; }
         public Type TargetObjectType { get; set; }
         public ViewType TargetViewType { get; set; }
         public Nesting TargetViewNesting { get; set; }
@@ -44,12 +54,26 @@ namespace DevExpress.ExpressApp.Actions
         public View View { get { return Frame?.View; } }
 
         public event EventHandler<ActionBaseEventArgs> Executed;
+        /// <summary>Raised before the action runs; a handler may cancel it.</summary>
+        public event CancelEventHandler Executing;
+        public event EventHandler<ActionBaseEventArgs> ExecuteCompleted;
+        public event EventHandler ExecuteCanceled;
+
+        /// <summary>Raises Executing; false when a handler cancelled.</summary>
+        protected bool OnExecuting()
+        {
+            var e = new CancelEventArgs();
+            Executing?.Invoke(this, e);
+            if (e.Cancel) ExecuteCanceled?.Invoke(this, EventArgs.Empty);
+            return !e.Cancel;
+        }
 
         /// <summary>Whether the action is shown on the given view: its controller's target, then its own.</summary>
         public bool Fits(View view)
         {
             if (!Active || (Controller != null && !Controller.Active)) return false;
             if (view == null) return TargetObjectType == null && string.IsNullOrEmpty(TargetViewId);
+            if (TypeOfView != null && !TypeOfView.IsInstanceOfType(view)) return false;
             if (TargetObjectType != null && (view.ObjectTypeInfo == null || !TargetObjectType.IsAssignableFrom(view.ObjectTypeInfo.Type))) return false;
             if (TargetViewType == ViewType.ListView && !(view is ListView)) return false;
             if (TargetViewType == ViewType.DetailView && !(view is DetailView)) return false;
@@ -63,12 +87,18 @@ namespace DevExpress.ExpressApp.Actions
         public bool SelectionFits(View view)
         {
             int n = view?.SelectedObjects.Count ?? 0;
-            if (SelectionDependencyType == SelectionDependencyType.RequireSingleObject) return n == 1;
-            if (SelectionDependencyType == SelectionDependencyType.RequireMultipleObjects) return n >= 1;
+            if (SelectionDependencyType == SelectionDependencyType.RequireSingleObject && n != 1) return false;
+            if (SelectionDependencyType == SelectionDependencyType.RequireMultipleObjects && n < 1) return false;
+            if (!string.IsNullOrEmpty(TargetObjectsCriteria) && n > 0)
+            {
+                var c = Data.Filtering.CriteriaOperator.Parse(TargetObjectsCriteria);
+                var objects = view.SelectedObjects.Cast<object>();
+                return TargetObjectsCriteriaMode == TargetObjectsCriteriaMode.TrueForAll ? objects.All(o => c.Fit(o)) : objects.Any(o => c.Fit(o));
+            }
             return true;
         }
 
-        protected void OnExecuted(ActionBaseEventArgs e) { Executed?.Invoke(this, e); }
+        protected void OnExecuted(ActionBaseEventArgs e) { Executed?.Invoke(this, e); ExecuteCompleted?.Invoke(this, e); }
     }
 
     public class ActionBaseEventArgs : EventArgs
@@ -99,6 +129,7 @@ namespace DevExpress.ExpressApp.Actions
 
         public void DoExecute()
         {
+            if (!OnExecuting()) return;
             var args = new SimpleActionExecuteEventArgs(this, View?.CurrentObject, View?.SelectedObjects ?? new object[0]);
             Execute?.Invoke(this, args);
             OnExecuted(args);
@@ -113,7 +144,10 @@ namespace DevExpress.ExpressApp.Actions
         public string Id { get; set; }
         public string Caption { get; set; }
         public object Data { get; set; }
-        public List<ChoiceActionItem> Items { get; } = new List<ChoiceActionItem>();
+        public string ImageName { get; set; }
+        public string Shortcut { get; set; }
+        public string ToolTip { get; set; }
+        public ChoiceActionItemCollection Items { get; } = new ChoiceActionItemCollection();
         public BoolList Active { get; } = new BoolList();
         public BoolList Enabled { get; } = new BoolList();
     }
@@ -139,10 +173,13 @@ namespace DevExpress.ExpressApp.Actions
         public SingleChoiceAction(Controller owner, string id, string category) : base(owner, id, category) { }
         public ChoiceActionItemCollection Items { get; } = new ChoiceActionItemCollection();
         public ChoiceActionItem SelectedItem { get; set; }
+        public SingleChoiceActionItemType ItemType { get; set; }
+        public bool ShowItemsOnClick { get; set; }
         public event SingleChoiceActionExecuteEventHandler Execute;
 
         public void DoExecute(ChoiceActionItem item)
         {
+            if (!OnExecuting()) return;
             SelectedItem = item;
             var args = new SingleChoiceActionExecuteEventArgs(this, View?.CurrentObject, View?.SelectedObjects ?? new object[0], item);
             Execute?.Invoke(this, args);
@@ -171,6 +208,7 @@ namespace DevExpress.ExpressApp.Actions
 
         public void DoExecute(object value)
         {
+            if (!OnExecuting()) return;
             Value = value;
             var args = new ParametrizedActionExecuteEventArgs(this, View?.CurrentObject, View?.SelectedObjects ?? new object[0], value);
             Execute?.Invoke(this, args);
@@ -226,6 +264,7 @@ namespace DevExpress.ExpressApp.Actions
         /// <summary>Runs Execute for an accepted popup window; false when the handler keeps it open.</summary>
         public bool DoExecute(Window popupWindow)
         {
+            if (!OnExecuting()) return false;
             var args = new PopupWindowShowActionExecuteEventArgs(this, View?.CurrentObject, View?.SelectedObjects ?? new object[0], popupWindow);
             Execute?.Invoke(this, args);
             OnExecuted(args);

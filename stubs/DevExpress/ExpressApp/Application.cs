@@ -108,30 +108,6 @@ namespace DevExpress.ExpressApp
         public IObjectSpace CreateObjectSpace() { return ObjectSpaceProvider.CreateObjectSpace(); }
         public IObjectSpace CreateObjectSpace(Type objectType) { return CreateObjectSpace(); }
 
-        public static string GetDetailViewId(Type type) { return type.Name + "_DetailView"; }
-        public static string GetListViewId(Type type) { return type.Name + "_ListView"; }
-
-        public DetailView CreateDetailView(IObjectSpace objectSpace, object obj) { return CreateDetailView(objectSpace, GetDetailViewId(obj.GetType()), true, obj); }
-        public DetailView CreateDetailView(IObjectSpace objectSpace, object obj, bool isRoot) { return CreateDetailView(objectSpace, GetDetailViewId(obj.GetType()), isRoot, obj); }
-        public virtual DetailView CreateDetailView(IObjectSpace objectSpace, string detailViewId, bool isRoot, object obj)
-        {
-            return new DetailView(detailViewId, objectSpace, obj, isRoot) { Caption = obj.GetType().Name };
-        }
-
-        public ListView CreateListView(IObjectSpace objectSpace, Type objectType, bool isRoot) { return CreateListView(GetListViewId(objectType), CreateCollectionSource(objectSpace, objectType, GetListViewId(objectType)), isRoot); }
-        public virtual ListView CreateListView(string listViewId, CollectionSourceBase collectionSource, bool isRoot)
-        {
-            return new ListView(listViewId, collectionSource, isRoot) { Caption = collectionSource.ObjectTypeInfo.Name };
-        }
-
-        /// <summary>The collection source of a list view: a module's CreateCustomCollectionSource handler may supply it.</summary>
-        public CollectionSourceBase CreateCollectionSource(IObjectSpace objectSpace, Type objectType, string listViewId)
-        {
-            var args = new CreateCustomCollectionSourceEventArgs(objectSpace, objectType, listViewId);
-            OnCreateCustomCollectionSource(args);
-            return args.CollectionSource ?? new CollectionSource(objectSpace, objectType);
-        }
-
         protected virtual void CreateDefaultObjectSpaceProvider(CreateCustomObjectSpaceProviderEventArgs args) { }
 
         protected virtual void ReadLastLogonParametersCore(SettingsStorage storage, object logonObject)

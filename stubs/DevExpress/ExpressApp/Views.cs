@@ -5,7 +5,9 @@ using System;
 using System.Collections;
 using System.Collections.Generic;
 using System.Linq;
+using System.ComponentModel;
 using DevExpress.ExpressApp.DC;
+using DevExpress.ExpressApp.Editors;
 
 namespace DevExpress.ExpressApp
 {
@@ -18,6 +20,11 @@ namespace DevExpress.ExpressApp
 
         public string Id { get; set; }
         public string Caption { get; set; }
+        public object Tag { get; set; }
+        /// <summary>The view's node in the application model.</summary>
+        public global::DevExpress.ExpressApp.Model.IModelView Model { get; set; }
+        public XafApplication Application { get; internal set; }
+        public bool IsDisposed { get; private set; }
         public IObjectSpace ObjectSpace { get; protected set; }
         public ITypeInfo ObjectTypeInfo { get; }
         public bool IsRoot { get; }
@@ -35,6 +42,8 @@ namespace DevExpress.ExpressApp
         public event EventHandler SelectionChanged;
         public event EventHandler Closing;
         public event EventHandler Closed;
+        public event EventHandler Disposing;
+        public event EventHandler<CancelEventArgs> QueryCanClose;
 
         /// <summary>Hands the view its control and tells the controllers.</summary>
         public void SetControl(object control)
@@ -46,32 +55,102 @@ namespace DevExpress.ExpressApp
         protected void OnCurrentObjectChanged() { CurrentObjectChanged?.Invoke(this, EventArgs.Empty); }
         public void OnSelectionChanged() { SelectionChanged?.Invoke(this, EventArgs.Empty); }
 
-        public virtual void Close()
+        /// <summary>Closes the view; the window that shows it closes with it.</summary>
+        public virtual bool Close() { return Close(true); }
+        public virtual bool Close(bool isDelayed)
         {
+            var e = new CancelEventArgs();
+            QueryCanClose?.Invoke(this, e);
+            if (e.Cancel) return false;
             Closing?.Invoke(this, EventArgs.Empty);
             Closed?.Invoke(this, EventArgs.Empty);
+            (Frame as Window)?.Close();
+            return true;
         }
 
-        public virtual void Dispose() { }
+        /// <summary>Reads the view's objects again from its object space.</summary>
+        public virtual void Refresh() { RefreshDataSource(); }
+        protected virtual void RefreshDataSource() { }
+        /// <summary>Keeps the user's view settings; the stand-in keeps no user model.</summary>
+        public virtual void SaveModel() { }
+
+        public virtual void Dispose()
+        {
+            if (IsDisposed) return;
+            Disposing?.Invoke(this, EventArgs.Empty);
+            IsDisposed = true;
+        }
     }
 
     public abstract partial class ObjectView : View
     {
         protected ObjectView(string id, IObjectSpace os, ITypeInfo typeInfo, bool isRoot) : base(id, os, typeInfo, isRoot) { }
+        public global::DevExpress.ExpressApp.Model.IModelClass ModelClass { get { return (Model as global::DevExpress.ExpressApp.Model.IModelObjectView)?.ModelClass; } }
     }
 
-    public partial class DetailView : ObjectView
+    /// <summary>A view made of view items (a detail view's property editors, a dashboard's items).</summary>
+    public abstract partial class CompositeView : ObjectView
+    {
+        private List<ViewItem> items;
+        protected CompositeView(string id, IObjectSpace os, ITypeInfo typeInfo, bool isRoot) : base(id, os, typeInfo, isRoot) { }
+
+        public IList<ViewItem> Items { get { if (items == null) { items = new List<ViewItem>(); CreateItems(items); } return items; } }
+        protected virtual void CreateItems(List<ViewItem> list) { }
+        public ViewItem FindItem(string id) { return Items.FirstOrDefault(i => i.Id == id); }
+        public IList<T> GetItems<T>() { return Items.OfType<T>().ToList(); }
+        public event EventHandler<ViewItemsChangedEventArgs> ItemsChanged;
+        protected void OnItemsChanged() { ItemsChanged?.Invoke(this, new ViewItemsChangedEventArgs()); }
+
+        public override void Dispose()
+        {
+            if (items != null) foreach (ViewItem i in items) i.Dispose();
+            base.Dispose();
+        }
+    }
+
+    public class ViewItemsChangedEventArgs : EventArgs { }
+
+    public enum ViewEditMode { View, Edit }
+
+    public partial class DetailView : CompositeView
     {
         private object currentObject;
         public DetailView(string id, IObjectSpace os, object obj, bool isRoot)
-            : base(id, os, XafTypesInfo.Instance.FindTypeInfo(obj.GetType()), isRoot) { currentObject = obj; }
+            : base(id, os, XafTypesInfo.Instance.FindTypeInfo(obj?.GetType()), isRoot) { currentObject = obj; }
+
+        public new global::DevExpress.ExpressApp.Model.IModelDetailView Model { get { return base.Model as global::DevExpress.ExpressApp.Model.IModelDetailView; } set { base.Model = value; } }
+        public ViewEditMode ViewEditMode { get; set; } = ViewEditMode.Edit;
 
         public override object CurrentObject
         {
             get { return currentObject; }
-            set { currentObject = value; OnCurrentObjectChanged(); }
+            set
+            {
+                currentObject = value;
+                if (value != null) foreach (PropertyEditor pe in GetItems<PropertyEditor>()) pe.CurrentObject = value;
+                OnCurrentObjectChanged();
+            }
         }
         public override IList SelectedObjects { get { return currentObject == null ? new object[0] : new[] { currentObject }; } }
+
+        /// <summary>One editor per item of the view's model: a list editor for collections, a property editor otherwise.</summary>
+        protected override void CreateItems(List<ViewItem> list)
+        {
+            var modelItems = Model?.Items;
+            if (modelItems == null) return;
+            foreach (global::DevExpress.ExpressApp.Model.IModelViewItem mi in modelItems)
+            {
+                var member = mi as global::DevExpress.ExpressApp.Model.IModelMemberViewItem;
+                IMemberInfo info = member == null ? null : ObjectTypeInfo?.FindMember(member.PropertyName);
+                ViewItem item;
+                if (info == null) item = new StaticViewItem(ObjectTypeInfo?.Type, mi.Id);
+                else if (info.IsList) item = new ListPropertyEditor(ObjectTypeInfo.Type, member) { ParentView = this };
+                else item = new PropertyEditor(ObjectTypeInfo.Type, member);
+                item.View = this;
+                if (item is PropertyEditor pe) pe.CurrentObject = currentObject;
+                list.Add(item);
+            }
+        }
     }
 
     public partial class ListView : ObjectView
@@ -79,8 +158,12 @@ namespace DevExpress.ExpressApp
         private IList selected = new List<object>();
         public ListView(string id, CollectionSourceBase source, bool isRoot)
             : base(id, source.ObjectSpace, XafTypesInfo.Instance.FindTypeInfo(source.ObjectTypeInfo.Type), isRoot) { CollectionSource = source; }
+        public ListView(CollectionSourceBase source, ListEditor editor, bool isRoot) : this(null, source, isRoot) { Editor = editor; }
 
+        public new global::DevExpress.ExpressApp.Model.IModelListView Model { get { return base.Model as global::DevExpress.ExpressApp.Model.IModelListView; } set { base.Model = value; } }
         public CollectionSourceBase CollectionSource { get; }
+        public ListEditor Editor { get; set; }
+        public object MasterObject { get { return (CollectionSource as PropertyCollectionSource)?.MasterObject; } }
         public override IList SelectedObjects { get { return selected; } }
         public override object CurrentObject { get { return selected.Count > 0 ? selected[0] : null; } set { SetSelection(value == null ? new object[0] : new[] { value }); } }
 
@@ -90,40 +173,154 @@ namespace DevExpress.ExpressApp
             OnCurrentObjectChanged();
             OnSelectionChanged();
         }
+
+        protected override void RefreshDataSource()
+        {
+            CollectionSource.Reload();
+            Editor?.Refresh();
+        }
     }
 
-    public partial class DashboardView : View
+    public partial class DashboardView : CompositeView
     {
         public DashboardView(string id, IObjectSpace os, bool isRoot) : base(id, os, null, isRoot) { }
         public override IList SelectedObjects { get { return new object[0]; } }
+
+        /// <summary>One dashboard item per item of the view's model, each showing the view it names.</summary>
+        protected override void CreateItems(List<ViewItem> list)
+        {
+            var modelItems = (Model as global::DevExpress.ExpressApp.Model.IModelDashboardView)?.Items;
+            if (modelItems == null) return;
+            foreach (global::DevExpress.ExpressApp.Model.IModelViewItem mi in modelItems) list.Add(new DashboardViewItem(mi.Id) { View = this });
+        }
     }
 
-    /// <summary>The objects a list view shows: the given type loaded through the object space, filtered by its criteria.</summary>
+    /// <summary>
+    /// The objects a list view shows: the given type loaded through the object space, filtered by its
+    /// criteria (all criteria of the dictionary together). Criteria changes between BeginUpdateCriteria
+    /// and EndUpdateCriteria reload once.
+    /// </summary>
     public partial class CollectionSourceBase
     {
+        private ProxyCollection collection;
+        private int updating;
+        private readonly List<object> added = new List<object>();
+
         public CollectionSourceBase(IObjectSpace objectSpace, Type objectType)
         {
             ObjectSpace = objectSpace;
             ObjectTypeInfo = XafTypesInfo.Instance.FindTypeInfo(objectType);
+            Criteria = new CriteriaDictionary();
+            Criteria.Changed += (s, e) => { if (updating == 0) Reload(); };
         }
 
         public IObjectSpace ObjectSpace { get; }
         public ITypeInfo ObjectTypeInfo { get; }
-        public Dictionary<string, Data.Filtering.CriteriaOperator> Criteria { get; } = new Dictionary<string, Data.Filtering.CriteriaOperator>();
+        public CriteriaDictionary Criteria { get; }
+        public List<DevExpress.Xpo.SortProperty> Sorting { get; } = new List<DevExpress.Xpo.SortProperty>();
+        public bool IsLoaded { get { return collection != null; } }
+        public event EventHandler CollectionChanged;
 
-        public virtual IList List
+        public void BeginUpdateCriteria() { updating++; }
+        public void EndUpdateCriteria() { if (--updating <= 0) { updating = 0; Reload(); } }
+
+        /// <summary>The criteria of the dictionary joined by And.</summary>
+        public Data.Filtering.CriteriaOperator GetTotalCriteria()
         {
-            get
-            {
-                Data.Filtering.CriteriaOperator all = Data.Filtering.CriteriaOperator.And(Criteria.Values.Where(c => !ReferenceEquals(c, null)).ToArray());
-                return ObjectSpace.GetObjects(ObjectTypeInfo.Type, all);
-            }
+            return Data.Filtering.CriteriaOperator.And(Criteria.Values.Where(c => !ReferenceEquals(c, null)).ToArray());
+        }
+
+        protected virtual IList CreateOriginalCollection() { return ObjectSpace.GetObjects(ObjectTypeInfo.Type, GetTotalCriteria()); }
+
+        /// <summary>The shown collection: the object space's collection wrapped with the objects added by hand.</summary>
+        public object Collection { get { return collection ?? (collection = new ProxyCollection(CreateOriginalCollection(), added)); } }
+        public virtual IList List { get { return (IList)Collection; } }
+
+        public virtual void Add(object obj) { if (!added.Contains(obj)) added.Add(obj); collection?.Reset(); CollectionChanged?.Invoke(this, EventArgs.Empty); }
+        public virtual void Remove(object obj) { added.Remove(obj); (collection?.OriginalCollection as IList)?.Remove(obj); collection?.Reset(); CollectionChanged?.Invoke(this, EventArgs.Empty); }
+        public virtual void Reload() { collection = null; CollectionChanged?.Invoke(this, EventArgs.Empty); }
+        public int GetCount() { return List.Count; }
+    }
+
+    /// <summary>Named criteria of a collection source; a change is announced.</summary>
+    public class CriteriaDictionary : Dictionary<string, Data.Filtering.CriteriaOperator>
+    {
+        public event EventHandler Changed;
+        public new Data.Filtering.CriteriaOperator this[string key]
+        {
+            get { return TryGetValue(key, out Data.Filtering.CriteriaOperator c) ? c : null; }
+            set { base[key] = value; Changed?.Invoke(this, EventArgs.Empty); }
+        }
+        public new void Remove(string key) { if (base.Remove(key)) Changed?.Invoke(this, EventArgs.Empty); }
+        public new void Clear() { base.Clear(); Changed?.Invoke(this, EventArgs.Empty); }
+    }
+
+    /// <summary>A list over the object space's collection (OriginalCollection) plus objects added by hand.</summary>
+    public class ProxyCollection : IList, ITypedList
+    {
+        private readonly List<object> extra;
+        private List<object> items;
+        public ProxyCollection(IList original, List<object> extra) { OriginalCollection = original; this.extra = extra ?? new List<object>(); }
+        public object OriginalCollection { get; }
+        internal void Reset() { items = null; }
+        private List<object> Items { get { return items ?? (items = ((IEnumerable)OriginalCollection ?? new object[0]).Cast<object>().Concat(extra).Distinct().ToList()); } }
+
+        public object this[int index] { get { return Items[index]; } set { Items[index] = value; } }
+        public bool IsReadOnly { get { return false; } }
+        public bool IsFixedSize { get { return false; } }
+        public int Count { get { return Items.Count; } }
+        public object SyncRoot { get { return this; } }
+        public bool IsSynchronized { get { return false; } }
+        public int Add(object value) { extra.Add(value); Reset(); return Items.IndexOf(value); }
+        public void Clear() { extra.Clear(); Reset(); }
+        public bool Contains(object value) { return Items.Contains(value); }
+        public int IndexOf(object value) { return Items.IndexOf(value); }
+        public void Insert(int index, object value) { Add(value); }
+        public void Remove(object value) { extra.Remove(value); (OriginalCollection as IList)?.Remove(value); Reset(); }
+        public void RemoveAt(int index) { Remove(Items[index]); }
+        public void CopyTo(Array array, int index) { ((ICollection)Items).CopyTo(array, index); }
+        public IEnumerator GetEnumerator() { return Items.GetEnumerator(); }
+        public string GetListName(PropertyDescriptor[] listAccessors) { return ""; }
+        public PropertyDescriptorCollection GetItemProperties(PropertyDescriptor[] listAccessors)
+        {
+            Type t = (OriginalCollection as ITypedList) != null ? null : Items.FirstOrDefault()?.GetType();
+            if (OriginalCollection is ITypedList tl) return tl.GetItemProperties(listAccessors);
+            return t == null ? new PropertyDescriptorCollection(new PropertyDescriptor[0]) : TypeDescriptor.GetProperties(t);
         }
     }
 
     public class CollectionSource : CollectionSourceBase
     {
         public CollectionSource(IObjectSpace objectSpace, Type objectType) : base(objectSpace, objectType) { }
+        public CollectionSource(IObjectSpace objectSpace, Type objectType, bool isServerMode) : base(objectSpace, objectType) { }
+    }
+
+    /// <summary>The objects of a collection property of a master object (a nested list view).</summary>
+    public class PropertyCollectionSource : CollectionSourceBase
+    {
+        public PropertyCollectionSource(IObjectSpace objectSpace, Type masterObjectType, object masterObject, IMemberInfo memberInfo)
+            : base(objectSpace, memberInfo.ListElementType ?? typeof(object))
+        {
+            MasterObjectType = masterObjectType; MasterObject = masterObject; MemberInfo = memberInfo;
+        }
+        public Type MasterObjectType { get; }
+        public object MasterObject { get; private set; }
+        public IMemberInfo MemberInfo { get; }
+        public event EventHandler MasterObjectChanged;
+
+        public void SetMasterObject(object obj) { MasterObject = obj; Reload(); MasterObjectChanged?.Invoke(this, EventArgs.Empty); }
+
+        /// <summary>The master's collection, filtered by the criteria.</summary>
+        protected override IList CreateOriginalCollection()
+        {
+            IList all = MasterObject == null ? new List<object>() : (MemberInfo.GetValue(MasterObject) as IEnumerable)?.Cast<object>().ToList() ?? new List<object>();
+            var c = GetTotalCriteria();
+            if (ReferenceEquals(c, null)) return MasterObject == null ? all : (MemberInfo.GetValue(MasterObject) as IList ?? all);
+            return all.Cast<object>().Where(o => c.Fit(o)).ToList();
+        }
+
+        public override void Add(object obj) { (MemberInfo.GetValue(MasterObject) as IList)?.Add(obj); Reload(); }
+        public override void Remove(object obj) { (MemberInfo.GetValue(MasterObject) as IList)?.Remove(obj); Reload(); }
     }
 }
 
@@ -149,6 +346,7 @@ namespace DevExpress.ExpressApp.DC
         bool IsReadOnly { get; }
         bool IsPersistent { get; }
         bool IsList { get; }
+        Type ListElementType { get; }
         object GetValue(object obj);
         void SetValue(object obj, object value);
         T FindAttribute<T>() where T : Attribute;
@@ -187,7 +385,9 @@ namespace DevExpress.ExpressApp.DC
         public bool IsPublic { get { return true; } }
         public bool IsReadOnly { get { return !property.CanWrite || property.GetSetMethod() == null; } }
         public bool IsPersistent { get { return !IsReadOnly && property.GetCustomAttributes(typeof(Xpo.NonPersistentAttribute), true).Length == 0; } }
-        public bool IsList { get { return typeof(IList).IsAssignableFrom(MemberType) || (MemberType.IsGenericType && MemberType.Name.StartsWith("XPCollection")); } }
+        public bool IsList { get { return MemberType != typeof(string) && (typeof(IList).IsAssignableFrom(MemberType) || MemberType.Name.StartsWith("XPCollection")); } }
+        internal bool DeclaredHere { get { return property.DeclaringType == Owner.Type; } }
+        public Type ListElementType { get { return IsList ? global::DevExpress.ExpressApp.Model.Core.ApplicationModelBuilder.ElementTypeOf(this) : null; } }
         public object GetValue(object obj) { return property.GetValue(obj, null); }
         public void SetValue(object obj, object value) { property.SetValue(obj, value, null); }
         public T FindAttribute<T>() where T : Attribute { return (T)property.GetCustomAttributes(typeof(T), true).FirstOrDefault(); }

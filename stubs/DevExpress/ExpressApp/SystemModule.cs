@@ -1,0 +1,374 @@
+// Stand-in for the vendor application framework's standard controllers (DevExpress.ExpressApp.
+// SystemModule and the CloneObject, Validation, Reports, ViewVariants and Kpi parts): New, Delete,
+// Save, Refresh, Link/Unlink, opening the current object of a list, cloning, save-time validation,
+// report preview. Each does the plain work on the view's object space; the UI sides show them.
+using System;
+using System.Collections;
+using System.Collections.Generic;
+using System.ComponentModel;
+using System.Linq;
+using DevExpress.ExpressApp.Actions;
+using DevExpress.ExpressApp.Editors;
+
+namespace DevExpress.ExpressApp.SystemModule
+{
+    public class ObjectCreatingEventArgs : CancelEventArgs
+    {
+        public ObjectCreatingEventArgs(Type objectType, IObjectSpace objectSpace) { ObjectType = objectType; ObjectSpace = objectSpace; }
+        public Type ObjectType { get; }
+        public IObjectSpace ObjectSpace { get; set; }
+        public bool ShowDetailView { get; set; } = true;
+        public object NewObject { get; set; }
+    }
+
+    public class ObjectCreatedEventArgs : EventArgs
+    {
+        public ObjectCreatedEventArgs(object createdObject, IObjectSpace objectSpace) { CreatedObject = createdObject; ObjectSpace = objectSpace; }
+        public object CreatedObject { get; }
+        public IObjectSpace ObjectSpace { get; }
+    }
+
+    /// <summary>New: creates an object of the view's class (or the chosen class) and shows its detail view.</summary>
+    public partial class NewObjectViewController : ViewController
+    {
+        public NewObjectViewController()
+        {
+            NewObjectAction = new SingleChoiceAction(this, "New", "ObjectsCreation") { Caption = "New", ImageName = "MenuBar_New", ItemType = SingleChoiceActionItemType.ItemIsOperation };
+            NewObjectAction.Execute += (s, e) => New(e.SelectedChoiceActionItem?.Data as Type ?? View?.ObjectTypeInfo?.Type, e.ShowViewParameters);
+        }
+        public SingleChoiceAction NewObjectAction { get; }
+        public event EventHandler<ObjectCreatingEventArgs> ObjectCreating;
+        public event EventHandler<ObjectCreatedEventArgs> ObjectCreated;
+
+        protected override void OnActivated()
+        {
+            base.OnActivated();
+            NewObjectAction.Items.Clear();
+            Type t = View?.ObjectTypeInfo?.Type;
+            if (t != null) NewObjectAction.Items.Add(new ChoiceActionItem(t.Name, global::DevExpress.ExpressApp.Model.Core.ApplicationModelBuilder.CaptionOf(t.Name), t));
+            NewObjectAction.Active.SetItemValue("AllowNew", View == null || View.AllowNew);
+        }
+
+        /// <summary>Creates the object in a new object space (in the nested view's own for nested lists) and shows it.</summary>
+        public object New(Type type, ShowViewParameters parameters)
+        {
+            if (type == null) return null;
+            bool nested = View != null && !View.IsRoot;
+            var creating = new ObjectCreatingEventArgs(type, nested ? View.ObjectSpace : Application.CreateObjectSpace());
+            ObjectCreating?.Invoke(this, creating);
+            if (creating.Cancel) return null;
+            object obj = creating.NewObject ?? creating.ObjectSpace.CreateObject(type);
+            if (nested && View is ListView lv) lv.CollectionSource.Add(obj);
+            ObjectCreated?.Invoke(this, new ObjectCreatedEventArgs(obj, creating.ObjectSpace));
+            if (creating.ShowDetailView && parameters != null)
+                parameters.CreatedView = Application.CreateDetailView(creating.ObjectSpace, obj, !nested);
+            return obj;
+        }
+    }
+
+    /// <summary>Delete: deletes the selected objects; a root view commits at once.</summary>
+    public partial class DeleteObjectsViewController : ViewController
+    {
+        public DeleteObjectsViewController()
+        {
+            DeleteAction = new SimpleAction(this, "Delete", "Edit") { Caption = "Delete", ImageName = "MenuBar_Delete", SelectionDependencyType = SelectionDependencyType.RequireMultipleObjects, ConfirmationMessage = "You are about to delete the selected record(s). Do you want to proceed?" };
+            DeleteAction.Execute += (s, e) => Delete(e.SelectedObjects);
+        }
+        public SimpleAction DeleteAction { get; }
+
+        protected virtual void Delete(IList objects)
+        {
+            var list = objects.Cast<object>().ToList();
+            if (View is ListView lv && lv.CollectionSource is PropertyCollectionSource pcs) foreach (object o in list) pcs.Remove(o);
+            foreach (object o in list) View.ObjectSpace.Delete(o);
+            if (View.IsRoot) View.ObjectSpace.CommitChanges();
+            if (View is DetailView) View.Close();
+            else View.Refresh();
+        }
+    }
+
+    /// <summary>Save, Save and Close, Save and New, Cancel of a detail view.</summary>
+    public partial class ModificationsController : ViewController
+    {
+        public ModificationsController()
+        {
+            SaveAction = new SimpleAction(this, "Save", "Save") { Caption = "Save", ImageName = "MenuBar_Save" };
+            SaveAndCloseAction = new SimpleAction(this, "SaveAndClose", "Save") { Caption = "Save and Close", ImageName = "MenuBar_SaveAndClose" };
+            SaveAndNewAction = new SingleChoiceAction(this, "SaveAndNew", "Save") { Caption = "Save and New", ImageName = "MenuBar_SaveAndNew" };
+            CancelAction = new SimpleAction(this, "Cancel", "UndoRedo") { Caption = "Cancel", ImageName = "MenuBar_Cancel" };
+            SaveAction.Execute += (s, e) => Save();
+            SaveAndCloseAction.Execute += (s, e) => { if (Save()) View.Close(); };
+            SaveAndNewAction.Execute += (s, e) =>
+            {
+                if (!Save()) return;
+                Type t = View.ObjectTypeInfo.Type;
+                IObjectSpace os = Application.CreateObjectSpace();
+                e.ShowViewParameters.CreatedView = Application.CreateDetailView(os, os.CreateObject(t));
+                e.ShowViewParameters.TargetWindow = TargetWindow.Current;
+            };
+            CancelAction.Execute += (s, e) => { View.ObjectSpace.Rollback(); View.Refresh(); };
+        }
+        public SimpleAction SaveAction { get; }
+        public SimpleAction SaveAndCloseAction { get; }
+        public SingleChoiceAction SaveAndNewAction { get; }
+        public SimpleAction CancelAction { get; }
+
+        /// <summary>Commits the view's object space (validation rules run on commit).</summary>
+        protected virtual bool Save()
+        {
+            View.ObjectSpace.CommitChanges();
+            return true;
+        }
+    }
+
+    /// <summary>Refresh: reads the view's objects again.</summary>
+    public partial class RefreshController : ViewController
+    {
+        public RefreshController()
+        {
+            RefreshAction = new SimpleAction(this, "Refresh", "View") { Caption = "Refresh", ImageName = "Action_Refresh" };
+            RefreshAction.Execute += (s, e) => { View.ObjectSpace.Refresh(); View.Refresh(); };
+        }
+        public SimpleAction RefreshAction { get; }
+    }
+
+    /// <summary>Link and Unlink of a nested list: adds chosen objects to the master's collection, or takes them out.</summary>
+    public partial class LinkUnlinkController : ViewController
+    {
+        public LinkUnlinkController()
+        {
+            TargetViewNesting = Nesting.Nested;
+            TargetViewType = ViewType.ListView;
+            LinkAction = new PopupWindowShowAction(this, "Link", "Link") { Caption = "Link", ImageName = "MenuBar_Link" };
+            UnlinkAction = new SimpleAction(this, "Unlink", "Link") { Caption = "Unlink", ImageName = "MenuBar_Unlink", SelectionDependencyType = SelectionDependencyType.RequireMultipleObjects };
+            LinkAction.CustomizePopupWindowParams += (s, e) =>
+            {
+                Type t = View.ObjectTypeInfo.Type;
+                e.View = Application.CreateListView(View.ObjectSpace, t, false);
+            };
+            LinkAction.Execute += (s, e) => { foreach (object o in e.PopupWindowViewSelectedObjects) Source?.Add(View.ObjectSpace.GetObject(o)); View.Refresh(); };
+            UnlinkAction.Execute += (s, e) => { foreach (object o in e.SelectedObjects.Cast<object>().ToList()) Source?.Remove(o); View.Refresh(); };
+        }
+        private PropertyCollectionSource Source { get { return (View as ListView)?.CollectionSource as PropertyCollectionSource; } }
+        public PopupWindowShowAction LinkAction { get; }
+        public SimpleAction UnlinkAction { get; }
+    }
+
+    public class CustomProcessListViewSelectedItemEventArgs : HandledEventArgs
+    {
+        public CustomProcessListViewSelectedItemEventArgs(SimpleActionExecuteEventArgs innerArgs) { InnerArgs = innerArgs; }
+        public SimpleActionExecuteEventArgs InnerArgs { get; }
+    }
+
+    /// <summary>Opening the current object of a list view: its detail view (CustomProcessSelectedItem may take over).</summary>
+    public partial class ListViewProcessCurrentObjectController : ViewController
+    {
+        public ListViewProcessCurrentObjectController()
+        {
+            TargetViewType = ViewType.ListView;
+            ProcessCurrentObjectAction = new SimpleAction(this, "ListViewShowObject", "ListView") { Caption = "Open", SelectionDependencyType = SelectionDependencyType.RequireSingleObject };
+            ProcessCurrentObjectAction.Execute += (s, e) =>
+            {
+                var args = new CustomProcessListViewSelectedItemEventArgs(e);
+                CustomProcessSelectedItem?.Invoke(this, args);
+                if (args.Handled || e.CurrentObject == null) return;
+                if (View.IsRoot)
+                {
+                    IObjectSpace os = Application.CreateObjectSpace();
+                    e.ShowViewParameters.CreatedView = Application.CreateDetailView(os, os.GetObject(e.CurrentObject));
+                }
+                else e.ShowViewParameters.CreatedView = Application.CreateDetailView(View.ObjectSpace, e.CurrentObject, false);
+            };
+        }
+        public SimpleAction ProcessCurrentObjectAction { get; }
+        public event EventHandler<CustomProcessListViewSelectedItemEventArgs> CustomProcessSelectedItem;
+    }
+
+    /// <summary>Previous/Next record of a detail view opened from a list.</summary>
+    public partial class RecordsNavigationController : ViewController
+    {
+        public RecordsNavigationController()
+        {
+            TargetViewType = ViewType.DetailView;
+            PreviousObjectAction = new SimpleAction(this, "PreviousObject", "RecordsNavigation") { Caption = "Previous" };
+            NextObjectAction = new SimpleAction(this, "NextObject", "RecordsNavigation") { Caption = "Next" };
+        }
+        public SimpleAction PreviousObjectAction { get; }
+        public SimpleAction NextObjectAction { get; }
+    }
+
+    /// <summary>Export of a list view; the UI side writes the file.</summary>
+    public partial class ExportController : ViewController
+    {
+        public ExportController()
+        {
+            ExportAction = new SingleChoiceAction(this, "Export", "Export") { Caption = "Export to" };
+        }
+        public SingleChoiceAction ExportAction { get; }
+    }
+
+    /// <summary>The dialog of the Link action.</summary>
+    public partial class LinkDialogController : DialogController { }
+
+    /// <summary>The new-item row of an editable grid.</summary>
+    public partial class NewItemRowListViewController : ViewController<ListView> { }
+
+    /// <summary>Actions made from the business class methods marked [Action].</summary>
+    public partial class ObjectMethodActionsViewController : ViewController { }
+
+    /// <summary>Shows a filter chosen from the class's ListViewFilter attributes.</summary>
+    public partial class FilterController : ViewController
+    {
+        public FilterController()
+        {
+            TargetViewType = ViewType.ListView;
+            SetFilterAction = new SingleChoiceAction(this, "SetFilter", "Filters") { Caption = "Filter" };
+            FullTextFilterAction = new ParametrizedAction(this, "FullTextSearch", "FullTextSearch", typeof(string)) { Caption = "Search" };
+            SetFilterAction.Execute += (s, e) =>
+            {
+                var cs = (View as ListView)?.CollectionSource;
+                if (cs == null) return;
+                string criteria = e.SelectedChoiceActionItem?.Data as string;
+                cs.Criteria["Filter"] = string.IsNullOrEmpty(criteria) ? null : Data.Filtering.CriteriaOperator.Parse(criteria);
+            };
+        }
+        public SingleChoiceAction SetFilterAction { get; }
+        public ParametrizedAction FullTextFilterAction { get; }
+
+        protected override void OnActivated()
+        {
+            base.OnActivated();
+            SetFilterAction.Items.Clear();
+            Type t = View?.ObjectTypeInfo?.Type;
+            if (t == null) return;
+            foreach (ListViewFilterAttribute f in t.GetCustomAttributes(typeof(ListViewFilterAttribute), true))
+            {
+                var item = new ChoiceActionItem(f.Id ?? f.Caption, f.Caption, f.Criteria);
+                SetFilterAction.Items.Add(item);
+                if (f.IsDefault) SetFilterAction.SelectedItem = item;
+            }
+        }
+    }
+
+    /// <summary>A named filter offered on the list views of the class.</summary>
+    [AttributeUsage(AttributeTargets.Class, AllowMultiple = true)]
+    public sealed class ListViewFilterAttribute : Attribute
+    {
+        public ListViewFilterAttribute(string caption, string criteria) { Caption = caption; Criteria = criteria; }
+        public ListViewFilterAttribute(string caption, string criteria, bool isDefault) : this(caption, criteria) { IsDefault = isDefault; }
+        public ListViewFilterAttribute(string id, string criteria, string caption, bool isDefault) : this(caption, criteria, isDefault) { Id = id; }
+        public string Id { get; }
+        public string Caption { get; }
+        public string Criteria { get; }
+        public bool IsDefault { get; }
+    }
+}
+
+namespace DevExpress.ExpressApp.CloneObject
+{
+    public class CloneObjectEventArgs : EventArgs
+    {
+        public CloneObjectEventArgs(Type targetType, IObjectSpace targetObjectSpace) { TargetType = targetType; TargetObjectSpace = targetObjectSpace; }
+        public Type TargetType { get; }
+        public IObjectSpace TargetObjectSpace { get; }
+        public object SourceObject { get; set; }
+        public object ClonedObject { get; set; }
+    }
+
+    /// <summary>Clone: copies the current object's simple and reference members into a new object and shows it.</summary>
+    public partial class CloneObjectViewController : ViewController
+    {
+        public CloneObjectViewController()
+        {
+            CloneObjectAction = new SingleChoiceAction(this, "CloneObject", "RecordEdit") { Caption = "Clone", ImageName = "Action_CloneMerge_Clone_Object", SelectionDependencyType = SelectionDependencyType.RequireSingleObject, ItemType = SingleChoiceActionItemType.ItemIsOperation };
+            CloneObjectAction.Execute += (s, e) =>
+            {
+                object source = e.CurrentObject;
+                if (source == null) return;
+                IObjectSpace os = Application.CreateObjectSpace();
+                Type t = e.SelectedChoiceActionItem?.Data as Type ?? source.GetType();
+                var args = new CloneObjectEventArgs(t, os) { SourceObject = os.GetObject(source) };
+                CustomCloneObject?.Invoke(this, args);
+                object clone = args.ClonedObject ?? Clone(args.SourceObject, t, os);
+                ObjectCloned?.Invoke(this, args);
+                e.ShowViewParameters.CreatedView = Application.CreateDetailView(os, clone);
+            };
+        }
+        public SingleChoiceAction CloneObjectAction { get; }
+        public event EventHandler<CloneObjectEventArgs> CustomCloneObject;
+        public event EventHandler<CloneObjectEventArgs> ObjectCloned;
+
+        /// <summary>Copies the writable, non-key, non-collection members not marked NonCloneable.</summary>
+        protected virtual object Clone(object source, Type type, IObjectSpace os)
+        {
+            object clone = os.CreateObject(type);
+            var info = XafTypesInfo.Instance.FindTypeInfo(type);
+            foreach (var m in info.Members.Where(m => !m.IsReadOnly && !m.IsList && m.Name != "Oid"))
+            {
+                var p = type.GetProperty(m.Name);
+                if (p == null || p.GetCustomAttributes(true).Any(a => a.GetType().Name == "NonCloneableAttribute")) continue;
+                var sourceMember = XafTypesInfo.Instance.FindTypeInfo(source.GetType()).FindMember(m.Name);
+                if (sourceMember == null) continue;
+                try { m.SetValue(clone, sourceMember.GetValue(source)); } catch (Exception) { }
+            }
+            return clone;
+        }
+    }
+}
+
+namespace DevExpress.ExpressApp.Validation
+{
+    /// <summary>Checks the validation rules of the objects being saved (the rules run on commit).</summary>
+    public partial class PersistenceValidationController : ViewController { }
+
+    /// <summary>The "show all validation contexts" action.</summary>
+    public partial class ShowAllContextsController : ViewController { }
+}
+
+namespace DevExpress.ExpressApp.Validation.AllContextsView { }
+
+namespace DevExpress.ExpressApp.ViewVariantsModule
+{
+    /// <summary>Switches between the view variants of the view's model.</summary>
+    public partial class ChangeVariantController : ViewController
+    {
+        public ChangeVariantController()
+        {
+            ChangeVariantAction = new SingleChoiceAction(this, "ChangeVariant", "View") { Caption = "View" };
+        }
+        public SingleChoiceAction ChangeVariantAction { get; }
+    }
+}
+
+namespace DevExpress.ExpressApp.Reports
+{
+    /// <summary>Report preview of a stored report, filtered by criteria; the Windows side shows the preview.</summary>
+    public partial class ReportServiceController : ViewController
+    {
+        public event EventHandler<ReportPreviewEventArgs> CustomShowPreview;
+
+        public virtual void ShowPreview(object reportData, Data.Filtering.CriteriaOperator criteria, bool canApplyCriteria = true)
+        {
+            var args = new ReportPreviewEventArgs(reportData, criteria);
+            CustomShowPreview?.Invoke(this, args);
+            if (!args.Handled) ShowPreviewCore(reportData, criteria);
+        }
+        public void ShowPreview(object reportData) { ShowPreview(reportData, null, true); }
+        protected virtual void ShowPreviewCore(object reportData, Data.Filtering.CriteriaOperator criteria) { }
+    }
+
+    public class ReportPreviewEventArgs : HandledEventArgs
+    {
+        public ReportPreviewEventArgs(object reportData, Data.Filtering.CriteriaOperator criteria) { ReportData = reportData; Criteria = criteria; }
+        public object ReportData { get; }
+        public Data.Filtering.CriteriaOperator Criteria { get; }
+    }
+
+    /// <summary>A report of the application (stored by ReportData).</summary>
+    public partial class XafReport : DevExpress.XtraReports.UI.XtraReport
+    {
+        public IObjectSpace ObjectSpace { get; set; }
+        public Type DataType { get; set; }
+    }
+
+}
