@@ -23,6 +23,7 @@ Public NotInheritable Class ModelClassAllowSortLogic
     End Function
 End Class
 
+#If REPEATED_IN_MODELINTERFACE Then
 Public Interface IModelClassAllowSort
 Inherits IModelNode
 <Browsable(True)> _
@@ -57,3 +58,4 @@ Property DefaultDateYearInFilter() As Boolean
 <Category("Behavior")> _
 Property DefaultDateYearInFilterProperty() As String
 End Interface
+#End If

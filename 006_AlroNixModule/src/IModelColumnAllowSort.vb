@@ -17,6 +17,7 @@ Public NotInheritable Class ModelColumnAllowSortLogic
     End Function
 End Class
 
+#If REPEATED_IN_MODELINTERFACE Then
 Public Interface IModelColumnAllowSort
 Inherits IModelColumn
 <Browsable(True)> _
@@ -24,3 +25,4 @@ Inherits IModelColumn
 <Category("Behavior")> _
 ReadOnly Property AllowSort() As Boolean
 End Interface
+#End If

@@ -20,6 +20,7 @@ End Class
 ''' <summary>
 ''' Adds HideValueIfZero on top of the column sort setting.
 ''' </summary>
+#If REPEATED_IN_MODELINTERFACE Then
 Public Interface IModelColumnExtender
     Inherits IModelColumnAllowSort
 
@@ -29,3 +30,4 @@ Public Interface IModelColumnExtender
     ReadOnly Property HideValueIfZero() As Boolean
 
 End Interface
+#End If

@@ -13,6 +13,7 @@ Public NotInheritable Class ModelListViewAllowSortLogic
     End Function
 End Class
 
+#If REPEATED_IN_MODELINTERFACE Then
 Public Interface IModelListViewAllowSort
     Inherits IModelListView
     <Browsable(True)> _
@@ -28,3 +29,4 @@ Public Interface IModelListViewAllowSort
     <Category("Behavior")> _
     ReadOnly Property IsListViewProcess() As Boolean
 End Interface
+#End If

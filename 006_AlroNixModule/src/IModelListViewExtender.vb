@@ -107,6 +107,7 @@ End Class
 ''' <summary>
 ''' The properties here are read-only, so their values come from IModelListViewExtenderLogic above.
 ''' </summary>
+#If REPEATED_IN_MODELINTERFACE Then
 Public Interface IModelListViewExtender
     Inherits IModelListViewAllowSort
 
@@ -154,3 +155,4 @@ Public Interface IModelListViewExtender
     ReadOnly Property FooterRight() As String
 
 End Interface
+#End If

@@ -20,6 +20,7 @@ Public NotInheritable Class ModelMemberAllowSortLogic
 End Class
 
 
+#If REPEATED_IN_MODELINTERFACE Then
 Public Interface IModelMemberAllowSort
     Inherits IModelNode
 
@@ -36,3 +37,4 @@ Public Interface IModelMemberAllowSort
     ReadOnly Property HideValueIfZero() As Boolean
 
 End Interface
+#End If

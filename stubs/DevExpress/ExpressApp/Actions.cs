@@ -283,6 +283,7 @@ namespace DevExpress.ExpressApp
     {
         public View CreatedView { get; set; }
         public TargetWindow TargetWindow { get; set; }
+        public NewWindowTarget NewWindowTarget { get; set; }
         public List<Controller> Controllers { get; } = new List<Controller>();
         public Context Context { get; set; }
     }

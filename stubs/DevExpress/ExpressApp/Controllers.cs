@@ -225,6 +225,10 @@ namespace DevExpress.ExpressApp.Utils
         public IEnumerable<string> GetKeys() { return items.Keys; }
         public bool ResultValue { get { return items.Values.All(v => v); } }
         public static implicit operator bool(BoolList list) { return list.ResultValue; }
+        public static bool operator ==(BoolList list, bool value) { return list?.ResultValue == value; }
+        public static bool operator !=(BoolList list, bool value) { return !(list == value); }
+        public override bool Equals(object obj) { return ReferenceEquals(this, obj) || (obj is bool b && ResultValue == b); }
+        public override int GetHashCode() { return base.GetHashCode(); }
         public override string ToString() { return ResultValue.ToString(); }
     }
 }

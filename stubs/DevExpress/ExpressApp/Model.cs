@@ -49,7 +49,7 @@ namespace DevExpress.ExpressApp.Model
         void Remove();
     }
 
-    public partial interface IModelList<T> : IList<T> { T this[string id] { get; } }
+    public partial interface IModelList<T> : IEnumerable<T> { T this[string id] { get; } T this[int index] { get; } int Count { get; } }
 
     public partial interface IModelApplication : IModelNode
     {

@@ -318,14 +318,40 @@ namespace DevExpress.ExpressApp.CloneObject
 
 namespace DevExpress.ExpressApp.Validation
 {
-    /// <summary>Checks the validation rules of the objects being saved (the rules run on commit).</summary>
-    public partial class PersistenceValidationController : ViewController { }
+    public class NeedToValidateObjectEventArgs : EventArgs
+    {
+        public NeedToValidateObjectEventArgs(object currentObject) { CurrentObject = currentObject; }
+        public object CurrentObject { get; }
+        public bool NeedToValidate { get; set; } = true;
+    }
 
-    /// <summary>The "show all validation contexts" action.</summary>
-    public partial class ShowAllContextsController : ViewController { }
+    /// <summary>Checks the validation rules of the objects being saved; NeedToValidateObject may leave an object out.</summary>
+    public partial class PersistenceValidationController : ViewController
+    {
+        public event EventHandler<NeedToValidateObjectEventArgs> NeedToValidateObject;
+
+        /// <summary>Whether the object is to be validated on save.</summary>
+        public bool ShouldValidate(object obj)
+        {
+            var e = new NeedToValidateObjectEventArgs(obj);
+            NeedToValidateObject?.Invoke(this, e);
+            return e.NeedToValidate;
+        }
+    }
 }
 
-namespace DevExpress.ExpressApp.Validation.AllContextsView { }
+namespace DevExpress.ExpressApp.Validation.AllContextsView
+{
+    /// <summary>The action that checks the current object against the rules of all contexts.</summary>
+    public partial class ShowAllContextsController : ViewController
+    {
+        public ShowAllContextsController()
+        {
+            Action = new SimpleAction(this, "ShowAllContexts", "RecordEdit") { Caption = "Validate" };
+        }
+        public SimpleAction Action { get; }
+    }
+}
 
 namespace DevExpress.ExpressApp.ViewVariantsModule
 {
@@ -371,4 +397,41 @@ namespace DevExpress.ExpressApp.Reports
         public Type DataType { get; set; }
     }
 
+}
+
+namespace DevExpress.ExpressApp
+{
+    public class ObjectManipulatingEventArgs : EventArgs
+    {
+        public ObjectManipulatingEventArgs(object obj) { Object = obj; }
+        public object Object { get; }
+    }
+
+    public class ObjectsManipulatingEventArgs : EventArgs
+    {
+        public ObjectsManipulatingEventArgs(IList objects) { Objects = objects; }
+        public IList Objects { get; }
+    }
+}
+
+namespace DevExpress.ExpressApp.DC
+{
+    /// <summary>Marks a non-persistent class the framework shows like a business class.</summary>
+    [AttributeUsage(AttributeTargets.Class | AttributeTargets.Interface)]
+    public sealed class DomainComponentAttribute : Attribute { }
+}
+
+namespace DevExpress.ExpressApp.Demos
+{
+    /// <summary>A long-running operation whose progress a progress control shows.</summary>
+    public class LongOperation { }
+}
+
+namespace DevExpress.ExpressApp.Templates
+{
+    /// <summary>The form or page that shows a frame.</summary>
+    public interface IFrameTemplate
+    {
+        void SetView(View view);
+    }
 }

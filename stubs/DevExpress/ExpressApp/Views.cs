@@ -335,6 +335,7 @@ namespace DevExpress.ExpressApp.DC
         IEnumerable<IMemberInfo> Members { get; }
         IMemberInfo FindMember(string name);
         IMemberInfo KeyMember { get; }
+        T FindAttribute<T>() where T : Attribute;
     }
 
     public interface IMemberInfo
@@ -373,6 +374,7 @@ namespace DevExpress.ExpressApp.DC
         private static int Depth(Type t) { int d = 0; while (t != null) { d++; t = t.BaseType; } return d; }
         public IMemberInfo FindMember(string name) { return Members.FirstOrDefault(m => m.Name == name); }
         public IMemberInfo KeyMember { get { return FindMember("Oid"); } }
+        public T FindAttribute<T>() where T : Attribute { return (T)Attribute.GetCustomAttribute(Type, typeof(T), true); }
     }
 
     internal class MemberInfo : IMemberInfo
@@ -427,5 +429,16 @@ namespace DevExpress.ExpressApp
             Type t = AppDomain.CurrentDomain.GetAssemblies().Select(a => a.GetType(typeName, false)).FirstOrDefault(x => x != null);
             return FindTypeInfo(t);
         }
+    }
+}
+
+namespace DevExpress.ExpressApp.Linq
+{
+    /// <summary>The rows of a query (an IQueryable) as a list view's collection.</summary>
+    public class LinqCollectionSource : CollectionSourceBase
+    {
+        public LinqCollectionSource(IObjectSpace objectSpace, Type objectType, IQueryable query) : base(objectSpace, objectType) { Query = query; }
+        public IQueryable Query { get; }
+        protected override IList CreateOriginalCollection() { return Query.Cast<object>().ToList(); }
     }
 }

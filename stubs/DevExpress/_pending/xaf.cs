@@ -16,5 +16,7 @@ namespace DevExpress.XtraReports.UI
     public partial class XtraReport : System.ComponentModel.Component
     {
         public string FilterString { get; set; }
+        public System.Collections.Generic.Dictionary<string, object> Parameters { get; } = new System.Collections.Generic.Dictionary<string, object>();
+        public virtual void ExportToPdf(string path) { }
     }
 }
