@@ -279,7 +279,12 @@ namespace DevExpress.ExpressApp.Model.Core
                 if (name == "ToString") return node.Id;
             }
             // list behaviour
-            if (name == "GetEnumerator") return node.Items.ToList().GetEnumerator();
+            if (name == "GetEnumerator")
+            {
+                Type element = m.ReturnType.IsGenericType ? m.ReturnType.GetGenericArguments()[0] : typeof(object);
+                var typed = (IEnumerable)typeof(Enumerable).GetMethod("Cast").MakeGenericMethod(element).Invoke(null, new object[] { node.Items.ToList() });
+                return typed.GetEnumerator();
+            }
             if (name == "get_Count") return node.NodeCount;
             if (name == "get_Item")
             {
