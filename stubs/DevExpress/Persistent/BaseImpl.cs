@@ -18,10 +18,27 @@ namespace DevExpress.Persistent.Base.Security
 
 namespace DevExpress.Persistent.BaseImpl
 {
-    public class Person : BaseObject
+    /// <summary>A person or an organization: addresses and phone numbers.</summary>
+    public class Party : BaseObject
+    {
+        private Address address1, address2; private System.Drawing.Image photo;
+        public Party(Session session) : base(session) { }
+        [Aggregated]
+        public Address Address1 { get { return address1; } set { SetPropertyValue("Address1", ref address1, value); } }
+        [Aggregated]
+        public Address Address2 { get { return address2; } set { SetPropertyValue("Address2", ref address2, value); } }
+        [ValueConverter(typeof(DevExpress.Xpo.Metadata.ImageValueConverter))]
+        public System.Drawing.Image Photo { get { return photo; } set { SetPropertyValue("Photo", ref photo, value); } }
+        [Association("Party-PhoneNumbers"), Aggregated]
+        public XPCollection<PhoneNumber> PhoneNumbers { get { return GetCollection<PhoneNumber>("PhoneNumbers"); } }
+        [NonPersistent]
+        public virtual string DisplayName { get { return ToString(); } }
+    }
+
+    public class Person : Party
     {
         private static string fullNameFormat = "{FirstName} {MiddleName} {LastName}";
-        private string firstName, lastName, middleName, email;
+        private string firstName, lastName, middleName, email; private DateTime birthday;
 
         public Person(Session session) : base(session) { }
 
@@ -31,6 +48,7 @@ namespace DevExpress.Persistent.BaseImpl
         public string FirstName { get { return firstName; } set { SetPropertyValue("FirstName", ref firstName, value); } }
         public string LastName { get { return lastName; } set { SetPropertyValue("LastName", ref lastName, value); } }
         public string MiddleName { get { return middleName; } set { SetPropertyValue("MiddleName", ref middleName, value); } }
+        public DateTime Birthday { get { return birthday; } set { SetPropertyValue("Birthday", ref birthday, value); } }
         public string Email { get { return email; } set { SetPropertyValue("Email", ref email, value); } }
 
         [NonPersistent]
@@ -42,6 +60,23 @@ namespace DevExpress.Persistent.BaseImpl
                 return System.Text.RegularExpressions.Regex.Replace(s, "\\s+", " ").Trim();
             }
         }
+        public override string DisplayName { get { return FullName; } }
+        public override string ToString() { return FullName; }
+    }
+
+    /// <summary>An organization (company): name and contact data.</summary>
+    public class Organization : Party
+    {
+        private string name, fullName, email, webSite, description;
+        public Organization(Session session) : base(session) { }
+        public string Name { get { return name; } set { SetPropertyValue("Name", ref name, value); } }
+        public string FullName { get { return fullName; } set { SetPropertyValue("FullName", ref fullName, value); } }
+        public string Email { get { return email; } set { SetPropertyValue("Email", ref email, value); } }
+        public string WebSite { get { return webSite; } set { SetPropertyValue("WebSite", ref webSite, value); } }
+        [Size(SizeAttribute.Unlimited)]
+        public string Description { get { return description; } set { SetPropertyValue("Description", ref description, value); } }
+        public override string DisplayName { get { return Name; } }
+        public override string ToString() { return Name; }
     }
 
     /// <summary>A user of the security system; the password is kept as a salted hash.</summary>
@@ -57,6 +92,8 @@ namespace DevExpress.Persistent.BaseImpl
         public bool ChangePasswordOnFirstLogon { get { return changePasswordOnFirstLogon; } set { SetPropertyValue("ChangePasswordOnFirstLogon", ref changePasswordOnFirstLogon, value); } }
         [System.ComponentModel.Browsable(false)]
         public string StoredPassword { get { return storedPassword; } set { SetPropertyValue("StoredPassword", ref storedPassword, value); } }
+        [Association("User-Role")]
+        public XPCollection<Role> Roles { get { return GetCollection<Role>("Roles"); } }
 
         public void SetPassword(string password) { StoredPassword = Hash(password ?? "", Guid.NewGuid().ToString("N").Substring(0, 8)); }
 
@@ -74,24 +111,216 @@ namespace DevExpress.Persistent.BaseImpl
         }
     }
 
+    /// <summary>A role: its users and its stored permissions.</summary>
     public class Role : BaseObject
     {
         private string name;
         public Role(Session session) : base(session) { }
         public string Name { get { return name; } set { SetPropertyValue("Name", ref name, value); } }
+        [Association("User-Role")]
+        public XPCollection<User> Users { get { return GetCollection<User>("Users"); } }
+        [Association("Role-PersistentPermissions"), Aggregated]
+        public XPCollection<PersistentPermission> PersistentPermissions { get { return GetCollection<PersistentPermission>("PersistentPermissions"); } }
+        /// <summary>The permissions of the role's stored permission rows.</summary>
+        public System.Collections.Generic.IList<System.Security.IPermission> Permissions
+        {
+            get
+            {
+                var list = new System.Collections.Generic.List<System.Security.IPermission>();
+                foreach (PersistentPermission p in PersistentPermissions) if (p.Permission != null) list.Add(p.Permission);
+                return list;
+            }
+        }
+        public PersistentPermission AddPermission(System.Security.IPermission permission)
+        {
+            var p = new PersistentPermission(Session) { Permission = permission };
+            PersistentPermissions.Add(p);
+            return p;
+        }
+        public override string ToString() { return Name; }
+    }
+
+    /// <summary>A permission of a role, stored as its XML (System.Security.SecurityElement text).</summary>
+    public class PersistentPermission : BaseObject
+    {
+        private Role role; private string serializedPermission; private System.Security.IPermission permission;
+        public PersistentPermission(Session session) : base(session) { }
+        [Association("Role-PersistentPermissions")]
+        public Role Role { get { return role; } set { SetPropertyValue("Role", ref role, value); } }
+        [Size(SizeAttribute.Unlimited)]
+        public string SerializedPermission { get { return serializedPermission; } set { SetPropertyValue("SerializedPermission", ref serializedPermission, value); } }
+        [NonPersistent]
+        public System.Security.IPermission Permission
+        {
+            get
+            {
+                if (permission == null && !string.IsNullOrEmpty(serializedPermission))
+                {
+                    var e = System.Security.SecurityElement.FromString(serializedPermission);
+                    var t = Type.GetType(e?.Attribute("class") ?? "");
+                    if (t != null && Activator.CreateInstance(t, true) is System.Security.ISecurityEncodable enc) { enc.FromXml(e); permission = enc as System.Security.IPermission; }
+                }
+                return permission;
+            }
+            set { permission = value; SerializedPermission = value?.ToXml().ToString(); }
+        }
+    }
+
+    /// <summary>A postal address.</summary>
+    public class Address : BaseObject
+    {
+        private string street, city, stateProvince, zipPostal; private Country country;
+        public Address(Session session) : base(session) { }
+        public string Street { get { return street; } set { SetPropertyValue("Street", ref street, value); } }
+        public string City { get { return city; } set { SetPropertyValue("City", ref city, value); } }
+        public string StateProvince { get { return stateProvince; } set { SetPropertyValue("StateProvince", ref stateProvince, value); } }
+        public string ZipPostal { get { return zipPostal; } set { SetPropertyValue("ZipPostal", ref zipPostal, value); } }
+        public Country Country { get { return country; } set { SetPropertyValue("Country", ref country, value); } }
+        [NonPersistent]
+        public string FullAddress
+        {
+            get
+            {
+                var parts = new[] { Country?.Name, StateProvince, City, Street, ZipPostal };
+                return string.Join(", ", System.Linq.Enumerable.Where(parts, x => !string.IsNullOrWhiteSpace(x)));
+            }
+        }
+        public override string ToString() { return FullAddress; }
+    }
+
+    public class Country : BaseObject
+    {
+        private string name, phoneCode;
+        public Country(Session session) : base(session) { }
+        public string Name { get { return name; } set { SetPropertyValue("Name", ref name, value); } }
+        public string PhoneCode { get { return phoneCode; } set { SetPropertyValue("PhoneCode", ref phoneCode, value); } }
+        public override string ToString() { return Name; }
+    }
+
+    public class PhoneNumber : BaseObject
+    {
+        private string number, phoneType; private Party party;
+        public PhoneNumber(Session session) : base(session) { }
+        public string Number { get { return number; } set { SetPropertyValue("Number", ref number, value); } }
+        public string PhoneType { get { return phoneType; } set { SetPropertyValue("PhoneType", ref phoneType, value); } }
+        [Association("Party-PhoneNumbers")]
+        public Party Party { get { return party; } set { SetPropertyValue("Party", ref party, value); } }
+        public override string ToString() { return Number; }
+    }
+
+    /// <summary>A stored file: name and bytes.</summary>
+    public class FileData : BaseObject
+    {
+        private string fileName = ""; private byte[] content; private int size;
+        public FileData(Session session) : base(session) { }
+        [Size(260)]
+        public string FileName { get { return fileName; } set { SetPropertyValue("FileName", ref fileName, value); } }
+        [Size(SizeAttribute.Unlimited)]
+        public byte[] Content
+        {
+            get { return content; }
+            set { SetPropertyValue("Content", ref content, value); Size = value == null ? 0 : value.Length; }
+        }
+        public int Size { get { return size; } set { SetPropertyValue("Size", ref size, value); } }
+        /// <summary>Reads the whole stream as the file's content.</summary>
+        public virtual void LoadFromStream(string fileName, System.IO.Stream stream)
+        {
+            using (var ms = new System.IO.MemoryStream()) { stream.CopyTo(ms); Content = ms.ToArray(); }
+            FileName = fileName;
+        }
+        public virtual void SaveToStream(System.IO.Stream stream)
+        {
+            if (content != null) stream.Write(content, 0, content.Length);
+            stream.Flush();
+        }
+        public void Clear() { Content = null; FileName = ""; }
+        [NonPersistent]
+        public bool IsEmpty { get { return string.IsNullOrEmpty(FileName); } }
+        public override string ToString() { return FileName; }
+    }
+
+    /// <summary>Base of the project's attachment classes: one aggregated FileData.</summary>
+    [DevExpress.Persistent.Base.FileAttachment("File")]
+    public class FileAttachmentBase : BaseObject
+    {
+        private FileData file;
+        public FileAttachmentBase(Session session) : base(session) { }
+        [Aggregated]
+        public FileData File { get { return file; } set { SetPropertyValue("File", ref file, value); } }
+    }
+
+    /// <summary>A scheduler appointment: subject, time span, place, label and status.</summary>
+    public class Event : BaseObject
+    {
+        private string subject, description, location, recurrenceInfoXml; private DateTime startOn, endOn; private bool allDay;
+        private int label, status, type;
+        public Event(Session session) : base(session) { }
+        [Size(250)]
+        public string Subject { get { return subject; } set { SetPropertyValue("Subject", ref subject, value); } }
+        [Size(SizeAttribute.Unlimited)]
+        public string Description { get { return description; } set { SetPropertyValue("Description", ref description, value); } }
+        public DateTime StartOn { get { return startOn; } set { SetPropertyValue("StartOn", ref startOn, value); } }
+        public DateTime EndOn { get { return endOn; } set { SetPropertyValue("EndOn", ref endOn, value); } }
+        public bool AllDay { get { return allDay; } set { SetPropertyValue("AllDay", ref allDay, value); } }
+        public string Location { get { return location; } set { SetPropertyValue("Location", ref location, value); } }
+        public int Label { get { return label; } set { SetPropertyValue("Label", ref label, value); } }
+        public int Status { get { return status; } set { SetPropertyValue("Status", ref status, value); } }
+        public int Type { get { return type; } set { SetPropertyValue("Type", ref type, value); } }
+        [Size(SizeAttribute.Unlimited)]
+        public string RecurrenceInfoXml { get { return recurrenceInfoXml; } set { SetPropertyValue("RecurrenceInfoXml", ref recurrenceInfoXml, value); } }
+        public override string ToString() { return Subject; }
+    }
+
+    /// <summary>A task: subject, dates, status and the party it is assigned to.</summary>
+    public class Task : BaseObject
+    {
+        private string subject, description; private DateTime dueDate, startDate, dateCompleted;
+        private Base.General.TaskStatus status; private int percentCompleted; private Party assignedTo;
+        public Task(Session session) : base(session) { }
+        public string Subject { get { return subject; } set { SetPropertyValue("Subject", ref subject, value); } }
+        [Size(SizeAttribute.Unlimited)]
+        public string Description { get { return description; } set { SetPropertyValue("Description", ref description, value); } }
+        public DateTime DueDate { get { return dueDate; } set { SetPropertyValue("DueDate", ref dueDate, value); } }
+        public DateTime StartDate { get { return startDate; } set { SetPropertyValue("StartDate", ref startDate, value); } }
+        public DateTime DateCompleted { get { return dateCompleted; } set { SetPropertyValue("DateCompleted", ref dateCompleted, value); } }
+        public Party AssignedTo { get { return assignedTo; } set { SetPropertyValue("AssignedTo", ref assignedTo, value); } }
+        public Base.General.TaskStatus Status
+        {
+            get { return status; }
+            set
+            {
+                if (!SetPropertyValue("Status", ref status, value) || IsLoading) return;
+                if (value == Base.General.TaskStatus.NotStarted) PercentCompleted = 0;
+                if (value == Base.General.TaskStatus.Completed) { PercentCompleted = 100; DateCompleted = DateTime.Now; }
+                else DateCompleted = DateTime.MinValue;
+            }
+        }
+        public int PercentCompleted { get { return percentCompleted; } set { SetPropertyValue("PercentCompleted", ref percentCompleted, value); } }
+        /// <summary>Sets the task completed.</summary>
+        public void MarkCompleted() { Status = Base.General.TaskStatus.Completed; }
+        public override string ToString() { return Subject; }
+    }
+
+    /// <summary>A tree category: name, parent and children.</summary>
+    public class HCategory : BaseObject, Base.General.ITreeNode
+    {
+        private string name; private HCategory parent;
+        public HCategory(Session session) : base(session) { }
+        public string Name { get { return name; } set { SetPropertyValue("Name", ref name, value); } }
+        [Association("HCategoryParent-HCategoryChild")]
+        public HCategory Parent { get { return parent; } set { SetPropertyValue("Parent", ref parent, value); } }
+        [Association("HCategoryParent-HCategoryChild"), Aggregated]
+        public XPCollection<HCategory> Children { get { return GetCollection<HCategory>("Children"); } }
+        [NonPersistent]
+        public string FullName { get { return parent == null ? Name : parent.FullName + " / " + Name; } }
+        Base.General.ITreeNode Base.General.ITreeNode.Parent { get { return Parent; } }
+        System.ComponentModel.IBindingList Base.General.ITreeNode.Children { get { return Children; } }
+        public override string ToString() { return Name; }
     }
 }
 
 namespace DevExpress.Persistent.BaseImpl
 {
-    public class HCategory : BaseObject
-    {
-        private string name; private HCategory parent;
-        public HCategory(Session session) : base(session) { }
-        public string Name { get { return name; } set { SetPropertyValue("Name", ref name, value); } }
-        public HCategory Parent { get { return parent; } set { SetPropertyValue("Parent", ref parent, value); } }
-    }
-
     public class Analysis : BaseObject
     {
         private string name, criteria, dataTypeName;
@@ -101,13 +330,25 @@ namespace DevExpress.Persistent.BaseImpl
         public string DataTypeName { get { return dataTypeName; } set { SetPropertyValue("DataTypeName", ref dataTypeName, value); } }
     }
 
-    public class ReportData : BaseObject
+    public class ReportData : BaseObject, Base.General.IReportData
     {
         private string reportName, dataTypeName; private byte[] content;
         public ReportData(Session session) : base(session) { }
         public string ReportName { get { return reportName; } set { SetPropertyValue("ReportName", ref reportName, value); } }
         public string DataTypeName { get { return dataTypeName; } set { SetPropertyValue("DataTypeName", ref dataTypeName, value); } }
+        [Size(SizeAttribute.Unlimited)]
         public byte[] Content { get { return content; } set { SetPropertyValue("Content", ref content, value); } }
+        /// <summary>The class the report lists (found by name in the loaded assemblies).</summary>
+        [NonPersistent]
+        public Type DataType
+        {
+            get
+            {
+                if (string.IsNullOrEmpty(DataTypeName)) return null;
+                foreach (var a in AppDomain.CurrentDomain.GetAssemblies()) { var t = a.GetType(DataTypeName, false); if (t != null) return t; }
+                return null;
+            }
+        }
     }
 
     public class AuditDataItemPersistent : BaseObject
@@ -125,11 +366,6 @@ namespace DevExpress.Persistent.BaseImpl
 
     public class BasicUser : User { public BasicUser(Session session) : base(session) { } }
     public class SimpleUser : User { public SimpleUser(Session session) : base(session) { } }
-
-    public class FileAttachmentBase : BaseObject
-    {
-        public FileAttachmentBase(Session session) : base(session) { }
-    }
 
     public class Note : BaseObject
     {
