@@ -1,0 +1,425 @@
+// Stand-in for the vendor application framework's Windows editors (DevExpress.ExpressApp.Win.Editors,
+// .Win.Layout, .Win.Core.ModelEditor): property editors that put a Windows control on a property of
+// the current object, and the grid list editor that shows a list view's objects in a GridControl.
+using System;
+using System.Collections;
+using System.Collections.Generic;
+using System.Linq;
+using System.Windows.Forms;
+using DevExpress.ExpressApp.Editors;
+using DevExpress.ExpressApp.Model;
+using DevExpress.XtraEditors;
+using DevExpress.XtraEditors.Repository;
+using DevExpress.XtraGrid;
+using DevExpress.XtraGrid.Columns;
+using DevExpress.XtraGrid.Views.Grid;
+
+namespace DevExpress.ExpressApp.Win.Editors
+{
+    /// <summary>A property editor whose control shows the value in its ControlBindingProperty.</summary>
+    public class WinPropertyEditor : PropertyEditor
+    {
+        public WinPropertyEditor(Type objectType, IModelMemberViewItem model) : base(objectType, model) { }
+        public string ControlBindingProperty { get; set; } = "Text";
+        public new Control Control { get { return (Control)base.Control; } }
+        protected override object CreateControlCore() { return new TextBox(); }
+        private System.Reflection.PropertyInfo BindingProperty { get { return Control?.GetType().GetProperty(ControlBindingProperty); } }
+        protected override object GetControlValueCore() { return BindingProperty?.GetValue(Control, null); }
+        protected override void ReadValueCore()
+        {
+            var p = BindingProperty;
+            if (p == null || !p.CanWrite) return;
+            object v = PropertyValue;
+            if (v != null && !p.PropertyType.IsInstanceOfType(v)) v = p.PropertyType == typeof(string) ? Convert.ToString(v) : v;
+            p.SetValue(Control, v, null);
+        }
+        protected override void OnControlCreated()
+        {
+            Control.TextChanged += (s, e) => OnControlValueChanged();
+            Control.Enabled = AllowEdit;
+            base.OnControlCreated();
+        }
+        protected override void OnAllowEditChanged() { if (Control != null) Control.Enabled = AllowEdit; }
+    }
+
+    /// <summary>A property editor with one of the XtraEditors, set up from a repository item.</summary>
+    public class DXPropertyEditor : WinPropertyEditor
+    {
+        public DXPropertyEditor(Type objectType, IModelMemberViewItem model) : base(objectType, model) { ControlBindingProperty = "EditValue"; }
+        public new BaseEdit Control { get { return base.Control as BaseEdit; } }
+        protected override object CreateControlCore() { return new TextEdit(); }
+        protected virtual RepositoryItem CreateRepositoryItem() { return new RepositoryItemTextEdit(); }
+        protected virtual void SetupRepositoryItem(RepositoryItem item) { item.ReadOnly = !AllowEdit; }
+        protected override void OnControlCreated()
+        {
+            if (Control != null)
+            {
+                SetupRepositoryItem(Control.Properties);
+                Control.EditValueChanged += (s, e) => OnControlValueChanged();
+            }
+            base.OnControlCreated();
+        }
+        protected override void ReadValueCore() { if (Control != null) Control.EditValue = PropertyValue; else base.ReadValueCore(); }
+        protected override object GetControlValueCore() { return Control != null ? Control.EditValue : base.GetControlValueCore(); }
+    }
+
+    public class StringEdit : TextEdit { }
+    public class LargeStringEdit : MemoEdit { }
+    public class RepositoryItemStringEdit : RepositoryItemTextEdit { }
+    public class RepositoryItemLargeStringEdit : RepositoryItemMemoEdit { }
+    public class RepositoryItemDoubleEdit : RepositoryItemSpinEdit { }
+    public class RepositoryItemIntegerEdit : RepositoryItemSpinEdit { }
+    public class RepositoryItemDecimalEdit : RepositoryItemSpinEdit { }
+
+    public class RepositoryItemDateTimeEdit : RepositoryItemDateEdit
+    {
+        public DevExpress.Utils.DefaultBoolean VistaDisplayMode { get; set; }
+        public DevExpress.Utils.DefaultBoolean VistaEditTime { get; set; }
+        public string EditMask { get { return Mask.EditMask; } set { Mask.EditMask = value; } }
+    }
+
+    public class StringPropertyEditor : DXPropertyEditor
+    {
+        public StringPropertyEditor(Type objectType, IModelMemberViewItem model) : base(objectType, model) { }
+        public new StringEdit Control { get { return base.Control as StringEdit; } }
+        protected override object CreateControlCore()
+        {
+            RepositoryItem item = CreateRepositoryItem();
+            BaseEdit edit = item is RepositoryItemMemoEdit ? (BaseEdit)new LargeStringEdit() : new StringEdit();
+            return edit;
+        }
+        protected override RepositoryItem CreateRepositoryItem() { return new RepositoryItemStringEdit(); }
+    }
+
+    public class DatePropertyEditor : DXPropertyEditor
+    {
+        public DatePropertyEditor(Type objectType, IModelMemberViewItem model) : base(objectType, model) { }
+        protected override object CreateControlCore() { return new DateEdit(); }
+        protected override RepositoryItem CreateRepositoryItem() { return new RepositoryItemDateTimeEdit(); }
+        protected override void OnControlCreated()
+        {
+            // The date editor's settings come from a date repository item, whatever the control made.
+            if (Control != null && !(Control.Properties is RepositoryItemDateTimeEdit)) SetupRepositoryItem(CreateRepositoryItem());
+            base.OnControlCreated();
+        }
+    }
+
+    public class DoublePropertyEditor : DXPropertyEditor
+    {
+        public DoublePropertyEditor(Type objectType, IModelMemberViewItem model) : base(objectType, model) { }
+        public new SpinEdit Control { get { return base.Control as SpinEdit; } }
+        protected override object CreateControlCore() { return new SpinEdit(); }
+        protected override RepositoryItem CreateRepositoryItem() { return new RepositoryItemDoubleEdit(); }
+    }
+
+    public class IntegerPropertyEditor : DoublePropertyEditor
+    {
+        public IntegerPropertyEditor(Type objectType, IModelMemberViewItem model) : base(objectType, model) { }
+    }
+
+    public class DecimalPropertyEditor : DoublePropertyEditor
+    {
+        public DecimalPropertyEditor(Type objectType, IModelMemberViewItem model) : base(objectType, model) { }
+    }
+
+    public class BooleanPropertyEditor : DXPropertyEditor
+    {
+        public BooleanPropertyEditor(Type objectType, IModelMemberViewItem model) : base(objectType, model) { }
+        protected override object CreateControlCore() { return new CheckEdit(); }
+    }
+
+    /// <summary>The popup of a lookup: the list view it picks from.</summary>
+    public class LookupEditPopupForm
+    {
+        public ListView ListView { get; set; }
+    }
+
+    /// <summary>A drop-down that picks an object of the lookup's list view.</summary>
+    public class LookupEdit : PopupBaseEdit
+    {
+        public Frame Frame { get; set; }
+        public LookupEditPopupForm PopupForm { get; } = new LookupEditPopupForm();
+        public new RepositoryItemLookupEdit Properties { get { return (RepositoryItemLookupEdit)base.Properties; } }
+        protected override RepositoryItem CreateProperties() { return new RepositoryItemLookupEdit(); }
+        protected override void ShowValue(object value) { Combo.Items.Clear(); if (value != null) { Combo.Items.Add(value); Combo.SelectedIndex = 0; } }
+        /// <summary>Fills the drop-down with the popup list view's objects.</summary>
+        public void FillList()
+        {
+            object current = EditValue;
+            Combo.Items.Clear();
+            IList list = PopupForm.ListView?.CollectionSource?.List;
+            if (list != null) foreach (object o in list) Combo.Items.Add(o);
+            if (current != null) Combo.SelectedItem = current;
+        }
+        public LookupEdit()
+        {
+            Combo.DropDownStyle = ComboBoxStyle.DropDownList;
+            Popup += (s, e) => FillList();
+            Combo.SelectionChangeCommitted += (s, e) => EditValue = Combo.SelectedItem;
+        }
+    }
+
+    public class RepositoryItemLookupEdit : RepositoryItemPopupBase { }
+
+    public class LookupPropertyEditor : DXPropertyEditor
+    {
+        public LookupPropertyEditor(Type objectType, IModelMemberViewItem model) : base(objectType, model) { }
+        public new LookupEdit Control { get { return base.Control as LookupEdit; } }
+        protected override object CreateControlCore() { return new LookupEdit(); }
+        protected override RepositoryItem CreateRepositoryItem() { return new RepositoryItemLookupEdit(); }
+    }
+
+    /// <summary>A grid column of the grid list editor, by property.</summary>
+    public class XafGridColumnWrapper : ColumnWrapper
+    {
+        public XafGridColumnWrapper(GridColumn column) { Column = column; }
+        public GridColumn Column { get; }
+        public override string PropertyName { get { return Column.FieldName; } }
+        public override string Caption { get { return Column.Caption; } set { Column.Caption = value; } }
+        public override int Width { get { return Column.Width; } set { Column.Width = value; } }
+        public override bool Visible { get { return Column.Visible; } }
+        public override int VisibleIndex { get { return Column.VisibleIndex; } set { Column.VisibleIndex = value; } }
+        public override int SortIndex { get { return Column.SortIndex; } set { Column.SortIndex = value; } }
+        public override Data.ColumnSortOrder SortOrder { get { return Column.SortOrder; } set { Column.SortOrder = value; } }
+    }
+
+    public class ColumnCreatedEventArgs : EventArgs
+    {
+        public ColumnCreatedEventArgs(GridColumn column, IModelColumn columnInfo) { Column = column; ColumnInfo = columnInfo; }
+        public GridColumn Column { get; }
+        public IModelColumn ColumnInfo { get; }
+    }
+
+    /// <summary>The grid view of a list view: knows its editor's object space and selected objects.</summary>
+    public class XafGridView : GridView
+    {
+        public XafGridView() { }
+        public XafGridView(GridListEditor editor) { Editor = editor; }
+        public GridListEditor Editor { get; }
+        public IObjectSpace ObjectSpace { get { return Editor?.ObjectSpace; } }
+        public IList SelectedObjects { get { return GetSelectedRows().Select(GetRow).Where(o => o != null).ToList(); } }
+    }
+
+    /// <summary>Shows a list view's objects in a GridControl with a column per model column.</summary>
+    public class GridListEditor : ColumnsListEditor
+    {
+        private readonly List<ColumnWrapper> columns = new List<ColumnWrapper>();
+        public GridListEditor(IModelListView model) : base(model) { }
+        public GridControl Grid { get; private set; }
+        public XafGridView GridView { get; private set; }
+        public IObjectSpace ObjectSpace { get; set; }
+        public override IList<ColumnWrapper> Columns { get { return columns; } }
+        public event EventHandler<ColumnCreatedEventArgs> ColumnCreated;
+
+        protected override object CreateControlsCore()
+        {
+            Grid = new GridControl { Dock = DockStyle.Fill };
+            GridView = new XafGridView(this);
+            Grid.MainView = GridView;
+            GridView.OptionsBehavior.Editable = AllowEdit;
+            GridView.OptionsBehavior.AutoPopulateColumns = Model?.Columns == null;
+            if (Model?.Columns != null)
+                foreach (IModelColumn mc in Model.Columns) AddColumn(mc);
+            GridView.SelectionChanged += (s, e) => OnSelectionChanged();
+            GridView.FocusedRowChanged += (s, e) => OnFocusedObjectChanged();
+            return Grid;
+        }
+
+        /// <summary>Adds a grid column for a model column and tells the handlers of ColumnCreated.</summary>
+        public ColumnWrapper AddColumn(IModelColumn mc)
+        {
+            var col = new GridColumn { FieldName = mc.PropertyName, Name = mc.Id, Caption = mc.Caption, Visible = true };
+            if (mc.Width > 0) col.Width = mc.Width;
+            GridView.Columns.Add(col);
+            var wrapper = new XafGridColumnWrapper(col);
+            columns.Add(wrapper);
+            ColumnCreated?.Invoke(this, new ColumnCreatedEventArgs(col, mc));
+            return wrapper;
+        }
+
+        protected override void AssignDataSourceToControl(object dataSource) { Grid.DataSource = dataSource; }
+        public override object FocusedObject { get { return GridView?.GetFocusedRow(); } set { if (GridView != null && List != null) GridView.FocusedRowHandle = List.IndexOf(value); } }
+        public override IList GetSelectedObjects() { return GridView == null ? new object[0] : GridView.SelectedObjects; }
+    }
+}
+
+namespace DevExpress.ExpressApp.Win.Layout
+{
+    /// <summary>The list-and-detail split of a list view.</summary>
+    public class SplitContainer : SplitContainerControl { }
+}
+
+namespace DevExpress.ExpressApp.Win.Core.ModelEditor
+{
+    public class FieldPickerProperties : RepositoryItemPopupBase
+    {
+        public Type ClassType { get; set; }
+    }
+
+    /// <summary>Picks a property name of its ClassType.</summary>
+    public class FieldPicker : PopupBaseEdit
+    {
+        public FieldPicker() { Popup += (s, e) => Fill(); }
+        public new FieldPickerProperties Properties { get { return (FieldPickerProperties)base.Properties; } }
+        protected override RepositoryItem CreateProperties() { return new FieldPickerProperties(); }
+        private void Fill()
+        {
+            Combo.Items.Clear();
+            if (Properties.ClassType != null)
+                foreach (var p in Properties.ClassType.GetProperties().OrderBy(p => p.Name)) Combo.Items.Add(p.Name);
+        }
+    }
+
+    public class CriteriaModelEditorControl { }
+}
+
+namespace DevExpress.ExpressApp.TreeListEditors.Win
+{
+    using DevExpress.XtraTreeList;
+    using DevExpress.XtraTreeList.Columns;
+    using DevExpress.XtraTreeList.Nodes;
+
+    /// <summary>A tree node standing for an object of the list view.</summary>
+    public class ObjectTreeListNode : TreeListNode
+    {
+        public ObjectTreeListNode(TreeList treeList, object obj) : base(treeList) { Object = obj; Data = obj; }
+        public object Object { get; }
+    }
+
+    public class TreeListColumnWrapper : ColumnWrapper
+    {
+        public TreeListColumnWrapper(TreeListColumn column) { Column = column; }
+        public TreeListColumn Column { get; }
+        public override string PropertyName { get { return Column.FieldName; } }
+        public override string Caption { get { return Column.Caption; } set { Column.Caption = value; } }
+        public override int Width { get { return Column.Width; } set { Column.Width = value; } }
+        public override bool Visible { get { return Column.Visible; } }
+        public override int VisibleIndex { get { return Column.VisibleIndex; } set { Column.VisibleIndex = value; } }
+        public override int SortIndex { get; set; } = -1;
+        public override Data.ColumnSortOrder SortOrder { get; set; }
+    }
+
+    /// <summary>Shows a list view's tree objects (children under their parent) in a TreeList.</summary>
+    public class TreeListEditor : ColumnsListEditor
+    {
+        private readonly List<ColumnWrapper> columns = new List<ColumnWrapper>();
+        public TreeListEditor(IModelListView model) : base(model) { }
+        public TreeList TreeList { get; private set; }
+        public override IList<ColumnWrapper> Columns { get { return columns; } }
+
+        protected override object CreateControlsCore()
+        {
+            TreeList = new TreeList { Dock = DockStyle.Fill };
+            if (Model?.Columns != null)
+                foreach (IModelColumn mc in Model.Columns) { var c = TreeList.Columns.AddField(mc.PropertyName); c.Caption = mc.Caption; columns.Add(new TreeListColumnWrapper(c)); }
+            TreeList.FocusedNodeChanged += (s, e) => { OnFocusedObjectChanged(); OnSelectionChanged(); };
+            return TreeList;
+        }
+
+        /// <summary>Builds the nodes: the objects without a parent in the list are roots.</summary>
+        protected override void AssignDataSourceToControl(object dataSource)
+        {
+            TreeList.Nodes.AllNodes().ToList().ForEach(n => TreeList.Nodes.Remove(n));
+            var objects = (dataSource as IEnumerable)?.Cast<object>().ToList() ?? new List<object>();
+            var nodes = new Dictionary<object, ObjectTreeListNode>();
+            foreach (object o in objects) nodes[o] = new ObjectTreeListNode(TreeList, o);
+            foreach (object o in objects)
+            {
+                object parent = o.GetType().GetProperty("Parent")?.GetValue(o, null);
+                if (parent != null && nodes.TryGetValue(parent, out ObjectTreeListNode p)) p.Nodes.Add(nodes[o]); else TreeList.Nodes.Add(nodes[o]);
+                foreach (TreeListColumn c in TreeList.Columns) nodes[o].SetValue(c, XtraGrid.Views.Base.ColumnView.ReadValue(o, c.FieldName));
+                if (TreeList.Columns.Count == 0) nodes[o].SetValue(0, o.ToString());
+            }
+            TreeList.RefreshDataSource();
+        }
+
+        public override object FocusedObject { get { return (TreeList?.FocusedNode as ObjectTreeListNode)?.Object; } set { } }
+        public override IList GetSelectedObjects() { object o = FocusedObject; return o == null ? new object[0] : new[] { o }; }
+    }
+}
+
+namespace DevExpress.ExpressApp.PivotGrid.Win
+{
+    using DevExpress.XtraPivotGrid;
+
+    /// <summary>Shows a list view's objects in a PivotGridControl with a row field per model column.</summary>
+    public class PivotGridListEditor : ListEditor
+    {
+        public PivotGridListEditor(IModelListView model) : base(model) { }
+        public PivotGridControl PivotGridControl { get; private set; }
+        protected override object CreateControlsCore()
+        {
+            PivotGridControl = new PivotGridControl { Dock = DockStyle.Fill };
+            if (Model?.Columns != null)
+                foreach (IModelColumn mc in Model.Columns) PivotGridControl.Fields.Add(new PivotGridField(mc.PropertyName, PivotArea.RowArea) { Name = "Field_" + mc.PropertyName, Caption = mc.Caption });
+            return PivotGridControl;
+        }
+        protected override void AssignDataSourceToControl(object dataSource) { PivotGridControl.DataSource = dataSource; }
+    }
+}
+
+namespace DevExpress.ExpressApp.Scheduler.Win
+{
+    using DevExpress.XtraScheduler;
+
+    /// <summary>Shows a list view's events in a SchedulerControl; the resources come from ResourcesDataSource.</summary>
+    public class SchedulerListEditor : ListEditor
+    {
+        public SchedulerListEditor(IModelListView model) : base(model) { }
+        public SchedulerControl SchedulerControl { get; private set; }
+        public object ResourcesDataSource { get; set; }
+        protected override object CreateControlsCore() { SchedulerControl = new SchedulerControl { Dock = DockStyle.Fill }; return SchedulerControl; }
+        protected override void AssignDataSourceToControl(object dataSource)
+        {
+            SchedulerControl.Storage.ResourcesDataSource = ResourcesDataSource;
+            SchedulerControl.Storage.Appointments.Clear();
+            foreach (object o in (dataSource as IEnumerable)?.Cast<object>() ?? new object[0])
+            {
+                object Read(string p) { return o.GetType().GetProperty(p)?.GetValue(o, null); }
+                SchedulerControl.Storage.Appointments.Add(new Appointment
+                {
+                    Subject = Convert.ToString(Read("Subject")), Description = Convert.ToString(Read("Description")),
+                    Start = Read("StartOn") as DateTime? ?? DateTime.MinValue, End = Read("EndOn") as DateTime? ?? DateTime.MinValue, Tag = o
+                });
+            }
+            SchedulerControl.RefreshData();
+        }
+    }
+}
+
+namespace DevExpress.ExpressApp.Win.Controls
+{
+    using DevExpress.ExpressApp.Actions;
+    using DevExpress.XtraTreeList;
+    using DevExpress.XtraTreeList.Nodes;
+
+    /// <summary>The navigation shown as a tree: a node per navigation item.</summary>
+    public class TreeListNavigationControl : TreeList
+    {
+        private readonly Dictionary<ChoiceActionItem, TreeListNode> nodes = new Dictionary<ChoiceActionItem, TreeListNode>();
+        public TreeListNavigationControl() { Columns.AddField("Caption"); }
+        public TreeListNode AddItem(ChoiceActionItem item, TreeListNode parent)
+        {
+            TreeListNode node = AppendNode(item, parent);
+            node.SetValue(Columns[0], item.Caption);
+            nodes[item] = node;
+            return node;
+        }
+        public TreeListNode FindNodeByActionItem(ChoiceActionItem item) { return item != null && nodes.TryGetValue(item, out TreeListNode n) ? n : null; }
+    }
+}
+
+namespace DevExpress.ExpressApp.Win.Templates.ActionContainers
+{
+    /// <summary>Holds the navigation control of the main window.</summary>
+    public class NavigationActionContainer : UserControl
+    {
+        private Control navigationControl;
+        public Control NavigationControl
+        {
+            get { return navigationControl; }
+            set { navigationControl = value; Controls.Clear(); if (value != null) { value.Dock = DockStyle.Fill; Controls.Add(value); } NavigationControlCreated?.Invoke(this, EventArgs.Empty); }
+        }
+        public event EventHandler<EventArgs> NavigationControlCreated;
+    }
+}
