@@ -1,0 +1,508 @@
+// Stand-in for FarPoint Spread for Windows Forms (FarPoint.Win.Spread): a grid control holding
+// sheets of cells (text, value, formula, style). Save/Open use a plain XML file of the cells;
+// OpenExcel/SaveExcel read and write .xlsx through ClosedXML.
+using System;
+using System.Collections.Generic;
+using System.Drawing;
+using System.IO;
+using System.Linq;
+using System.Windows.Forms;
+using System.Xml.Linq;
+using FarPoint.Win.Spread.Model;
+
+namespace FarPoint.Win.Spread
+{
+    public enum CellHorizontalAlignment { General, Left, Center, Right }
+    public enum CellVerticalAlignment { General, Top, Center, Bottom }
+    public enum GridLineType { None, Flat, Raised, Lowered }
+    public enum NonEmptyItemFlag { Data = 1, Style = 2, Tag = 4, Formula = 8 }
+
+    public class GridLine
+    {
+        public GridLine(GridLineType type) : this(type, Color.LightGray) { }
+        public GridLine(GridLineType type, Color color) { Type = type; Color = color; }
+        public GridLineType Type { get; }
+        public Color Color { get; }
+    }
+
+    public class PrintInfo
+    {
+        public bool ShowGrid { get; set; } = true;
+        public bool UseMax { get; set; }
+        public bool ShowPrintDialog { get; set; }
+        public bool Preview { get; set; }
+        public bool PrintToPdf { get; set; }
+        public string PdfFileName { get; set; }
+    }
+
+    public class CellClickEventArgs : EventArgs
+    {
+        public CellClickEventArgs(SheetView view, int row, int column, MouseButtons button) { View = view; Row = row; Column = column; Button = button; }
+        public SheetView View { get; }
+        public int Row { get; }
+        public int Column { get; }
+        public MouseButtons Button { get; }
+    }
+
+    /// <summary>One cell of a sheet (or of its row/column header).</summary>
+    public class Cell
+    {
+        readonly CellArea area; readonly int row, col;
+        internal Cell(CellArea area, int row, int col) { this.area = area; this.row = row; this.col = col; }
+        CellData D => area.Data(row, col, true);
+        CellData R => area.Data(row, col, false);
+        public object Value
+        {
+            get => R?.Formula != null ? area.Sheet.Evaluate(R.Formula) : R?.Value;
+            set { D.Value = value; D.Formula = null; }
+        }
+        public string Text
+        {
+            get { var v = Value; return v == null ? "" : Convert.ToString(v); }
+            set { D.Value = value; D.Formula = null; }
+        }
+        public string Formula { get => R?.Formula ?? ""; set => D.Formula = string.IsNullOrEmpty(value) ? null : value.TrimStart('='); }
+        public void ResetText() { D.Value = null; D.Formula = null; }
+        public Font Font { get => R?.Font ?? area.Sheet.DefaultFont; set => D.Font = value; }
+        public Color ForeColor { get => R?.ForeColor ?? Color.Black; set => D.ForeColor = value; }
+        public Color BackColor { get => R?.BackColor ?? Color.Empty; set => D.BackColor = value; }
+        public CellHorizontalAlignment HorizontalAlignment { get => R?.HAlign ?? CellHorizontalAlignment.General; set => D.HAlign = value; }
+        public CellVerticalAlignment VerticalAlignment { get => R?.VAlign ?? CellVerticalAlignment.General; set => D.VAlign = value; }
+        public bool Locked { get => R?.Locked ?? false; set => D.Locked = value; }
+        public bool TabStop { get => R?.TabStop ?? true; set => D.TabStop = value; }
+        public CellType.ICellType CellType { get => R?.CellType; set => D.CellType = value; }
+        public object Tag { get => R?.Tag; set => D.Tag = value; }
+        public string Note { get => R?.Note; set => D.Note = value; }
+        public Column Column => area.Columns[col];
+        public Row Row => area.Rows[row];
+    }
+
+    internal class CellData
+    {
+        public object Value; public string Formula; public Font Font; public Color? ForeColor, BackColor;
+        public CellHorizontalAlignment? HAlign; public CellVerticalAlignment? VAlign; public bool? Locked, TabStop;
+        public CellType.ICellType CellType; public object Tag; public string Note;
+    }
+
+    public class Column
+    {
+        public float Width { get; set; } = 60;
+        public bool Visible { get; set; } = true;
+        public bool Resizable { get; set; } = true;
+        public bool AllowAutoFilter { get; set; }
+        public string Label { get; set; }
+        public bool Locked { get; set; }
+        public CellHorizontalAlignment HorizontalAlignment { get; set; }
+        public CellType.ICellType CellType { get; set; }
+    }
+    public class Row
+    {
+        public float Height { get; set; } = 20;
+        public bool Visible { get; set; } = true;
+        public bool Resizable { get; set; } = true;
+        public bool Locked { get; set; }
+        public string Label { get; set; }
+    }
+
+    /// <summary>A block of cells: the sheet's data area, or its row/column header.</summary>
+    public class CellArea
+    {
+        internal readonly SheetView Sheet;
+        internal readonly Dictionary<(int, int), CellData> cells = new Dictionary<(int, int), CellData>();
+        internal CellArea(SheetView sheet) { Sheet = sheet; Cells = new Cells(this); Columns = new Columns(); Rows = new Rows(); }
+        internal CellData Data(int r, int c, bool create)
+        {
+            if (cells.TryGetValue((r, c), out var d) || !create) return d;
+            return cells[(r, c)] = new CellData();
+        }
+        public Cells Cells { get; }
+        public Columns Columns { get; }
+        public Rows Rows { get; }
+        public int RowCount { get; set; } = 1;
+        public int ColumnCount { get; set; } = 1;
+        public bool Visible { get; set; } = true;
+    }
+    public class Cells
+    {
+        readonly CellArea area;
+        internal Cells(CellArea area) { this.area = area; }
+        public Cell this[int row, int column] => new Cell(area, row, column);
+        /// <summary>A cell by its A1 address.</summary>
+        public Cell this[string address] { get { var (r, c) = SheetView.ParseA1(address); return new Cell(area, r, c); } }
+    }
+    public class Columns
+    {
+        readonly Dictionary<int, Column> items = new Dictionary<int, Column>();
+        public Column Default { get; } = new Column();
+        public Column this[int index] => items.TryGetValue(index, out var c) ? c : items[index] = new Column();
+    }
+    public class Rows
+    {
+        readonly Dictionary<int, Row> items = new Dictionary<int, Row>();
+        public Row Default { get; } = new Row();
+        public Row this[int index] => items.TryGetValue(index, out var r) ? r : items[index] = new Row();
+    }
+    public class ColumnHeader : CellArea { internal ColumnHeader(SheetView s) : base(s) { } }
+    public class RowHeader : CellArea { internal RowHeader(SheetView s) : base(s) { } }
+
+    /// <summary>One sheet: cells, spans, selections, header areas.</summary>
+    public class SheetView : System.ComponentModel.ISupportInitialize
+    {
+        internal CellArea Area;
+        internal readonly List<CellRange> Spans = new List<CellRange>();
+        readonly List<CellRange> selections = new List<CellRange>();
+        public SheetView() { Reset(); }
+        public SheetView(string name) : this() { SheetName = name; }
+        public void Reset()
+        {
+            Area = new CellArea(this) { RowCount = 500, ColumnCount = 26 };
+            ColumnHeader = new ColumnHeader(this); RowHeader = new RowHeader(this);
+            Spans.Clear(); selections.Clear();
+        }
+        internal Font DefaultFont => SystemFonts.DefaultFont;
+        public string SheetName { get; set; } = "Sheet1";
+        public ReferenceStyle ReferenceStyle { get; set; } = ReferenceStyle.A1;
+        public int RowCount { get => Area.RowCount; set => Area.RowCount = value; }
+        public int ColumnCount { get => Area.ColumnCount; set => Area.ColumnCount = value; }
+        public Cells Cells => Area.Cells;
+        public Columns Columns => Area.Columns;
+        public Rows Rows => Area.Rows;
+        public ColumnHeader ColumnHeader { get; private set; }
+        public RowHeader RowHeader { get; private set; }
+        public GridLine HorizontalGridLine { get; set; } = new GridLine(GridLineType.Flat);
+        public GridLine VerticalGridLine { get; set; } = new GridLine(GridLineType.Flat);
+        public PrintInfo PrintInfo { get; set; } = new PrintInfo();
+        public int ActiveRowIndex { get; set; }
+        public int ActiveColumnIndex { get; set; }
+        public bool Protect { get; set; }
+        public void AddSpanCell(int row, int column, int rowCount, int columnCount) => Spans.Add(new CellRange(row, column, rowCount, columnCount));
+        public void AddColumnHeaderSpanCell(int row, int column, int rowCount, int columnCount) { }
+        public void AddRowHeaderSpanCell(int row, int column, int rowCount, int columnCount) { }
+        public CellRange[] GetSelections() => selections.Count > 0 ? selections.ToArray() : new[] { new CellRange(ActiveRowIndex, ActiveColumnIndex, 1, 1) };
+        public void AddSelection(int row, int column, int rowCount, int columnCount) => selections.Add(new CellRange(row, column, rowCount, columnCount));
+        public void ClearSelection() => selections.Clear();
+        public int GetLastNonEmptyRow(NonEmptyItemFlag flags) => Area.cells.Where(kv => kv.Value.Value != null || kv.Value.Formula != null).Select(kv => kv.Key.Item1).DefaultIfEmpty(-1).Max();
+        public int GetLastNonEmptyColumn(NonEmptyItemFlag flags) => Area.cells.Where(kv => kv.Value.Value != null || kv.Value.Formula != null).Select(kv => kv.Key.Item2).DefaultIfEmpty(-1).Max();
+        public object GetValue(int row, int column) => Cells[row, column].Value;
+        public void SetValue(int row, int column, object value) => Cells[row, column].Value = value;
+        public string GetText(int row, int column) => Cells[row, column].Text;
+        public void SetText(int row, int column, string value) => Cells[row, column].Text = value;
+        public void SetFormula(int row, int column, string value) => Cells[row, column].Formula = value;
+        public void BeginInit() { }
+        public void EndInit() { }
+
+        internal static (int, int) ParseA1(string a)
+        {
+            a = a.Trim().Replace("$", "").ToUpperInvariant();
+            int i = 0, col = 0;
+            while (i < a.Length && char.IsLetter(a[i])) col = col * 26 + (a[i++] - 'A' + 1);
+            return (int.Parse(a.Substring(i)) - 1, col - 1);
+        }
+
+        /// <summary>Evaluates a formula: a number, a cell reference, SUM over a range, or + - * / of those.</summary>
+        internal object Evaluate(string formula)
+        {
+            try { return new FormulaParser(this, formula).Parse(); } catch { return "#VALUE!"; }
+        }
+
+        class FormulaParser
+        {
+            readonly SheetView s; readonly string t; int p;
+            public FormulaParser(SheetView s, string t) { this.s = s; this.t = t.Replace(" ", ""); }
+            public object Parse() { var v = Expr(); return v; }
+            double Expr() { var v = Term(); while (p < t.Length && (t[p] == '+' || t[p] == '-')) { var op = t[p++]; var r = Term(); v = op == '+' ? v + r : v - r; } return v; }
+            double Term() { var v = Factor(); while (p < t.Length && (t[p] == '*' || t[p] == '/')) { var op = t[p++]; var r = Factor(); v = op == '*' ? v * r : v / r; } return v; }
+            double Factor()
+            {
+                if (t[p] == '-') { p++; return -Factor(); }
+                if (t[p] == '(') { p++; var v = Expr(); p++; return v; }
+                int st = p;
+                if (char.IsDigit(t[p]) || t[p] == '.') { while (p < t.Length && (char.IsDigit(t[p]) || t[p] == '.')) p++; return double.Parse(t.Substring(st, p - st), System.Globalization.CultureInfo.InvariantCulture); }
+                while (p < t.Length && (char.IsLetterOrDigit(t[p]) || t[p] == '$')) p++;
+                var name = t.Substring(st, p - st).ToUpperInvariant();
+                if (p < t.Length && t[p] == '(')
+                {
+                    p++; double sum = 0; int n = 0;
+                    while (t[p] != ')') { foreach (var v in RangeOrExpr()) { sum += v; n++; } if (t[p] == ',' || t[p] == ';') p++; }
+                    p++;
+                    return name == "AVERAGE" ? (n == 0 ? 0 : sum / n) : sum;
+                }
+                var (r, c) = ParseA1(name);
+                return Num(s.Cells[r, c].Value);
+            }
+            IEnumerable<double> RangeOrExpr()
+            {
+                int save = p;
+                while (p < t.Length && (char.IsLetterOrDigit(t[p]) || t[p] == '$')) p++;
+                if (p < t.Length && t[p] == ':')
+                {
+                    var (r1, c1) = ParseA1(t.Substring(save, p - save)); p++; int st = p;
+                    while (p < t.Length && (char.IsLetterOrDigit(t[p]) || t[p] == '$')) p++;
+                    var (r2, c2) = ParseA1(t.Substring(st, p - st));
+                    var list = new List<double>();
+                    for (int r = r1; r <= r2; r++) for (int c = c1; c <= c2; c++) list.Add(Num(s.Cells[r, c].Value));
+                    return list;
+                }
+                p = save; return new[] { Expr() };
+            }
+            static double Num(object v) { if (v == null) return 0; double.TryParse(Convert.ToString(v), System.Globalization.NumberStyles.Any, System.Globalization.CultureInfo.CurrentCulture, out var d); return d; }
+        }
+    }
+
+    public class SheetViewCollection : List<SheetView>
+    {
+        public new void AddRange(IEnumerable<SheetView> sheets) => base.AddRange(sheets);
+    }
+
+    /// <summary>The spreadsheet control: sheets of cells drawn as a plain grid.</summary>
+    public class FpSpread : Control, System.ComponentModel.ISupportInitialize
+    {
+        public FpSpread() { Sheets.Add(new SheetView()); DoubleBuffered = true; }
+        public SheetViewCollection Sheets { get; } = new SheetViewCollection();
+        public int ActiveSheetIndex { get; set; }
+        public SheetView ActiveSheet { get => Sheets.Count == 0 ? null : Sheets[Math.Min(ActiveSheetIndex, Sheets.Count - 1)]; set => ActiveSheetIndex = Sheets.IndexOf(value); }
+        public bool AllowColumnMove { get; set; }
+        public bool AllowRowMove { get; set; }
+        public bool AllowDragFill { get; set; }
+        public bool EditModeReplace { get; set; }
+        public event EventHandler<CellClickEventArgs> CellClick;
+        public void BeginInit() { }
+        public void EndInit() { }
+        public void Reset() { Sheets.Clear(); Sheets.Add(new SheetView()); ActiveSheetIndex = 0; Invalidate(); }
+
+        const int W = 80, H = 20;
+        protected override void OnPaint(PaintEventArgs e)
+        {
+            base.OnPaint(e);
+            var s = ActiveSheet; if (s == null) return;
+            var g = e.Graphics;
+            for (int r = 0; r * H < Height && r < s.RowCount; r++)
+                for (int c = 0; c * W < Width && c < s.ColumnCount; c++)
+                {
+                    var rect = new Rectangle(c * W, r * H, W, H);
+                    var cell = s.Cells[r, c];
+                    if (cell.BackColor != Color.Empty) using (var b = new SolidBrush(cell.BackColor)) g.FillRectangle(b, rect);
+                    if (s.HorizontalGridLine.Type != GridLineType.None) g.DrawRectangle(Pens.LightGray, rect);
+                    var text = cell.Text;
+                    if (text != "") using (var b = new SolidBrush(cell.ForeColor)) g.DrawString(text, cell.Font, b, rect);
+                }
+        }
+        protected override void OnMouseDown(MouseEventArgs e)
+        {
+            base.OnMouseDown(e);
+            var s = ActiveSheet; if (s == null) return;
+            s.ActiveRowIndex = e.Y / H; s.ActiveColumnIndex = e.X / W;
+            CellClick?.Invoke(this, new CellClickEventArgs(s, s.ActiveRowIndex, s.ActiveColumnIndex, e.Button));
+        }
+
+        // ---- files ----
+        public bool Save(string fileName, bool dataOnly) { using (var f = File.Create(fileName)) return Save(f, dataOnly); }
+        public bool Save(Stream stream, bool dataOnly)
+        {
+            var root = new XElement("Spread");
+            foreach (var s in Sheets)
+            {
+                var sx = new XElement("Sheet", new XAttribute("Name", s.SheetName), new XAttribute("Rows", s.RowCount), new XAttribute("Columns", s.ColumnCount));
+                foreach (var kv in s.Area.cells.Where(k => k.Value.Value != null || k.Value.Formula != null))
+                {
+                    var cx = new XElement("Cell", new XAttribute("Row", kv.Key.Item1), new XAttribute("Column", kv.Key.Item2));
+                    if (kv.Value.Formula != null) cx.Add(new XAttribute("Formula", kv.Value.Formula));
+                    else cx.Add(new XAttribute("Type", kv.Value.Value.GetType().FullName), new XAttribute("Value", Convert.ToString(kv.Value.Value, System.Globalization.CultureInfo.InvariantCulture)));
+                    sx.Add(cx);
+                }
+                root.Add(sx);
+            }
+            new XDocument(root).Save(stream);
+            return true;
+        }
+        public bool Open(string fileName) { using (var f = File.OpenRead(fileName)) return Open(f); }
+        public bool Open(Stream stream)
+        {
+            var doc = XDocument.Load(stream);
+            Sheets.Clear();
+            foreach (var sx in doc.Root.Elements("Sheet"))
+            {
+                var s = new SheetView((string)sx.Attribute("Name")) { RowCount = (int)sx.Attribute("Rows"), ColumnCount = (int)sx.Attribute("Columns") };
+                foreach (var cx in sx.Elements("Cell"))
+                {
+                    var cell = s.Cells[(int)cx.Attribute("Row"), (int)cx.Attribute("Column")];
+                    if (cx.Attribute("Formula") != null) cell.Formula = (string)cx.Attribute("Formula");
+                    else
+                    {
+                        var type = Type.GetType((string)cx.Attribute("Type")) ?? typeof(string);
+                        cell.Value = Convert.ChangeType((string)cx.Attribute("Value"), type, System.Globalization.CultureInfo.InvariantCulture);
+                    }
+                }
+                Sheets.Add(s);
+            }
+            if (Sheets.Count == 0) Sheets.Add(new SheetView());
+            ActiveSheetIndex = 0; Invalidate();
+            return true;
+        }
+        public bool OpenExcel(string fileName) { using (var f = File.OpenRead(fileName)) return OpenExcel(f); }
+        public bool OpenExcel(Stream stream)
+        {
+            using (var wb = new ClosedXML.Excel.XLWorkbook(stream))
+            {
+                Sheets.Clear();
+                foreach (var ws in wb.Worksheets)
+                {
+                    var s = new SheetView(ws.Name);
+                    var used = ws.RangeUsed();
+                    if (used != null) { s.RowCount = Math.Max(s.RowCount, used.LastRow().RowNumber()); s.ColumnCount = Math.Max(s.ColumnCount, used.LastColumn().ColumnNumber()); }
+                    foreach (var c in ws.CellsUsed())
+                    {
+                        var cell = s.Cells[c.Address.RowNumber - 1, c.Address.ColumnNumber - 1];
+                        if (c.HasFormula) cell.Formula = c.FormulaA1;
+                        else if (!c.Value.IsBlank) cell.Value = c.Value.IsNumber ? (object)c.Value.GetNumber() : c.Value.IsDateTime ? (object)c.Value.GetDateTime() : c.Value.IsBoolean ? (object)c.Value.GetBoolean() : c.GetFormattedString();
+                        if (c.Style.Font.Bold) cell.Font = new Font(s.DefaultFont, FontStyle.Bold);
+                    }
+                    Sheets.Add(s);
+                }
+            }
+            if (Sheets.Count == 0) Sheets.Add(new SheetView());
+            ActiveSheetIndex = 0; Invalidate();
+            return true;
+        }
+        public bool SaveExcel(string fileName) { using (var f = File.Create(fileName)) return SaveExcel(f); }
+        public bool SaveExcel(string fileName, object flags) => SaveExcel(fileName);
+        public bool SaveExcel(Stream stream)
+        {
+            using (var wb = new ClosedXML.Excel.XLWorkbook())
+            {
+                foreach (var s in Sheets)
+                {
+                    var ws = wb.Worksheets.Add(string.IsNullOrEmpty(s.SheetName) ? "Sheet" + (wb.Worksheets.Count + 1) : s.SheetName);
+                    foreach (var kv in s.Area.cells)
+                    {
+                        var c = ws.Cell(kv.Key.Item1 + 1, kv.Key.Item2 + 1);
+                        if (kv.Value.Formula != null) c.FormulaA1 = kv.Value.Formula;
+                        else if (kv.Value.Value != null) c.Value = ClosedXML.Excel.XLCellValue.FromObject(kv.Value.Value);
+                        if (kv.Value.Font != null && kv.Value.Font.Bold) c.Style.Font.Bold = true;
+                    }
+                }
+                if (wb.Worksheets.Count == 0) wb.Worksheets.Add("Sheet1");
+                wb.SaveAs(stream);
+            }
+            return true;
+        }
+        /// <summary>Prints the sheet; with PrintToPdf set, writes its cell texts to the PDF file named in PrintInfo.</summary>
+        public void PrintSheet(SheetView sheet)
+        {
+            var pi = sheet.PrintInfo;
+            if (pi != null && pi.PrintToPdf && !string.IsNullOrEmpty(pi.PdfFileName))
+            {
+                var lines = new List<string>();
+                for (int r = 0; r <= sheet.GetLastNonEmptyRow(NonEmptyItemFlag.Data); r++)
+                {
+                    var row = new List<string>();
+                    for (int c = 0; c <= sheet.GetLastNonEmptyColumn(NonEmptyItemFlag.Data); c++) row.Add(sheet.Cells[r, c].Text);
+                    lines.Add(string.Join("\t", row));
+                }
+                SimplePdf.Write(pi.PdfFileName, lines);
+            }
+        }
+        public void PrintSheet(int sheetIndex) => PrintSheet(Sheets[sheetIndex]);
+    }
+
+    /// <summary>Formula entry box tied to a spread: shows and edits the active cell's formula or text.</summary>
+    public class FormulaTextBox : TextBox
+    {
+        FpSpread spread;
+        public void Attach(FpSpread s) { spread = s; }
+        public void Detach() { spread = null; }
+        protected override void OnKeyDown(KeyEventArgs e)
+        {
+            base.OnKeyDown(e);
+            if (e.KeyCode == Keys.Enter && spread?.ActiveSheet != null)
+            {
+                var s = spread.ActiveSheet; var c = s.Cells[s.ActiveRowIndex, s.ActiveColumnIndex];
+                if (Text.StartsWith("=")) c.Formula = Text; else c.Text = Text;
+                spread.Invalidate();
+            }
+        }
+    }
+    public class FormulaProvider : System.ComponentModel.Component, System.ComponentModel.ISupportInitialize
+    {
+        public void BeginInit() { }
+        public void EndInit() { }
+    }
+
+    /// <summary>Writes lines of text as a plain one-font PDF.</summary>
+    internal static class SimplePdf
+    {
+        public static void Write(string path, IList<string> lines)
+        {
+            var objs = new List<string>();
+            var pages = new List<int>();
+            const int perPage = 60;
+            int pageCount = Math.Max(1, (lines.Count + perPage - 1) / perPage);
+            objs.Add("<< /Type /Catalog /Pages 2 0 R >>");
+            objs.Add(null);
+            objs.Add("<< /Type /Font /Subtype /Type1 /BaseFont /Helvetica /Encoding /WinAnsiEncoding >>");
+            for (int p = 0; p < pageCount; p++)
+            {
+                var sb = new System.Text.StringBuilder("BT /F1 9 Tf 40 800 Td 12 TL\n");
+                foreach (var l in lines.Skip(p * perPage).Take(perPage))
+                    sb.Append('(').Append(l.Replace("\\", "\\\\").Replace("(", "\\(").Replace(")", "\\)").Replace("\t", "    ")).Append(") Tj T*\n");
+                sb.Append("ET");
+                var content = sb.ToString();
+                objs.Add("<< /Length " + System.Text.Encoding.GetEncoding(1252).GetByteCount(content) + " >>\nstream\n" + content + "\nendstream");
+                objs.Add("<< /Type /Page /Parent 2 0 R /MediaBox [0 0 595 842] /Resources << /Font << /F1 3 0 R >> >> /Contents " + objs.Count + " 0 R >>");
+                pages.Add(objs.Count);
+            }
+            objs[1] = "<< /Type /Pages /Kids [" + string.Join(" ", pages.Select(n => n + " 0 R")) + "] /Count " + pages.Count + " >>";
+            var enc = System.Text.Encoding.GetEncoding(1252);
+            using (var f = File.Create(path))
+            {
+                var offsets = new List<long>();
+                void W(string s) { var b = enc.GetBytes(s); f.Write(b, 0, b.Length); }
+                W("%PDF-1.4\n");
+                for (int i = 0; i < objs.Count; i++) { offsets.Add(f.Position); W((i + 1) + " 0 obj\n" + objs[i] + "\nendobj\n"); }
+                long xref = f.Position;
+                W("xref\n0 " + (objs.Count + 1) + "\n0000000000 65535 f \n");
+                foreach (var o in offsets) W(o.ToString("D10") + " 00000 n \n");
+                W("trailer\n<< /Size " + (objs.Count + 1) + " /Root 1 0 R >>\nstartxref\n" + xref + "\n%%EOF\n");
+            }
+        }
+    }
+}
+
+namespace FarPoint.Win.Spread.Model
+{
+    public enum ReferenceStyle { A1, R1C1 }
+    public class CellRange
+    {
+        public CellRange(int row, int column, int rowCount, int columnCount) { Row = row; Column = column; RowCount = rowCount; ColumnCount = columnCount; }
+        public int Row { get; }
+        public int Column { get; }
+        public int RowCount { get; }
+        public int ColumnCount { get; }
+    }
+}
+
+namespace FarPoint.Win.Spread.CellType
+{
+    public interface ICellType { }
+    public class GeneralCellType : ICellType { }
+    public class TextCellType : ICellType { public bool Multiline { get; set; } public bool WordWrap { get; set; } }
+    public class NumberCellType : ICellType
+    {
+        public int DecimalPlaces { get; set; } = 2;
+        public bool ShowSeparator { get; set; }
+        public string Separator { get; set; }
+        public string DecimalSeparator { get; set; }
+        public double MinimumValue { get; set; } = double.MinValue;
+        public double MaximumValue { get; set; } = double.MaxValue;
+    }
+}
+
+namespace FarPoint.Win.Spread.Design
+{
+    /// <summary>The spread's designer dialogs; here they change nothing.</summary>
+    public static class ExternalDialogs
+    {
+        public static DialogResult BorderEditor(FpSpread spread) => DialogResult.Cancel;
+        public static DialogResult CellTypeEditor(FpSpread spread) => DialogResult.Cancel;
+    }
+}

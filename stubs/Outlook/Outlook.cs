@@ -1,0 +1,287 @@
+// Stand-in for the Outlook interop (Microsoft.Office.Interop.Outlook). There is no Outlook here:
+// one in-memory store per process holds folders and items; sent mail and items saved with SaveAs
+// are written as .eml (MIME text) files to the folder named by ALRONIX_OUTLOOK_DIR
+// (default: <temp>/AlroNixOutlook).
+using System;
+using System.Collections;
+using System.Collections.Generic;
+using System.IO;
+using System.Linq;
+using System.Runtime.InteropServices;
+using System.Text;
+
+namespace Microsoft.Office.Interop.Outlook
+{
+    public enum OlItemType { olMailItem = 0, olAppointmentItem = 1, olContactItem = 2, olTaskItem = 3 }
+    public enum OlSaveAsType { olTXT = 0, olRTF = 1, olMSG = 3, olHTML = 5 }
+    public enum OlDefaultFolders { olFolderDeletedItems = 3, olFolderOutbox = 4, olFolderSentMail = 5, olFolderInbox = 6, olFolderCalendar = 9, olFolderContacts = 10, olFolderTasks = 13, olFolderDrafts = 16 }
+
+    /// <summary>The Outlook application; all instances share one store.</summary>
+    [ProgId("Outlook.Application"), Guid("0006F03A-0000-0000-C000-000000000046"), ComVisible(true)]
+    public class Application
+    {
+        static readonly NameSpace shared = new NameSpace();
+        public NameSpace Session => shared;
+        public NameSpace GetNamespace(string type) => shared;
+        public Explorer ActiveExplorer() => shared.Explorer;
+        public object CreateItem(OlItemType type)
+        {
+            switch (type)
+            {
+                case OlItemType.olTaskItem: return new TaskItem(shared);
+                case OlItemType.olContactItem: return new ContactItem(shared);
+                default: return new MailItem(shared);
+            }
+        }
+        internal static string OutDir
+        {
+            get
+            {
+                var d = Environment.GetEnvironmentVariable("ALRONIX_OUTLOOK_DIR");
+                if (string.IsNullOrEmpty(d)) d = Path.Combine(Path.GetTempPath(), "AlroNixOutlook");
+                Directory.CreateDirectory(d);
+                return d;
+            }
+        }
+    }
+
+    public class NameSpace
+    {
+        internal readonly Folders Stores = new Folders();
+        internal readonly Explorer Explorer;
+        readonly Folder root;
+        public NameSpace()
+        {
+            root = new Folder(this, "Personal Folders");
+            Stores.Add(root);
+            foreach (var n in new[] { "Inbox", "Sent Items", "Drafts", "Contacts", "Tasks", "Calendar", "Deleted Items", "Outbox" })
+                root.Folders.Add(new Folder(this, n));
+            Explorer = new Explorer(root.Folders[1] as MAPIFolder);
+        }
+        public Folders Folders => Stores;
+        public void Logon(object Profile = null, object Password = null, object ShowDialog = null, object NewSession = null) { }
+        public void Logoff() { }
+        public MAPIFolder GetDefaultFolder(OlDefaultFolders folder)
+        {
+            string name;
+            switch (folder)
+            {
+                case OlDefaultFolders.olFolderSentMail: name = "Sent Items"; break;
+                case OlDefaultFolders.olFolderDrafts: name = "Drafts"; break;
+                case OlDefaultFolders.olFolderContacts: name = "Contacts"; break;
+                case OlDefaultFolders.olFolderTasks: name = "Tasks"; break;
+                case OlDefaultFolders.olFolderCalendar: name = "Calendar"; break;
+                case OlDefaultFolders.olFolderDeletedItems: name = "Deleted Items"; break;
+                case OlDefaultFolders.olFolderOutbox: name = "Outbox"; break;
+                default: name = "Inbox"; break;
+            }
+            return root.Folders.Cast<MAPIFolder>().First(f => f.Name == name);
+        }
+        IEnumerable<MAPIFolder> AllFolders(Folders fs)
+        {
+            foreach (MAPIFolder f in fs) { yield return f; foreach (var s in AllFolders(f.Folders)) yield return s; }
+        }
+        public MAPIFolder GetFolderFromID(string entryID, object storeID = null) => AllFolders(Stores).FirstOrDefault(f => f.EntryID == entryID);
+        public object GetItemFromID(string entryID, object storeID = null)
+        {
+            foreach (var f in AllFolders(Stores)) foreach (var i in f.Items) if (((OutlookItem)i).EntryID == entryID) return i;
+            throw new COMException("The item was not found: " + entryID);
+        }
+        public Recipient CreateRecipient(string name) => new Recipient(name);
+    }
+
+    /// <summary>A folder of the store (Folder and MAPIFolder are one here).</summary>
+    public class MAPIFolder
+    {
+        internal readonly NameSpace ns;
+        internal MAPIFolder(NameSpace ns, string name) { this.ns = ns; Name = name; Folders = new Folders(this); }
+        public string Name { get; set; }
+        public string EntryID { get; } = Guid.NewGuid().ToString("N").ToUpperInvariant();
+        public Folders Folders { get; }
+        public Items Items { get; } = new Items();
+        public MAPIFolder Parent { get; internal set; }
+        public string FolderPath => Parent == null ? "\\\\" + Name : Parent.FolderPath + "\\" + Name;
+    }
+    public class Folder : MAPIFolder { internal Folder(NameSpace ns, string name) : base(ns, name) { } }
+
+    /// <summary>A 1-based list, as the interop's collections are.</summary>
+    public class OneBasedList<T> : IEnumerable
+    {
+        protected readonly List<T> list = new List<T>();
+        public int Count => list.Count;
+        public T this[object index] => list[Convert.ToInt32(index) - 1];
+        public IEnumerator GetEnumerator() => list.GetEnumerator();
+        public void Remove(int index) => list.RemoveAt(index - 1);
+        internal void AddItem(T item) => list.Add(item);
+    }
+    public class Folders : OneBasedList<MAPIFolder>
+    {
+        internal readonly MAPIFolder Owner;
+        internal Folders(MAPIFolder owner = null) { Owner = owner; }
+        public new MAPIFolder this[object index] => index is string s ? list.FirstOrDefault(f => f.Name == s) : list[Convert.ToInt32(index) - 1];
+        public MAPIFolder Add(string name, object type = null) { var f = new Folder(Owner?.ns, name); Add(f); return f; }
+        internal void Add(MAPIFolder f) { f.Parent = Owner; AddItem(f); }
+    }
+    public class Items : OneBasedList<object>
+    {
+        public void Add(object item) => AddItem(item);
+        internal bool Contains(object item) => list.Contains(item);
+        internal void RemoveItem(object item) => list.Remove(item);
+    }
+    public class Selection : OneBasedList<object> { public void Add(object item) => AddItem(item); }
+
+    public class Explorer
+    {
+        internal Explorer(MAPIFolder current) { CurrentFolder = current; }
+        public MAPIFolder CurrentFolder { get; set; }
+        /// <summary>The items the user has selected; nothing unless code puts items here.</summary>
+        public Selection Selection { get; } = new Selection();
+    }
+
+    /// <summary>What every stored item has.</summary>
+    public abstract class OutlookItem
+    {
+        internal readonly NameSpace ns;
+        internal OutlookItem(NameSpace ns) { this.ns = ns; }
+        public string EntryID { get; internal set; } = "";
+        public string Subject { get; set; }
+        public string Body { get; set; }
+        public bool UnRead { get; set; }
+        public DateTime CreationTime { get; } = DateTime.Now;
+        protected abstract string DefaultFolder { get; }
+        public void Save()
+        {
+            if (EntryID == "") EntryID = Guid.NewGuid().ToString("N").ToUpperInvariant();
+            var f = ns.Folders[1].Folders[DefaultFolder];
+            if (!f.Items.Contains(this)) f.Items.Add(this);
+        }
+        public void Delete()
+        {
+            foreach (MAPIFolder f in ns.Folders[1].Folders) f.Items.RemoveItem(this);
+        }
+        public void SaveAs(string path, object type = null) => File.WriteAllText(path, ToMime(), Encoding.UTF8);
+        internal virtual string ToMime()
+        {
+            var sb = new StringBuilder();
+            sb.Append("Subject: ").Append(Subject).Append("\r\nDate: ").Append(CreationTime.ToString("r")).Append("\r\n");
+            sb.Append("Content-Type: text/plain; charset=utf-8\r\n\r\n").Append(Body);
+            return sb.ToString();
+        }
+    }
+
+    public class MailItem : OutlookItem
+    {
+        internal MailItem(NameSpace ns) : base(ns) { Recipients = new Recipients(); Attachments = new Attachments(); }
+        protected override string DefaultFolder => "Drafts";
+        public string HTMLBody { get; set; }
+        public string To { get => string.Join("; ", Recipients.Cast<Recipient>().Where(r => r.Type == 1).Select(r => r.Address)); set => Recipients.SetList(value, 1); }
+        public string CC { get => string.Join("; ", Recipients.Cast<Recipient>().Where(r => r.Type == 2).Select(r => r.Address)); set => Recipients.SetList(value, 2); }
+        public string BCC { get => string.Join("; ", Recipients.Cast<Recipient>().Where(r => r.Type == 3).Select(r => r.Address)); set => Recipients.SetList(value, 3); }
+        public Recipients Recipients { get; }
+        public Attachments Attachments { get; }
+        public string SenderName { get; set; } = Environment.UserName;
+        public string SenderEmailAddress { get; set; } = Environment.UserName + "@localhost";
+        public string SenderEmailType { get; set; } = "SMTP";
+        public AddressEntry Sender => new AddressEntry(SenderName, SenderEmailAddress);
+        public DateTime ReceivedTime { get; set; } = DateTime.Now;
+        public DateTime SentOn { get; private set; }
+        /// <summary>Shows the mail: here it is kept among the drafts, ready to be sent.</summary>
+        public void Display(object Modal = null) => Save();
+        /// <summary>Sends the mail: writes it as an .eml file to the out folder and files it under Sent Items.</summary>
+        public void Send()
+        {
+            SentOn = DateTime.Now;
+            Save();
+            File.WriteAllText(Path.Combine(Application.OutDir, EntryID + ".eml"), ToMime(), Encoding.UTF8);
+            Delete();
+            ns.GetDefaultFolder(OlDefaultFolders.olFolderSentMail).Items.Add(this);
+        }
+        internal override string ToMime()
+        {
+            var sb = new StringBuilder();
+            var boundary = "----=_AlroNix_" + Guid.NewGuid().ToString("N");
+            sb.Append("From: ").Append(SenderName).Append(" <").Append(SenderEmailAddress).Append(">\r\n");
+            if (To != "") sb.Append("To: ").Append(To).Append("\r\n");
+            if (CC != "") sb.Append("Cc: ").Append(CC).Append("\r\n");
+            sb.Append("Subject: ").Append(Subject).Append("\r\nDate: ").Append((SentOn == default ? CreationTime : SentOn).ToString("r")).Append("\r\n");
+            sb.Append("MIME-Version: 1.0\r\nContent-Type: multipart/mixed; boundary=\"").Append(boundary).Append("\"\r\n\r\n");
+            sb.Append("--").Append(boundary).Append("\r\n");
+            if (!string.IsNullOrEmpty(HTMLBody)) sb.Append("Content-Type: text/html; charset=utf-8\r\n\r\n").Append(HTMLBody).Append("\r\n");
+            else sb.Append("Content-Type: text/plain; charset=utf-8\r\n\r\n").Append(Body).Append("\r\n");
+            foreach (Attachment a in Attachments)
+            {
+                sb.Append("--").Append(boundary).Append("\r\nContent-Type: application/octet-stream; name=\"").Append(a.FileName)
+                  .Append("\"\r\nContent-Transfer-Encoding: base64\r\nContent-Disposition: attachment; filename=\"").Append(a.FileName).Append("\"\r\n\r\n")
+                  .Append(Convert.ToBase64String(a.Data, Base64FormattingOptions.InsertLineBreaks)).Append("\r\n");
+            }
+            sb.Append("--").Append(boundary).Append("--\r\n");
+            return sb.ToString();
+        }
+    }
+
+    public class MeetingItem : MailItem { internal MeetingItem(NameSpace ns) : base(ns) { } }
+
+    public class TaskItem : OutlookItem
+    {
+        internal TaskItem(NameSpace ns) : base(ns) { }
+        protected override string DefaultFolder => "Tasks";
+        public bool ReminderSet { get; set; }
+        public DateTime DueDate { get; set; }
+        public DateTime ReminderTime { get; set; }
+    }
+
+    public class ContactItem : OutlookItem
+    {
+        internal ContactItem(NameSpace ns) : base(ns) { }
+        protected override string DefaultFolder => "Contacts";
+        public string FullName { get; set; }
+        public string Email1Address { get; set; }
+    }
+
+    public class Recipient
+    {
+        internal Recipient(string address, int type = 1) { Address = address?.Trim(); Name = Address; Type = type; }
+        public string Name { get; set; }
+        public string Address { get; }
+        /// <summary>1 To, 2 CC, 3 BCC.</summary>
+        public int Type { get; set; }
+        public bool Resolved { get; private set; }
+        /// <summary>An address resolves when it looks like one (name@domain).</summary>
+        public bool Resolve() => Resolved = !string.IsNullOrEmpty(Address) && Address.IndexOf('@') > 0 && Address.IndexOf('@') < Address.Length - 1;
+        public AddressEntry AddressEntry => new AddressEntry(Name, Address);
+    }
+    public class Recipients : OneBasedList<Recipient>
+    {
+        public Recipient Add(string name) { var r = new Recipient(name); AddItem(r); return r; }
+        public bool ResolveAll() => list.All(r => r.Resolve());
+        internal void SetList(string value, int type)
+        {
+            list.RemoveAll(r => r.Type == type);
+            foreach (var a in (value ?? "").Split(';', ',').Select(s => s.Trim()).Where(s => s != "")) list.Add(new Recipient(a, type));
+        }
+    }
+
+    public class AddressEntry
+    {
+        internal AddressEntry(string name, string address) { Name = name; Address = address; }
+        public string Name { get; }
+        public string Address { get; }
+        public ExchangeUser GetExchangeUser() => new ExchangeUser(Address);
+    }
+    public class ExchangeUser { internal ExchangeUser(string a) { PrimarySmtpAddress = a; } public string PrimarySmtpAddress { get; } }
+
+    public class Attachment
+    {
+        internal Attachment(string path) { FileName = Path.GetFileName(path); PathName = path; Data = File.ReadAllBytes(path); }
+        public string FileName { get; }
+        public string DisplayName => FileName;
+        public string PathName { get; }
+        internal byte[] Data { get; }
+        public int Size => Data.Length;
+        public void SaveAsFile(string path) => File.WriteAllBytes(path, Data);
+    }
+    public class Attachments : OneBasedList<Attachment>
+    {
+        public Attachment Add(object source, object type = null, object position = null, object displayName = null) { var a = new Attachment(Convert.ToString(source)); AddItem(a); return a; }
+    }
+}
