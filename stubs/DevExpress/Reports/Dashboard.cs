@@ -1,0 +1,113 @@
+// Stand-in for the dashboard components (DevExpress.DashboardCommon, DevExpress.DashboardWin) and the
+// data-connection parameters they raise (DevExpress.DataAccess): a dashboard is kept as its XML
+// layout; the designer and viewer hold one and let the callers supply the SQL connection.
+using System;
+using System.Collections.Generic;
+using System.IO;
+using System.Windows.Forms;
+using System.Xml.Linq;
+
+namespace DevExpress.DashboardCommon
+{
+    /// <summary>A dashboard: a title, its data sources and the rest of its XML layout.</summary>
+    public class Dashboard : IDisposable
+    {
+        XElement layout = new XElement("Dashboard");
+        public string Title { get => (string)layout.Element("Title")?.Attribute("Text") ?? ""; set { var t = layout.Element("Title"); if (t == null) layout.Add(t = new XElement("Title")); t.SetAttributeValue("Text", value); } }
+        public List<DashboardSqlDataSource> DataSources { get; } = new List<DashboardSqlDataSource>();
+        public void LoadFromXml(string fileName) { using (var f = File.OpenRead(fileName)) LoadFromXml(f); }
+        public void LoadFromXml(Stream stream)
+        {
+            layout = XDocument.Load(stream).Root;
+            DataSources.Clear();
+            foreach (var ds in layout.Element("DataSources")?.Elements() ?? new XElement[0])
+                DataSources.Add(new DashboardSqlDataSource((string)ds.Attribute("Name") ?? (string)ds.Attribute("ComponentName") ?? "") { ComponentName = (string)ds.Attribute("ComponentName") });
+        }
+        public void SaveToXml(string fileName) { using (var f = File.Create(fileName)) SaveToXml(f); }
+        public void SaveToXml(Stream stream) => new XDocument(layout).Save(stream);
+        public void Dispose() { }
+    }
+    public interface IDashboardDataSource { string Name { get; set; } string ComponentName { get; set; } }
+    public class DashboardSqlDataSource : IDashboardDataSource
+    {
+        public DashboardSqlDataSource() { }
+        public DashboardSqlDataSource(string name) { Name = name; }
+        public string Name { get; set; }
+        public string ComponentName { get; set; }
+        public DevExpress.DataAccess.ConnectionParameters.DataConnectionParametersBase ConnectionParameters { get; set; }
+    }
+}
+
+namespace DevExpress.DashboardWin
+{
+    using DevExpress.DashboardCommon;
+
+    /// <summary>Shows a dashboard; loads it from its XML file.</summary>
+    public class DashboardViewer : UserControl
+    {
+        Dashboard dashboard;
+        public Dashboard Dashboard { get => dashboard; set { dashboard = value; OnDashboardChanged(); } }
+        public object DashboardSource
+        {
+            get => dashboardSource;
+            set { dashboardSource = value; if (value is string path && File.Exists(path)) { var d = new Dashboard(); d.LoadFromXml(path); Dashboard = d; } }
+        }
+        object dashboardSource;
+        public void LoadDashboard(string fileName) => DashboardSource = fileName;
+        public void ReloadData() => OnDashboardChanged();
+        public event EventHandler<DevExpress.DataAccess.Sql.ConfigureDataConnectionEventArgs> ConfigureDataConnection;
+        /// <summary>Asks the handlers for the connection of each SQL data source.</summary>
+        protected void OnDashboardChanged()
+        {
+            if (dashboard == null) return;
+            foreach (var ds in dashboard.DataSources)
+            {
+                var e = new DevExpress.DataAccess.Sql.ConfigureDataConnectionEventArgs(ds.ComponentName ?? ds.Name, ds.ConnectionParameters);
+                ConfigureDataConnection?.Invoke(this, e);
+                ds.ConnectionParameters = e.ConnectionParameters;
+            }
+            Invalidate();
+        }
+    }
+
+    /// <summary>Edits a dashboard; here it holds the dashboard and its data sources.</summary>
+    public class DashboardDesigner : DashboardViewer
+    {
+        public DashboardDesigner() { Dashboard = new Dashboard(); }
+        public bool AllowEditComponentName { get; set; }
+        public object MenuManager { get; set; }
+        public DashboardPopupMenu PopupMenu { get; set; }
+        public IDashboardDataSource SelectedDataSource => Dashboard?.DataSources.Count > 0 ? Dashboard.DataSources[0] : null;
+        public void CreateRibbon() { }
+        public void CreateBars() { }
+    }
+
+    public class DashboardPopupMenu : DevExpress.XtraBars.PopupMenu { }
+}
+
+namespace DevExpress.DataAccess.ConnectionParameters
+{
+    public abstract class DataConnectionParametersBase { }
+    public abstract class ServerDataConnectionParametersBase : DataConnectionParametersBase
+    {
+        public string ServerName { get; set; }
+        public string DatabaseName { get; set; }
+        public string UserName { get; set; }
+        public string Password { get; set; }
+    }
+    public class MySqlConnectionParameters : ServerDataConnectionParametersBase { }
+    public class PostgreSqlConnectionParameters : ServerDataConnectionParametersBase { }
+    public class MsSqlConnectionParameters : ServerDataConnectionParametersBase { }
+}
+
+namespace DevExpress.DataAccess.Sql
+{
+    public class ConfigureDataConnectionEventArgs : EventArgs
+    {
+        public ConfigureDataConnectionEventArgs(string connectionName, DevExpress.DataAccess.ConnectionParameters.DataConnectionParametersBase parameters)
+        { ConnectionName = connectionName; ConnectionParameters = parameters; }
+        public string ConnectionName { get; }
+        public string DataSourceName => ConnectionName;
+        public DevExpress.DataAccess.ConnectionParameters.DataConnectionParametersBase ConnectionParameters { get; set; }
+    }
+}

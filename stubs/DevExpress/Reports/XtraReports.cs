@@ -1,0 +1,120 @@
+// Stand-in for the reporting library (DevExpress.XtraReports): a report has bands of controls with
+// text or a bound data member, parameters, a data source and a filter; creating its document lays
+// out header bands once and the detail band for every data row, as lines of text that the printing
+// system exports (PDF, HTML) or previews.
+using System;
+using System.Collections;
+using System.Collections.Generic;
+using System.ComponentModel;
+using System.IO;
+using System.Linq;
+using DevExpress.XtraPrinting;
+
+namespace DevExpress.XtraReports.Parameters
+{
+    public class Parameter
+    {
+        public string Name { get; set; }
+        public string Description { get; set; }
+        public object Value { get; set; }
+        public Type Type { get; set; } = typeof(string);
+        public bool Visible { get; set; } = true;
+    }
+    public class ParameterCollection : Collection<Parameter>
+    {
+        public Parameter this[string name] => this.FirstOrDefault(p => p.Name == name);
+    }
+    public class Collection<T> : System.Collections.ObjectModel.Collection<T>
+    {
+        public void AddRange(IEnumerable<T> items) { foreach (var i in items) Add(i); }
+    }
+}
+
+namespace DevExpress.XtraReports.UI
+{
+    using DevExpress.XtraReports.Parameters;
+
+    public class XRControl : Component
+    {
+        public string Name { get; set; }
+        public virtual string Text { get; set; }
+        /// <summary>The data member whose value the control shows, e.g. "Customers.FullName".</summary>
+        public string DataMember { get; set; }
+        public XRControlCollection Controls { get; } = new XRControlCollection();
+    }
+    public class XRControlCollection : Parameters.Collection<XRControl> { }
+    public class XRLabel : XRControl { }
+
+    public class Band : XRControl { }
+    public class DetailBand : Band { }
+    public class ReportHeaderBand : Band { }
+    public class PageHeaderBand : Band { }
+    public class PageFooterBand : Band { }
+    public class ReportFooterBand : Band { }
+    public class BandCollection : Parameters.Collection<Band> { }
+
+    public class XtraReport : Component
+    {
+        public string Name { get; set; }
+        public string DisplayName { get; set; }
+        public object DataSource { get; set; }
+        public string DataMember { get; set; }
+        public string FilterString { get; set; }
+        public ParameterCollection Parameters { get; } = new ParameterCollection();
+        public BandCollection Bands { get; } = new BandCollection();
+        public PrintingSystem PrintingSystem { get; } = new PrintingSystem();
+        public bool Landscape { get; set; }
+
+        /// <summary>The rows the report prints: the data source's items (a list, a table, one object).</summary>
+        protected virtual IEnumerable GetRows()
+        {
+            switch (DataSource)
+            {
+                case null: return new object[0];
+                case System.Data.DataTable t: return t.Rows;
+                case string s: return new[] { s };
+                case IEnumerable e: return e;
+                default: return new[] { DataSource };
+            }
+        }
+
+        static string Value(object row, string member)
+        {
+            object v = row;
+            foreach (var part in member.Split('.'))
+            {
+                if (v == null) break;
+                if (v is System.Data.DataRow dr) { v = dr.Table.Columns.Contains(part) ? dr[part] : null; continue; }
+                var p = TypeDescriptor.GetProperties(v)[part];
+                v = p?.GetValue(v);
+            }
+            return v == null || v is DBNull ? "" : Convert.ToString(v);
+        }
+        static IEnumerable<string> Texts(XRControl c, object row)
+        {
+            var t = !string.IsNullOrEmpty(c.DataMember) && row != null ? Value(row, c.DataMember) : c.Text;
+            if (!string.IsNullOrEmpty(t)) yield return t;
+            foreach (var child in c.Controls) foreach (var s in Texts(child, row)) yield return s;
+        }
+
+        /// <summary>Lays the report out as lines of text into its printing system.</summary>
+        public void CreateDocument()
+        {
+            var lines = PrintingSystem.Lines; lines.Clear();
+            if (!string.IsNullOrEmpty(DisplayName ?? Name)) lines.Add(DisplayName ?? Name);
+            foreach (var p in Parameters.Where(p => p.Visible && p.Value != null)) lines.Add((p.Description ?? p.Name) + ": " + p.Value);
+            foreach (var b in Bands.Where(b => b is ReportHeaderBand || b is PageHeaderBand)) lines.Add(string.Join("  ", Texts(b, null)));
+            var detail = Bands.OfType<DetailBand>().FirstOrDefault();
+            foreach (var row in GetRows())
+                lines.Add(detail != null && detail.Controls.Count > 0 ? string.Join("  ", Texts(detail, row)) : Convert.ToString(row));
+            foreach (var b in Bands.Where(b => b is ReportFooterBand || b is PageFooterBand)) lines.Add(string.Join("  ", Texts(b, null)));
+        }
+        public void ExportToPdf(string fileName) { CreateDocument(); PrintingSystem.ExportToPdf(fileName); }
+        public void ExportToPdf(Stream stream) { CreateDocument(); PrintingSystem.ExportToPdf(stream); }
+        public void ExportToHtml(Stream stream) { CreateDocument(); PrintingSystem.ExportToHtml(stream); }
+        public void ExportToHtml(string fileName) { using (var f = File.Create(fileName)) ExportToHtml(f); }
+        public void ShowPreviewDialog() { CreateDocument(); PrintingSystem.ShowPreviewDialog(); }
+        public void ShowPreview() { CreateDocument(); PrintingSystem.ShowPreview(); }
+        public void Print() { CreateDocument(); PrintingSystem.Print(); }
+    }
+}
