@@ -1,0 +1,494 @@
+// Stand-in for the vendor application framework's web side (DevExpress.ExpressApp.Web): the web
+// application kept in the ASP.NET session, its windows, and the pages it renders under xsp4 as plain
+// HTML: a logon form built from the logon parameters, then a main page with the navigation, the
+// current list view as a table and the current detail view as a form, with the frame's actions.
+using System;
+using System.Collections;
+using System.Collections.Generic;
+using System.Linq;
+using System.Web;
+using System.Web.SessionState;
+using System.Web.UI;
+using DevExpress.ExpressApp.Actions;
+using DevExpress.ExpressApp.Editors;
+
+namespace DevExpress.ExpressApp.Web
+{
+    /// <summary>How the web application shows views; nested collections open in this edit mode.</summary>
+    public class ShowViewStrategy
+    {
+        public ViewEditMode CollectionsEditMode { get; set; } = ViewEditMode.View;
+    }
+
+    /// <summary>A window of the web application; scripts registered during a request run when its page loads.</summary>
+    public partial class WebWindow : Window
+    {
+        private readonly List<KeyValuePair<string, string>> startupScripts = new List<KeyValuePair<string, string>>();
+
+        public WebWindow(XafApplication application, TemplateContext context, bool isMain, params Controller[] controllers)
+            : base(application, context, isMain, controllers) { }
+
+        /// <summary>The main window of the session that handles the current request.</summary>
+        public static WebWindow CurrentRequestWindow { get { return WebApplication.Instance?.MainWindow as WebWindow; } }
+
+        public void RegisterStartupScript(string key, string script)
+        {
+            startupScripts.RemoveAll(p => p.Key == key);
+            startupScripts.Add(new KeyValuePair<string, string>(key, script));
+        }
+
+        /// <summary>The scripts registered since the last page, handed out once.</summary>
+        internal IList<string> TakeStartupScripts()
+        {
+            var list = startupScripts.Select(p => p.Value).ToList();
+            startupScripts.Clear();
+            return list;
+        }
+
+        public override void Close() { SetView(null); }
+    }
+
+    public partial class WebApplication : XafApplication
+    {
+        private const string SessionKey = "DevExpress.ExpressApp.Web.WebApplication";
+
+        /// <summary>The application of the current request's session.</summary>
+        public static WebApplication Instance
+        {
+            get
+            {
+                HttpContext context = HttpContext.Current;
+                return context?.Session?[SessionKey] as WebApplication;
+            }
+        }
+
+        public static void SetInstance(HttpSessionState session, WebApplication application) { session[SessionKey] = application; }
+
+        /// <summary>Sends the browser to another address; the current page is not rendered.</summary>
+        public static void Redirect(string url)
+        {
+            HttpContext.Current.Response.Redirect(url, false);
+            HttpContext.Current.ApplicationInstance.CompleteRequest();
+        }
+
+        public ShowViewStrategy ShowViewStrategy { get; } = new ShowViewStrategy();
+
+        /// <summary>The message the next logon page shows (a refused or failed logon).</summary>
+        public string LogonMessage { get; set; }
+
+        /// <summary>
+        /// Sets the application up and, when there is no authentication to ask for, logs on at once;
+        /// otherwise the logon page asks for the logon parameters.
+        /// </summary>
+        public virtual void Start()
+        {
+            Setup();
+            if (Security?.Authentication == null && !IsLoggedOn && Logon(null)) CreateMainWindow();
+        }
+
+        /// <summary>The logon parameters the logon page fills, made from the authentication's type.</summary>
+        public object GetLogonParameters()
+        {
+            var authentication = Security?.Authentication;
+            if (authentication == null) return null;
+            if (authentication.LogonParameters == null)
+            {
+                Type type = authentication.LogonParametersType ?? typeof(Security.AuthenticationStandardLogonParameters);
+                authentication.LogonParameters = Activator.CreateInstance(type);
+                ReadLastLogonParameters(authentication.LogonParameters);
+            }
+            return authentication.LogonParameters;
+        }
+
+        /// <summary>
+        /// Logs on with the filled parameters. A logon that throws (a wrong password, or a refusal in
+        /// the application's own OnLoggedOn) leaves the user logged off, with the reason shown on the
+        /// logon page. A redirect from the application's code ends the request as it is.
+        /// </summary>
+        public bool LogonFromPage(object parameters)
+        {
+            LogonMessage = null;
+            try
+            {
+                if (!Logon(parameters)) { LogonMessage = "Logon failed."; return false; }
+            }
+            catch (System.Threading.ThreadAbortException) { throw; }
+            catch (Exception e)
+            {
+                if (IsLoggedOn) LogOff();
+                LogonMessage = (e.InnerException ?? e).Message;
+                return false;
+            }
+            if (!IsLoggedOn) return false;
+            CreateMainWindow();
+            return true;
+        }
+
+        protected virtual void CreateMainWindow()
+        {
+            if (MainWindow != null) return;
+            var window = new WebWindow(this, TemplateContext.ApplicationWindow, true);
+            WebSystemControllers.AddTo(window);
+            MainWindow = window;
+        }
+
+        public override void LogOff()
+        {
+            base.LogOff();
+            MainWindow?.Dispose();
+            MainWindow = null;
+        }
+
+        /// <summary>Makes this session's security the one the framework's static accessors read.</summary>
+        internal void BeginRequest()
+        {
+            if (Security != null) DevExpress.ExpressApp.SecuritySystem.SetInstance(Security);
+        }
+    }
+
+    /// <summary>The web system controllers every window holds, when the frame did not get them from the modules.</summary>
+    internal static class WebSystemControllers
+    {
+        public static void AddTo(Frame frame)
+        {
+            foreach (Type t in new[] { typeof(SystemModule.ListViewController), typeof(SystemModule.WebNewObjectViewController) })
+                if (frame.GetController(t) == null) frame.RegisterController((Controller)Activator.CreateInstance(t));
+        }
+    }
+
+    /// <summary>
+    /// The page the site's Default.aspx inherits: it hands the request to the session's application
+    /// and renders the logon page or the main page.
+    /// </summary>
+    public class XafPage : Page
+    {
+        private WebApplication app;
+        private string error;
+
+        protected override void OnLoad(EventArgs e)
+        {
+            base.OnLoad(e);
+            app = WebApplication.Instance;
+            if (app == null) return;
+            app.BeginRequest();
+            try
+            {
+                if (!app.IsLoggedOn) HandleLogon();
+                else HandleMain();
+            }
+            catch (System.Threading.ThreadAbortException) { throw; }
+            catch (Exception ex) { error = (ex.InnerException ?? ex).Message; }
+        }
+
+        private string Arg(string name) { return Request.Form[name] ?? Request.QueryString[name]; }
+
+        private void HandleLogon()
+        {
+            if (Request.HttpMethod != "POST" || Arg("do") != "logon") return;
+            object parameters = app.GetLogonParameters();
+            if (parameters != null)
+                foreach (var p in EditableProperties(parameters.GetType()))
+                    SetFromText(parameters, p, Request.Form["p_" + p.Name]);
+            if (app.LogonFromPage(parameters)) WebApplication.Redirect(Request.Path);
+        }
+
+        private void HandleMain()
+        {
+            Window window = app.MainWindow;
+            string act = Arg("do");
+            if (act == "logoff")
+            {
+                app.LogOff();
+                Session.Abandon();
+                WebApplication.Redirect(Request.Path);
+                return;
+            }
+            if (act == "nav") { ShowList(Type.GetType(Arg("type") ?? "") ?? FindType(Arg("type"))); return; }
+            if (act == "open" && window.View is ListView lv)
+            {
+                object obj = FindByKey(lv, Arg("key"));
+                if (obj != null) ShowView(app.CreateDetailView(lv.ObjectSpace, obj));
+                return;
+            }
+            if (act == "new" && window.View is ObjectView ov)
+            {
+                IObjectSpace os = app.CreateObjectSpace();
+                ShowView(app.CreateDetailView(os, os.CreateObject(ov.ObjectTypeInfo.Type)));
+                return;
+            }
+            if (act == "save" && window.View is DetailView dv)
+            {
+                ApplyForm(dv);
+                dv.ObjectSpace.CommitChanges();
+                return;
+            }
+            if (act == "delete" && window.View is DetailView del)
+            {
+                Type type = del.ObjectTypeInfo.Type;
+                del.ObjectSpace.Delete(del.CurrentObject);
+                del.ObjectSpace.CommitChanges();
+                ShowList(type);
+                return;
+            }
+            if (act == "action")
+            {
+                if (window.View is ListView list)
+                {
+                    var keys = Request.Form.GetValues("sel") ?? new string[0];
+                    list.SetSelection(keys.Select(k => FindByKey(list, k)).Where(o => o != null).ToList());
+                }
+                if (window.View is DetailView detail) ApplyForm(detail);
+                ActionBase action = window.Actions.FirstOrDefault(a => a.Id == Arg("id"));
+                if (action != null) RunAction(action);
+            }
+        }
+
+        private void RunAction(ActionBase action)
+        {
+            ShowViewParameters svp = null;
+            EventHandler<ActionBaseEventArgs> executed = (s, e) => svp = e.ShowViewParameters;
+            action.Executed += executed;
+            try
+            {
+                if (action is SimpleAction sa) sa.DoExecute();
+                else if (action is SingleChoiceAction sc) sc.DoExecute(sc.Items.FirstOrDefault(i => i.Id == Arg("item")) ?? sc.SelectedItem);
+                else if (action is ParametrizedAction pa) pa.DoExecute(Arg("value"));
+                else error = "This action is not offered on the web page.";
+            }
+            finally { action.Executed -= executed; }
+            if (svp?.CreatedView != null) ShowView(svp.CreatedView);
+        }
+
+        private void ShowList(Type type)
+        {
+            if (type == null) return;
+            IObjectSpace os = app.CreateObjectSpace();
+            ShowView(app.CreateListView(os, type, true));
+        }
+
+        private void ShowView(View view)
+        {
+            app.MainWindow.SetView(view);
+            view.SetControl(view);
+        }
+
+        private Type FindType(string name)
+        {
+            return app.ExportedTypes.FirstOrDefault(t => t.FullName == name || t.Name == name);
+        }
+
+        private static object FindByKey(ListView view, string key)
+        {
+            if (string.IsNullOrEmpty(key)) return null;
+            foreach (object o in view.CollectionSource.List)
+                if (Convert.ToString(view.ObjectSpace.GetKeyValue(o)) == key) return o;
+            return null;
+        }
+
+        private void ApplyForm(DetailView view)
+        {
+            object obj = view.CurrentObject;
+            foreach (var m in view.ObjectTypeInfo.Members.Where(IsShown))
+            {
+                if (m.IsReadOnly) continue;
+                string text = Request.Form["f_" + m.Name];
+                if (text == null && m.MemberType != typeof(bool)) continue;
+                if (IsReference(m.MemberType))
+                {
+                    object refObj = string.IsNullOrEmpty(text) ? null
+                        : view.ObjectSpace.GetObjects(m.MemberType, null).Cast<object>().FirstOrDefault(o => Convert.ToString(view.ObjectSpace.GetKeyValue(o)) == text);
+                    m.SetValue(obj, refObj);
+                }
+                else SetFromText(obj, m, text);
+            }
+        }
+
+        private static void SetFromText(object obj, System.Reflection.PropertyInfo p, string text)
+        {
+            object v = Parse(p.PropertyType, text);
+            if (v != null || !p.PropertyType.IsValueType) p.SetValue(obj, v, null);
+        }
+
+        private static void SetFromText(object obj, DC.IMemberInfo m, string text)
+        {
+            object v = Parse(m.MemberType, text);
+            if (v != null || !m.MemberType.IsValueType || Nullable.GetUnderlyingType(m.MemberType) != null) m.SetValue(obj, v);
+        }
+
+        private static object Parse(Type type, string text)
+        {
+            Type t = Nullable.GetUnderlyingType(type) ?? type;
+            if (t == typeof(bool)) return text == "on" || text == "true";
+            if (string.IsNullOrEmpty(text)) return t == typeof(string) ? text ?? "" : null;
+            if (t.IsEnum) return Enum.Parse(t, text);
+            if (t == typeof(Guid)) return new Guid(text);
+            if (t == typeof(string)) return text;
+            try { return Convert.ChangeType(text, t, System.Globalization.CultureInfo.CurrentCulture); }
+            catch (FormatException) { return null; }
+        }
+
+        private static IEnumerable<System.Reflection.PropertyInfo> EditableProperties(Type type)
+        {
+            return type.GetProperties().Where(p => p.CanWrite && p.GetSetMethod() != null && p.GetIndexParameters().Length == 0)
+                .OrderBy(p => p.DeclaringType == type ? 1 : 0);
+        }
+
+        private static bool IsReference(Type t) { return typeof(Xpo.PersistentBase).IsAssignableFrom(t); }
+
+        private static bool IsShown(DC.IMemberInfo m)
+        {
+            if (m.Name == "Oid" || m.Name == "Session" || m.Name == "This" || m.Name == "ClassInfo" || m.Name == "Loading" || m.Name == "IsLoading" || m.Name == "IsDeleted") return false;
+            if (m.IsList) return false;
+            Type t = Nullable.GetUnderlyingType(m.MemberType) ?? m.MemberType;
+            return t.IsPrimitive || t.IsEnum || t == typeof(string) || t == typeof(decimal) || t == typeof(DateTime) || t == typeof(Guid) || IsReference(t);
+        }
+
+        // ----- rendering -----
+
+        protected override void Render(HtmlTextWriter w)
+        {
+            w.Write("<!DOCTYPE html>\n<html><head><meta charset=\"utf-8\"/><title>");
+            w.Write(H(app?.ApplicationName ?? "Application"));
+            w.Write("</title></head><body>\n");
+            if (app == null) w.Write("<p>The application of this session is not started (Global.asax Session_Start).</p>");
+            else if (!app.IsLoggedOn) RenderLogon(w);
+            else RenderMain(w);
+            if (error != null) w.Write("<p class=\"error\" style=\"color:red\">" + H(error) + "</p>\n");
+            w.Write("</body></html>\n");
+        }
+
+        private void RenderLogon(HtmlTextWriter w)
+        {
+            w.Write("<h1>Log On - " + H(app.ApplicationName) + "</h1>\n");
+            if (app.LogonMessage != null) w.Write("<p class=\"message\" style=\"color:red\">" + H(app.LogonMessage) + "</p>\n");
+            object parameters = app.GetLogonParameters();
+            w.Write("<form method=\"post\" action=\"" + H(Request.Path) + "\"><input type=\"hidden\" name=\"do\" value=\"logon\"/>\n<table>\n");
+            if (parameters != null)
+                foreach (var p in EditableProperties(parameters.GetType()))
+                {
+                    string type = p.Name == "Password" ? "password" : "text";
+                    string value = p.Name == "Password" ? "" : Convert.ToString(p.GetValue(parameters, null));
+                    w.Write("<tr><td><label for=\"p_" + p.Name + "\">" + H(p.Name) + ":</label></td><td><input type=\"" + type + "\" id=\"p_" + p.Name + "\" name=\"p_" + p.Name + "\" value=\"" + H(value) + "\"/></td></tr>\n");
+                }
+            w.Write("</table>\n<input type=\"submit\" value=\"Log On\"/></form>\n");
+        }
+
+        private void RenderMain(HtmlTextWriter w)
+        {
+            Window window = app.MainWindow;
+            w.Write("<div id=\"header\"><b>" + H(app.ApplicationName) + "</b> - " + H(DevExpress.ExpressApp.SecuritySystem.CurrentUserName) +
+                    " <a href=\"" + H(Request.Path) + "?do=logoff\">Log Off</a></div>\n");
+            foreach (string script in (window as WebWindow)?.TakeStartupScripts() ?? new string[0])
+                w.Write("<script>" + script + "</script>\n");
+            w.Write("<table><tr><td valign=\"top\" id=\"navigation\"><ul>\n");
+            foreach (Type t in NavigationTypes())
+                w.Write("<li><a href=\"" + H(Request.Path) + "?do=nav&amp;type=" + HttpUtility.UrlEncode(t.FullName) + "\">" + H(Caption(t)) + "</a></li>\n");
+            w.Write("</ul></td><td valign=\"top\" id=\"view\">\n");
+            View view = window?.View;
+            if (view != null)
+            {
+                w.Write("<h2>" + H(view.Caption ?? view.Id) + "</h2>\n");
+                w.Write("<form method=\"post\" action=\"" + H(Request.Path) + "\">\n");
+                if (view is ListView lv) RenderList(w, lv);
+                else if (view is DetailView dv) RenderDetail(w, dv);
+                RenderActions(w, window, view);
+                w.Write("</form>\n");
+            }
+            w.Write("</td></tr></table>\n");
+        }
+
+        private IEnumerable<Type> NavigationTypes()
+        {
+            return app.ExportedTypes.Where(t => t.GetCustomAttributes(true).Any(a =>
+                a.GetType().Name == "DefaultClassOptionsAttribute" || a.GetType().Name == "NavigationItemAttribute"))
+                .OrderBy(Caption);
+        }
+
+        private static string Caption(Type t) { return t.Name; }
+
+        private void RenderList(HtmlTextWriter w, ListView view)
+        {
+            var members = view.ObjectTypeInfo.Members.Where(IsShown).ToList();
+            w.Write("<table border=\"1\" class=\"list\"><tr><th></th>");
+            foreach (var m in members) w.Write("<th>" + H(m.Name) + "</th>");
+            w.Write("</tr>\n");
+            foreach (object o in view.CollectionSource.List)
+            {
+                string key = Convert.ToString(view.ObjectSpace.GetKeyValue(o));
+                bool selected = view.SelectedObjects.Contains(o);
+                w.Write("<tr><td><input type=\"checkbox\" name=\"sel\" value=\"" + H(key) + "\"" + (selected ? " checked" : "") + "/> <a href=\"" + H(Request.Path) + "?do=open&amp;key=" + HttpUtility.UrlEncode(key) + "\">Open</a></td>");
+                foreach (var m in members) w.Write("<td>" + H(Text(m.GetValue(o))) + "</td>");
+                w.Write("</tr>\n");
+            }
+            w.Write("</table>\n");
+        }
+
+        private void RenderDetail(HtmlTextWriter w, DetailView view)
+        {
+            object obj = view.CurrentObject;
+            w.Write("<table class=\"detail\">\n");
+            foreach (var m in view.ObjectTypeInfo.Members.Where(IsShown))
+            {
+                object v = m.GetValue(obj);
+                string name = "f_" + m.Name;
+                string dis = m.IsReadOnly ? " disabled" : "";
+                w.Write("<tr><td><label for=\"" + name + "\">" + H(m.Name) + ":</label></td><td>");
+                Type t = Nullable.GetUnderlyingType(m.MemberType) ?? m.MemberType;
+                if (t == typeof(bool))
+                    w.Write("<input type=\"checkbox\" id=\"" + name + "\" name=\"" + name + "\"" + (true.Equals(v) ? " checked" : "") + dis + "/>");
+                else if (t.IsEnum)
+                {
+                    w.Write("<select id=\"" + name + "\" name=\"" + name + "\"" + dis + ">");
+                    foreach (string n in Enum.GetNames(t)) w.Write("<option" + (Convert.ToString(v) == n ? " selected" : "") + ">" + H(n) + "</option>");
+                    w.Write("</select>");
+                }
+                else if (IsReference(t))
+                {
+                    w.Write("<select id=\"" + name + "\" name=\"" + name + "\"" + dis + "><option value=\"\"></option>");
+                    foreach (object o in view.ObjectSpace.GetObjects(t, null))
+                    {
+                        string key = Convert.ToString(view.ObjectSpace.GetKeyValue(o));
+                        w.Write("<option value=\"" + H(key) + "\"" + (ReferenceEquals(o, v) ? " selected" : "") + ">" + H(Text(o)) + "</option>");
+                    }
+                    w.Write("</select>");
+                }
+                else
+                    w.Write("<input type=\"" + (m.Name == "Password" ? "password" : "text") + "\" id=\"" + name + "\" name=\"" + name + "\" value=\"" + H(Text(v)) + "\"" + dis + "/>");
+                w.Write("</td></tr>\n");
+            }
+            w.Write("</table>\n");
+        }
+
+        private void RenderActions(HtmlTextWriter w, Window window, View view)
+        {
+            w.Write("<div class=\"actions\">\n");
+            if (view is ListView) w.Write("<button type=\"submit\" name=\"do\" value=\"new\">New</button>\n");
+            if (view is DetailView)
+            {
+                w.Write("<button type=\"submit\" name=\"do\" value=\"save\">Save</button>\n");
+                w.Write("<button type=\"submit\" name=\"do\" value=\"delete\">Delete</button>\n");
+            }
+            w.Write("<input type=\"hidden\" name=\"id\" value=\"\"/>\n");
+            foreach (ActionBase a in window.Actions.Where(a => a.Active && a.Enabled && a.Fits(view)))
+            {
+                if (!(a is SimpleAction || a is SingleChoiceAction || a is ParametrizedAction)) continue;
+                w.Write("<button type=\"submit\" name=\"do\" value=\"action\" onclick=\"this.form.id.value='" + H(a.Id) + "'\">" + H(a.Caption ?? a.Id) + "</button>\n");
+            }
+            w.Write("</div>\n");
+        }
+
+        private static string Text(object v)
+        {
+            if (v == null) return "";
+            if (v is Xpo.PersistentBase)
+            {
+                var named = v.GetType().GetProperty("ShortName") ?? v.GetType().GetProperty("FullName") ?? v.GetType().GetProperty("Name") ?? v.GetType().GetProperty("UserName");
+                object n = named?.GetValue(v, null);
+                if (n != null) return n.ToString();
+            }
+            return v.ToString();
+        }
+
+        private static string H(string s) { return HttpUtility.HtmlEncode(s ?? ""); }
+    }
+}

@@ -1,0 +1,120 @@
+// Stand-in declarations the web helper needs from namespaces other helpers own (vendor framework:
+// DevExpress.ExpressApp core, DevExpress.Data, DevExpress.XtraScheduler, DevExpress.DataAccess).
+// Minimal; the owners' versions replace these when merging.
+using System;
+using System.ComponentModel;
+using DevExpress.ExpressApp.Model;
+
+namespace DevExpress.ExpressApp
+{
+    public abstract partial class XafApplication
+    {
+        // NEEDED: CreateObjectSpace() must call OnObjectSpaceCreated(os) for every object space it hands
+        // out; the web applications (001, 004) keep the last one and query it in OnLoggedOn.
+        public event EventHandler<ObjectSpaceCreatedEventArgs> ObjectSpaceCreated;
+        protected virtual void OnObjectSpaceCreated(IObjectSpace objectSpace) { ObjectSpaceCreated?.Invoke(this, new ObjectSpaceCreatedEventArgs(objectSpace)); }
+    }
+
+    public class ObjectSpaceCreatedEventArgs : EventArgs
+    {
+        public ObjectSpaceCreatedEventArgs(IObjectSpace objectSpace) { ObjectSpace = objectSpace; }
+        public IObjectSpace ObjectSpace { get; }
+    }
+
+    public partial class ListView
+    {
+        public Editors.ListEditor Editor { get; set; }
+    }
+
+    public partial class DetailView
+    {
+        public Editors.ViewEditMode ViewEditMode { get; set; }
+    }
+}
+
+namespace DevExpress.ExpressApp.Editors
+{
+    public enum ViewEditMode { View, Edit }
+
+    /// <summary>An item of a detail view that owns a control.</summary>
+    public abstract partial class ViewItem
+    {
+        protected ViewItem(Type objectType, string id) { ObjectType = objectType; Id = id; }
+        public Type ObjectType { get; }
+        public string Id { get; }
+        public object Control { get; private set; }
+        public object CurrentObject { get; set; }
+        public event EventHandler ControlCreated;
+        protected abstract object CreateControlCore();
+        public void CreateControl()
+        {
+            Control = CreateControlCore();
+            ControlCreated?.Invoke(this, EventArgs.Empty);
+        }
+    }
+
+    /// <summary>A view item that edits one property of the current object.</summary>
+    public abstract partial class PropertyEditor : ViewItem
+    {
+        protected PropertyEditor(Type objectType, IModelMemberViewItem model) : base(objectType, model?.PropertyName) { Model = model; }
+        public IModelMemberViewItem Model { get; }
+        public string PropertyName { get { return Model?.PropertyName; } }
+        public ViewEditMode ViewEditMode { get; set; }
+        public object PropertyValue
+        {
+            get { return CurrentObject == null || PropertyName == null ? null : CurrentObject.GetType().GetProperty(PropertyName)?.GetValue(CurrentObject, null); }
+        }
+    }
+
+    /// <summary>The editor that shows a list view's objects.</summary>
+    public abstract partial class ListEditor
+    {
+        protected ListEditor(IModelListView model) { Model = model; }
+        public IModelListView Model { get; }
+        public object Control { get; private set; }
+        protected abstract object CreateControlsCore();
+        public object CreateControls() { return Control = CreateControlsCore(); }
+    }
+}
+
+namespace DevExpress.ExpressApp.SystemModule
+{
+    public partial class NewObjectViewController : ViewController { }
+}
+
+namespace DevExpress.Data
+{
+    public enum SummaryItemType { Sum, Min, Max, Count, Custom, Average, None }
+}
+
+namespace DevExpress.XtraScheduler
+{
+    public enum SchedulerViewType { Day, Week, Month, Timeline, WorkWeek, Gantt, Agenda, Year, FullWeek }
+
+    public class TimeOfDayInterval
+    {
+        public TimeOfDayInterval(TimeSpan start, TimeSpan end) { Start = start; End = end; }
+        public TimeSpan Start { get; }
+        public TimeSpan End { get; }
+    }
+
+    public partial class Appointment
+    {
+        public object Id { get; set; }
+    }
+}
+
+namespace DevExpress.DataAccess.ConnectionParameters
+{
+    public abstract class DataConnectionParametersBase { }
+}
+
+namespace DevExpress.DataAccess.Sql
+{
+    public class ConfigureDataConnectionEventArgs : EventArgs
+    {
+        public ConfigureDataConnectionEventArgs(string connectionName) { ConnectionName = connectionName; }
+        public string ConnectionName { get; }
+        public DevExpress.DataAccess.ConnectionParameters.DataConnectionParametersBase ConnectionParameters { get; set; }
+    }
+}
