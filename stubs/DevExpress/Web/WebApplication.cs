@@ -73,6 +73,34 @@ namespace DevExpress.ExpressApp.Web
 
         public ShowViewStrategy ShowViewStrategy { get; } = new ShowViewStrategy();
 
+        private const string MessageCookie = "XafMessage";
+
+        /// <summary>
+        /// Shows a message to the user on the next page the browser gets; it is kept in a cookie, so it
+        /// also reaches the page after a redirect that ends the session.
+        /// </summary>
+        public static void ShowMessage(string text)
+        {
+            HttpContext context = HttpContext.Current;
+            if (context == null) { Console.Error.WriteLine(text); return; }
+            HttpCookie previous = context.Response.Cookies.AllKeys.Contains(MessageCookie) ? context.Response.Cookies[MessageCookie] : null;
+            string all = previous != null && !string.IsNullOrEmpty(previous.Value) ? HttpUtility.UrlDecode(previous.Value) + "\n" + text : text;
+            context.Response.Cookies.Set(new HttpCookie(MessageCookie, HttpUtility.UrlEncode(all)) { Path = "/" });
+        }
+
+        /// <summary>The messages waiting for the current page; they are shown once.</summary>
+        internal static string TakeMessages(HttpContext context)
+        {
+            HttpCookie cookie = context.Request.Cookies[MessageCookie];
+            if (cookie == null || string.IsNullOrEmpty(cookie.Value)) return null;
+            context.Response.Cookies.Set(new HttpCookie(MessageCookie, "") { Path = "/", Expires = DateTime.Now.AddDays(-1) });
+            return HttpUtility.UrlDecode(cookie.Value);
+        }
+
+        /// <summary>The popup window a PopupWindowShowAction opened, shown above the main view until OK or Cancel.</summary>
+        internal WebWindow PopupWindow { get; set; }
+        internal PopupWindowShowAction PopupAction { get; set; }
+
         /// <summary>The message the next logon page shows (a refused or failed logon).</summary>
         public string LogonMessage { get; set; }
 
@@ -163,11 +191,12 @@ namespace DevExpress.ExpressApp.Web
     public class XafPage : Page
     {
         private WebApplication app;
-        private string error;
+        private string error, messages;
 
         protected override void OnLoad(EventArgs e)
         {
             base.OnLoad(e);
+            messages = WebApplication.TakeMessages(Context);
             app = WebApplication.Instance;
             if (app == null) return;
             app.BeginRequest();
@@ -230,6 +259,17 @@ namespace DevExpress.ExpressApp.Web
                 ShowList(type);
                 return;
             }
+            if ((act == "popupok" || act == "popupcancel") && app.PopupWindow != null)
+            {
+                WebWindow popup = app.PopupWindow;
+                PopupWindowShowAction popupAction = app.PopupAction;
+                if (act == "popupcancel") { popupAction.DoCancel(); ClosePopup(); return; }
+                if (popup.View is DetailView pdv) ApplyForm(pdv);
+                if (popup.View is ListView plv)
+                    plv.SetSelection((Request.Form.GetValues("sel") ?? new string[0]).Select(k => FindByKey(plv, k)).Where(o => o != null).ToList());
+                if (popupAction.DoExecute(popup)) ClosePopup();
+                return;
+            }
             if (act == "action")
             {
                 if (window.View is ListView list)
@@ -251,12 +291,30 @@ namespace DevExpress.ExpressApp.Web
             try
             {
                 if (action is SimpleAction sa) sa.DoExecute();
+                else if (action is PopupWindowShowAction pw)
+                {
+                    CustomizePopupWindowParamsEventArgs p = pw.GetPopupWindowParams();
+                    if (p.View == null) return;
+                    ClosePopup();
+                    var popup = new WebWindow(app, TemplateContext.PopupWindow, false);
+                    app.PopupWindow = popup;
+                    app.PopupAction = pw;
+                    popup.SetView(p.View);
+                    p.View.SetControl(p.View);
+                }
                 else if (action is SingleChoiceAction sc) sc.DoExecute(sc.Items.FirstOrDefault(i => i.Id == Arg("item")) ?? sc.SelectedItem);
                 else if (action is ParametrizedAction pa) pa.DoExecute(Arg("value"));
                 else error = "This action is not offered on the web page.";
             }
             finally { action.Executed -= executed; }
             if (svp?.CreatedView != null) ShowView(svp.CreatedView);
+        }
+
+        private void ClosePopup()
+        {
+            app.PopupWindow?.Dispose();
+            app.PopupWindow = null;
+            app.PopupAction = null;
         }
 
         private void ShowList(Type type)
@@ -333,7 +391,7 @@ namespace DevExpress.ExpressApp.Web
                 .OrderBy(p => p.DeclaringType == type ? 1 : 0);
         }
 
-        private static bool IsReference(Type t) { return typeof(Xpo.PersistentBase).IsAssignableFrom(t); }
+        private static bool IsReference(Type t) { return typeof(global::DevExpress.Xpo.PersistentBase).IsAssignableFrom(t); }
 
         private static bool IsShown(DC.IMemberInfo m)
         {
@@ -347,9 +405,11 @@ namespace DevExpress.ExpressApp.Web
 
         protected override void Render(HtmlTextWriter w)
         {
+            if (Response.IsRequestBeingRedirected) return;
             w.Write("<!DOCTYPE html>\n<html><head><meta charset=\"utf-8\"/><title>");
             w.Write(H(app?.ApplicationName ?? "Application"));
             w.Write("</title></head><body>\n");
+            if (messages != null) w.Write("<p class=\"message\" style=\"color:red\">" + H(messages).Replace("\n", "<br/>") + "</p>\n");
             if (app == null) w.Write("<p>The application of this session is not started (Global.asax Session_Start).</p>");
             else if (!app.IsLoggedOn) RenderLogon(w);
             else RenderMain(w);
@@ -384,6 +444,17 @@ namespace DevExpress.ExpressApp.Web
             foreach (Type t in NavigationTypes())
                 w.Write("<li><a href=\"" + H(Request.Path) + "?do=nav&amp;type=" + HttpUtility.UrlEncode(t.FullName) + "\">" + H(Caption(t)) + "</a></li>\n");
             w.Write("</ul></td><td valign=\"top\" id=\"view\">\n");
+            WebWindow popup = app.PopupWindow;
+            if (popup?.View != null)
+            {
+                w.Write("<div id=\"popup\" style=\"border:2px solid #444;padding:8px;margin:8px\"><h2>" + H(popup.View.Caption ?? popup.View.Id) + "</h2>\n");
+                w.Write("<form method=\"post\" action=\"" + H(Request.Path) + "\">\n");
+                if (popup.View is ListView plv) RenderList(w, plv);
+                else if (popup.View is DetailView pdv) RenderDetail(w, pdv);
+                w.Write("<button type=\"submit\" name=\"do\" value=\"popupok\">" + H(app.PopupAction?.AcceptButtonCaption ?? "OK") + "</button>\n");
+                w.Write("<button type=\"submit\" name=\"do\" value=\"popupcancel\">" + H(app.PopupAction?.CancelButtonCaption ?? "Cancel") + "</button>\n");
+                w.Write("</form></div>\n");
+            }
             View view = window?.View;
             if (view != null)
             {
@@ -471,7 +542,7 @@ namespace DevExpress.ExpressApp.Web
             w.Write("<input type=\"hidden\" name=\"id\" value=\"\"/>\n");
             foreach (ActionBase a in window.Actions.Where(a => a.Active && a.Enabled && a.Fits(view)))
             {
-                if (!(a is SimpleAction || a is SingleChoiceAction || a is ParametrizedAction)) continue;
+                if (!(a is SimpleAction || a is SingleChoiceAction || a is ParametrizedAction || a is PopupWindowShowAction)) continue;
                 w.Write("<button type=\"submit\" name=\"do\" value=\"action\" onclick=\"this.form.id.value='" + H(a.Id) + "'\">" + H(a.Caption ?? a.Id) + "</button>\n");
             }
             w.Write("</div>\n");
@@ -480,12 +551,12 @@ namespace DevExpress.ExpressApp.Web
         private static string Text(object v)
         {
             if (v == null) return "";
-            if (v is Xpo.PersistentBase)
-            {
-                var named = v.GetType().GetProperty("ShortName") ?? v.GetType().GetProperty("FullName") ?? v.GetType().GetProperty("Name") ?? v.GetType().GetProperty("UserName");
-                object n = named?.GetValue(v, null);
-                if (n != null) return n.ToString();
-            }
+            if (v is global::DevExpress.Xpo.PersistentBase)
+                foreach (string name in new[] { "ShortName", "FullName", "Name", "UserName" })
+                {
+                    object n = v.GetType().GetProperty(name)?.GetValue(v, null);
+                    if (!string.IsNullOrEmpty(n as string)) return (string)n;
+                }
             return v.ToString();
         }
 

@@ -303,3 +303,5 @@ namespace DevExpress.ExpressApp.Reports.Web
         public void ShowPreview(DevExpress.Persistent.BaseImpl.ReportData reportData, DevExpress.Data.Filtering.CriteriaOperator criteria) { }
     }
 }
+
+namespace DevExpress.ExpressApp.ReportsV2.Web { public class ReportsAspNetModuleV2 : ModuleBase { } }

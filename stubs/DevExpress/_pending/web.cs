@@ -82,6 +82,24 @@ namespace DevExpress.ExpressApp.SystemModule
     public partial class NewObjectViewController : ViewController { }
 }
 
+namespace DevExpress.ExpressApp.ReportsV2
+{
+    public class ReportsModuleV2 : ModuleBase
+    {
+        public bool EnableInplaceReports { get; set; }
+        public Type ReportDataType { get; set; }
+    }
+}
+
+namespace DevExpress.Persistent.BaseImpl
+{
+    /// <summary>A stored report layout of the reports module V2.</summary>
+    public class ReportDataV2 : BaseObject
+    {
+        public ReportDataV2(DevExpress.Xpo.Session session) : base(session) { }
+    }
+}
+
 namespace DevExpress.Data
 {
     public enum SummaryItemType { Sum, Min, Max, Count, Custom, Average, None }

@@ -1,0 +1,1 @@
+<%@ Page Inherits="DevExpress.ExpressApp.Web.XafPage" %>
