@@ -105,7 +105,16 @@ namespace DevExpress.ExpressApp
         /// <summary>Every class the modules export, the framework's own first.</summary>
         public IList<Type> ExportedTypes { get { return Modules.SelectMany(m => m.GetExportedTypes()).Distinct().ToList(); } }
 
-        public IObjectSpace CreateObjectSpace() { return ObjectSpaceProvider.CreateObjectSpace(); }
+        public event EventHandler<ObjectSpaceCreatedEventArgs> ObjectSpaceCreated;
+
+        /// <summary>A new object space of the provider; ObjectSpaceCreated tells the listeners.</summary>
+        public IObjectSpace CreateObjectSpace()
+        {
+            IObjectSpace os = ObjectSpaceProvider.CreateObjectSpace();
+            OnObjectSpaceCreated(os);
+            return os;
+        }
+        protected virtual void OnObjectSpaceCreated(IObjectSpace objectSpace) { ObjectSpaceCreated?.Invoke(this, new ObjectSpaceCreatedEventArgs(objectSpace)); }
         public IObjectSpace CreateObjectSpace(Type objectType) { return CreateObjectSpace(); }
 
         protected virtual void CreateDefaultObjectSpaceProvider(CreateCustomObjectSpaceProviderEventArgs args) { }
@@ -260,6 +269,12 @@ namespace DevExpress.ExpressApp
         {
             if (fileName != null) System.IO.File.WriteAllLines(fileName, Values.Select(kv => kv.Key + "=" + kv.Value));
         }
+    }
+
+    public class ObjectSpaceCreatedEventArgs : EventArgs
+    {
+        public ObjectSpaceCreatedEventArgs(IObjectSpace objectSpace) { ObjectSpace = objectSpace; }
+        public IObjectSpace ObjectSpace { get; }
     }
 
     public class LogonEventArgs : EventArgs

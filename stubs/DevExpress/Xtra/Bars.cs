@@ -88,6 +88,8 @@ namespace DevExpress.XtraBars
     public class BarItemLinkCollection : List<BarItemLink> { }
 
     /// <summary>A menu item that opens the items linked into it.</summary>
+    public class RibbonGalleryBarItem : BarItem { }
+
     public class BarSubItem : BarItem
     {
         public LinksInfo LinksPersistInfo { get; } = new LinksInfo();
