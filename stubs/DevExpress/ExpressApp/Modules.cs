@@ -118,3 +118,8 @@ namespace DevExpress.ExpressApp.Win.Templates
 }
 namespace DevExpress.XtraPivotGrid.Localization { public class PivotGridLocalizer { } }
 namespace DevExpress.XtraCharts.Localization { public class ChartLocalizer { } }
+namespace DevExpress.ExpressApp.Layout
+{
+    /// <summary>Arranges a detail view's items; files import this namespace without using more of it.</summary>
+    public abstract class LayoutManager { }
+}
