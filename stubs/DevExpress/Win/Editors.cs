@@ -161,6 +161,14 @@ namespace DevExpress.ExpressApp.Win.Editors
 
     public class RepositoryItemLookupEdit : RepositoryItemPopupBase { }
 
+    /// <summary>Edits a criteria property as text in a filter editor.</summary>
+    public class CriteriaPropertyEditor : WinPropertyEditor
+    {
+        public CriteriaPropertyEditor(Type objectType, IModelMemberViewItem model) : base(objectType, model) { ControlBindingProperty = "FilterString"; }
+        public new XtraFilterEditor.FilterEditorControl Control { get { return base.Control as XtraFilterEditor.FilterEditorControl; } }
+        protected override object CreateControlCore() { return new XtraFilterEditor.FilterEditorControl(); }
+    }
+
     public class LookupPropertyEditor : DXPropertyEditor
     {
         public LookupPropertyEditor(Type objectType, IModelMemberViewItem model) : base(objectType, model) { }
@@ -200,8 +208,16 @@ namespace DevExpress.ExpressApp.Win.Editors
         public IList SelectedObjects { get { return GetSelectedRows().Select(GetRow).Where(o => o != null).ToList(); } }
     }
 
+    /// <summary>A Windows list editor with columns; tells when it creates a grid column.</summary>
+    public abstract class WinColumnsListEditor : ColumnsListEditor
+    {
+        protected WinColumnsListEditor(IModelListView model) : base(model) { }
+        public event EventHandler<ColumnCreatedEventArgs> ColumnCreated;
+        protected void OnColumnCreated(GridColumn column, IModelColumn model) { ColumnCreated?.Invoke(this, new ColumnCreatedEventArgs(column, model)); }
+    }
+
     /// <summary>Shows a list view's objects in a GridControl with a column per model column.</summary>
-    public class GridListEditor : ColumnsListEditor
+    public class GridListEditor : WinColumnsListEditor
     {
         private readonly List<ColumnWrapper> columns = new List<ColumnWrapper>();
         public GridListEditor(IModelListView model) : base(model) { }
@@ -209,7 +225,6 @@ namespace DevExpress.ExpressApp.Win.Editors
         public XafGridView GridView { get; private set; }
         public IObjectSpace ObjectSpace { get; set; }
         public override IList<ColumnWrapper> Columns { get { return columns; } }
-        public event EventHandler<ColumnCreatedEventArgs> ColumnCreated;
 
         protected override object CreateControlsCore()
         {
@@ -233,7 +248,7 @@ namespace DevExpress.ExpressApp.Win.Editors
             GridView.Columns.Add(col);
             var wrapper = new XafGridColumnWrapper(col);
             columns.Add(wrapper);
-            ColumnCreated?.Invoke(this, new ColumnCreatedEventArgs(col, mc));
+            OnColumnCreated(col, mc);
             return wrapper;
         }
 
@@ -275,16 +290,10 @@ namespace DevExpress.ExpressApp.Win.Core.ModelEditor
 
 namespace DevExpress.ExpressApp.TreeListEditors.Win
 {
+    using DevExpress.ExpressApp.Win.Controls;
     using DevExpress.XtraTreeList;
     using DevExpress.XtraTreeList.Columns;
     using DevExpress.XtraTreeList.Nodes;
-
-    /// <summary>A tree node standing for an object of the list view.</summary>
-    public class ObjectTreeListNode : TreeListNode
-    {
-        public ObjectTreeListNode(TreeList treeList, object obj) : base(treeList) { Object = obj; Data = obj; }
-        public object Object { get; }
-    }
 
     public class TreeListColumnWrapper : ColumnWrapper
     {
@@ -393,6 +402,13 @@ namespace DevExpress.ExpressApp.Win.Controls
     using DevExpress.XtraTreeList;
     using DevExpress.XtraTreeList.Nodes;
 
+    /// <summary>A tree node standing for an object of the list view.</summary>
+    public class ObjectTreeListNode : TreeListNode
+    {
+        public ObjectTreeListNode(TreeList treeList, object obj) : base(treeList) { Object = obj; Data = obj; }
+        public object Object { get; }
+    }
+
     /// <summary>The navigation shown as a tree: a node per navigation item.</summary>
     public class TreeListNavigationControl : TreeList
     {
@@ -421,5 +437,71 @@ namespace DevExpress.ExpressApp.Win.Templates.ActionContainers
             set { navigationControl = value; Controls.Clear(); if (value != null) { value.Dock = DockStyle.Fill; Controls.Add(value); } NavigationControlCreated?.Invoke(this, EventArgs.Empty); }
         }
         public event EventHandler<EventArgs> NavigationControlCreated;
+    }
+}
+
+namespace DevExpress.ExpressApp.FileAttachments.Win
+{
+    using DevExpress.ExpressApp.Actions;
+
+    /// <summary>Adds files to a list view of file attachments.</summary>
+    public partial class FileAttachmentListViewController : ViewController
+    {
+        public FileAttachmentListViewController()
+        {
+            TargetViewType = ViewType.ListView;
+            AddFromFileAction = new SimpleAction(this, "AddFromFile", "Edit") { Caption = "Add From File..." };
+        }
+        public SimpleAction AddFromFileAction { get; }
+    }
+}
+
+namespace DevExpress.ExpressApp.HtmlPropertyEditor.Win
+{
+    public class CustomizeHtmlHeaderEventArgs : EventArgs
+    {
+        public string HeaderInnerHtml { get; set; } = "";
+    }
+
+    /// <summary>An HTML editor: a source tab and a browser tab that shows the HTML.</summary>
+    public class HtmlEditor : UserControl
+    {
+        public HtmlEditor()
+        {
+            TabControl = new XtraTab.XtraTabControl { Dock = DockStyle.Fill };
+            var design = new XtraTab.XtraTabPage { Text = "Design" };
+            var source = new XtraTab.XtraTabPage { Text = "HTML" };
+            BrowserControl = new WebBrowser { Dock = DockStyle.Fill };
+            SourceBox = new TextBox { Dock = DockStyle.Fill, Multiline = true, ScrollBars = ScrollBars.Both };
+            design.Controls.Add(BrowserControl);
+            source.Controls.Add(SourceBox);
+            TabControl.TabPages.Add(design);
+            TabControl.TabPages.Add(source);
+            Controls.Add(TabControl);
+        }
+        public XtraTab.XtraTabControl TabControl { get; }
+        public WebBrowser BrowserControl { get; }
+        internal TextBox SourceBox { get; }
+        public string HtmlText
+        {
+            get { return SourceBox.Text; }
+            set { SourceBox.Text = value; BrowserControl.DocumentText = "<html><head>" + Header + "</head><body>" + value + "</body></html>"; }
+        }
+        internal string Header { get; set; } = "";
+    }
+
+    public class HtmlPropertyEditor : DevExpress.ExpressApp.Win.Editors.WinPropertyEditor
+    {
+        public HtmlPropertyEditor(Type objectType, IModelMemberViewItem model) : base(objectType, model) { ControlBindingProperty = "HtmlText"; }
+        public HtmlEditor Editor { get { return Control as HtmlEditor; } }
+        public event EventHandler<CustomizeHtmlHeaderEventArgs> CustomizeHtmlHeader;
+        protected override object CreateControlCore()
+        {
+            var e = new CustomizeHtmlHeaderEventArgs();
+            CustomizeHtmlHeader?.Invoke(this, e);
+            var editor = new HtmlEditor { Header = e.HeaderInnerHtml };
+            editor.SourceBox.TextChanged += (s, a) => OnControlValueChanged();
+            return editor;
+        }
     }
 }

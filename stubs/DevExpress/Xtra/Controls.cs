@@ -400,20 +400,42 @@ namespace DevExpress.XtraScheduler
     }
 
     public class SchedulerViewBase { public TimeOfDayInterval VisibleTime { get; set; } = new TimeOfDayInterval(TimeSpan.Zero, TimeSpan.FromDays(1)); }
+    public class DayView : SchedulerViewBase { }
+    public class WorkWeekView : DayView { }
+    public class WeekView : SchedulerViewBase { }
+    public class MonthView : SchedulerViewBase { }
     public class SchedulerViews
     {
-        public SchedulerViewBase DayView { get; } = new SchedulerViewBase();
-        public SchedulerViewBase WorkWeekView { get; } = new SchedulerViewBase();
-        public SchedulerViewBase WeekView { get; } = new SchedulerViewBase();
-        public SchedulerViewBase MonthView { get; } = new SchedulerViewBase();
+        public DayView DayView { get; } = new DayView();
+        public WorkWeekView WorkWeekView { get; } = new WorkWeekView();
+        public WeekView WeekView { get; } = new WeekView();
+        public MonthView MonthView { get; } = new MonthView();
     }
+
+    public class PersistentObjectCancelEventArgs : CancelEventArgs
+    {
+        public PersistentObjectCancelEventArgs(object obj) { Object = obj; }
+        public object Object { get; }
+    }
+    public delegate void PersistentObjectCancelEventHandler(object sender, PersistentObjectCancelEventArgs e);
     public class SchedulerOptionsCustomization { public UsedAppointmentType AllowAppointmentDragBetweenResources { get; set; } = UsedAppointmentType.All; }
 
-    public class SchedulerStorage : Component
+    /// <summary>The appointments; adding one first asks the AppointmentInserting handlers.</summary>
+    public class SchedulerStorageBase : Component
     {
         public List<Appointment> Appointments { get; } = new List<Appointment>();
         public object ResourcesDataSource { get; set; }
+        public event PersistentObjectCancelEventHandler AppointmentInserting;
+        public bool AddAppointment(Appointment a)
+        {
+            var e = new PersistentObjectCancelEventArgs(a);
+            AppointmentInserting?.Invoke(this, e);
+            if (e.Cancel) return false;
+            Appointments.Add(a);
+            return true;
+        }
     }
+    public class SchedulerStorage : SchedulerStorageBase { }
 
     public class AppointmentViewInfo
     {
@@ -440,7 +462,7 @@ namespace DevExpress.XtraScheduler
         }
         public SchedulerViews Views { get; } = new SchedulerViews();
         public SchedulerOptionsCustomization OptionsCustomization { get; } = new SchedulerOptionsCustomization();
-        public SchedulerStorage Storage { get; set; } = new SchedulerStorage();
+        public SchedulerStorageBase Storage { get; set; } = new SchedulerStorage();
         public SchedulerViewType ActiveViewType { get; set; } = SchedulerViewType.Day;
         public DateTime Start { get; set; } = DateTime.Today;
         public event AppointmentViewInfoCustomizingEventHandler AppointmentViewInfoCustomizing;
@@ -516,5 +538,45 @@ namespace DevExpress.XtraWaitForm
         public virtual void SetCaption(string text) { caption.Text = text; }
         public virtual void SetDescription(string text) { description.Text = text; }
         public virtual void ProcessCommand(Enum cmd, object arg) { }
+    }
+}
+
+namespace DevExpress.XtraTab
+{
+    /// <summary>A tab page; PageVisible shows or hides its tab.</summary>
+    public class XtraTabPage : Panel
+    {
+        private bool pageVisible = true;
+        internal XtraTabControl Owner { get; set; }
+        internal readonly TabPage Page = new TabPage();
+        public XtraTabPage() { Dock = DockStyle.Fill; Page.Controls.Add(this); }
+        public override string Text { get { return Page.Text; } set { Page.Text = value; } }
+        public bool PageVisible { get { return pageVisible; } set { pageVisible = value; Owner?.Layout(); } }
+        public bool PageEnabled { get { return Page.Enabled; } set { Page.Enabled = value; } }
+    }
+
+    public class XtraTabPageCollection : List<XtraTabPage>
+    {
+        private readonly XtraTabControl owner;
+        public XtraTabPageCollection(XtraTabControl owner) { this.owner = owner; }
+        public new void Add(XtraTabPage page) { page.Owner = owner; base.Add(page); owner.Layout(); }
+        public void AddRange(XtraTabPage[] pages) { foreach (XtraTabPage p in pages) Add(p); }
+    }
+
+    public class XtraTabControl : UserControl
+    {
+        private readonly TabControl tabs = new TabControl { Dock = DockStyle.Fill };
+        public XtraTabControl() { TabPages = new XtraTabPageCollection(this); Controls.Add(tabs); }
+        public XtraTabPageCollection TabPages { get; }
+        public XtraTabPage SelectedTabPage
+        {
+            get { return TabPages.FirstOrDefault(p => p.Page == tabs.SelectedTab); }
+            set { if (value != null && value.PageVisible) tabs.SelectedTab = value.Page; }
+        }
+        internal new void Layout()
+        {
+            tabs.TabPages.Clear();
+            foreach (XtraTabPage p in TabPages) if (p.PageVisible) tabs.TabPages.Add(p.Page);
+        }
     }
 }

@@ -15,6 +15,7 @@ using DevExpress.XtraGrid.Columns;
 using DevExpress.XtraGrid.Views.Base;
 using DevExpress.XtraGrid.Views.Grid;
 using DevExpress.XtraGrid.Views.Grid.ViewInfo;
+using BaseHitInfo = DevExpress.XtraGrid.Views.Base.BaseHitInfo;
 
 namespace DevExpress.XtraGrid
 {
@@ -180,8 +181,11 @@ namespace DevExpress.XtraGrid.Views.Base
 {
     public abstract class BaseView : Component, ISupportInitialize
     {
-        public GridControl GridControl { get; private set; }
-        internal void SetGridControl(GridControl grid) { GridControl = grid; OnGridControlSet(); }
+        private GridControl grid;
+        public GridControl GridControl { get { return grid; } set { if (grid != value) SetGridControl(value); } }
+        internal void SetGridControl(GridControl value) { if (grid == value) return; grid = value; OnGridControlSet(); }
+        public BaseHitInfo CalcHitInfo(Point pt) { return CalcHitInfoCore(pt); }
+        protected virtual BaseHitInfo CalcHitInfoCore(Point pt) { return new BaseHitInfo(); }
         protected virtual void OnGridControlSet() { }
         public string Name { get; set; }
         public object Tag { get; set; }
@@ -195,6 +199,11 @@ namespace DevExpress.XtraGrid.Views.Base
         public void BeginDataUpdate() { }
         public void EndDataUpdate() { RefreshData(); }
         public virtual object GetRow(int rowHandle) { return null; }
+    }
+
+    public class BaseHitInfo
+    {
+        public Point HitPoint { get; set; }
     }
 
     public class ViewFilter
@@ -432,7 +441,7 @@ namespace DevExpress.XtraGrid.Views.Base
         public bool IsValidRowHandle(int rowHandle) { return IsDataRow(rowHandle); }
         public bool IsNewItemRow(int rowHandle) { return rowHandle == GridControl.NewItemRowHandle; }
         public GridColumn GetVisibleColumn(int visibleIndex) { return Columns.Where(c => c.Visible).OrderBy(c => c.VisibleIndex).ElementAtOrDefault(visibleIndex); }
-        public IEnumerable<GridColumn> VisibleColumns { get { return Columns.Where(c => c.Visible).OrderBy(c => c.VisibleIndex); } }
+        public List<GridColumn> VisibleColumns { get { return Columns.Where(c => c.Visible).OrderBy(c => c.VisibleIndex).ToList(); } }
 
         public object GetRowCellValue(int rowHandle, GridColumn column) { return column == null ? null : ReadValue(GetRow(rowHandle), column.FieldName); }
         public object GetRowCellValue(int rowHandle, string fieldName) { return ReadValue(GetRow(rowHandle), fieldName); }
@@ -601,7 +610,8 @@ namespace DevExpress.XtraGrid.Views.Grid
         public void CollapseAllGroups() { }
 
         /// <summary>Where on the grid a point (in grid coordinates) falls.</summary>
-        public GridHitInfo CalcHitInfo(Point pt)
+        public new GridHitInfo CalcHitInfo(Point pt) { return (GridHitInfo)CalcHitInfoCore(pt); }
+        protected override BaseHitInfo CalcHitInfoCore(Point pt)
         {
             var info = new GridHitInfo { HitPoint = pt };
             DataGridView t = GridControl?.Table;
@@ -642,14 +652,13 @@ namespace DevExpress.XtraGrid.Views.Grid
 
 namespace DevExpress.XtraGrid.Views.Grid.ViewInfo
 {
-    public enum GridHitTest { None, Row, RowCell, Column, ColumnButton, GroupPanel, RowIndicator, EmptyRow, Footer }
+    public enum GridHitTest { None, Row, RowCell, RowEdge, Column, ColumnButton, ColumnEdge, GroupPanel, RowIndicator, EmptyRow, Footer }
 
-    public class GridHitInfo
+    public class GridHitInfo : BaseHitInfo
     {
         public GridHitInfo() { RowHandle = GridControl.InvalidRowHandle; }
         public int RowHandle { get; set; }
         public GridColumn Column { get; set; }
-        public Point HitPoint { get; set; }
         public GridHitTest HitTest { get; set; }
         public bool InRow { get { return RowHandle >= 0; } }
         public bool InRowCell { get { return HitTest == GridHitTest.RowCell; } }
