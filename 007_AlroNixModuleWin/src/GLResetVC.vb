@@ -426,7 +426,7 @@ Public Class GLResetVC
 
         AR.AddRange(_ocur.GetObjects(GetType(RRFCQueryHeader)))
         AR.AddRange(_ocur.GetObjects(GetType(RRFCQueryRows)))
-        AR.AddRange(_ocur.GetObjects(GetType(SIS_Top10_Customers)))
+        AR.AddRange(_ocur.GetObjects(GetType(VELTEVIK_Top10_Customers)))
         AR.AddRange(_ocur.GetObjects(GetType(SpecTranRevaluation)))
         AR.AddRange(_ocur.GetObjects(GetType(SpecTranRevaluationRowsAccounts)))
         AR.AddRange(_ocur.GetObjects(GetType(StorageComputed)))
