@@ -9,60 +9,53 @@ using DevExpress.ExpressApp.Model;
 
 namespace DevExpress.ExpressApp.Editors
 {
-    /// <summary>An element of a view that owns a control.</summary>
+    // ViewItem, PropertyEditor and ListEditor follow the xaf helper's declarations (same members).
+
+    /// <summary>One item of a view, identified by Id; its control is made by the UI side.</summary>
     public abstract partial class ViewItem : IDisposable
     {
         protected ViewItem(Type objectType, string id) { ObjectType = objectType; Id = id; }
         public string Id { get; }
         public Type ObjectType { get; }
-        public virtual string Caption { get; set; }
-        public View View { get; private set; }
+        public string Caption { get; set; }
         public object Control { get; private set; }
-        public virtual object CurrentObject { get; set; }
+        public bool IsDisposed { get; private set; }
         public event EventHandler ControlCreated;
-        public void SetView(View view) { View = view; }
-        protected abstract object CreateControlCore();
-        public void CreateControl()
+        public event EventHandler ControlCreating;
+        public void SetControl(object control)
         {
-            if (Control != null) return;
-            Control = CreateControlCore();
-            OnControlCreated();
+            ControlCreating?.Invoke(this, EventArgs.Empty);
+            Control = control;
+            ControlCreated?.Invoke(this, EventArgs.Empty);
         }
-        protected virtual void OnControlCreated() { ControlCreated?.Invoke(this, EventArgs.Empty); }
         public virtual void Refresh() { }
-        public virtual void Dispose() { (Control as IDisposable)?.Dispose(); }
+        public virtual void Dispose() { IsDisposed = true; }
     }
 
-    /// <summary>Shows and edits one property of the current object.</summary>
-    public abstract partial class PropertyEditor : ViewItem
+    /// <summary>Edits one member of the view's current object.</summary>
+    public partial class PropertyEditor : ViewItem
     {
-        private bool allowEdit = true;
-        protected PropertyEditor(Type objectType, IModelMemberViewItem model) : base(objectType, model?.PropertyName)
+        public PropertyEditor(Type objectType, IModelMemberViewItem model) : base(objectType, model?.Id)
         {
             Model = model;
             PropertyName = model?.PropertyName;
+            Caption = model?.Caption;
             MemberInfo = PropertyName == null ? null : XafTypesInfo.Instance.FindTypeInfo(objectType)?.FindMember(PropertyName);
         }
         public IModelMemberViewItem Model { get; }
         public string PropertyName { get; }
         public DC.IMemberInfo MemberInfo { get; }
-        public bool AllowEdit { get { return allowEdit; } set { if (allowEdit == value) return; allowEdit = value; OnAllowEditChanged(); } }
-        public object PropertyValue
+        public object CurrentObject { get; set; }
+        public bool AllowEdit { get; set; } = true;
+        public virtual object PropertyValue
         {
             get { return CurrentObject == null || MemberInfo == null ? null : MemberInfo.GetValue(CurrentObject); }
-            set { if (CurrentObject != null && MemberInfo != null && !MemberInfo.IsReadOnly) MemberInfo.SetValue(CurrentObject, value); }
+            set { if (CurrentObject != null && MemberInfo != null) MemberInfo.SetValue(CurrentObject, value); }
         }
-        public object ControlValue { get { return GetControlValueCore(); } }
-        public event EventHandler ControlValueChanged;
-
-        protected virtual void OnAllowEditChanged() { }
-        protected virtual object GetControlValueCore() { return null; }
-        protected virtual void ReadValueCore() { }
-        public void ReadValue() { if (Control != null) ReadValueCore(); }
-        public virtual void WriteValue() { if (Control != null && CurrentObject != null) PropertyValue = ControlValue; }
-        protected virtual void OnControlValueChanged() { ControlValueChanged?.Invoke(this, EventArgs.Empty); }
-        public override object CurrentObject { get { return base.CurrentObject; } set { base.CurrentObject = value; ReadValue(); } }
-        protected override void OnControlCreated() { base.OnControlCreated(); ReadValue(); }
+        public object ControlValue { get; set; }
+        public void WriteValue() { PropertyValue = ControlValue; }
+        public void ReadValue() { ControlValue = PropertyValue; }
+        public override void Refresh() { ReadValue(); }
     }
 
     [AttributeUsage(AttributeTargets.Class, AllowMultiple = true)]
@@ -76,28 +69,23 @@ namespace DevExpress.ExpressApp.Editors
         public string Alias { get; }
     }
 
-    /// <summary>Shows a list view's objects in a control.</summary>
+    /// <summary>Shows a list view's objects; the Windows and web sides derive their grids from it.</summary>
     public abstract partial class ListEditor : IDisposable
     {
         protected ListEditor() { }
         protected ListEditor(IModelListView model) { Model = model; }
-        public IModelListView Model { get; protected set; }
-        public object Control { get; private set; }
-        public bool AllowEdit { get; set; }
-        public virtual IList List { get; private set; }
+        public IModelListView Model { get; set; }
+        public object Control { get; protected set; }
+        public IList List { get; set; }
+        public ListView ListView { get; set; }
+        public abstract IList GetSelectedObjects();
         public virtual object FocusedObject { get; set; }
-        public virtual IList GetSelectedObjects() { return FocusedObject == null ? new object[0] : new[] { FocusedObject }; }
-        public event EventHandler ControlsCreated;
+        public virtual void Refresh() { }
+        public virtual void Dispose() { }
         public event EventHandler SelectionChanged;
         public event EventHandler FocusedObjectChanged;
-        protected abstract object CreateControlsCore();
-        public void CreateControls() { if (Control != null) return; Control = CreateControlsCore(); ControlsCreated?.Invoke(this, EventArgs.Empty); }
-        protected virtual void AssignDataSourceToControl(object dataSource) { }
-        public void SetDataSource(IList list) { List = list; if (Control != null) AssignDataSourceToControl(list); }
-        public virtual void Refresh() { if (Control != null) AssignDataSourceToControl(List); }
         protected void OnSelectionChanged() { SelectionChanged?.Invoke(this, EventArgs.Empty); }
         protected void OnFocusedObjectChanged() { FocusedObjectChanged?.Invoke(this, EventArgs.Empty); }
-        public virtual void Dispose() { (Control as IDisposable)?.Dispose(); }
     }
 
     /// <summary>A column of a list editor, by property.</summary>
@@ -112,6 +100,7 @@ namespace DevExpress.ExpressApp.Editors
         public abstract Data.ColumnSortOrder SortOrder { get; set; }
     }
 
+    /// <summary>A list editor with columns, one per model column.</summary>
     public abstract partial class ColumnsListEditor : ListEditor
     {
         protected ColumnsListEditor(IModelListView model) : base(model) { }
