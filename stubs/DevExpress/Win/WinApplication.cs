@@ -76,12 +76,13 @@ namespace DevExpress.ExpressApp.Win
             }
         }
 
+        /// <summary>Shows the main window (navigation and views) until it is closed, then logs off.</summary>
         protected virtual void ShowMainWindow()
         {
-            using (var form = new Form { Text = ApplicationName, Size = new Size(1000, 700), StartPosition = FormStartPosition.CenterScreen })
+            using (var form = new MainForm(this))
             {
-                MainWindow = new Window(this, TemplateContext.ApplicationWindow, true) { Template = form };
-                form.FormClosed += (s, e) => LogOff();
+                MainWindow = new Window(this, TemplateContext.ApplicationWindow, true, WinControllers.Create(this, typeof(WindowController))) { Template = form };
+                form.FormClosed += (s, e) => { MainWindow.Dispose(); LogOff(); };
                 Application.Run(form);
             }
         }
