@@ -184,12 +184,15 @@ namespace DevExpress.ExpressApp.Win.Editors
         public new RepositoryItemLookupEdit Properties { get { return (RepositoryItemLookupEdit)base.Properties; } }
         protected override RepositoryItem CreateProperties() { return new RepositoryItemLookupEdit(); }
         protected override void ShowValue(object value) { Combo.Items.Clear(); if (value != null) { Combo.Items.Add(value); Combo.SelectedIndex = 0; } }
+        /// <summary>Where the objects come from when no popup list view is set.</summary>
+        internal Func<IList> ListSource { get; set; }
+
         /// <summary>Fills the drop-down with the popup list view's objects.</summary>
         public void FillList()
         {
             object current = EditValue;
             Combo.Items.Clear();
-            IList list = PopupForm.ListView?.CollectionSource?.List;
+            IList list = PopupForm.ListView?.CollectionSource?.List ?? ListSource?.Invoke();
             if (list != null) foreach (object o in list) Combo.Items.Add(o);
             if (current != null) Combo.SelectedItem = current;
         }
@@ -215,7 +218,16 @@ namespace DevExpress.ExpressApp.Win.Editors
     {
         public LookupPropertyEditor(Type objectType, IModelMemberViewItem model) : base(objectType, model) { }
         public new LookupEdit Control { get { return base.Control as LookupEdit; } }
-        protected override object CreateControlCore() { return new LookupEdit(); }
+        protected override object CreateControlCore() { return new LookupEdit { ListSource = LookupObjects }; }
+
+        /// <summary>The objects of the member's class in the object space of the editor's view.</summary>
+        private IList LookupObjects()
+        {
+            var view = GetType().GetProperty("View")?.GetValue(this, null) as View;
+            Type type = MemberInfo?.MemberType;
+            if (view?.ObjectSpace == null || type == null) return null;
+            return view.ObjectSpace.GetObjects(type, null);
+        }
         protected override RepositoryItem CreateRepositoryItem() { return new RepositoryItemLookupEdit(); }
     }
 
