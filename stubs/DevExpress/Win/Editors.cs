@@ -17,92 +17,79 @@ using DevExpress.XtraGrid.Views.Grid;
 namespace DevExpress.ExpressApp.Win.Editors
 {
     /// <summary>
-    /// A property editor whose control shows the value in its ControlBindingProperty: Refresh puts
+    /// A property editor whose control shows the value in its ControlBindingProperty: reading puts
     /// the member's value into the control; a change in the control is written to the member and
     /// raises ControlValueChanged.
     /// </summary>
     public class WinPropertyEditor : PropertyEditor
     {
-        private bool showing;
+        private bool reading;
         public WinPropertyEditor(Type objectType, IModelMemberViewItem model) : base(objectType, model) { }
         public string ControlBindingProperty { get; set; } = "Text";
         public new Control Control { get { return (Control)base.Control; } }
-        public event EventHandler ControlValueChanged;
 
-        protected virtual object CreateControlCore() { return new TextBox(); }
+        protected override object CreateControlCore() { return new TextBox(); }
 
-        /// <summary>Makes the control (once), shows the current value and follows its changes.</summary>
-        public Control CreateControl()
+        protected override void OnControlCreated()
         {
-            if (base.Control == null)
+            if (Control != null)
             {
-                var control = (Control)CreateControlCore();
-                SetControl(control);
-                OnControlCreated(control);
-                Refresh();
+                Control.TextChanged += (s, e) => { if (ControlBindingProperty == "Text") ControlChanged(); };
+                Control.Enabled = AllowEdit;
             }
-            return Control;
+            base.OnControlCreated();
         }
 
-        protected virtual void OnControlCreated(Control control)
-        {
-            control.TextChanged += (s, e) => { if (ControlBindingProperty == "Text") ControlChanged(); };
-            control.Enabled = AllowEdit;
-        }
-
-        /// <summary>Called by the control when its value changes.</summary>
+        /// <summary>Called when the control's value changes: writes it to the member and tells the handlers.</summary>
         protected void ControlChanged()
         {
-            if (showing) return;
-            ControlValue = GetControlValueCore();
+            if (reading) return;
             if (AllowEdit && CurrentObject != null && MemberInfo != null && !MemberInfo.IsReadOnly) WriteValue();
             OnControlValueChanged();
         }
 
-        protected virtual void OnControlValueChanged() { ControlValueChanged?.Invoke(this, EventArgs.Empty); }
-        protected virtual void OnAllowEditChanged() { if (Control != null) Control.Enabled = AllowEdit; }
-
-        /// <summary>Sets whether the value may be edited and tells the control.</summary>
-        public void SetAllowEdit(bool allow) { if (AllowEdit == allow) return; AllowEdit = allow; OnAllowEditChanged(); }
+        protected override void OnAllowEditChanged() { if (Control != null) Control.Enabled = AllowEdit; }
 
         private System.Reflection.PropertyInfo BindingProperty { get { return Control?.GetType().GetProperty(ControlBindingProperty); } }
-        protected virtual object GetControlValueCore() { return BindingProperty?.GetValue(Control, null); }
-        protected virtual void SetControlValueCore(object value)
+        protected override object GetControlValueCore() { return BindingProperty?.GetValue(Control, null); }
+
+        protected override void ReadValueCore()
         {
             var p = BindingProperty;
             if (p == null || !p.CanWrite) return;
+            object value = PropertyValue;
             if (value != null && !p.PropertyType.IsInstanceOfType(value) && p.PropertyType == typeof(string)) value = Convert.ToString(value);
-            if (value == null || p.PropertyType.IsInstanceOfType(value)) p.SetValue(Control, value, null);
-        }
-
-        public override void Refresh()
-        {
-            base.Refresh();
-            if (Control == null) return;
-            showing = true;
-            try { SetControlValueCore(ControlValue); } finally { showing = false; }
+            if (value != null && !p.PropertyType.IsInstanceOfType(value)) return;
+            reading = true;
+            try { p.SetValue(Control, value, null); } finally { reading = false; }
         }
     }
 
     /// <summary>A property editor with one of the XtraEditors, set up from a repository item.</summary>
     public class DXPropertyEditor : WinPropertyEditor
     {
+        private bool reading;
         public DXPropertyEditor(Type objectType, IModelMemberViewItem model) : base(objectType, model) { ControlBindingProperty = "EditValue"; }
         public new BaseEdit Control { get { return base.Control as BaseEdit; } }
         protected override object CreateControlCore() { return new TextEdit(); }
         protected virtual RepositoryItem CreateRepositoryItem() { return new RepositoryItemTextEdit(); }
         protected virtual void SetupRepositoryItem(RepositoryItem item) { item.ReadOnly = !AllowEdit; }
-        protected override void OnControlCreated(System.Windows.Forms.Control control)
+        protected override void OnControlCreated()
         {
-            base.OnControlCreated(control);
-            if (control is BaseEdit edit)
+            if (Control != null)
             {
-                SetupRepositoryItem(edit.Properties);
-                edit.EditValueChanged += (s, e) => ControlChanged();
+                SetupRepositoryItem(Control.Properties);
+                Control.EditValueChanged += (s, e) => { if (!reading) ControlChanged(); };
             }
+            base.OnControlCreated();
+        }
+        protected override void ReadValueCore()
+        {
+            if (Control == null) { base.ReadValueCore(); return; }
+            reading = true;
+            try { Control.EditValue = PropertyValue; } finally { reading = false; }
         }
         protected override object GetControlValueCore() { return Control != null ? Control.EditValue : base.GetControlValueCore(); }
-        protected override void SetControlValueCore(object value) { if (Control != null) Control.EditValue = value; else base.SetControlValueCore(value); }
     }
 
     public class StringEdit : TextEdit { }
@@ -138,11 +125,11 @@ namespace DevExpress.ExpressApp.Win.Editors
         public DatePropertyEditor(Type objectType, IModelMemberViewItem model) : base(objectType, model) { }
         protected override object CreateControlCore() { return new DateEdit(); }
         protected override RepositoryItem CreateRepositoryItem() { return new RepositoryItemDateTimeEdit(); }
-        protected override void OnControlCreated(System.Windows.Forms.Control control)
+        protected override void OnControlCreated()
         {
-            base.OnControlCreated(control);
             // The date editor's settings come from a date repository item, whatever the control made.
-            if (!(Control?.Properties is RepositoryItemDateTimeEdit)) SetupRepositoryItem(CreateRepositoryItem());
+            if (Control != null && !(Control.Properties is RepositoryItemDateTimeEdit)) SetupRepositoryItem(CreateRepositoryItem());
+            base.OnControlCreated();
         }
     }
 
@@ -262,13 +249,6 @@ namespace DevExpress.ExpressApp.Win.Editors
         public IList SelectedObjects { get { return GetSelectedRows().Select(GetRow).Where(o => o != null).ToList(); } }
     }
 
-    /// <summary>How the Windows side makes a list editor's control and gives it the list's objects.</summary>
-    internal interface IWinListEditor
-    {
-        object CreateControls();
-        void SetDataSource(IList list);
-    }
-
     /// <summary>A Windows list editor with columns; tells when it creates a grid column.</summary>
     public abstract class WinColumnsListEditor : ColumnsListEditor
     {
@@ -278,19 +258,17 @@ namespace DevExpress.ExpressApp.Win.Editors
     }
 
     /// <summary>Shows a list view's objects in a GridControl with a column per model column.</summary>
-    public class GridListEditor : WinColumnsListEditor, IWinListEditor
+    public class GridListEditor : WinColumnsListEditor
     {
         private readonly List<ColumnWrapper> columns = new List<ColumnWrapper>();
         public GridListEditor(IModelListView model) : base(model) { }
-        public bool AllowEdit { get; set; }
         public GridControl Grid { get; private set; }
         public XafGridView GridView { get; private set; }
         public IObjectSpace ObjectSpace { get; set; }
         public override IList<ColumnWrapper> Columns { get { return columns; } }
 
-        public object CreateControls()
+        protected override object CreateControlsCore()
         {
-            if (Control != null) return Control;
             Grid = new GridControl { Dock = DockStyle.Fill };
             GridView = new XafGridView(this);
             Grid.MainView = GridView;
@@ -300,8 +278,6 @@ namespace DevExpress.ExpressApp.Win.Editors
                 foreach (IModelColumn mc in Model.Columns) AddColumn(mc);
             GridView.SelectionChanged += (s, e) => OnSelectionChanged();
             GridView.FocusedRowChanged += (s, e) => OnFocusedObjectChanged();
-            Control = Grid;
-            if (List != null) Grid.DataSource = List;
             return Grid;
         }
 
@@ -317,8 +293,7 @@ namespace DevExpress.ExpressApp.Win.Editors
             return wrapper;
         }
 
-        public void SetDataSource(IList list) { List = list; if (Grid != null) Grid.DataSource = list; }
-        public override void Refresh() { Grid?.RefreshDataSource(); }
+        protected override void AssignDataSourceToControl(object dataSource) { Grid.DataSource = dataSource; }
         public override object FocusedObject { get { return GridView?.GetFocusedRow(); } set { if (GridView != null && List != null) GridView.FocusedRowHandle = List.IndexOf(value); } }
         public override IList GetSelectedObjects() { return GridView == null ? new object[0] : GridView.SelectedObjects; }
     }
@@ -375,31 +350,25 @@ namespace DevExpress.ExpressApp.TreeListEditors.Win
     }
 
     /// <summary>Shows a list view's tree objects (children under their parent) in a TreeList.</summary>
-    public class TreeListEditor : ColumnsListEditor, DevExpress.ExpressApp.Win.Editors.IWinListEditor
+    public class TreeListEditor : ColumnsListEditor
     {
         private readonly List<ColumnWrapper> columns = new List<ColumnWrapper>();
         public TreeListEditor(IModelListView model) : base(model) { }
         public TreeList TreeList { get; private set; }
         public override IList<ColumnWrapper> Columns { get { return columns; } }
 
-        public object CreateControls()
+        protected override object CreateControlsCore()
         {
-            if (Control != null) return Control;
             TreeList = new TreeList { Dock = DockStyle.Fill };
             if (Model?.Columns != null)
                 foreach (IModelColumn mc in Model.Columns) { var c = TreeList.Columns.AddField(mc.PropertyName); c.Caption = mc.Caption; columns.Add(new TreeListColumnWrapper(c)); }
             TreeList.FocusedNodeChanged += (s, e) => { OnFocusedObjectChanged(); OnSelectionChanged(); };
-            Control = TreeList;
-            if (List != null) SetDataSource(List);
             return TreeList;
         }
-        public override void Refresh() { if (TreeList != null) SetDataSource(List); }
 
         /// <summary>Builds the nodes: the objects without a parent in the list are roots.</summary>
-        public void SetDataSource(IList dataSource)
+        protected override void AssignDataSourceToControl(object dataSource)
         {
-            List = dataSource;
-            if (TreeList == null) return;
             TreeList.Nodes.AllNodes().ToList().ForEach(n => TreeList.Nodes.Remove(n));
             var objects = (dataSource as IEnumerable)?.Cast<object>().ToList() ?? new List<object>();
             var nodes = new Dictionary<object, ObjectTreeListNode>();
@@ -424,23 +393,18 @@ namespace DevExpress.ExpressApp.PivotGrid.Win
     using DevExpress.XtraPivotGrid;
 
     /// <summary>Shows a list view's objects in a PivotGridControl with a row field per model column.</summary>
-    public class PivotGridListEditor : ListEditor, DevExpress.ExpressApp.Win.Editors.IWinListEditor
+    public class PivotGridListEditor : ListEditor
     {
         public PivotGridListEditor(IModelListView model) : base(model) { }
         public PivotGridControl PivotGridControl { get; private set; }
-        public object CreateControls()
+        protected override object CreateControlsCore()
         {
-            if (Control != null) return Control;
             PivotGridControl = new PivotGridControl { Dock = DockStyle.Fill };
             if (Model?.Columns != null)
                 foreach (IModelColumn mc in Model.Columns) PivotGridControl.Fields.Add(new PivotGridField(mc.PropertyName, PivotArea.RowArea) { Name = "Field_" + mc.PropertyName, Caption = mc.Caption });
-            Control = PivotGridControl;
-            PivotGridControl.DataSource = List;
             return PivotGridControl;
         }
-        public void SetDataSource(IList list) { List = list; if (PivotGridControl != null) PivotGridControl.DataSource = list; }
-        public override void Refresh() { PivotGridControl?.RefreshData(); }
-        public override IList GetSelectedObjects() { return new object[0]; }
+        protected override void AssignDataSourceToControl(object dataSource) { PivotGridControl.DataSource = dataSource; }
     }
 }
 
@@ -449,24 +413,14 @@ namespace DevExpress.ExpressApp.Scheduler.Win
     using DevExpress.XtraScheduler;
 
     /// <summary>Shows a list view's events in a SchedulerControl; the resources come from ResourcesDataSource.</summary>
-    public class SchedulerListEditor : ListEditor, DevExpress.ExpressApp.Win.Editors.IWinListEditor
+    public class SchedulerListEditor : ListEditor
     {
         public SchedulerListEditor(IModelListView model) : base(model) { }
         public SchedulerControl SchedulerControl { get; private set; }
         public object ResourcesDataSource { get; set; }
-        public object CreateControls()
+        protected override object CreateControlsCore() { SchedulerControl = new SchedulerControl { Dock = DockStyle.Fill }; return SchedulerControl; }
+        protected override void AssignDataSourceToControl(object dataSource)
         {
-            if (Control != null) return Control;
-            SchedulerControl = new SchedulerControl { Dock = DockStyle.Fill };
-            Control = SchedulerControl;
-            if (List != null) SetDataSource(List);
-            return SchedulerControl;
-        }
-        public override IList GetSelectedObjects() { return new object[0]; }
-        public void SetDataSource(IList dataSource)
-        {
-            List = dataSource;
-            if (SchedulerControl == null) return;
             SchedulerControl.Storage.ResourcesDataSource = ResourcesDataSource;
             SchedulerControl.Storage.Appointments.Clear();
             foreach (object o in (dataSource as IEnumerable)?.Cast<object>() ?? new object[0])

@@ -1,41 +1,59 @@
 // Pending declarations of the win1 helper in namespaces it does not own (DevExpress.ExpressApp
-// core, owned by the xaf helper): the view items, property editors and list editors that the
-// Windows editors build on. Stand-in for the vendor framework; written from the callers.
+// core, owned by the xaf helper). Stand-in for the vendor framework; written from the callers.
+// The editor base classes mirror main's ExpressApp/Editors.cs (drop them at merge); still needed
+// from the owner: ModificationsHandlingMode and ModificationsController.ModificationsHandlingMode.
 using System;
 using System.Collections;
 using System.Collections.Generic;
 using System.Linq;
+using DevExpress.ExpressApp.DC;
 using DevExpress.ExpressApp.Model;
 
 namespace DevExpress.ExpressApp.Editors
 {
-    // ViewItem, PropertyEditor and ListEditor follow the xaf helper's declarations (same members).
+    // Mirror of the editor base classes in main's ExpressApp/Editors.cs (the owner provides them there):
+    // drop at merge. Only what this branch's base lacks is declared.
+    public enum ViewEditMode { View, Edit }
 
-    /// <summary>One item of a view, identified by Id; its control is made by the UI side.</summary>
+    /// <summary>One item of a composite view, identified by Id; its control is made by the UI side.</summary>
     public abstract partial class ViewItem : IDisposable
     {
         protected ViewItem(Type objectType, string id) { ObjectType = objectType; Id = id; }
         public string Id { get; }
         public Type ObjectType { get; }
-        public string Caption { get; set; }
+        public virtual string Caption { get; set; }
         public object Control { get; private set; }
         public bool IsDisposed { get; private set; }
+        public virtual object CurrentObject { get; set; }
         public event EventHandler ControlCreated;
         public event EventHandler ControlCreating;
+
+        /// <summary>Makes the item's control (CreateControlCore of the UI side's editor) once.</summary>
+        public void CreateControl()
+        {
+            if (Control == null) SetControl(CreateControlCore());
+        }
+        protected virtual object CreateControlCore() { return null; }
+
+        /// <summary>Hands the item its control and tells the listeners.</summary>
         public void SetControl(object control)
         {
             ControlCreating?.Invoke(this, EventArgs.Empty);
             Control = control;
-            ControlCreated?.Invoke(this, EventArgs.Empty);
+            OnControlCreated();
         }
+        protected virtual void OnControlCreated() { ControlCreated?.Invoke(this, EventArgs.Empty); }
         public virtual void Refresh() { }
-        public virtual void Dispose() { IsDisposed = true; }
+        public virtual void Dispose() { IsDisposed = true; (Control as IDisposable)?.Dispose(); }
     }
 
     /// <summary>Edits one member of the view's current object.</summary>
     public partial class PropertyEditor : ViewItem
     {
-        public PropertyEditor(Type objectType, IModelMemberViewItem model) : base(objectType, model?.Id)
+        private bool allowEdit = true;
+        private object controlValue;
+
+        public PropertyEditor(Type objectType, IModelMemberViewItem model) : base(objectType, model?.Id ?? model?.PropertyName)
         {
             Model = model;
             PropertyName = model?.PropertyName;
@@ -44,17 +62,38 @@ namespace DevExpress.ExpressApp.Editors
         }
         public IModelMemberViewItem Model { get; }
         public string PropertyName { get; }
-        public DC.IMemberInfo MemberInfo { get; }
-        public object CurrentObject { get; set; }
-        public bool AllowEdit { get; set; } = true;
+        public IMemberInfo MemberInfo { get; }
+        public Type MemberType { get { return MemberInfo?.MemberType; } }
+        public ViewEditMode ViewEditMode { get; set; } = ViewEditMode.Edit;
+        public string DisplayFormat { get; set; }
+        public string EditMask { get; set; }
+        public event EventHandler ValueStored;
+        public event EventHandler ControlValueChanged;
+
+        public bool AllowEdit
+        {
+            get { return allowEdit; }
+            set { if (allowEdit == value) return; allowEdit = value; OnAllowEditChanged(); }
+        }
+        protected virtual void OnAllowEditChanged() { }
+
+        public override object CurrentObject { get { return base.CurrentObject; } set { base.CurrentObject = value; ReadValue(); } }
+
+        /// <summary>The member's value on the current object.</summary>
         public virtual object PropertyValue
         {
             get { return CurrentObject == null || MemberInfo == null ? null : MemberInfo.GetValue(CurrentObject); }
-            set { if (CurrentObject != null && MemberInfo != null) MemberInfo.SetValue(CurrentObject, value); }
+            set { if (CurrentObject != null && MemberInfo != null && !MemberInfo.IsReadOnly) { MemberInfo.SetValue(CurrentObject, value); ValueStored?.Invoke(this, EventArgs.Empty); } }
         }
-        public object ControlValue { get; set; }
-        public void WriteValue() { PropertyValue = ControlValue; }
-        public void ReadValue() { ControlValue = PropertyValue; }
+
+        /// <summary>The value shown by the control (the UI side's GetControlValueCore).</summary>
+        public object ControlValue { get { return Control != null ? GetControlValueCore() : controlValue; } set { controlValue = value; } }
+        protected virtual object GetControlValueCore() { return controlValue; }
+        protected virtual void ReadValueCore() { }
+        public void ReadValue() { controlValue = PropertyValue; if (Control != null) ReadValueCore(); }
+        public virtual void WriteValue() { PropertyValue = ControlValue; }
+        protected virtual void OnControlValueChanged() { ControlValueChanged?.Invoke(this, EventArgs.Empty); }
+        protected override void OnControlCreated() { base.OnControlCreated(); ReadValue(); }
         public override void Refresh() { ReadValue(); }
     }
 
@@ -76,14 +115,29 @@ namespace DevExpress.ExpressApp.Editors
         protected ListEditor(IModelListView model) { Model = model; }
         public IModelListView Model { get; set; }
         public object Control { get; protected set; }
-        public IList List { get; set; }
+        public bool AllowEdit { get; set; }
+        public virtual IList List { get; set; }
         public ListView ListView { get; set; }
-        public abstract IList GetSelectedObjects();
         public virtual object FocusedObject { get; set; }
-        public virtual void Refresh() { }
-        public virtual void Dispose() { }
+        public virtual IList GetSelectedObjects() { return FocusedObject == null ? new object[0] : new[] { FocusedObject }; }
+        public event EventHandler ControlsCreated;
         public event EventHandler SelectionChanged;
         public event EventHandler FocusedObjectChanged;
+
+        /// <summary>Makes the editor's control (CreateControlsCore of the UI side) once.</summary>
+        public object CreateControls()
+        {
+            if (Control != null) return Control;
+            Control = CreateControlsCore();
+            if (List != null) AssignDataSourceToControl(List);
+            ControlsCreated?.Invoke(this, EventArgs.Empty);
+            return Control;
+        }
+        protected virtual object CreateControlsCore() { return null; }
+        protected virtual void AssignDataSourceToControl(object dataSource) { }
+        public void SetDataSource(IList list) { List = list; if (Control != null) AssignDataSourceToControl(list); }
+        public virtual void Refresh() { if (Control != null) AssignDataSourceToControl(List); }
+        public virtual void Dispose() { (Control as IDisposable)?.Dispose(); }
         protected void OnSelectionChanged() { SelectionChanged?.Invoke(this, EventArgs.Empty); }
         protected void OnFocusedObjectChanged() { FocusedObjectChanged?.Invoke(this, EventArgs.Empty); }
     }
@@ -100,7 +154,6 @@ namespace DevExpress.ExpressApp.Editors
         public abstract Data.ColumnSortOrder SortOrder { get; set; }
     }
 
-    /// <summary>A list editor with columns, one per model column.</summary>
     public abstract partial class ColumnsListEditor : ListEditor
     {
         protected ColumnsListEditor(IModelListView model) : base(model) { }
