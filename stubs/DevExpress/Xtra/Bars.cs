@@ -87,6 +87,9 @@ namespace DevExpress.XtraBars
 
     public class BarItemLinkCollection : List<BarItemLink> { }
 
+    /// <summary>A bar item showing a gallery of items in groups.</summary>
+    public class RibbonGalleryBarItem : BarItem { public Ribbon.BaseGallery Gallery { get; } = new Ribbon.BaseGallery(); }
+
     /// <summary>A menu item that opens the items linked into it.</summary>
     public class BarSubItem : BarItem
     {
@@ -287,11 +290,6 @@ namespace DevExpress.XtraBars.Ribbon
         public Utils.Locations ItemImageLocation { get; set; }
         public Utils.Drawing.ImageLayoutMode ItemImageLayout { get; set; }
         public Gallery.ItemCheckMode ItemCheckMode { get; set; }
-    }
-
-    public class RibbonGalleryBarItem : BarItem
-    {
-        public BaseGallery Gallery { get; } = new BaseGallery();
     }
 }
 
