@@ -88,8 +88,12 @@ namespace DevExpress.ExpressApp.SystemModule
     }
 
     /// <summary>Save, Save and Close, Save and New, Cancel of a detail view.</summary>
+    public enum ModificationsHandlingMode { AutoCommit, AutoRollback, Confirmation, Disabled }
+
     public partial class ModificationsController : ViewController
     {
+        public ModificationsHandlingMode ModificationsHandlingMode { get; set; } = ModificationsHandlingMode.Confirmation;
+
         public ModificationsController()
         {
             SaveAction = new SimpleAction(this, "Save", "Save") { Caption = "Save", ImageName = "MenuBar_Save" };

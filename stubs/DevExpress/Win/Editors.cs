@@ -16,35 +16,59 @@ using DevExpress.XtraGrid.Views.Grid;
 
 namespace DevExpress.ExpressApp.Win.Editors
 {
-    /// <summary>A property editor whose control shows the value in its ControlBindingProperty.</summary>
+    /// <summary>
+    /// A property editor whose control shows the value in its ControlBindingProperty: reading puts
+    /// the member's value into the control; a change in the control is written to the member and
+    /// raises ControlValueChanged.
+    /// </summary>
     public class WinPropertyEditor : PropertyEditor
     {
+        private bool reading;
         public WinPropertyEditor(Type objectType, IModelMemberViewItem model) : base(objectType, model) { }
         public string ControlBindingProperty { get; set; } = "Text";
         public new Control Control { get { return (Control)base.Control; } }
+
         protected override object CreateControlCore() { return new TextBox(); }
+
+        protected override void OnControlCreated()
+        {
+            if (Control != null)
+            {
+                Control.TextChanged += (s, e) => { if (ControlBindingProperty == "Text") ControlChanged(); };
+                Control.Enabled = AllowEdit;
+            }
+            base.OnControlCreated();
+        }
+
+        /// <summary>Called when the control's value changes: writes it to the member and tells the handlers.</summary>
+        protected void ControlChanged()
+        {
+            if (reading) return;
+            if (AllowEdit && CurrentObject != null && MemberInfo != null && !MemberInfo.IsReadOnly) WriteValue();
+            OnControlValueChanged();
+        }
+
+        protected override void OnAllowEditChanged() { if (Control != null) Control.Enabled = AllowEdit; }
+
         private System.Reflection.PropertyInfo BindingProperty { get { return Control?.GetType().GetProperty(ControlBindingProperty); } }
         protected override object GetControlValueCore() { return BindingProperty?.GetValue(Control, null); }
+
         protected override void ReadValueCore()
         {
             var p = BindingProperty;
             if (p == null || !p.CanWrite) return;
-            object v = PropertyValue;
-            if (v != null && !p.PropertyType.IsInstanceOfType(v)) v = p.PropertyType == typeof(string) ? Convert.ToString(v) : v;
-            p.SetValue(Control, v, null);
+            object value = PropertyValue;
+            if (value != null && !p.PropertyType.IsInstanceOfType(value) && p.PropertyType == typeof(string)) value = Convert.ToString(value);
+            if (value != null && !p.PropertyType.IsInstanceOfType(value)) return;
+            reading = true;
+            try { p.SetValue(Control, value, null); } finally { reading = false; }
         }
-        protected override void OnControlCreated()
-        {
-            Control.TextChanged += (s, e) => OnControlValueChanged();
-            Control.Enabled = AllowEdit;
-            base.OnControlCreated();
-        }
-        protected override void OnAllowEditChanged() { if (Control != null) Control.Enabled = AllowEdit; }
     }
 
     /// <summary>A property editor with one of the XtraEditors, set up from a repository item.</summary>
     public class DXPropertyEditor : WinPropertyEditor
     {
+        private bool reading;
         public DXPropertyEditor(Type objectType, IModelMemberViewItem model) : base(objectType, model) { ControlBindingProperty = "EditValue"; }
         public new BaseEdit Control { get { return base.Control as BaseEdit; } }
         protected override object CreateControlCore() { return new TextEdit(); }
@@ -55,11 +79,16 @@ namespace DevExpress.ExpressApp.Win.Editors
             if (Control != null)
             {
                 SetupRepositoryItem(Control.Properties);
-                Control.EditValueChanged += (s, e) => OnControlValueChanged();
+                Control.EditValueChanged += (s, e) => { if (!reading) ControlChanged(); };
             }
             base.OnControlCreated();
         }
-        protected override void ReadValueCore() { if (Control != null) Control.EditValue = PropertyValue; else base.ReadValueCore(); }
+        protected override void ReadValueCore()
+        {
+            if (Control == null) { base.ReadValueCore(); return; }
+            reading = true;
+            try { Control.EditValue = PropertyValue; } finally { reading = false; }
+        }
         protected override object GetControlValueCore() { return Control != null ? Control.EditValue : base.GetControlValueCore(); }
     }
 
@@ -142,12 +171,15 @@ namespace DevExpress.ExpressApp.Win.Editors
         public new RepositoryItemLookupEdit Properties { get { return (RepositoryItemLookupEdit)base.Properties; } }
         protected override RepositoryItem CreateProperties() { return new RepositoryItemLookupEdit(); }
         protected override void ShowValue(object value) { Combo.Items.Clear(); if (value != null) { Combo.Items.Add(value); Combo.SelectedIndex = 0; } }
+        /// <summary>Where the objects come from when no popup list view is set.</summary>
+        internal Func<IList> ListSource { get; set; }
+
         /// <summary>Fills the drop-down with the popup list view's objects.</summary>
         public void FillList()
         {
             object current = EditValue;
             Combo.Items.Clear();
-            IList list = PopupForm.ListView?.CollectionSource?.List;
+            IList list = PopupForm.ListView?.CollectionSource?.List ?? ListSource?.Invoke();
             if (list != null) foreach (object o in list) Combo.Items.Add(o);
             if (current != null) Combo.SelectedItem = current;
         }
@@ -161,11 +193,28 @@ namespace DevExpress.ExpressApp.Win.Editors
 
     public class RepositoryItemLookupEdit : RepositoryItemPopupBase { }
 
+    /// <summary>Edits a criteria property as text in a filter editor.</summary>
+    public class CriteriaPropertyEditor : WinPropertyEditor
+    {
+        public CriteriaPropertyEditor(Type objectType, IModelMemberViewItem model) : base(objectType, model) { ControlBindingProperty = "FilterString"; }
+        public new XtraFilterEditor.FilterEditorControl Control { get { return base.Control as XtraFilterEditor.FilterEditorControl; } }
+        protected override object CreateControlCore() { return new XtraFilterEditor.FilterEditorControl(); }
+    }
+
     public class LookupPropertyEditor : DXPropertyEditor
     {
         public LookupPropertyEditor(Type objectType, IModelMemberViewItem model) : base(objectType, model) { }
         public new LookupEdit Control { get { return base.Control as LookupEdit; } }
-        protected override object CreateControlCore() { return new LookupEdit(); }
+        protected override object CreateControlCore() { return new LookupEdit { ListSource = LookupObjects }; }
+
+        /// <summary>The objects of the member's class in the object space of the editor's view.</summary>
+        private IList LookupObjects()
+        {
+            var view = GetType().GetProperty("View")?.GetValue(this, null) as View;
+            Type type = MemberInfo?.MemberType;
+            if (view?.ObjectSpace == null || type == null) return null;
+            return view.ObjectSpace.GetObjects(type, null);
+        }
         protected override RepositoryItem CreateRepositoryItem() { return new RepositoryItemLookupEdit(); }
     }
 
@@ -200,8 +249,16 @@ namespace DevExpress.ExpressApp.Win.Editors
         public IList SelectedObjects { get { return GetSelectedRows().Select(GetRow).Where(o => o != null).ToList(); } }
     }
 
+    /// <summary>A Windows list editor with columns; tells when it creates a grid column.</summary>
+    public abstract class WinColumnsListEditor : ColumnsListEditor
+    {
+        protected WinColumnsListEditor(IModelListView model) : base(model) { }
+        public event EventHandler<ColumnCreatedEventArgs> ColumnCreated;
+        protected void OnColumnCreated(GridColumn column, IModelColumn model) { ColumnCreated?.Invoke(this, new ColumnCreatedEventArgs(column, model)); }
+    }
+
     /// <summary>Shows a list view's objects in a GridControl with a column per model column.</summary>
-    public class GridListEditor : ColumnsListEditor
+    public class GridListEditor : WinColumnsListEditor
     {
         private readonly List<ColumnWrapper> columns = new List<ColumnWrapper>();
         public GridListEditor(IModelListView model) : base(model) { }
@@ -209,7 +266,6 @@ namespace DevExpress.ExpressApp.Win.Editors
         public XafGridView GridView { get; private set; }
         public IObjectSpace ObjectSpace { get; set; }
         public override IList<ColumnWrapper> Columns { get { return columns; } }
-        public event EventHandler<ColumnCreatedEventArgs> ColumnCreated;
 
         protected override object CreateControlsCore()
         {
@@ -233,7 +289,7 @@ namespace DevExpress.ExpressApp.Win.Editors
             GridView.Columns.Add(col);
             var wrapper = new XafGridColumnWrapper(col);
             columns.Add(wrapper);
-            ColumnCreated?.Invoke(this, new ColumnCreatedEventArgs(col, mc));
+            OnColumnCreated(col, mc);
             return wrapper;
         }
 
@@ -275,16 +331,10 @@ namespace DevExpress.ExpressApp.Win.Core.ModelEditor
 
 namespace DevExpress.ExpressApp.TreeListEditors.Win
 {
+    using DevExpress.ExpressApp.Win.Controls;
     using DevExpress.XtraTreeList;
     using DevExpress.XtraTreeList.Columns;
     using DevExpress.XtraTreeList.Nodes;
-
-    /// <summary>A tree node standing for an object of the list view.</summary>
-    public class ObjectTreeListNode : TreeListNode
-    {
-        public ObjectTreeListNode(TreeList treeList, object obj) : base(treeList) { Object = obj; Data = obj; }
-        public object Object { get; }
-    }
 
     public class TreeListColumnWrapper : ColumnWrapper
     {
@@ -393,6 +443,13 @@ namespace DevExpress.ExpressApp.Win.Controls
     using DevExpress.XtraTreeList;
     using DevExpress.XtraTreeList.Nodes;
 
+    /// <summary>A tree node standing for an object of the list view.</summary>
+    public class ObjectTreeListNode : TreeListNode
+    {
+        public ObjectTreeListNode(TreeList treeList, object obj) : base(treeList) { Object = obj; Data = obj; }
+        public object Object { get; }
+    }
+
     /// <summary>The navigation shown as a tree: a node per navigation item.</summary>
     public class TreeListNavigationControl : TreeList
     {
@@ -421,5 +478,71 @@ namespace DevExpress.ExpressApp.Win.Templates.ActionContainers
             set { navigationControl = value; Controls.Clear(); if (value != null) { value.Dock = DockStyle.Fill; Controls.Add(value); } NavigationControlCreated?.Invoke(this, EventArgs.Empty); }
         }
         public event EventHandler<EventArgs> NavigationControlCreated;
+    }
+}
+
+namespace DevExpress.ExpressApp.FileAttachments.Win
+{
+    using DevExpress.ExpressApp.Actions;
+
+    /// <summary>Adds files to a list view of file attachments.</summary>
+    public partial class FileAttachmentListViewController : ViewController
+    {
+        public FileAttachmentListViewController()
+        {
+            TargetViewType = ViewType.ListView;
+            AddFromFileAction = new SimpleAction(this, "AddFromFile", "Edit") { Caption = "Add From File..." };
+        }
+        public SimpleAction AddFromFileAction { get; }
+    }
+}
+
+namespace DevExpress.ExpressApp.HtmlPropertyEditor.Win
+{
+    public class CustomizeHtmlHeaderEventArgs : EventArgs
+    {
+        public string HeaderInnerHtml { get; set; } = "";
+    }
+
+    /// <summary>An HTML editor: a source tab and a browser tab that shows the HTML.</summary>
+    public class HtmlEditor : UserControl
+    {
+        public HtmlEditor()
+        {
+            TabControl = new XtraTab.XtraTabControl { Dock = DockStyle.Fill };
+            var design = new XtraTab.XtraTabPage { Text = "Design" };
+            var source = new XtraTab.XtraTabPage { Text = "HTML" };
+            BrowserControl = new WebBrowser { Dock = DockStyle.Fill };
+            SourceBox = new TextBox { Dock = DockStyle.Fill, Multiline = true, ScrollBars = ScrollBars.Both };
+            design.Controls.Add(BrowserControl);
+            source.Controls.Add(SourceBox);
+            TabControl.TabPages.Add(design);
+            TabControl.TabPages.Add(source);
+            Controls.Add(TabControl);
+        }
+        public XtraTab.XtraTabControl TabControl { get; }
+        public WebBrowser BrowserControl { get; }
+        internal TextBox SourceBox { get; }
+        public string HtmlText
+        {
+            get { return SourceBox.Text; }
+            set { SourceBox.Text = value; BrowserControl.DocumentText = "<html><head>" + Header + "</head><body>" + value + "</body></html>"; }
+        }
+        internal string Header { get; set; } = "";
+    }
+
+    public class HtmlPropertyEditor : DevExpress.ExpressApp.Win.Editors.WinPropertyEditor
+    {
+        public HtmlPropertyEditor(Type objectType, IModelMemberViewItem model) : base(objectType, model) { ControlBindingProperty = "HtmlText"; }
+        public HtmlEditor Editor { get { return Control as HtmlEditor; } }
+        public event EventHandler<CustomizeHtmlHeaderEventArgs> CustomizeHtmlHeader;
+        protected override object CreateControlCore()
+        {
+            var e = new CustomizeHtmlHeaderEventArgs();
+            CustomizeHtmlHeader?.Invoke(this, e);
+            var editor = new HtmlEditor { Header = e.HeaderInnerHtml };
+            editor.SourceBox.TextChanged += (s, a) => ControlChanged();
+            return editor;
+        }
     }
 }
