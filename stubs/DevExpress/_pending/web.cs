@@ -24,6 +24,19 @@ namespace DevExpress.ExpressApp
     public partial class ListView
     {
         public Editors.ListEditor Editor { get; set; }
+        public IModelListView Model { get; set; }
+    }
+
+    public abstract partial class View
+    {
+        /// <summary>Raised before the view's layout is written to the user's model; a handler may cancel.</summary>
+        public event CancelEventHandler ModelSaving;
+    }
+
+    public partial class ViewController
+    {
+        /// <summary>The designer's view type filter (DetailView or ListView).</summary>
+        public Type TypeOfView { get; set; }
     }
 
     public partial class DetailView
@@ -77,9 +90,58 @@ namespace DevExpress.ExpressApp.Editors
     }
 }
 
+namespace DevExpress.ExpressApp.Actions
+{
+    public abstract partial class ActionBase
+    {
+        public Type TypeOfView { get; set; }
+        public string TargetObjectsCriteria { get; set; }
+        public string Shortcut { get; set; }
+    }
+}
+
 namespace DevExpress.ExpressApp.SystemModule
 {
     public partial class NewObjectViewController : ViewController { }
+
+    /// <summary>Opens the current object of a list view on double click.</summary>
+    public partial class ListViewProcessCurrentObjectController : ViewController<ListView> { }
+
+    /// <summary>Lets the list's columns be sorted; web controllers override UpdateAllowSort.</summary>
+    public partial class AllowSortListViewController : ViewController<ListView>
+    {
+        protected virtual void UpdateAllowSort() { }
+    }
+
+    /// <summary>Save, Save and Close, Save and New of a view's object space.</summary>
+    public partial class ModificationsController : ViewController
+    {
+        public ModificationsController()
+        {
+            SaveAction = new Actions.SimpleAction(this, "Save", "Save") { Caption = "Save" };
+            SaveAndCloseAction = new Actions.SimpleAction(this, "SaveAndClose", "Save") { Caption = "Save and Close" };
+            SaveAndNewAction = new Actions.SimpleAction(this, "SaveAndNew", "Save") { Caption = "Save and New" };
+            SaveAction.Execute += (s, e) => View?.ObjectSpace?.CommitChanges();
+            SaveAndCloseAction.Execute += (s, e) => { View?.ObjectSpace?.CommitChanges(); View?.Close(); };
+            SaveAndNewAction.Execute += (s, e) =>
+            {
+                View?.ObjectSpace?.CommitChanges();
+                if (View is ObjectView ov && ov.ObjectTypeInfo != null)
+                {
+                    IObjectSpace os = Application.CreateObjectSpace();
+                    e.ShowViewParameters.CreatedView = Application.CreateDetailView(os, os.CreateObject(ov.ObjectTypeInfo.Type));
+                }
+            };
+        }
+        public Actions.SimpleAction SaveAction { get; }
+        public Actions.SimpleAction SaveAndCloseAction { get; }
+        public Actions.SimpleAction SaveAndNewAction { get; }
+    }
+}
+
+namespace DevExpress.ExpressApp.CloneObject
+{
+    public partial class CloneObjectViewController : ViewController { }
 }
 
 namespace DevExpress.ExpressApp.ReportsV2
