@@ -300,7 +300,7 @@ namespace DevExpress.ExpressApp.Web
                     app.PopupWindow = popup;
                     app.PopupAction = pw;
                     popup.SetView(p.View);
-                    p.View.SetControl(p.View);
+                    CreateControls(p.View);
                 }
                 else if (action is SingleChoiceAction sc) sc.DoExecute(sc.Items.FirstOrDefault(i => i.Id == Arg("item")) ?? sc.SelectedItem);
                 else if (action is ParametrizedAction pa) pa.DoExecute(Arg("value"));
@@ -327,6 +327,22 @@ namespace DevExpress.ExpressApp.Web
         private void ShowView(View view)
         {
             app.MainWindow.SetView(view);
+            CreateControls(view);
+        }
+
+        /// <summary>
+        /// Gives a list view its web list editor (the scheduler's for event classes, the grid's for
+        /// the others) and tells the controllers that the view's controls exist.
+        /// </summary>
+        private static void CreateControls(View view)
+        {
+            if (view is ListView lv && lv.Editor == null)
+            {
+                bool isEvent = lv.ObjectTypeInfo?.Type.GetInterfaces().Any(i => i.Name == "IEvent") == true;
+                lv.Editor = isEvent ? (DevExpress.ExpressApp.Editors.ListEditor)new DevExpress.ExpressApp.Scheduler.Web.ASPxSchedulerListEditor(lv.Model)
+                                    : new Editors.ASPx.ASPxGridListEditor(lv.Model);
+                lv.Editor.CreateControls();
+            }
             view.SetControl(view);
         }
 
