@@ -1,0 +1,1 @@
+<%@ WebHandler Class="AlroNix.Module.Web.GetAttachments" %>
