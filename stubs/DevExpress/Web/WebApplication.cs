@@ -155,9 +155,24 @@ namespace DevExpress.ExpressApp.Web
         protected virtual void CreateMainWindow()
         {
             if (MainWindow != null) return;
-            var window = new WebWindow(this, TemplateContext.ApplicationWindow, true);
+            MainWindow = CreateWebWindow(TemplateContext.ApplicationWindow, true);
+        }
+
+        /// <summary>
+        /// A window with the modules' controllers, less the Windows ones (the stand-in keeps every
+        /// platform in one assembly) and the dialog controller (popups have their own OK/Cancel), and
+        /// the web system controllers.
+        /// </summary>
+        internal WebWindow CreateWebWindow(TemplateContext context, bool isMain)
+        {
+            var all = CreateControllers(typeof(Controller))
+                .Where(c => !(c.GetType().Namespace ?? "").StartsWith("DevExpress.ExpressApp.Win") && !(c is DevExpress.ExpressApp.SystemModule.DialogController)).ToList();
+            // A web controller of the framework replaces the framework controller it derives from.
+            var replaced = all.Where(c => (c.GetType().Namespace ?? "").StartsWith("DevExpress.ExpressApp.Web")).Select(c => c.GetType().BaseType).ToList();
+            var controllers = all.Where(c => !replaced.Contains(c.GetType())).ToArray();
+            var window = new WebWindow(this, context, isMain, controllers);
             WebSystemControllers.AddTo(window);
-            MainWindow = window;
+            return window;
         }
 
         public override void LogOff()
@@ -296,11 +311,12 @@ namespace DevExpress.ExpressApp.Web
                     CustomizePopupWindowParamsEventArgs p = pw.GetPopupWindowParams();
                     if (p.View == null) return;
                     ClosePopup();
-                    var popup = new WebWindow(app, TemplateContext.PopupWindow, false);
+                    var popup = app.CreateWebWindow(TemplateContext.PopupWindow, false);
                     app.PopupWindow = popup;
                     app.PopupAction = pw;
+                    CreateEditor(p.View);
                     popup.SetView(p.View);
-                    CreateControls(p.View);
+                    p.View.SetControl(p.View);
                 }
                 else if (action is SingleChoiceAction sc) sc.DoExecute(sc.Items.FirstOrDefault(i => i.Id == Arg("item")) ?? sc.SelectedItem);
                 else if (action is ParametrizedAction pa) pa.DoExecute(Arg("value"));
@@ -326,15 +342,13 @@ namespace DevExpress.ExpressApp.Web
 
         private void ShowView(View view)
         {
+            CreateEditor(view);
             app.MainWindow.SetView(view);
-            CreateControls(view);
+            view.SetControl(view);
         }
 
-        /// <summary>
-        /// Gives a list view its web list editor (the scheduler's for event classes, the grid's for
-        /// the others) and tells the controllers that the view's controls exist.
-        /// </summary>
-        private static void CreateControls(View view)
+        /// <summary>A list view's web list editor: the scheduler's for event classes, the grid's for the others.</summary>
+        private static void CreateEditor(View view)
         {
             if (view is ListView lv && lv.Editor == null)
             {
@@ -343,7 +357,6 @@ namespace DevExpress.ExpressApp.Web
                                     : new Editors.ASPx.ASPxGridListEditor(lv.Model);
                 lv.Editor.CreateControls();
             }
-            view.SetControl(view);
         }
 
         private Type FindType(string name)
@@ -549,14 +562,13 @@ namespace DevExpress.ExpressApp.Web
         private void RenderActions(HtmlTextWriter w, Window window, View view)
         {
             w.Write("<div class=\"actions\">\n");
-            if (view is ListView) w.Write("<button type=\"submit\" name=\"do\" value=\"new\">New</button>\n");
-            if (view is DetailView)
-            {
-                w.Write("<button type=\"submit\" name=\"do\" value=\"save\">Save</button>\n");
-                w.Write("<button type=\"submit\" name=\"do\" value=\"delete\">Delete</button>\n");
-            }
+            var actions = window.Actions.Where(a => a.Active && a.Enabled && a.Fits(view)).ToList();
+            // The page's own New, Save and Delete stand in where no controller of the frame offers them.
+            if (view is ListView && !actions.Any(a => a.Id == "New")) w.Write("<button type=\"submit\" name=\"do\" value=\"new\">New</button>\n");
+            if (view is DetailView && !actions.Any(a => a.Id == "Save")) w.Write("<button type=\"submit\" name=\"do\" value=\"save\">Save</button>\n");
+            if (view is DetailView && !actions.Any(a => a.Id == "Delete")) w.Write("<button type=\"submit\" name=\"do\" value=\"delete\">Delete</button>\n");
             w.Write("<input type=\"hidden\" name=\"id\" value=\"\"/>\n");
-            foreach (ActionBase a in window.Actions.Where(a => a.Active && a.Enabled && a.Fits(view)))
+            foreach (ActionBase a in actions)
             {
                 if (!(a is SimpleAction || a is SingleChoiceAction || a is ParametrizedAction || a is PopupWindowShowAction)) continue;
                 w.Write("<button type=\"submit\" name=\"do\" value=\"action\" onclick=\"this.form.id.value='" + H(a.Id) + "'\">" + H(a.Caption ?? a.Id) + "</button>\n");

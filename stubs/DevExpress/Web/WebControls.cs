@@ -131,7 +131,7 @@ namespace DevExpress.DashboardWeb
         /// <summary>Asks the handlers for the connection of a data source of the dashboard.</summary>
         public DevExpress.DataAccess.Sql.ConfigureDataConnectionEventArgs OnConfigureDataConnection(string connectionName)
         {
-            var args = new DevExpress.DataAccess.Sql.ConfigureDataConnectionEventArgs(connectionName);
+            var args = new DevExpress.DataAccess.Sql.ConfigureDataConnectionEventArgs(connectionName, null);
             ConfigureDataConnection?.Invoke(this, args);
             return args;
         }
@@ -255,14 +255,22 @@ namespace DevExpress.ExpressApp.Scheduler.Web
         }
     }
 
-    /// <summary>The scheduler's series actions on the web.</summary>
+    /// <summary>The scheduler's series actions on the web; they are offered on list views shown by the scheduler.</summary>
     public class SchedulerActionsController : ViewController<ListView>
     {
         public SchedulerActionsController()
         {
+            TargetViewType = ViewType.ListView;
             EditSeriesAction = new SimpleAction(this, "EditSeries", "RecordEdit") { Caption = "Edit Series" };
             OpenSeriesAction = new SimpleAction(this, "OpenSeries", "RecordEdit") { Caption = "Open Series" };
             RestoreOccurrenceAction = new SimpleAction(this, "RestoreOccurrence", "RecordEdit") { Caption = "Restore Occurrence" };
+        }
+
+        protected override void OnActivated()
+        {
+            base.OnActivated();
+            bool scheduler = View?.Editor is ASPxSchedulerListEditor;
+            foreach (ActionBase a in Actions) a.Active.SetItemValue("SchedulerEditor", scheduler);
         }
         public SimpleAction EditSeriesAction { get; }
         public SimpleAction OpenSeriesAction { get; }

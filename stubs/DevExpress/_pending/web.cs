@@ -3,6 +3,7 @@
 // Minimal; the owners' versions replace these when merging.
 using System;
 using System.ComponentModel;
+using System.Linq;
 using DevExpress.ExpressApp.Model;
 
 namespace DevExpress.ExpressApp
@@ -13,6 +14,20 @@ namespace DevExpress.ExpressApp
         // out; the web applications (001, 004) keep the last one and query it in OnLoggedOn.
         public event EventHandler<ObjectSpaceCreatedEventArgs> ObjectSpaceCreated;
         protected virtual void OnObjectSpaceCreated(IObjectSpace objectSpace) { ObjectSpaceCreated?.Invoke(this, new ObjectSpaceCreatedEventArgs(objectSpace)); }
+
+        /// <summary>A new instance of every controller class of the modules' assemblies (and the framework's) of the given kind.</summary>
+        public System.Collections.Generic.List<Controller> CreateControllers(Type baseType)
+        {
+            var result = new System.Collections.Generic.List<Controller>();
+            foreach (Type t in Modules.Select(m => m.GetType().Assembly).Concat(new[] { typeof(XafApplication).Assembly }).Distinct().SelectMany(ModuleBase.SafeTypes))
+            {
+                if (!baseType.IsAssignableFrom(t) || t.IsAbstract || t.ContainsGenericParameters || t.GetConstructor(Type.EmptyTypes) == null) continue;
+                if (t == typeof(Controller) || t == typeof(ViewController) || t == typeof(WindowController)) continue;
+                try { result.Add((Controller)Activator.CreateInstance(t)); }
+                catch (Exception e) { Console.Error.WriteLine(e); }
+            }
+            return result;
+        }
     }
 
     public class ObjectSpaceCreatedEventArgs : EventArgs
@@ -193,7 +208,7 @@ namespace DevExpress.DataAccess.Sql
 {
     public class ConfigureDataConnectionEventArgs : EventArgs
     {
-        public ConfigureDataConnectionEventArgs(string connectionName) { ConnectionName = connectionName; }
+        public ConfigureDataConnectionEventArgs(string connectionName, DevExpress.DataAccess.ConnectionParameters.DataConnectionParametersBase parameters) { ConnectionName = connectionName; ConnectionParameters = parameters; }
         public string ConnectionName { get; }
         public DevExpress.DataAccess.ConnectionParameters.DataConnectionParametersBase ConnectionParameters { get; set; }
     }
