@@ -150,6 +150,8 @@ namespace DevExpress.ExpressApp
         public ViewType TargetViewType { get; set; }
         public string TargetViewId { get; set; }
         public Nesting TargetViewNesting { get; set; }
+        /// <summary>The designer's view type filter (DetailView or ListView).</summary>
+        public Type TypeOfView { get; set; }
         public IObjectSpace ObjectSpace { get { return View?.ObjectSpace; } }
 
         public event EventHandler ViewControlsCreated;
@@ -179,6 +181,7 @@ namespace DevExpress.ExpressApp
         public bool Fits(View view)
         {
             if (TargetObjectType != null && (view.ObjectTypeInfo == null || !TargetObjectType.IsAssignableFrom(view.ObjectTypeInfo.Type))) return false;
+            if (TypeOfView != null && !TypeOfView.IsInstanceOfType(view)) return false;
             if (TargetViewType == ViewType.ListView && !(view is ListView)) return false;
             if (TargetViewType == ViewType.DetailView && !(view is DetailView)) return false;
             if (TargetViewType == ViewType.DashboardView && !(view is DashboardView)) return false;

@@ -88,6 +88,12 @@ namespace DevExpress.ExpressApp.SystemModule
     }
 
     /// <summary>Save, Save and Close, Save and New, Cancel of a detail view.</summary>
+    /// <summary>Lets the list's columns be sorted; the web controllers override UpdateAllowSort.</summary>
+    public partial class AllowSortListViewController : ViewController<ListView>
+    {
+        protected virtual void UpdateAllowSort() { }
+    }
+
     public enum ModificationsHandlingMode { AutoCommit, AutoRollback, Confirmation, Disabled }
 
     public partial class ModificationsController : ViewController

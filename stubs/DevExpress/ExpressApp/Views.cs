@@ -38,6 +38,8 @@ namespace DevExpress.ExpressApp
         public virtual object CurrentObject { get; set; }
 
         public event EventHandler ControlsCreated;
+        /// <summary>Raised before the view's layout is written to the user's model; a handler may cancel.</summary>
+        public event System.ComponentModel.CancelEventHandler ModelSaving;
         public event EventHandler CurrentObjectChanged;
         public event EventHandler SelectionChanged;
         public event EventHandler Closing;

@@ -389,8 +389,9 @@ namespace DevExpress.XtraScheduler
         public TimeSpan End { get; set; }
     }
 
-    public class Appointment
+    public partial class Appointment
     {
+        public object Id { get; set; }
         public string Subject { get; set; }
         public string Description { get; set; }
         public DateTime Start { get; set; }
