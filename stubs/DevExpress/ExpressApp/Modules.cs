@@ -18,7 +18,7 @@ namespace DevExpress.ExpressApp.Validation.Web { public class ValidationAspNetMo
 namespace DevExpress.ExpressApp.Objects { public class BusinessClassLibraryCustomizationModule : ModuleBase { } }
 namespace DevExpress.ExpressApp.CloneObject { public class CloneObjectModule : ModuleBase { } }
 namespace DevExpress.ExpressApp.ConditionalAppearance { public class ConditionalAppearanceModule : ModuleBase { } }
-namespace DevExpress.ExpressApp.ViewVariantsModule { public class ViewVariantsModule : ModuleBase { public bool ShowAdditionalNavigation { get; set; } } }
+namespace DevExpress.ExpressApp.ViewVariantsModule { public class ViewVariantsModule : ModuleBase { public bool ShowAdditionalNavigation { get; set; } public bool GenerateVariantsNode { get; set; } } }
 namespace DevExpress.ExpressApp.Security
 {
     public class SecurityModule : ModuleBase { }

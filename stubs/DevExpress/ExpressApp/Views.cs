@@ -112,8 +112,6 @@ namespace DevExpress.ExpressApp
 
     public class ViewItemsChangedEventArgs : EventArgs { }
 
-    public enum ViewEditMode { View, Edit }
-
     public partial class DetailView : CompositeView
     {
         private object currentObject;
@@ -121,7 +119,7 @@ namespace DevExpress.ExpressApp
             : base(id, os, XafTypesInfo.Instance.FindTypeInfo(obj?.GetType()), isRoot) { currentObject = obj; }
 
         public new global::DevExpress.ExpressApp.Model.IModelDetailView Model { get { return base.Model as global::DevExpress.ExpressApp.Model.IModelDetailView; } set { base.Model = value; } }
-        public ViewEditMode ViewEditMode { get; set; } = ViewEditMode.Edit;
+        public Editors.ViewEditMode ViewEditMode { get; set; } = Editors.ViewEditMode.Edit;
 
         public override object CurrentObject
         {
