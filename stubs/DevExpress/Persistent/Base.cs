@@ -58,11 +58,31 @@ namespace DevExpress.Persistent.AuditTrail
         public IList<object> AuditTrailDataItems { get; }
     }
 
+    /// <summary>One recorded change of an object.</summary>
+    public class AuditDataItem
+    {
+        public AuditDataItem(object auditObject, string propertyName, object oldValue, object newValue, string operationType)
+        { AuditObject = auditObject; PropertyName = propertyName; OldValue = oldValue; NewValue = newValue; OperationType = operationType; }
+        public object AuditObject { get; }
+        public string PropertyName { get; }
+        public object OldValue { get; }
+        public object NewValue { get; }
+        public string OperationType { get; }
+    }
+
+    /// <summary>Gives the time stamp of the recorded changes of a save.</summary>
+    public interface IAuditTimestampStrategy
+    {
+        DateTime GetTimestamp(AuditDataItem auditDataItem);
+        void OnBeginSaveTransaction(DevExpress.Xpo.Session session);
+    }
+
     /// <summary>Collects object changes and saves them unless a handler marks the save handled.</summary>
     public class AuditTrailService
     {
         public static AuditTrailService Instance { get; } = new AuditTrailService();
         public ObjectAuditingMode ObjectAuditingMode { get; set; }
+        public IAuditTimestampStrategy TimestampStrategy { get; set; }
         public event EventHandler<SaveAuditTrailDataEventArgs> SaveAuditTrailData;
 
         /// <summary>Returns false when a handler took over (Handled), so nothing is to be written.</summary>

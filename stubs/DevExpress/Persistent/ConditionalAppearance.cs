@@ -18,11 +18,16 @@ namespace DevExpress.ExpressApp.ConditionalAppearance
     /// on a property without TargetItems: that property) of the given item type and view context
     /// ("Any", "DetailView", "ListView", ";"-separated) get the set Enabled/Visibility/colours.
     /// </summary>
-    [AttributeUsage(AttributeTargets.Class | AttributeTargets.Property | AttributeTargets.Field | AttributeTargets.Interface, AllowMultiple = true, Inherited = true)]
+    [AttributeUsage(AttributeTargets.Class | AttributeTargets.Property | AttributeTargets.Field | AttributeTargets.Method | AttributeTargets.Interface, AllowMultiple = true, Inherited = true)]
     public class AppearanceAttribute : Attribute
     {
         private bool enabled; private ViewItemVisibility visibility;
         public AppearanceAttribute(string id) { Id = id; }
+        /// <summary>The second value is the item type when it names one ("ViewItem", "LayoutItem", "Action"), else the criteria.</summary>
+        public AppearanceAttribute(string id, string appearanceItemTypeOrCriteria) : this(id)
+        {
+            if (Enum.TryParse(appearanceItemTypeOrCriteria, out AppearanceItemType t)) AppearanceItemType = t.ToString(); else Criteria = appearanceItemTypeOrCriteria;
+        }
         public AppearanceAttribute(string id, AppearanceItemType appearanceItemType, string criteria) : this(id) { AppearanceItemType = appearanceItemType.ToString(); Criteria = criteria; }
 
         public string Id { get; }

@@ -53,4 +53,47 @@ namespace DevExpress.Xpo.Metadata
 namespace DevExpress.ExpressApp.Editors
 {
     public enum ViewItemVisibility { Show, Hide, ShowEmptySpace }
+
+    /// <summary>The member holding the type the criteria of a criteria-string member is about.</summary>
+    [AttributeUsage(AttributeTargets.Property | AttributeTargets.Field)]
+    public sealed class CriteriaOptionsAttribute : Attribute
+    {
+        public CriteriaOptionsAttribute(string objectTypeMemberName) { ObjectTypeMemberName = objectTypeMemberName; }
+        public string ObjectTypeMemberName { get; }
+    }
+
+    public static class EditorAliases
+    {
+        public const string DefaultPropertyEditor = "DefaultPropertyEditor";
+        public const string HtmlPropertyEditor = "HtmlPropertyEditor";
+    }
+}
+
+namespace DevExpress.ExpressApp.SystemModule
+{
+    /// <summary>A named filter offered in the list view of the class.</summary>
+    [AttributeUsage(AttributeTargets.Class, AllowMultiple = true)]
+    public sealed class ListViewFilterAttribute : Attribute
+    {
+        public ListViewFilterAttribute(string caption, string criteria) : this(caption, criteria, false) { }
+        public ListViewFilterAttribute(string caption, string criteria, bool isDefault) { Caption = caption; Criteria = criteria; IsDefault = isDefault; }
+        public string Caption { get; }
+        public string Criteria { get; }
+        public bool IsDefault { get; }
+    }
+}
+
+// Owner: win2 helper (Outlook interop, XtraReports); the members the business classes call.
+namespace Microsoft.Office.Interop.Outlook
+{
+    public interface Folders : IEnumerable { int Count { get; } MAPIFolder this[object index] { get; } }
+    public interface MAPIFolder { Folders Folders { get; } string EntryID { get; } string Name { get; } }
+    public interface Folder : MAPIFolder { }
+}
+namespace DevExpress.XtraReports.UI
+{
+    public class XtraReport : System.ComponentModel.Component
+    {
+        public virtual void ExportToPdf(System.IO.Stream stream) { }
+    }
 }
