@@ -24,4 +24,37 @@ Public Class APCSheetByProductsSalesPolicyH
             Return GetCollection(Of APCSheetByProductsSalesPolicyR)("APCSheetByProductsSalesPolicyR")
         End Get
     End Property
+
+
+    Public Property CustomersFrom() As CustomersFrom
+        Get
+            Return _CustomersFrom
+        End Get
+        Set(ByVal value As CustomersFrom)
+            SetPropertyValue(Of CustomersFrom)("CustomersFrom", _CustomersFrom, value)
+        End Set
+    End Property
+    Private _CustomersFrom As CustomersFrom
+
+
+    Public Property DocumentNumber() As String
+        Get
+            Return _DocumentNumber
+        End Get
+        Set(ByVal value As String)
+            SetPropertyValue(Of String)("DocumentNumber", _DocumentNumber, value)
+        End Set
+    End Property
+    Private _DocumentNumber As String
+
+
+    Public Property FileData() As FileData
+        Get
+            Return _FileData
+        End Get
+        Set(ByVal value As FileData)
+            SetPropertyValue(Of FileData)("FileData", _FileData, value)
+        End Set
+    End Property
+    Private _FileData As FileData
 End Class

@@ -16,4 +16,191 @@ Public Class GLAccounts
     Public Sub New(ByVal session As Session)
         MyBase.New(session)
     End Sub
+
+
+    Public Property AmountDEVBrutto() As Double
+        Get
+            Return _AmountDEVBrutto
+        End Get
+        Set(ByVal value As Double)
+            SetPropertyValue(Of Double)("AmountDEVBrutto", _AmountDEVBrutto, value)
+        End Set
+    End Property
+    Private _AmountDEVBrutto As Double
+
+
+    Public Property AmountHUFBrutto() As Double
+        Get
+            Return _AmountHUFBrutto
+        End Get
+        Set(ByVal value As Double)
+            SetPropertyValue(Of Double)("AmountHUFBrutto", _AmountHUFBrutto, value)
+        End Set
+    End Property
+    Private _AmountHUFBrutto As Double
+
+
+    Public Property ConnectInfo() As String
+        Get
+            Return _ConnectInfo
+        End Get
+        Set(ByVal value As String)
+            SetPropertyValue(Of String)("ConnectInfo", _ConnectInfo, value)
+        End Set
+    End Property
+    Private _ConnectInfo As String
+
+
+    Public Property Controlling_InCash() As Controlling
+        Get
+            Return _Controlling_InCash
+        End Get
+        Set(ByVal value As Controlling)
+            SetPropertyValue(Of Controlling)("Controlling_InCash", _Controlling_InCash, value)
+        End Set
+    End Property
+    Private _Controlling_InCash As Controlling
+
+
+    Public Property CreateRegistry() As Boolean
+        Get
+            Return _CreateRegistry
+        End Get
+        Set(ByVal value As Boolean)
+            SetPropertyValue(Of Boolean)("CreateRegistry", _CreateRegistry, value)
+        End Set
+    End Property
+    Private _CreateRegistry As Boolean
+
+
+    Public Property CurrencyRateVAT() As Double
+        Get
+            Return _CurrencyRateVAT
+        End Get
+        Set(ByVal value As Double)
+            SetPropertyValue(Of Double)("CurrencyRateVAT", _CurrencyRateVAT, value)
+        End Set
+    End Property
+    Private _CurrencyRateVAT As Double
+
+
+    Public Property CustomerBankAccounts() As CustomerBankAccounts
+        Get
+            Return _CustomerBankAccounts
+        End Get
+        Set(ByVal value As CustomerBankAccounts)
+            SetPropertyValue(Of CustomerBankAccounts)("CustomerBankAccounts", _CustomerBankAccounts, value)
+        End Set
+    End Property
+    Private _CustomerBankAccounts As CustomerBankAccounts
+
+
+    Public Property Customers() As Customers
+        Get
+            Return _Customers
+        End Get
+        Set(ByVal value As Customers)
+            SetPropertyValue(Of Customers)("Customers", _Customers, value)
+        End Set
+    End Property
+    Private _Customers As Customers
+
+
+    Public Property DocumentFile() As FileData
+        Get
+            Return _DocumentFile
+        End Get
+        Set(ByVal value As FileData)
+            SetPropertyValue(Of FileData)("DocumentFile", _DocumentFile, value)
+        End Set
+    End Property
+    Private _DocumentFile As FileData
+
+
+    Public Property GLMixed_InCash() As GLMixed
+        Get
+            Return _GLMixed_InCash
+        End Get
+        Set(ByVal value As GLMixed)
+            SetPropertyValue(Of GLMixed)("GLMixed_InCash", _GLMixed_InCash, value)
+        End Set
+    End Property
+    Private _GLMixed_InCash As GLMixed
+
+
+    Public Property HeaderInfo() As String
+        Get
+            Return _HeaderInfo
+        End Get
+        Set(ByVal value As String)
+            SetPropertyValue(Of String)("HeaderInfo", _HeaderInfo, value)
+        End Set
+    End Property
+    Private _HeaderInfo As String
+
+
+    Public Property IsControlling_InCash() As Boolean
+        Get
+            Return _IsControlling_InCash
+        End Get
+        Set(ByVal value As Boolean)
+            SetPropertyValue(Of Boolean)("IsControlling_InCash", _IsControlling_InCash, value)
+        End Set
+    End Property
+    Private _IsControlling_InCash As Boolean
+
+
+    Public Property IsRegistry() As Boolean
+        Get
+            Return _IsRegistry
+        End Get
+        Set(ByVal value As Boolean)
+            SetPropertyValue(Of Boolean)("IsRegistry", _IsRegistry, value)
+        End Set
+    End Property
+    Private _IsRegistry As Boolean
+
+
+    Public Property PartnerType() As ePartnerType
+        Get
+            Return _PartnerType
+        End Get
+        Set(ByVal value As ePartnerType)
+            SetPropertyValue(Of ePartnerType)("PartnerType", _PartnerType, value)
+        End Set
+    End Property
+    Private _PartnerType As ePartnerType
+
+
+    Public Property PaymentOption() As PaymentOption
+        Get
+            Return _PaymentOption
+        End Get
+        Set(ByVal value As PaymentOption)
+            SetPropertyValue(Of PaymentOption)("PaymentOption", _PaymentOption, value)
+        End Set
+    End Property
+    Private _PaymentOption As PaymentOption
+
+
+    Public Property VATAvowalType() As eVATAvowalType
+        Get
+            Return _VATAvowalType
+        End Get
+        Set(ByVal value As eVATAvowalType)
+            SetPropertyValue(Of eVATAvowalType)("VATAvowalType", _VATAvowalType, value)
+        End Set
+    End Property
+    Private _VATAvowalType As eVATAvowalType
+
+
+    Public Property row_ChartOfAccounts() As ChartOfAccounts
+        Get
+            Return _row_ChartOfAccounts
+        End Get
+        Set(ByVal value As ChartOfAccounts)
+            SetPropertyValue(Of ChartOfAccounts)("row_ChartOfAccounts", _row_ChartOfAccounts, value)
+        End Set
+    End Property
+    Private _row_ChartOfAccounts As ChartOfAccounts
 End Class

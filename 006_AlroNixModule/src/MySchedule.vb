@@ -16,4 +16,37 @@ Public Class MySchedule
     Public Sub New(ByVal session As Session)
         MyBase.New(session)
     End Sub
+
+
+    Public Property EventType() As eEventType
+        Get
+            Return _EventType
+        End Get
+        Set(ByVal value As eEventType)
+            SetPropertyValue(Of eEventType)("EventType", _EventType, value)
+        End Set
+    End Property
+    Private _EventType As eEventType
+
+
+    Public Property HRPerson() As HRPerson
+        Get
+            Return _HRPerson
+        End Get
+        Set(ByVal value As HRPerson)
+            SetPropertyValue(Of HRPerson)("HRPerson", _HRPerson, value)
+        End Set
+    End Property
+    Private _HRPerson As HRPerson
+
+
+    Public Property UserCreated() As User
+        Get
+            Return _UserCreated
+        End Get
+        Set(ByVal value As User)
+            SetPropertyValue(Of User)("UserCreated", _UserCreated, value)
+        End Set
+    End Property
+    Private _UserCreated As User
 End Class
