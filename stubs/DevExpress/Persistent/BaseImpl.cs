@@ -338,6 +338,20 @@ namespace DevExpress.Persistent.BaseImpl
         public string DataTypeName { get { return dataTypeName; } set { SetPropertyValue("DataTypeName", ref dataTypeName, value); } }
         [Size(SizeAttribute.Unlimited)]
         public byte[] Content { get { return content; } set { SetPropertyValue("Content", ref content, value); } }
+        /// <summary>
+        /// The report object (DevExpress.ExpressApp.Reports.XafReport of the framework stand-in) with
+        /// its stored layout loaded and the object space set.
+        /// </summary>
+        public object LoadReport(DevExpress.ExpressApp.IObjectSpace objectSpace)
+        {
+            Type t = typeof(ReportData).Assembly.GetType("DevExpress.ExpressApp.Reports.XafReport", true);
+            object report = Activator.CreateInstance(t);
+            if (content != null && content.Length > 0)
+                t.GetMethod("LoadLayout", new[] { typeof(System.IO.Stream) })?.Invoke(report, new object[] { new System.IO.MemoryStream(content) });
+            t.GetProperty("ObjectSpace")?.SetValue(report, objectSpace, null);
+            t.GetProperty("ReportName")?.SetValue(report, ReportName, null);
+            return report;
+        }
         /// <summary>The class the report lists (found by name in the loaded assemblies).</summary>
         [NonPersistent]
         public Type DataType
@@ -351,17 +365,34 @@ namespace DevExpress.Persistent.BaseImpl
         }
     }
 
+    /// <summary>A stored change of an object: who, when, what; AuditedObjectType/AuditedObjectKey name the object.</summary>
     public class AuditDataItemPersistent : BaseObject
     {
-        private DateTime modifiedOn; private string userName, operationType, description, propertyName, oldValue, newValue;
+        private DateTime modifiedOn; private string userName, operationType, description, propertyName, oldValue, newValue, auditedObjectType, auditedObjectKey;
         public AuditDataItemPersistent(Session session) : base(session) { }
         public DateTime ModifiedOn { get { return modifiedOn; } set { SetPropertyValue("ModifiedOn", ref modifiedOn, value); } }
         public string UserName { get { return userName; } set { SetPropertyValue("UserName", ref userName, value); } }
         public string OperationType { get { return operationType; } set { SetPropertyValue("OperationType", ref operationType, value); } }
+        [Size(SizeAttribute.Unlimited)]
         public string Description { get { return description; } set { SetPropertyValue("Description", ref description, value); } }
         public string PropertyName { get { return propertyName; } set { SetPropertyValue("PropertyName", ref propertyName, value); } }
+        [Size(SizeAttribute.Unlimited)]
         public string OldValue { get { return oldValue; } set { SetPropertyValue("OldValue", ref oldValue, value); } }
+        [Size(SizeAttribute.Unlimited)]
         public string NewValue { get { return newValue; } set { SetPropertyValue("NewValue", ref newValue, value); } }
+        public string AuditedObjectType { get { return auditedObjectType; } set { SetPropertyValue("AuditedObjectType", ref auditedObjectType, value); } }
+        public string AuditedObjectKey { get { return auditedObjectKey; } set { SetPropertyValue("AuditedObjectKey", ref auditedObjectKey, value); } }
+    }
+
+    /// <summary>Finds the stored changes of an object.</summary>
+    public static class AuditedObjectWeakReference
+    {
+        public static XPCollection<AuditDataItemPersistent> GetAuditTrail(Session session, object obj)
+        {
+            if (obj == null) return null;
+            string key = Convert.ToString(session.GetKeyValue(obj));
+            return new XPCollection<AuditDataItemPersistent>(session, DevExpress.Data.Filtering.CriteriaOperator.Parse("AuditedObjectType = ? And AuditedObjectKey = ?", obj.GetType().FullName, key));
+        }
     }
 
     public class BasicUser : User { public BasicUser(Session session) : base(session) { } }

@@ -26,7 +26,7 @@ namespace DevExpress.Xpo
     }
     [AttributeUsage(AttributeTargets.Property | AttributeTargets.Field)]
     public sealed class ValueConverterAttribute : Attribute { public ValueConverterAttribute(Type converterType) { } }
-    public class XPCollection<T> : System.ComponentModel.BindingList<T> { public XPCollection(Session session) { } }
+    public class XPCollection<T> : System.ComponentModel.BindingList<T> { public XPCollection(Session session) { } public XPCollection(Session session, DevExpress.Data.Filtering.CriteriaOperator criteria) { } }
     public abstract partial class PersistentBase
     {
         private readonly Dictionary<string, object> collections = new Dictionary<string, object>();
@@ -42,6 +42,7 @@ namespace DevExpress.Xpo
         public ICollection GetObjects(Type type, DevExpress.Data.Filtering.CriteriaOperator criteria) { return new ArrayList(); }
         public ICollection GetObjectsToSave() { return new ArrayList(); }
         public bool IsObjectMarkedDeleted(object obj) { return false; }
+        public object GetKeyValue(object obj) { return null; }
     }
 }
 namespace DevExpress.Xpo.Metadata
