@@ -137,6 +137,7 @@ Public Enum eGLRowsType
     eNormal
     eOpen
     eClose
+    eGLDefaultStatement
 End Enum
 
 Public Enum eGLClosingType

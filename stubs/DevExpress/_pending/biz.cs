@@ -88,8 +88,21 @@ namespace DevExpress.ExpressApp.SystemModule
 namespace Microsoft.Office.Interop.Outlook
 {
     public interface Folders : IEnumerable { int Count { get; } MAPIFolder this[object index] { get; } }
-    public interface MAPIFolder { Folders Folders { get; } string EntryID { get; } string Name { get; } }
+    public interface MAPIFolder { Folders Folders { get; } string EntryID { get; } string Name { get; } string FolderPath { get; } }
     public interface Folder : MAPIFolder { }
+    public enum OlDefaultFolders { olFolderContacts = 10 }
+    public interface NameSpace
+    {
+        void Logon(object profile = null, object password = null, object showDialog = null, object newSession = null);
+        Folders Folders { get; }
+        MAPIFolder GetDefaultFolder(OlDefaultFolders folder);
+    }
+    public interface Explorer { NameSpace Session { get; } }
+    public class Application
+    {
+        public virtual NameSpace GetNamespace(string type) { throw new NotSupportedException("Outlook is not available"); }
+        public virtual Explorer ActiveExplorer() { throw new NotSupportedException("Outlook is not available"); }
+    }
 }
 namespace DevExpress.XtraReports.UI
 {
