@@ -395,6 +395,9 @@ namespace DevExpress.Persistent.BaseImpl
         }
     }
 
+    /// <summary>The stored report of the newer reports module (same data as ReportData).</summary>
+    public class ReportDataV2 : ReportData { public ReportDataV2(Session session) : base(session) { } }
+
     public class BasicUser : User { public BasicUser(Session session) : base(session) { } }
     public class SimpleUser : User { public SimpleUser(Session session) : base(session) { } }
 
