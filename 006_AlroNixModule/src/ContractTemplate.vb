@@ -51,6 +51,7 @@ Public Class ContractTemplate
     Private _Controlling As Controlling
 
 
+    <Size(SizeAttribute.Unlimited)>
     Public Property DocumentBody() As String
         Get
             Return _DocumentBody

@@ -60,6 +60,7 @@ Public Class Customers
     End Property
 
 
+    <Size(SizeAttribute.Unlimited)>
     Public Property AssetsHandling_Note() As String
         Get
             Return _AssetsHandling_Note
@@ -214,6 +215,7 @@ Public Class Customers
     Private _PricingIn As Pricing
 
 
+    <Size(SizeAttribute.Unlimited)>
     Public Property Profile() As String
         Get
             Return _Profile
@@ -258,6 +260,7 @@ Public Class Customers
     Private _SupplierMark As String
 
 
+    <Size(SizeAttribute.Unlimited)>
     Public Property SupplierMarkInfo() As String
         Get
             Return _SupplierMarkInfo

@@ -128,6 +128,7 @@ Public Class GLAccounts
     Private _GLMixed_InCash As GLMixed
 
 
+    <Size(SizeAttribute.Unlimited)>
     Public Property HeaderInfo() As String
         Get
             Return _HeaderInfo

@@ -30,6 +30,7 @@ Public Class RecipeFromOther
     Private _Recipe As Recipe
 
 
+    <Size(SizeAttribute.Unlimited)>
     Public Property Description() As String
         Get
             Return _Description

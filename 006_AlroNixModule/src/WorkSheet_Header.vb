@@ -141,6 +141,7 @@ Public Class WorkSheet_Header
     Private _DateExecution As DateTime
 
 
+    <Size(SizeAttribute.Unlimited)>
     Public Property Description() As String
         Get
             Return _Description
@@ -240,6 +241,7 @@ Public Class WorkSheet_Header
     Private _UniqueObjects As UniqueObjects
 
 
+    <Size(SizeAttribute.Unlimited)>
     Public Property WorkDescription() As String
         Get
             Return _WorkDescription
@@ -251,6 +253,7 @@ Public Class WorkSheet_Header
     Private _WorkDescription As String
 
 
+    <Size(SizeAttribute.Unlimited)>
     Public Property WorkDescriptionOther() As String
         Get
             Return _WorkDescriptionOther
@@ -339,6 +342,7 @@ Public Class WorkSheet_Header
     Private _WorkTravelKm As Double
 
 
+    <Size(SizeAttribute.Unlimited)>
     Public Property WorkUsedMaterialDescription() As String
         Get
             Return _WorkUsedMaterialDescription
@@ -350,6 +354,7 @@ Public Class WorkSheet_Header
     Private _WorkUsedMaterialDescription As String
 
 
+    <Size(SizeAttribute.Unlimited)>
     Public Property row_Description() As String
         Get
             Return _row_Description

@@ -41,6 +41,7 @@ Public Class Worksheet_CostRows
     Private _Controlling As Controlling
 
 
+    <Size(SizeAttribute.Unlimited)>
     Public Property Description() As String
         Get
             Return _Description
