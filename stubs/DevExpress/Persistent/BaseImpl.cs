@@ -157,12 +157,28 @@ namespace DevExpress.Persistent.BaseImpl
                 if (permission == null && !string.IsNullOrEmpty(serializedPermission))
                 {
                     var e = System.Security.SecurityElement.FromString(serializedPermission);
-                    var t = Type.GetType(e?.Attribute("class") ?? "");
-                    if (t != null && Activator.CreateInstance(t, true) is System.Security.ISecurityEncodable enc) { enc.FromXml(e); permission = enc as System.Security.IPermission; }
+                    var t = e == null ? null : FindType(e.Attribute("class"));
+                    if (t != null)
+                    {
+                        // code access permissions are made with a PermissionState, others with no arguments
+                        var stateCtor = t.GetConstructor(new[] { typeof(System.Security.Permissions.PermissionState) });
+                        object o = stateCtor != null ? stateCtor.Invoke(new object[] { System.Security.Permissions.PermissionState.None }) : Activator.CreateInstance(t, true);
+                        if (o is System.Security.ISecurityEncodable enc) { enc.FromXml(e); permission = o as System.Security.IPermission; }
+                    }
                 }
                 return permission;
             }
             set { permission = value; SerializedPermission = value?.ToXml().ToString(); }
+        }
+
+        private static Type FindType(string name)
+        {
+            if (string.IsNullOrEmpty(name)) return null;
+            var t = Type.GetType(name, false);
+            if (t != null) return t;
+            string plain = name.Split(',')[0].Trim();
+            foreach (var a in AppDomain.CurrentDomain.GetAssemblies()) { t = a.GetType(plain, false); if (t != null) return t; }
+            return null;
         }
     }
 
