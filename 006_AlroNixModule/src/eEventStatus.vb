@@ -1,15 +1,7 @@
-Imports System
-Imports DevExpress.Xpo
-Imports DevExpress.Data.Filtering
-Imports DevExpress.ExpressApp
-Imports DevExpress.Persistent.Base
-Imports DevExpress.Persistent.BaseImpl
-Imports DevExpress.Persistent.Validation
-''' <summary>Outcome of a call (CRM lead activity).</summary>
+''' <summary>Outcome of a call of a CRM lead activity; the zero member is a real outcome (the call went through).</summary>
 Public Enum eEventStatus
-    eNotSet
-    eDone
-    eNotAnswered
+    eSuccessful
+    eNoAnswer
     eBusy
     eCallBack
 End Enum

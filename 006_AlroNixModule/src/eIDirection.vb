@@ -1,13 +1,6 @@
-Imports System
-Imports DevExpress.Xpo
-Imports DevExpress.Data.Filtering
-Imports DevExpress.ExpressApp
-Imports DevExpress.Persistent.Base
-Imports DevExpress.Persistent.BaseImpl
-Imports DevExpress.Persistent.Validation
-''' <summary>Direction an immovable faces.</summary>
+''' <summary>The compass direction an immovable faces; NotSet (-1) until chosen, as the other direction enums.</summary>
 Public Enum eIDirection
-    NotSet
+    NotSet = -1
     North
     NorthEast
     East

@@ -1,0 +1,5 @@
+''' <summary>Severity of a VAT report check list entry.</summary>
+Public Enum eVATReportCheckListType
+    eWarning
+    eError
+End Enum
