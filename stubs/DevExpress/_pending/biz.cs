@@ -51,6 +51,7 @@ namespace DevExpress.Xpo.Metadata
 }
 // <<< ORM stand-ins
 
+// Owner: xaf helper (editors, system module); the members the business classes call.
 namespace DevExpress.ExpressApp.Editors
 {
     public enum ViewItemVisibility { Show, Hide, ShowEmptySpace }
