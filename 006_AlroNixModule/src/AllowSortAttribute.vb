@@ -1,20 +1,21 @@
+Imports System
+
 ''' <summary>
-''' Marks a class or member as sortable or not in list views; the model reads it for the default of
-''' AllowSort (IModelClassAllowSort, IModelMemberAllowSort).
+''' Turns sorting of a class's list views or of a member's column off (read by IModelClassAllowSort
+''' and IModelMemberAllowSort).
 ''' </summary>
-<AttributeUsage(AttributeTargets.Class Or AttributeTargets.Property, Inherited:=True)> _
+<AttributeUsage(AttributeTargets.Class Or AttributeTargets.Property Or AttributeTargets.Field, Inherited:=True)>
 Public NotInheritable Class AllowSortAttribute
     Inherits Attribute
 
-    Private ReadOnly _allowSort As Boolean
-
     Public Sub New(ByVal allowSort As Boolean)
-        _allowSort = allowSort
+        _AllowSort = allowSort
     End Sub
 
-    Public ReadOnly Property AllowSort() As Boolean
+    Public ReadOnly Property AllowSort As Boolean
         Get
-            Return _allowSort
+            Return _AllowSort
         End Get
     End Property
+    Private ReadOnly _AllowSort As Boolean
 End Class

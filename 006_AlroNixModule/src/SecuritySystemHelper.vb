@@ -1,14 +1,14 @@
+Imports System
 Imports DevExpress.ExpressApp
+Imports DevExpress.Persistent.BaseImpl
 
 ''' <summary>
-''' Role checks by role name: whether a user (or the logged-on user) has a role of that name among
-''' its Roles.
+''' Role checks of users: a user is in a role when one of its Roles has that Name.
 ''' </summary>
-Public NotInheritable Class SecuritySystemHelper
-    Private Sub New()
-    End Sub
+Public Module SecuritySystemHelper
 
-    Public Shared Function IsUserInRole(ByVal user As Object, ByVal roleName As String) As Boolean
+    ''' <summary>True when the user (a User, or any object with a Roles list of named roles) has the role.</summary>
+    Public Function IsUserInRole(ByVal user As Object, ByVal roleName As String) As Boolean
         If user Is Nothing OrElse String.IsNullOrEmpty(roleName) Then Return False
         For Each role As Object In user.Roles
             If role IsNot Nothing AndAlso String.Equals(CStr(role.Name), roleName, StringComparison.OrdinalIgnoreCase) Then Return True
@@ -16,11 +16,12 @@ Public NotInheritable Class SecuritySystemHelper
         Return False
     End Function
 
-    Public Shared Function IsUserInRole(ByVal roleName As String, ByVal user As Object) As Boolean
-        Return IsUserInRole(user, roleName)
+    Public Function IsUserInRole(ByVal roleName As String, ByVal user As User) As Boolean
+        Return IsUserInRole(CObj(user), roleName)
     End Function
 
-    Public Shared Function IsUserInRoleCurrentUser(ByVal roleName As String) As Boolean
+    ''' <summary>True when the signed-in user has the role.</summary>
+    Public Function IsUserInRoleCurrentUser(ByVal roleName As String) As Boolean
         Return IsUserInRole(SecuritySystem.CurrentUser, roleName)
     End Function
-End Class
+End Module

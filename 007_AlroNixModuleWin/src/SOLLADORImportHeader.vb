@@ -1,21 +1,23 @@
-Imports DevExpress.Persistent.BaseImpl
+Imports System
 Imports DevExpress.Xpo
+Imports DevExpress.Data.Filtering
+Imports DevExpress.ExpressApp
 Imports DevExpress.Persistent.Base
-
+Imports DevExpress.Persistent.BaseImpl
+Imports DevExpress.Persistent.Validation
 ''' <summary>
-''' An import of telecom items and invoices; its rows and the invoices generated from them.
+''' An import of SOLLADOR telecom data: the item and invoice files of an own company, the imported rows, the invoices generated from them and where their PDFs are exported.
 ''' </summary>
-<DefaultClassOptions(), NavigationItem(False)> _
+<DefaultClassOptions()>
+<NavigationItem("SQL Imports")>
 Public Class SOLLADORImportHeader
     Inherits BaseObject
 
     Public Sub New(ByVal session As Session)
         MyBase.New(session)
     End Sub
-    Public Overrides Sub AfterConstruction()
-        MyBase.AfterConstruction()
-    End Sub
-    Private _CustomersFrom As CustomersFrom
+
+
     Public Property CustomersFrom() As CustomersFrom
         Get
             Return _CustomersFrom
@@ -24,7 +26,9 @@ Public Class SOLLADORImportHeader
             SetPropertyValue(Of CustomersFrom)("CustomersFrom", _CustomersFrom, value)
         End Set
     End Property
-    Private _FileItems As FileData
+    Private _CustomersFrom As CustomersFrom
+
+    <Aggregated>
     Public Property FileItems() As FileData
         Get
             Return _FileItems
@@ -33,7 +37,9 @@ Public Class SOLLADORImportHeader
             SetPropertyValue(Of FileData)("FileItems", _FileItems, value)
         End Set
     End Property
-    Private _FileInvoices As FileData
+    Private _FileItems As FileData
+
+    <Aggregated>
     Public Property FileInvoices() As FileData
         Get
             Return _FileInvoices
@@ -42,8 +48,9 @@ Public Class SOLLADORImportHeader
             SetPropertyValue(Of FileData)("FileInvoices", _FileInvoices, value)
         End Set
     End Property
-    Private _OutputDirectory As String
-    <Size(255)> _
+    Private _FileInvoices As FileData
+
+    <Size(255)>
     Public Property OutputDirectory() As String
         Get
             Return _OutputDirectory
@@ -52,13 +59,16 @@ Public Class SOLLADORImportHeader
             SetPropertyValue(Of String)("OutputDirectory", _OutputDirectory, value)
         End Set
     End Property
-    <DevExpress.Xpo.Aggregated, Association("SOLLADORImportHeader-SOLLADORImportRows", GetType(SOLLADORImportRows))> _
+    Private _OutputDirectory As String
+
+    <Association("SOLLADORImportHeader-SOLLADORImportRows"), Aggregated>
     Public ReadOnly Property SOLLADORImportRows() As XPCollection(Of SOLLADORImportRows)
         Get
             Return GetCollection(Of SOLLADORImportRows)("SOLLADORImportRows")
         End Get
     End Property
-    <DevExpress.Xpo.Aggregated, Association("SOLLADORImportHeader-SOLLADORGeneratedInvoice", GetType(SOLLADORGeneratedInvoice))> _
+
+    <Association("SOLLADORImportHeader-SOLLADORGeneratedInvoice"), Aggregated>
     Public ReadOnly Property SOLLADORGeneratedInvoice() As XPCollection(Of SOLLADORGeneratedInvoice)
         Get
             Return GetCollection(Of SOLLADORGeneratedInvoice)("SOLLADORGeneratedInvoice")

@@ -27,6 +27,14 @@ namespace DevExpress.ExpressApp.Editors
 
     public enum ViewEditMode { View, Edit }
 
+    /// <summary>The member holding the type the criteria of a criteria-string member is about.</summary>
+    [AttributeUsage(AttributeTargets.Property | AttributeTargets.Field)]
+    public sealed class CriteriaOptionsAttribute : Attribute
+    {
+        public CriteriaOptionsAttribute(string objectTypeMemberName) { ObjectTypeMemberName = objectTypeMemberName; }
+        public string ObjectTypeMemberName { get; }
+    }
+
     /// <summary>One item of a composite view, identified by Id; its control is made by the UI side.</summary>
     public abstract partial class ViewItem : IDisposable
     {

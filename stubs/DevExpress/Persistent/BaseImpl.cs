@@ -157,12 +157,28 @@ namespace DevExpress.Persistent.BaseImpl
                 if (permission == null && !string.IsNullOrEmpty(serializedPermission))
                 {
                     var e = System.Security.SecurityElement.FromString(serializedPermission);
-                    var t = Type.GetType(e?.Attribute("class") ?? "");
-                    if (t != null && Activator.CreateInstance(t, true) is System.Security.ISecurityEncodable enc) { enc.FromXml(e); permission = enc as System.Security.IPermission; }
+                    var t = e == null ? null : FindType(e.Attribute("class"));
+                    if (t != null)
+                    {
+                        // code access permissions are made with a PermissionState, others with no arguments
+                        var stateCtor = t.GetConstructor(new[] { typeof(System.Security.Permissions.PermissionState) });
+                        object o = stateCtor != null ? stateCtor.Invoke(new object[] { System.Security.Permissions.PermissionState.None }) : Activator.CreateInstance(t, true);
+                        if (o is System.Security.ISecurityEncodable enc) { enc.FromXml(e); permission = o as System.Security.IPermission; }
+                    }
                 }
                 return permission;
             }
             set { permission = value; SerializedPermission = value?.ToXml().ToString(); }
+        }
+
+        private static Type FindType(string name)
+        {
+            if (string.IsNullOrEmpty(name)) return null;
+            var t = Type.GetType(name, false);
+            if (t != null) return t;
+            string plain = name.Split(',')[0].Trim();
+            foreach (var a in AppDomain.CurrentDomain.GetAssemblies()) { t = a.GetType(plain, false); if (t != null) return t; }
+            return null;
         }
     }
 
@@ -338,6 +354,20 @@ namespace DevExpress.Persistent.BaseImpl
         public string DataTypeName { get { return dataTypeName; } set { SetPropertyValue("DataTypeName", ref dataTypeName, value); } }
         [Size(SizeAttribute.Unlimited)]
         public byte[] Content { get { return content; } set { SetPropertyValue("Content", ref content, value); } }
+        /// <summary>
+        /// The report object (DevExpress.ExpressApp.Reports.XafReport of the framework stand-in) with
+        /// its stored layout loaded and the object space set.
+        /// </summary>
+        public object LoadReport(DevExpress.ExpressApp.IObjectSpace objectSpace)
+        {
+            Type t = typeof(ReportData).Assembly.GetType("DevExpress.ExpressApp.Reports.XafReport", true);
+            object report = Activator.CreateInstance(t);
+            if (content != null && content.Length > 0)
+                t.GetMethod("LoadLayout", new[] { typeof(System.IO.Stream) })?.Invoke(report, new object[] { new System.IO.MemoryStream(content) });
+            t.GetProperty("ObjectSpace")?.SetValue(report, objectSpace, null);
+            t.GetProperty("ReportName")?.SetValue(report, ReportName, null);
+            return report;
+        }
         /// <summary>The class the report lists (found by name in the loaded assemblies).</summary>
         [NonPersistent]
         public Type DataType
@@ -351,18 +381,38 @@ namespace DevExpress.Persistent.BaseImpl
         }
     }
 
+    /// <summary>A stored change of an object: who, when, what; AuditedObjectType/AuditedObjectKey name the object.</summary>
     public class AuditDataItemPersistent : BaseObject
     {
-        private DateTime modifiedOn; private string userName, operationType, description, propertyName, oldValue, newValue;
+        private DateTime modifiedOn; private string userName, operationType, description, propertyName, oldValue, newValue, auditedObjectType, auditedObjectKey;
         public AuditDataItemPersistent(Session session) : base(session) { }
         public DateTime ModifiedOn { get { return modifiedOn; } set { SetPropertyValue("ModifiedOn", ref modifiedOn, value); } }
         public string UserName { get { return userName; } set { SetPropertyValue("UserName", ref userName, value); } }
         public string OperationType { get { return operationType; } set { SetPropertyValue("OperationType", ref operationType, value); } }
+        [Size(SizeAttribute.Unlimited)]
         public string Description { get { return description; } set { SetPropertyValue("Description", ref description, value); } }
         public string PropertyName { get { return propertyName; } set { SetPropertyValue("PropertyName", ref propertyName, value); } }
+        [Size(SizeAttribute.Unlimited)]
         public string OldValue { get { return oldValue; } set { SetPropertyValue("OldValue", ref oldValue, value); } }
+        [Size(SizeAttribute.Unlimited)]
         public string NewValue { get { return newValue; } set { SetPropertyValue("NewValue", ref newValue, value); } }
+        public string AuditedObjectType { get { return auditedObjectType; } set { SetPropertyValue("AuditedObjectType", ref auditedObjectType, value); } }
+        public string AuditedObjectKey { get { return auditedObjectKey; } set { SetPropertyValue("AuditedObjectKey", ref auditedObjectKey, value); } }
     }
+
+    /// <summary>Finds the stored changes of an object.</summary>
+    public static class AuditedObjectWeakReference
+    {
+        public static XPCollection<AuditDataItemPersistent> GetAuditTrail(Session session, object obj)
+        {
+            if (obj == null) return null;
+            string key = Convert.ToString(session.GetKeyValue(obj));
+            return new XPCollection<AuditDataItemPersistent>(session, DevExpress.Data.Filtering.CriteriaOperator.Parse("AuditedObjectType = ? And AuditedObjectKey = ?", obj.GetType().FullName, key));
+        }
+    }
+
+    /// <summary>The stored report of the newer reports module (same data as ReportData).</summary>
+    public class ReportDataV2 : ReportData { public ReportDataV2(Session session) : base(session) { } }
 
     public class BasicUser : User { public BasicUser(Session session) : base(session) { } }
     public class SimpleUser : User { public SimpleUser(Session session) : base(session) { } }
