@@ -1,9 +1,445 @@
-// Stand-in for the exontrol gantt ActiveX interop (exontrol.EXG2ANTTLib.exg2antt): a Windows
-// Forms control. The runtime key is kept as given; the stand-in checks no licence of its own.
+// Stand-in for the exontrol gantt ActiveX interop (exontrol.EXG2ANTTLib.exg2antt) and its print
+// component (exontrol.EXPRINTLib.exprint): a Windows Forms control holding a tree of items with cell
+// values per column and bars on a date chart, drawn plainly. The runtime key is kept as given; the
+// stand-in checks no licence of its own.
+using System;
+using System.Collections;
+using System.Collections.Generic;
+using System.Drawing;
+using System.Drawing.Printing;
+using System.Linq;
+using System.Windows.Forms;
+
 namespace exontrol.EXG2ANTTLib
 {
-    public class exg2antt : System.Windows.Forms.UserControl
+    public enum GridLinesEnum { exNoLines = 0, exAllLines = -1, exRowLines = -2, exHLines = 1, exVLines = 2 }
+    public enum LinesAtRootEnum { exNoLinesAtRoot = 0, exLinesAtRoot = -1, exGroupLinesAtRoot = 1 }
+    public enum ExpandButtonEnum { exNoButtons = 0, exPlus = -1, exArrow = 1 }
+    public enum HierarchyLineEnum { exNoLine = 0, exDotLine = -1, exSolidLine = 1 }
+    public enum ValueFormatEnum { exText = 0, exHTML = -1, exComputedField = 2 }
+    public enum WeekDayEnum { exSunday = 0, exMonday = 1, exTuesday, exWednesday, exThursday, exFriday, exSaturday }
+    public enum UnitEnum { exYear = 0x10, exHalfYear = 0x11, exQuarterYear = 0x12, exMonth = 0x100, exThirdMonth = 0x101, exWeek = 0x1000, exDay = 0x10000, exHour = 0x100000 }
+    public enum OverviewVisibleEnum { exOverviewHidden = 0, exOverviewShowAll = -1, exShowAll = -1 }
+    public enum OverviewZoomEnum { exDisableZoom = 0, exZoomOnRClick = -1, exAlwaysZoom = 1 }
+    public enum ShapeBarEnum { exShapeEmpty = 0, exShapeSolid = 1, exShapeSolidUp = 2, exShapeSolidDown = 3, exShapeSolidCenter = 4 }
+    public enum ShapeCornerEnum { exShapeIconEmpty = 0, exShapeIconLeft = 2, exShapeIconRight = 3 }
+    public enum OverlaidBarsTypeEnum { exOverlaidBarsNone = 0, exOverlaidBarsTransparent = 1, exOverlaidBarsIntersect = 3 }
+    public enum EditTypeEnum { ReadOnly = 0, EditType = 1 }
+    public enum SortOrderEnum { SortNone = 0, SortAscending = 1, SortDescending = 2 }
+    public enum ItemBarPropertyEnum { exBarName = 0, exBarStart = 1, exBarEnd = 2, exBarCaption = 3, exBarColor = 33, exBarPercent = 10, exBarShowPercentCaption = 12, exBarResizable = 13, exBarMovable = 14, exBarShowProgressMark = 15, exBarShowOverlaid = 16 }
+
+    public class Editor
+    {
+        public EditTypeEnum EditType { get; set; }
+        public void ExpandAll() { }
+    }
+
+    public class Column
+    {
+        internal Column(int index, object caption) { Index = index; Caption = Convert.ToString(caption); Key = Caption; }
+        public int Index { get; internal set; }
+        public string Caption { get; set; }
+        public string Key { get; set; }
+        public int Width { get; set; } = 96;
+        public bool Visible { get; set; } = true;
+        public SortOrderEnum SortOrder { get; set; }
+        public Editor Editor { get; } = new Editor();
+    }
+
+    public class Columns : IEnumerable
+    {
+        readonly List<Column> list = new List<Column>();
+        readonly exg2antt owner;
+        internal Columns(exg2antt owner) { this.owner = owner; }
+        public int Count => list.Count;
+        /// <summary>A column by index, or by caption or key.</summary>
+        public Column this[object index] => index is string s ? list.FirstOrDefault(c => c.Key == s || c.Caption == s) : list[Convert.ToInt32(index)];
+        public Column Add(object caption) { var c = new Column(list.Count, caption); list.Add(c); owner.Redraw(); return c; }
+        public void Remove(object index) { list.Remove(this[index]); for (int i = 0; i < list.Count; i++) list[i].Index = i; owner.Redraw(); }
+        public void Clear() { list.Clear(); owner.Redraw(); }
+        public IEnumerator GetEnumerator() => list.GetEnumerator();
+        internal IEnumerable<Column> All => list;
+    }
+
+    /// <summary>A bar kind of the chart (its look).</summary>
+    public class Bar
+    {
+        internal Bar(string name) { Name = name; }
+        public string Name { get; }
+        public Color Color { get; set; } = Color.Blue;
+        public ShapeBarEnum Shape { get; set; } = ShapeBarEnum.exShapeSolid;
+        public ShapeCornerEnum StartShape { get; set; }
+        public ShapeCornerEnum EndShape { get; set; }
+        public Color StartColor { get; set; }
+        public Color EndColor { get; set; }
+        public int Pattern { get; set; }
+        public int Height { get; set; } = -1;
+        public int HistogramPattern { get; set; }
+        public Color HistogramColor { get; set; }
+        public Color HistogramRulerLinesColor { get; set; }
+        public OverlaidBarsTypeEnum OverlaidType { get; set; }
+        internal Bar CopyAs(string name) => new Bar(name) { Color = Color, Shape = Shape, StartShape = StartShape, EndShape = EndShape, StartColor = StartColor, EndColor = EndColor, Pattern = Pattern, Height = Height, HistogramPattern = HistogramPattern, HistogramColor = HistogramColor, OverlaidType = OverlaidType };
+    }
+    public class Bars : IEnumerable
+    {
+        readonly Dictionary<string, Bar> bars = new Dictionary<string, Bar>(StringComparer.OrdinalIgnoreCase);
+        internal Bars() { foreach (var n in new[] { "Task", "Split", "Progress", "Milestone", "Summary", "ProjectSummary", "Deadline" }) bars[n] = new Bar(n); bars["Milestone"].Shape = ShapeBarEnum.exShapeSolidDown; }
+        public Bar this[object name] => Get(Convert.ToString(name));
+        internal Bar Get(string name) { var n = name.Split('%')[0]; return bars.TryGetValue(n, out var b) ? b : bars["Task"]; }
+        public Bar Add(string name) { var b = new Bar(name); bars[name.Split('%')[0]] = b; return b; }
+        public Bar Copy(string source, string name) { var b = Get(source).CopyAs(name); bars[name] = b; return b; }
+        public int Count => bars.Count;
+        public IEnumerator GetEnumerator() => bars.Values.GetEnumerator();
+    }
+
+    public class Level
+    {
+        public string Label { get; set; } = "<%mmm%> <%d%>";
+        public string ToolTip { get; set; }
+        public UnitEnum Unit { get; set; } = UnitEnum.exDay;
+    }
+
+    /// <summary>Values of a property that takes arguments, read and set as P(a, b).</summary>
+    public class Indexed<TKey, TValue>
+    {
+        readonly Func<TKey, TValue> get; readonly Action<TKey, TValue> set;
+        internal Indexed(Func<TKey, TValue> get, Action<TKey, TValue> set) { this.get = get; this.set = set; }
+        public TValue this[TKey key] { get => get(key); set => set(key, value); }
+    }
+    public class Indexed2<TValue>
+    {
+        readonly Func<object, object, TValue> get; readonly Action<object, object, TValue> set;
+        internal Indexed2(Func<object, object, TValue> get, Action<object, object, TValue> set) { this.get = get; this.set = set; }
+        public TValue this[object a, object b] { get => get(a, b); set => set(a, b, value); }
+    }
+    public class Indexed3
+    {
+        readonly Func<object, object, object, object> get; readonly Action<object, object, object, object> set;
+        internal Indexed3(Func<object, object, object, object> get, Action<object, object, object, object> set) { this.get = get; this.set = set; }
+        public object this[object a, object b, object c] { get => get(a, b, c); set => set(a, b, c, value); }
+    }
+
+    public class Chart
+    {
+        readonly exg2antt owner;
+        readonly List<Level> levels = new List<Level> { new Level() };
+        readonly HashSet<DateTime> selectedDates = new HashSet<DateTime>();
+        readonly Dictionary<bool, int> paneWidth = new Dictionary<bool, int> { [false] = 0, [true] = 0 };
+        internal Chart(exg2antt owner)
+        {
+            this.owner = owner;
+            Level = new Indexed<int, Level>(i => { while (levels.Count <= i) levels.Add(new Level()); return levels[i]; }, (i, v) => { });
+            SelectDate = new Indexed<object, bool>(d => selectedDates.Contains(Convert.ToDateTime(d).Date), (d, v) => { if (v) selectedDates.Add(Convert.ToDateTime(d).Date); else selectedDates.Remove(Convert.ToDateTime(d).Date); });
+            PaneWidth = new Indexed<bool, int>(b => paneWidth[b], (b, v) => { paneWidth[b] = v; owner.Redraw(); });
+        }
+        public Bars Bars { get; } = new Bars();
+        public Indexed<int, Level> Level { get; }
+        public int LevelCount { get => levels.Count; set { while (levels.Count < value) levels.Add(new Level()); while (levels.Count > value && value > 0) levels.RemoveAt(levels.Count - 1); } }
+        public Indexed<object, bool> SelectDate { get; }
+        public Indexed<bool, int> PaneWidth { get; }
+        public int PaneWidthRight { get => paneWidth[true]; set => PaneWidth[true] = value; }
+        object firstVisibleDate = DateTime.Today;
+        public object FirstVisibleDate { get => firstVisibleDate; set { firstVisibleDate = value; owner.Redraw(); } }
+        internal DateTime FirstDate => DateTime.TryParse(Convert.ToString(firstVisibleDate), out var d) ? d.Date : DateTime.Today;
+        public object StartPrintDate { get; set; }
+        public object EndPrintDate { get; set; }
+        public WeekDayEnum FirstWeekDay { get; set; }
+        public int UnitWidth { get; set; } = 18;
+        public Color MarkNowColor { get; set; } = Color.Red;
+        public int MarkNowWidth { get; set; } = 1;
+        public GridLinesEnum DrawGridLines { get; set; }
+        public OverviewVisibleEnum OverviewVisible { get; set; }
+        public OverviewZoomEnum AllowOverviewZoom { get; set; }
+        public bool AllowLinkBars { get; set; }
+    }
+
+    internal class ItemBar
+    {
+        public string Name, Key, Caption; public DateTime Start, End;
+        public readonly Dictionary<ItemBarPropertyEnum, object> Props = new Dictionary<ItemBarPropertyEnum, object>();
+    }
+    internal class Item
+    {
+        public int Handle, Parent; public bool Expanded = true, Selectable = true;
+        public readonly Dictionary<int, object> Cells = new Dictionary<int, object>();
+        public readonly Dictionary<int, ValueFormatEnum> Formats = new Dictionary<int, ValueFormatEnum>();
+        public readonly List<ItemBar> Bars = new List<ItemBar>();
+    }
+
+    /// <summary>The items (rows) of the control, addressed by handle (0 is none).</summary>
+    public class Items
+    {
+        readonly exg2antt owner;
+        internal readonly List<Item> list = new List<Item>();
+        internal readonly List<int> selected = new List<int>();
+        int next = 1;
+        internal Items(exg2antt owner)
+        {
+            this.owner = owner;
+            CellValue = new Indexed2<object>((i, c) => Find(i)?.Cells.TryGetValue(ColumnIndex(c), out var v) == true ? v : null, (i, c, v) => { Find(i).Cells[ColumnIndex(c)] = v; owner.Redraw(); });
+            CellValueFormat = new Indexed2<ValueFormatEnum>((i, c) => Find(i)?.Formats.TryGetValue(ColumnIndex(c), out var v) == true ? v : ValueFormatEnum.exText, (i, c, v) => Find(i).Formats[ColumnIndex(c)] = v);
+            ExpandItem = new Indexed<object, bool>(i => Find(i)?.Expanded ?? false, (i, v) => { Find(i).Expanded = v; owner.Redraw(); });
+            SelectableItem = new Indexed<object, bool>(i => Find(i)?.Selectable ?? false, (i, v) => Find(i).Selectable = v);
+            SelectItem = new Indexed<object, bool>(i => selected.Contains(Convert.ToInt32(i)), (i, v) => { var h = Convert.ToInt32(i); if (v && !selected.Contains(h)) { if (owner.SingleSel) selected.Clear(); selected.Add(h); } else if (!v) selected.Remove(h); owner.Redraw(); });
+            SelectedItem = new Indexed<int, int>(n => n < selected.Count ? selected[n] : 0, (n, v) => { });
+            ItemBar = new Indexed3((i, k, p) => GetBar(i, k, p), (i, k, p, v) => SetBar(i, k, p, v));
+        }
+        int ColumnIndex(object c) => c is string s ? owner.Columns[s]?.Index ?? -1 : Convert.ToInt32(c);
+        internal Item Find(object handle) { var h = Convert.ToInt32(handle); return list.FirstOrDefault(x => x.Handle == h); }
+        public Indexed2<object> CellValue { get; }
+        public Indexed2<ValueFormatEnum> CellValueFormat { get; }
+        public Indexed<object, bool> ExpandItem { get; }
+        public Indexed<object, bool> SelectableItem { get; }
+        public Indexed<object, bool> SelectItem { get; }
+        public Indexed<int, int> SelectedItem { get; }
+        public Indexed3 ItemBar { get; }
+        public int SelectCount => selected.Count;
+        public int FocusItem => selected.Count > 0 ? selected[0] : 0;
+        public int ItemCount => list.Count;
+        public int AddItem(object caption = null) => InsertItem(0, caption);
+        public int InsertItem(object parent, object caption = null)
+        {
+            var it = new Item { Handle = next++, Parent = Convert.ToInt32(parent ?? 0) };
+            if (caption != null && !(caption is string s && s == "")) it.Cells[0] = caption;
+            // a child goes after its parent's last descendant
+            int at = list.Count;
+            if (it.Parent != 0) { var pi = list.FindIndex(x => x.Handle == it.Parent); at = pi + 1; while (at < list.Count && IsDescendant(list[at], it.Parent)) at++; }
+            list.Insert(at, it);
+            owner.Redraw();
+            return it.Handle;
+        }
+        bool IsDescendant(Item x, int ancestor) { while (x != null && x.Parent != 0) { if (x.Parent == ancestor) return true; x = Find(x.Parent); } return false; }
+        /// <summary>The first item whose cell in the column equals the value; 0 if none.</summary>
+        public int FindItem(object value, object column = null)
+        {
+            int c = column == null ? 0 : ColumnIndex(column);
+            return list.FirstOrDefault(x => x.Cells.TryGetValue(c, out var v) && Equals(Convert.ToString(v), Convert.ToString(value)))?.Handle ?? 0;
+        }
+        public void RemoveItem(object handle) { var it = Find(handle); if (it != null) { list.RemoveAll(x => x == it || IsDescendant(x, it.Handle)); selected.Remove(it.Handle); owner.Redraw(); } }
+        public void RemoveAllItems() { list.Clear(); selected.Clear(); owner.Redraw(); }
+        public int ItemParent(object handle) => Find(handle)?.Parent ?? 0;
+        public void AddBar(object item, object barName, object dateStart, object dateEnd, object key = null, object text = null)
+        {
+            var it = Find(item);
+            var k = Convert.ToString(key ?? "");
+            it.Bars.RemoveAll(b => b.Key == k);
+            it.Bars.Add(new ItemBar { Name = Convert.ToString(barName), Key = k, Start = Convert.ToDateTime(dateStart), End = Convert.ToDateTime(dateEnd), Caption = Convert.ToString(text ?? "") });
+            owner.Redraw();
+        }
+        public void RemoveBar(object item, object key) { Find(item)?.Bars.RemoveAll(b => b.Key == Convert.ToString(key ?? "")); owner.Redraw(); }
+        object GetBar(object item, object key, object prop)
+        {
+            var b = Find(item)?.Bars.FirstOrDefault(x => x.Key == Convert.ToString(key ?? "")); if (b == null) return null;
+            switch ((ItemBarPropertyEnum)Convert.ToInt32(prop))
+            {
+                case ItemBarPropertyEnum.exBarName: return b.Name;
+                case ItemBarPropertyEnum.exBarStart: return b.Start;
+                case ItemBarPropertyEnum.exBarEnd: return b.End;
+                case ItemBarPropertyEnum.exBarCaption: return b.Caption;
+                default: return b.Props.TryGetValue((ItemBarPropertyEnum)Convert.ToInt32(prop), out var v) ? v : null;
+            }
+        }
+        void SetBar(object item, object key, object prop, object value)
+        {
+            var b = Find(item)?.Bars.FirstOrDefault(x => x.Key == Convert.ToString(key ?? "")); if (b == null) return;
+            switch ((ItemBarPropertyEnum)Convert.ToInt32(prop))
+            {
+                case ItemBarPropertyEnum.exBarName: b.Name = Convert.ToString(value); break;
+                case ItemBarPropertyEnum.exBarStart: b.Start = Convert.ToDateTime(value); break;
+                case ItemBarPropertyEnum.exBarEnd: b.End = Convert.ToDateTime(value); break;
+                case ItemBarPropertyEnum.exBarCaption: b.Caption = Convert.ToString(value); break;
+                default: b.Props[(ItemBarPropertyEnum)Convert.ToInt32(prop)] = value; break;
+            }
+            owner.Redraw();
+        }
+        internal IEnumerable<Item> Visible()
+        {
+            foreach (var it in list)
+            {
+                var p = Find(it.Parent); bool show = true;
+                while (p != null) { if (!p.Expanded) { show = false; break; } p = Find(p.Parent); }
+                if (show) yield return it;
+            }
+        }
+        internal int Depth(Item it) { int d = 0; var p = Find(it.Parent); while (p != null) { d++; p = Find(p.Parent); } return d; }
+    }
+
+    public class exg2antt : UserControl
     {
         public static string RuntimeKey { get; set; }
+
+        public delegate void KeyDownEventHandler(object sender, ref short KeyCode, short Shift);
+        public delegate void KeyUpEventHandler(object sender, ref short KeyCode, short Shift);
+        public delegate void MouseDownEventHandler(object sender, short Button, short Shift, int X, int Y);
+        public delegate void ChangeEventHandler(object sender, int Item, int ColIndex, ref object NewValue);
+        public delegate void NotifyEventHandler(object sender);
+
+        public new event KeyDownEventHandler KeyDown;
+        public new event KeyUpEventHandler KeyUp;
+        public event MouseDownEventHandler MouseDownEvent;
+        public event ChangeEventHandler Change;
+        public event NotifyEventHandler SelectionChanged;
+        public event NotifyEventHandler LayoutChanged;
+        public event NotifyEventHandler EditCloseEvent;
+
+        int updating;
+        public exg2antt() { Columns = new Columns(this); Items = new Items(this); Chart = new Chart(this); DoubleBuffered = true; }
+        public Columns Columns { get; }
+        public Items Items { get; }
+        public Chart Chart { get; }
+        public void BeginUpdate() => updating++;
+        public void EndUpdate() { if (updating > 0) updating--; Redraw(); }
+        internal void Redraw() { if (updating == 0) Invalidate(); }
+
+        public int TreeColumnIndex { get; set; }
+        public bool SingleSel { get; set; } = true;
+        public bool SingleSort { get; set; } = true;
+        public LinesAtRootEnum LinesAtRoot { get; set; }
+        public ExpandButtonEnum HasButtons { get; set; }
+        public HierarchyLineEnum HasLines { get; set; }
+        public GridLinesEnum DrawGridLines { get; set; }
+        public int HeaderHeight { get; set; } = 18;
+        public int DefaultItemHeight { get; set; } = 18;
+        public bool ColumnsAllowSizing { get; set; }
+        public bool MarkSearchColumn { get; set; }
+        public int SortBarHeight { get; set; }
+        public Image PictureLevelHeader { get; set; }
+        public Color BackColorAlternate { get; set; }
+        public Color BackColorHeader { get; set; }
+        public int BackColorHeader32 { get; set; }
+        public Color BackColorLevelHeader { get; set; }
+        public Color BackColorLock { get; set; }
+        public Color BackColorSortBar { get; set; }
+        public int BackColorSortBar32 { get; set; }
+        public Color BackColorSortBarCaption { get; set; }
+        public int BackColorSortBarCaption32 { get; set; }
+        public Color FilterBarBackColor { get; set; }
+        public int FilterBarBackColor32 { get; set; }
+        public Color FilterBarForeColor { get; set; }
+        public Color ForeColorHeader { get; set; }
+        public Color ForeColorLock { get; set; }
+        public Color ForeColorSortBar { get; set; }
+        public Color GridLineColor { get; set; } = Color.LightGray;
+        public Color HyperLinkColor { get; set; }
+        public Color SelBackColor { get; set; } = SystemColors.Highlight;
+        public int SelBackColor32 { get; set; }
+        public Color SelForeColor { get; set; } = SystemColors.HighlightText;
+        public Color TooltipCellsColor { get; set; }
+
+        int ListWidth => Columns.All.Where(c => c.Visible).Sum(c => c.Width);
+        int RowHeight => Math.Max(12, DefaultItemHeight);
+
+        /// <summary>The item at a point of the control; 0 if none.</summary>
+        public int ItemFromPoint(int x, int y)
+        {
+            int row = (y - HeaderHeight) / RowHeight;
+            var vis = Items.Visible().ToList();
+            return y >= HeaderHeight && row >= 0 && row < vis.Count ? vis[row].Handle : 0;
+        }
+
+        /// <summary>Sets a cell as if the user edited it, raising Change.</summary>
+        public void EditCell(int item, int column, object value)
+        {
+            Change?.Invoke(this, item, column, ref value);
+            Items.CellValue[item, column] = value;
+            EditCloseEvent?.Invoke(this);
+        }
+
+        protected override void OnMouseDown(MouseEventArgs e)
+        {
+            base.OnMouseDown(e);
+            var shift = (short)((ModifierKeys.HasFlag(Keys.Shift) ? 1 : 0) | (ModifierKeys.HasFlag(Keys.Control) ? 2 : 0));
+            MouseDownEvent?.Invoke(this, (short)(e.Button == MouseButtons.Right ? 2 : 1), shift, e.X, e.Y);
+            var h = ItemFromPoint(e.X, e.Y);
+            if (h == 0) return;
+            if (SingleSel || (shift & 2) == 0) Items.selected.Clear();
+            if (Items.Find(h).Selectable && !Items.selected.Contains(h)) Items.selected.Add(h);
+            SelectionChanged?.Invoke(this);
+            Invalidate();
+        }
+        protected override void OnKeyDown(KeyEventArgs e)
+        {
+            base.OnKeyDown(e);
+            short code = (short)e.KeyCode; KeyDown?.Invoke(this, ref code, (short)((int)e.Modifiers >> 16));
+        }
+        protected override void OnKeyUp(KeyEventArgs e)
+        {
+            base.OnKeyUp(e);
+            short code = (short)e.KeyCode; KeyUp?.Invoke(this, ref code, (short)((int)e.Modifiers >> 16));
+        }
+        protected override void OnResize(EventArgs e) { base.OnResize(e); LayoutChanged?.Invoke(this); }
+
+        protected override void OnPaint(PaintEventArgs e)
+        {
+            base.OnPaint(e);
+            Render(e.Graphics, ClientRectangle);
+        }
+        /// <summary>Draws the columns, the items and their bars into a rectangle.</summary>
+        internal void Render(Graphics g, Rectangle area)
+        {
+            var font = Font; int x = area.Left, rh = RowHeight, hh = HeaderHeight;
+            var cols = Columns.All.Where(c => c.Visible).ToList();
+            foreach (var c in cols) { g.DrawRectangle(Pens.Gray, x, area.Top, c.Width, hh); g.DrawString(c.Caption, font, Brushes.Black, new RectangleF(x + 2, area.Top + 2, c.Width - 4, hh - 4)); x += c.Width; }
+            int chartLeft = x, unit = Math.Max(4, Chart.UnitWidth);
+            var first = Chart.FirstDate;
+            for (int d = 0; chartLeft + d * unit < area.Right; d++)
+            {
+                var day = first.AddDays(d);
+                g.DrawRectangle(Pens.LightGray, chartLeft + d * unit, area.Top, unit, hh);
+                if (day.Day == 1 || d == 0 || day.DayOfWeek == (DayOfWeek)(int)Chart.FirstWeekDay) g.DrawString(day.ToString("MM.dd"), font, Brushes.Black, chartLeft + d * unit + 1, area.Top + 2);
+            }
+            int y = area.Top + hh;
+            foreach (var it in Items.Visible())
+            {
+                if (y > area.Bottom) break;
+                bool sel = Items.selected.Contains(it.Handle);
+                if (sel) using (var b = new SolidBrush(SelBackColor)) g.FillRectangle(b, area.Left, y, chartLeft - area.Left, rh);
+                x = area.Left;
+                foreach (var c in cols)
+                {
+                    var v = it.Cells.TryGetValue(c.Index, out var o) ? Convert.ToString(o) : "";
+                    if (it.Formats.TryGetValue(c.Index, out var f) && f == ValueFormatEnum.exHTML) v = System.Text.RegularExpressions.Regex.Replace(v, "<[^>]+>", "");
+                    int indent = c.Index == TreeColumnIndex ? Items.Depth(it) * 12 : 0;
+                    g.DrawString(v, font, sel ? Brushes.White : Brushes.Black, new RectangleF(x + 2 + indent, y + 2, c.Width - 4 - indent, rh - 2));
+                    if (DrawGridLines != GridLinesEnum.exNoLines) using (var p = new Pen(GridLineColor)) g.DrawLine(p, x, y + rh, x + c.Width, y + rh);
+                    x += c.Width;
+                }
+                foreach (var b in it.Bars)
+                {
+                    var kind = Chart.Bars.Get(b.Name);
+                    int bx = chartLeft + (int)((b.Start.Date - first).TotalDays * unit), bw = Math.Max(3, (int)((b.End - b.Start).TotalDays * unit));
+                    var color = b.Props.TryGetValue(ItemBarPropertyEnum.exBarColor, out var bc) && bc != null ? ToColor(bc) : (kind.StartColor.IsEmpty ? kind.Color : kind.StartColor);
+                    using (var br = new SolidBrush(color)) g.FillRectangle(br, bx, y + 3, bw, rh - 6);
+                    if (!string.IsNullOrEmpty(b.Caption)) g.DrawString(b.Caption, font, Brushes.Black, bx + bw + 2, y + 2);
+                }
+                y += rh;
+            }
+            var now = chartLeft + (int)((DateTime.Now - first).TotalDays * unit);
+            if (now >= chartLeft) using (var p = new Pen(Chart.MarkNowColor, Chart.MarkNowWidth)) g.DrawLine(p, now, area.Top, now, y);
+        }
+        static Color ToColor(object v) => v is Color c ? c : v is int i ? Color.FromArgb(i & 0xFF, (i >> 8) & 0xFF, (i >> 16) & 0xFF) : v is uint u ? Color.FromArgb((int)(u & 0xFF), (int)((u >> 8) & 0xFF), (int)((u >> 16) & 0xFF)) : Color.SteelBlue;
+    }
+}
+
+namespace exontrol.EXPRINTLib
+{
+    /// <summary>Prints a gantt control: Preview opens the print preview of its drawing.</summary>
+    public class exprint
+    {
+        public string Options { get; set; }
+        public object PrintExt { get; set; }
+        PrintDocument Document()
+        {
+            var pd = new PrintDocument();
+            pd.PrintPage += (s, e) =>
+            {
+                if (PrintExt is exontrol.EXG2ANTTLib.exg2antt g) g.Render(e.Graphics, e.MarginBounds);
+                else if (PrintExt is Control c) using (var bmp = new Bitmap(Math.Max(1, c.Width), Math.Max(1, c.Height))) { c.DrawToBitmap(bmp, new Rectangle(0, 0, bmp.Width, bmp.Height)); e.Graphics.DrawImage(bmp, e.MarginBounds.Location); }
+                e.HasMorePages = false;
+            };
+            return pd;
+        }
+        public void Preview() { using (var dlg = new PrintPreviewDialog { Document = Document() }) dlg.ShowDialog(); }
+        public void DoPrint(object printer = null) => Document().Print();
     }
 }

@@ -109,7 +109,8 @@ namespace FarPoint.Win.Spread
     {
         internal readonly SheetView Sheet;
         internal readonly Dictionary<(int, int), CellData> cells = new Dictionary<(int, int), CellData>();
-        internal CellArea(SheetView sheet) { Sheet = sheet; Cells = new Cells(this); Columns = new Columns(); Rows = new Rows(); }
+        internal CellArea(SheetView sheet, Columns columns = null, Rows rows = null)
+        { Sheet = sheet; Cells = new Cells(this); Columns = columns ?? new Columns(() => ColumnCount); Rows = rows ?? new Rows(() => RowCount); }
         internal CellData Data(int r, int c, bool create)
         {
             if (cells.TryGetValue((r, c), out var d) || !create) return d;
@@ -133,17 +134,25 @@ namespace FarPoint.Win.Spread
     public class Columns
     {
         readonly Dictionary<int, Column> items = new Dictionary<int, Column>();
+        readonly Func<int> count;
+        internal Columns(Func<int> count) { this.count = count; }
+        public int Count => count();
         public Column Default { get; } = new Column();
         public Column this[int index] => items.TryGetValue(index, out var c) ? c : items[index] = new Column();
     }
     public class Rows
     {
         readonly Dictionary<int, Row> items = new Dictionary<int, Row>();
+        readonly Func<int> count;
+        internal Rows(Func<int> count) { this.count = count; }
+        public int Count => count();
         public Row Default { get; } = new Row();
         public Row this[int index] => items.TryGetValue(index, out var r) ? r : items[index] = new Row();
     }
-    public class ColumnHeader : CellArea { internal ColumnHeader(SheetView s) : base(s) { } }
-    public class RowHeader : CellArea { internal RowHeader(SheetView s) : base(s) { } }
+    /// <summary>The column header: its own rows of cells over the sheet's columns.</summary>
+    public class ColumnHeader : CellArea { internal ColumnHeader(SheetView s) : base(s, s.Area.Columns) { } }
+    /// <summary>The row header: its own columns of cells beside the sheet's rows.</summary>
+    public class RowHeader : CellArea { internal RowHeader(SheetView s) : base(s, null, s.Area.Rows) { } }
 
     /// <summary>One sheet: cells, spans, selections, header areas.</summary>
     public class SheetView : System.ComponentModel.ISupportInitialize
@@ -489,6 +498,7 @@ namespace FarPoint.Win.Spread.CellType
     public class NumberCellType : ICellType
     {
         public int DecimalPlaces { get; set; } = 2;
+        public bool NegativeRed { get; set; }
         public bool ShowSeparator { get; set; }
         public string Separator { get; set; }
         public string DecimalSeparator { get; set; }

@@ -133,6 +133,7 @@ namespace Microsoft.Office.Interop.Outlook
     public class Explorer
     {
         internal Explorer(MAPIFolder current) { CurrentFolder = current; }
+        public NameSpace Session => CurrentFolder.ns;
         public MAPIFolder CurrentFolder { get; set; }
         /// <summary>The items the user has selected; nothing unless code puts items here.</summary>
         public Selection Selection { get; } = new Selection();

@@ -54,6 +54,7 @@ namespace DevExpress.DashboardWin
         }
         object dashboardSource;
         public void LoadDashboard(string fileName) => DashboardSource = fileName;
+        public void LoadDashboard(Stream stream) { var d = new Dashboard(); d.LoadFromXml(stream); Dashboard = d; }
         public void ReloadData() => OnDashboardChanged();
         public event EventHandler<DevExpress.DataAccess.Sql.ConfigureDataConnectionEventArgs> ConfigureDataConnection;
         /// <summary>Asks the handlers for the connection of each SQL data source.</summary>
@@ -75,6 +76,7 @@ namespace DevExpress.DashboardWin
     {
         public DashboardDesigner() { Dashboard = new Dashboard(); }
         public bool AllowEditComponentName { get; set; }
+        public bool ConfirmSaveOnClose { get; set; } = true;
         public object MenuManager { get; set; }
         public DashboardPopupMenu PopupMenu { get; set; }
         public IDashboardDataSource SelectedDataSource => Dashboard?.DataSources.Count > 0 ? Dashboard.DataSources[0] : null;

@@ -8,7 +8,7 @@ namespace DevExpress.DashboardWin.Bars
     public class CardsToolsBar : DashboardBar { }
     public class ChangeWeightedLegendTypeBarItem : DevExpress.XtraBars.BarButtonItem { }
     public class ChartRotateBarItem : DevExpress.XtraBars.BarButtonItem { }
-    public class ChartSeriesTypeGalleryItem : DevExpress.XtraBars.Ribbon.GalleryItem { }
+    public class ChartSeriesTypeGalleryItem : DevExpress.XtraBars.Ribbon.GalleryItem { public string SeriesTypeCaption { get; set; } }
     public class ChartShowLegendBarItem : DevExpress.XtraBars.BarButtonItem { }
     public class ChartTargetDimensionsArgumentsBarItem : DevExpress.XtraBars.BarButtonItem { }
     public class ChartTargetDimensionsPointsBarItem : DevExpress.XtraBars.BarButtonItem { }
