@@ -118,3 +118,36 @@ namespace DevExpress.XtraReports.UI
         public void Print() { CreateDocument(); PrintingSystem.Print(); }
     }
 }
+
+namespace DevExpress.XtraReports.UserDesigner
+{
+    using System.Windows.Forms;
+    using DevExpress.XtraReports.UI;
+
+    /// <summary>The report designer window: the report's bands and controls in a tree, the selected one's properties beside it.</summary>
+    public class XRDesignForm : Form
+    {
+        readonly TreeView tree = new TreeView { Dock = DockStyle.Left, Width = 250 };
+        readonly PropertyGrid grid = new PropertyGrid { Dock = DockStyle.Fill };
+        public XRDesignForm()
+        {
+            Text = "Report Designer"; Width = 800; Height = 600;
+            Controls.Add(grid); Controls.Add(tree);
+            tree.AfterSelect += (s, e) => grid.SelectedObject = e.Node.Tag;
+        }
+        public XtraReport Report { get; private set; }
+        public void OpenReport(XtraReport report)
+        {
+            Report = report;
+            tree.Nodes.Clear();
+            var root = tree.Nodes.Add(report.DisplayName ?? report.Name ?? "Report"); root.Tag = report;
+            foreach (var b in report.Bands) Add(root, b);
+            root.ExpandAll();
+        }
+        static void Add(TreeNode parent, XRControl c)
+        {
+            var n = parent.Nodes.Add(c.Name ?? c.GetType().Name); n.Tag = c;
+            foreach (var child in c.Controls) Add(n, child);
+        }
+    }
+}
