@@ -57,6 +57,38 @@ namespace Microsoft.Office.Interop.Outlook
             foreach (var n in new[] { "Inbox", "Sent Items", "Drafts", "Contacts", "Tasks", "Calendar", "Deleted Items", "Outbox" })
                 root.Folders.Add(new Folder(this, n));
             Explorer = new Explorer(root.Folders[1] as MAPIFolder);
+            LoadInbox();
+        }
+        /// <summary>Mail files (.eml) put in the out folder's "Inbox" subfolder arrive in the Inbox.</summary>
+        void LoadInbox()
+        {
+            var dir = Path.Combine(Application.OutDir, "Inbox");
+            if (!Directory.Exists(dir)) return;
+            var inbox = GetDefaultFolder(OlDefaultFolders.olFolderInbox);
+            foreach (var file in Directory.GetFiles(dir, "*.eml").OrderBy(f => f))
+            {
+                var text = File.ReadAllText(file).Replace("\r\n", "\n");
+                int split = text.IndexOf("\n\n");
+                var head = split < 0 ? text : text.Substring(0, split);
+                var m = new MailItem(this) { Body = split < 0 ? "" : text.Substring(split + 2), EntryID = Path.GetFileNameWithoutExtension(file) };
+                foreach (var line in head.Split('\n'))
+                {
+                    int c = line.IndexOf(':'); if (c < 0) continue;
+                    var name = line.Substring(0, c).Trim().ToLowerInvariant(); var value = line.Substring(c + 1).Trim();
+                    if (name == "subject") m.Subject = value;
+                    else if (name == "to") m.To = value;
+                    else if (name == "cc") m.CC = value;
+                    else if (name == "date" && DateTime.TryParse(value, out var d)) m.ReceivedTime = d;
+                    else if (name == "from")
+                    {
+                        int lt = value.IndexOf('<');
+                        m.SenderEmailAddress = lt >= 0 ? value.Substring(lt + 1).TrimEnd('>') : value;
+                        m.SenderName = lt > 0 ? value.Substring(0, lt).Trim().Trim('"') : m.SenderEmailAddress;
+                    }
+                }
+                if (m.Body.TrimStart().StartsWith("<")) m.HTMLBody = m.Body;
+                inbox.Items.Add(m);
+            }
         }
         public Folders Folders => Stores;
         public void Logon(object Profile = null, object Password = null, object ShowDialog = null, object NewSession = null) { }
@@ -96,7 +128,11 @@ namespace Microsoft.Office.Interop.Outlook
         internal readonly NameSpace ns;
         internal MAPIFolder(NameSpace ns, string name) { this.ns = ns; Name = name; Folders = new Folders(this); }
         public string Name { get; set; }
-        public string EntryID { get; } = Guid.NewGuid().ToString("N").ToUpperInvariant();
+        /// <summary>Stable across runs: derived from the folder's path.</summary>
+        public string EntryID
+        {
+            get { using (var md5 = System.Security.Cryptography.MD5.Create()) return BitConverter.ToString(md5.ComputeHash(Encoding.UTF8.GetBytes(FolderPath))).Replace("-", ""); }
+        }
         public Folders Folders { get; }
         public Items Items { get; } = new Items();
         public MAPIFolder Parent { get; internal set; }

@@ -23,7 +23,6 @@ namespace DevExpress.Spreadsheet
         bool LoadDocument(Stream stream, DocumentFormat format);
         void SaveDocument(string fileName, DocumentFormat format);
         void SaveDocument(Stream stream, DocumentFormat format);
-        IEnumerable<string> ToTextLines();
     }
 
     public class Workbook : IWorkbook
@@ -81,7 +80,8 @@ namespace DevExpress.Spreadsheet
                 wb.SaveAs(stream);
             }
         }
-        public IEnumerable<string> ToTextLines()
+        /// <summary>The workbook as text: each sheet's name, then its rows with cells separated by tabs.</summary>
+        internal IEnumerable<string> ToTextLines()
         {
             foreach (var ws in Worksheets)
             {

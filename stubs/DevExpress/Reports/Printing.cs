@@ -88,9 +88,22 @@ namespace DevExpress.XtraPrinting
                 case null: return new string[0];
                 case string s: return s.Split('\n');
                 case System.Data.DataTable t: return t.Rows.Cast<System.Data.DataRow>().Select(r => string.Join("\t", r.ItemArray));
-                case DevExpress.Spreadsheet.IWorkbook wb: return wb.ToTextLines();
-                case IEnumerable e: return e.Cast<object>().Select(o => Convert.ToString(o));
-                default: return new[] { component.ToString() };
+                case DevExpress.Spreadsheet.Workbook wb: return wb.ToTextLines();
+                case IEnumerable e: return Rows(e);
+            }
+            // a control bound to rows (a grid): print its data source
+            var ds = component.GetType().GetProperty("DataSource")?.GetValue(component, null);
+            return ds is IEnumerable rows && !(ds is string) ? Rows(rows) : new[] { component.ToString() };
+        }
+        /// <summary>One line per row: the row's simple property values, separated by tabs.</summary>
+        static IEnumerable<string> Rows(IEnumerable rows)
+        {
+            foreach (var row in rows)
+            {
+                if (row == null || row is string || row.GetType().IsPrimitive) { yield return Convert.ToString(row); continue; }
+                var props = System.ComponentModel.TypeDescriptor.GetProperties(row).Cast<System.ComponentModel.PropertyDescriptor>()
+                    .Where(p => p.PropertyType.IsPrimitive || p.PropertyType == typeof(string) || p.PropertyType == typeof(decimal) || p.PropertyType == typeof(DateTime) || p.PropertyType.IsEnum);
+                yield return string.Join("\t", props.Select(p => { try { return Convert.ToString(p.GetValue(row)); } catch (Exception) { return ""; } }));
             }
         }
         public void ShowPreviewDialog() { if (PrintingSystem.Lines.Count == 0) CreateDocument(); PrintingSystem.ShowPreviewDialog(); }
