@@ -74,7 +74,7 @@ namespace Microsoft.Office.Interop.Outlook
                 foreach (var line in head.Split('\n'))
                 {
                     int c = line.IndexOf(':'); if (c < 0) continue;
-                    var name = line.Substring(0, c).Trim().ToLowerInvariant(); var value = line.Substring(c + 1).Trim();
+                    var name = line.Substring(0, c).Trim().ToLowerInvariant(); var value = Mime.Decode(line.Substring(c + 1).Trim());
                     if (name == "subject") m.Subject = value;
                     else if (name == "to") m.To = value;
                     else if (name == "cc") m.CC = value;
@@ -87,7 +87,7 @@ namespace Microsoft.Office.Interop.Outlook
                     }
                 }
                 if (m.Body.TrimStart().StartsWith("<")) m.HTMLBody = m.Body;
-                inbox.Items.Add(m);
+                inbox.Items.Put(m);
             }
         }
         public Folders Folders => Stores;
@@ -134,7 +134,8 @@ namespace Microsoft.Office.Interop.Outlook
             get { using (var md5 = System.Security.Cryptography.MD5.Create()) return BitConverter.ToString(md5.ComputeHash(Encoding.UTF8.GetBytes(FolderPath))).Replace("-", ""); }
         }
         public Folders Folders { get; }
-        public Items Items { get; } = new Items();
+        public Items Items => items ?? (items = new Items(this));
+        Items items;
         public MAPIFolder Parent { get; internal set; }
         public string FolderPath => Parent == null ? "\\\\" + Name : Parent.FolderPath + "\\" + Name;
     }
@@ -160,9 +161,23 @@ namespace Microsoft.Office.Interop.Outlook
     }
     public class Items : OneBasedList<object>
     {
-        public void Add(object item) => AddItem(item);
-        internal bool Contains(object item) => list.Contains(item);
-        internal void RemoveItem(object item) => list.Remove(item);
+        readonly MAPIFolder folder;
+        internal Items(MAPIFolder folder) { this.folder = folder; }
+        /// <summary>Creates a new item of the type (a mail unless told otherwise) in this folder.</summary>
+        public object Add(object type = null)
+        {
+            OutlookItem item;
+            switch (type is OlItemType t ? t : OlItemType.olMailItem)
+            {
+                case OlItemType.olTaskItem: item = new TaskItem(folder.ns); break;
+                case OlItemType.olContactItem: item = new ContactItem(folder.ns); break;
+                default: item = new MailItem(folder.ns); break;
+            }
+            Put(item);
+            return item;
+        }
+        internal void Put(OutlookItem item) { item.Parent?.Items.list.Remove(item); item.Parent = folder; AddItem(item); }
+        internal void RemoveItem(OutlookItem item) { list.Remove(item); if (item.Parent == folder) item.Parent = null; }
     }
     public class Selection : OneBasedList<object> { public void Add(object item) => AddItem(item); }
 
@@ -181,6 +196,8 @@ namespace Microsoft.Office.Interop.Outlook
         internal readonly NameSpace ns;
         internal OutlookItem(NameSpace ns) { this.ns = ns; }
         public string EntryID { get; internal set; } = "";
+        /// <summary>The folder holding the item; none until it is saved.</summary>
+        public MAPIFolder Parent { get; internal set; }
         public string Subject { get; set; }
         public string Body { get; set; }
         public bool UnRead { get; set; }
@@ -189,18 +206,14 @@ namespace Microsoft.Office.Interop.Outlook
         public void Save()
         {
             if (EntryID == "") EntryID = Guid.NewGuid().ToString("N").ToUpperInvariant();
-            var f = ns.Folders[1].Folders[DefaultFolder];
-            if (!f.Items.Contains(this)) f.Items.Add(this);
+            if (Parent == null) ns.Folders[1].Folders[DefaultFolder].Items.Put(this);
         }
-        public void Delete()
-        {
-            foreach (MAPIFolder f in ns.Folders[1].Folders) f.Items.RemoveItem(this);
-        }
+        public void Delete() => Parent?.Items.RemoveItem(this);
         public void SaveAs(string path, object type = null) => File.WriteAllText(path, ToMime(), Encoding.UTF8);
         internal virtual string ToMime()
         {
             var sb = new StringBuilder();
-            sb.Append("Subject: ").Append(Subject).Append("\r\nDate: ").Append(CreationTime.ToString("r")).Append("\r\n");
+            sb.Append("Subject: ").Append(Mime.Encode(Subject)).Append("\r\nDate: ").Append(CreationTime.ToString("r")).Append("\r\n");
             sb.Append("Content-Type: text/plain; charset=utf-8\r\n\r\n").Append(Body);
             return sb.ToString();
         }
@@ -230,17 +243,16 @@ namespace Microsoft.Office.Interop.Outlook
             SentOn = DateTime.Now;
             Save();
             File.WriteAllText(Path.Combine(Application.OutDir, EntryID + ".eml"), ToMime(), Encoding.UTF8);
-            Delete();
-            ns.GetDefaultFolder(OlDefaultFolders.olFolderSentMail).Items.Add(this);
+            ns.GetDefaultFolder(OlDefaultFolders.olFolderSentMail).Items.Put(this);
         }
         internal override string ToMime()
         {
             var sb = new StringBuilder();
             var boundary = "----=_AlroNix_" + Guid.NewGuid().ToString("N");
-            sb.Append("From: ").Append(SenderName).Append(" <").Append(SenderEmailAddress).Append(">\r\n");
+            sb.Append("From: ").Append(Mime.Encode(SenderName)).Append(" <").Append(SenderEmailAddress).Append(">\r\n");
             if (To != "") sb.Append("To: ").Append(To).Append("\r\n");
             if (CC != "") sb.Append("Cc: ").Append(CC).Append("\r\n");
-            sb.Append("Subject: ").Append(Subject).Append("\r\nDate: ").Append((SentOn == default ? CreationTime : SentOn).ToString("r")).Append("\r\n");
+            sb.Append("Subject: ").Append(Mime.Encode(Subject)).Append("\r\nDate: ").Append((SentOn == default ? CreationTime : SentOn).ToString("r")).Append("\r\n");
             sb.Append("MIME-Version: 1.0\r\nContent-Type: multipart/mixed; boundary=\"").Append(boundary).Append("\"\r\n\r\n");
             sb.Append("--").Append(boundary).Append("\r\n");
             if (!string.IsNullOrEmpty(HTMLBody)) sb.Append("Content-Type: text/html; charset=utf-8\r\n\r\n").Append(HTMLBody).Append("\r\n");
@@ -254,6 +266,19 @@ namespace Microsoft.Office.Interop.Outlook
             sb.Append("--").Append(boundary).Append("--\r\n");
             return sb.ToString();
         }
+    }
+
+    /// <summary>Header words: UTF-8 text outside ASCII is written as an RFC 2047 encoded word.</summary>
+    internal static class Mime
+    {
+        public static string Encode(string s) => string.IsNullOrEmpty(s) || s.All(ch => ch < 128) ? s : "=?utf-8?B?" + Convert.ToBase64String(Encoding.UTF8.GetBytes(s)) + "?=";
+        public static string Decode(string s) => System.Text.RegularExpressions.Regex.Replace(s, @"=\?([^?]+)\?([BbQq])\?([^?]*)\?=", m =>
+        {
+            var enc = Encoding.GetEncoding(m.Groups[1].Value);
+            if (m.Groups[2].Value.ToUpperInvariant() == "B") return enc.GetString(Convert.FromBase64String(m.Groups[3].Value));
+            var q = System.Text.RegularExpressions.Regex.Replace(m.Groups[3].Value.Replace('_', ' '), "=([0-9A-Fa-f]{2})", h => ((char)Convert.ToInt32(h.Groups[1].Value, 16)).ToString());
+            return enc.GetString(q.Select(ch => (byte)ch).ToArray());
+        });
     }
 
     public class MeetingItem : MailItem { internal MeetingItem(NameSpace ns) : base(ns) { } }

@@ -84,7 +84,11 @@ namespace DevExpress.DashboardWin
         public void CreateBars() { }
     }
 
-    public class DashboardPopupMenu : DevExpress.XtraBars.PopupMenu { }
+    public class DashboardPopupMenu : DevExpress.XtraBars.PopupMenu
+    {
+        public DashboardPopupMenu() { }
+        public DashboardPopupMenu(System.ComponentModel.IContainer container) { container?.Add(this); }
+    }
 }
 
 namespace DevExpress.DataAccess.ConnectionParameters

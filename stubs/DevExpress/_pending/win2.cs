@@ -16,3 +16,10 @@ namespace DevExpress.XtraBars.Ribbon
 {
     public partial class GalleryItem { }
 }
+namespace DevExpress.ExpressApp.Reports
+{
+    // (xaf) The framework's report is a reporting-library report: callers use FilterString,
+    // Parameters and ExportToPdf on it. xaf's XafReport may override GetRows() to load the report's
+    // objects matching FilterString.
+    public partial class XafReport : DevExpress.XtraReports.UI.XtraReport { }
+}
