@@ -266,10 +266,15 @@ namespace FarPoint.Win.Spread
     /// <summary>The spreadsheet control: sheets of cells drawn as a plain grid.</summary>
     public class FpSpread : Control, System.ComponentModel.ISupportInitialize
     {
-        public FpSpread() { Sheets.Add(new SheetView()); DoubleBuffered = true; }
+        public FpSpread() { DoubleBuffered = true; }
         public SheetViewCollection Sheets { get; } = new SheetViewCollection();
         public int ActiveSheetIndex { get; set; }
-        public SheetView ActiveSheet { get => Sheets.Count == 0 ? null : Sheets[Math.Min(ActiveSheetIndex, Sheets.Count - 1)]; set => ActiveSheetIndex = Sheets.IndexOf(value); }
+        /// <summary>The sheet being shown; a spread without sheets gets one.</summary>
+        public SheetView ActiveSheet
+        {
+            get { if (Sheets.Count == 0) Sheets.Add(new SheetView()); return Sheets[Math.Max(0, Math.Min(ActiveSheetIndex, Sheets.Count - 1))]; }
+            set { if (!Sheets.Contains(value)) Sheets.Add(value); ActiveSheetIndex = Sheets.IndexOf(value); }
+        }
         public bool AllowColumnMove { get; set; }
         public bool AllowRowMove { get; set; }
         public bool AllowDragFill { get; set; }
@@ -283,7 +288,8 @@ namespace FarPoint.Win.Spread
         protected override void OnPaint(PaintEventArgs e)
         {
             base.OnPaint(e);
-            var s = ActiveSheet; if (s == null) return;
+            if (Sheets.Count == 0) return;
+            var s = ActiveSheet;
             var g = e.Graphics;
             for (int r = 0; r * H < Height && r < s.RowCount; r++)
                 for (int c = 0; c * W < Width && c < s.ColumnCount; c++)
@@ -440,6 +446,28 @@ namespace FarPoint.Win.Spread
     /// <summary>Writes lines of text as a plain one-font PDF.</summary>
     internal static class SimplePdf
     {
+
+        static readonly System.Text.Encoding Ansi = System.Text.Encoding.GetEncoding(1252, System.Text.EncoderFallback.ReplacementFallback, System.Text.DecoderFallback.ReplacementFallback);
+        /// <summary>A line as a PDF string: WinAnsi bytes (the Hungarian double-acute letters in the font's extra codes), escaped.</summary>
+        static string PdfText(string l)
+        {
+            var sb = new System.Text.StringBuilder();
+            foreach (var c in l ?? "")
+            {
+                switch (c)
+                {
+                    case 'Ő': sb.Append((char)129); continue;
+                    case 'ő': sb.Append((char)141); continue;
+                    case 'Ű': sb.Append((char)143); continue;
+                    case 'ű': sb.Append((char)144); continue;
+                    case '\\': case '(': case ')': sb.Append('\\').Append(c); continue;
+                    case '\t': sb.Append("    "); continue;
+                }
+                var b = Ansi.GetBytes(new[] { c });
+                sb.Append((char)b[0]);
+            }
+            return sb.ToString();
+        }
         public static void Write(string path, IList<string> lines)
         {
             var objs = new List<string>();
@@ -448,20 +476,20 @@ namespace FarPoint.Win.Spread
             int pageCount = Math.Max(1, (lines.Count + perPage - 1) / perPage);
             objs.Add("<< /Type /Catalog /Pages 2 0 R >>");
             objs.Add(null);
-            objs.Add("<< /Type /Font /Subtype /Type1 /BaseFont /Helvetica /Encoding /WinAnsiEncoding >>");
+            objs.Add("<< /Type /Font /Subtype /Type1 /BaseFont /Helvetica /Encoding << /Type /Encoding /BaseEncoding /WinAnsiEncoding /Differences [129 /Ohungarumlaut 141 /ohungarumlaut 143 /Uhungarumlaut 144 /uhungarumlaut] >> >>");
             for (int p = 0; p < pageCount; p++)
             {
                 var sb = new System.Text.StringBuilder("BT /F1 9 Tf 40 800 Td 12 TL\n");
                 foreach (var l in lines.Skip(p * perPage).Take(perPage))
-                    sb.Append('(').Append(l.Replace("\\", "\\\\").Replace("(", "\\(").Replace(")", "\\)").Replace("\t", "    ")).Append(") Tj T*\n");
+                    sb.Append('(').Append(PdfText(l)).Append(") Tj T*\n");
                 sb.Append("ET");
                 var content = sb.ToString();
-                objs.Add("<< /Length " + System.Text.Encoding.GetEncoding(1252).GetByteCount(content) + " >>\nstream\n" + content + "\nendstream");
+                objs.Add("<< /Length " + System.Text.Encoding.GetEncoding(28591).GetByteCount(content) + " >>\nstream\n" + content + "\nendstream");
                 objs.Add("<< /Type /Page /Parent 2 0 R /MediaBox [0 0 595 842] /Resources << /Font << /F1 3 0 R >> >> /Contents " + objs.Count + " 0 R >>");
                 pages.Add(objs.Count);
             }
             objs[1] = "<< /Type /Pages /Kids [" + string.Join(" ", pages.Select(n => n + " 0 R")) + "] /Count " + pages.Count + " >>";
-            var enc = System.Text.Encoding.GetEncoding(1252);
+            var enc = System.Text.Encoding.GetEncoding(28591);
             using (var f = File.Create(path))
             {
                 var offsets = new List<long>();

@@ -129,12 +129,34 @@ namespace DevExpress.XtraPrinting
     /// <summary>Writes lines of text as a plain PDF (Helvetica, A4, 60 lines a page).</summary>
     public static class SimplePdf
     {
+
+        static readonly System.Text.Encoding Ansi = System.Text.Encoding.GetEncoding(1252, System.Text.EncoderFallback.ReplacementFallback, System.Text.DecoderFallback.ReplacementFallback);
+        /// <summary>A line as a PDF string: WinAnsi bytes (the Hungarian double-acute letters in the font's extra codes), escaped.</summary>
+        static string PdfText(string l)
+        {
+            var sb = new System.Text.StringBuilder();
+            foreach (var c in l ?? "")
+            {
+                switch (c)
+                {
+                    case 'Ő': sb.Append((char)129); continue;
+                    case 'ő': sb.Append((char)141); continue;
+                    case 'Ű': sb.Append((char)143); continue;
+                    case 'ű': sb.Append((char)144); continue;
+                    case '\\': case '(': case ')': sb.Append('\\').Append(c); continue;
+                    case '\t': sb.Append("    "); continue;
+                }
+                var b = Ansi.GetBytes(new[] { c });
+                sb.Append((char)b[0]);
+            }
+            return sb.ToString();
+        }
         public static void Write(string path, IEnumerable<string> lines) { using (var f = File.Create(path)) Write(f, lines); }
         public static void Write(Stream f, IEnumerable<string> lineSeq)
         {
             var lines = lineSeq.SelectMany(l => (l ?? "").Replace("\r", "").Split('\n')).ToList();
-            var enc = Encoding.GetEncoding(1252);
-            var objs = new List<string> { "<< /Type /Catalog /Pages 2 0 R >>", null, "<< /Type /Font /Subtype /Type1 /BaseFont /Helvetica /Encoding /WinAnsiEncoding >>" };
+            var enc = Encoding.GetEncoding(28591);
+            var objs = new List<string> { "<< /Type /Catalog /Pages 2 0 R >>", null, "<< /Type /Font /Subtype /Type1 /BaseFont /Helvetica /Encoding << /Type /Encoding /BaseEncoding /WinAnsiEncoding /Differences [129 /Ohungarumlaut 141 /ohungarumlaut 143 /Uhungarumlaut 144 /uhungarumlaut] >> >>" };
             var pages = new List<int>();
             const int perPage = 60;
             int pageCount = Math.Max(1, (lines.Count + perPage - 1) / perPage);
@@ -142,7 +164,7 @@ namespace DevExpress.XtraPrinting
             {
                 var sb = new StringBuilder("BT /F1 9 Tf 40 800 Td 12 TL\n");
                 foreach (var l in lines.Skip(p * perPage).Take(perPage))
-                    sb.Append('(').Append(l.Replace("\\", "\\\\").Replace("(", "\\(").Replace(")", "\\)").Replace("\t", "    ")).Append(") Tj T*\n");
+                    sb.Append('(').Append(PdfText(l)).Append(") Tj T*\n");
                 sb.Append("ET");
                 var content = sb.ToString();
                 objs.Add("<< /Length " + enc.GetByteCount(content) + " >>\nstream\n" + content + "\nendstream");
