@@ -114,9 +114,9 @@ namespace DevExpress.XtraRichEdit.API.Native
     public class FieldCollection : IEnumerable<Field>
     {
         internal static readonly Regex Pattern = new Regex(@"\{(?<code>[A-Z]+(?: [^{}]*)?)\}");
-        readonly Document doc;
-        internal FieldCollection(Document doc) { this.doc = doc; }
-        List<Field> Scan() => Pattern.Matches(doc.Text).Cast<Match>().Select(m => new Field(m.Index, m.Length)).ToList();
+        readonly SubDocument doc;
+        internal FieldCollection(SubDocument doc) { this.doc = doc; }
+        List<Field> Scan() => Pattern.Matches(doc.text).Cast<Match>().Select(m => new Field(m.Index, m.Length)).ToList();
         public int Count => Scan().Count;
         public Field this[int index] => Scan()[index];
         /// <summary>Inserts a field with the given code at the position.</summary>
@@ -131,41 +131,50 @@ namespace DevExpress.XtraRichEdit.API.Native
         IEnumerator IEnumerable.GetEnumerator() => GetEnumerator();
     }
 
-    public class Document
+    /// <summary>A text with fields: the main document, or a part of one.</summary>
+    public class SubDocument
     {
-        readonly RichEditControl owner;
-        string text = "";
-        int caret;
-        internal Document(RichEditControl owner) { this.owner = owner; Fields = new FieldCollection(this); }
+        internal string text = "";
+        internal SubDocument() { Fields = new FieldCollection(this); }
         public FieldCollection Fields { get; }
-        public string Text { get => text; set { text = (value ?? "").Replace("\r\n", "\n"); caret = Math.Min(caret, text.Length); Changed(); } }
-        internal void SetTextSilently(string t) => text = (t ?? "").Replace("\r\n", "\n");
-        void Changed() => owner?.DocumentChanged();
+        internal virtual void Changed() { }
+        internal virtual void Inserted(int offset, int length) { }
         public DocumentRange Range => new DocumentRange(0, text.Length);
         public DocumentPosition CreatePosition(int offset) => new DocumentPosition(Math.Max(0, Math.Min(offset, text.Length)));
         public DocumentRange CreateRange(int start, int length) => new DocumentRange(start, length);
-        public DocumentPosition CaretPosition
-        {
-            get => new DocumentPosition(Math.Min(owner?.IsHandleCreated == true ? owner.Caret : caret, text.Length));
-            set => caret = value.Offset;
-        }
         public string GetText(DocumentRange range) => text.Substring(range.Start.Offset, Math.Min(range.Length, text.Length - range.Start.Offset));
         public DocumentRange InsertText(DocumentPosition pos, string s)
         {
             s = (s ?? "").Replace("\r\n", "\n");
             text = text.Insert(Math.Min(pos.Offset, text.Length), s);
-            caret = pos.Offset + s.Length;
+            Inserted(pos.Offset, s.Length);
             Changed();
             return new DocumentRange(pos.Offset, s.Length);
         }
         public DocumentRange AppendText(string s) => InsertText(new DocumentPosition(text.Length), s);
         public void Delete(DocumentRange range) { text = text.Remove(range.Start.Offset, Math.Min(range.Length, text.Length - range.Start.Offset)); Changed(); }
         public void Replace(DocumentRange range, string s) { Delete(range); InsertText(range.Start, s); }
+        public void BeginUpdate() { }
+        public void EndUpdate() => Changed();
+    }
+
+    public class Document : SubDocument
+    {
+        readonly RichEditControl owner;
+        int caret;
+        internal Document(RichEditControl owner) { this.owner = owner; }
+        public string Text { get => text; set { text = (value ?? "").Replace("\r\n", "\n"); caret = Math.Min(caret, text.Length); Changed(); } }
+        internal void SetTextSilently(string t) => text = (t ?? "").Replace("\r\n", "\n");
+        internal override void Changed() => owner?.DocumentChanged();
+        internal override void Inserted(int offset, int length) => caret = offset + length;
+        public DocumentPosition CaretPosition
+        {
+            get => new DocumentPosition(Math.Min(owner?.IsHandleCreated == true ? owner.Caret : caret, text.Length));
+            set => caret = value.Offset;
+        }
         public DocumentRange InsertHtmlText(DocumentPosition pos, string html) => InsertText(pos, html != null && html.TrimStart().StartsWith("{\\rtf") ? Rtf.ToText(html) : HtmlToText(html));
         public DocumentRange InsertRtfText(DocumentPosition pos, string rtf) => InsertText(pos, Rtf.ToText(rtf));
         public DocumentRange AppendRtfText(string rtf) => InsertRtfText(new DocumentPosition(text.Length), rtf);
-        public void BeginUpdate() { }
-        public void EndUpdate() => Changed();
         public string RtfText { get => Rtf.FromText(text); set => Text = Rtf.ToText(value ?? ""); }
         public string HtmlText
         {
