@@ -100,22 +100,22 @@ namespace exontrol.EXG2ANTTLib
     }
 
     /// <summary>Values of a property that takes arguments, read and set as P(a, b).</summary>
-    public class Indexed<TKey, TValue>
+    public class IndexedProperty<TKey, TValue>
     {
         readonly Func<TKey, TValue> get; readonly Action<TKey, TValue> set;
-        internal Indexed(Func<TKey, TValue> get, Action<TKey, TValue> set) { this.get = get; this.set = set; }
+        internal IndexedProperty(Func<TKey, TValue> get, Action<TKey, TValue> set) { this.get = get; this.set = set; }
         public TValue this[TKey key] { get => get(key); set => set(key, value); }
     }
-    public class Indexed2<TValue>
+    public class IndexedProperty2<TValue>
     {
         readonly Func<object, object, TValue> get; readonly Action<object, object, TValue> set;
-        internal Indexed2(Func<object, object, TValue> get, Action<object, object, TValue> set) { this.get = get; this.set = set; }
+        internal IndexedProperty2(Func<object, object, TValue> get, Action<object, object, TValue> set) { this.get = get; this.set = set; }
         public TValue this[object a, object b] { get => get(a, b); set => set(a, b, value); }
     }
-    public class Indexed3
+    public class IndexedProperty3
     {
         readonly Func<object, object, object, object> get; readonly Action<object, object, object, object> set;
-        internal Indexed3(Func<object, object, object, object> get, Action<object, object, object, object> set) { this.get = get; this.set = set; }
+        internal IndexedProperty3(Func<object, object, object, object> get, Action<object, object, object, object> set) { this.get = get; this.set = set; }
         public object this[object a, object b, object c] { get => get(a, b, c); set => set(a, b, c, value); }
     }
 
@@ -128,15 +128,15 @@ namespace exontrol.EXG2ANTTLib
         internal Chart(exg2antt owner)
         {
             this.owner = owner;
-            Level = new Indexed<int, Level>(i => { while (levels.Count <= i) levels.Add(new Level()); return levels[i]; }, (i, v) => { });
-            SelectDate = new Indexed<object, bool>(d => selectedDates.Contains(Convert.ToDateTime(d).Date), (d, v) => { if (v) selectedDates.Add(Convert.ToDateTime(d).Date); else selectedDates.Remove(Convert.ToDateTime(d).Date); });
-            PaneWidth = new Indexed<bool, int>(b => paneWidth[b], (b, v) => { paneWidth[b] = v; owner.Redraw(); });
+            Level = new IndexedProperty<int, Level>(i => { while (levels.Count <= i) levels.Add(new Level()); return levels[i]; }, (i, v) => { });
+            SelectDate = new IndexedProperty<object, bool>(d => selectedDates.Contains(Convert.ToDateTime(d).Date), (d, v) => { if (v) selectedDates.Add(Convert.ToDateTime(d).Date); else selectedDates.Remove(Convert.ToDateTime(d).Date); });
+            PaneWidth = new IndexedProperty<bool, int>(b => paneWidth[b], (b, v) => { paneWidth[b] = v; owner.Redraw(); });
         }
         public Bars Bars { get; } = new Bars();
-        public Indexed<int, Level> Level { get; }
+        public IndexedProperty<int, Level> Level { get; }
         public int LevelCount { get => levels.Count; set { while (levels.Count < value) levels.Add(new Level()); while (levels.Count > value && value > 0) levels.RemoveAt(levels.Count - 1); } }
-        public Indexed<object, bool> SelectDate { get; }
-        public Indexed<bool, int> PaneWidth { get; }
+        public IndexedProperty<object, bool> SelectDate { get; }
+        public IndexedProperty<bool, int> PaneWidth { get; }
         public int PaneWidthRight { get => paneWidth[true]; set => PaneWidth[true] = value; }
         object firstVisibleDate = DateTime.Today;
         public object FirstVisibleDate { get => firstVisibleDate; set { firstVisibleDate = value; owner.Redraw(); } }
@@ -176,23 +176,23 @@ namespace exontrol.EXG2ANTTLib
         internal Items(exg2antt owner)
         {
             this.owner = owner;
-            CellValue = new Indexed2<object>((i, c) => Find(i)?.Cells.TryGetValue(ColumnIndex(c), out var v) == true ? v : null, (i, c, v) => { Find(i).Cells[ColumnIndex(c)] = v; owner.Redraw(); });
-            CellValueFormat = new Indexed2<ValueFormatEnum>((i, c) => Find(i)?.Formats.TryGetValue(ColumnIndex(c), out var v) == true ? v : ValueFormatEnum.exText, (i, c, v) => Find(i).Formats[ColumnIndex(c)] = v);
-            ExpandItem = new Indexed<object, bool>(i => Find(i)?.Expanded ?? false, (i, v) => { Find(i).Expanded = v; owner.Redraw(); });
-            SelectableItem = new Indexed<object, bool>(i => Find(i)?.Selectable ?? false, (i, v) => Find(i).Selectable = v);
-            SelectItem = new Indexed<object, bool>(i => selected.Contains(Convert.ToInt32(i)), (i, v) => { var h = Convert.ToInt32(i); if (v && !selected.Contains(h)) { if (owner.SingleSel) selected.Clear(); selected.Add(h); } else if (!v) selected.Remove(h); owner.Redraw(); });
-            SelectedItem = new Indexed<int, int>(n => n < selected.Count ? selected[n] : 0, (n, v) => { });
-            ItemBar = new Indexed3((i, k, p) => GetBar(i, k, p), (i, k, p, v) => SetBar(i, k, p, v));
+            CellValue = new IndexedProperty2<object>((i, c) => Find(i)?.Cells.TryGetValue(ColumnIndex(c), out var v) == true ? v : null, (i, c, v) => { Find(i).Cells[ColumnIndex(c)] = v; owner.Redraw(); });
+            CellValueFormat = new IndexedProperty2<ValueFormatEnum>((i, c) => Find(i)?.Formats.TryGetValue(ColumnIndex(c), out var v) == true ? v : ValueFormatEnum.exText, (i, c, v) => Find(i).Formats[ColumnIndex(c)] = v);
+            ExpandItem = new IndexedProperty<object, bool>(i => Find(i)?.Expanded ?? false, (i, v) => { Find(i).Expanded = v; owner.Redraw(); });
+            SelectableItem = new IndexedProperty<object, bool>(i => Find(i)?.Selectable ?? false, (i, v) => Find(i).Selectable = v);
+            SelectItem = new IndexedProperty<object, bool>(i => selected.Contains(Convert.ToInt32(i)), (i, v) => { var h = Convert.ToInt32(i); if (v && !selected.Contains(h)) { if (owner.SingleSel) selected.Clear(); selected.Add(h); } else if (!v) selected.Remove(h); owner.Redraw(); });
+            SelectedItem = new IndexedProperty<int, int>(n => n < selected.Count ? selected[n] : 0, (n, v) => { });
+            ItemBar = new IndexedProperty3((i, k, p) => GetBar(i, k, p), (i, k, p, v) => SetBar(i, k, p, v));
         }
         int ColumnIndex(object c) => c is string s ? owner.Columns[s]?.Index ?? -1 : Convert.ToInt32(c);
         internal Item Find(object handle) { var h = Convert.ToInt32(handle); return list.FirstOrDefault(x => x.Handle == h); }
-        public Indexed2<object> CellValue { get; }
-        public Indexed2<ValueFormatEnum> CellValueFormat { get; }
-        public Indexed<object, bool> ExpandItem { get; }
-        public Indexed<object, bool> SelectableItem { get; }
-        public Indexed<object, bool> SelectItem { get; }
-        public Indexed<int, int> SelectedItem { get; }
-        public Indexed3 ItemBar { get; }
+        public IndexedProperty2<object> CellValue { get; }
+        public IndexedProperty2<ValueFormatEnum> CellValueFormat { get; }
+        public IndexedProperty<object, bool> ExpandItem { get; }
+        public IndexedProperty<object, bool> SelectableItem { get; }
+        public IndexedProperty<object, bool> SelectItem { get; }
+        public IndexedProperty<int, int> SelectedItem { get; }
+        public IndexedProperty3 ItemBar { get; }
         public int SelectCount => selected.Count;
         public int FocusItem => selected.Count > 0 ? selected[0] : 0;
         public int ItemCount => list.Count;
