@@ -332,7 +332,6 @@ namespace DevExpress.XtraRichEdit.API.Native
             {
                 if (s[i] == '{')
                 {
-                    var inner = new StringBuilder(); int start = i;
                     var head = s.Substring(i, Math.Min(20, s.Length - i));
                     bool inst = head.Contains("fldinst"), rslt = head.Contains("fldrslt");
                     // read the group's text without skipping the \* destination
@@ -340,7 +339,9 @@ namespace DevExpress.XtraRichEdit.API.Native
                     var g = new StringBuilder();
                     int depth = 1; int gs = i;
                     while (i < s.Length && depth > 0) { if (s[i] == '\\') { i += 2; continue; } if (s[i] == '{') depth++; else if (s[i] == '}') depth--; i++; }
-                    var body = "{" + s.Substring(gs, i - gs - 1).Replace("\\*", "").Replace("\\fldinst", "").Replace("\\fldrslt", "") + "}";
+                    // drop the group's leading "\*" and "\fldinst"/"\fldrslt" words, keep the rest as written
+                    var inner = Regex.Replace(s.Substring(gs, i - gs - 1), @"^\s*(\\\*\s*)?\\fld(inst|rslt)\b ?", "");
+                    var body = "{" + inner + "}";
                     int k = 0; Group(body, ref k, g, false);
                     if (inst) code = g.ToString().Trim(); else if (rslt) result = g.ToString();
                 }
