@@ -176,6 +176,20 @@ namespace Microsoft.Office.Interop.Outlook
             Put(item);
             return item;
         }
+        /// <summary>The first item matching a filter of the form [Property] = 'value' (conditions joined by AND); Nothing if none.</summary>
+        public object Find(string filter)
+        {
+            var conds = System.Text.RegularExpressions.Regex.Matches(filter ?? "", @"\[([^\]]+)\]\s*(=|<>)\s*(?:'((?:[^']|'')*)'|""([^""]*)""|([^\s]+))")
+                .Cast<System.Text.RegularExpressions.Match>().ToList();
+            return list.FirstOrDefault(item => conds.All(c =>
+            {
+                var prop = item.GetType().GetProperty(c.Groups[1].Value);
+                var actual = Convert.ToString(prop?.GetValue(item, null));
+                var wanted = c.Groups[3].Success ? c.Groups[3].Value.Replace("''", "'") : c.Groups[4].Success ? c.Groups[4].Value : c.Groups[5].Value;
+                var eq = string.Equals(actual, wanted, StringComparison.OrdinalIgnoreCase);
+                return c.Groups[2].Value == "=" ? eq : !eq;
+            }));
+        }
         internal void Put(OutlookItem item) { item.Parent?.Items.list.Remove(item); item.Parent = folder; AddItem(item); }
         internal void RemoveItem(OutlookItem item) { list.Remove(item); if (item.Parent == folder) item.Parent = null; }
     }
@@ -209,6 +223,8 @@ namespace Microsoft.Office.Interop.Outlook
             if (Parent == null) ns.Folders[1].Folders[DefaultFolder].Items.Put(this);
         }
         public void Delete() => Parent?.Items.RemoveItem(this);
+        /// <summary>Moves the item into another folder and returns it.</summary>
+        public object Move(MAPIFolder destination) { if (EntryID == "") EntryID = Guid.NewGuid().ToString("N").ToUpperInvariant(); destination.Items.Put(this); return this; }
         public void SaveAs(string path, object type = null) => File.WriteAllText(path, ToMime(), Encoding.UTF8);
         internal virtual string ToMime()
         {
@@ -296,8 +312,44 @@ namespace Microsoft.Office.Interop.Outlook
     {
         internal ContactItem(NameSpace ns) : base(ns) { }
         protected override string DefaultFolder => "Contacts";
-        public string FullName { get; set; }
+        public string FirstName { get; set; }
+        public string LastName { get; set; }
+        public string FullName { get => fullName ?? string.Join(" ", new[] { FirstName, LastName }.Where(x => !string.IsNullOrEmpty(x))); set => fullName = value; }
+        string fullName;
         public string Email1Address { get; set; }
+        public DateTime Birthday { get; set; } = new DateTime(4501, 1, 1);
+        public string JobTitle { get; set; }
+        public string CompanyName { get; set; }
+        public string Companies { get; set; }
+        public string BusinessTelephoneNumber { get; set; }
+        public string BusinessFaxNumber { get; set; }
+        public string HomeFaxNumber { get; set; }
+        public string MobileTelephoneNumber { get; set; }
+        public string BusinessAddress { get; set; }
+        public string BusinessAddressStreet { get; set; }
+        public string BusinessAddressCity { get; set; }
+        public string BusinessAddressState { get; set; }
+        public string BusinessAddressPostalCode { get; set; }
+        public string BusinessAddressCountry { get; set; }
+        public string User1 { get; set; }
+        /// <summary>The contact's picture, as the bytes of the file added.</summary>
+        internal byte[] Picture { get; private set; }
+        public bool HasPicture => Picture != null;
+        public void AddPicture(string path) => Picture = File.ReadAllBytes(path);
+        public void RemovePicture() => Picture = null;
+        internal override string ToMime()
+        {
+            // a vCard
+            var sb = new StringBuilder("BEGIN:VCARD\r\nVERSION:3.0\r\n");
+            sb.Append("N:").Append(LastName).Append(';').Append(FirstName).Append("\r\nFN:").Append(FullName).Append("\r\n");
+            if (!string.IsNullOrEmpty(CompanyName)) sb.Append("ORG:").Append(CompanyName).Append("\r\n");
+            if (!string.IsNullOrEmpty(JobTitle)) sb.Append("TITLE:").Append(JobTitle).Append("\r\n");
+            if (!string.IsNullOrEmpty(Email1Address)) sb.Append("EMAIL:").Append(Email1Address).Append("\r\n");
+            if (!string.IsNullOrEmpty(BusinessTelephoneNumber)) sb.Append("TEL;TYPE=WORK:").Append(BusinessTelephoneNumber).Append("\r\n");
+            if (!string.IsNullOrEmpty(MobileTelephoneNumber)) sb.Append("TEL;TYPE=CELL:").Append(MobileTelephoneNumber).Append("\r\n");
+            sb.Append("ADR;TYPE=WORK:;;").Append(BusinessAddressStreet).Append(';').Append(BusinessAddressCity).Append(';').Append(BusinessAddressState).Append(';').Append(BusinessAddressPostalCode).Append(';').Append(BusinessAddressCountry).Append("\r\n");
+            return sb.Append("END:VCARD\r\n").ToString();
+        }
     }
 
     public class Recipient
