@@ -1,24 +1,28 @@
-Imports DevExpress.XtraRichEdit
+Imports System.Windows.Forms
 
 ''' <summary>
-''' A rich text panel: the RichEditControl the controllers work on, and the mail-merge menu item
-''' whose links list the fields that can be inserted.
+''' The rich text editor shown by RichEditPropertyEditor, with the mail-merge field menu.
+''' RtfText is the property the editor binds to.
 ''' </summary>
 Public Class RichEditUserControl
     Inherits System.Windows.Forms.UserControl
 
-    Private ReadOnly _RichEditControl As RichEditControl
-    Public ReadOnly Property MailingInsertItemLink As DevExpress.XtraBars.BarSubItem = New DevExpress.XtraBars.BarSubItem()
+    Friend WithEvents RichEditControl As DevExpress.XtraRichEdit.RichEditControl
+    Friend WithEvents MailingInsertItemLink As DevExpress.XtraBars.BarSubItem
 
     Public Sub New()
-        _RichEditControl = New RichEditControl()
-        _RichEditControl.Dock = System.Windows.Forms.DockStyle.Fill
-        Controls.Add(_RichEditControl)
+        RichEditControl = New DevExpress.XtraRichEdit.RichEditControl()
+        RichEditControl.Dock = DockStyle.Fill
+        MailingInsertItemLink = New DevExpress.XtraBars.BarSubItem()
+        Controls.Add(RichEditControl)
     End Sub
 
-    Public ReadOnly Property RichEditControl() As RichEditControl
+    Public Property RtfText() As String
         Get
-            Return _RichEditControl
+            Return RichEditControl.RtfText
         End Get
+        Set(ByVal value As String)
+            RichEditControl.RtfText = value
+        End Set
     End Property
 End Class

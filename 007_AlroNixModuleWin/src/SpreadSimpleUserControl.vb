@@ -1,32 +1,26 @@
-Imports DevExpress.XtraSpreadsheet
+Imports System.Windows.Forms
 
 ''' <summary>
-''' A spreadsheet panel without menus for SpreadSimplePropertyEditor. The edited value travels through SpreadInfo: the
-''' workbook saved as .xlsx and written as a Base64 string; an empty string is an empty workbook.
+''' The spreadsheet shown by SpreadSimplePropertyEditor. SpreadInfo is the property the editor binds to.
 ''' </summary>
 Public Class SpreadSimpleUserControl
     Inherits System.Windows.Forms.UserControl
 
-    Friend WithEvents SpreadsheetControl1 As SpreadsheetControl
+    Friend WithEvents SpreadsheetControl1 As DevExpress.XtraSpreadsheet.SpreadsheetControl
 
     Public Sub New()
-        SpreadsheetControl1 = New SpreadsheetControl()
-        SpreadsheetControl1.Dock = System.Windows.Forms.DockStyle.Fill
+        SpreadsheetControl1 = New DevExpress.XtraSpreadsheet.SpreadsheetControl()
+        SpreadsheetControl1.Dock = DockStyle.Fill
         Controls.Add(SpreadsheetControl1)
     End Sub
 
+    Private _SpreadInfo As String
     Public Property SpreadInfo() As String
         Get
-            Using _Stream As New IO.MemoryStream()
-                SpreadsheetControl1.SaveDocument(_Stream, DevExpress.Spreadsheet.DocumentFormat.OpenXml)
-                Return Convert.ToBase64String(_Stream.ToArray())
-            End Using
+            Return _SpreadInfo
         End Get
         Set(ByVal value As String)
-            If String.IsNullOrEmpty(value) Then Return
-            Using _Stream As New IO.MemoryStream(Convert.FromBase64String(value))
-                SpreadsheetControl1.LoadDocument(_Stream, DevExpress.Spreadsheet.DocumentFormat.OpenXml)
-            End Using
+            _SpreadInfo = value
         End Set
     End Property
 End Class

@@ -117,35 +117,3 @@ namespace DevExpress.DataAccess.Sql
         public DevExpress.DataAccess.ConnectionParameters.DataConnectionParametersBase ConnectionParameters { get; set; }
     }
 }
-
-namespace DevExpress.DashboardWeb
-{
-    using DevExpress.DashboardCommon;
-
-    /// <summary>Shows a dashboard in a web page: its title and data sources, as plain HTML.</summary>
-    public class ASPxDashboardViewer : System.Web.UI.WebControls.WebControl
-    {
-        public string DashboardXmlFile { get; set; }
-        public event EventHandler<DevExpress.DataAccess.Sql.ConfigureDataConnectionEventArgs> ConfigureDataConnection;
-        Dashboard Load()
-        {
-            var d = new Dashboard();
-            if (!string.IsNullOrEmpty(DashboardXmlFile) && File.Exists(DashboardXmlFile)) d.LoadFromXml(DashboardXmlFile);
-            foreach (var ds in d.DataSources)
-            {
-                var e = new DevExpress.DataAccess.Sql.ConfigureDataConnectionEventArgs(ds.ComponentName ?? ds.Name, ds.ConnectionParameters);
-                ConfigureDataConnection?.Invoke(this, e);
-                ds.ConnectionParameters = e.ConnectionParameters;
-            }
-            return d;
-        }
-        protected override void RenderContents(System.Web.UI.HtmlTextWriter writer)
-        {
-            var d = Load();
-            writer.WriteEncodedText(d.Title);
-            writer.Write("<ul>");
-            foreach (var ds in d.DataSources) { writer.Write("<li>"); writer.WriteEncodedText(ds.Name); writer.Write("</li>"); }
-            writer.Write("</ul>");
-        }
-    }
-}

@@ -232,11 +232,8 @@ namespace DevExpress.DashboardWin.Bars
     public class WeightedLegendLinearBarItem : DevExpress.XtraBars.BarButtonItem { }
     public class WeightedLegendNestedBarItem : DevExpress.XtraBars.BarButtonItem { }
     public class WeightedLegendNoneBarItem : DevExpress.XtraBars.BarButtonItem { }
-    /// <summary>A tool bar of the dashboard designer.</summary>
-    public class DashboardBar : DevExpress.XtraBars.Bar
-    {
-        public DashboardDesigner Control { get; set; }
-    }
+    /// <summary>A tool bar of the dashboard designer (its Control is the designer).</summary>
+    public class DashboardBar : DevExpress.XtraBars.Bar { }
     /// <summary>Ties bar items to a dashboard designer.</summary>
     public class DashboardBarController : System.ComponentModel.Component, System.ComponentModel.ISupportInitialize
     {
