@@ -1,12 +1,13 @@
 // Stand-in for the dashboard designer's bar items (DevExpress.DashboardWin.Bars): each command item
-// is a plain bar item of its kind; the designer they are tied to does the work it can (see Dashboard.cs).
+// is a plain bar item of its kind (a menu where the designer lists other items under it, a gallery
+// for the skins); the designer they are tied to does the work it can (see Dashboard.cs).
 namespace DevExpress.DashboardWin.Bars
 {
     public class AddCalculatedFieldBarItem : DevExpress.XtraBars.BarButtonItem { }
     public class AddQueryBarItem : DevExpress.XtraBars.BarButtonItem { }
     public class BubbleMapToolsBar : DashboardBar { }
     public class CardsToolsBar : DashboardBar { }
-    public class ChangeWeightedLegendTypeBarItem : DevExpress.XtraBars.BarButtonItem { }
+    public class ChangeWeightedLegendTypeBarItem : DevExpress.XtraBars.BarSubItem { }
     public class ChartRotateBarItem : DevExpress.XtraBars.BarButtonItem { }
     public class ChartSeriesTypeGalleryItem : DevExpress.XtraBars.Ribbon.GalleryItem { public string SeriesTypeCaption { get; set; } }
     public class ChartShowLegendBarItem : DevExpress.XtraBars.BarButtonItem { }
@@ -26,14 +27,14 @@ namespace DevExpress.DashboardWin.Bars
     public class ContentArrangeInRowsBarItem : DevExpress.XtraBars.BarButtonItem { }
     public class ContentArrangementCountBarItem : DevExpress.XtraBars.BarEditItem { }
     public class ContentAutoArrangeBarItem : DevExpress.XtraBars.BarButtonItem { }
-    public class ConvertDashboardItemTypeBarItem : DevExpress.XtraBars.BarButtonItem { }
-    public class ConvertGeoPointMapBaseBarItem : DevExpress.XtraBars.BarButtonItem { }
+    public class ConvertDashboardItemTypeBarItem : DevExpress.XtraBars.BarSubItem { }
+    public class ConvertGeoPointMapBaseBarItem : DevExpress.XtraBars.BarSubItem { }
     public class ConvertToBubbleMapBarItem : DevExpress.XtraBars.BarButtonItem { }
     public class ConvertToCardBarItem : DevExpress.XtraBars.BarButtonItem { }
     public class ConvertToChartBarItem : DevExpress.XtraBars.BarButtonItem { }
     public class ConvertToChoroplethMapBarItem : DevExpress.XtraBars.BarButtonItem { }
     public class ConvertToComboBoxBarItem : DevExpress.XtraBars.BarButtonItem { }
-    public class ConvertToFilterElementsBaseBarItem : DevExpress.XtraBars.BarButtonItem { }
+    public class ConvertToFilterElementsBaseBarItem : DevExpress.XtraBars.BarSubItem { }
     public class ConvertToGaugeBarItem : DevExpress.XtraBars.BarButtonItem { }
     public class ConvertToGeoPointMapBarItem : DevExpress.XtraBars.BarButtonItem { }
     public class ConvertToGridBarItem : DevExpress.XtraBars.BarButtonItem { }
@@ -48,7 +49,7 @@ namespace DevExpress.DashboardWin.Bars
     public class DashboardAutomaticUpdatesBarItem : DevExpress.XtraBars.BarButtonItem { }
     public class DashboardColorSchemeBarItem : DevExpress.XtraBars.BarButtonItem { }
     public class DashboardParametersBarItem : DevExpress.XtraBars.BarButtonItem { }
-    public class DashboardSkinsBarItem : DevExpress.XtraBars.BarButtonItem { }
+    public class DashboardSkinsBarItem : DevExpress.XtraBars.RibbonGalleryBarItem { }
     public class DashboardTitleBarItem : DevExpress.XtraBars.BarButtonItem { }
     public class DataSourceBar : DashboardBar { }
     public class DeleteDataSourceBarItem : DevExpress.XtraBars.BarButtonItem { }
@@ -147,7 +148,7 @@ namespace DevExpress.DashboardWin.Bars
     public class MapAfricaBarItem : DevExpress.XtraBars.BarButtonItem { }
     public class MapAsiaBarItem : DevExpress.XtraBars.BarButtonItem { }
     public class MapCanadaBarItem : DevExpress.XtraBars.BarButtonItem { }
-    public class MapDefaultShapefileBarItem : DevExpress.XtraBars.BarButtonItem { }
+    public class MapDefaultShapefileBarItem : DevExpress.XtraBars.BarSubItem { }
     public class MapEuropeBarItem : DevExpress.XtraBars.BarButtonItem { }
     public class MapFullExtentBarItem : DevExpress.XtraBars.BarButtonItem { }
     public class MapImportBarItem : DevExpress.XtraBars.BarButtonItem { }
@@ -167,7 +168,7 @@ namespace DevExpress.DashboardWin.Bars
     public class PieLabelsDataLabelsArgumentAndPercentBarItem : DevExpress.XtraBars.BarButtonItem { }
     public class PieLabelsDataLabelsArgumentAndValueBarItem : DevExpress.XtraBars.BarButtonItem { }
     public class PieLabelsDataLabelsArgumentValueAndPercentBarItem : DevExpress.XtraBars.BarButtonItem { }
-    public class PieLabelsDataLabelsBarItem : DevExpress.XtraBars.BarButtonItem { }
+    public class PieLabelsDataLabelsBarItem : DevExpress.XtraBars.BarSubItem { }
     public class PieLabelsDataLabelsNoneBarItem : DevExpress.XtraBars.BarButtonItem { }
     public class PieLabelsDataLabelsPercentBarItem : DevExpress.XtraBars.BarButtonItem { }
     public class PieLabelsDataLabelsValueAndPercentBarItem : DevExpress.XtraBars.BarButtonItem { }
@@ -188,17 +189,17 @@ namespace DevExpress.DashboardWin.Bars
     public class PieTargetDimensionsArgumentsBarItem : DevExpress.XtraBars.BarButtonItem { }
     public class PieTargetDimensionsPointsBarItem : DevExpress.XtraBars.BarButtonItem { }
     public class PieTargetDimensionsSeriesBarItem : DevExpress.XtraBars.BarButtonItem { }
-    public class PieTooltipsBarItem : DevExpress.XtraBars.BarButtonItem { }
+    public class PieTooltipsBarItem : DevExpress.XtraBars.BarSubItem { }
     public class PiesToolsBar : DashboardBar { }
     public class PivotAutoExpandColumnBarItem : DevExpress.XtraBars.BarButtonItem { }
     public class PivotAutoExpandRowBarItem : DevExpress.XtraBars.BarButtonItem { }
-    public class PivotInitialStateBarItem : DevExpress.XtraBars.BarButtonItem { }
+    public class PivotInitialStateBarItem : DevExpress.XtraBars.BarSubItem { }
     public class PivotShowColumnGrandTotalsBarItem : DevExpress.XtraBars.BarButtonItem { }
     public class PivotShowColumnTotalsBarItem : DevExpress.XtraBars.BarButtonItem { }
-    public class PivotShowGrandTotalsBarItem : DevExpress.XtraBars.BarButtonItem { }
+    public class PivotShowGrandTotalsBarItem : DevExpress.XtraBars.BarSubItem { }
     public class PivotShowRowGrandTotalsBarItem : DevExpress.XtraBars.BarButtonItem { }
     public class PivotShowRowTotalsBarItem : DevExpress.XtraBars.BarButtonItem { }
-    public class PivotShowTotalsBarItem : DevExpress.XtraBars.BarButtonItem { }
+    public class PivotShowTotalsBarItem : DevExpress.XtraBars.BarSubItem { }
     public class PivotToolsBar : DashboardBar { }
     public class RangeFilterAreaSeriesTypeBarItem : DevExpress.XtraBars.BarButtonItem { }
     public class RangeFilterFullStackedAreaSeriesTypeBarItem : DevExpress.XtraBars.BarButtonItem { }
