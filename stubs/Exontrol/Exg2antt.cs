@@ -55,7 +55,6 @@ namespace exontrol.EXG2ANTTLib
         /// <summary>A column by index, or by caption or key.</summary>
         public Column this[object index] => index is string s ? list.FirstOrDefault(c => c.Key == s || c.Caption == s) : list[Convert.ToInt32(index)];
         public Column Add(object caption) { var c = new Column(list.Count, caption); list.Add(c); owner.Redraw(); return c; }
-        public void Remove(object index) { list.Remove(this[index]); for (int i = 0; i < list.Count; i++) list[i].Index = i; owner.Redraw(); }
         public void Clear() { list.Clear(); owner.Redraw(); }
         public IEnumerator GetEnumerator() => list.GetEnumerator();
         internal IEnumerable<Column> All => list;
@@ -88,7 +87,6 @@ namespace exontrol.EXG2ANTTLib
         internal Bar Get(string name) { var n = name.Split('%')[0]; return bars.TryGetValue(n, out var b) ? b : bars["Task"]; }
         public Bar Add(string name) { var b = new Bar(name); bars[name.Split('%')[0]] = b; return b; }
         public Bar Copy(string source, string name) { var b = Get(source).CopyAs(name); bars[name] = b; return b; }
-        public int Count => bars.Count;
         public IEnumerator GetEnumerator() => bars.Values.GetEnumerator();
     }
 
@@ -195,7 +193,6 @@ namespace exontrol.EXG2ANTTLib
         public IndexedProperty3 ItemBar { get; }
         public int SelectCount => selected.Count;
         public int FocusItem => selected.Count > 0 ? selected[0] : 0;
-        public int ItemCount => list.Count;
         public int AddItem(object caption = null) => InsertItem(0, caption);
         public int InsertItem(object parent, object caption = null)
         {
@@ -215,9 +212,7 @@ namespace exontrol.EXG2ANTTLib
             int c = column == null ? 0 : ColumnIndex(column);
             return list.FirstOrDefault(x => x.Cells.TryGetValue(c, out var v) && Equals(Convert.ToString(v), Convert.ToString(value)))?.Handle ?? 0;
         }
-        public void RemoveItem(object handle) { var it = Find(handle); if (it != null) { list.RemoveAll(x => x == it || IsDescendant(x, it.Handle)); selected.Remove(it.Handle); owner.Redraw(); } }
         public void RemoveAllItems() { list.Clear(); selected.Clear(); owner.Redraw(); }
-        public int ItemParent(object handle) => Find(handle)?.Parent ?? 0;
         public void AddBar(object item, object barName, object dateStart, object dateEnd, object key = null, object text = null)
         {
             var it = Find(item);
@@ -226,7 +221,6 @@ namespace exontrol.EXG2ANTTLib
             it.Bars.Add(new ItemBar { Name = Convert.ToString(barName), Key = k, Start = Convert.ToDateTime(dateStart), End = Convert.ToDateTime(dateEnd), Caption = Convert.ToString(text ?? "") });
             owner.Redraw();
         }
-        public void RemoveBar(object item, object key) { Find(item)?.Bars.RemoveAll(b => b.Key == Convert.ToString(key ?? "")); owner.Redraw(); }
         object GetBar(object item, object key, object prop)
         {
             var b = Find(item)?.Bars.FirstOrDefault(x => x.Key == Convert.ToString(key ?? "")); if (b == null) return null;
@@ -337,12 +331,31 @@ namespace exontrol.EXG2ANTTLib
             return y >= HeaderHeight && row >= 0 && row < vis.Count ? vis[row].Handle : 0;
         }
 
-        /// <summary>Sets a cell as if the user edited it, raising Change.</summary>
-        public void EditCell(int item, int column, object value)
+        /// <summary>Sets a cell as the user edited it: Change may alter the value, then EditClose follows.</summary>
+        void EditCell(int item, int column, object value)
         {
             Change?.Invoke(this, item, column, ref value);
             Items.CellValue[item, column] = value;
             EditCloseEvent?.Invoke(this);
+        }
+
+        readonly TextBox editor = new TextBox { Visible = false };
+        int editItem, editColumn;
+        /// <summary>A double click on a cell of an editable column opens an editor over it; Enter stores the text.</summary>
+        protected override void OnDoubleClick(EventArgs e)
+        {
+            base.OnDoubleClick(e);
+            var p = PointToClient(Cursor.Position);
+            var h = ItemFromPoint(p.X, p.Y); if (h == 0) return;
+            int x = 0; Column col = null;
+            foreach (var c in Columns.All.Where(c => c.Visible)) { if (p.X >= x && p.X < x + c.Width) { col = c; break; } x += c.Width; }
+            if (col == null || col.Editor.EditType == EditTypeEnum.ReadOnly) return;
+            editItem = h; editColumn = col.Index;
+            if (!Controls.Contains(editor)) { Controls.Add(editor); editor.KeyDown += (s, k) => { if (k.KeyCode == Keys.Enter) { editor.Visible = false; EditCell(editItem, editColumn, editor.Text); } else if (k.KeyCode == Keys.Escape) editor.Visible = false; }; }
+            int row = Items.Visible().ToList().FindIndex(i => i.Handle == h);
+            editor.SetBounds(x, HeaderHeight + row * RowHeight, col.Width, RowHeight);
+            editor.Text = Convert.ToString(Items.CellValue[h, col.Index]);
+            editor.Visible = true; editor.Focus();
         }
 
         protected override void OnMouseDown(MouseEventArgs e)
@@ -440,6 +453,5 @@ namespace exontrol.EXPRINTLib
             return pd;
         }
         public void Preview() { using (var dlg = new PrintPreviewDialog { Document = Document() }) dlg.ShowDialog(); }
-        public void DoPrint(object printer = null) => Document().Print();
     }
 }

@@ -72,7 +72,6 @@ namespace FarPoint.Win.Spread
         public bool TabStop { get => R?.TabStop ?? true; set => D.TabStop = value; }
         public CellType.ICellType CellType { get => R?.CellType; set => D.CellType = value; }
         public object Tag { get => R?.Tag; set => D.Tag = value; }
-        public string Note { get => R?.Note; set => D.Note = value; }
         public Column Column => area.Columns[col];
         public Row Row => area.Rows[row];
     }
@@ -81,7 +80,7 @@ namespace FarPoint.Win.Spread
     {
         public object Value; public string Formula; public Font Font; public Color? ForeColor, BackColor;
         public CellHorizontalAlignment? HAlign; public CellVerticalAlignment? VAlign; public bool? Locked, TabStop;
-        public CellType.ICellType CellType; public object Tag; public string Note;
+        public CellType.ICellType CellType; public object Tag;
     }
 
     public class Column
@@ -90,18 +89,11 @@ namespace FarPoint.Win.Spread
         public bool Visible { get; set; } = true;
         public bool Resizable { get; set; } = true;
         public bool AllowAutoFilter { get; set; }
-        public string Label { get; set; }
-        public bool Locked { get; set; }
-        public CellHorizontalAlignment HorizontalAlignment { get; set; }
-        public CellType.ICellType CellType { get; set; }
     }
     public class Row
     {
         public float Height { get; set; } = 20;
         public bool Visible { get; set; } = true;
-        public bool Resizable { get; set; } = true;
-        public bool Locked { get; set; }
-        public string Label { get; set; }
     }
 
     /// <summary>A block of cells: the sheet's data area, or its row/column header.</summary>
@@ -159,14 +151,13 @@ namespace FarPoint.Win.Spread
     {
         internal CellArea Area;
         internal readonly List<CellRange> Spans = new List<CellRange>();
-        readonly List<CellRange> selections = new List<CellRange>();
         public SheetView() { Reset(); }
         public SheetView(string name) : this() { SheetName = name; }
         public void Reset()
         {
             Area = new CellArea(this) { RowCount = 500, ColumnCount = 26 };
             ColumnHeader = new ColumnHeader(this); RowHeader = new RowHeader(this);
-            Spans.Clear(); selections.Clear();
+            Spans.Clear();
         }
         internal Font DefaultFont => SystemFonts.DefaultFont;
         public string SheetName { get; set; } = "Sheet1";
@@ -183,20 +174,13 @@ namespace FarPoint.Win.Spread
         public PrintInfo PrintInfo { get; set; } = new PrintInfo();
         public int ActiveRowIndex { get; set; }
         public int ActiveColumnIndex { get; set; }
-        public bool Protect { get; set; }
         public void AddSpanCell(int row, int column, int rowCount, int columnCount) => Spans.Add(new CellRange(row, column, rowCount, columnCount));
         public void AddColumnHeaderSpanCell(int row, int column, int rowCount, int columnCount) { }
         public void AddRowHeaderSpanCell(int row, int column, int rowCount, int columnCount) { }
-        public CellRange[] GetSelections() => selections.Count > 0 ? selections.ToArray() : new[] { new CellRange(ActiveRowIndex, ActiveColumnIndex, 1, 1) };
-        public void AddSelection(int row, int column, int rowCount, int columnCount) => selections.Add(new CellRange(row, column, rowCount, columnCount));
-        public void ClearSelection() => selections.Clear();
+        /// <summary>The selected ranges: the active cell.</summary>
+        public CellRange[] GetSelections() => new[] { new CellRange(ActiveRowIndex, ActiveColumnIndex, 1, 1) };
         public int GetLastNonEmptyRow(NonEmptyItemFlag flags) => Area.cells.Where(kv => kv.Value.Value != null || kv.Value.Formula != null).Select(kv => kv.Key.Item1).DefaultIfEmpty(-1).Max();
         public int GetLastNonEmptyColumn(NonEmptyItemFlag flags) => Area.cells.Where(kv => kv.Value.Value != null || kv.Value.Formula != null).Select(kv => kv.Key.Item2).DefaultIfEmpty(-1).Max();
-        public object GetValue(int row, int column) => Cells[row, column].Value;
-        public void SetValue(int row, int column, object value) => Cells[row, column].Value = value;
-        public string GetText(int row, int column) => Cells[row, column].Text;
-        public void SetText(int row, int column, string value) => Cells[row, column].Text = value;
-        public void SetFormula(int row, int column, string value) => Cells[row, column].Formula = value;
         public void BeginInit() { }
         public void EndInit() { }
 
@@ -380,7 +364,6 @@ namespace FarPoint.Win.Spread
             return true;
         }
         public bool SaveExcel(string fileName) { using (var f = File.Create(fileName)) return SaveExcel(f); }
-        public bool SaveExcel(string fileName, object flags) => SaveExcel(fileName);
         public bool SaveExcel(Stream stream)
         {
             using (var wb = new ClosedXML.Excel.XLWorkbook())
@@ -417,7 +400,6 @@ namespace FarPoint.Win.Spread
                 SimplePdf.Write(pi.PdfFileName, lines);
             }
         }
-        public void PrintSheet(int sheetIndex) => PrintSheet(Sheets[sheetIndex]);
     }
 
     /// <summary>Formula entry box tied to a spread: shows and edits the active cell's formula or text.</summary>
@@ -425,7 +407,6 @@ namespace FarPoint.Win.Spread
     {
         FpSpread spread;
         public void Attach(FpSpread s) { spread = s; }
-        public void Detach() { spread = null; }
         protected override void OnKeyDown(KeyEventArgs e)
         {
             base.OnKeyDown(e);
@@ -521,17 +502,12 @@ namespace FarPoint.Win.Spread.Model
 namespace FarPoint.Win.Spread.CellType
 {
     public interface ICellType { }
-    public class GeneralCellType : ICellType { }
-    public class TextCellType : ICellType { public bool Multiline { get; set; } public bool WordWrap { get; set; } }
     public class NumberCellType : ICellType
     {
         public int DecimalPlaces { get; set; } = 2;
         public bool NegativeRed { get; set; }
-        public bool ShowSeparator { get; set; }
         public string Separator { get; set; }
         public string DecimalSeparator { get; set; }
-        public double MinimumValue { get; set; } = double.MinValue;
-        public double MaximumValue { get; set; } = double.MaxValue;
     }
 }
 

@@ -26,9 +26,7 @@ namespace Gnostice.PDFOne
         readonly List<PDFFileAttachmentAnnot> annots = new List<PDFFileAttachmentAnnot>();
         public PDFDocument(string licenseKey) { LicenseKey = licenseKey; }
         public string LicenseKey { get; }
-        public int GetPageCount() => doc.PageCount;
         public void Load(string fileName) { doc = PdfReader.Open(fileName, PdfDocumentOpenMode.Import); annots.Clear(); }
-        public void Load(Stream stream) { doc = PdfReader.Open(stream, PdfDocumentOpenMode.Import); annots.Clear(); }
         /// <summary>Appends the pages of another document.</summary>
         public void Merge(PDFDocument other)
         {

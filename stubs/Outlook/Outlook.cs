@@ -92,7 +92,6 @@ namespace Microsoft.Office.Interop.Outlook
         }
         public Folders Folders => Stores;
         public void Logon(object Profile = null, object Password = null, object ShowDialog = null, object NewSession = null) { }
-        public void Logoff() { }
         public MAPIFolder GetDefaultFolder(OlDefaultFolders folder)
         {
             string name;
@@ -148,7 +147,6 @@ namespace Microsoft.Office.Interop.Outlook
         public int Count => list.Count;
         public T this[object index] => list[Convert.ToInt32(index) - 1];
         public IEnumerator GetEnumerator() => list.GetEnumerator();
-        public void Remove(int index) => list.RemoveAt(index - 1);
         internal void AddItem(T item) => list.Add(item);
     }
     public class Folders : OneBasedList<MAPIFolder>
@@ -156,7 +154,6 @@ namespace Microsoft.Office.Interop.Outlook
         internal readonly MAPIFolder Owner;
         internal Folders(MAPIFolder owner = null) { Owner = owner; }
         public new MAPIFolder this[object index] => index is string s ? list.FirstOrDefault(f => f.Name == s) : list[Convert.ToInt32(index) - 1];
-        public MAPIFolder Add(string name, object type = null) { var f = new Folder(Owner?.ns, name); Add(f); return f; }
         internal void Add(MAPIFolder f) { f.Parent = Owner; AddItem(f); }
     }
     public class Items : OneBasedList<object>
@@ -242,7 +239,6 @@ namespace Microsoft.Office.Interop.Outlook
         public string HTMLBody { get; set; }
         public string To { get => string.Join("; ", Recipients.Cast<Recipient>().Where(r => r.Type == 1).Select(r => r.Address)); set => Recipients.SetList(value, 1); }
         public string CC { get => string.Join("; ", Recipients.Cast<Recipient>().Where(r => r.Type == 2).Select(r => r.Address)); set => Recipients.SetList(value, 2); }
-        public string BCC { get => string.Join("; ", Recipients.Cast<Recipient>().Where(r => r.Type == 3).Select(r => r.Address)); set => Recipients.SetList(value, 3); }
         public Recipients Recipients { get; }
         public Attachments Attachments { get; }
         public string SenderName { get; set; } = Environment.UserName;
@@ -250,7 +246,7 @@ namespace Microsoft.Office.Interop.Outlook
         public string SenderEmailType { get; set; } = "SMTP";
         public AddressEntry Sender => new AddressEntry(SenderName, SenderEmailAddress);
         public DateTime ReceivedTime { get; set; } = DateTime.Now;
-        public DateTime SentOn { get; private set; }
+        DateTime SentOn;
         /// <summary>Shows the mail: here it is kept among the drafts, ready to be sent.</summary>
         public void Display(object Modal = null) => Save();
         /// <summary>Sends the mail: writes it as an .eml file to the out folder and files it under Sent Items.</summary>
@@ -334,9 +330,7 @@ namespace Microsoft.Office.Interop.Outlook
         public string User1 { get; set; }
         /// <summary>The contact's picture, as the bytes of the file added.</summary>
         internal byte[] Picture { get; private set; }
-        public bool HasPicture => Picture != null;
         public void AddPicture(string path) => Picture = File.ReadAllBytes(path);
-        public void RemovePicture() => Picture = null;
         internal override string ToMime()
         {
             // a vCard
@@ -367,7 +361,6 @@ namespace Microsoft.Office.Interop.Outlook
     public class Recipients : OneBasedList<Recipient>
     {
         public Recipient Add(string name) { var r = new Recipient(name); AddItem(r); return r; }
-        public bool ResolveAll() => list.All(r => r.Resolve());
         internal void SetList(string value, int type)
         {
             list.RemoveAll(r => r.Type == type);
@@ -386,12 +379,9 @@ namespace Microsoft.Office.Interop.Outlook
 
     public class Attachment
     {
-        internal Attachment(string path) { FileName = Path.GetFileName(path); PathName = path; Data = File.ReadAllBytes(path); }
+        internal Attachment(string path) { FileName = Path.GetFileName(path); Data = File.ReadAllBytes(path); }
         public string FileName { get; }
-        public string DisplayName => FileName;
-        public string PathName { get; }
         internal byte[] Data { get; }
-        public int Size => Data.Length;
         public void SaveAsFile(string path) => File.WriteAllBytes(path, Data);
     }
     public class Attachments : OneBasedList<Attachment>

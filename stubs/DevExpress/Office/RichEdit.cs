@@ -42,7 +42,6 @@ namespace DevExpress.XtraRichEdit
         }
         public Document Document { get; }
         public RichEditControlOptions Options { get; } = new RichEditControlOptions();
-        public bool ReadOnly { get => box.ReadOnly; set => box.ReadOnly = value; }
         public event EventHandler ContentChanged;
         public override string Text { get => Document.Text; set => Document.Text = value; }
         public string RtfText { get => Document.RtfText; set => Document.RtfText = value; }
@@ -58,7 +57,6 @@ namespace DevExpress.XtraRichEdit
             syncing = true; try { box.Text = Document.Text; } finally { syncing = false; }
             ContentChanged?.Invoke(this, EventArgs.Empty);
         }
-        public void CreateNewDocument() => Document.Text = "";
         public bool LoadDocument(string fileName) => LoadDocument(fileName, FormatOf(fileName));
         public bool LoadDocument(string fileName, DocumentFormat format) { using (var f = File.OpenRead(fileName)) return LoadDocument(f, format); }
         public bool LoadDocument(Stream stream, DocumentFormat format) { Document.LoadDocument(stream, format); return true; }
@@ -83,19 +81,16 @@ namespace DevExpress.XtraRichEdit
 namespace DevExpress.XtraRichEdit.API.Native
 {
     /// <summary>An offset into the document's text.</summary>
-    public class DocumentPosition : IComparable<DocumentPosition>
+    public class DocumentPosition
     {
         internal DocumentPosition(int offset) { Offset = offset; }
         internal int Offset { get; }
-        public int ToInt() => Offset;
-        public int CompareTo(DocumentPosition other) => Offset.CompareTo(other.Offset);
         public override string ToString() => Offset.ToString();
     }
     public class DocumentRange
     {
-        internal DocumentRange(int start, int length) { Start = new DocumentPosition(start); End = new DocumentPosition(start + length); Length = length; }
+        internal DocumentRange(int start, int length) { Start = new DocumentPosition(start); Length = length; }
         public DocumentPosition Start { get; }
-        public DocumentPosition End { get; }
         public int Length { get; }
     }
 
@@ -105,9 +100,7 @@ namespace DevExpress.XtraRichEdit.API.Native
         internal Field(int start, int length) { Range = new DocumentRange(start, length); CodeRange = new DocumentRange(start + 1, length - 2); }
         public DocumentRange Range { get; }
         public DocumentRange CodeRange { get; }
-        public DocumentRange ResultRange => CodeRange;
         public bool ShowCodes { get; set; } = true;
-        public bool Locked { get; set; }
     }
 
     /// <summary>The document's fields in text order; always read from the current text.</summary>
@@ -125,8 +118,6 @@ namespace DevExpress.XtraRichEdit.API.Native
             doc.InsertText(position, "{" + code.Trim() + "}");
             return Scan().First(f => f.Range.Start.Offset == position.Offset);
         }
-        public Field Create(DocumentPosition position, string code) => Add(position, code);
-        public void Update() { }
         public IEnumerator<Field> GetEnumerator() => Scan().GetEnumerator();
         IEnumerator IEnumerable.GetEnumerator() => GetEnumerator();
     }
@@ -140,8 +131,6 @@ namespace DevExpress.XtraRichEdit.API.Native
         internal virtual void Changed() { }
         internal virtual void Inserted(int offset, int length) { }
         public DocumentRange Range => new DocumentRange(0, text.Length);
-        public DocumentPosition CreatePosition(int offset) => new DocumentPosition(Math.Max(0, Math.Min(offset, text.Length)));
-        public DocumentRange CreateRange(int start, int length) => new DocumentRange(start, length);
         public string GetText(DocumentRange range) => text.Substring(range.Start.Offset, Math.Min(range.Length, text.Length - range.Start.Offset));
         public DocumentRange InsertText(DocumentPosition pos, string s)
         {
@@ -151,9 +140,7 @@ namespace DevExpress.XtraRichEdit.API.Native
             Changed();
             return new DocumentRange(pos.Offset, s.Length);
         }
-        public DocumentRange AppendText(string s) => InsertText(new DocumentPosition(text.Length), s);
         public void Delete(DocumentRange range) { text = text.Remove(range.Start.Offset, Math.Min(range.Length, text.Length - range.Start.Offset)); Changed(); }
-        public void Replace(DocumentRange range, string s) { Delete(range); InsertText(range.Start, s); }
         public void BeginUpdate() { }
         public void EndUpdate() => Changed();
     }
@@ -173,8 +160,6 @@ namespace DevExpress.XtraRichEdit.API.Native
             set => caret = value.Offset;
         }
         public DocumentRange InsertHtmlText(DocumentPosition pos, string html) => InsertText(pos, html != null && html.TrimStart().StartsWith("{\\rtf") ? Rtf.ToText(html) : HtmlToText(html));
-        public DocumentRange InsertRtfText(DocumentPosition pos, string rtf) => InsertText(pos, Rtf.ToText(rtf));
-        public DocumentRange AppendRtfText(string rtf) => InsertRtfText(new DocumentPosition(text.Length), rtf);
         public string RtfText { get => Rtf.FromText(text); set => Text = Rtf.ToText(value ?? ""); }
         public string HtmlText
         {

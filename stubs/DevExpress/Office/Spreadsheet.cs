@@ -30,10 +30,9 @@ namespace DevExpress.Spreadsheet
         public Workbook() { Worksheets = new WorksheetCollection(this); Worksheets.Add("Sheet1"); }
         public WorksheetCollection Worksheets { get; }
         public CustomFunctionCollection CustomFunctions { get; } = new CustomFunctionCollection();
-        public event EventHandler DocumentLoaded;
+        internal event EventHandler DocumentLoaded;
         /// <summary>Recomputes every formula cell.</summary>
         public void Calculate() { foreach (var ws in Worksheets) foreach (var c in ws.cells.Values.Where(c => c.Formula != null)) c.Cached = null; }
-        public bool LoadDocument(string fileName) => LoadDocument(fileName, DocumentFormat.OpenXml);
         public bool LoadDocument(string fileName, DocumentFormat format) { using (var f = File.OpenRead(fileName)) return LoadDocument(f, format); }
         public bool LoadDocument(Stream stream, DocumentFormat format)
         {
@@ -55,7 +54,6 @@ namespace DevExpress.Spreadsheet
             DocumentLoaded?.Invoke(this, EventArgs.Empty);
             return true;
         }
-        public void SaveDocument(string fileName) => SaveDocument(fileName, DocumentFormat.OpenXml);
         public void SaveDocument(string fileName, DocumentFormat format) { using (var f = File.Create(fileName)) SaveDocument(f, format); }
         public void SaveDocument(Stream stream, DocumentFormat format)
         {
@@ -102,11 +100,8 @@ namespace DevExpress.Spreadsheet
         public int Count => list.Count;
         public Worksheet this[int index] => list[index];
         public Worksheet this[string name] => list.FirstOrDefault(w => string.Equals(w.Name, name, StringComparison.OrdinalIgnoreCase)) ?? throw new ArgumentException("No worksheet named " + name);
-        public Worksheet ActiveWorksheet => list.FirstOrDefault();
-        public Worksheet Add(string name) { var w = new Worksheet(book, name); list.Add(w); return w; }
-        public Worksheet Add() => Add("Sheet" + (list.Count + 1));
-        public void Remove(Worksheet w) => list.Remove(w);
-        public bool Contains(string name) => list.Any(w => string.Equals(w.Name, name, StringComparison.OrdinalIgnoreCase));
+        internal Worksheet ActiveWorksheet => list.FirstOrDefault();
+        internal Worksheet Add(string name) { var w = new Worksheet(book, name); list.Add(w); return w; }
         internal void Clear() => list.Clear();
         public IEnumerator<Worksheet> GetEnumerator() => list.GetEnumerator();
         IEnumerator IEnumerable.GetEnumerator() => GetEnumerator();
@@ -170,14 +165,6 @@ namespace DevExpress.Spreadsheet
         internal readonly Worksheet ws; internal readonly int r1, c1, r2, c2;
         internal Range(Worksheet ws, int r1, int c1, int r2, int c2) { this.ws = ws; this.r1 = r1; this.c1 = c1; this.r2 = r2; this.c2 = c2; }
         public Worksheet Worksheet => ws;
-        public int TopRowIndex => r1;
-        public int BottomRowIndex => r2;
-        public int LeftColumnIndex => c1;
-        public int RightColumnIndex => c2;
-        public int RowCount => r2 - r1 + 1;
-        public int ColumnCount => c2 - c1 + 1;
-        public string GetReferenceA1() => Ref.Name(r1, c1) + (r1 == r2 && c1 == c2 ? "" : ":" + Ref.Name(r2, c2));
-        public Cell this[int row, int column] => new Cell(ws, r1 + row, c1 + column);
         /// <summary>The value of the range's first cell; setting it sets every cell.</summary>
         public CellValue Value
         {
@@ -191,7 +178,6 @@ namespace DevExpress.Spreadsheet
             set { foreach (var c in this) { var d = ws.Data(c.RowIndex, c.ColumnIndex, true); d.Formula = string.IsNullOrEmpty(value) ? null : (value.StartsWith("=") ? value : "=" + value); } ws.Changed(); }
         }
         public string DisplayText => Value.ToString();
-        public void ClearContents() { foreach (var c in this) ws.cells.Remove((c.RowIndex, c.ColumnIndex)); ws.Changed(); }
         public IEnumerator<Cell> GetEnumerator() { for (int r = r1; r <= r2; r++) for (int c = c1; c <= c2; c++) yield return new Cell(ws, r, c); }
         IEnumerator IEnumerable.GetEnumerator() => GetEnumerator();
     }
@@ -225,14 +211,10 @@ namespace DevExpress.Spreadsheet
         }
         public bool IsEmpty => v == null;
         public bool IsNumeric => v is double;
-        public bool IsText => v is string;
-        public bool IsBoolean => v is bool;
-        public bool IsDateTime => v is DateTime;
         public double NumericValue => v is double d ? d : v is bool b ? (b ? 1 : 0) : v is DateTime t ? t.ToOADate() : v is string s && double.TryParse(s, NumberStyles.Any, CultureInfo.CurrentCulture, out var x) ? x : 0;
         public string TextValue => v is string s ? s : ToString();
-        public bool BooleanValue => v is bool b ? b : NumericValue != 0;
-        public DateTime DateTimeValue => v is DateTime t ? t : DateTime.FromOADate(NumericValue);
-        public object ToObject() => v;
+        internal bool BooleanValue => v is bool b ? b : NumericValue != 0;
+        internal object ToObject() => v;
         public override string ToString() => v == null ? "" : v is double d ? d.ToString(CultureInfo.CurrentCulture) : Convert.ToString(v, CultureInfo.CurrentCulture);
         public static implicit operator CellValue(double d) => new CellValue(d);
         public static implicit operator CellValue(string s) => FromObject(s);
@@ -352,18 +334,11 @@ namespace DevExpress.Spreadsheet.Functions
         internal ParameterValue(Range r) { Range = r; Value = r.Value; }
         public CellValue Value { get; }
         public Range Range { get; }
-        public bool IsRange => Range != null;
-        public bool IsEmpty => Value.IsEmpty;
-        public bool IsNumeric => Value.IsNumeric;
-        public bool IsText => Value.IsText;
         public double NumericValue => Value.NumericValue;
         public string TextValue => Value.TextValue;
-        public bool BooleanValue => Value.BooleanValue;
         public static implicit operator ParameterValue(double d) => new ParameterValue((CellValue)d);
         public static implicit operator ParameterValue(string s) => new ParameterValue((CellValue)s);
-        public static implicit operator ParameterValue(bool b) => new ParameterValue((CellValue)b);
         public static implicit operator ParameterValue(CellValue v) => new ParameterValue(v);
-        public static implicit operator ParameterValue(Range r) => new ParameterValue(r);
     }
 
     public class EvaluationContext
@@ -388,8 +363,6 @@ namespace DevExpress.Spreadsheet.Functions
         readonly List<ICustomFunction> list = new List<ICustomFunction>();
         public void Add(ICustomFunction f) => list.Add(f);
         public bool Contains(string name) => list.Any(f => string.Equals(f.Name, name, StringComparison.OrdinalIgnoreCase));
-        public void Remove(string name) => list.RemoveAll(f => string.Equals(f.Name, name, StringComparison.OrdinalIgnoreCase));
-        public int Count => list.Count;
         public IEnumerator<ICustomFunction> GetEnumerator() => list.GetEnumerator();
         IEnumerator IEnumerable.GetEnumerator() => GetEnumerator();
     }

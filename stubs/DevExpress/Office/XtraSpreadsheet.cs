@@ -45,24 +45,17 @@ namespace DevExpress.XtraSpreadsheet
             DoubleBuffered = true;
         }
         public IWorkbook Document => book;
-        public Worksheet ActiveWorksheet => book.Worksheets.ActiveWorksheet;
-        public Cell ActiveCell => ActiveWorksheet.Cells[activeRow, activeCol];
-        public bool ReadOnly { get; set; }
+        Worksheet ActiveWorksheet => book.Worksheets.ActiveWorksheet;
+        Cell ActiveCell => ActiveWorksheet.Cells[activeRow, activeCol];
         public event SpreadsheetCellEventHandler CellValueChanged;
 
         public T GetService<T>() where T : class => services.TryGetValue(typeof(T), out var s) ? (T)s : null;
-        public object GetService(Type t) => services.TryGetValue(t, out var s) ? s : null;
         public void ReplaceService<T>(T service) where T : class => services[typeof(T)] = service;
-        public void AddService(Type t, object service) => services[t] = service;
-        public void RemoveService(Type t) => services.Remove(t);
 
-        public bool LoadDocument(string fileName) => book.LoadDocument(fileName);
         public bool LoadDocument(string fileName, DevExpress.Spreadsheet.DocumentFormat format) => book.LoadDocument(fileName, format);
         public bool LoadDocument(Stream stream, DevExpress.Spreadsheet.DocumentFormat format) => book.LoadDocument(stream, format);
         public void SaveDocument(string fileName, DevExpress.Spreadsheet.DocumentFormat format) => book.SaveDocument(fileName, format);
         public void SaveDocument(Stream stream, DevExpress.Spreadsheet.DocumentFormat format) => book.SaveDocument(stream, format);
-        /// <summary>Runs the save command the command factory gives (callers may replace it).</summary>
-        public void SaveDocument() => GetService<ISpreadsheetCommandFactoryService>()?.CreateCommand(SpreadsheetCommandId.FileSave)?.Execute();
 
         void CommitEdit()
         {
@@ -75,6 +68,12 @@ namespace DevExpress.XtraSpreadsheet
             CellValueChanged?.Invoke(this, new SpreadsheetCellEventArgs(c));
             Invalidate();
         }
+        /// <summary>Ctrl+S runs the save command the command factory service gives (callers may replace the service).</summary>
+        protected override void OnKeyDown(KeyEventArgs e)
+        {
+            base.OnKeyDown(e);
+            if (e.Control && e.KeyCode == Keys.S) { CommitEdit(); GetService<ISpreadsheetCommandFactoryService>()?.CreateCommand(SpreadsheetCommandId.FileSave)?.Execute(); }
+        }
         protected override void OnMouseDown(MouseEventArgs e)
         {
             base.OnMouseDown(e);
@@ -85,7 +84,6 @@ namespace DevExpress.XtraSpreadsheet
         protected override void OnDoubleClick(EventArgs e)
         {
             base.OnDoubleClick(e);
-            if (ReadOnly) return;
             var c = ActiveCell;
             editor.Text = c.Formula != "" ? c.Formula : c.Value.ToString();
             editor.SetBounds(activeCol * W, activeRow * H, W, H);
@@ -109,7 +107,7 @@ namespace DevExpress.XtraSpreadsheet
 
 namespace DevExpress.XtraSpreadsheet.Commands
 {
-    public enum SpreadsheetCommandId { None, FileNew, FileOpen, FileSave, FileSaveAs, FilePrint }
+    public enum SpreadsheetCommandId { None, FileSave }
 
     public abstract class SpreadsheetCommand
     {

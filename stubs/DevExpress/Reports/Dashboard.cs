@@ -47,15 +47,7 @@ namespace DevExpress.DashboardWin
     {
         Dashboard dashboard;
         public Dashboard Dashboard { get => dashboard; set { dashboard = value; OnDashboardChanged(); } }
-        public object DashboardSource
-        {
-            get => dashboardSource;
-            set { dashboardSource = value; if (value is string path && File.Exists(path)) { var d = new Dashboard(); d.LoadFromXml(path); Dashboard = d; } }
-        }
-        object dashboardSource;
-        public void LoadDashboard(string fileName) => DashboardSource = fileName;
         public void LoadDashboard(Stream stream) { var d = new Dashboard(); d.LoadFromXml(stream); Dashboard = d; }
-        public void ReloadData() => OnDashboardChanged();
         public event EventHandler<DevExpress.DataAccess.Sql.ConfigureDataConnectionEventArgs> ConfigureDataConnection;
         /// <summary>Asks the handlers for the connection of each SQL data source.</summary>
         protected void OnDashboardChanged()
@@ -80,8 +72,6 @@ namespace DevExpress.DashboardWin
         public object MenuManager { get; set; }
         public DashboardPopupMenu PopupMenu { get; set; }
         public IDashboardDataSource SelectedDataSource => Dashboard?.DataSources.Count > 0 ? Dashboard.DataSources[0] : null;
-        public void CreateRibbon() { }
-        public void CreateBars() { }
     }
 
     public class DashboardPopupMenu : DevExpress.XtraBars.PopupMenu

@@ -22,15 +22,13 @@ namespace DevExpress.XtraPrinting
         public List<string> Lines { get; } = new List<string>();
         public void ExportToPdf(string fileName) { using (var f = File.Create(fileName)) ExportToPdf(f); }
         public void ExportToPdf(Stream stream) => SimplePdf.Write(stream, Lines);
-        public void ExportToText(Stream stream) { var b = Encoding.UTF8.GetBytes(string.Join(Environment.NewLine, Lines)); stream.Write(b, 0, b.Length); }
         public void ExportToHtml(Stream stream)
         {
             var html = "<html><body><pre>" + System.Net.WebUtility.HtmlEncode(string.Join("\n", Lines)) + "</pre></body></html>";
             var b = Encoding.UTF8.GetBytes(html); stream.Write(b, 0, b.Length);
         }
         public void ShowPreviewDialog() => Preview.Show(Lines, true);
-        public void ShowPreview() => Preview.Show(Lines, false);
-        public void Print()
+        void Print()
         {
             int i = 0;
             using (var pd = new PrintDocument())
@@ -71,7 +69,6 @@ namespace DevExpress.XtraPrinting
         public PrintingSystem PrintingSystem { get; set; }
         public object Component { get; set; }
         public object PageHeaderFooter { get; set; } = new PageHeaderFooter();
-        public bool Landscape { get; set; }
         /// <summary>Builds the document: header line, the component's rows, footer line.</summary>
         public void CreateDocument()
         {
@@ -107,11 +104,7 @@ namespace DevExpress.XtraPrinting
             }
         }
         public void ShowPreviewDialog() { if (PrintingSystem.Lines.Count == 0) CreateDocument(); PrintingSystem.ShowPreviewDialog(); }
-        public void ShowPreview() { if (PrintingSystem.Lines.Count == 0) CreateDocument(); PrintingSystem.ShowPreview(); }
         public void PrintDlg() { if (PrintingSystem.Lines.Count == 0) CreateDocument(); PrintingSystem.PrintDlg(); }
-        public void Print() { if (PrintingSystem.Lines.Count == 0) CreateDocument(); PrintingSystem.Print(); }
-        public void ExportToPdf(string fileName) { CreateDocument(); PrintingSystem.ExportToPdf(fileName); }
-        public void ExportToPdf(Stream stream) { CreateDocument(); PrintingSystem.ExportToPdf(stream); }
         public void Dispose() { }
     }
 

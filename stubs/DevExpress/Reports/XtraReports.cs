@@ -63,7 +63,6 @@ namespace DevExpress.XtraReports.UI
         public ParameterCollection Parameters { get; } = new ParameterCollection();
         public BandCollection Bands { get; } = new BandCollection();
         public PrintingSystem PrintingSystem { get; } = new PrintingSystem();
-        public bool Landscape { get; set; }
 
         /// <summary>The rows the report prints: the data source's items (a list, a table, one object).</summary>
         protected virtual IEnumerable GetRows()
@@ -112,10 +111,7 @@ namespace DevExpress.XtraReports.UI
         public void ExportToPdf(string fileName) { CreateDocument(); PrintingSystem.ExportToPdf(fileName); }
         public void ExportToPdf(Stream stream) { CreateDocument(); PrintingSystem.ExportToPdf(stream); }
         public void ExportToHtml(Stream stream) { CreateDocument(); PrintingSystem.ExportToHtml(stream); }
-        public void ExportToHtml(string fileName) { using (var f = File.Create(fileName)) ExportToHtml(f); }
         public void ShowPreviewDialog() { CreateDocument(); PrintingSystem.ShowPreviewDialog(); }
-        public void ShowPreview() { CreateDocument(); PrintingSystem.ShowPreview(); }
-        public void Print() { CreateDocument(); PrintingSystem.Print(); }
     }
 }
 
