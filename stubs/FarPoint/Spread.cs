@@ -72,7 +72,6 @@ namespace FarPoint.Win.Spread
         public bool TabStop { get => R?.TabStop ?? true; set => D.TabStop = value; }
         public CellType.ICellType CellType { get => R?.CellType; set => D.CellType = value; }
         public object Tag { get => R?.Tag; set => D.Tag = value; }
-        public string Note { get => R?.Note; set => D.Note = value; }
         public Column Column => area.Columns[col];
         public Row Row => area.Rows[row];
     }
@@ -81,7 +80,7 @@ namespace FarPoint.Win.Spread
     {
         public object Value; public string Formula; public Font Font; public Color? ForeColor, BackColor;
         public CellHorizontalAlignment? HAlign; public CellVerticalAlignment? VAlign; public bool? Locked, TabStop;
-        public CellType.ICellType CellType; public object Tag; public string Note;
+        public CellType.ICellType CellType; public object Tag;
     }
 
     public class Column
@@ -90,18 +89,11 @@ namespace FarPoint.Win.Spread
         public bool Visible { get; set; } = true;
         public bool Resizable { get; set; } = true;
         public bool AllowAutoFilter { get; set; }
-        public string Label { get; set; }
-        public bool Locked { get; set; }
-        public CellHorizontalAlignment HorizontalAlignment { get; set; }
-        public CellType.ICellType CellType { get; set; }
     }
     public class Row
     {
         public float Height { get; set; } = 20;
         public bool Visible { get; set; } = true;
-        public bool Resizable { get; set; } = true;
-        public bool Locked { get; set; }
-        public string Label { get; set; }
     }
 
     /// <summary>A block of cells: the sheet's data area, or its row/column header.</summary>
@@ -109,7 +101,8 @@ namespace FarPoint.Win.Spread
     {
         internal readonly SheetView Sheet;
         internal readonly Dictionary<(int, int), CellData> cells = new Dictionary<(int, int), CellData>();
-        internal CellArea(SheetView sheet) { Sheet = sheet; Cells = new Cells(this); Columns = new Columns(); Rows = new Rows(); }
+        internal CellArea(SheetView sheet, Columns columns = null, Rows rows = null)
+        { Sheet = sheet; Cells = new Cells(this); Columns = columns ?? new Columns(() => ColumnCount); Rows = rows ?? new Rows(() => RowCount); }
         internal CellData Data(int r, int c, bool create)
         {
             if (cells.TryGetValue((r, c), out var d) || !create) return d;
@@ -133,31 +126,38 @@ namespace FarPoint.Win.Spread
     public class Columns
     {
         readonly Dictionary<int, Column> items = new Dictionary<int, Column>();
+        readonly Func<int> count;
+        internal Columns(Func<int> count) { this.count = count; }
+        public int Count => count();
         public Column Default { get; } = new Column();
         public Column this[int index] => items.TryGetValue(index, out var c) ? c : items[index] = new Column();
     }
     public class Rows
     {
         readonly Dictionary<int, Row> items = new Dictionary<int, Row>();
+        readonly Func<int> count;
+        internal Rows(Func<int> count) { this.count = count; }
+        public int Count => count();
         public Row Default { get; } = new Row();
         public Row this[int index] => items.TryGetValue(index, out var r) ? r : items[index] = new Row();
     }
-    public class ColumnHeader : CellArea { internal ColumnHeader(SheetView s) : base(s) { } }
-    public class RowHeader : CellArea { internal RowHeader(SheetView s) : base(s) { } }
+    /// <summary>The column header: its own rows of cells over the sheet's columns.</summary>
+    public class ColumnHeader : CellArea { internal ColumnHeader(SheetView s) : base(s, s.Area.Columns) { } }
+    /// <summary>The row header: its own columns of cells beside the sheet's rows.</summary>
+    public class RowHeader : CellArea { internal RowHeader(SheetView s) : base(s, null, s.Area.Rows) { } }
 
     /// <summary>One sheet: cells, spans, selections, header areas.</summary>
     public class SheetView : System.ComponentModel.ISupportInitialize
     {
         internal CellArea Area;
         internal readonly List<CellRange> Spans = new List<CellRange>();
-        readonly List<CellRange> selections = new List<CellRange>();
         public SheetView() { Reset(); }
         public SheetView(string name) : this() { SheetName = name; }
         public void Reset()
         {
             Area = new CellArea(this) { RowCount = 500, ColumnCount = 26 };
             ColumnHeader = new ColumnHeader(this); RowHeader = new RowHeader(this);
-            Spans.Clear(); selections.Clear();
+            Spans.Clear();
         }
         internal Font DefaultFont => SystemFonts.DefaultFont;
         public string SheetName { get; set; } = "Sheet1";
@@ -174,20 +174,13 @@ namespace FarPoint.Win.Spread
         public PrintInfo PrintInfo { get; set; } = new PrintInfo();
         public int ActiveRowIndex { get; set; }
         public int ActiveColumnIndex { get; set; }
-        public bool Protect { get; set; }
         public void AddSpanCell(int row, int column, int rowCount, int columnCount) => Spans.Add(new CellRange(row, column, rowCount, columnCount));
         public void AddColumnHeaderSpanCell(int row, int column, int rowCount, int columnCount) { }
         public void AddRowHeaderSpanCell(int row, int column, int rowCount, int columnCount) { }
-        public CellRange[] GetSelections() => selections.Count > 0 ? selections.ToArray() : new[] { new CellRange(ActiveRowIndex, ActiveColumnIndex, 1, 1) };
-        public void AddSelection(int row, int column, int rowCount, int columnCount) => selections.Add(new CellRange(row, column, rowCount, columnCount));
-        public void ClearSelection() => selections.Clear();
+        /// <summary>The selected ranges: the active cell.</summary>
+        public CellRange[] GetSelections() => new[] { new CellRange(ActiveRowIndex, ActiveColumnIndex, 1, 1) };
         public int GetLastNonEmptyRow(NonEmptyItemFlag flags) => Area.cells.Where(kv => kv.Value.Value != null || kv.Value.Formula != null).Select(kv => kv.Key.Item1).DefaultIfEmpty(-1).Max();
         public int GetLastNonEmptyColumn(NonEmptyItemFlag flags) => Area.cells.Where(kv => kv.Value.Value != null || kv.Value.Formula != null).Select(kv => kv.Key.Item2).DefaultIfEmpty(-1).Max();
-        public object GetValue(int row, int column) => Cells[row, column].Value;
-        public void SetValue(int row, int column, object value) => Cells[row, column].Value = value;
-        public string GetText(int row, int column) => Cells[row, column].Text;
-        public void SetText(int row, int column, string value) => Cells[row, column].Text = value;
-        public void SetFormula(int row, int column, string value) => Cells[row, column].Formula = value;
         public void BeginInit() { }
         public void EndInit() { }
 
@@ -257,10 +250,15 @@ namespace FarPoint.Win.Spread
     /// <summary>The spreadsheet control: sheets of cells drawn as a plain grid.</summary>
     public class FpSpread : Control, System.ComponentModel.ISupportInitialize
     {
-        public FpSpread() { Sheets.Add(new SheetView()); DoubleBuffered = true; }
+        public FpSpread() { DoubleBuffered = true; }
         public SheetViewCollection Sheets { get; } = new SheetViewCollection();
         public int ActiveSheetIndex { get; set; }
-        public SheetView ActiveSheet { get => Sheets.Count == 0 ? null : Sheets[Math.Min(ActiveSheetIndex, Sheets.Count - 1)]; set => ActiveSheetIndex = Sheets.IndexOf(value); }
+        /// <summary>The sheet being shown; a spread without sheets gets one.</summary>
+        public SheetView ActiveSheet
+        {
+            get { if (Sheets.Count == 0) Sheets.Add(new SheetView()); return Sheets[Math.Max(0, Math.Min(ActiveSheetIndex, Sheets.Count - 1))]; }
+            set { if (!Sheets.Contains(value)) Sheets.Add(value); ActiveSheetIndex = Sheets.IndexOf(value); }
+        }
         public bool AllowColumnMove { get; set; }
         public bool AllowRowMove { get; set; }
         public bool AllowDragFill { get; set; }
@@ -274,7 +272,8 @@ namespace FarPoint.Win.Spread
         protected override void OnPaint(PaintEventArgs e)
         {
             base.OnPaint(e);
-            var s = ActiveSheet; if (s == null) return;
+            if (Sheets.Count == 0) return;
+            var s = ActiveSheet;
             var g = e.Graphics;
             for (int r = 0; r * H < Height && r < s.RowCount; r++)
                 for (int c = 0; c * W < Width && c < s.ColumnCount; c++)
@@ -365,7 +364,6 @@ namespace FarPoint.Win.Spread
             return true;
         }
         public bool SaveExcel(string fileName) { using (var f = File.Create(fileName)) return SaveExcel(f); }
-        public bool SaveExcel(string fileName, object flags) => SaveExcel(fileName);
         public bool SaveExcel(Stream stream)
         {
             using (var wb = new ClosedXML.Excel.XLWorkbook())
@@ -402,7 +400,6 @@ namespace FarPoint.Win.Spread
                 SimplePdf.Write(pi.PdfFileName, lines);
             }
         }
-        public void PrintSheet(int sheetIndex) => PrintSheet(Sheets[sheetIndex]);
     }
 
     /// <summary>Formula entry box tied to a spread: shows and edits the active cell's formula or text.</summary>
@@ -410,7 +407,6 @@ namespace FarPoint.Win.Spread
     {
         FpSpread spread;
         public void Attach(FpSpread s) { spread = s; }
-        public void Detach() { spread = null; }
         protected override void OnKeyDown(KeyEventArgs e)
         {
             base.OnKeyDown(e);
@@ -431,6 +427,28 @@ namespace FarPoint.Win.Spread
     /// <summary>Writes lines of text as a plain one-font PDF.</summary>
     internal static class SimplePdf
     {
+
+        static readonly System.Text.Encoding Ansi = System.Text.Encoding.GetEncoding(1252, System.Text.EncoderFallback.ReplacementFallback, System.Text.DecoderFallback.ReplacementFallback);
+        /// <summary>A line as a PDF string: WinAnsi bytes (the Hungarian double-acute letters in the font's extra codes), escaped.</summary>
+        static string PdfText(string l)
+        {
+            var sb = new System.Text.StringBuilder();
+            foreach (var c in l ?? "")
+            {
+                switch (c)
+                {
+                    case 'Ő': sb.Append((char)129); continue;
+                    case 'ő': sb.Append((char)141); continue;
+                    case 'Ű': sb.Append((char)143); continue;
+                    case 'ű': sb.Append((char)144); continue;
+                    case '\\': case '(': case ')': sb.Append('\\').Append(c); continue;
+                    case '\t': sb.Append("    "); continue;
+                }
+                var b = Ansi.GetBytes(new[] { c });
+                sb.Append((char)b[0]);
+            }
+            return sb.ToString();
+        }
         public static void Write(string path, IList<string> lines)
         {
             var objs = new List<string>();
@@ -439,20 +457,20 @@ namespace FarPoint.Win.Spread
             int pageCount = Math.Max(1, (lines.Count + perPage - 1) / perPage);
             objs.Add("<< /Type /Catalog /Pages 2 0 R >>");
             objs.Add(null);
-            objs.Add("<< /Type /Font /Subtype /Type1 /BaseFont /Helvetica /Encoding /WinAnsiEncoding >>");
+            objs.Add("<< /Type /Font /Subtype /Type1 /BaseFont /Helvetica /Encoding << /Type /Encoding /BaseEncoding /WinAnsiEncoding /Differences [129 /Ohungarumlaut 141 /ohungarumlaut 143 /Uhungarumlaut 144 /uhungarumlaut] >> >>");
             for (int p = 0; p < pageCount; p++)
             {
                 var sb = new System.Text.StringBuilder("BT /F1 9 Tf 40 800 Td 12 TL\n");
                 foreach (var l in lines.Skip(p * perPage).Take(perPage))
-                    sb.Append('(').Append(l.Replace("\\", "\\\\").Replace("(", "\\(").Replace(")", "\\)").Replace("\t", "    ")).Append(") Tj T*\n");
+                    sb.Append('(').Append(PdfText(l)).Append(") Tj T*\n");
                 sb.Append("ET");
                 var content = sb.ToString();
-                objs.Add("<< /Length " + System.Text.Encoding.GetEncoding(1252).GetByteCount(content) + " >>\nstream\n" + content + "\nendstream");
+                objs.Add("<< /Length " + System.Text.Encoding.GetEncoding(28591).GetByteCount(content) + " >>\nstream\n" + content + "\nendstream");
                 objs.Add("<< /Type /Page /Parent 2 0 R /MediaBox [0 0 595 842] /Resources << /Font << /F1 3 0 R >> >> /Contents " + objs.Count + " 0 R >>");
                 pages.Add(objs.Count);
             }
             objs[1] = "<< /Type /Pages /Kids [" + string.Join(" ", pages.Select(n => n + " 0 R")) + "] /Count " + pages.Count + " >>";
-            var enc = System.Text.Encoding.GetEncoding(1252);
+            var enc = System.Text.Encoding.GetEncoding(28591);
             using (var f = File.Create(path))
             {
                 var offsets = new List<long>();
@@ -484,16 +502,12 @@ namespace FarPoint.Win.Spread.Model
 namespace FarPoint.Win.Spread.CellType
 {
     public interface ICellType { }
-    public class GeneralCellType : ICellType { }
-    public class TextCellType : ICellType { public bool Multiline { get; set; } public bool WordWrap { get; set; } }
     public class NumberCellType : ICellType
     {
         public int DecimalPlaces { get; set; } = 2;
-        public bool ShowSeparator { get; set; }
+        public bool NegativeRed { get; set; }
         public string Separator { get; set; }
         public string DecimalSeparator { get; set; }
-        public double MinimumValue { get; set; } = double.MinValue;
-        public double MaximumValue { get; set; } = double.MaxValue;
     }
 }
 

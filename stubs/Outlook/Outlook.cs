@@ -57,10 +57,41 @@ namespace Microsoft.Office.Interop.Outlook
             foreach (var n in new[] { "Inbox", "Sent Items", "Drafts", "Contacts", "Tasks", "Calendar", "Deleted Items", "Outbox" })
                 root.Folders.Add(new Folder(this, n));
             Explorer = new Explorer(root.Folders[1] as MAPIFolder);
+            LoadInbox();
+        }
+        /// <summary>Mail files (.eml) put in the out folder's "Inbox" subfolder arrive in the Inbox.</summary>
+        void LoadInbox()
+        {
+            var dir = Path.Combine(Application.OutDir, "Inbox");
+            if (!Directory.Exists(dir)) return;
+            var inbox = GetDefaultFolder(OlDefaultFolders.olFolderInbox);
+            foreach (var file in Directory.GetFiles(dir, "*.eml").OrderBy(f => f))
+            {
+                var text = File.ReadAllText(file).Replace("\r\n", "\n");
+                int split = text.IndexOf("\n\n");
+                var head = split < 0 ? text : text.Substring(0, split);
+                var m = new MailItem(this) { Body = split < 0 ? "" : text.Substring(split + 2), EntryID = Path.GetFileNameWithoutExtension(file) };
+                foreach (var line in head.Split('\n'))
+                {
+                    int c = line.IndexOf(':'); if (c < 0) continue;
+                    var name = line.Substring(0, c).Trim().ToLowerInvariant(); var value = Mime.Decode(line.Substring(c + 1).Trim());
+                    if (name == "subject") m.Subject = value;
+                    else if (name == "to") m.To = value;
+                    else if (name == "cc") m.CC = value;
+                    else if (name == "date" && DateTime.TryParse(value, out var d)) m.ReceivedTime = d;
+                    else if (name == "from")
+                    {
+                        int lt = value.IndexOf('<');
+                        m.SenderEmailAddress = lt >= 0 ? value.Substring(lt + 1).TrimEnd('>') : value;
+                        m.SenderName = lt > 0 ? value.Substring(0, lt).Trim().Trim('"') : m.SenderEmailAddress;
+                    }
+                }
+                if (m.Body.TrimStart().StartsWith("<")) m.HTMLBody = m.Body;
+                inbox.Items.Put(m);
+            }
         }
         public Folders Folders => Stores;
         public void Logon(object Profile = null, object Password = null, object ShowDialog = null, object NewSession = null) { }
-        public void Logoff() { }
         public MAPIFolder GetDefaultFolder(OlDefaultFolders folder)
         {
             string name;
@@ -96,9 +127,14 @@ namespace Microsoft.Office.Interop.Outlook
         internal readonly NameSpace ns;
         internal MAPIFolder(NameSpace ns, string name) { this.ns = ns; Name = name; Folders = new Folders(this); }
         public string Name { get; set; }
-        public string EntryID { get; } = Guid.NewGuid().ToString("N").ToUpperInvariant();
+        /// <summary>Stable across runs: derived from the folder's path.</summary>
+        public string EntryID
+        {
+            get { using (var md5 = System.Security.Cryptography.MD5.Create()) return BitConverter.ToString(md5.ComputeHash(Encoding.UTF8.GetBytes(FolderPath))).Replace("-", ""); }
+        }
         public Folders Folders { get; }
-        public Items Items { get; } = new Items();
+        public Items Items => items ?? (items = new Items(this));
+        Items items;
         public MAPIFolder Parent { get; internal set; }
         public string FolderPath => Parent == null ? "\\\\" + Name : Parent.FolderPath + "\\" + Name;
     }
@@ -111,7 +147,6 @@ namespace Microsoft.Office.Interop.Outlook
         public int Count => list.Count;
         public T this[object index] => list[Convert.ToInt32(index) - 1];
         public IEnumerator GetEnumerator() => list.GetEnumerator();
-        public void Remove(int index) => list.RemoveAt(index - 1);
         internal void AddItem(T item) => list.Add(item);
     }
     public class Folders : OneBasedList<MAPIFolder>
@@ -119,20 +154,48 @@ namespace Microsoft.Office.Interop.Outlook
         internal readonly MAPIFolder Owner;
         internal Folders(MAPIFolder owner = null) { Owner = owner; }
         public new MAPIFolder this[object index] => index is string s ? list.FirstOrDefault(f => f.Name == s) : list[Convert.ToInt32(index) - 1];
-        public MAPIFolder Add(string name, object type = null) { var f = new Folder(Owner?.ns, name); Add(f); return f; }
         internal void Add(MAPIFolder f) { f.Parent = Owner; AddItem(f); }
     }
     public class Items : OneBasedList<object>
     {
-        public void Add(object item) => AddItem(item);
-        internal bool Contains(object item) => list.Contains(item);
-        internal void RemoveItem(object item) => list.Remove(item);
+        readonly MAPIFolder folder;
+        internal Items(MAPIFolder folder) { this.folder = folder; }
+        /// <summary>Creates a new item of the type (a mail unless told otherwise) in this folder.</summary>
+        public object Add(object type = null)
+        {
+            OutlookItem item;
+            switch (type is OlItemType t ? t : OlItemType.olMailItem)
+            {
+                case OlItemType.olTaskItem: item = new TaskItem(folder.ns); break;
+                case OlItemType.olContactItem: item = new ContactItem(folder.ns); break;
+                default: item = new MailItem(folder.ns); break;
+            }
+            Put(item);
+            return item;
+        }
+        /// <summary>The first item matching a filter of the form [Property] = 'value' (conditions joined by AND); Nothing if none.</summary>
+        public object Find(string filter)
+        {
+            var conds = System.Text.RegularExpressions.Regex.Matches(filter ?? "", @"\[([^\]]+)\]\s*(=|<>)\s*(?:'((?:[^']|'')*)'|""([^""]*)""|([^\s]+))")
+                .Cast<System.Text.RegularExpressions.Match>().ToList();
+            return list.FirstOrDefault(item => conds.All(c =>
+            {
+                var prop = item.GetType().GetProperty(c.Groups[1].Value);
+                var actual = Convert.ToString(prop?.GetValue(item, null));
+                var wanted = c.Groups[3].Success ? c.Groups[3].Value.Replace("''", "'") : c.Groups[4].Success ? c.Groups[4].Value : c.Groups[5].Value;
+                var eq = string.Equals(actual, wanted, StringComparison.OrdinalIgnoreCase);
+                return c.Groups[2].Value == "=" ? eq : !eq;
+            }));
+        }
+        internal void Put(OutlookItem item) { item.Parent?.Items.list.Remove(item); item.Parent = folder; AddItem(item); }
+        internal void RemoveItem(OutlookItem item) { list.Remove(item); if (item.Parent == folder) item.Parent = null; }
     }
     public class Selection : OneBasedList<object> { public void Add(object item) => AddItem(item); }
 
     public class Explorer
     {
         internal Explorer(MAPIFolder current) { CurrentFolder = current; }
+        public NameSpace Session => CurrentFolder.ns;
         public MAPIFolder CurrentFolder { get; set; }
         /// <summary>The items the user has selected; nothing unless code puts items here.</summary>
         public Selection Selection { get; } = new Selection();
@@ -144,6 +207,8 @@ namespace Microsoft.Office.Interop.Outlook
         internal readonly NameSpace ns;
         internal OutlookItem(NameSpace ns) { this.ns = ns; }
         public string EntryID { get; internal set; } = "";
+        /// <summary>The folder holding the item; none until it is saved.</summary>
+        public MAPIFolder Parent { get; internal set; }
         public string Subject { get; set; }
         public string Body { get; set; }
         public bool UnRead { get; set; }
@@ -152,18 +217,16 @@ namespace Microsoft.Office.Interop.Outlook
         public void Save()
         {
             if (EntryID == "") EntryID = Guid.NewGuid().ToString("N").ToUpperInvariant();
-            var f = ns.Folders[1].Folders[DefaultFolder];
-            if (!f.Items.Contains(this)) f.Items.Add(this);
+            if (Parent == null) ns.Folders[1].Folders[DefaultFolder].Items.Put(this);
         }
-        public void Delete()
-        {
-            foreach (MAPIFolder f in ns.Folders[1].Folders) f.Items.RemoveItem(this);
-        }
+        public void Delete() => Parent?.Items.RemoveItem(this);
+        /// <summary>Moves the item into another folder and returns it.</summary>
+        public object Move(MAPIFolder destination) { if (EntryID == "") EntryID = Guid.NewGuid().ToString("N").ToUpperInvariant(); destination.Items.Put(this); return this; }
         public void SaveAs(string path, object type = null) => File.WriteAllText(path, ToMime(), Encoding.UTF8);
         internal virtual string ToMime()
         {
             var sb = new StringBuilder();
-            sb.Append("Subject: ").Append(Subject).Append("\r\nDate: ").Append(CreationTime.ToString("r")).Append("\r\n");
+            sb.Append("Subject: ").Append(Mime.Encode(Subject)).Append("\r\nDate: ").Append(CreationTime.ToString("r")).Append("\r\n");
             sb.Append("Content-Type: text/plain; charset=utf-8\r\n\r\n").Append(Body);
             return sb.ToString();
         }
@@ -176,7 +239,6 @@ namespace Microsoft.Office.Interop.Outlook
         public string HTMLBody { get; set; }
         public string To { get => string.Join("; ", Recipients.Cast<Recipient>().Where(r => r.Type == 1).Select(r => r.Address)); set => Recipients.SetList(value, 1); }
         public string CC { get => string.Join("; ", Recipients.Cast<Recipient>().Where(r => r.Type == 2).Select(r => r.Address)); set => Recipients.SetList(value, 2); }
-        public string BCC { get => string.Join("; ", Recipients.Cast<Recipient>().Where(r => r.Type == 3).Select(r => r.Address)); set => Recipients.SetList(value, 3); }
         public Recipients Recipients { get; }
         public Attachments Attachments { get; }
         public string SenderName { get; set; } = Environment.UserName;
@@ -184,7 +246,7 @@ namespace Microsoft.Office.Interop.Outlook
         public string SenderEmailType { get; set; } = "SMTP";
         public AddressEntry Sender => new AddressEntry(SenderName, SenderEmailAddress);
         public DateTime ReceivedTime { get; set; } = DateTime.Now;
-        public DateTime SentOn { get; private set; }
+        DateTime SentOn;
         /// <summary>Shows the mail: here it is kept among the drafts, ready to be sent.</summary>
         public void Display(object Modal = null) => Save();
         /// <summary>Sends the mail: writes it as an .eml file to the out folder and files it under Sent Items.</summary>
@@ -193,17 +255,16 @@ namespace Microsoft.Office.Interop.Outlook
             SentOn = DateTime.Now;
             Save();
             File.WriteAllText(Path.Combine(Application.OutDir, EntryID + ".eml"), ToMime(), Encoding.UTF8);
-            Delete();
-            ns.GetDefaultFolder(OlDefaultFolders.olFolderSentMail).Items.Add(this);
+            ns.GetDefaultFolder(OlDefaultFolders.olFolderSentMail).Items.Put(this);
         }
         internal override string ToMime()
         {
             var sb = new StringBuilder();
             var boundary = "----=_AlroNix_" + Guid.NewGuid().ToString("N");
-            sb.Append("From: ").Append(SenderName).Append(" <").Append(SenderEmailAddress).Append(">\r\n");
+            sb.Append("From: ").Append(Mime.Encode(SenderName)).Append(" <").Append(SenderEmailAddress).Append(">\r\n");
             if (To != "") sb.Append("To: ").Append(To).Append("\r\n");
             if (CC != "") sb.Append("Cc: ").Append(CC).Append("\r\n");
-            sb.Append("Subject: ").Append(Subject).Append("\r\nDate: ").Append((SentOn == default ? CreationTime : SentOn).ToString("r")).Append("\r\n");
+            sb.Append("Subject: ").Append(Mime.Encode(Subject)).Append("\r\nDate: ").Append((SentOn == default ? CreationTime : SentOn).ToString("r")).Append("\r\n");
             sb.Append("MIME-Version: 1.0\r\nContent-Type: multipart/mixed; boundary=\"").Append(boundary).Append("\"\r\n\r\n");
             sb.Append("--").Append(boundary).Append("\r\n");
             if (!string.IsNullOrEmpty(HTMLBody)) sb.Append("Content-Type: text/html; charset=utf-8\r\n\r\n").Append(HTMLBody).Append("\r\n");
@@ -217,6 +278,19 @@ namespace Microsoft.Office.Interop.Outlook
             sb.Append("--").Append(boundary).Append("--\r\n");
             return sb.ToString();
         }
+    }
+
+    /// <summary>Header words: UTF-8 text outside ASCII is written as an RFC 2047 encoded word.</summary>
+    internal static class Mime
+    {
+        public static string Encode(string s) => string.IsNullOrEmpty(s) || s.All(ch => ch < 128) ? s : "=?utf-8?B?" + Convert.ToBase64String(Encoding.UTF8.GetBytes(s)) + "?=";
+        public static string Decode(string s) => System.Text.RegularExpressions.Regex.Replace(s, @"=\?([^?]+)\?([BbQq])\?([^?]*)\?=", m =>
+        {
+            var enc = Encoding.GetEncoding(m.Groups[1].Value);
+            if (m.Groups[2].Value.ToUpperInvariant() == "B") return enc.GetString(Convert.FromBase64String(m.Groups[3].Value));
+            var q = System.Text.RegularExpressions.Regex.Replace(m.Groups[3].Value.Replace('_', ' '), "=([0-9A-Fa-f]{2})", h => ((char)Convert.ToInt32(h.Groups[1].Value, 16)).ToString());
+            return enc.GetString(q.Select(ch => (byte)ch).ToArray());
+        });
     }
 
     public class MeetingItem : MailItem { internal MeetingItem(NameSpace ns) : base(ns) { } }
@@ -234,8 +308,42 @@ namespace Microsoft.Office.Interop.Outlook
     {
         internal ContactItem(NameSpace ns) : base(ns) { }
         protected override string DefaultFolder => "Contacts";
-        public string FullName { get; set; }
+        public string FirstName { get; set; }
+        public string LastName { get; set; }
+        public string FullName { get => fullName ?? string.Join(" ", new[] { FirstName, LastName }.Where(x => !string.IsNullOrEmpty(x))); set => fullName = value; }
+        string fullName;
         public string Email1Address { get; set; }
+        public DateTime Birthday { get; set; } = new DateTime(4501, 1, 1);
+        public string JobTitle { get; set; }
+        public string CompanyName { get; set; }
+        public string Companies { get; set; }
+        public string BusinessTelephoneNumber { get; set; }
+        public string BusinessFaxNumber { get; set; }
+        public string HomeFaxNumber { get; set; }
+        public string MobileTelephoneNumber { get; set; }
+        public string BusinessAddress { get; set; }
+        public string BusinessAddressStreet { get; set; }
+        public string BusinessAddressCity { get; set; }
+        public string BusinessAddressState { get; set; }
+        public string BusinessAddressPostalCode { get; set; }
+        public string BusinessAddressCountry { get; set; }
+        public string User1 { get; set; }
+        /// <summary>The contact's picture, as the bytes of the file added.</summary>
+        internal byte[] Picture { get; private set; }
+        public void AddPicture(string path) => Picture = File.ReadAllBytes(path);
+        internal override string ToMime()
+        {
+            // a vCard
+            var sb = new StringBuilder("BEGIN:VCARD\r\nVERSION:3.0\r\n");
+            sb.Append("N:").Append(LastName).Append(';').Append(FirstName).Append("\r\nFN:").Append(FullName).Append("\r\n");
+            if (!string.IsNullOrEmpty(CompanyName)) sb.Append("ORG:").Append(CompanyName).Append("\r\n");
+            if (!string.IsNullOrEmpty(JobTitle)) sb.Append("TITLE:").Append(JobTitle).Append("\r\n");
+            if (!string.IsNullOrEmpty(Email1Address)) sb.Append("EMAIL:").Append(Email1Address).Append("\r\n");
+            if (!string.IsNullOrEmpty(BusinessTelephoneNumber)) sb.Append("TEL;TYPE=WORK:").Append(BusinessTelephoneNumber).Append("\r\n");
+            if (!string.IsNullOrEmpty(MobileTelephoneNumber)) sb.Append("TEL;TYPE=CELL:").Append(MobileTelephoneNumber).Append("\r\n");
+            sb.Append("ADR;TYPE=WORK:;;").Append(BusinessAddressStreet).Append(';').Append(BusinessAddressCity).Append(';').Append(BusinessAddressState).Append(';').Append(BusinessAddressPostalCode).Append(';').Append(BusinessAddressCountry).Append("\r\n");
+            return sb.Append("END:VCARD\r\n").ToString();
+        }
     }
 
     public class Recipient
@@ -253,7 +361,6 @@ namespace Microsoft.Office.Interop.Outlook
     public class Recipients : OneBasedList<Recipient>
     {
         public Recipient Add(string name) { var r = new Recipient(name); AddItem(r); return r; }
-        public bool ResolveAll() => list.All(r => r.Resolve());
         internal void SetList(string value, int type)
         {
             list.RemoveAll(r => r.Type == type);
@@ -272,12 +379,9 @@ namespace Microsoft.Office.Interop.Outlook
 
     public class Attachment
     {
-        internal Attachment(string path) { FileName = Path.GetFileName(path); PathName = path; Data = File.ReadAllBytes(path); }
+        internal Attachment(string path) { FileName = Path.GetFileName(path); Data = File.ReadAllBytes(path); }
         public string FileName { get; }
-        public string DisplayName => FileName;
-        public string PathName { get; }
         internal byte[] Data { get; }
-        public int Size => Data.Length;
         public void SaveAsFile(string path) => File.WriteAllBytes(path, Data);
     }
     public class Attachments : OneBasedList<Attachment>

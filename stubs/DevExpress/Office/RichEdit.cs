@@ -42,7 +42,6 @@ namespace DevExpress.XtraRichEdit
         }
         public Document Document { get; }
         public RichEditControlOptions Options { get; } = new RichEditControlOptions();
-        public bool ReadOnly { get => box.ReadOnly; set => box.ReadOnly = value; }
         public event EventHandler ContentChanged;
         public override string Text { get => Document.Text; set => Document.Text = value; }
         public string RtfText { get => Document.RtfText; set => Document.RtfText = value; }
@@ -58,7 +57,6 @@ namespace DevExpress.XtraRichEdit
             syncing = true; try { box.Text = Document.Text; } finally { syncing = false; }
             ContentChanged?.Invoke(this, EventArgs.Empty);
         }
-        public void CreateNewDocument() => Document.Text = "";
         public bool LoadDocument(string fileName) => LoadDocument(fileName, FormatOf(fileName));
         public bool LoadDocument(string fileName, DocumentFormat format) { using (var f = File.OpenRead(fileName)) return LoadDocument(f, format); }
         public bool LoadDocument(Stream stream, DocumentFormat format) { Document.LoadDocument(stream, format); return true; }
@@ -83,19 +81,16 @@ namespace DevExpress.XtraRichEdit
 namespace DevExpress.XtraRichEdit.API.Native
 {
     /// <summary>An offset into the document's text.</summary>
-    public class DocumentPosition : IComparable<DocumentPosition>
+    public class DocumentPosition
     {
         internal DocumentPosition(int offset) { Offset = offset; }
         internal int Offset { get; }
-        public int ToInt() => Offset;
-        public int CompareTo(DocumentPosition other) => Offset.CompareTo(other.Offset);
         public override string ToString() => Offset.ToString();
     }
     public class DocumentRange
     {
-        internal DocumentRange(int start, int length) { Start = new DocumentPosition(start); End = new DocumentPosition(start + length); Length = length; }
+        internal DocumentRange(int start, int length) { Start = new DocumentPosition(start); Length = length; }
         public DocumentPosition Start { get; }
-        public DocumentPosition End { get; }
         public int Length { get; }
     }
 
@@ -105,18 +100,16 @@ namespace DevExpress.XtraRichEdit.API.Native
         internal Field(int start, int length) { Range = new DocumentRange(start, length); CodeRange = new DocumentRange(start + 1, length - 2); }
         public DocumentRange Range { get; }
         public DocumentRange CodeRange { get; }
-        public DocumentRange ResultRange => CodeRange;
         public bool ShowCodes { get; set; } = true;
-        public bool Locked { get; set; }
     }
 
     /// <summary>The document's fields in text order; always read from the current text.</summary>
     public class FieldCollection : IEnumerable<Field>
     {
         internal static readonly Regex Pattern = new Regex(@"\{(?<code>[A-Z]+(?: [^{}]*)?)\}");
-        readonly Document doc;
-        internal FieldCollection(Document doc) { this.doc = doc; }
-        List<Field> Scan() => Pattern.Matches(doc.Text).Cast<Match>().Select(m => new Field(m.Index, m.Length)).ToList();
+        readonly SubDocument doc;
+        internal FieldCollection(SubDocument doc) { this.doc = doc; }
+        List<Field> Scan() => Pattern.Matches(doc.text).Cast<Match>().Select(m => new Field(m.Index, m.Length)).ToList();
         public int Count => Scan().Count;
         public Field this[int index] => Scan()[index];
         /// <summary>Inserts a field with the given code at the position.</summary>
@@ -125,47 +118,48 @@ namespace DevExpress.XtraRichEdit.API.Native
             doc.InsertText(position, "{" + code.Trim() + "}");
             return Scan().First(f => f.Range.Start.Offset == position.Offset);
         }
-        public Field Create(DocumentPosition position, string code) => Add(position, code);
-        public void Update() { }
         public IEnumerator<Field> GetEnumerator() => Scan().GetEnumerator();
         IEnumerator IEnumerable.GetEnumerator() => GetEnumerator();
     }
 
-    public class Document
+    /// <summary>A text with fields: the main document, or a part of one.</summary>
+    public class SubDocument
     {
-        readonly RichEditControl owner;
-        string text = "";
-        int caret;
-        internal Document(RichEditControl owner) { this.owner = owner; Fields = new FieldCollection(this); }
+        internal string text = "";
+        internal SubDocument() { Fields = new FieldCollection(this); }
         public FieldCollection Fields { get; }
-        public string Text { get => text; set { text = (value ?? "").Replace("\r\n", "\n"); caret = Math.Min(caret, text.Length); Changed(); } }
-        internal void SetTextSilently(string t) => text = (t ?? "").Replace("\r\n", "\n");
-        void Changed() => owner?.DocumentChanged();
+        internal virtual void Changed() { }
+        internal virtual void Inserted(int offset, int length) { }
         public DocumentRange Range => new DocumentRange(0, text.Length);
-        public DocumentPosition CreatePosition(int offset) => new DocumentPosition(Math.Max(0, Math.Min(offset, text.Length)));
-        public DocumentRange CreateRange(int start, int length) => new DocumentRange(start, length);
-        public DocumentPosition CaretPosition
-        {
-            get => new DocumentPosition(Math.Min(owner?.IsHandleCreated == true ? owner.Caret : caret, text.Length));
-            set => caret = value.Offset;
-        }
         public string GetText(DocumentRange range) => text.Substring(range.Start.Offset, Math.Min(range.Length, text.Length - range.Start.Offset));
         public DocumentRange InsertText(DocumentPosition pos, string s)
         {
             s = (s ?? "").Replace("\r\n", "\n");
             text = text.Insert(Math.Min(pos.Offset, text.Length), s);
-            caret = pos.Offset + s.Length;
+            Inserted(pos.Offset, s.Length);
             Changed();
             return new DocumentRange(pos.Offset, s.Length);
         }
-        public DocumentRange AppendText(string s) => InsertText(new DocumentPosition(text.Length), s);
         public void Delete(DocumentRange range) { text = text.Remove(range.Start.Offset, Math.Min(range.Length, text.Length - range.Start.Offset)); Changed(); }
-        public void Replace(DocumentRange range, string s) { Delete(range); InsertText(range.Start, s); }
-        public DocumentRange InsertHtmlText(DocumentPosition pos, string html) => InsertText(pos, html != null && html.TrimStart().StartsWith("{\\rtf") ? Rtf.ToText(html) : HtmlToText(html));
-        public DocumentRange InsertRtfText(DocumentPosition pos, string rtf) => InsertText(pos, Rtf.ToText(rtf));
-        public DocumentRange AppendRtfText(string rtf) => InsertRtfText(new DocumentPosition(text.Length), rtf);
         public void BeginUpdate() { }
         public void EndUpdate() => Changed();
+    }
+
+    public class Document : SubDocument
+    {
+        readonly RichEditControl owner;
+        int caret;
+        internal Document(RichEditControl owner) { this.owner = owner; }
+        public string Text { get => text; set { text = (value ?? "").Replace("\r\n", "\n"); caret = Math.Min(caret, text.Length); Changed(); } }
+        internal void SetTextSilently(string t) => text = (t ?? "").Replace("\r\n", "\n");
+        internal override void Changed() => owner?.DocumentChanged();
+        internal override void Inserted(int offset, int length) => caret = offset + length;
+        public DocumentPosition CaretPosition
+        {
+            get => new DocumentPosition(Math.Min(owner?.IsHandleCreated == true ? owner.Caret : caret, text.Length));
+            set => caret = value.Offset;
+        }
+        public DocumentRange InsertHtmlText(DocumentPosition pos, string html) => InsertText(pos, html != null && html.TrimStart().StartsWith("{\\rtf") ? Rtf.ToText(html) : HtmlToText(html));
         public string RtfText { get => Rtf.FromText(text); set => Text = Rtf.ToText(value ?? ""); }
         public string HtmlText
         {
@@ -323,7 +317,6 @@ namespace DevExpress.XtraRichEdit.API.Native
             {
                 if (s[i] == '{')
                 {
-                    var inner = new StringBuilder(); int start = i;
                     var head = s.Substring(i, Math.Min(20, s.Length - i));
                     bool inst = head.Contains("fldinst"), rslt = head.Contains("fldrslt");
                     // read the group's text without skipping the \* destination
@@ -331,7 +324,9 @@ namespace DevExpress.XtraRichEdit.API.Native
                     var g = new StringBuilder();
                     int depth = 1; int gs = i;
                     while (i < s.Length && depth > 0) { if (s[i] == '\\') { i += 2; continue; } if (s[i] == '{') depth++; else if (s[i] == '}') depth--; i++; }
-                    var body = "{" + s.Substring(gs, i - gs - 1).Replace("\\*", "").Replace("\\fldinst", "").Replace("\\fldrslt", "") + "}";
+                    // drop the group's leading "\*" and "\fldinst"/"\fldrslt" words, keep the rest as written
+                    var inner = Regex.Replace(s.Substring(gs, i - gs - 1), @"^\s*(\\\*\s*)?\\fld(inst|rslt)\b ?", "");
+                    var body = "{" + inner + "}";
                     int k = 0; Group(body, ref k, g, false);
                     if (inst) code = g.ToString().Trim(); else if (rslt) result = g.ToString();
                 }

@@ -22,15 +22,13 @@ namespace DevExpress.XtraPrinting
         public List<string> Lines { get; } = new List<string>();
         public void ExportToPdf(string fileName) { using (var f = File.Create(fileName)) ExportToPdf(f); }
         public void ExportToPdf(Stream stream) => SimplePdf.Write(stream, Lines);
-        public void ExportToText(Stream stream) { var b = Encoding.UTF8.GetBytes(string.Join(Environment.NewLine, Lines)); stream.Write(b, 0, b.Length); }
         public void ExportToHtml(Stream stream)
         {
             var html = "<html><body><pre>" + System.Net.WebUtility.HtmlEncode(string.Join("\n", Lines)) + "</pre></body></html>";
             var b = Encoding.UTF8.GetBytes(html); stream.Write(b, 0, b.Length);
         }
         public void ShowPreviewDialog() => Preview.Show(Lines, true);
-        public void ShowPreview() => Preview.Show(Lines, false);
-        public void Print()
+        void Print()
         {
             int i = 0;
             using (var pd = new PrintDocument())
@@ -71,7 +69,6 @@ namespace DevExpress.XtraPrinting
         public PrintingSystem PrintingSystem { get; set; }
         public object Component { get; set; }
         public object PageHeaderFooter { get; set; } = new PageHeaderFooter();
-        public bool Landscape { get; set; }
         /// <summary>Builds the document: header line, the component's rows, footer line.</summary>
         public void CreateDocument()
         {
@@ -88,17 +85,26 @@ namespace DevExpress.XtraPrinting
                 case null: return new string[0];
                 case string s: return s.Split('\n');
                 case System.Data.DataTable t: return t.Rows.Cast<System.Data.DataRow>().Select(r => string.Join("\t", r.ItemArray));
-                case DevExpress.Spreadsheet.IWorkbook wb: return wb.ToTextLines();
-                case IEnumerable e: return e.Cast<object>().Select(o => Convert.ToString(o));
-                default: return new[] { component.ToString() };
+                case DevExpress.Spreadsheet.Workbook wb: return wb.ToTextLines();
+                case IEnumerable e: return Rows(e);
+            }
+            // a control bound to rows (a grid): print its data source
+            var ds = component.GetType().GetProperty("DataSource")?.GetValue(component, null);
+            return ds is IEnumerable rows && !(ds is string) ? Rows(rows) : new[] { component.ToString() };
+        }
+        /// <summary>One line per row: the row's simple property values, separated by tabs.</summary>
+        static IEnumerable<string> Rows(IEnumerable rows)
+        {
+            foreach (var row in rows)
+            {
+                if (row == null || row is string || row.GetType().IsPrimitive) { yield return Convert.ToString(row); continue; }
+                var props = System.ComponentModel.TypeDescriptor.GetProperties(row).Cast<System.ComponentModel.PropertyDescriptor>()
+                    .Where(p => p.PropertyType.IsPrimitive || p.PropertyType == typeof(string) || p.PropertyType == typeof(decimal) || p.PropertyType == typeof(DateTime) || p.PropertyType.IsEnum);
+                yield return string.Join("\t", props.Select(p => { try { return Convert.ToString(p.GetValue(row)); } catch (Exception) { return ""; } }));
             }
         }
         public void ShowPreviewDialog() { if (PrintingSystem.Lines.Count == 0) CreateDocument(); PrintingSystem.ShowPreviewDialog(); }
-        public void ShowPreview() { if (PrintingSystem.Lines.Count == 0) CreateDocument(); PrintingSystem.ShowPreview(); }
         public void PrintDlg() { if (PrintingSystem.Lines.Count == 0) CreateDocument(); PrintingSystem.PrintDlg(); }
-        public void Print() { if (PrintingSystem.Lines.Count == 0) CreateDocument(); PrintingSystem.Print(); }
-        public void ExportToPdf(string fileName) { CreateDocument(); PrintingSystem.ExportToPdf(fileName); }
-        public void ExportToPdf(Stream stream) { CreateDocument(); PrintingSystem.ExportToPdf(stream); }
         public void Dispose() { }
     }
 
@@ -116,12 +122,34 @@ namespace DevExpress.XtraPrinting
     /// <summary>Writes lines of text as a plain PDF (Helvetica, A4, 60 lines a page).</summary>
     public static class SimplePdf
     {
+
+        static readonly System.Text.Encoding Ansi = System.Text.Encoding.GetEncoding(1252, System.Text.EncoderFallback.ReplacementFallback, System.Text.DecoderFallback.ReplacementFallback);
+        /// <summary>A line as a PDF string: WinAnsi bytes (the Hungarian double-acute letters in the font's extra codes), escaped.</summary>
+        static string PdfText(string l)
+        {
+            var sb = new System.Text.StringBuilder();
+            foreach (var c in l ?? "")
+            {
+                switch (c)
+                {
+                    case 'Ő': sb.Append((char)129); continue;
+                    case 'ő': sb.Append((char)141); continue;
+                    case 'Ű': sb.Append((char)143); continue;
+                    case 'ű': sb.Append((char)144); continue;
+                    case '\\': case '(': case ')': sb.Append('\\').Append(c); continue;
+                    case '\t': sb.Append("    "); continue;
+                }
+                var b = Ansi.GetBytes(new[] { c });
+                sb.Append((char)b[0]);
+            }
+            return sb.ToString();
+        }
         public static void Write(string path, IEnumerable<string> lines) { using (var f = File.Create(path)) Write(f, lines); }
         public static void Write(Stream f, IEnumerable<string> lineSeq)
         {
             var lines = lineSeq.SelectMany(l => (l ?? "").Replace("\r", "").Split('\n')).ToList();
-            var enc = Encoding.GetEncoding(1252);
-            var objs = new List<string> { "<< /Type /Catalog /Pages 2 0 R >>", null, "<< /Type /Font /Subtype /Type1 /BaseFont /Helvetica /Encoding /WinAnsiEncoding >>" };
+            var enc = Encoding.GetEncoding(28591);
+            var objs = new List<string> { "<< /Type /Catalog /Pages 2 0 R >>", null, "<< /Type /Font /Subtype /Type1 /BaseFont /Helvetica /Encoding << /Type /Encoding /BaseEncoding /WinAnsiEncoding /Differences [129 /Ohungarumlaut 141 /ohungarumlaut 143 /Uhungarumlaut 144 /uhungarumlaut] >> >>" };
             var pages = new List<int>();
             const int perPage = 60;
             int pageCount = Math.Max(1, (lines.Count + perPage - 1) / perPage);
@@ -129,7 +157,7 @@ namespace DevExpress.XtraPrinting
             {
                 var sb = new StringBuilder("BT /F1 9 Tf 40 800 Td 12 TL\n");
                 foreach (var l in lines.Skip(p * perPage).Take(perPage))
-                    sb.Append('(').Append(l.Replace("\\", "\\\\").Replace("(", "\\(").Replace(")", "\\)").Replace("\t", "    ")).Append(") Tj T*\n");
+                    sb.Append('(').Append(PdfText(l)).Append(") Tj T*\n");
                 sb.Append("ET");
                 var content = sb.ToString();
                 objs.Add("<< /Length " + enc.GetByteCount(content) + " >>\nstream\n" + content + "\nendstream");

@@ -63,7 +63,6 @@ namespace DevExpress.XtraReports.UI
         public ParameterCollection Parameters { get; } = new ParameterCollection();
         public BandCollection Bands { get; } = new BandCollection();
         public PrintingSystem PrintingSystem { get; } = new PrintingSystem();
-        public bool Landscape { get; set; }
 
         /// <summary>The rows the report prints: the data source's items (a list, a table, one object).</summary>
         protected virtual IEnumerable GetRows()
@@ -112,9 +111,39 @@ namespace DevExpress.XtraReports.UI
         public void ExportToPdf(string fileName) { CreateDocument(); PrintingSystem.ExportToPdf(fileName); }
         public void ExportToPdf(Stream stream) { CreateDocument(); PrintingSystem.ExportToPdf(stream); }
         public void ExportToHtml(Stream stream) { CreateDocument(); PrintingSystem.ExportToHtml(stream); }
-        public void ExportToHtml(string fileName) { using (var f = File.Create(fileName)) ExportToHtml(f); }
         public void ShowPreviewDialog() { CreateDocument(); PrintingSystem.ShowPreviewDialog(); }
-        public void ShowPreview() { CreateDocument(); PrintingSystem.ShowPreview(); }
-        public void Print() { CreateDocument(); PrintingSystem.Print(); }
+    }
+}
+
+namespace DevExpress.XtraReports.UserDesigner
+{
+    using System.Windows.Forms;
+    using DevExpress.XtraReports.UI;
+
+    /// <summary>The report designer window: the report's bands and controls in a tree, the selected one's properties beside it.</summary>
+    public class XRDesignForm : Form
+    {
+        readonly TreeView tree = new TreeView { Dock = DockStyle.Left, Width = 250 };
+        readonly PropertyGrid grid = new PropertyGrid { Dock = DockStyle.Fill };
+        public XRDesignForm()
+        {
+            Text = "Report Designer"; Width = 800; Height = 600;
+            Controls.Add(grid); Controls.Add(tree);
+            tree.AfterSelect += (s, e) => grid.SelectedObject = e.Node.Tag;
+        }
+        public XtraReport Report { get; private set; }
+        public void OpenReport(XtraReport report)
+        {
+            Report = report;
+            tree.Nodes.Clear();
+            var root = tree.Nodes.Add(report.DisplayName ?? report.Name ?? "Report"); root.Tag = report;
+            foreach (var b in report.Bands) Add(root, b);
+            root.ExpandAll();
+        }
+        static void Add(TreeNode parent, XRControl c)
+        {
+            var n = parent.Nodes.Add(c.Name ?? c.GetType().Name); n.Tag = c;
+            foreach (var child in c.Controls) Add(n, child);
+        }
     }
 }
