@@ -1,7 +1,8 @@
 #!/usr/bin/env bash
-# Starts the Windows program as a new user would: builds, starts the local MariaDB and the sign-in
-# stand-in, creates and updates the database when needed, then runs AlroNix.Win.exe under Mono
-# (under Xvfb when there is no display). Log on with company ALRONIX (stubs/SignInService/companies.json).
+# Starts the Windows program as a new user would: builds, starts the local MariaDB, the sign-in
+# stand-in and the exchange-rate stand-in (stubs/MNBService), creates and updates the database when
+# needed, then runs AlroNix.Win.exe under Mono (under Xvfb when there is no display). Log on with
+# company ALRONIX (stubs/SignInService/companies.json).
 set -euo pipefail
 cd "$(dirname "$0")"
 export MONO_IOMAP=all
@@ -9,6 +10,10 @@ dotnet build AlroNix.sln -v q -nologo
 ./db.sh alronix
 if ! (exec 3<>/dev/tcp/127.0.0.1/8090) 2>/dev/null; then
   (mono stubs/SignInService/bin/Debug/SignInService.exe > /tmp/alronix-signin.log 2>&1 &)
+  sleep 1
+fi
+if ! (exec 3<>/dev/tcp/127.0.0.1/8091) 2>/dev/null; then
+  (mono stubs/MNBService/bin/Debug/MNBService.exe > /tmp/alronix-mnb.log 2>&1 &)
   sleep 1
 fi
 exe=003_AlroNixWin/src/bin/Debug/AlroNix.Win.exe
