@@ -50,7 +50,7 @@ Partial Public Class ImmovablesCostRecordExcelVC
 
         '--------------------------ImmovablesCostRecordExcelMainGroup
         If View.Id = "ImmovablesCostRecordExcel_ImmovablesCostRecordExcelMainGroup_ListView" Then
-            Frame.GetController(Of SystemModule.ModificationsController).Active("") = False
+            Frame.GetController(Of DevExpress.ExpressApp.SystemModule.ModificationsController).Active("") = False
             Frame.GetController(Of DeleteObjectsViewController).Active("") = False
             Frame.GetController(Of LinkUnlinkController).Active("") = False
             Frame.GetController(Of NewObjectViewController).Active("") = False
@@ -84,7 +84,7 @@ Partial Public Class ImmovablesCostRecordExcelVC
 
         '--------------------------ImmovablesCostRecordExcelMainGroup
         If View.Id = "ImmovablesCostRecordExcel_ImmovablesCostRecordExcelMainGroup_ListView" Then
-            Frame.GetController(Of SystemModule.ModificationsController).Active("") = True
+            Frame.GetController(Of DevExpress.ExpressApp.SystemModule.ModificationsController).Active("") = True
             Frame.GetController(Of DeleteObjectsViewController).Active("") = True
             Frame.GetController(Of LinkUnlinkController).Active("") = True
             Frame.GetController(Of NewObjectViewController).Active("") = True

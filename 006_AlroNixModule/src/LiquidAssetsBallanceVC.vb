@@ -32,11 +32,11 @@ Partial Public Class LiquidAssetsBallanceVC
         ' Balance rows are generated data, so creating, deleting, linking, cloning and opening
         ' them are disabled here.
         If View.Id = "LiquidAssetsBallanceHeader_LiquidAssetsBallanceRows_ListView_Cassa" Then
-            Frame.GetController(Of SystemModule.DeleteObjectsViewController).Active.SetItemValue("", False)
+            Frame.GetController(Of DevExpress.ExpressApp.SystemModule.DeleteObjectsViewController).Active.SetItemValue("", False)
             Frame.GetController(Of NewObjectViewController).Active.SetItemValue("", False)
-            Frame.GetController(Of SystemModule.LinkUnlinkController).Active.SetItemValue("", False)
+            Frame.GetController(Of DevExpress.ExpressApp.SystemModule.LinkUnlinkController).Active.SetItemValue("", False)
             Frame.GetController(Of DevExpress.ExpressApp.CloneObject.CloneObjectViewController).Active.SetItemValue("", False)
-            Frame.GetController(Of SystemModule.ListViewProcessCurrentObjectController).Active.SetItemValue("", False)
+            Frame.GetController(Of DevExpress.ExpressApp.SystemModule.ListViewProcessCurrentObjectController).Active.SetItemValue("", False)
         End If
 
 
@@ -44,10 +44,10 @@ Partial Public Class LiquidAssetsBallanceVC
         ' recalculates balances at once.
         If View.Id = "LiquidAssetsBallanceHeader_DetailView_Cassa" Then
             Frame.GetController(Of NewObjectViewController).Active.SetItemValue("", False)
-            Frame.GetController(Of SystemModule.ModificationsController).SaveAndCloseAction.Active.SetItemValue("", False)
-            Frame.GetController(Of SystemModule.ModificationsController).SaveAndCloseAction.Active.SetItemValue("", False)
+            Frame.GetController(Of DevExpress.ExpressApp.SystemModule.ModificationsController).SaveAndCloseAction.Active.SetItemValue("", False)
+            Frame.GetController(Of DevExpress.ExpressApp.SystemModule.ModificationsController).SaveAndCloseAction.Active.SetItemValue("", False)
             Frame.GetController(Of DevExpress.ExpressApp.CloneObject.CloneObjectViewController).Active.SetItemValue("", False)
-            Frame.GetController(Of SystemModule.DeleteObjectsViewController).Active.SetItemValue("", False)
+            Frame.GetController(Of DevExpress.ExpressApp.SystemModule.DeleteObjectsViewController).Active.SetItemValue("", False)
             Dim _XPObjectSpace As XPObjectSpace = TryCast(View.ObjectSpace, XPObjectSpace)
             Dim _currObj As LiquidAssetsBallanceHeader = TryCast(View.SelectedObjects(0), LiquidAssetsBallanceHeader)
             If _currObj IsNot Nothing Then
@@ -58,11 +58,11 @@ Partial Public Class LiquidAssetsBallanceVC
         End If
 
         If View.Id = "LiquidAssetsReturnHeader_LiquidAssetsReturnRows_ListView_Cassa" Then
-            Frame.GetController(Of SystemModule.DeleteObjectsViewController).Active.SetItemValue("", False)
+            Frame.GetController(Of DevExpress.ExpressApp.SystemModule.DeleteObjectsViewController).Active.SetItemValue("", False)
             Frame.GetController(Of NewObjectViewController).Active.SetItemValue("", False)
-            Frame.GetController(Of SystemModule.LinkUnlinkController).Active.SetItemValue("", False)
+            Frame.GetController(Of DevExpress.ExpressApp.SystemModule.LinkUnlinkController).Active.SetItemValue("", False)
             Frame.GetController(Of DevExpress.ExpressApp.CloneObject.CloneObjectViewController).Active.SetItemValue("", False)
-            Frame.GetController(Of SystemModule.ListViewProcessCurrentObjectController).Active.SetItemValue("", False)
+            Frame.GetController(Of DevExpress.ExpressApp.SystemModule.ListViewProcessCurrentObjectController).Active.SetItemValue("", False)
         End If
 
 
@@ -76,14 +76,14 @@ Partial Public Class LiquidAssetsBallanceVC
         MyBase.OnDeactivated()
         ' The same empty key is reset to True, so controllers disabled in a cassa view are enabled
         ' again for the next view in this frame.
-        Frame.GetController(Of SystemModule.DeleteObjectsViewController).Active.SetItemValue("", True)
-        Frame.GetController(Of SystemModule.NewObjectViewController).Active.SetItemValue("", True)
-        Frame.GetController(Of SystemModule.LinkUnlinkController).Active.SetItemValue("", True)
+        Frame.GetController(Of DevExpress.ExpressApp.SystemModule.DeleteObjectsViewController).Active.SetItemValue("", True)
+        Frame.GetController(Of DevExpress.ExpressApp.SystemModule.NewObjectViewController).Active.SetItemValue("", True)
+        Frame.GetController(Of DevExpress.ExpressApp.SystemModule.LinkUnlinkController).Active.SetItemValue("", True)
 
         Frame.GetController(Of DevExpress.ExpressApp.CloneObject.CloneObjectViewController).Active.SetItemValue("", True)
 
-        Frame.GetController(Of SystemModule.ListViewProcessCurrentObjectController).Active.SetItemValue("", True)
-        Frame.GetController(Of SystemModule.ModificationsController).SaveAndCloseAction.Active.SetItemValue("", True)
+        Frame.GetController(Of DevExpress.ExpressApp.SystemModule.ListViewProcessCurrentObjectController).Active.SetItemValue("", True)
+        Frame.GetController(Of DevExpress.ExpressApp.SystemModule.ModificationsController).SaveAndCloseAction.Active.SetItemValue("", True)
     End Sub
     Private Sub aGetBallance_Execute(ByVal sender As Object, ByVal e As DevExpress.ExpressApp.Actions.SimpleActionExecuteEventArgs) Handles aGetBallanceCassa.Execute
 
@@ -124,7 +124,7 @@ Partial Public Class LiquidAssetsBallanceVC
             Next
             _XPObjectSpace.CommitChanges()
             RaiseEvent FinalWork()
-            Frame.GetController(Of SystemModule.RefreshController).RefreshAction.DoExecute()
+            Frame.GetController(Of DevExpress.ExpressApp.SystemModule.RefreshController).RefreshAction.DoExecute()
         End If
 
     End Sub

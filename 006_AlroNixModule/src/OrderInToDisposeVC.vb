@@ -29,16 +29,16 @@ Partial Public Class OrderInToDisposeVC
         ' In the detail view, delete, new and clone are hidden, so lines are only attached to
         ' orders here, not created or removed.
         If Me.View.Id = "OrderInToDispose_DetailView" Then
-            CType(Frame.GetController(Of DevExpress.ExpressApp.SystemModule.DeleteObjectsViewController)(), SystemModule.DeleteObjectsViewController).Active.SetItemValue("", False)
-            CType(Frame.GetController(Of DevExpress.ExpressApp.SystemModule.NewObjectViewController)(), SystemModule.NewObjectViewController).Active.SetItemValue("", False)
+            CType(Frame.GetController(Of DevExpress.ExpressApp.SystemModule.DeleteObjectsViewController)(), DevExpress.ExpressApp.SystemModule.DeleteObjectsViewController).Active.SetItemValue("", False)
+            CType(Frame.GetController(Of DevExpress.ExpressApp.SystemModule.NewObjectViewController)(), DevExpress.ExpressApp.SystemModule.NewObjectViewController).Active.SetItemValue("", False)
             CType(Frame.GetController(Of DevExpress.ExpressApp.CloneObject.CloneObjectViewController)(), CloneObject.CloneObjectViewController).Active.SetItemValue("", False)
         End If
         ' The nested line list also hides link/unlink, so lines cannot be attached or detached by
         ' hand.
         If Me.View.Id = "OrderInToDispose_OrderInTo_ListView" Then
-            CType(Frame.GetController(Of DevExpress.ExpressApp.SystemModule.DeleteObjectsViewController)(), SystemModule.DeleteObjectsViewController).Active.SetItemValue("", False)
-            CType(Frame.GetController(Of DevExpress.ExpressApp.SystemModule.LinkUnlinkController)(), SystemModule.LinkUnlinkController).Active.SetItemValue("", False)
-            CType(Frame.GetController(Of DevExpress.ExpressApp.SystemModule.NewObjectViewController)(), SystemModule.NewObjectViewController).Active.SetItemValue("", False)
+            CType(Frame.GetController(Of DevExpress.ExpressApp.SystemModule.DeleteObjectsViewController)(), DevExpress.ExpressApp.SystemModule.DeleteObjectsViewController).Active.SetItemValue("", False)
+            CType(Frame.GetController(Of DevExpress.ExpressApp.SystemModule.LinkUnlinkController)(), DevExpress.ExpressApp.SystemModule.LinkUnlinkController).Active.SetItemValue("", False)
+            CType(Frame.GetController(Of DevExpress.ExpressApp.SystemModule.NewObjectViewController)(), DevExpress.ExpressApp.SystemModule.NewObjectViewController).Active.SetItemValue("", False)
             CType(Frame.GetController(Of DevExpress.ExpressApp.CloneObject.CloneObjectViewController)(), CloneObject.CloneObjectViewController).Active.SetItemValue("", False)
         End If
     End Sub
@@ -47,14 +47,14 @@ Partial Public Class OrderInToDisposeVC
         ' Each key matches the one used in OnActivated, so setting True here clears the entry that
         ' hid the action.
         If Me.View.Id = "OrderInToDispose_DetailView" Then
-            CType(Frame.GetController(Of DevExpress.ExpressApp.SystemModule.DeleteObjectsViewController)(), SystemModule.DeleteObjectsViewController).Active.SetItemValue("", True)
-            CType(Frame.GetController(Of DevExpress.ExpressApp.SystemModule.NewObjectViewController)(), SystemModule.NewObjectViewController).Active.SetItemValue("", True)
+            CType(Frame.GetController(Of DevExpress.ExpressApp.SystemModule.DeleteObjectsViewController)(), DevExpress.ExpressApp.SystemModule.DeleteObjectsViewController).Active.SetItemValue("", True)
+            CType(Frame.GetController(Of DevExpress.ExpressApp.SystemModule.NewObjectViewController)(), DevExpress.ExpressApp.SystemModule.NewObjectViewController).Active.SetItemValue("", True)
             CType(Frame.GetController(Of DevExpress.ExpressApp.CloneObject.CloneObjectViewController)(), CloneObject.CloneObjectViewController).Active.SetItemValue("", True)
         End If
         If Me.View.Id = "OrderInToDispose_OrderInTo_ListView" Then
-            CType(Frame.GetController(Of DevExpress.ExpressApp.SystemModule.DeleteObjectsViewController)(), SystemModule.DeleteObjectsViewController).Active.SetItemValue("", True)
-            CType(Frame.GetController(Of DevExpress.ExpressApp.SystemModule.LinkUnlinkController)(), SystemModule.LinkUnlinkController).Active.SetItemValue("", True)
-            CType(Frame.GetController(Of DevExpress.ExpressApp.SystemModule.NewObjectViewController)(), SystemModule.NewObjectViewController).Active.SetItemValue("", True)
+            CType(Frame.GetController(Of DevExpress.ExpressApp.SystemModule.DeleteObjectsViewController)(), DevExpress.ExpressApp.SystemModule.DeleteObjectsViewController).Active.SetItemValue("", True)
+            CType(Frame.GetController(Of DevExpress.ExpressApp.SystemModule.LinkUnlinkController)(), DevExpress.ExpressApp.SystemModule.LinkUnlinkController).Active.SetItemValue("", True)
+            CType(Frame.GetController(Of DevExpress.ExpressApp.SystemModule.NewObjectViewController)(), DevExpress.ExpressApp.SystemModule.NewObjectViewController).Active.SetItemValue("", True)
             CType(Frame.GetController(Of DevExpress.ExpressApp.CloneObject.CloneObjectViewController)(), CloneObject.CloneObjectViewController).Active.SetItemValue("", True)
         End If
     End Sub

@@ -108,10 +108,12 @@ Partial Public Class OrderInVC
     ''' <summary>
     ''' Values 0 and 1 are fixed and should not be renumbered.
     ''' </summary>
+#If REPEATED_IN_ORDERINVC_14 Then
     Private Enum eInvoiceRows_Mode_DeliveryNoteOutRows_Or_OrderInRows
         eDeliveryNoteOutRows = 0
         eOrderInRows = 1
     End Enum
+#End If
 #End Region
 
 End Class

@@ -43,7 +43,7 @@ Public Class RRFCQueryVC
             ' switched off here.
             Frame.GetController(Of NewObjectViewController).Active.SetItemValue("", False)
             Frame.GetController(Of LinkUnlinkController).Active.SetItemValue("", False)
-            Frame.GetController(Of SystemModule.DeleteObjectsViewController).Active.SetItemValue("", False)
+            Frame.GetController(Of DevExpress.ExpressApp.SystemModule.DeleteObjectsViewController).Active.SetItemValue("", False)
             'disactive clone
             Frame.GetController(Of DevExpress.ExpressApp.CloneObject.CloneObjectViewController).Active.SetItemValue("", False)
         End If
@@ -54,12 +54,12 @@ Public Class RRFCQueryVC
             Frame.GetController(Of DevExpress.ExpressApp.CloneObject.CloneObjectViewController).Active.SetItemValue("", False)
 
             'Actions allowed only for the owner
-            Frame.GetController(Of SystemModule.DeleteObjectsViewController).DeleteAction.TargetObjectsCriteria = "UserCreated.Oid='" + currentUserAuthentication.Oid.ToString + "'"
+            Frame.GetController(Of DevExpress.ExpressApp.SystemModule.DeleteObjectsViewController).DeleteAction.TargetObjectsCriteria = "UserCreated.Oid='" + currentUserAuthentication.Oid.ToString + "'"
         End If
 
         If View.Id = "RRFCQueryHeader_DetailView" Then
             'Actions allowed only for the owner
-            Frame.GetController(Of SystemModule.DeleteObjectsViewController).DeleteAction.TargetObjectsCriteria = "UserCreated.Oid='" + currentUserAuthentication.Oid.ToString + "'"
+            Frame.GetController(Of DevExpress.ExpressApp.SystemModule.DeleteObjectsViewController).DeleteAction.TargetObjectsCriteria = "UserCreated.Oid='" + currentUserAuthentication.Oid.ToString + "'"
             ' Run query is enabled only for query records whose UserCreated is the current user.
             Frame.GetController(Of RRFCQueryVC).aQueryRRFC.TargetObjectsCriteria = "UserCreated.Oid='" + currentUserAuthentication.Oid.ToString + "'"
         End If

@@ -226,7 +226,7 @@ Public Class RateDiffVC
             tmpXPOS.CommitChanges()
 
             ' The list is refreshed so that the newly posted differences are reflected in it.
-            Frame.GetController(Of SystemModule.RefreshController).RefreshAction.DoExecute()
+            Frame.GetController(Of DevExpress.ExpressApp.SystemModule.RefreshController).RefreshAction.DoExecute()
         End If
 
     End Sub

@@ -47,7 +47,7 @@ Partial Public Class RegistryTaskVC
                 ' A completed task opens read-only because the modifications controller is
                 ' deactivated.
                 If os.Status = DevExpress.Persistent.Base.General.TaskStatus.Completed Then
-                    Me.Frame.GetController(Of SystemModule.ModificationsController).Active.SetItemValue("", False)
+                    Me.Frame.GetController(Of DevExpress.ExpressApp.SystemModule.ModificationsController).Active.SetItemValue("", False)
                 End If
             End If
         End If
@@ -72,7 +72,7 @@ Partial Public Class RegistryTaskVC
         ' This undoes what OnActivated switched off for the same view ids. Both methods must stay
         ' paired and keep using the same "" key.
         If Me.View.Id = "RegistryTasks_DetailView" Then
-            Me.Frame.GetController(Of SystemModule.ModificationsController).Active.SetItemValue("", True)
+            Me.Frame.GetController(Of DevExpress.ExpressApp.SystemModule.ModificationsController).Active.SetItemValue("", True)
             Me.Frame.GetController(Of NewObjectViewController).Active.SetItemValue("", True)
             Me.Frame.GetController(Of CloneObject.CloneObjectViewController).Active.SetItemValue("", True)
         End If

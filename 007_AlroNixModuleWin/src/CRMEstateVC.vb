@@ -49,16 +49,16 @@ Partial Public Class CRMEstateVC
         ' off. OnDeactivated sets the same key back to True; a different key would leave these
         ' controllers off in later views.
         If View.Id = "CRMEstate_Leads_CRMEstate_Leads_Activity_ListView" Then
-            Me.Frame.GetController(Of SystemModule.DeleteObjectsViewController).Active(String.Empty) = False
-            Me.Frame.GetController(Of SystemModule.ModificationsController).Active(String.Empty) = False
-            Me.Frame.GetController(Of SystemModule.LinkUnlinkController).Active(String.Empty) = False
+            Me.Frame.GetController(Of DevExpress.ExpressApp.SystemModule.DeleteObjectsViewController).Active(String.Empty) = False
+            Me.Frame.GetController(Of DevExpress.ExpressApp.SystemModule.ModificationsController).Active(String.Empty) = False
+            Me.Frame.GetController(Of DevExpress.ExpressApp.SystemModule.LinkUnlinkController).Active(String.Empty) = False
             Me.Frame.GetController(Of DevExpress.ExpressApp.CloneObject.CloneObjectViewController).Active(String.Empty) = False
         End If
 
         ' This is the view opened by aViewEMail_CRMEstate and by reply targeting; e-mails
         ' shown here cannot be edited.
         If View.Id = "OutlookEMail_DetailView_View" Then
-            Me.Frame.GetController(Of SystemModule.ModificationsController).Active(String.Empty) = False
+            Me.Frame.GetController(Of DevExpress.ExpressApp.SystemModule.ModificationsController).Active(String.Empty) = False
         End If
 
         ' Clicking the first or last name box selects its whole text. The handlers are
@@ -83,14 +83,14 @@ Partial Public Class CRMEstateVC
         End If
 
         If View.Id = "CRMEstate_Leads_CRMEstate_Leads_Activity_ListView" Then
-            Me.Frame.GetController(Of SystemModule.DeleteObjectsViewController).Active(String.Empty) = True
-            Me.Frame.GetController(Of SystemModule.ModificationsController).Active(String.Empty) = True
-            Me.Frame.GetController(Of SystemModule.LinkUnlinkController).Active(String.Empty) = True
+            Me.Frame.GetController(Of DevExpress.ExpressApp.SystemModule.DeleteObjectsViewController).Active(String.Empty) = True
+            Me.Frame.GetController(Of DevExpress.ExpressApp.SystemModule.ModificationsController).Active(String.Empty) = True
+            Me.Frame.GetController(Of DevExpress.ExpressApp.SystemModule.LinkUnlinkController).Active(String.Empty) = True
             Me.Frame.GetController(Of DevExpress.ExpressApp.CloneObject.CloneObjectViewController).Active(String.Empty) = True
         End If
 
         If View.Id = "OutlookEMail_DetailView_View" Then
-            Me.Frame.GetController(Of SystemModule.ModificationsController).Active(String.Empty) = True
+            Me.Frame.GetController(Of DevExpress.ExpressApp.SystemModule.ModificationsController).Active(String.Empty) = True
         End If
 
     End Sub

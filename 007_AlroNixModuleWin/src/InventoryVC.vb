@@ -40,14 +40,14 @@ Partial Public Class InventoryVC
         ' New, Clone and Delete are switched off for the header detail view and switched back on
         ' in OnDeactivated under the same empty key.
         If View.Id = "InventoryHeader_DetailView" Then
-            Frame.GetController(Of SystemModule.NewObjectViewController)().Active.SetItemValue("", False)
+            Frame.GetController(Of DevExpress.ExpressApp.SystemModule.NewObjectViewController)().Active.SetItemValue("", False)
             Frame.GetController(Of CloneObject.CloneObjectViewController)().Active.SetItemValue("", False)
-            Frame.GetController(Of SystemModule.DeleteObjectsViewController)().Active.SetItemValue("", False)
+            Frame.GetController(Of DevExpress.ExpressApp.SystemModule.DeleteObjectsViewController)().Active.SetItemValue("", False)
             ' All three save variants route through one handler so the spread is written into the
             ' record whichever save button is used.
-            AddHandler Frame.GetController(Of SystemModule.ModificationsController)().SaveAction.Executing, AddressOf InventoryHeader_DetailView_SaveAction_Executing
-            AddHandler Frame.GetController(Of SystemModule.ModificationsController)().SaveAndCloseAction.Executing, AddressOf InventoryHeader_DetailView_SaveAction_Executing
-            AddHandler Frame.GetController(Of SystemModule.ModificationsController)().SaveAndNewAction.Executing, AddressOf InventoryHeader_DetailView_SaveAction_Executing
+            AddHandler Frame.GetController(Of DevExpress.ExpressApp.SystemModule.ModificationsController)().SaveAction.Executing, AddressOf InventoryHeader_DetailView_SaveAction_Executing
+            AddHandler Frame.GetController(Of DevExpress.ExpressApp.SystemModule.ModificationsController)().SaveAndCloseAction.Executing, AddressOf InventoryHeader_DetailView_SaveAction_Executing
+            AddHandler Frame.GetController(Of DevExpress.ExpressApp.SystemModule.ModificationsController)().SaveAndNewAction.Executing, AddressOf InventoryHeader_DetailView_SaveAction_Executing
             ' Only the first selected object is used, since a detail view shows one record.
             Dim _InventoryHeader As InventoryHeader = TryCast(View.SelectedObjects(0), InventoryHeader)
             ' Changed fires for every property change; the handler itself limits when the template
@@ -56,9 +56,9 @@ Partial Public Class InventoryVC
         End If
 
         If View.Id = "InventoryParameters_DetailView" Then
-            AddHandler Frame.GetController(Of SystemModule.ModificationsController)().SaveAction.Executing, AddressOf InventoryHeader_DetailView_SaveAction_Executing
-            AddHandler Frame.GetController(Of SystemModule.ModificationsController)().SaveAndCloseAction.Executing, AddressOf InventoryHeader_DetailView_SaveAction_Executing
-            AddHandler Frame.GetController(Of SystemModule.ModificationsController)().SaveAndNewAction.Executing, AddressOf InventoryHeader_DetailView_SaveAction_Executing
+            AddHandler Frame.GetController(Of DevExpress.ExpressApp.SystemModule.ModificationsController)().SaveAction.Executing, AddressOf InventoryHeader_DetailView_SaveAction_Executing
+            AddHandler Frame.GetController(Of DevExpress.ExpressApp.SystemModule.ModificationsController)().SaveAndCloseAction.Executing, AddressOf InventoryHeader_DetailView_SaveAction_Executing
+            AddHandler Frame.GetController(Of DevExpress.ExpressApp.SystemModule.ModificationsController)().SaveAndNewAction.Executing, AddressOf InventoryHeader_DetailView_SaveAction_Executing
         End If
 
 
@@ -72,18 +72,18 @@ Partial Public Class InventoryVC
         RemoveHandler FinalWork, AddressOf _WaitFormClass.FinalWork
 
         If View.Id = "InventoryHeader_DetailView" Then
-            Frame.GetController(Of SystemModule.NewObjectViewController)().Active.SetItemValue("", True)
+            Frame.GetController(Of DevExpress.ExpressApp.SystemModule.NewObjectViewController)().Active.SetItemValue("", True)
             Frame.GetController(Of CloneObject.CloneObjectViewController)().Active.SetItemValue("", True)
-            Frame.GetController(Of SystemModule.DeleteObjectsViewController)().Active.SetItemValue("", True)
-            RemoveHandler Frame.GetController(Of SystemModule.ModificationsController)().SaveAction.Executing, AddressOf InventoryHeader_DetailView_SaveAction_Executing
-            RemoveHandler Frame.GetController(Of SystemModule.ModificationsController)().SaveAndCloseAction.Executing, AddressOf InventoryHeader_DetailView_SaveAction_Executing
-            RemoveHandler Frame.GetController(Of SystemModule.ModificationsController)().SaveAndNewAction.Executing, AddressOf InventoryHeader_DetailView_SaveAction_Executing
+            Frame.GetController(Of DevExpress.ExpressApp.SystemModule.DeleteObjectsViewController)().Active.SetItemValue("", True)
+            RemoveHandler Frame.GetController(Of DevExpress.ExpressApp.SystemModule.ModificationsController)().SaveAction.Executing, AddressOf InventoryHeader_DetailView_SaveAction_Executing
+            RemoveHandler Frame.GetController(Of DevExpress.ExpressApp.SystemModule.ModificationsController)().SaveAndCloseAction.Executing, AddressOf InventoryHeader_DetailView_SaveAction_Executing
+            RemoveHandler Frame.GetController(Of DevExpress.ExpressApp.SystemModule.ModificationsController)().SaveAndNewAction.Executing, AddressOf InventoryHeader_DetailView_SaveAction_Executing
         End If
 
         If View.Id = "InventoryParameters_DetailView" Then
-            RemoveHandler Frame.GetController(Of SystemModule.ModificationsController)().SaveAction.Executing, AddressOf InventoryHeader_DetailView_SaveAction_Executing
-            RemoveHandler Frame.GetController(Of SystemModule.ModificationsController)().SaveAndCloseAction.Executing, AddressOf InventoryHeader_DetailView_SaveAction_Executing
-            RemoveHandler Frame.GetController(Of SystemModule.ModificationsController)().SaveAndNewAction.Executing, AddressOf InventoryHeader_DetailView_SaveAction_Executing
+            RemoveHandler Frame.GetController(Of DevExpress.ExpressApp.SystemModule.ModificationsController)().SaveAction.Executing, AddressOf InventoryHeader_DetailView_SaveAction_Executing
+            RemoveHandler Frame.GetController(Of DevExpress.ExpressApp.SystemModule.ModificationsController)().SaveAndCloseAction.Executing, AddressOf InventoryHeader_DetailView_SaveAction_Executing
+            RemoveHandler Frame.GetController(Of DevExpress.ExpressApp.SystemModule.ModificationsController)().SaveAndNewAction.Executing, AddressOf InventoryHeader_DetailView_SaveAction_Executing
         End If
     End Sub
 

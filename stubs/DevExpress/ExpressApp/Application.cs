@@ -21,6 +21,8 @@ namespace DevExpress.ExpressApp
         public XafApplication Application { get; private set; }
 
         public virtual void Setup(XafApplication application) { Application = application; }
+        /// <summary>The modules that must be loaded with this one.</summary>
+        public virtual IEnumerable<Type> GetRequiredModuleTypes() { return RequiredModuleTypes; }
         public virtual void ExtendModelInterfaces(ModelInterfaceExtenders extenders) { }
         public virtual void AddGeneratorUpdaters(ModelNodesGeneratorUpdaters updaters) { }
         public virtual IList<PopupWindowShowAction> GetStartupActions() { return new List<PopupWindowShowAction>(); }
@@ -80,7 +82,7 @@ namespace DevExpress.ExpressApp
         {
             if (IsSetup) return;
             for (int i = 0; i < Modules.Count; i++)
-                foreach (Type required in Modules[i].RequiredModuleTypes)
+                foreach (Type required in Modules[i].GetRequiredModuleTypes())
                     if (!Modules.Any(m => m.GetType() == required))
                         Modules.Add((ModuleBase)Activator.CreateInstance(required));
             foreach (ModuleBase module in Modules.ToList()) module.Setup(this);

@@ -85,8 +85,7 @@ namespace DevExpress.ExpressApp.Model
     public partial interface IModelCommonMemberViewItem : IModelNode { string PropertyName { get; set; } IModelMember ModelMember { get; set; } string Caption { get; set; } string DisplayFormat { get; set; } string EditMask { get; set; } string PropertyEditorType { get; set; } }
     public partial interface IModelMemberViewItem : IModelCommonMemberViewItem, IModelViewItem { string Caption { get; set; } string View { get; set; } }
     public partial interface IModelPropertyEditor : IModelMemberViewItem { }
-    public partial interface IModelColumn : IModelMemberViewItem { int Width { get; set; } int SortIndex { get; set; } int GroupIndex { get; set; } ColumnSortOrder SortOrder { get; set; } }
-    public enum ColumnSortOrder { None, Ascending, Descending }
+    public partial interface IModelColumn : IModelMemberViewItem { int Width { get; set; } int SortIndex { get; set; } int GroupIndex { get; set; } DevExpress.Data.ColumnSortOrder SortOrder { get; set; } }
     public partial interface IModelClass : IModelNode
     {
         string Name { get; }
@@ -107,6 +106,7 @@ namespace DevExpress.ExpressApp.Model
     public partial interface IModelActionDesign : IModelNode { IModelActions Actions { get; } }
     public partial interface IModelActions : IModelNode, IModelList<IModelAction> { }
     public partial interface IModelAction : IModelNode { string Caption { get; set; } string ImageName { get; set; } string Category { get; set; } string ToolTip { get; set; } string Shortcut { get; set; } }
+    public enum GroupInterval { None, Value, Date, DateMonth, DateYear, DateRange, Alphabetical, DisplayText }
     public partial interface IModelNavigationItems : IModelNode, IModelList<IModelNavigationItem> { }
     public partial interface IModelNavigationItem : IModelNode { string Caption { get; set; } string ImageName { get; set; } IModelView View { get; set; } string ObjectKey { get; set; } bool Visible { get; set; } IModelNavigationItems Items { get; } }
     public partial interface IModelRootNavigationItems : IModelNode { IModelNavigationItems Items { get; } string StartupNavigationItem { get; set; } }

@@ -445,3 +445,58 @@ namespace DevExpress.ExpressApp.Templates
         void SetView(View view);
     }
 }
+
+namespace DevExpress.ExpressApp.SystemModule
+{
+    /// <summary>
+    /// The main window's navigation: ShowNavigationItemAction holds an item per navigation group of
+    /// the model with the group's items under it; executing an item shows its view (the list view
+    /// of its class, or its object's detail view).
+    /// </summary>
+    public partial class ShowNavigationItemController : WindowController
+    {
+        public ShowNavigationItemController()
+        {
+            TargetWindowType = WindowType.Main;
+            ShowNavigationItemAction = new Actions.SingleChoiceAction(this, "ShowNavigationItem", "ViewsNavigation") { Caption = "Navigation" };
+            ShowNavigationItemAction.Execute += (s, e) => { ShowNavigationItem(e); Application.ShowViewStrategy.ShowView(e.ShowViewParameters, new ShowViewSource(Frame, e.Action)); };
+        }
+
+        public Actions.SingleChoiceAction ShowNavigationItemAction { get; }
+        public event EventHandler ItemsInitialized;
+
+        protected override void OnActivated()
+        {
+            base.OnActivated();
+            ShowNavigationItemAction.Items.Clear();
+            var root = (Application.Model as Model.IModelApplicationNavigationItems)?.NavigationItems;
+            if (root != null)
+                foreach (Model.IModelNavigationItem group in root.Items) ShowNavigationItemAction.Items.Add(ToItem(group));
+            ItemsInitialized?.Invoke(this, EventArgs.Empty);
+        }
+
+        private static Actions.ChoiceActionItem ToItem(Model.IModelNavigationItem node)
+        {
+            var item = new Actions.ChoiceActionItem(node.Id, node.Caption ?? node.Id, node);
+            item.Active.SetItemValue("Model", node.Visible);
+            foreach (Model.IModelNavigationItem child in node.Items) item.Items.Add(ToItem(child));
+            return item;
+        }
+
+        /// <summary>Puts the view of the executed item into the arguments' ShowViewParameters.</summary>
+        protected virtual void ShowNavigationItem(Actions.SingleChoiceActionExecuteEventArgs args)
+        {
+            var node = args.SelectedChoiceActionItem?.Data as Model.IModelNavigationItem;
+            if (node?.View == null) return;
+            IObjectSpace os = Application.CreateObjectSpace();
+            if (node.View is Model.IModelListView)
+                args.ShowViewParameters.CreatedView = Application.CreateListView(os, node.View.Id, true);
+            else if (node.View is Model.IModelObjectView ov && ov.ModelClass != null)
+            {
+                object obj = string.IsNullOrEmpty(node.ObjectKey) ? os.CreateObject(ov.ModelClass.TypeInfoType) : os.GetObjectByKey(ov.ModelClass.TypeInfoType, new Guid(node.ObjectKey));
+                args.ShowViewParameters.CreatedView = Application.CreateDetailView(os, node.View.Id, true, obj);
+            }
+            args.ShowViewParameters.TargetWindow = TargetWindow.Current;
+        }
+    }
+}

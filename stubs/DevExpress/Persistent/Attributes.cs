@@ -149,3 +149,9 @@ namespace DevExpress.Persistent.Base
         public ImageSizeMode ImageSizeMode { get; set; }
     }
 }
+
+namespace DevExpress.Persistent.Base
+{
+    /// <summary>How a lookup editor lists its objects.</summary>
+    public enum LookupEditorMode { Auto, AllItems, Search, AllItemsWithSearch }
+}

@@ -58,7 +58,7 @@ namespace DevExpress.Xpo
     {
         public KeyAttribute() { }
         public KeyAttribute(bool autoGenerate) { AutoGenerate = autoGenerate; }
-        public bool AutoGenerate { get; }
+        public bool AutoGenerate { get; set; }
     }
 
     /// <summary>Converts a member's value to and from the stored value.</summary>
