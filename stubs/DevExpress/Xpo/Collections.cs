@@ -123,6 +123,8 @@ namespace DevExpress.Xpo
 
         public int Count => View.Count;
         public object this[int index] { get { return View[index]; } set { throw new NotSupportedException(); } }
+        /// <summary>The item at the index (as the indexer).</summary>
+        public object Object(int index) { return this[index]; }
 
         public int Add(object obj)
         {
@@ -238,6 +240,7 @@ namespace DevExpress.Xpo
         }
 
         public new T this[int index] => (T)base[index];
+        public new T Object(int index) { return this[index]; }
         public void Add(T obj) { base.Add(obj); }
         public bool Remove(T obj) { bool had = Contains(obj); base.Remove(obj); return had; }
         public bool Contains(T obj) { return base.Contains(obj); }

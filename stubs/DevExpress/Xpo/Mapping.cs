@@ -1,14 +1,21 @@
 // Stand-in for the vendor ORM (DevExpress.Xpo): how persistent classes map to MariaDB tables.
 // Written from the project's callers only; the mapping rules are this stand-in's own:
 //
-//  * Table: one per class hierarchy, named after the topmost persistent class (its Name, or its
-//    [Persistent("name")]). A persistent class deriving from another persistent class is stored in
-//    its ancestor's table, which holds the columns of all its subclasses; the `ObjectType` column
-//    (int, the OID of the class in table `XPObjectType` (OID, TypeName, AssemblyName)) tells which
-//    class a row is. Framework base classes (PersistentBase, XPBaseObject, XPCustomObject, XPObject,
-//    XPLiteObject, BaseObject) and classes marked [NonPersistent] have no table of their own.
-//  * Key: BaseObject's `Oid` (Guid, stored as CHAR(36)), XPObject's `Oid` (auto-increment int), or
-//    the member marked [Key] (XPLiteObject classes).
+//  * Tables: one per persistent class, named after the class (its Name, or its
+//    [Persistent("name")]), holding the key column and the columns of the members that class itself
+//    declares. A persistent class deriving from another persistent class keeps its own table whose
+//    rows share the key (`Oid`) with the rows of its base class's table; an object of a derived class
+//    is one row in each table from the topmost persistent class (the hierarchy's root) down to its
+//    own class, joined on the key. Members declared in a class without a table (framework bases,
+//    [NonPersistent] ancestors) belong to the topmost table below them. The root table also holds
+//    `ObjectType` (int, the OID of the object's class in table `XPObjectType` (OID, TypeName,
+//    AssemblyName)), `OptimisticLockField` and `GCRecord`; a query over a base class reads its tables
+//    (joined), takes the derived objects' own tables by key, and makes each object of the class its
+//    ObjectType names. Framework base classes (PersistentBase, XPBaseObject, XPCustomObject,
+//    XPObject, XPLiteObject, BaseObject) and classes marked [NonPersistent] have no table.
+//  * Key: BaseObject's `Oid` (Guid, stored as CHAR(36)), XPObject's `Oid` (auto-increment int in the
+//    root table), or the member marked [Key] (XPLiteObject classes); the same column in every table
+//    of a hierarchy.
 //  * Columns: public read/write properties not marked [NonPersistent], and public fields marked
 //    [Persistent]; column name = member name or [Persistent("name")]. Strings: VARCHAR(Size, default
 //    100) up to 255, longer or Size(-1) as TEXT types; bool TINYINT(1); enums INT; DateTime DATETIME
@@ -16,8 +23,8 @@
 //    object: a column named after the property holding the other object's key. [ValueConverter]
 //    members are stored as the converter's StorageType.
 //  * Deferred deletion: `GCRecord` (int, NULL = live) is set on delete; [DeferredDeletion(False)]
-//    classes are deleted for real. `OptimisticLockField` (int) counts updates (not enforced).
-//    XPLiteObject classes have neither column.
+//    classes are deleted for real (from every table of the object). `OptimisticLockField` (int)
+//    counts updates (not enforced). XPLiteObject classes have neither column nor ObjectType.
 //  * XPCollection properties marked [Association] are not columns: one-to-many reads the other
 //    class's reference column; many-to-many (both ends collections) uses a link table named after
 //    the association name (non-alphanumerics as '_') with columns named after both collection
@@ -52,6 +59,11 @@ namespace DevExpress.Xpo
         /// <summary>A [Persistent] read-only property: stored from its getter, not set on load.</summary>
         public bool ReadOnly;
         public bool Explicit;
+        /// <summary>The class whose table holds the column.</summary>
+        public ClassMap Level;
+        public string Table => Level.TableName;
+        /// <summary>`table`.`column`</summary>
+        public string ColumnRef => Sql.Q(Table) + "." + Sql.Q(Column);
 
         public object Get(object o) { return Property != null ? Property.GetValue(o, null) : Field.GetValue(o); }
         public void Set(object o, object v)
@@ -85,8 +97,10 @@ namespace DevExpress.Xpo
         private static readonly HashSet<Type> knownTypes = new HashSet<Type>();
 
         public Type Type;
-        public ClassMap Root;       // owner of the table
-        public string TableName;
+        public ClassMap Root;       // topmost persistent class of the hierarchy (owns ObjectType, GCRecord...)
+        public string TableName;    // this class's own table
+        /// <summary>The classes whose tables hold an object of this class: the root first, this class last.</summary>
+        public List<ClassMap> Levels = new List<ClassMap>();
         public MemberMap Key;
         public KeyKind KeyKind;
         public List<MemberMap> Members = new List<MemberMap>();   // stored members except the key
@@ -146,11 +160,10 @@ namespace DevExpress.Xpo
         private void Build()
         {
             IsMapped = IsMappable(Type);
-            Type top = Type;
-            for (Type b = Type.BaseType; b != null && IsMappable(b); b = b.BaseType) top = b;
-            Root = top == Type ? this : Get(top);
-            var pa = top.GetCustomAttributes(typeof(PersistentAttribute), false).Cast<PersistentAttribute>().FirstOrDefault();
-            TableName = pa?.MapTo ?? top.Name;
+            for (Type b = IsMapped ? Type : Type.BaseType; b != null && IsMappable(b); b = b.BaseType) Levels.Insert(0, b == Type ? this : Get(b));
+            Root = Levels.Count > 0 ? Levels[0] : this;
+            var pa = Type.GetCustomAttributes(typeof(PersistentAttribute), false).Cast<PersistentAttribute>().FirstOrDefault();
+            TableName = pa?.MapTo ?? Type.Name;
             bool lite = typeof(XPLiteObject).IsAssignableFrom(Type) || !(typeof(XPCustomObject).IsAssignableFrom(Type) || typeof(XPObject).IsAssignableFrom(Type) || typeof(DevExpress.Persistent.BaseImpl.BaseObject).IsAssignableFrom(Type));
             HasGCRecord = !lite;
             HasObjectType = !lite;
@@ -175,7 +188,7 @@ namespace DevExpress.Xpo
                 if (!(p.CanRead && p.CanWrite && p.GetSetMethod() != null) && !explicitPersistent) continue;
                 if (p.DeclaringType == typeof(PersistentBase) || p.DeclaringType == typeof(XPBaseObject)) continue;
                 var mm = MakeMember(p.Name, p.PropertyType, p);
-                if (mm != null) { mm.Property = p; mm.ReadOnly = p.GetSetMethod() == null; AddMember(mm); }
+                if (mm != null) { mm.Property = p; mm.ReadOnly = p.GetSetMethod() == null; mm.Level = LevelOf(p.GetGetMethod()?.GetBaseDefinition().DeclaringType ?? p.DeclaringType); AddMember(mm); }
             }
             // fields marked [Persistent] or [Key], public or private, of the class and its ancestors
             for (Type d = Type; d != null && d != typeof(PersistentBase); d = d.BaseType)
@@ -184,16 +197,17 @@ namespace DevExpress.Xpo
                     if (!f.IsDefined(typeof(PersistentAttribute), true) && !f.IsDefined(typeof(KeyAttribute), true)) continue;
                     if (!seen.Add(f.Name)) continue;
                     var mm = MakeMember(f.Name, f.FieldType, f);
-                    if (mm != null) { mm.Field = f; AddMember(mm); }
+                    if (mm != null) { mm.Field = f; mm.Level = LevelOf(f.DeclaringType); AddMember(mm); }
                 }
             // one member per column: an explicitly [Persistent] member wins over a plain property
-            Members = Members.GroupBy(x => x.Column, StringComparer.OrdinalIgnoreCase)
+            Members = Members.GroupBy(x => x.Table + "." + x.Column, StringComparer.OrdinalIgnoreCase)
                 .Select(g => g.FirstOrDefault(x => x.Explicit) ?? g.First()).ToList();
             if (Key == null)
             {
                 Key = Members.FirstOrDefault(x => x.Name == "Oid");
                 if (Key != null) Members.Remove(Key);
             }
+            if (Key != null) Key.Level = Root;
             if (Key != null)
             {
                 if (typeof(XPObject).IsAssignableFrom(Type) && Key.Name == "Oid") KeyKind = KeyKind.AutoInt;
@@ -204,6 +218,28 @@ namespace DevExpress.Xpo
                     KeyKind = ka != null && ka.AutoGenerate && (Key.MemberType == typeof(int) || Key.MemberType == typeof(long)) ? KeyKind.AutoInt : KeyKind.Assigned;
                 }
             }
+        }
+
+        /// <summary>The table level of a member declared in the given class: the topmost level deriving from it.</summary>
+        private ClassMap LevelOf(Type declaring)
+        {
+            return Levels.FirstOrDefault(l => declaring.IsAssignableFrom(l.Type)) ?? this;
+        }
+
+        /// <summary>The members stored in the given level's table.</summary>
+        public IEnumerable<MemberMap> MembersIn(ClassMap level) { return Members.Where(m => m.Level == level); }
+
+        /// <summary>The key column (the same in every table of the hierarchy).</summary>
+        public string KeyColumn => Root.Key?.Column ?? "Oid";
+
+        /// <summary>FROM clause joining this class's tables on the key, the root first.</summary>
+        public string FromClause()
+        {
+            var sb = new StringBuilder(Sql.Q(Root.TableName));
+            foreach (var l in Levels.Skip(1))
+                sb.Append(" JOIN ").Append(Sql.Q(l.TableName)).Append(" ON ").Append(Sql.Q(l.TableName)).Append('.').Append(Sql.Q(KeyColumn))
+                  .Append(" = ").Append(Sql.Q(Root.TableName)).Append('.').Append(Sql.Q(KeyColumn));
+            return sb.ToString();
         }
 
         private void AddMember(MemberMap mm)
@@ -358,47 +394,49 @@ namespace DevExpress.Xpo
             using (var c = layer.Open())
             {
                 EnsureObjectTypeTable(c);
-                foreach (var group in maps.GroupBy(m => m.Root))
+                // every table of every class (the levels of each class)
+                var levels = maps.SelectMany(m => m.Levels).Distinct().ToList();
+                foreach (var level in levels)
                 {
-                    var root = group.Key;
+                    var root = level.Root;
                     var cols = new List<Tuple<string, string, bool>>(); // name, type, index
                     var names = new HashSet<string>(StringComparer.OrdinalIgnoreCase);
                     Action<string, string, bool> add = (n, t, i) => { if (names.Add(n)) cols.Add(Tuple.Create(n, t, i)); };
                     int budget = 0;
-                    foreach (var m in new[] { root }.Concat(group.Where(x => x != root)))
-                        foreach (var mm in m.Members)
+                    foreach (var mm in level.MembersIn(level))
+                    {
+                        string t;
+                        if (mm.IsReference) t = mm.RefMap.Root.KeySqlType;
+                        else
                         {
-                            string t;
-                            if (mm.IsReference) t = mm.RefMap.KeySqlType;
-                            else
-                            {
-                                t = ClassMap.SqlTypeOf(mm.StoreType, mm.Size);
-                                if (t.StartsWith("VARCHAR")) { int n = int.Parse(t.Substring(8).TrimEnd(')')); if (budget + n * 4 > 40000) t = "TEXT"; else budget += n * 4; }
-                            }
-                            add(mm.Column, t, mm.IsReference || mm.Indexed);
+                            t = ClassMap.SqlTypeOf(mm.StoreType, mm.Size);
+                            if (t.StartsWith("VARCHAR")) { int n = int.Parse(t.Substring(8).TrimEnd(')')); if (budget + n * 4 > 40000) t = "TEXT"; else budget += n * 4; }
                         }
-                    if (root.HasObjectType) add("ObjectType", "INT", true);
-                    if (root.HasGCRecord) { add("OptimisticLockField", "INT", false); add("GCRecord", "INT", true); }
-                    string keyCol = root.Key?.Column ?? "Oid";
-                    var existing = Columns(c, root.TableName);
+                        add(mm.Column, t, mm.IsReference || mm.Indexed);
+                    }
+                    if (level == root && root.HasObjectType) add("ObjectType", "INT", true);
+                    if (level == root && root.HasGCRecord) { add("OptimisticLockField", "INT", false); add("GCRecord", "INT", true); }
+                    string keyCol = level.KeyColumn;
+                    var existing = Columns(c, level.TableName);
                     if (existing.Count == 0)
                     {
-                        string keyDef = Sql.Q(keyCol) + " " + root.KeySqlType + " NOT NULL" + (root.KeyKind == KeyKind.AutoInt ? " AUTO_INCREMENT" : "") + " PRIMARY KEY";
-                        Exec(c, "CREATE TABLE " + Sql.Q(root.TableName) + " (" + keyDef + ") DEFAULT CHARSET=utf8mb4 ROW_FORMAT=DYNAMIC");
+                        string keyDef = Sql.Q(keyCol) + " " + root.KeySqlType + " NOT NULL" + (level == root && root.KeyKind == KeyKind.AutoInt ? " AUTO_INCREMENT" : "") + " PRIMARY KEY";
+                        Exec(c, "CREATE TABLE " + Sql.Q(level.TableName) + " (" + keyDef + ") DEFAULT CHARSET=utf8mb4 ROW_FORMAT=DYNAMIC");
                         existing.Add(keyCol);
                     }
                     int indexes = 0;
                     foreach (var col in cols)
                     {
                         if (existing.Contains(col.Item1)) continue;
-                        Exec(c, "ALTER TABLE " + Sql.Q(root.TableName) + " ADD COLUMN " + Sql.Q(col.Item1) + " " + col.Item2 + " NULL");
+                        Exec(c, "ALTER TABLE " + Sql.Q(level.TableName) + " ADD COLUMN " + Sql.Q(col.Item1) + " " + col.Item2 + " NULL");
                         if (col.Item3 && indexes++ < 40 && !col.Item2.EndsWith("TEXT") && col.Item2 != "LONGBLOB")
                         {
-                            try { Exec(c, "ALTER TABLE " + Sql.Q(root.TableName) + " ADD INDEX " + Sql.Q("i" + col.Item1 + "_" + root.TableName) + " (" + Sql.Q(col.Item1) + ")"); } catch { }
+                            try { Exec(c, "ALTER TABLE " + Sql.Q(level.TableName) + " ADD INDEX " + Sql.Q("i" + col.Item1 + "_" + level.TableName) + " (" + Sql.Q(col.Item1) + ")"); } catch { }
                         }
                     }
                     // many-to-many link tables
-                    foreach (var m in group)
+                    {
+                        var m = level;
                         foreach (var cm in m.Collections.Select(x => m.FindCollection(x.Name)).Where(x => x.OtherEnd != null))
                         {
                             string a = cm.LinkColumn, b = cm.OtherEnd.LinkColumn;
@@ -406,6 +444,7 @@ namespace DevExpress.Xpo
                                  (a == b ? "" : Sql.Q(b) + " " + ClassMap.Get(cm.ElementType).Root.KeySqlType + " NULL, ") +
                                  "`OptimisticLockField` INT NULL, `GCRecord` INT NULL, INDEX (" + Sql.Q(a) + ")) DEFAULT CHARSET=utf8mb4");
                         }
+                    }
                 }
             }
         }

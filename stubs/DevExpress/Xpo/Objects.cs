@@ -91,9 +91,38 @@ namespace DevExpress.Xpo
             return SetPropertyValue<object>(propertyName, ref propertyValueHolder, newValue);
         }
 
-        /// <summary>The value of a property by name.</summary>
-        protected object GetPropertyValue(string propertyName) { return GetMemberValue(propertyName); }
-        protected T GetPropertyValue<T>(string propertyName) { object v = GetMemberValue(propertyName); return v == null ? default(T) : (T)v; }
+        /// <summary>Values of properties kept by the object itself (SetPropertyValue(name, value) / GetPropertyValue(name)).</summary>
+        private Dictionary<string, object> propertyValues;
+
+        /// <summary>Keeps the value of a property without a backing field and reports the change.</summary>
+        protected bool SetPropertyValue<T>(string propertyName, T newValue)
+        {
+            if (propertyValues == null) propertyValues = new Dictionary<string, object>();
+            object old;
+            propertyValues.TryGetValue(propertyName, out old);
+            if (Equals(old, newValue)) return false;
+            propertyValues[propertyName] = newValue;
+            if (!IsLoading) OnChanged(propertyName, old, newValue);
+            return true;
+        }
+
+        /// <summary>The value kept by SetPropertyValue(name, value) (the type's default until set).</summary>
+        protected object GetPropertyValue(string propertyName)
+        {
+            object v = null;
+            if (propertyValues != null) propertyValues.TryGetValue(propertyName, out v);
+            return v;
+        }
+        protected T GetPropertyValue<T>(string propertyName) { object v = GetPropertyValue(propertyName); return v == null ? default(T) : (T)v; }
+
+        /// <summary>The value of the class's [DefaultProperty] as text, else the type name.</summary>
+        public override string ToString()
+        {
+            var dp = (DefaultPropertyAttribute)GetType().GetCustomAttributes(typeof(DefaultPropertyAttribute), true).FirstOrDefault();
+            var p = dp == null || string.IsNullOrEmpty(dp.Name) ? null : GetType().GetProperty(dp.Name);
+            if (p == null) return GetType().FullName;
+            return Convert.ToString(p.GetValue(this, null), System.Globalization.CultureInfo.CurrentCulture) ?? "";
+        }
 
         public object GetMemberValue(string propertyName)
         {

@@ -184,51 +184,121 @@ namespace DevExpress.Xpo
             public Dictionary<string, object> Values;
         }
 
-        /// <summary>Loads rows of a table as objects (existing objects of the identity map are kept as they are).</summary>
-        private List<PersistentBase> LoadRows(ClassMap map, string where, List<object> args, bool selectDeleted)
+        /// <summary>Key of a value read from the database: "table.column".</summary>
+        private static string V(string table, string column) { return table + "." + column; }
+
+        /// <summary>The columns of the given levels of a class, in select order, as (table, column).</summary>
+        private static List<Tuple<string, string>> ColumnsOf(ClassMap map, IEnumerable<ClassMap> levels)
         {
+            var cols = new List<Tuple<string, string>>();
             var root = map.Root;
-            var sql = "SELECT * FROM " + Sql.Q(root.TableName);
+            foreach (var l in levels)
+            {
+                cols.Add(Tuple.Create(l.TableName, map.KeyColumn));
+                if (l == root && root.HasObjectType) cols.Add(Tuple.Create(l.TableName, "ObjectType"));
+                if (l == root && root.HasGCRecord) { cols.Add(Tuple.Create(l.TableName, "OptimisticLockField")); cols.Add(Tuple.Create(l.TableName, "GCRecord")); }
+                foreach (var mm in map.MembersIn(l)) cols.Add(Tuple.Create(l.TableName, mm.Column));
+            }
+            return cols.Distinct().ToList();
+        }
+
+        private static void ReadRow(DbDataReader r, List<Tuple<string, string>> cols, Dictionary<string, object> values)
+        {
+            for (int i = 0; i < cols.Count; i++) values[V(cols[i].Item1, cols[i].Item2)] = r.IsDBNull(i) ? null : r.GetValue(i);
+        }
+
+        /// <summary>Reads the rows of a class (and its subclasses): the class's tables joined on the key,
+        /// then the derived objects' own tables by key. Returns the class of each row and its values.</summary>
+        private List<Tuple<Type, Dictionary<string, object>>> QueryRows(ClassMap map, string where, IList<object> args, bool selectDeleted)
+        {
+            var result = new List<Tuple<Type, Dictionary<string, object>>>();
+            if (!map.IsMapped) map = map.Root;
+            if (map.Levels.Count == 0) return result;
+            var root = map.Root;
+            var cols = ColumnsOf(map, map.Levels);
+            var sql = "SELECT " + string.Join(", ", cols.Select(x => Sql.Q(x.Item1) + "." + Sql.Q(x.Item2))) + " FROM " + map.FromClause();
             var conds = new List<string>();
             if (!string.IsNullOrEmpty(where)) conds.Add(where);
-            if (root.HasGCRecord && !selectDeleted) conds.Add("`GCRecord` IS NULL");
+            if (root.HasGCRecord && !selectDeleted) conds.Add(Sql.Q(root.TableName) + ".`GCRecord` IS NULL");
             if (root.HasObjectType && map != root)
             {
                 var ids = map.SelfAndSubTypes().Select(t => Layer.GetTypeId(t)).ToList();
-                conds.Add(ids.Count == 0 ? "1=0" : "`ObjectType` IN (" + string.Join(",", ids) + ")");
+                conds.Add(ids.Count == 0 ? "1=0" : Sql.Q(root.TableName) + ".`ObjectType` IN (" + string.Join(",", ids) + ")");
             }
             if (conds.Count > 0) sql += " WHERE " + string.Join(" AND ", conds);
+            string keyV = V(root.TableName, map.KeyColumn);
+            using (var c = Layer.Open())
+            {
+                using (var cmd = Sql.Command(c, null, sql, args))
+                using (var r = cmd.ExecuteReader())
+                    while (r.Read())
+                    {
+                        var values = new Dictionary<string, object>(StringComparer.OrdinalIgnoreCase);
+                        ReadRow(r, cols, values);
+                        Type t = map.Type;
+                        object ot;
+                        if (root.HasObjectType && values.TryGetValue(V(root.TableName, "ObjectType"), out ot) && ot != null)
+                            t = Layer.GetTypeById(Convert.ToInt32(ot)) ?? t;
+                        if (!map.Type.IsAssignableFrom(t)) continue;
+                        result.Add(Tuple.Create(t, values));
+                    }
+                // the tables of derived classes below the queried one, read by key
+                foreach (var group in result.Where(x => x.Item1 != map.Type).GroupBy(x => x.Item1))
+                {
+                    var tm = ClassMap.Get(group.Key);
+                    var extra = tm.Levels.Skip(map.Levels.Count).ToList();
+                    if (extra.Count == 0) continue;
+                    var byKey = new Dictionary<string, Dictionary<string, object>>();
+                    foreach (var x in group) { object k = x.Item2[keyV]; if (k != null) byKey[Convert.ToString(ToDbKey(k), CultureInfo.InvariantCulture)] = x.Item2; }
+                    var keys = byKey.Keys.ToList();
+                    foreach (var l in extra)
+                    {
+                        var lcols = ColumnsOf(tm, new[] { l });
+                        for (int i = 0; i < keys.Count; i += 500)
+                        {
+                            var chunk = keys.Skip(i).Take(500).Cast<object>().ToList();
+                            string lsql = "SELECT " + string.Join(", ", lcols.Select(x => Sql.Q(x.Item1) + "." + Sql.Q(x.Item2))) + " FROM " + Sql.Q(l.TableName) +
+                                " WHERE " + Sql.Q(l.TableName) + "." + Sql.Q(map.KeyColumn) + " IN (" + string.Join(",", chunk.Select((k, j) => "@p" + j)) + ")";
+                            using (var cmd = Sql.Command(c, null, lsql, chunk))
+                            using (var r = cmd.ExecuteReader())
+                                while (r.Read())
+                                {
+                                    Dictionary<string, object> values;
+                                    if (r.IsDBNull(0) || !byKey.TryGetValue(Convert.ToString(ToDbKey(r.GetValue(0)), CultureInfo.InvariantCulture), out values)) continue;
+                                    ReadRow(r, lcols, values);
+                                }
+                        }
+                    }
+                }
+            }
+            return result;
+        }
+
+        /// <summary>Loads rows of a class as objects (existing objects of the identity map are kept as they are).</summary>
+        private List<PersistentBase> LoadRows(ClassMap map, string where, List<object> args, bool selectDeleted)
+        {
+            var root = map.Root;
             var raws = new List<RawRow>();
             var result = new List<PersistentBase>();
             loadingDepth++;
             try
             {
-                using (var c = Layer.Open())
-                using (var cmd = Sql.Command(c, null, sql, args))
-                using (var r = cmd.ExecuteReader())
+                foreach (var row in QueryRows(map, where, args, selectDeleted))
                 {
-                    while (r.Read())
-                    {
-                        var values = new Dictionary<string, object>(StringComparer.OrdinalIgnoreCase);
-                        for (int i = 0; i < r.FieldCount; i++) values[r.GetName(i)] = r.IsDBNull(i) ? null : r.GetValue(i);
-                        Type t = map.Type;
-                        object ot;
-                        if (root.HasObjectType && values.TryGetValue("ObjectType", out ot) && ot != null)
-                            t = Layer.GetTypeById(Convert.ToInt32(ot)) ?? t;
-                        if (!map.Type.IsAssignableFrom(t)) continue;
-                        var tm = ClassMap.Get(t);
-                        object key = NormalizeKey(values[root.Key?.Column ?? "Oid"], tm.Key.MemberType);
-                        PersistentBase existing;
-                        if (identity.TryGetValue(IdentityKey(tm, key), out existing)) { result.Add(existing); continue; }
-                        if (t.IsAbstract) continue;
-                        var obj = (PersistentBase)Activator.CreateInstance(t, new object[] { this });
-                        obj.loading = true;
-                        obj.isNew = false;
-                        tm.Key.Set(obj, key);
-                        identity[IdentityKey(tm, key)] = obj;
-                        raws.Add(new RawRow { Obj = obj, Map = tm, Values = values });
-                        result.Add(obj);
-                    }
+                    Type t = row.Item1;
+                    var values = row.Item2;
+                    var tm = ClassMap.Get(t);
+                    object key = NormalizeKey(values[V(root.TableName, map.KeyColumn)], tm.Key.MemberType);
+                    PersistentBase existing;
+                    if (identity.TryGetValue(IdentityKey(tm, key), out existing)) { result.Add(existing); continue; }
+                    if (t.IsAbstract) continue;
+                    var obj = (PersistentBase)Activator.CreateInstance(t, new object[] { this });
+                    obj.loading = true;
+                    obj.isNew = false;
+                    tm.Key.Set(obj, key);
+                    identity[IdentityKey(tm, key)] = obj;
+                    raws.Add(new RawRow { Obj = obj, Map = tm, Values = values });
+                    result.Add(obj);
                 }
                 foreach (var raw in raws) ApplyValues(raw.Obj, raw.Map, raw.Values, false);
                 ResolveReferences(raws);
@@ -242,12 +312,13 @@ namespace DevExpress.Xpo
         private void ApplyValues(PersistentBase obj, ClassMap map, Dictionary<string, object> values, bool references)
         {
             object v;
-            if (values.TryGetValue("GCRecord", out v)) obj.gcRecord = v == null ? (int?)null : Convert.ToInt32(v);
+            string rt = map.Root.TableName;
+            if (values.TryGetValue(V(rt, "GCRecord"), out v)) obj.gcRecord = v == null ? (int?)null : Convert.ToInt32(v);
             obj.isDeleted = obj.gcRecord != null;
-            if (values.TryGetValue("OptimisticLockField", out v)) obj.lockField = v == null ? 0 : Convert.ToInt32(v);
+            if (values.TryGetValue(V(rt, "OptimisticLockField"), out v)) obj.lockField = v == null ? 0 : Convert.ToInt32(v);
             foreach (var mm in map.Members)
             {
-                if (mm.IsReference != references || mm.ReadOnly || !values.TryGetValue(mm.Column, out v)) continue;
+                if (mm.IsReference != references || mm.ReadOnly || !values.TryGetValue(V(mm.Table, mm.Column), out v)) continue;
                 if (references)
                 {
                     object key = NormalizeKey(v, mm.RefMap.Root.Key?.MemberType ?? typeof(Guid));
@@ -269,7 +340,7 @@ namespace DevExpress.Xpo
                 foreach (var mm in raw.Map.Members.Where(x => x.IsReference))
                 {
                     object v;
-                    if (!raw.Values.TryGetValue(mm.Column, out v) || v == null) continue;
+                    if (!raw.Values.TryGetValue(V(mm.Table, mm.Column), out v) || v == null) continue;
                     var rm = mm.RefMap.Root;
                     if (rm.Key == null) continue;
                     object key = NormalizeKey(v, rm.Key.MemberType);
@@ -284,7 +355,7 @@ namespace DevExpress.Xpo
                 for (int i = 0; i < keys.Count; i += 500)
                 {
                     var chunk = keys.Skip(i).Take(500).Select(k => ToDbKey(k)).ToList();
-                    string where = Sql.Q(kv.Key.Key.Column) + " IN (" + string.Join(",", chunk.Select((k, j) => "@p" + j)) + ")";
+                    string where = Sql.Q(kv.Key.TableName) + "." + Sql.Q(kv.Key.KeyColumn) + " IN (" + string.Join(",", chunk.Select((k, j) => "@p" + j)) + ")";
                     LoadRows(kv.Key, where, chunk, true);
                 }
             }
@@ -410,7 +481,7 @@ namespace DevExpress.Xpo
                 else if ((mm.StoreType == typeof(int) || mm.StoreType == typeof(long)) && (v is int || v is long)) dbv = v;
                 else if (mm.StoreType == typeof(Guid) && v is Guid gv) dbv = gv.ToString("D");
                 else continue;
-                conds.Add(Sql.Q(mm.Column) + " = @p" + args.Count);
+                conds.Add(mm.ColumnRef + " = @p" + args.Count);
                 args.Add(dbv);
             }
             if (conds.Count > 0) where = string.Join(" AND ", conds);
@@ -428,7 +499,7 @@ namespace DevExpress.Xpo
             if (identity.TryGetValue(IdentityKey(map, k), out o)) return type.IsInstanceOfType(o) ? o : null;
             var found = changed.FirstOrDefault(x => x.isNew && type.IsInstanceOfType(x) && Equals(NormalizeKey(KeyValueOf(x), map.Key.MemberType), k));
             if (found != null) return found;
-            var rows = LoadRows(map.IsMapped ? map : map.Root, Sql.Q(map.Root.Key.Column) + " = @p0", new List<object> { ToDbKey(k) }, true);
+            var rows = LoadRows(map.IsMapped ? map : map.Root, Sql.Q(map.Root.TableName) + "." + Sql.Q(map.KeyColumn) + " = @p0", new List<object> { ToDbKey(k) }, true);
             return rows.FirstOrDefault(x => type.IsInstanceOfType(x));
         }
         public T GetObjectByKey<T>(object key) { return (T)GetObjectByKey(typeof(T), key); }
@@ -604,53 +675,74 @@ namespace DevExpress.Xpo
             if (k != null) identity.Remove(IdentityKey(m, NormalizeKey(k, m.Key.MemberType)));
         }
 
+        /// <summary>Inserts one row per table of the object's class, the root first.</summary>
         private void WriteInsert(DbConnection c, DbTransaction tx, PersistentBase o)
         {
             var map = ClassMap.Get(o.GetType());
             var root = map.Root;
-            var cols = new List<string>(); var args = new List<object>();
             if (map.KeyKind != KeyKind.AutoInt)
             {
                 object k = KeyValueOf(o);
                 if (map.KeyKind == KeyKind.Guid && (k == null || (Guid)k == Guid.Empty)) { k = Guid.NewGuid(); map.Key.Set(o, k); }
-                cols.Add(root.Key.Column); args.Add(ToDbKey(k));
             }
-            foreach (var mm in map.Members) { cols.Add(mm.Column); args.Add(ToDb(mm, mm.Get(o))); }
-            if (root.HasObjectType) { cols.Add("ObjectType"); args.Add(Layer.GetTypeId(o.GetType())); }
-            if (root.HasGCRecord) { cols.Add("OptimisticLockField"); args.Add(0); }
-            string sql = "INSERT INTO " + Sql.Q(root.TableName) + " (" + string.Join(", ", cols.Select(Sql.Q)) + ") VALUES (" + string.Join(", ", args.Select((a, i) => "@p" + i)) + ")";
-            using (var cmd = Sql.Command(c, tx, sql, args)) cmd.ExecuteNonQuery();
-            if (map.KeyKind == KeyKind.AutoInt)
-                using (var cmd = Sql.Command(c, tx, "SELECT LAST_INSERT_ID()", null))
-                    map.Key.Set(o, Convert.ChangeType(cmd.ExecuteScalar(), map.Key.MemberType, CultureInfo.InvariantCulture));
+            foreach (var level in map.Levels)
+            {
+                var cols = new List<string>(); var args = new List<object>();
+                if (level != root || map.KeyKind != KeyKind.AutoInt) { cols.Add(map.KeyColumn); args.Add(ToDbKey(KeyValueOf(o))); }
+                foreach (var mm in map.MembersIn(level)) { cols.Add(mm.Column); args.Add(ToDb(mm, mm.Get(o))); }
+                if (level == root && root.HasObjectType) { cols.Add("ObjectType"); args.Add(Layer.GetTypeId(o.GetType())); }
+                if (level == root && root.HasGCRecord) { cols.Add("OptimisticLockField"); args.Add(0); }
+                string sql = "INSERT INTO " + Sql.Q(level.TableName) + " (" + string.Join(", ", cols.Select(Sql.Q)) + ") VALUES (" + string.Join(", ", args.Select((x, i) => "@p" + i)) + ")";
+                using (var cmd = Sql.Command(c, tx, sql, args)) cmd.ExecuteNonQuery();
+                if (level == root && map.KeyKind == KeyKind.AutoInt)
+                    using (var cmd = Sql.Command(c, tx, "SELECT LAST_INSERT_ID()", null))
+                        map.Key.Set(o, Convert.ChangeType(cmd.ExecuteScalar(), map.Key.MemberType, CultureInfo.InvariantCulture));
+            }
             o.lockField = 0;
         }
 
+        /// <summary>Updates the object's row in each table of its class (a missing row of a derived table is added).</summary>
         private void WriteUpdate(DbConnection c, DbTransaction tx, PersistentBase o)
         {
             var map = ClassMap.Get(o.GetType());
             var root = map.Root;
-            var sets = new List<string>(); var args = new List<object>();
-            foreach (var mm in map.Members) { sets.Add(Sql.Q(mm.Column) + " = @p" + args.Count); args.Add(ToDb(mm, mm.Get(o))); }
-            if (root.HasGCRecord) { sets.Add("`OptimisticLockField` = @p" + args.Count); args.Add(o.lockField + 1); sets.Add("`GCRecord` = @p" + args.Count); args.Add(o.gcRecord); }
-            if (sets.Count == 0) return;
-            string sql = "UPDATE " + Sql.Q(root.TableName) + " SET " + string.Join(", ", sets) + " WHERE " + Sql.Q(root.Key.Column) + " = @p" + args.Count;
-            args.Add(ToDbKey(KeyValueOf(o)));
-            using (var cmd = Sql.Command(c, tx, sql, args)) cmd.ExecuteNonQuery();
-            o.lockField++;
+            object key = ToDbKey(KeyValueOf(o));
+            foreach (var level in map.Levels)
+            {
+                var cols = new List<string>(); var args = new List<object>();
+                foreach (var mm in map.MembersIn(level)) { cols.Add(mm.Column); args.Add(ToDb(mm, mm.Get(o))); }
+                if (level == root && root.HasGCRecord) { cols.Add("OptimisticLockField"); args.Add(o.lockField + 1); cols.Add("GCRecord"); args.Add(o.gcRecord); }
+                int n = 1;
+                if (cols.Count > 0)
+                {
+                    string sql = "UPDATE " + Sql.Q(level.TableName) + " SET " + string.Join(", ", cols.Select((x, i) => Sql.Q(x) + " = @p" + i)) + " WHERE " + Sql.Q(map.KeyColumn) + " = @p" + args.Count;
+                    using (var cmd = Sql.Command(c, tx, sql, args.Concat(new[] { key }).ToList())) n = cmd.ExecuteNonQuery();
+                }
+                else if (level != root)
+                    using (var cmd = Sql.Command(c, tx, "SELECT COUNT(*) FROM " + Sql.Q(level.TableName) + " WHERE " + Sql.Q(map.KeyColumn) + " = @p0", new[] { key }))
+                        n = Convert.ToInt32(cmd.ExecuteScalar());
+                if (n == 0 && level != root)
+                {
+                    cols.Insert(0, map.KeyColumn); args.Insert(0, key);
+                    string sql = "INSERT INTO " + Sql.Q(level.TableName) + " (" + string.Join(", ", cols.Select(Sql.Q)) + ") VALUES (" + string.Join(", ", args.Select((x, i) => "@p" + i)) + ")";
+                    using (var cmd = Sql.Command(c, tx, sql, args)) cmd.ExecuteNonQuery();
+                }
+            }
+            if (root.HasGCRecord) o.lockField++;
         }
 
+        /// <summary>Marks the object deleted (GCRecord), or removes its rows from each table, the most derived first.</summary>
         private void WriteDelete(DbConnection c, DbTransaction tx, PersistentBase o)
         {
             var map = ClassMap.Get(o.GetType());
-            var root = map.Root;
             if (map.DeferredDeletion)
             {
                 WriteUpdate(c, tx, o);
                 return;
             }
-            using (var cmd = Sql.Command(c, tx, "DELETE FROM " + Sql.Q(root.TableName) + " WHERE " + Sql.Q(root.Key.Column) + " = @p0", new object[] { ToDbKey(KeyValueOf(o)) }))
-                cmd.ExecuteNonQuery();
+            foreach (var level in Enumerable.Reverse(map.Levels))
+                using (var cmd = Sql.Command(c, tx, "DELETE FROM " + Sql.Q(level.TableName) + " WHERE " + Sql.Q(map.KeyColumn) + " = @p0", new object[] { ToDbKey(KeyValueOf(o)) }))
+                    cmd.ExecuteNonQuery();
         }
 
         // ---------------------------------------------------------------- many-to-many links
@@ -729,23 +821,13 @@ namespace DevExpress.Xpo
             loadingDepth++;
             try
             {
-                using (var c = Layer.Open())
-                using (var cmd = Sql.Command(c, null, "SELECT * FROM " + Sql.Q(map.Root.TableName) + " WHERE " + Sql.Q(map.Root.Key.Column) + " = @p0", new[] { ToDbKey(KeyValueOf(o)) }))
+                var row = QueryRows(map, Sql.Q(map.Root.TableName) + "." + Sql.Q(map.KeyColumn) + " = @p0", new[] { ToDbKey(KeyValueOf(o)) }, true).FirstOrDefault();
+                if (row != null)
                 {
-                    Dictionary<string, object> values = null;
-                    using (var r = cmd.ExecuteReader())
-                        if (r.Read())
-                        {
-                            values = new Dictionary<string, object>(StringComparer.OrdinalIgnoreCase);
-                            for (int i = 0; i < r.FieldCount; i++) values[r.GetName(i)] = r.IsDBNull(i) ? null : r.GetValue(i);
-                        }
-                    if (values != null)
-                    {
-                        o.loading = true;
-                        ApplyValues(o, map, values, false);
-                        ResolveReferences(new List<RawRow> { new RawRow { Obj = o, Map = map, Values = values } });
-                        o.loading = false;
-                    }
+                    o.loading = true;
+                    ApplyValues(o, map, row.Item2, false);
+                    ResolveReferences(new List<RawRow> { new RawRow { Obj = o, Map = map, Values = row.Item2 } });
+                    o.loading = false;
                 }
             }
             finally { loadingDepth--; }
@@ -762,29 +844,26 @@ namespace DevExpress.Xpo
             loadingDepth++;
             try
             {
-                foreach (var group in identity.Values.Distinct().GroupBy(o => ClassMap.Get(o.GetType()).Root).ToList())
+                foreach (var group in identity.Values.Distinct().GroupBy(o => ClassMap.Get(o.GetType())).ToList())
                 {
-                    var root = group.Key;
+                    var m = group.Key;
+                    if (m.Levels.Count == 0 || m.Key == null) continue;
+                    var root = m.Root;
                     var byKey = group.ToDictionary(o => IdentityKey(root, NormalizeKey(KeyValueOf(o), root.Key.MemberType)));
                     var keys = group.Select(o => ToDbKey(KeyValueOf(o))).ToList();
                     for (int i = 0; i < keys.Count; i += 500)
                     {
                         var chunk = keys.Skip(i).Take(500).ToList();
-                        string sql = "SELECT * FROM " + Sql.Q(root.TableName) + " WHERE " + Sql.Q(root.Key.Column) + " IN (" + string.Join(",", chunk.Select((k, j) => "@p" + j)) + ")";
-                        using (var c = Layer.Open())
-                        using (var cmd = Sql.Command(c, null, sql, chunk))
-                        using (var r = cmd.ExecuteReader())
-                            while (r.Read())
-                            {
-                                var values = new Dictionary<string, object>(StringComparer.OrdinalIgnoreCase);
-                                for (int f = 0; f < r.FieldCount; f++) values[r.GetName(f)] = r.IsDBNull(f) ? null : r.GetValue(f);
-                                PersistentBase o;
-                                if (!byKey.TryGetValue(IdentityKey(root, NormalizeKey(values[root.Key.Column], root.Key.MemberType)), out o)) continue;
-                                var m = ClassMap.Get(o.GetType());
-                                o.loading = true;
-                                ApplyValues(o, m, values, false);
-                                raws.Add(new RawRow { Obj = o, Map = m, Values = values });
-                            }
+                        string where = Sql.Q(root.TableName) + "." + Sql.Q(m.KeyColumn) + " IN (" + string.Join(",", chunk.Select((k, j) => "@p" + j)) + ")";
+                        foreach (var row in QueryRows(m, where, chunk, true))
+                        {
+                            var values = row.Item2;
+                            PersistentBase o;
+                            if (!byKey.TryGetValue(IdentityKey(root, NormalizeKey(values[V(root.TableName, m.KeyColumn)], root.Key.MemberType)), out o)) continue;
+                            o.loading = true;
+                            ApplyValues(o, m, values, false);
+                            raws.Add(new RawRow { Obj = o, Map = m, Values = values });
+                        }
                     }
                 }
                 ResolveReferences(raws);
@@ -848,7 +927,14 @@ namespace DevExpress.Xpo
         /// <summary>Creates the missing tables and columns of the given classes.</summary>
         public void UpdateSchema(params Type[] types) { Schema.Update(Layer, types); }
 
-        public virtual void Dispose() { IsConnected = false; }
+        private DbConnection connection;
+        /// <summary>The session's own open database connection (closed when the session is disposed).</summary>
+        public System.Data.IDbConnection Connection
+        {
+            get { if (connection == null) connection = Layer.Open(); return connection; }
+        }
+
+        public virtual void Dispose() { IsConnected = false; connection?.Dispose(); connection = null; }
     }
 
     /// <summary>A session whose changes are written only at CommitChanges.</summary>
