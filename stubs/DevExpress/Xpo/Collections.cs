@@ -257,10 +257,14 @@ namespace DevExpress.Xpo
     {
         private readonly Session session;
         private readonly IQueryable<T> inner;
+        private readonly bool inTransaction;
 
-        public XPQuery(Session session)
+        public XPQuery(Session session) : this(session, false) { }
+        /// <summary>inTransaction: the session's new, not yet committed objects count too and its deleted ones don't.</summary>
+        public XPQuery(Session session, bool inTransaction)
         {
             this.session = session ?? Session.DefaultSession;
+            this.inTransaction = inTransaction;
             inner = new EnumerableQuery<T>(new Lazy(this));
         }
 
@@ -268,7 +272,7 @@ namespace DevExpress.Xpo
         {
             private readonly XPQuery<T> q;
             public Lazy(XPQuery<T> q) { this.q = q; }
-            public IEnumerator<T> GetEnumerator() { return q.session.GetObjectsInternal(typeof(T), null, null, 0, false, false).Cast<T>().GetEnumerator(); }
+            public IEnumerator<T> GetEnumerator() { return q.session.GetObjectsInternal(typeof(T), null, null, 0, false, q.inTransaction).Cast<T>().GetEnumerator(); }
             IEnumerator IEnumerable.GetEnumerator() { return GetEnumerator(); }
         }
 
