@@ -176,7 +176,7 @@ namespace DevExpress.Xpo
             foreach (var p in Type.GetProperties(pub).OrderBy(x => Depth(x.DeclaringType) * -1))
             {
                 if (p.GetIndexParameters().Length > 0 || !seen.Add(p.Name)) continue;
-                if (p.IsDefined(typeof(NonPersistentAttribute), true)) continue;
+                if (Attribute.IsDefined(p, typeof(NonPersistentAttribute), true)) continue; // also on the overridden property
                 var assoc = (AssociationAttribute)p.GetCustomAttributes(typeof(AssociationAttribute), true).FirstOrDefault();
                 if (IsCollectionType(p.PropertyType))
                 {
