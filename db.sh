@@ -9,7 +9,7 @@ if ! mysqladmin --protocol=tcp -h127.0.0.1 -P3306 -uroot status >/dev/null 2>&1;
     mkdir -p "$dir"
     mysql_install_db --user=root --datadir="$dir" --auth-root-authentication-method=normal >/dev/null
   fi
-  (mysqld --user=root --datadir="$dir" --socket="$sock" --port=3306 --bind-address=127.0.0.1 \
+  (mysqld --user=root --datadir="$dir" --socket="$sock" --port=3306 --bind-address=127.0.0.1 --lower-case-table-names=1 \
     --pid-file="$dir/mysqld.pid" --log-error="$dir/error.log" >/dev/null 2>&1 &)
   for i in $(seq 60); do
     mysqladmin --protocol=tcp -h127.0.0.1 -P3306 -uroot status >/dev/null 2>&1 && break
