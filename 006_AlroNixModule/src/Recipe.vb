@@ -6,7 +6,8 @@ Imports DevExpress.Persistent.Base
 Imports DevExpress.Persistent.BaseImpl
 Imports DevExpress.Persistent.Validation
 ''' <summary>
-''' A recipe: products used (From), other costs (FromOther) and products made (To).
+''' A recipe: products used (From), other costs (FromOther), products made (To) and their
+''' other costs (ToOther).
 ''' </summary>
 <DefaultClassOptions()>
 <NavigationItem("BusinessStocks")>
@@ -28,6 +29,13 @@ Public Class Recipe
     Public ReadOnly Property RecipeFromOther() As XPCollection(Of RecipeFromOther)
         Get
             Return GetCollection(Of RecipeFromOther)("RecipeFromOther")
+        End Get
+    End Property
+
+    <Association("Recipe-RecipeToOther"), Aggregated>
+    Public ReadOnly Property RecipeToOther() As XPCollection(Of RecipeToOther)
+        Get
+            Return GetCollection(Of RecipeToOther)("RecipeToOther")
         End Get
     End Property
 

@@ -551,15 +551,17 @@ namespace DevExpress.ExpressApp.Model.Core
         private static void AddActions(ModelNode root, XafApplication application, IEnumerable<Assembly> assemblies)
         {
             ModelNode actions = root.PropertyNode("ActionDesign", typeof(Model.IModelActionDesign)).PropertyNode("Actions", typeof(Model.IModelActions));
+            ModelNode controllers = root.PropertyNode("ActionDesign", typeof(Model.IModelActionDesign)).PropertyNode("Controllers", typeof(Model.IModelNode));
             foreach (Type t in application.ControllerTypes(assemblies))
             {
                 Controller c;
                 try { c = (Controller)Activator.CreateInstance(t); } catch { continue; }
+                ModelNode cn = controllers.AddChild(typeof(Model.IModelController), c.Name); cn.SetValue("Name", c.Name);
                 foreach (Actions.ActionBase a in c.Actions.Where(x => !string.IsNullOrEmpty(x.Id)))
                 {
                     ModelNode n = actions.AddChild(typeof(Model.IModelAction), a.Id);
                     n.SetValue("Caption", a.Caption); n.SetValue("ImageName", a.ImageName); n.SetValue("Category", a.Category);
-                    n.SetValue("ToolTip", a.ToolTip); n.SetValue("Shortcut", a.Shortcut);
+                    n.SetValue("ToolTip", a.ToolTip); n.SetValue("Shortcut", a.Shortcut); n.SetValue("Controller", cn.Proxy);
                 }
                 try { c.Dispose(); } catch { }
             }

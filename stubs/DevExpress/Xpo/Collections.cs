@@ -123,6 +123,8 @@ namespace DevExpress.Xpo
 
         public int Count => View.Count;
         public object this[int index] { get { return View[index]; } set { throw new NotSupportedException(); } }
+        /// <summary>The object at the index, as shown (filter and sorting applied).</summary>
+        public object Object(int index) { return View[index]; }
 
         public int Add(object obj)
         {
@@ -238,6 +240,7 @@ namespace DevExpress.Xpo
         }
 
         public new T this[int index] => (T)base[index];
+        public new T Object(int index) { return (T)base.Object(index); }
         public void Add(T obj) { base.Add(obj); }
         public bool Remove(T obj) { bool had = Contains(obj); base.Remove(obj); return had; }
         public bool Contains(T obj) { return base.Contains(obj); }

@@ -91,9 +91,35 @@ namespace DevExpress.Xpo
             return SetPropertyValue<object>(propertyName, ref propertyValueHolder, newValue);
         }
 
-        /// <summary>The value of a property by name.</summary>
-        protected object GetPropertyValue(string propertyName) { return GetMemberValue(propertyName); }
-        protected T GetPropertyValue<T>(string propertyName) { object v = GetMemberValue(propertyName); return v == null ? default(T) : (T)v; }
+        /// <summary>Values of the properties that keep no field of their own (SetPropertyValue(name, value)).</summary>
+        private Dictionary<string, object> propertyValues;
+
+        /// <summary>Stores the value of a property that keeps no field of its own; returns whether it changed.</summary>
+        protected bool SetPropertyValue<T>(string propertyName, T newValue)
+        {
+            if (propertyValues == null) propertyValues = new Dictionary<string, object>();
+            object oldValue;
+            propertyValues.TryGetValue(propertyName, out oldValue);
+            T old = oldValue == null ? default(T) : (T)oldValue;
+            if (propertyValues.ContainsKey(propertyName) && EqualityComparer<T>.Default.Equals(old, newValue)) return false;
+            propertyValues[propertyName] = newValue;
+            if (!IsLoading && !EqualityComparer<T>.Default.Equals(old, newValue)) OnChanged(propertyName, old, newValue);
+            return true;
+        }
+
+        /// <summary>The value of a property by name: the stored value of a field-less property, else the member's value.</summary>
+        protected object GetPropertyValue(string propertyName)
+        {
+            object v;
+            if (propertyValues != null && propertyValues.TryGetValue(propertyName, out v)) return v;
+            // a field-less property not set yet: its getter calls back here, and then it has no value
+            if (readingProperties == null) readingProperties = new HashSet<string>();
+            if (!readingProperties.Add(propertyName)) return null;
+            try { return GetMemberValue(propertyName); }
+            finally { readingProperties.Remove(propertyName); }
+        }
+        private HashSet<string> readingProperties;
+        protected T GetPropertyValue<T>(string propertyName) { object v = GetPropertyValue(propertyName); return v == null ? default(T) : (T)v; }
 
         public object GetMemberValue(string propertyName)
         {
