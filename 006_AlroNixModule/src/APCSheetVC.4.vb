@@ -145,7 +145,7 @@ ErrFin:
                     If APCSheetHeader.PDFSigned Is Nothing Then
                         Throw New Exception("*Nincs becsatolva az aláírt dokumentum!")
                     End If
-                    If APCSheetHeader.SalespersonsProposal <> eMakingDecision.eDoContract Then
+                    If APCSheetHeader.SalespersonsProposal <> eSalespersonsProposal.eSuggest Then
                         Throw New Exception("*Az üzletkötőnek javasolnia kell a szerződéskötést!")
                     End If
                     '***********************************************************************************

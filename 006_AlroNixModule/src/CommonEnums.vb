@@ -468,6 +468,7 @@ Public Enum ePayMode
     InOther
     InBarter
     InContinuous
+    eCashOnOffer
 End Enum
 
 Public Enum eInvoiceState

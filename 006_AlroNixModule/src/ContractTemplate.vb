@@ -40,6 +40,32 @@ Public Class ContractTemplate
     Private _COC_ReportData As ReportData
 
 
+    ''' <summary>The header text a new certificate of contract of this template starts with (RegistryVC).</summary>
+    <Size(SizeAttribute.Unlimited)>
+    Public Property COC_ReportHeader() As String
+        Get
+            Return _COC_ReportHeader
+        End Get
+        Set(ByVal value As String)
+            SetPropertyValue(Of String)("COC_ReportHeader", _COC_ReportHeader, value)
+        End Set
+    End Property
+    Private _COC_ReportHeader As String
+
+
+    ''' <summary>The footer text a new certificate of contract of this template starts with (RegistryVC).</summary>
+    <Size(SizeAttribute.Unlimited)>
+    Public Property COC_ReportFooter() As String
+        Get
+            Return _COC_ReportFooter
+        End Get
+        Set(ByVal value As String)
+            SetPropertyValue(Of String)("COC_ReportFooter", _COC_ReportFooter, value)
+        End Set
+    End Property
+    Private _COC_ReportFooter As String
+
+
     Public Property Controlling() As Controlling
         Get
             Return _Controlling
@@ -127,6 +153,19 @@ Public Class ContractTemplate
         End Set
     End Property
     Private _PartnerType As ePartnerType
+
+
+    ''' <summary>Which analytic fields (unique object, controlling, cost holder, cost place, project) the
+    ''' technical template requires when registry tasks are booked (RegistryVC).</summary>
+    Public Property Rule5DMatrix() As Rule5DMatrix
+        Get
+            Return _Rule5DMatrix
+        End Get
+        Set(ByVal value As Rule5DMatrix)
+            SetPropertyValue(Of Rule5DMatrix)("Rule5DMatrix", _Rule5DMatrix, value)
+        End Set
+    End Property
+    Private _Rule5DMatrix As Rule5DMatrix
 
 
     Public Property ReportData() As ReportData

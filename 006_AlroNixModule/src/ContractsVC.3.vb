@@ -50,7 +50,7 @@ Partial Public Class ContractsVC
             ' criteria. RequireMultipleObjects still lets it work with a single selected object.
             Frame.GetController(Of DeleteObjectsViewController).DeleteAction.TargetObjectsCriteria = "isnull(CertificateofContractRows)=True and isnull(RegistryRowsFinancialControlling)=True and isnull(InvoiceRows)=True and Contracts.State = 0"
             Frame.GetController(Of DeleteObjectsViewController).DeleteAction.SelectionDependencyType = DevExpress.ExpressApp.Actions.SelectionDependencyType.RequireMultipleObjects
-            Frame.GetController(Of DeleteObjectsViewController).DeleteAction.TargetObjectsCriteriaMode = Actions.TargetObjectsCriteriaMode.TrueForAll
+            Frame.GetController(Of DeleteObjectsViewController).DeleteAction.TargetObjectsCriteriaMode = DevExpress.ExpressApp.Actions.TargetObjectsCriteriaMode.TrueForAll
         End If
 
         If View.Id Like "*ContractRows_ListView*" Then

@@ -55,7 +55,7 @@ Partial Public Class ContractsVC
                 newContract.ShortName = os.GetObject(contractClone.ShortName)
                 ' A clone always starts in Preparation and gets a fresh document number,
                 ' whatever the source contract's state was.
-                newContract.State = SELNOTRA.Module.BusinessObjects.State.Preparation
+                newContract.State = State.Preparation
                 newContract.DocumentNumber = newContract.ContractTemplate.NumberGenerator.GetNewNumber(contractClone.ContractTemplate.NumberGenerator, "", "")
                 If cloneCriteria.AreContractRowsClone = True Then
                     Dim Crit As CriteriaOperator = CriteriaOperator.Parse("Contracts=?", contractClone)

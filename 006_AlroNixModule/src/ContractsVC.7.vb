@@ -93,7 +93,7 @@ Private Sub aDescriptionSelect_CustomizePopupWindowParams(ByVal sender As Object
     Dim vInvoiceHeader_DescriptionChanger_PopUp = From _InvoiceHeader In listInvoiceHeader_DescriptionChanger_PopUp Where _InvoiceHeader.Description <> Nothing Group By Description = _InvoiceHeader.Description Into g = Group Select Description
     For Each newDesc In vInvoiceHeader_DescriptionChanger_PopUp
         newInvoiceHeader_DescriptionChanger_PopUp = os.CreateObject(Of InvoiceHeader_DescriptionChanger_PopUp)
-        newInvoiceHeader_DescriptionChanger_PopUp.Description = newDesc.Description
+        newInvoiceHeader_DescriptionChanger_PopUp.Description = newDesc
         DataCollectionSource.Add(newInvoiceHeader_DescriptionChanger_PopUp)
     Next
     e.View = Application.CreateListView("InvoiceHeader_DescriptionChanger_PopUp_ListView", DataCollectionSource, False)

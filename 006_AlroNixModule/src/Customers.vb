@@ -72,15 +72,17 @@ Public Class Customers
     Private _AssetsHandling_Note As String
 
 
-    Public Property BirthAddress() As String
+    ''' <summary>The birth place as an address (CustomersVC copies its City to the contact's BirthPlace).</summary>
+    <Aggregated>
+    Public Property BirthAddress() As Address
         Get
             Return _BirthAddress
         End Get
-        Set(ByVal value As String)
-            SetPropertyValue(Of String)("BirthAddress", _BirthAddress, value)
+        Set(ByVal value As Address)
+            SetPropertyValue(Of Address)("BirthAddress", _BirthAddress, value)
         End Set
     End Property
-    Private _BirthAddress As String
+    Private _BirthAddress As Address
 
 
     Public Property BirthDate() As DateTime

@@ -62,17 +62,6 @@ Public Class GLAccounts
     Private _Controlling_InCash As Controlling
 
 
-    Public Property CreateRegistry() As Boolean
-        Get
-            Return _CreateRegistry
-        End Get
-        Set(ByVal value As Boolean)
-            SetPropertyValue(Of Boolean)("CreateRegistry", _CreateRegistry, value)
-        End Set
-    End Property
-    Private _CreateRegistry As Boolean
-
-
     Public Property CurrencyRateVAT() As Double
         Get
             Return _CurrencyRateVAT
@@ -204,4 +193,61 @@ Public Class GLAccounts
         End Set
     End Property
     Private _row_ChartOfAccounts As ChartOfAccounts
+
+    ''' <summary>
+    ''' Rebuilds the gross totals from the rows: every row counts except reverse-charge VAT rows,
+    ''' which book both sides on VAT accounts and leave the partner's amount unchanged. With
+    ''' _WithSave the document is saved afterwards (the database updater saves it itself).
+    ''' </summary>
+    Public Sub RecalculateTotal(Optional ByVal _WithSave As Boolean = True)
+        Dim _HUF As Double = 0
+        Dim _DEV As Double = 0
+        For Each _GLRows As GLRows In GLRows
+            If _GLRows.GLRowsTypeVAT = eGLRowsTypeVAT.eVATRow AndAlso _GLRows.VAT IsNot Nothing AndAlso _GLRows.VAT.InversState Then Continue For
+            _HUF += _GLRows.AmountHUF
+            _DEV += _GLRows.AmountDEV
+        Next
+        AmountHUFBrutto = _HUF
+        AmountDEVBrutto = _DEV
+        If _WithSave Then Save()
+    End Sub
+
+    ''' <summary>
+    ''' Files this document in the registry: fills the given registry header, or a new one, from
+    ''' the document (partner, own company, dates, currency, gross amounts, pay mode, file) under
+    ''' the own company's registry type kept for GL documents (RegistryGLAccount) of the matching
+    ''' direction (receivables: output, payables: input). Saving the header gives it its registry
+    ''' number. Returns Nothing when the company has no such registry type.
+    ''' </summary>
+    Public Function CreateRegistry(ByVal _ocur As DevExpress.ExpressApp.Xpo.XPObjectSpace, ByVal _RegistryHeader As RegistryHeader) As RegistryHeader
+        Dim _Direction As eRegistryDirection = If(PartnerType = ePartnerType.eReceivables, eRegistryDirection.eOutput, eRegistryDirection.eInput)
+        If _RegistryHeader Is Nothing Then
+            Dim _RegistryType As RegistryType = _ocur.FindObject(Of RegistryType)(CriteriaOperator.Parse("RegistryGLAccount=True and CustomersFrom=? and RegistryDirection=?", CustomersFrom, _Direction), True)
+            If _RegistryType Is Nothing Then Return Nothing
+            _RegistryHeader = _ocur.CreateObject(Of RegistryHeader)()
+            _RegistryHeader.CustomersFrom = CustomersFrom
+            _RegistryHeader.IsEditable = False
+            _RegistryHeader.RegistryType = _RegistryType
+        End If
+        With _RegistryHeader
+            .Customers = Customers
+            .ShortName = NoteHeader
+            .DocumentNumber = DocumentNumber
+            .DocumentFile = DocumentFile
+            .F_DateCreated = DateCreated
+            .F_DateExecution = DateExecution
+            .F_DatePayment = DatePayment
+            .F_CurrencyName = CurrencyName
+            .F_CurrencyRate = CurrencyRate
+            .F_AmountBruttoHUF = AmountHUFBrutto
+            .F_AmountBruttoDEV = AmountDEVBrutto
+            .F_ConnectInfo = ConnectInfo
+            .F_CustomerBankAccounts = CustomerBankAccounts
+            .F_VATAvowalType = VATAvowalType
+            If PaymentOption IsNot Nothing Then .F_PayMode = PaymentOption.PayMode
+            .F_IsImported = True
+            .Save()
+        End With
+        Return _RegistryHeader
+    End Function
 End Class

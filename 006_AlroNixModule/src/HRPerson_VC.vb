@@ -100,7 +100,7 @@ Partial Public Class HRPerson_VC
                         ' This gives the last day of the target month. With DueDate in month M and
                         ' i=1, day 1 of M+2 minus one day is the last day of M+1.
                         mDate = DateAdd(DateInterval.Month, i + 1, DueDate)
-                        mDate = DateAdd(DateInterval.Day, -1, DateAndTime.Year(mDate) & "/" & DateAndTime.Month(mDate) & "/" & "01")
+                        mDate = DateAdd(DateInterval.Day, -1, CDate(DateAndTime.Year(mDate) & "/" & DateAndTime.Month(mDate) & "/" & "01"))
                     Else
                         mDate = DateAdd(DateInterval.Month, i, DueDate)
                         ' The enum's numeric value is used as the day. The string is converted to

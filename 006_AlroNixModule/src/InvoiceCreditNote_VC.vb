@@ -262,7 +262,7 @@ Public Class InvoiceCreditNote_VC
                             ' Cash payments get no bank information. The bank fields in
                             ' InvoiceHeaderSavedSettings then hit a null reference and are
                             ' skipped.
-                            If Not .PaymentOption.PayMode = ePayMode.Cash Then
+                            If Not .PaymentOption.PayMode = ePayMode.InCash Then
                                 .BankInformation = _CreditNoteParameter.BankInformation
                             End If
                             .Description = _CreditNoteSource.Description

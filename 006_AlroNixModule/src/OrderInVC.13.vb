@@ -209,9 +209,9 @@ Partial Public Class OrderInVC
       If Not tmpPCIDetail Is Nothing Then
         Select Case tmpPCIDetail.MainType
 
-          Case Is = ePartnerType.eOther.ToStringValue _
-          , Is = ePartnerType.eCash.ToStringValue _
-          , Is = ePartnerType.eBank.ToStringValue
+          Case Is = "06-Mixed" _
+          , Is = "03-Cassa" _
+          , Is = "02-Bank"
 
             oInvoiceHeader.IsProforma = False
             oInvoiceHeader.IsEditable = False

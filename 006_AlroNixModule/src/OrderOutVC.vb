@@ -244,7 +244,7 @@ Partial Public Class OrderOutVC
 
         ' The quantity check runs after AddRows. It refuses only when aax is Nothing and row_QTT
         ' is zero or negative. Rows with aax set pass with any quantity.
-        If Rows.aax Is Nothing And Header.row_QTT <= 0 Then
+        If Rows.OrderOutRows Is Nothing And Header.row_QTT <= 0 Then
             GeneralFunction.ThrowNewException("A mennyiség értéke nem lehet nulla!")
         Else
             Dim ViewItem As DevExpress.ExpressApp.Editors.ViewItem
@@ -439,14 +439,14 @@ Partial Public Class OrderOutVC
             ' The new header is linked to its source through aay. Referenced objects are
             ' re-fetched with GetObject because objects from the view's object space cannot be
             ' assigned in the new one.
-            oHead.aay = osp.GetObject(Of OrderOutHeader)(sourceHeader)
+            oHead.OrderOutHeader = osp.GetObject(Of OrderOutHeader)(sourceHeader)
 
             oHead.CustomersFrom = osp.GetObject(Of CustomersFrom)(sourceHeader.CustomersFrom)
             oHead.CustomersOrder = osp.GetObject(Of CustomersOrder)(sourceHeader.CustomersOrder)
             oHead.CustomersOrderDocuments = osp.GetObject(Of CustomersOrderDocuments)(sourceHeader.CustomersOrderDocuments)
             oHead.Contacts = osp.GetObject(Of Contacts)(sourceHeader.Contacts)
 
-            If sourceHeader.aay IsNot Nothing Then
+            If sourceHeader.OrderOutHeader IsNot Nothing Then
                 Dim idx As Integer
                 ' Corrigendum numbers keep only the first "->" suffix and raise its counter.
                 ' Worked example: "A12->1" has "->" at InStr position 4, so Remove(0, 5) leaves
@@ -648,7 +648,7 @@ Partial Public Class OrderOutVC
             r.DiscountPercent = s.DiscountPercent
             r.NoteRows = s.NoteRows
             r.NoteRowsPrivate = s.NoteRowsPrivate
-            r.aax = s.aax
+            r.OrderOutRows = s.OrderOutRows
             r.Save()
         Next
 
@@ -782,10 +782,10 @@ Partial Public Class OrderOutVC
                 _OrderOutRows.QTT_DeliveryNoteIn += _DeliveryNoteInRows.QTT
             Next
 
-            If _OrderOutRows.aax IsNot Nothing Then
+            If _OrderOutRows.OrderOutRows IsNot Nothing Then
 
                 ' Example: note rows of 4 and 3, plus 2 on aax, give QTT_DeliveryNoteIn 9.
-                _OrderOutRows.QTT_DeliveryNoteIn += _OrderOutRows.aax.QTT_DeliveryNoteIn
+                _OrderOutRows.QTT_DeliveryNoteIn += _OrderOutRows.OrderOutRows.QTT_DeliveryNoteIn
             End If
 
             ' Each row is committed separately, so a failure keeps the rows already done. The

@@ -266,7 +266,7 @@ Partial Public Class ProjectPlanVC
         ' account and one rate. The net is the sum of QTT * NettoPriceHUF, e.g. 2 * 1500 + 1 *
         ' 500 = 3500.
         SQLFact = From _ContractRows In ContractRowsQuery
-                  Where _ContractRows.Contracts.State = eContractState.Inprogress And _ContractRows.Contracts.ContractTemplate.PartnerType = 0 And _ContractRows.DateExecution.Date >= vp.DateFrom.Date And _ContractRows.DateExecution.Date < vp.DateTo.Date And _ContractRows.Contracts IsNot Nothing And
+                  Where _ContractRows.Contracts.State = State.Signed And _ContractRows.Contracts.ContractTemplate.PartnerType = 0 And _ContractRows.DateExecution.Date >= vp.DateFrom.Date And _ContractRows.DateExecution.Date < vp.DateTo.Date And _ContractRows.Contracts IsNot Nothing And
                   (_ContractRows.Contracts.CustomersFrom.Oid = vp.CustomersFrom.Oid)
                   Group By _ContractRows.DateExecution.Date.Year,
                            _ContractRows.DateExecution.Date.Month,
@@ -516,7 +516,7 @@ Partial Public Class ProjectPlanVC
         ' gross is credited to the supplier account taken in incoming VAT mode, and the net
         ' and the VAT part are debited to the controlling and VAT accounts.
         SQLFact = From _ContractRows In ContractRowsQuery
-                  Where _ContractRows.Contracts.State = eContractState.Inprogress And _ContractRows.Contracts.ContractTemplate.PartnerType = 1 And _ContractRows.DateExecution.Date >= vp.DateFrom.Date And _ContractRows.DateExecution.Date < vp.DateTo.Date And _ContractRows.Contracts IsNot Nothing And
+                  Where _ContractRows.Contracts.State = State.Signed And _ContractRows.Contracts.ContractTemplate.PartnerType = 1 And _ContractRows.DateExecution.Date >= vp.DateFrom.Date And _ContractRows.DateExecution.Date < vp.DateTo.Date And _ContractRows.Contracts IsNot Nothing And
                   (_ContractRows.Contracts.CustomersFrom.Oid = vp.CustomersFrom.Oid)
                   Group By _ContractRows.DateExecution.Date.Year,
                            _ContractRows.DateExecution.Date.Month,

@@ -97,7 +97,7 @@ Public Class RRFCQueryVC
         ' Registry lines of the same customer source that have an invoice row whose invoice header
         ' is no longer editable.
         Dim MyQuery = From _RRFC In New XPQuery(Of AlroNix.Module.RegistryRowsFinancialControlling)(uow)
-                      Where _RRFC.RegistryHeader.CustomersFrom = mv_newCurrentRRFCQueryHeader.CustomersFrom And _RRFC.ReInvoice_ContractRows.InvoiceRows IsNot Nothing And _RRFC.ReInvoice_ContractRows.InvoiceRows.InvoiceHeader.IsEditable = False
+                      Where _RRFC.RegistryHeader.CustomersFrom Is mv_newCurrentRRFCQueryHeader.CustomersFrom And _RRFC.ReInvoice_ContractRows.InvoiceRows IsNot Nothing And _RRFC.ReInvoice_ContractRows.InvoiceRows.InvoiceHeader.IsEditable = False
                       Select New With {.CustomersFrom = _RRFC.RegistryHeader.CustomersFrom, .RegistryHeader = _RRFC.RegistryHeader, .RegistryRowsFinancialControlling = _RRFC.Oid, .InvoiceRows = _RRFC.ReInvoice_ContractRows.InvoiceRows}
 
 

@@ -381,7 +381,7 @@ Partial Public Class StorageDateVC
         Dim _SQL As String = ""
         _SQL = "select [] from [StorageDateClearingPrice] Where [CustomersFrom]='" & _CustomersFrom.Oid.ToString & "' and [Products]='" & _Products.Oid.ToString & "'"
         _SelectedData = uow.ExecuteQuery(_SQL)
-        For Each rows As SelectStatementResultRow In _SelectedData.ResultSet.Item(0).Rows
+        For Each rows As SelectStatementResultRow In _SelectedData.ResultSet(0).Rows
             Dim _TRow As SelectStatementResultRow = rows
         Next
     End Sub

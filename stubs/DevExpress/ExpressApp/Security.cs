@@ -76,7 +76,7 @@ namespace DevExpress.ExpressApp.Security
     public class SecurityComplex : SecurityStrategyBase { }
     public class SecurityStrategyComplex : SecurityStrategyBase { }
 
-    public static class EditModelPermission
+    public partial class EditModelPermission
     {
         public static bool AlwaysGranted { get; set; }
     }

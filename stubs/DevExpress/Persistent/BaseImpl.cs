@@ -80,7 +80,7 @@ namespace DevExpress.Persistent.BaseImpl
     }
 
     /// <summary>A user of the security system; the password is kept as a salted hash.</summary>
-    public class User : Person, DevExpress.Persistent.Base.Security.IAuthenticationStandardUser
+    public class User : Person, DevExpress.Persistent.Base.Security.IAuthenticationStandardUser, DevExpress.Persistent.Base.Security.IUserWithRoles
     {
         private string userName, storedPassword;
         private bool isActive = true, changePasswordOnFirstLogon;
@@ -94,6 +94,7 @@ namespace DevExpress.Persistent.BaseImpl
         public string StoredPassword { get { return storedPassword; } set { SetPropertyValue("StoredPassword", ref storedPassword, value); } }
         [Association("User-Role")]
         public XPCollection<Role> Roles { get { return GetCollection<Role>("Roles"); } }
+        System.Collections.IList DevExpress.Persistent.Base.Security.IUserWithRoles.Roles { get { return Roles; } }
 
         public void SetPassword(string password) { StoredPassword = Hash(password ?? "", Guid.NewGuid().ToString("N").Substring(0, 8)); }
 
@@ -346,7 +347,8 @@ namespace DevExpress.Persistent.BaseImpl
         public string DataTypeName { get { return dataTypeName; } set { SetPropertyValue("DataTypeName", ref dataTypeName, value); } }
     }
 
-    public class ReportData : BaseObject, Base.General.IReportData
+    /// <summary>A stored report layout; an XPObject (integer Oid), as DeliveryNoteInVC reads it.</summary>
+    public class ReportData : DevExpress.Xpo.XPObject, Base.General.IReportData
     {
         private string reportName, dataTypeName; private byte[] content;
         public ReportData(Session session) : base(session) { }

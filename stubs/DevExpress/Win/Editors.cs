@@ -528,6 +528,8 @@ namespace DevExpress.ExpressApp.HtmlPropertyEditor.Win
             get { return SourceBox.Text; }
             set { SourceBox.Text = value; BrowserControl.DocumentText = "<html><head>" + Header + "</head><body>" + value + "</body></html>"; }
         }
+        /// <summary>The edited HTML (same as HtmlText).</summary>
+        public string Html { get { return HtmlText; } set { HtmlText = value; } }
         internal string Header { get; set; } = "";
     }
 

@@ -230,6 +230,8 @@ namespace DevExpress.Xpo
         public XPCollection(Session session, CriteriaOperator criteria, params SortProperty[] sortProperties) : base(session, typeof(T), criteria, sortProperties) { }
         public XPCollection(PersistentCriteriaEvaluationBehavior behavior, Session session, CriteriaOperator criteria, params SortProperty[] sortProperties)
             : base(session, typeof(T), criteria, sortProperties) { InTransaction = behavior == PersistentCriteriaEvaluationBehavior.InTransaction; }
+        public XPCollection(PersistentCriteriaEvaluationBehavior behavior, Session session, CriteriaOperator criteria, bool selectDeleted)
+            : this(behavior, session, criteria) { SelectDeleted = selectDeleted; }
         public XPCollection(Session session, bool loadingEnabled) : base(session, typeof(T), null, null) { LoadingEnabled = loadingEnabled; }
         public XPCollection(CriteriaOperator criteria, params SortProperty[] sortProperties) : base(null, typeof(T), criteria, sortProperties) { }
         public XPCollection(Session session, IEnumerable originalCollection) : this(session, originalCollection, null) { }
@@ -258,17 +260,21 @@ namespace DevExpress.Xpo
         private readonly Session session;
         private readonly IQueryable<T> inner;
 
+        private readonly bool inTransaction;
+
         public XPQuery(Session session)
         {
             this.session = session ?? Session.DefaultSession;
             inner = new EnumerableQuery<T>(new Lazy(this));
         }
+        /// <summary>inTransaction: the session's new and changed objects count too, its deleted ones don't.</summary>
+        public XPQuery(Session session, bool inTransaction) : this(session) { this.inTransaction = inTransaction; }
 
         private sealed class Lazy : IEnumerable<T>
         {
             private readonly XPQuery<T> q;
             public Lazy(XPQuery<T> q) { this.q = q; }
-            public IEnumerator<T> GetEnumerator() { return q.session.GetObjectsInternal(typeof(T), null, null, 0, false, false).Cast<T>().GetEnumerator(); }
+            public IEnumerator<T> GetEnumerator() { return q.session.GetObjectsInternal(typeof(T), null, null, 0, false, q.inTransaction).Cast<T>().GetEnumerator(); }
             IEnumerator IEnumerable.GetEnumerator() { return GetEnumerator(); }
         }
 

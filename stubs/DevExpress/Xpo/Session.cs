@@ -74,7 +74,11 @@ namespace DevExpress.Xpo
 
         public bool IsConnected { get; private set; }
         public void Connect() { var l = Layer; IsConnected = true; }
-        public void Disconnect() { IsConnected = false; }
+        public void Disconnect() { IsConnected = false; connection?.Dispose(); connection = null; }
+
+        private System.Data.IDbConnection connection;
+        /// <summary>An open connection of the session's database, kept until Disconnect or Dispose (for the project's own commands).</summary>
+        public System.Data.IDbConnection Connection { get { return connection ?? (connection = Layer.Open()); } }
 
         private SimpleDataLayer Layer
         {
@@ -848,7 +852,7 @@ namespace DevExpress.Xpo
         /// <summary>Creates the missing tables and columns of the given classes.</summary>
         public void UpdateSchema(params Type[] types) { Schema.Update(Layer, types); }
 
-        public virtual void Dispose() { IsConnected = false; }
+        public virtual void Dispose() { Disconnect(); }
     }
 
     /// <summary>A session whose changes are written only at CommitChanges.</summary>

@@ -12,7 +12,7 @@ using DevExpress.Xpo;
 
 namespace DevExpress.ExpressApp.Xpo
 {
-    public class XPObjectSpace : IObjectSpace
+    public class XPObjectSpace : BaseObjectSpace, IObjectSpace
     {
         public XPObjectSpace(UnitOfWork session)
         {
@@ -70,7 +70,7 @@ namespace DevExpress.ExpressApp.Xpo
             else Session.Delete(obj);
         }
 
-        public void CommitChanges()
+        public override void CommitChanges()
         {
             Session.CommitChanges();
             Committed?.Invoke(this, EventArgs.Empty);
