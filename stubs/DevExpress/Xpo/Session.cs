@@ -143,6 +143,8 @@ namespace DevExpress.Xpo
 
         internal void MarkModified(PersistentBase o)
         {
+            // objects of [NonPersistent] classes (popup parameters, filter prompts) have no table and are never stored
+            if (!ClassMap.Get(o.GetType()).IsMapped) return;
             if (changedSet.Add(o)) changed.Add(o);
         }
 
