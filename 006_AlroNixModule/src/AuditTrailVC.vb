@@ -26,8 +26,9 @@ Partial Public Class AuditTrailVC
 
     Protected Overrides Sub OnActivated()
         MyBase.OnActivated()
-        ' The audit records themselves have no audit trail.
-        aGetAuditTrail.Active.SetItemValue("AuditData", Not GetType(AuditDataItemPersistent).IsAssignableFrom(View.ObjectTypeInfo.Type))
+        ' Views without objects (dashboards) and the audit records themselves have no audit trail.
+        Dim typeInfo = View.ObjectTypeInfo
+        aGetAuditTrail.Active.SetItemValue("AuditData", typeInfo IsNot Nothing AndAlso Not GetType(AuditDataItemPersistent).IsAssignableFrom(typeInfo.Type))
     End Sub
 
     Private Sub aGetAuditTrail_Execute(ByVal sender As Object, ByVal e As SimpleActionExecuteEventArgs) Handles aGetAuditTrail.Execute
