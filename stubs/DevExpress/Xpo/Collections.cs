@@ -230,6 +230,8 @@ namespace DevExpress.Xpo
         public XPCollection(Session session, CriteriaOperator criteria, params SortProperty[] sortProperties) : base(session, typeof(T), criteria, sortProperties) { }
         public XPCollection(PersistentCriteriaEvaluationBehavior behavior, Session session, CriteriaOperator criteria, params SortProperty[] sortProperties)
             : base(session, typeof(T), criteria, sortProperties) { InTransaction = behavior == PersistentCriteriaEvaluationBehavior.InTransaction; }
+        public XPCollection(PersistentCriteriaEvaluationBehavior behavior, Session session, CriteriaOperator criteria, bool selectDeleted)
+            : this(behavior, session, criteria) { SelectDeleted = selectDeleted; }
         public XPCollection(Session session, bool loadingEnabled) : base(session, typeof(T), null, null) { LoadingEnabled = loadingEnabled; }
         public XPCollection(CriteriaOperator criteria, params SortProperty[] sortProperties) : base(null, typeof(T), criteria, sortProperties) { }
         public XPCollection(Session session, IEnumerable originalCollection) : this(session, originalCollection, null) { }

@@ -74,7 +74,11 @@ namespace DevExpress.Xpo
 
         public bool IsConnected { get; private set; }
         public void Connect() { var l = Layer; IsConnected = true; }
-        public void Disconnect() { IsConnected = false; }
+        public void Disconnect() { IsConnected = false; connection?.Dispose(); connection = null; }
+
+        private System.Data.IDbConnection connection;
+        /// <summary>An open connection of the session's database, kept until Disconnect or Dispose (for the project's own commands).</summary>
+        public System.Data.IDbConnection Connection { get { return connection ?? (connection = Layer.Open()); } }
 
         private SimpleDataLayer Layer
         {
@@ -139,6 +143,8 @@ namespace DevExpress.Xpo
 
         internal void MarkModified(PersistentBase o)
         {
+            // objects of [NonPersistent] classes (popup parameters, filter prompts) have no table and are never stored
+            if (!ClassMap.Get(o.GetType()).IsMapped) return;
             if (changedSet.Add(o)) changed.Add(o);
         }
 
@@ -926,13 +932,6 @@ namespace DevExpress.Xpo
 
         /// <summary>Creates the missing tables and columns of the given classes.</summary>
         public void UpdateSchema(params Type[] types) { Schema.Update(Layer, types); }
-
-        private DbConnection connection;
-        /// <summary>The session's own open database connection (closed when the session is disposed).</summary>
-        public System.Data.IDbConnection Connection
-        {
-            get { if (connection == null) connection = Layer.Open(); return connection; }
-        }
 
         public virtual void Dispose() { IsConnected = false; connection?.Dispose(); connection = null; }
     }
