@@ -26,7 +26,14 @@ namespace DevExpress.ExpressApp
         public virtual void ExtendModelInterfaces(ModelInterfaceExtenders extenders) { }
         public virtual void AddGeneratorUpdaters(ModelNodesGeneratorUpdaters updaters) { }
         public virtual IList<PopupWindowShowAction> GetStartupActions() { return new List<PopupWindowShowAction>(); }
-        public virtual IEnumerable<ModuleUpdater> GetModuleUpdaters(IObjectSpace objectSpace, Version versionFromDB) { return new ModuleUpdater[0]; }
+        /// <summary>An instance of each updater class of the module's assembly.</summary>
+        public virtual IEnumerable<ModuleUpdater> GetModuleUpdaters(IObjectSpace objectSpace, Version versionFromDB)
+        {
+            if (GetType().Assembly == typeof(ModuleBase).Assembly) return new ModuleUpdater[0];
+            return SafeTypes(GetType().Assembly)
+                .Where(t => typeof(ModuleUpdater).IsAssignableFrom(t) && !t.IsAbstract && t.GetConstructor(new[] { typeof(IObjectSpace), typeof(Version) }) != null)
+                .Select(t => (ModuleUpdater)Activator.CreateInstance(t, objectSpace, versionFromDB)).ToList();
+        }
 
         /// <summary>The classes of the module's assembly that the framework shows and stores.</summary>
         public virtual IEnumerable<Type> GetExportedTypes()

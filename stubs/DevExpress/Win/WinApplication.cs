@@ -101,36 +101,33 @@ namespace DevExpress.ExpressApp.Win
             FormBorderStyle = FormBorderStyle.FixedDialog;
             StartPosition = FormStartPosition.CenterScreen;
             MaximizeBox = MinimizeBox = false;
-            var table = new TableLayoutPanel { Dock = DockStyle.Fill, ColumnCount = 2, Padding = new Padding(10), AutoSize = true };
-            table.ColumnStyles.Add(new ColumnStyle(SizeType.Absolute, 110));
-            table.ColumnStyles.Add(new ColumnStyle(SizeType.Absolute, 240));
             var props = parameters.GetType().GetProperties().Where(p => p.CanWrite && p.GetSetMethod() != null)
                 .OrderBy(p => p.DeclaringType == parameters.GetType() ? 1 : 0).ToList();
+            int y = 12;
             foreach (var p in props)
             {
                 Control editor;
                 if (p.PropertyType.IsEnum)
                 {
-                    var combo = new ComboBox { DropDownStyle = ComboBoxStyle.DropDownList, Width = 230 };
+                    var combo = new ComboBox { DropDownStyle = ComboBoxStyle.DropDownList };
                     combo.Items.AddRange(Enum.GetNames(p.PropertyType));
                     editor = combo;
                 }
-                else editor = new TextBox { Width = 230, UseSystemPasswordChar = p.Name == "Password" };
+                else editor = new TextBox { UseSystemPasswordChar = p.Name == "Password" };
                 editor.Name = p.Name;
+                editor.SetBounds(120, y, 240, 22);
                 editors[p] = editor;
-                table.Controls.Add(new Label { Text = p.Name + ":", AutoSize = true, Anchor = AnchorStyles.Left });
-                table.Controls.Add(editor);
+                Controls.Add(new Label { Text = p.Name + ":", Location = new Point(12, y + 3), AutoSize = true });
+                Controls.Add(editor);
+                y += 30;
             }
-            var ok = new Button { Text = "Log On", Name = "LogOn" };
-            var cancel = new Button { Text = "Cancel", Name = "Cancel" };
-            var buttons = new FlowLayoutPanel { FlowDirection = FlowDirection.RightToLeft, Dock = DockStyle.Bottom, Height = 40 };
-            buttons.Controls.Add(cancel);
-            buttons.Controls.Add(ok);
+            var ok = new Button { Text = "Log On", Name = "LogOn", Location = new Point(200, y + 8) };
+            var cancel = new Button { Text = "Cancel", Name = "Cancel", Location = new Point(285, y + 8) };
+            Controls.Add(ok);
+            Controls.Add(cancel);
             AcceptButton = ok;
             CancelButtonControl = cancel;
-            Controls.Add(table);
-            Controls.Add(buttons);
-            ClientSize = new Size(380, 40 * props.Count + 70);
+            ClientSize = new Size(375, y + 45);
         }
 
         public new Button AcceptButton { get { return (Button)base.AcceptButton; } set { base.AcceptButton = value; } }
