@@ -5,8 +5,14 @@ set -uo pipefail
 cd "$(dirname "$0")"
 export MONO_IOMAP=all
 ./db.sh alronix_test || exit 1
+# The program reads its version from AlroNix.Module.dll beside the program (Application.StartupPath);
+# under `dotnet test` that is the folder of the SDK's test host, so the module is linked there.
+dotnet build tests/AlroNix.Tests/AlroNix.Tests.vbproj -nologo -v q || exit 1
+for d in "$(dirname "$(readlink -f "$(command -v dotnet)")")"/sdk/*/TestHostNetFramework; do
+  ln -sf "$PWD/tests/AlroNix.Tests/bin/Debug/AlroNix.Module.dll" "$d/AlroNix.Module.dll"
+done
 log=$(mktemp)
-dotnet test tests/AlroNix.Tests/AlroNix.Tests.vbproj 2>&1 | tee "$log"
+dotnet test tests/AlroNix.Tests/AlroNix.Tests.vbproj --no-build 2>&1 | tee "$log"
 rc=${PIPESTATUS[0]}
 passed=$(grep -oE 'Passed: +[0-9]+' "$log" | awk '{s+=$2} END {print s+0}')
 failed=$(grep -oE 'Failed: +[0-9]+' "$log" | awk '{s+=$2} END {print s+0}')

@@ -1,0 +1,30 @@
+''' <summary>
+''' Database update and logon: the modules' updaters seed the SysAdmin user, roles, currencies and
+''' number generators; the program logs SysAdmin on through the sign-in service's connection and
+''' refuses a wrong password.
+''' </summary>
+Public Class LogonTests
+    <Fact>
+    Public Sub UpdateSeedsTheDatabase()
+        Using app = TestDatabase.UpdatedApplication(), os = TestDatabase.NewObjectSpace(app)
+            Assert.NotNull(os.FindObject(Of DevExpress.Persistent.BaseImpl.User)(CriteriaOperator.Parse("UserName = 'SysAdmin'")))
+            Assert.NotEmpty(os.GetObjects(Of DevExpress.Persistent.BaseImpl.Role)())
+            Assert.NotEmpty(os.GetObjects(Of AlroNix.Module.CurrencyName)())
+            Assert.NotEmpty(os.GetObjects(Of AlroNix.Module.NumberGenerator)())
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub SysAdminLogsOnAndWrongPasswordIsRefused()
+        TestDatabase.UpdatedApplication().Dispose()
+        TestDatabase.UseSignInService()
+        Using app As AlroNixWindowsFormsApplication = AlroNixWindowsFormsApplication.CreateApplication()
+            app.Setup()
+            Dim wrong As New AlroNix.Module.ChangeLogon With {.UserName = "SysAdmin", .Password = "wrong", .Company = "ALRONIX_TEST"}
+            Assert.Throws(Of DevExpress.ExpressApp.Security.AuthenticationException)(Function() app.Logon(wrong))
+            Assert.True(app.Logon(New AlroNix.Module.ChangeLogon With {.UserName = "SysAdmin", .Password = "SysAdmin", .Company = "ALRONIX_TEST"}))
+            Assert.Equal("SysAdmin", SecuritySystem.CurrentUserName)
+            Assert.Equal(AlroNix.Module.eSQLType.MySQL, AlroNix.Module.GLOBAL_SQLType)
+        End Using
+    End Sub
+End Class

@@ -1,0 +1,46 @@
+Imports DevExpress.ExpressApp.Xpo
+
+''' <summary>
+''' The test database alronix_test (test.sh starts MariaDB and creates it), brought up to the
+''' program's modules once per run through the application that Program.Main creates, and the
+''' sign-in stand-in answering for company ALRONIX_TEST on 127.0.0.1:8095.
+''' </summary>
+Public Module TestDatabase
+    Public Const ConnectionString As String = "XpoProvider=MySql;Server=127.0.0.1;User ID=root;Password=;Database=alronix_test"
+    Private _Updated As Boolean
+    Private _SignInStarted As Boolean
+
+    ''' <summary>A set-up application of the program on the updated test database.</summary>
+    Public Function UpdatedApplication() As AlroNixWindowsFormsApplication
+        Dim app As AlroNixWindowsFormsApplication = AlroNixWindowsFormsApplication.CreateApplication()
+        app.ConnectionString = ConnectionString
+        app.Setup()
+        SyncLock GetType(TestDatabase)
+            If Not _Updated Then
+                Dim updater As New DatabaseUpdater(app)
+                If Not updater.IsUpToDate() Then updater.Update()
+                _Updated = True
+            End If
+        End SyncLock
+        Return app
+    End Function
+
+    ''' <summary>Starts the sign-in stand-in and sends this process's web requests through it, as the program's .config does.</summary>
+    Public Sub UseSignInService()
+        SyncLock GetType(TestDatabase)
+            If _SignInStarted Then Return
+            Dim file As String = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "companies.json")
+            Dim t As New Threading.Thread(Sub() SignInService.Program.Main({file}))
+            t.IsBackground = True
+            t.Start()
+            Threading.Thread.Sleep(500)
+            Net.WebRequest.DefaultWebProxy = New Net.WebProxy("http://127.0.0.1:8095")
+            Net.ServicePointManager.DefaultConnectionLimit = 64
+            _SignInStarted = True
+        End SyncLock
+    End Sub
+
+    Public Function NewObjectSpace(ByVal app As DevExpress.ExpressApp.XafApplication) As XPObjectSpace
+        Return CType(app.CreateObjectSpace(), XPObjectSpace)
+    End Function
+End Module
