@@ -16,4 +16,14 @@ Public Class WorkSheetType
     Public Sub New(ByVal session As Session)
         MyBase.New(session)
     End Sub
+
+    Public Property ReportData() As ReportData
+        Get
+            Return _ReportData
+        End Get
+        Set(ByVal value As ReportData)
+            SetPropertyValue(Of ReportData)("ReportData", _ReportData, value)
+        End Set
+    End Property
+    Private _ReportData As ReportData
 End Class

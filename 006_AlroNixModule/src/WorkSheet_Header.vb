@@ -17,6 +17,12 @@ Public Class WorkSheet_Header
         MyBase.New(session)
     End Sub
 
+    Public Overrides Sub AfterConstruction()
+        MyBase.AfterConstruction()
+        UserCreated = TryCast(SecuritySystem.CurrentUser, User)
+        If UserCreated IsNot Nothing Then UserCreated = Session.GetObjectByKey(Of User)(UserCreated.Oid)
+    End Sub
+
     <Association("WorkSheet_Header-WorkSheet_Header_HRPerson"), Aggregated>
     Public ReadOnly Property WorkSheet_Header_HRPerson() As XPCollection(Of WorkSheet_Header_HRPerson)
         Get
@@ -208,26 +214,27 @@ Public Class WorkSheet_Header
     Private _Recipe As Recipe
 
 
-    Public Property SubcontractorCustomers() As SubcontractorCustomers
+    ' The subcontractor's own customer record (the company that works on the sheet).
+    Public Property SubcontractorCustomers() As Customers
         Get
             Return _SubcontractorCustomers
         End Get
-        Set(ByVal value As SubcontractorCustomers)
-            SetPropertyValue(Of SubcontractorCustomers)("SubcontractorCustomers", _SubcontractorCustomers, value)
+        Set(ByVal value As Customers)
+            SetPropertyValue(Of Customers)("SubcontractorCustomers", _SubcontractorCustomers, value)
         End Set
     End Property
-    Private _SubcontractorCustomers As SubcontractorCustomers
+    Private _SubcontractorCustomers As Customers
 
 
-    Public Property SubcontractorInvoice() As InvoiceHeader
+    Public Property SubcontractorInvoice() As FileData
         Get
             Return _SubcontractorInvoice
         End Get
-        Set(ByVal value As InvoiceHeader)
-            SetPropertyValue(Of InvoiceHeader)("SubcontractorInvoice", _SubcontractorInvoice, value)
+        Set(ByVal value As FileData)
+            SetPropertyValue(Of FileData)("SubcontractorInvoice", _SubcontractorInvoice, value)
         End Set
     End Property
-    Private _SubcontractorInvoice As InvoiceHeader
+    Private _SubcontractorInvoice As FileData
 
 
     Public Property UniqueObjects() As UniqueObjects
@@ -452,6 +459,27 @@ Public Class WorkSheet_Header
         End Set
     End Property
     Private _row_WorkType As eWorkType
+
+    Public Property InvoiceState() As eInvoiceState
+        Get
+            Return _InvoiceState
+        End Get
+        Set(ByVal value As eInvoiceState)
+            SetPropertyValue(Of eInvoiceState)("InvoiceState", _InvoiceState, value)
+        End Set
+    End Property
+    Private _InvoiceState As eInvoiceState
+
+    ''' <summary>The user who created the sheet; the subcontractor lists filter on it.</summary>
+    Public Property UserCreated() As User
+        Get
+            Return _UserCreated
+        End Get
+        Set(ByVal value As User)
+            SetPropertyValue(Of User)("UserCreated", _UserCreated, value)
+        End Set
+    End Property
+    Private _UserCreated As User
 
     ''' <summary>The storage out rows of the storage outs made for this work sheet.</summary>
     Public ReadOnly Property StorageOutRows() As XPCollection(Of StorageOutRows)

@@ -45,6 +45,8 @@ namespace DevExpress.ExpressApp.Xpo
         {
             var pb = obj as PersistentBase;
             if (pb == null || ReferenceEquals(pb.Session, Session)) return obj;
+            // A non-persistent object (a popup's input form) has no row: it is the object itself.
+            if (pb.GetType().IsDefined(typeof(NonPersistentAttribute), false)) return obj;
             if (pb.Session.IsNewObject(pb)) return null;
             return Session.GetObjectByKey(pb.GetType(), Session.GetKeyValue(pb));
         }
