@@ -189,7 +189,7 @@ Partial Public Class WorkSheet_VC
 
             ' Only the first selected row is closed, even when several are selected.
             Dim _WorkSheet_Header As WorkSheet_Header = TryCast(View.SelectedObjects(0), WorkSheet_Header)
-            _WorkSheet_Header.WorkSheetState = eWorkSheetState.Closed
+            _WorkSheet_Header.WorkSheetState = eWorkSheetState.eClosed
             _WorkSheet_Header.Description = _CloseWorksheet_Subcontractor.Description
             _WorkSheet_Header.DateClosed = _CloseWorksheet_Subcontractor.DateClosed
             'Munkalap fájl mentés

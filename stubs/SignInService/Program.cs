@@ -1,8 +1,9 @@
 // Stand-in for the vendor's sign-in service (http://service.example/Chat/SecuritySSL.ashx,
-// GetInfoSSL.ashx, PushInfoSSL.ashx). The program reaches it through the HTTP proxy setting of its
-// .config, which points at this machine; this process answers those requests on 127.0.0.1. A
-// company id is looked up in companies.json; the answers use the program's own encoding (AES text
-// from AlroNix.Module's EncryptDecrypt, then Base64 of its UTF-8 bytes).
+// GetInfoSSL.ashx, PushInfoSSL.ashx) and its support chat server (SISChat/SISChat.ashx). The
+// program reaches it through the HTTP proxy setting of its .config, which points at this machine;
+// this process answers those requests on 127.0.0.1. A company id is looked up in companies.json;
+// the answers use the program's own encoding (AES text from AlroNix.Module's EncryptDecrypt, then
+// Base64 of its UTF-8 bytes). The chat keeps each user's conversation in memory (SISChat.cs).
 using System;
 using System.IO;
 using System.Net;
@@ -41,12 +42,15 @@ namespace SignInService
             while (!string.IsNullOrEmpty(reader.ReadLine())) { }
             string target = requestLine.Split(' ').Length > 1 ? requestLine.Split(' ')[1] : "/";
             Uri uri = target.StartsWith("/") ? new Uri("http://localhost" + target) : new Uri(target);
-            string id = Uri.UnescapeDataString(System.Web.HttpUtility.ParseQueryString(uri.Query)["id"] ?? "");
+            string query = System.Web.HttpUtility.ParseQueryString(uri.Query)["id"] ?? "";
+            string id = Uri.UnescapeDataString(query);
             string page = uri.AbsolutePath.Substring(uri.AbsolutePath.LastIndexOf('/') + 1);
             int status = 200;
-            string body = Answer(page, id, ref status);
+            // The chat's id is JSON escaped once for the query (SISChat.CreateJSONSerialize).
+            bool chat = page == "SISChat.ashx";
+            string body = chat ? SISChat.Answer(query, ref status) : Answer(page, id, ref status);
             byte[] content = Encoding.UTF8.GetBytes(body);
-            byte[] head = Encoding.ASCII.GetBytes("HTTP/1.1 " + status + (status == 200 ? " OK" : " Not Found") + "\r\nContent-Type: text/plain; charset=utf-8\r\nContent-Length: " + content.Length + "\r\nConnection: close\r\n\r\n");
+            byte[] head = Encoding.ASCII.GetBytes("HTTP/1.1 " + status + (status == 200 ? " OK" : status == 404 ? " Not Found" : " Bad Request") + "\r\nContent-Type: text/" + (chat ? "html" : "plain") + "; charset=utf-8\r\nContent-Length: " + content.Length + "\r\nConnection: close\r\n\r\n");
             stream.Write(head, 0, head.Length);
             stream.Write(content, 0, content.Length);
         }
