@@ -1,10 +1,13 @@
 Imports System
 Imports DevExpress.Xpo
+Imports DevExpress.Data.Filtering
 Imports DevExpress.Persistent.Base
 Imports DevExpress.Persistent.BaseImpl
 
 ''' <summary>
-''' Input form with which a subcontractor opens a work sheet (WorkSheet_VC.aOpenWorkSheet_Subcontractor, QuestionVC.aOpenWorkSheet_Subcontractor_Question): the values copied into the new WorkSheet_Header. Never stored.
+''' Input form with which a subcontractor opens a work sheet
+''' (WorkSheet_VC.aOpenWorkSheet_Subcontractor, QuestionVC.aOpenWorkSheet_Subcontractor_Question):
+''' the values copied into the new WorkSheet_Header. Never stored.
 ''' </summary>
 <DefaultClassOptions(), NonPersistent(), NavigationItem(False), CreatableItem(False)>
 Public Class OpenWorkSheet_SubcontractorPopUp
@@ -148,4 +151,15 @@ Public Class OpenWorkSheet_SubcontractorPopUp
         End Set
     End Property
 
+    ''' <summary>
+    ''' The work sheets already opened for the chosen question, or, without a question, at the
+    ''' chosen work place (the popup's nested list).
+    ''' </summary>
+    Public ReadOnly Property WorkSheet_Header_Collection() As XPCollection(Of WorkSheet_Header)
+        Get
+            If Question IsNot Nothing Then Return New XPCollection(Of WorkSheet_Header)(Session, CriteriaOperator.Parse("Question.Oid=?", Question.Oid))
+            If WorkPlace IsNot Nothing Then Return New XPCollection(Of WorkSheet_Header)(Session, CriteriaOperator.Parse("WorkPlace.Oid=?", WorkPlace.Oid))
+            Return New XPCollection(Of WorkSheet_Header)(Session, CriteriaOperator.Parse("1=2"))
+        End Get
+    End Property
 End Class

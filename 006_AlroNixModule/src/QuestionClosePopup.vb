@@ -4,7 +4,8 @@ Imports DevExpress.Persistent.Base
 Imports DevExpress.Persistent.BaseImpl
 
 ''' <summary>
-''' Input form of QuestionVC.aCloseQuestion: the closing note that becomes the description of the question's closing event. Never stored.
+''' Input form of QuestionVC.aCloseQuestion: the closing note that becomes the description of the
+''' question's closing event. Never stored.
 ''' </summary>
 <DefaultClassOptions(), NonPersistent(), NavigationItem(False), CreatableItem(False)>
 Public Class QuestionClosePopup

@@ -4,7 +4,8 @@ Imports DevExpress.Persistent.Base
 Imports DevExpress.Persistent.BaseImpl
 
 ''' <summary>
-''' Input form of WorkSheet_VC.aReopenWorkSheet: the reason type (required by the action) and the description of a work sheet's reopening. Never stored.
+''' Input form of WorkSheet_VC.aReopenWorkSheet: the reason type (required by the action) and the
+''' description of a work sheet's reopening. Never stored.
 ''' </summary>
 <DefaultClassOptions(), NonPersistent(), NavigationItem(False), CreatableItem(False)>
 Public Class ReopenWorkSheet_PopUp

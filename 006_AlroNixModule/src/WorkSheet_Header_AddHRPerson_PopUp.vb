@@ -4,7 +4,8 @@ Imports DevExpress.Persistent.Base
 Imports DevExpress.Persistent.BaseImpl
 
 ''' <summary>
-''' One row of the person picker of WorkSheet_VC.aAddHRPerson_WorkSheet_Header: wraps an HR person; the selected rows are linked to the work sheet. Never stored.
+''' One row of the person picker of WorkSheet_VC.aAddHRPerson_WorkSheet_Header: wraps an HR person;
+''' the selected rows are linked to the work sheet. Never stored.
 ''' </summary>
 <DefaultClassOptions(), NonPersistent(), NavigationItem(False), CreatableItem(False)>
 Public Class WorkSheet_Header_AddHRPerson_PopUp

@@ -4,7 +4,8 @@ Imports DevExpress.Persistent.Base
 Imports DevExpress.Persistent.BaseImpl
 
 ''' <summary>
-''' Input form of QuestionVC.aCreateWorkSheetfromQuestion: the issuing company and the work sheet type of the work sheet made from a question. Never stored.
+''' Input form of QuestionVC.aCreateWorkSheetfromQuestion: the issuing company and the work sheet
+''' type of the work sheet made from a question. Never stored.
 ''' </summary>
 <DefaultClassOptions(), NonPersistent(), NavigationItem(False), CreatableItem(False)>
 Public Class WorkSheetfromQuestion_PopUp

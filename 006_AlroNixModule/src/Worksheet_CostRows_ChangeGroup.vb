@@ -4,7 +4,9 @@ Imports DevExpress.Persistent.Base
 Imports DevExpress.Persistent.BaseImpl
 
 ''' <summary>
-''' Bulk-edit form for work sheet cost rows (WorkSheet_VC.aWorkSheet_CostRows_ChangeRows): a group or the controlling is written to the selected rows only when its Change flag is ticked. Never stored.
+''' Bulk-edit form for work sheet cost rows (WorkSheet_VC.aWorkSheet_CostRows_ChangeRows): a group
+''' or the controlling is written to the selected rows only when its Change flag is ticked. Never
+''' stored.
 ''' </summary>
 <DefaultClassOptions(), NonPersistent(), NavigationItem(False), CreatableItem(False)>
 Public Class Worksheet_CostRows_ChangeGroup

@@ -4,7 +4,8 @@ Imports DevExpress.Persistent.Base
 Imports DevExpress.Persistent.BaseImpl
 
 ''' <summary>
-''' Bulk-edit form for work sheet rows (WorkSheet_VC.aWorkSheet_Rows_ChangeRows): a group is written to the selected rows only when its Change flag is ticked. Never stored.
+''' Bulk-edit form for work sheet rows (WorkSheet_VC.aWorkSheet_Rows_ChangeRows): a group is written
+''' to the selected rows only when its Change flag is ticked. Never stored.
 ''' </summary>
 <DefaultClassOptions(), NonPersistent(), NavigationItem(False), CreatableItem(False)>
 Public Class Worksheet_Rows_ChangeGroup
