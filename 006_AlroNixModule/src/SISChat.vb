@@ -1,5 +1,6 @@
 Imports System
 Imports DevExpress.Xpo
+Imports DevExpress.ExpressApp.Editors
 Imports DevExpress.Persistent.Base
 Imports DevExpress.Persistent.BaseImpl
 Imports Newtonsoft.Json
@@ -39,7 +40,7 @@ Public Class SISChat
     End Property
 
     Private _HTMLEvents As String
-    <Size(SizeAttribute.Unlimited)>
+    <Size(SizeAttribute.Unlimited), EditorAlias(EditorAliases.HtmlPropertyEditor)>
     Public Property HTMLEvents() As String
         Get
             Return _HTMLEvents

@@ -569,8 +569,9 @@ namespace DevExpress.Xpo
                         more = true;
                     }
                 }
-                var work = changed.ToList();
-                if (work.Count == 0 && !linkChanges.Any()) return;
+                // Objects of a non-persistent class (a popup's input form) have no table: they are not written.
+                var work = changed.Where(o => !o.GetType().IsDefined(typeof(NonPersistentAttribute), false)).ToList();
+                if (work.Count == 0 && !linkChanges.Any()) { changed.Clear(); changedSet.Clear(); return; }
                 using (var c = Layer.Open())
                 using (var tx = c.BeginTransaction())
                 {
