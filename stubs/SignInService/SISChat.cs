@@ -1,8 +1,9 @@
 // Stand-in for the vendor's support chat server (http://chatserver.example/SISChat/SISChat.ashx,
-// called by AlroNix.Module.SISChatVC). The id is the JSON of AlroNix.Module.SISChat.CreateJSONSerialize
-// (Company, User, FullName, Direction, Text). Direction "eIn" adds Text to the user's conversation;
-// every call answers the conversation so far as HTML. Conversations live in this process's memory,
-// one per company and user.
+// called by AlroNix.Module.SISChatVC). The id is the JSON of
+// AlroNix.Module.SISChat.CreateJSONSerialize (Company, User, FullName, Direction, Text). Direction
+// "eIn" adds Text to the user's conversation; every call answers the conversation so far as an HTML
+// fragment (one paragraph a message). Conversations live in this process's memory, one per company
+// and user.
 using System;
 using System.Collections.Generic;
 using System.Net;
@@ -47,11 +48,10 @@ namespace SignInService
 
         private static string Html(List<Message> messages)
         {
-            var sb = new StringBuilder("<html><body>");
+            var sb = new StringBuilder();
             foreach (Message m in messages)
                 sb.AppendFormat("<p><b>{0:yyyy.MM.dd HH:mm} {1}</b><br/>{2}</p>", m.Time, WebUtility.HtmlEncode(m.From),
                     WebUtility.HtmlEncode(m.Text).Replace("\r\n", "<br/>").Replace("\n", "<br/>"));
-            sb.Append("</body></html>");
             return sb.ToString();
         }
     }
