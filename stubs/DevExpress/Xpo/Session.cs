@@ -569,9 +569,8 @@ namespace DevExpress.Xpo
                         more = true;
                     }
                 }
-                // Objects of a non-persistent class (a popup's input form) have no table: they are not written.
-                var work = changed.Where(o => !o.GetType().IsDefined(typeof(NonPersistentAttribute), false)).ToList();
-                if (work.Count == 0 && !linkChanges.Any()) { changed.Clear(); changedSet.Clear(); return; }
+                var work = changed.ToList();
+                if (work.Count == 0 && !linkChanges.Any()) return;
                 using (var c = Layer.Open())
                 using (var tx = c.BeginTransaction())
                 {
