@@ -46,9 +46,13 @@ namespace DevExpress.ExpressApp
                 .Where(t => typeof(Controller).IsAssignableFrom(t) && !t.IsAbstract && !t.ContainsGenericParameters && t.GetConstructor(Type.EmptyTypes) != null)
                 .Where(t => t != typeof(Controller) && t != typeof(ViewController) && t != typeof(WindowController))
                 .ToList();
+            list = SelectControllerTypes(list).ToList();
             if (assemblies == null) controllerTypes = list;
             return list;
         }
+
+        /// <summary>Lets the Windows and web sides keep the controller classes that are theirs.</summary>
+        protected virtual IEnumerable<Type> SelectControllerTypes(List<Type> types) { return types; }
 
         /// <summary>A new instance of every controller of the modules that fits the frame kind.</summary>
         public List<Controller> CreateControllers(Type baseType)

@@ -30,8 +30,12 @@ namespace DevExpress.ExpressApp.Win
             Setup();
             SplashScreen?.Start();
             SplashScreen?.Stop();
-            if (!IsLoggedOn && Security?.Authentication != null && !ShowLogonWindow()) return;
-            ShowMainWindow();
+            do
+            {
+                logOffRequested = false;
+                if (!IsLoggedOn && Security?.Authentication != null && !ShowLogonWindow()) return;
+                ShowMainWindow();
+            } while (logOffRequested);
         }
 
         /// <summary>Shows the logon window; true when the user logged on.</summary>
@@ -78,12 +82,14 @@ namespace DevExpress.ExpressApp.Win
 
         protected virtual void ShowMainWindow()
         {
-            using (var form = new Form { Text = ApplicationName, Size = new Size(1000, 700), StartPosition = FormStartPosition.CenterScreen })
+            Window window = CreateWindow(TemplateContext.ApplicationWindow, null, true);
+            MainWindow = window;
+            using (var form = new MainForm(this, window))
             {
-                MainWindow = new Window(this, TemplateContext.ApplicationWindow, true) { Template = form };
                 form.FormClosed += (s, e) => LogOff();
                 Application.Run(form);
             }
+            window.Dispose();
         }
     }
 

@@ -1,0 +1,268 @@
+// Stand-in for the vendor application framework's Windows side (DevExpress.ExpressApp.Win): how
+// the Windows application shows views. Views replace the view of the current window, open in a
+// new window, or open in a modal dialog; actions run from the toolbars (asking their confirmation
+// first) and a view an action puts in its ShowViewParameters is shown; a PopupWindowShowAction
+// opens its view in a dialog with OK/Cancel.
+using System;
+using System.Collections.Generic;
+using System.Linq;
+using System.Windows.Forms;
+using DevExpress.ExpressApp.Actions;
+using DevExpress.ExpressApp.SystemModule;
+
+namespace DevExpress.ExpressApp.Win
+{
+    public partial class WinApplication
+    {
+        private bool logOffRequested;
+
+        public WinApplication() { ShowViewStrategy = new WinShowViewStrategy(this); }
+
+        /// <summary>The Windows controllers: the framework's web controllers, dialog controllers (given to dialogs only) and controllers replaced by a descendant stay out.</summary>
+        protected override IEnumerable<Type> SelectControllerTypes(List<Type> types)
+        {
+            var own = types.Where(t => !IsWebType(t) && !typeof(DialogController).IsAssignableFrom(t)).ToList();
+            return own.Where(t => !own.Any(o => o != t && o.IsSubclassOf(t)));
+        }
+
+        private static bool IsWebType(Type t)
+        {
+            string ns = t.Namespace ?? "";
+            return t.Assembly == typeof(XafApplication).Assembly && (ns.StartsWith("DevExpress.ExpressApp.Web") || ns.EndsWith(".Web") || ns.Contains(".Web."));
+        }
+
+        /// <summary>A detail view whose items are the Windows property editors.</summary>
+        public override DetailView CreateDetailView(IObjectSpace objectSpace, string detailViewId, bool isRoot, object obj)
+        {
+            DetailView view = base.CreateDetailView(objectSpace, detailViewId, isRoot, obj);
+            WinViews.UseWindowsEditors(view);
+            return view;
+        }
+
+        /// <summary>A list view shown in the grid list editor.</summary>
+        public override ListView CreateListView(string listViewId, CollectionSourceBase collectionSource, bool isRoot)
+        {
+            ListView view = base.CreateListView(listViewId, collectionSource, isRoot);
+            if (view.Editor == null) view.Editor = new Editors.GridListEditor(view.Model) { ListView = view, ObjectSpace = view.ObjectSpace };
+            return view;
+        }
+
+        /// <summary>Logs off: the main window closes and the logon window is shown again.</summary>
+        public void LogOffAndShowLogon()
+        {
+            logOffRequested = true;
+            MainWindow?.Close();
+        }
+    }
+
+    /// <summary>Shows views in the Windows forms of the stand-in (main window, view windows, dialogs).</summary>
+    public class WinShowViewStrategy : ShowViewStrategyBase
+    {
+        private readonly HashSet<ActionBase> hooked = new HashSet<ActionBase>();
+        private readonly Dictionary<ActionBase, Frame> frameOf = new Dictionary<ActionBase, Frame>();
+
+        public WinShowViewStrategy(XafApplication application) : base(application) { }
+
+        /// <summary>After an action of the frame runs, the view it asks for is shown.</summary>
+        public void Attach(Frame frame)
+        {
+            foreach (ActionBase a in frame.Controllers.SelectMany(c => c.Actions).ToList())
+            {
+                frameOf[a] = frame;
+                if (!hooked.Add(a)) continue;
+                a.Executed += OnActionExecuted;
+            }
+            frame.Disposed += (s, e) => { foreach (var a in frameOf.Where(kv => kv.Value == frame).Select(kv => kv.Key).ToList()) { frameOf.Remove(a); hooked.Remove(a); a.Executed -= OnActionExecuted; } };
+        }
+
+        private void OnActionExecuted(object sender, ActionBaseEventArgs e)
+        {
+            if (e.ShowViewParameters.CreatedView == null) return;
+            frameOf.TryGetValue(e.Action, out Frame frame);
+            ShowView(e.ShowViewParameters, new ShowViewSource(frame ?? e.Action.Frame, e.Action));
+        }
+
+        private Form OwnerForm(Frame frame)
+        {
+            Control c = (frame as Window)?.Template as Control ?? ((frame as NestedFrame)?.ViewItem?.View?.Control as Control);
+            return c?.FindForm() ?? Application.MainWindow?.Template as Form;
+        }
+
+        public override void ShowView(ShowViewParameters parameters, ShowViewSource source)
+        {
+            View view = parameters?.CreatedView;
+            if (view == null) return;
+            Frame from = source?.SourceFrame;
+            bool modal = parameters.TargetWindow == TargetWindow.NewModalWindow || (view is DetailView && !view.IsRoot);
+            if (!modal && parameters.TargetWindow == TargetWindow.Current && from is Window current && current.Template is IWinFrameTemplate)
+            {
+                View old = current.View;
+                foreach (Controller c in parameters.Controllers) current.RegisterController(c);
+                current.SetView(view);
+                Attach(current);
+                DisposeView(old);
+                return;
+            }
+            var controllers = Application.CreateControllers(typeof(Controller));
+            controllers.AddRange(parameters.Controllers);
+            DialogController dialog = null;
+            if (modal)
+            {
+                dialog = controllers.OfType<DialogController>().FirstOrDefault();
+                if (dialog == null) { dialog = new DialogController(); controllers.Add(dialog); }
+                dialog.CancelAction.Caption = "Close";
+            }
+            var window = new Window(Application, modal ? TemplateContext.PopupWindow : TemplateContext.View, false, controllers.ToArray());
+            Attach(window);
+            window.SetView(view);
+            RefreshSourceOnCommit(from?.View as ListView, view);
+            var form = new ViewForm(this, window, dialog);
+            if (dialog != null)
+            {
+                dialog.AcceptAction.Execute += (s, e) => { form.DialogResult = DialogResult.OK; form.Close(); };
+                dialog.CancelAction.Execute += (s, e) => form.Close();
+            }
+            Form owner = OwnerForm(from);
+            if (modal)
+            {
+                form.ShowDialog(owner);
+                window.Dispose(); DisposeView(view); form.Dispose();
+                if (from?.View is ListView lv && !lv.IsDisposed) lv.Refresh();
+            }
+            else
+            {
+                form.FormClosed += (s, e) => { window.Dispose(); DisposeView(view); };
+                form.Show(owner);
+            }
+        }
+
+        /// <summary>When the shown view saves, the list it was opened from reads its objects again.</summary>
+        private static void RefreshSourceOnCommit(ListView source, View shown)
+        {
+            if (source == null || shown.ObjectSpace == null || shown.ObjectSpace == source.ObjectSpace) return;
+            EventHandler handler = null;
+            handler = (s, e) =>
+            {
+                if (source.IsDisposed) { shown.ObjectSpace.Committed -= handler; return; }
+                source.ObjectSpace.Refresh();
+                source.Refresh();
+            };
+            shown.ObjectSpace.Committed += handler;
+        }
+
+        internal static void DisposeView(View view)
+        {
+            if (view == null || view.IsDisposed) return;
+            bool ownsSpace = view.IsRoot;
+            view.Dispose();
+            if (ownsSpace) try { view.ObjectSpace?.Dispose(); } catch (Exception) { }
+        }
+
+        /// <summary>Opens the view of a PopupWindowShowAction in a modal dialog: OK runs Execute (and closes unless it says not to), Cancel closes.</summary>
+        public void ShowPopupWindow(PopupWindowShowAction action, Frame source)
+        {
+            var dialog = new DialogController();
+            CustomizePopupWindowParamsEventArgs args = action.GetPopupWindowParams(dialog);
+            if (args.View == null) return;
+            dialog = args.DialogController ?? dialog;
+            if (!string.IsNullOrEmpty(action.AcceptButtonCaption)) dialog.AcceptAction.Caption = action.AcceptButtonCaption;
+            if (!string.IsNullOrEmpty(action.CancelButtonCaption)) dialog.CancelAction.Caption = action.CancelButtonCaption;
+            var controllers = Application.CreateControllers(typeof(Controller));
+            controllers.Add(dialog);
+            var window = new Window(Application, TemplateContext.PopupWindow, false, controllers.ToArray());
+            Attach(window);
+            window.SetView(args.View);
+            using (var form = new ViewForm(this, window, dialog))
+            {
+                if (!args.Size.IsEmpty) form.Size = args.Size;
+                dialog.AcceptAction.Execute += (s, e) =>
+                {
+                    View v = window.View;
+                    if (dialog.SaveOnAccept && v is DetailView && v.ObjectSpace != null && v.ObjectSpace.IsModified && v.ObjectTypeInfo != null && v.ObjectTypeInfo.IsPersistent)
+                        v.ObjectSpace.CommitChanges();
+                    if (action.DoExecute(window)) { form.DialogResult = DialogResult.OK; form.Close(); }
+                };
+                dialog.CancelAction.Execute += (s, e) => { action.DoCancel(); form.Close(); };
+                form.ShowDialog(OwnerForm(source));
+            }
+            View shown = window.View;
+            window.Dispose();
+            DisposeView(shown);
+            if (source?.View is ListView lv && !lv.IsDisposed) lv.Refresh();
+        }
+    }
+
+    /// <summary>A form or control that shows a frame.</summary>
+    public interface IWinFrameTemplate { Frame Frame { get; } }
+
+    /// <summary>Runs actions as the toolbars and the grid ask: confirmation first, errors shown as messages.</summary>
+    public static class WinActions
+    {
+        public static void Run(ActionBase action, Control owner, object parameter = null)
+        {
+            try
+            {
+                if (!string.IsNullOrEmpty(action.ConfirmationMessage) &&
+                    MessageBox.Show(owner?.FindForm(), action.ConfirmationMessage, action.Caption, MessageBoxButtons.YesNo, MessageBoxIcon.Question) != DialogResult.Yes) return;
+                if (action is SimpleAction s) s.DoExecute();
+                else if (action is SingleChoiceAction sc) sc.DoExecute(parameter as ChoiceActionItem ?? sc.Items.FirstOrDefault(i => i.Active));
+                else if (action is ParametrizedAction pa) pa.DoExecute(parameter);
+                else if (action is PopupWindowShowAction pw)
+                    ((action.Application?.ShowViewStrategy as WinShowViewStrategy) ?? new WinShowViewStrategy(action.Application)).ShowPopupWindow(pw, action.Frame);
+            }
+            catch (Exception e) { ShowError(e, owner); }
+        }
+
+        public static void ShowError(Exception e, Control owner = null)
+        {
+            while (e is System.Reflection.TargetInvocationException && e.InnerException != null) e = e.InnerException;
+            Console.Error.WriteLine(e);
+            MessageBox.Show(owner?.FindForm(), e.Message, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error);
+        }
+    }
+}
+
+namespace DevExpress.ExpressApp.Actions
+{
+    public partial class PopupWindowShowAction
+    {
+        /// <summary>Asks the controller for the popup's view, handing it the dialog controller to set up.</summary>
+        internal CustomizePopupWindowParamsEventArgs GetPopupWindowParams(SystemModule.DialogController dialog)
+        {
+            var args = new CustomizePopupWindowParamsEventArgs(this, Application) { DialogController = dialog };
+            CustomizePopupWindowParams?.Invoke(this, args);
+            return args;
+        }
+    }
+}
+
+namespace DevExpress.ExpressApp.Win.SystemModule
+{
+    /// <summary>Save on Windows: the objects being saved are checked against the Save rules first; broken rules stop the save with their messages.</summary>
+    public partial class WinModificationsController
+    {
+        protected override bool Save()
+        {
+            IObjectSpace os = View.ObjectSpace;
+            var targets = new List<object>();
+            if (os is DevExpress.ExpressApp.Xpo.XPObjectSpace xos) targets.AddRange(xos.Session.GetObjectsToSave().Cast<object>());
+            if (View.CurrentObject != null && !targets.Contains(View.CurrentObject)) targets.Add(View.CurrentObject);
+            var filter = Frame?.GetController<DevExpress.ExpressApp.Validation.PersistenceValidationController>();
+            if (filter != null) targets = targets.Where(filter.ShouldValidate).ToList();
+            DevExpress.Persistent.Validation.Validator.RuleSet.ValidateAll(os, targets, DevExpress.Persistent.Validation.DefaultContexts.Save);
+            return base.Save();
+        }
+    }
+
+    /// <summary>Log Off in the main window: logs the user off and shows the logon window again.</summary>
+    public class LogoffController : WindowController
+    {
+        public LogoffController()
+        {
+            TargetWindowType = WindowType.Main;
+            LogoffAction = new SimpleAction(this, "Logoff", "Security") { Caption = "Log Off", ConfirmationMessage = "Do you want to log off?" };
+            LogoffAction.Execute += (s, e) => (Application as WinApplication)?.LogOffAndShowLogon();
+        }
+        public SimpleAction LogoffAction { get; }
+    }
+}
