@@ -69,7 +69,7 @@ namespace DevExpress.ExpressApp
     public partial class Window : Frame
     {
         public Window(XafApplication application, TemplateContext context, bool isMain, params Controller[] controllers)
-            : base(application, context, controllers) { IsMain = isMain; }
+            : base(application, context) { IsMain = isMain; foreach (Controller c in controllers) RegisterController(c); }
         public bool IsMain { get; }
         public object Template { get; set; }
         public virtual void Close() { (Template as System.Windows.Forms.Form)?.Close(); }

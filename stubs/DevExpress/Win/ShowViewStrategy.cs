@@ -154,9 +154,17 @@ namespace DevExpress.ExpressApp.Win
         {
             if (view == null || view.IsDisposed) return;
             bool ownsSpace = view.IsRoot;
+            if (view.Control is Control c && !c.IsDisposed)
+            {
+                c.Parent?.Controls.Remove(c);
+                SuspendAll(c);
+                c.Dispose();
+            }
             view.Dispose();
             if (ownsSpace) try { view.ObjectSpace?.Dispose(); } catch (Exception) { }
         }
+
+        private static void SuspendAll(Control c) { c.SuspendLayout(); foreach (Control child in c.Controls) SuspendAll(child); }
 
         /// <summary>Opens the view of a PopupWindowShowAction in a modal dialog: OK runs Execute (and closes unless it says not to), Cancel closes.</summary>
         public void ShowPopupWindow(PopupWindowShowAction action, Frame source)

@@ -19,7 +19,7 @@ namespace DevExpress.ExpressApp.Win
     public class FrameTemplate : UserControl, IWinFrameTemplate
     {
         private static readonly string[] HiddenCategories = { "PopupActions", "ViewsNavigation", "ListView" };
-        private readonly ToolStrip toolbar = new ToolStrip { Dock = DockStyle.Top, GripStyle = ToolStripGripStyle.Hidden, Name = "Toolbar" };
+        private readonly ToolStrip toolbar = new ToolStrip { Dock = DockStyle.Top, GripStyle = ToolStripGripStyle.Hidden, Name = "Toolbar", LayoutStyle = ToolStripLayoutStyle.Flow };
         private readonly Panel host = new Panel { Dock = DockStyle.Fill, Name = "ViewHost" };
         private readonly bool nested;
         private bool rebuildPending;
@@ -96,7 +96,8 @@ namespace DevExpress.ExpressApp.Win
             {
                 if (HiddenCategories.Contains(a.Category)) continue;
                 if (!a.Fits(view)) continue;
-                if (view is ListView && a.Category == "Save") continue;
+                if (view is ListView && (a.Category == "Save" || a.Category == "UndoRedo")) continue;
+                if (a is SingleChoiceAction sc && !sc.Items.Any(i => i.Active)) continue;
                 if (nested && (a.Category == "Save" || a.Category == "UndoRedo" || a.Category == "RecordsNavigation")) continue;
                 yield return a;
             }

@@ -172,7 +172,7 @@ namespace DevExpress.XtraGrid.Columns
         protected override void OnInsertComplete(int index, object value) { ((GridColumn)value).View = view; view.Rebind(); }
         protected override void OnRemoveComplete(int index, object value) { view.Rebind(); }
         protected override void OnClearComplete() { view.Rebind(); }
-        public new IEnumerator<GridColumn> GetEnumerator() { return List.Cast<GridColumn>().GetEnumerator(); }
+        public new IEnumerator<GridColumn> GetEnumerator() { return InnerList.Cast<GridColumn>().GetEnumerator(); }
     }
 }
 
