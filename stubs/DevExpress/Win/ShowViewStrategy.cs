@@ -112,7 +112,7 @@ namespace DevExpress.ExpressApp.Win
                 if (dialog == null) { dialog = new DialogController(); controllers.Add(dialog); }
                 dialog.CancelAction.Caption = "Close";
             }
-            var window = new Window(Application, modal ? TemplateContext.PopupWindow : TemplateContext.View, false, controllers.ToArray());
+            var window = new WinWindow(Application, modal ? TemplateContext.PopupWindow : TemplateContext.View, false, controllers.ToArray());
             Attach(window);
             window.SetView(view);
             RefreshSourceOnCommit(from?.View as ListView, view);
@@ -127,6 +127,7 @@ namespace DevExpress.ExpressApp.Win
             {
                 form.ShowDialog(owner);
                 window.Dispose(); DisposeView(view); form.Dispose();
+                WinWindow.ClosePending();
                 if (from?.View is ListView lv && !lv.IsDisposed) lv.Refresh();
             }
             else
@@ -177,7 +178,7 @@ namespace DevExpress.ExpressApp.Win
             if (!string.IsNullOrEmpty(action.CancelButtonCaption)) dialog.CancelAction.Caption = action.CancelButtonCaption;
             var controllers = Application.CreateControllers(typeof(Controller));
             controllers.Add(dialog);
-            var window = new Window(Application, TemplateContext.PopupWindow, false, controllers.ToArray());
+            var window = new WinWindow(Application, TemplateContext.PopupWindow, false, controllers.ToArray());
             Attach(window);
             window.SetView(args.View);
             using (var form = new ViewForm(this, window, dialog))
@@ -193,10 +194,34 @@ namespace DevExpress.ExpressApp.Win
                 dialog.CancelAction.Execute += (s, e) => { action.DoCancel(); form.Close(); };
                 form.ShowDialog(OwnerForm(source));
             }
+            WinWindow.ClosePending();
             View shown = window.View;
             window.Dispose();
             DisposeView(shown);
             if (source?.View is ListView lv && !lv.IsDisposed) lv.Refresh();
+        }
+    }
+
+    /// <summary>A window of the Windows application: closing it while a dialog is open closes it once the dialog has closed.</summary>
+    public class WinWindow : Window
+    {
+        private static readonly List<WinWindow> pending = new List<WinWindow>();
+        public WinWindow(XafApplication application, TemplateContext context, bool isMain, params Controller[] controllers) : base(application, context, isMain, controllers) { }
+
+        public override void Close()
+        {
+            if (System.Windows.Forms.Application.OpenForms.Cast<Form>().Any(f => f.Modal && f != Template)) { if (!pending.Contains(this)) pending.Add(this); return; }
+            base.Close();
+        }
+
+        internal static void ClosePending()
+        {
+            foreach (WinWindow w in pending.ToList())
+            {
+                if (System.Windows.Forms.Application.OpenForms.Cast<Form>().Any(f => f.Modal && f != w.Template)) continue;
+                pending.Remove(w);
+                w.Close();
+            }
         }
     }
 

@@ -119,7 +119,12 @@ namespace DevExpress.ExpressApp.Win
             if (editor is GridListEditor g && g.ObjectSpace == null) g.ObjectSpace = view.ObjectSpace;
             var control = (Control)editor.CreateControls();
             editor.SetDataSource(view.CollectionSource.List);
-            EventHandler changed = (s, e) => { if (!view.IsDisposed) editor.SetDataSource(view.CollectionSource.List); };
+            EventHandler changed = (s, e) =>
+            {
+                if (view.IsDisposed) return;
+                editor.SetDataSource(view.CollectionSource.List);
+                view.SetSelection(editor.GetSelectedObjects());
+            };
             view.CollectionSource.CollectionChanged += changed;
             view.Disposing += (s, e) => view.CollectionSource.CollectionChanged -= changed;
             EventHandler selection = (s, e) => view.SetSelection(editor.GetSelectedObjects());
@@ -193,7 +198,7 @@ namespace DevExpress.ExpressApp.Win
                         editor = pe.Control as Control;
                         if (editor == null) continue;
                         if (pe.MemberInfo == null || pe.MemberInfo.IsReadOnly || !view.AllowEdit) pe.AllowEdit = false;
-                        pe.ControlValueChanged += (s, e) => { if (WriteValue(pe)) ApplyAppearance(view); };
+                        pe.ControlValueChanged += (s, e) => { if (WriteValue(pe)) { ReadValues(view, pe); ApplyAppearance(view); } };
                     }
                     else if (item is StaticViewItem st)
                     {
@@ -242,6 +247,22 @@ namespace DevExpress.ExpressApp.Win
             return table;
         }
 
+        /// <summary>Shows the object's values again in the editors (all but the one being edited) and the nested lists.</summary>
+        public static void ReadValues(DetailView view, PropertyEditor except = null)
+        {
+            if (view.IsDisposed) return;
+            foreach (ViewItem item in view.Items)
+            {
+                if (item == except || item.Control == null) continue;
+                try
+                {
+                    if (item is ListPropertyEditor lpe) lpe.Refresh();
+                    else if (item is PropertyEditor pe) pe.ReadValue();
+                }
+                catch (Exception e) { Console.Error.WriteLine("Read " + item.Id + ": " + e.Message); }
+            }
+        }
+
         /// <summary>Writes the editor's shown value to the object (converted to the member's type); true when it changed.</summary>
         internal static bool WriteValue(PropertyEditor pe)
         {
@@ -288,8 +309,13 @@ namespace DevExpress.ExpressApp.Win
                 Control shown = item is ListPropertyEditor ? control.Parent ?? control : control;
                 shown.Visible = visible;
                 if (labels.TryGetValue(control, out Label label)) label.Visible = visible;
-                control.ForeColor = ColorOf(a.FontColor) ?? Color.Empty;
-                control.BackColor = ColorOf(a.BackColor) ?? Color.Empty;
+                Color? fore = ColorOf(a.FontColor), back = ColorOf(a.BackColor);
+                foreach (Control c in new[] { control }.Concat(control is FrameTemplate ? new Control[0] : control.Controls.Cast<Control>()))
+                {
+                    c.ForeColor = fore ?? Color.Empty;
+                    if (c is TextBoxBase || c is ComboBox || c is NumericUpDown) c.BackColor = back ?? SystemColors.Window;
+                    else c.BackColor = back ?? Color.Empty;
+                }
                 if (a.FontStyle is FontStyle fs) control.Font = new Font(Control.DefaultFont, fs);
             }
             if (view.Frame == null) return;

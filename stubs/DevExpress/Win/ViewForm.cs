@@ -74,10 +74,22 @@ namespace DevExpress.ExpressApp.Win
                 if (watched.Add(c.Active)) c.Active.Changed += OnViewStateChanged;
                 foreach (ActionBase a in c.Actions)
                 {
+                    if (watched.Add(a)) a.Executed += OnActionExecuted;
                     if (watched.Add(a.Active)) a.Active.Changed += OnViewStateChanged;
                     if (watched.Add(a.Enabled)) a.Enabled.Changed += OnViewStateChanged;
                 }
             }
+        }
+
+        /// <summary>After an action ran, the detail view shows its object's values again (the action may have changed them).</summary>
+        private void OnActionExecuted(object sender, ActionBaseEventArgs e)
+        {
+            if (Frame.View is DetailView dv && dv.IsControlCreated && !dv.IsDisposed)
+            {
+                WinViews.ReadValues(dv);
+                WinViews.ApplyAppearance(dv);
+            }
+            ScheduleRebuild();
         }
 
         public void ScheduleRebuild()
@@ -98,6 +110,7 @@ namespace DevExpress.ExpressApp.Win
                 if (!a.Fits(view)) continue;
                 if (view is ListView && (a.Category == "Save" || a.Category == "UndoRedo")) continue;
                 if (a is SingleChoiceAction sc && !sc.Items.Any(i => i.Active)) continue;
+                if (Frame.Context == TemplateContext.PopupWindow && view is DetailView && a.Controller?.GetType().Assembly == typeof(Frame).Assembly) continue;
                 if (nested && (a.Category == "Save" || a.Category == "UndoRedo" || a.Category == "RecordsNavigation")) continue;
                 yield return a;
             }

@@ -83,7 +83,7 @@ namespace DevExpress.ExpressApp.Win
 
         protected virtual void ShowMainWindow()
         {
-            Window window = CreateWindow(TemplateContext.ApplicationWindow, null, true);
+            Window window = new WinWindow(this, TemplateContext.ApplicationWindow, true, CreateControllers(typeof(Controller)).ToArray());
             MainWindow = window;
             using (var form = new MainForm(this, window))
             {
