@@ -37,6 +37,7 @@ namespace DevExpress.ExpressApp.Win
             Controls.Add(split);
             NavigationAction = window.GetController<ShowNavigationItemController>()?.ShowNavigationItemAction;
             FillNavigation();
+            window.OnProcessActionContainer(NavigationContainer);
             tree.FocusedNodeChanged += (s, e) =>
             {
                 if (filling || !(tree.FocusedNode?.Data is ChoiceActionItem item) || NavigationAction == null) return;

@@ -105,13 +105,8 @@ namespace DevExpress.ExpressApp.Win
             }
             var controllers = Application.CreateControllers(typeof(Controller));
             controllers.AddRange(parameters.Controllers);
-            DialogController dialog = null;
-            if (modal)
-            {
-                dialog = controllers.OfType<DialogController>().FirstOrDefault();
-                if (dialog == null) { dialog = new DialogController(); controllers.Add(dialog); }
-                dialog.CancelAction.Caption = "Close";
-            }
+            DialogController dialog = controllers.OfType<DialogController>().FirstOrDefault();
+            if (modal && dialog == null) { dialog = new DialogController(); dialog.CancelAction.Caption = "Close"; controllers.Add(dialog); }
             var window = new WinWindow(Application, modal ? TemplateContext.PopupWindow : TemplateContext.View, false, controllers.ToArray());
             Attach(window);
             window.SetView(view);
@@ -119,7 +114,13 @@ namespace DevExpress.ExpressApp.Win
             var form = new ViewForm(this, window, dialog);
             if (dialog != null)
             {
-                dialog.AcceptAction.Execute += (s, e) => { form.DialogResult = DialogResult.OK; form.Close(); };
+                dialog.AcceptAction.Execute += (s, e) =>
+                {
+                    View v = window.View;
+                    if (dialog.SaveOnAccept && v != null && v.IsRoot && v.ObjectSpace != null && v.ObjectSpace.IsModified && v.ObjectTypeInfo != null && v.ObjectTypeInfo.IsPersistent)
+                        v.ObjectSpace.CommitChanges();
+                    form.DialogResult = DialogResult.OK; form.Close();
+                };
                 dialog.CancelAction.Execute += (s, e) => form.Close();
             }
             Form owner = OwnerForm(from);
@@ -252,6 +253,16 @@ namespace DevExpress.ExpressApp.Win
             Console.Error.WriteLine(e);
             MessageBox.Show(owner?.FindForm(), e.Message, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error);
         }
+    }
+}
+
+namespace DevExpress.ExpressApp
+{
+    public partial class Window
+    {
+        /// <summary>Raised for each action container the window's form shows (the navigation container of the main window).</summary>
+        public event EventHandler<ProcessActionContainerEventArgs> ProcessActionContainer;
+        internal void OnProcessActionContainer(object container) { ProcessActionContainer?.Invoke(this, new ProcessActionContainerEventArgs(container)); }
     }
 }
 

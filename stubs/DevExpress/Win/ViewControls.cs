@@ -290,6 +290,10 @@ namespace DevExpress.ExpressApp.Win
         }
 
         /// <summary>Applies the Appearance rules of the view's object to its editors (enabled, visible, colours) and to the frame's actions.</summary>
+        /// <summary>What the rules changed on an item, so that it is undone when they stop applying.</summary>
+        private class RuleState { public bool Disabled, PreviousAllowEdit, Hidden, Coloured; }
+        private static readonly System.Runtime.CompilerServices.ConditionalWeakTable<ViewItem, RuleState> ruleStates = new System.Runtime.CompilerServices.ConditionalWeakTable<ViewItem, RuleState>();
+
         public static void ApplyAppearance(DetailView view)
         {
             var ac = view.Frame?.GetController<AppearanceController>();
@@ -299,24 +303,43 @@ namespace DevExpress.ExpressApp.Win
             {
                 var control = item.Control as Control;
                 if (control == null) continue;
+                RuleState state = ruleStates.GetOrCreateValue(item);
                 var a = ac.GetAppearance(obj, "ViewItem", item.Id, "DetailView", item);
                 var layout = ac.GetAppearance(obj, "LayoutItem", item.Id, "DetailView", item);
-                if (item is PropertyEditor pe && !(item is ListPropertyEditor))
-                    pe.AllowEdit = (a.Enabled ?? true) && view.AllowEdit && pe.MemberInfo != null && !pe.MemberInfo.IsReadOnly;
-                else if (a.Enabled.HasValue) control.Enabled = a.Enabled.Value;
-                ViewItemVisibility? vis = a.Visibility ?? layout.Visibility;
-                bool visible = vis == null || vis == ViewItemVisibility.Show;
-                Control shown = item is ListPropertyEditor ? control.Parent ?? control : control;
-                shown.Visible = visible;
-                if (labels.TryGetValue(control, out Label label)) label.Visible = visible;
-                Color? fore = ColorOf(a.FontColor), back = ColorOf(a.BackColor);
-                foreach (Control c in new[] { control }.Concat(control is FrameTemplate ? new Control[0] : control.Controls.Cast<Control>()))
+                var pe = item as PropertyEditor;
+                if (a.Enabled == false && !state.Disabled)
                 {
-                    c.ForeColor = fore ?? Color.Empty;
-                    if (c is TextBoxBase || c is ComboBox || c is NumericUpDown) c.BackColor = back ?? SystemColors.Window;
-                    else c.BackColor = back ?? Color.Empty;
+                    state.Disabled = true;
+                    if (pe != null && !(item is ListPropertyEditor)) { state.PreviousAllowEdit = pe.AllowEdit; pe.AllowEdit = false; }
+                    else { state.PreviousAllowEdit = control.Enabled; control.Enabled = false; }
                 }
-                if (a.FontStyle is FontStyle fs) control.Font = new Font(Control.DefaultFont, fs);
+                else if (a.Enabled != false && state.Disabled)
+                {
+                    state.Disabled = false;
+                    if (pe != null && !(item is ListPropertyEditor)) pe.AllowEdit = state.PreviousAllowEdit; else control.Enabled = state.PreviousAllowEdit;
+                }
+                ViewItemVisibility? vis = a.Visibility ?? layout.Visibility;
+                bool hide = vis != null && vis != ViewItemVisibility.Show;
+                if (hide || state.Hidden)
+                {
+                    state.Hidden = hide;
+                    Control shown = item is ListPropertyEditor ? control.Parent ?? control : control;
+                    shown.Visible = !hide;
+                    if (labels.TryGetValue(control, out Label label)) label.Visible = !hide;
+                }
+                Color? fore = ColorOf(a.FontColor), back = ColorOf(a.BackColor);
+                bool coloured = fore != null || back != null || a.FontStyle != null;
+                if (coloured || state.Coloured)
+                {
+                    state.Coloured = coloured;
+                    foreach (Control c in new[] { control }.Concat(control is FrameTemplate ? new Control[0] : control.Controls.Cast<Control>()))
+                    {
+                        c.ForeColor = fore ?? Color.Empty;
+                        if (c is TextBoxBase || c is ComboBox || c is NumericUpDown) c.BackColor = back ?? SystemColors.Window;
+                        else c.BackColor = back ?? Color.Empty;
+                        c.Font = a.FontStyle is FontStyle fs ? new Font(Control.DefaultFont, fs) : null;
+                    }
+                }
             }
             if (view.Frame == null) return;
             foreach (ActionBase action in view.Frame.Controllers.SelectMany(c => c.Actions))

@@ -66,3 +66,13 @@ namespace DevExpress.ExpressApp.SystemModule
         }
     }
 }
+
+namespace DevExpress.ExpressApp
+{
+    /// <summary>An action container a window's form shows (Window.ProcessActionContainer).</summary>
+    public class ProcessActionContainerEventArgs : EventArgs
+    {
+        public ProcessActionContainerEventArgs(object actionContainer) { ActionContainer = actionContainer; }
+        public object ActionContainer { get; }
+    }
+}
