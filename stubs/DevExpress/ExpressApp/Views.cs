@@ -387,7 +387,7 @@ namespace DevExpress.ExpressApp.DC
         public bool IsPublic { get { return true; } }
         public bool IsReadOnly { get { return !property.CanWrite || property.GetSetMethod() == null; } }
         public bool IsPersistent { get { return !IsReadOnly && property.GetCustomAttributes(typeof(DevExpress.Xpo.NonPersistentAttribute), true).Length == 0; } }
-        public bool IsList { get { return MemberType != typeof(string) && (typeof(IList).IsAssignableFrom(MemberType) || MemberType.Name.StartsWith("XPCollection")); } }
+        public bool IsList { get { return MemberType != typeof(string) && !MemberType.IsArray && (typeof(IList).IsAssignableFrom(MemberType) || MemberType.Name.StartsWith("XPCollection")); } }
         internal bool DeclaredHere { get { return property.DeclaringType == Owner.Type; } }
         public Type ListElementType { get { return IsList ? global::DevExpress.ExpressApp.Model.Core.ApplicationModelBuilder.ElementTypeOf(this) : null; } }
         public object GetValue(object obj) { return property.GetValue(obj, null); }

@@ -43,8 +43,21 @@ namespace DevExpress.ExpressApp.Win
         public override ListView CreateListView(string listViewId, CollectionSourceBase collectionSource, bool isRoot)
         {
             ListView view = base.CreateListView(listViewId, collectionSource, isRoot);
-            if (view.Editor == null) view.Editor = new Editors.GridListEditor(view.Model) { ListView = view, ObjectSpace = view.ObjectSpace };
+            if (view.Editor == null) view.Editor = CreateListEditor(view);
             return view;
+        }
+
+        /// <summary>The list editor the model names (EditorType), a tree for tree node classes, else the grid.</summary>
+        private static DevExpress.ExpressApp.Editors.ListEditor CreateListEditor(ListView view)
+        {
+            Type editorType = null;
+            try { editorType = view.Model?.GetValue<Type>("EditorType"); } catch (Exception) { }
+            if (editorType != null && typeof(DevExpress.ExpressApp.Editors.ListEditor).IsAssignableFrom(editorType) && editorType != typeof(Win.Editors.GridListEditor))
+                try { return (DevExpress.ExpressApp.Editors.ListEditor)Activator.CreateInstance(editorType, view.Model); }
+                catch (Exception e) { Console.Error.WriteLine("List editor " + editorType + ": " + e.Message); }
+            if (editorType == null && typeof(DevExpress.Persistent.Base.General.ITreeNode).IsAssignableFrom(view.ObjectTypeInfo?.Type))
+                return new DevExpress.ExpressApp.TreeListEditors.Win.TreeListEditor(view.Model);
+            return new Win.Editors.GridListEditor(view.Model) { ListView = view, ObjectSpace = view.ObjectSpace };
         }
 
         /// <summary>Logs off: the main window closes and the logon window is shown again.</summary>

@@ -146,6 +146,8 @@ namespace DevExpress.ExpressApp.Win
                     if (a.FontStyle is FontStyle fs) e.Appearance.Font = new Font(e.Appearance.Font, fs);
                 };
             }
+            if (editor is DevExpress.ExpressApp.TreeListEditors.Win.TreeListEditor tree)
+                tree.TreeList.Tree.DoubleClick += (s, e) => OpenCurrentObject(view, control);
             view.SetSelection(editor.GetSelectedObjects());
             return control;
         }
@@ -432,7 +434,7 @@ namespace DevExpress.ExpressApp.Win.Editors
     }
 
     /// <summary>A picture (an image or its bytes).</summary>
-    public class ImageBox : PictureEdit { }
+    public class ImageBox : PictureEdit { public ImageBox() { BorderStyle = BorderStyle.FixedSingle; } }
 
     public class ImagePropertyEditor : DXPropertyEditor
     {
