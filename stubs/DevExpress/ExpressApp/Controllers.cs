@@ -191,6 +191,12 @@ namespace DevExpress.ExpressApp
 
     public class ViewController<TView> : ViewController where TView : View
     {
+        public ViewController()
+        {
+            if (typeof(ListView).IsAssignableFrom(typeof(TView))) TargetViewType = ViewType.ListView;
+            else if (typeof(DetailView).IsAssignableFrom(typeof(TView))) TargetViewType = ViewType.DetailView;
+            else if (typeof(DashboardView).IsAssignableFrom(typeof(TView))) TargetViewType = ViewType.DashboardView;
+        }
         public new TView View { get { return base.View as TView; } }
     }
 

@@ -35,6 +35,7 @@ namespace DevExpress.ExpressApp.Win
             split.Panel1.Controls.Add(NavigationContainer);
             split.Panel2.Controls.Add(Template);
             Controls.Add(split);
+            Load += (s, e) => { try { split.SplitterDistance = 260; } catch (Exception) { } };
             NavigationAction = window.GetController<ShowNavigationItemController>()?.ShowNavigationItemAction;
             FillNavigation();
             window.OnProcessActionContainer(NavigationContainer);
