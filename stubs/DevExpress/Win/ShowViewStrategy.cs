@@ -323,3 +323,37 @@ namespace DevExpress.ExpressApp.Win.SystemModule
         public SimpleAction LogoffAction { get; }
     }
 }
+
+namespace DevExpress.ExpressApp.Win.SystemModule
+{
+    /// <summary>The Windows full-text search of list views: the filter controller's FullTextSearch action keeps the objects whose text members contain the value.</summary>
+    public class FullTextSearchController : ViewController<ListView>
+    {
+        private ParametrizedAction action;
+
+        protected override void OnActivated()
+        {
+            base.OnActivated();
+            action = Frame?.GetController<FilterController>()?.FullTextFilterAction;
+            if (action != null) action.Execute += OnSearch;
+        }
+
+        protected override void OnDeactivated()
+        {
+            if (action != null) action.Execute -= OnSearch;
+            action = null;
+            base.OnDeactivated();
+        }
+
+        private void OnSearch(object sender, ParametrizedActionExecuteEventArgs e)
+        {
+            CollectionSourceBase source = View?.CollectionSource;
+            if (source == null) return;
+            string text = Convert.ToString(e.ParameterCurrentValue);
+            var members = View.ObjectTypeInfo.Members.Where(m => m.MemberType == typeof(string) && m.IsPersistent).Select(m => m.Name).ToList();
+            if (string.IsNullOrEmpty(text) || members.Count == 0) { source.Criteria.Remove("FullTextSearch"); return; }
+            string criteria = string.Join(" Or ", members.Select(m => "Contains([" + m + "], ?)"));
+            source.Criteria["FullTextSearch"] = DevExpress.Data.Filtering.CriteriaOperator.Parse(criteria, members.Select(m => (object)text).ToArray());
+        }
+    }
+}

@@ -127,7 +127,7 @@ namespace DevExpress.ExpressApp.Win
             };
             view.CollectionSource.CollectionChanged += changed;
             view.Disposing += (s, e) => view.CollectionSource.CollectionChanged -= changed;
-            EventHandler selection = (s, e) => view.SetSelection(editor.GetSelectedObjects());
+            EventHandler selection = (s, e) => { view.SetSelection(editor.GetSelectedObjects()); ApplyActionAppearance(view, view.CurrentObject, "ListView"); };
             editor.SelectionChanged += selection;
             editor.FocusedObjectChanged += selection;
             if (editor is GridListEditor grid)
@@ -343,10 +343,17 @@ namespace DevExpress.ExpressApp.Win
                     }
                 }
             }
-            if (view.Frame == null) return;
+            ApplyActionAppearance(view, obj, "DetailView");
+        }
+
+        /// <summary>Appearance rules on actions (enabled, visible) for the view's current object.</summary>
+        public static void ApplyActionAppearance(View view, object obj, string context)
+        {
+            var ac = view.Frame?.GetController<AppearanceController>();
+            if (ac == null || view.IsDisposed) return;
             foreach (ActionBase action in view.Frame.Controllers.SelectMany(c => c.Actions))
             {
-                var a = ac.GetAppearance(obj, "Action", action.Id, "DetailView", action);
+                var a = ac.GetAppearance(obj, "Action", action.Id, context, action);
                 if (a.Enabled.HasValue) action.Enabled.SetItemValue("Appearance", a.Enabled.Value);
                 else if (action.Enabled.Contains("Appearance")) action.Enabled.RemoveItem("Appearance");
                 if (a.Visibility.HasValue) action.Active.SetItemValue("Appearance", a.Visibility == ViewItemVisibility.Show);
