@@ -419,6 +419,13 @@ namespace DevExpress.ExpressApp.Win.Editors
         {
             Combo.FormattingEnabled = true;
             Combo.Format += (s, e) => e.Value = WinViews.DisplayText(e.ListItem);
+            Popup += (s, e) =>
+            {
+                if (Combo.Items.Contains(DBNull.Value)) return;
+                object current = EditValue;
+                Combo.Items.Insert(0, DBNull.Value);
+                Combo.SelectedItem = current ?? DBNull.Value;
+            };
         }
     }
 
