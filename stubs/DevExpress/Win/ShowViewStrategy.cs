@@ -15,6 +15,7 @@ namespace DevExpress.ExpressApp.Win
     public partial class WinApplication
     {
         private bool logOffRequested;
+        private static bool errorsShown;
 
         public WinApplication() { ShowViewStrategy = new WinShowViewStrategy(this); }
 

@@ -30,7 +30,7 @@ namespace DevExpress.ExpressApp.Win
             Setup();
             SplashScreen?.Start();
             SplashScreen?.Stop();
-            Application.ThreadException += (s, e) => WinActions.ShowError(e.Exception);
+            if (!errorsShown) { errorsShown = true; Application.ThreadException += (s, e) => WinActions.ShowError(e.Exception); }
             do
             {
                 logOffRequested = false;
