@@ -358,3 +358,34 @@ namespace DevExpress.ExpressApp.Win.SystemModule
         }
     }
 }
+
+namespace DevExpress.ExpressApp.Win.SystemModule
+{
+    /// <summary>The Windows side of the Validate action: checks the selected objects against the rules of every context and shows the outcome.</summary>
+    public class ValidateAllContextsController : ViewController
+    {
+        private SimpleAction action;
+
+        protected override void OnActivated()
+        {
+            base.OnActivated();
+            action = Frame?.GetController<DevExpress.ExpressApp.Validation.AllContextsView.ShowAllContextsController>()?.Action;
+            if (action != null) action.Execute += OnValidate;
+        }
+
+        protected override void OnDeactivated()
+        {
+            if (action != null) action.Execute -= OnValidate;
+            action = null;
+            base.OnDeactivated();
+        }
+
+        private void OnValidate(object sender, SimpleActionExecuteEventArgs e)
+        {
+            var result = DevExpress.Persistent.Validation.Validator.RuleSet.ValidateAllTargets(e.SelectedObjects, "*");
+            string text = result.State == DevExpress.Persistent.Validation.ValidationState.Invalid ? result.GetFormattedErrorMessage() : "No validation errors.";
+            MessageBox.Show((Frame as Window)?.Template as Form, text, action.Caption, MessageBoxButtons.OK,
+                result.State == DevExpress.Persistent.Validation.ValidationState.Invalid ? MessageBoxIcon.Warning : MessageBoxIcon.Information);
+        }
+    }
+}
