@@ -75,7 +75,12 @@ namespace DevExpress.ExpressApp.Win
         private readonly HashSet<ActionBase> hooked = new HashSet<ActionBase>();
         private readonly Dictionary<ActionBase, Frame> frameOf = new Dictionary<ActionBase, Frame>();
 
+        private readonly System.Runtime.CompilerServices.ConditionalWeakTable<View, ListView> sourceLists = new System.Runtime.CompilerServices.ConditionalWeakTable<View, ListView>();
+
         public WinShowViewStrategy(XafApplication application) : base(application) { }
+
+        /// <summary>The list a detail view was opened from (for Previous/Next), if any.</summary>
+        public ListView SourceListOf(View view) { return view != null && sourceLists.TryGetValue(view, out ListView lv) && !lv.IsDisposed ? lv : null; }
 
         /// <summary>After an action of the frame runs, the view it asks for is shown.</summary>
         public void Attach(Frame frame)
@@ -111,6 +116,8 @@ namespace DevExpress.ExpressApp.Win
             if (!modal && parameters.TargetWindow == TargetWindow.Current && from is Window current && current.Template is IWinFrameTemplate)
             {
                 View old = current.View;
+                ListView oldSource = SourceListOf(old);
+                if (oldSource != null && view is DetailView) sourceLists.Add(view, oldSource);
                 foreach (Controller c in parameters.Controllers) current.RegisterController(c);
                 current.SetView(view);
                 Attach(current);
@@ -121,6 +128,7 @@ namespace DevExpress.ExpressApp.Win
             controllers.AddRange(parameters.Controllers);
             DialogController dialog = controllers.OfType<DialogController>().FirstOrDefault();
             if (modal && dialog == null) { dialog = new DialogController(); dialog.CancelAction.Caption = "Close"; controllers.Add(dialog); }
+            if (view is DetailView && from?.View is ListView sourceList) sourceLists.Add(view, sourceList);
             var window = new WinWindow(Application, modal ? TemplateContext.PopupWindow : TemplateContext.View, false, controllers.ToArray());
             Attach(window);
             window.SetView(view);
@@ -386,6 +394,63 @@ namespace DevExpress.ExpressApp.Win.SystemModule
             string text = result.State == DevExpress.Persistent.Validation.ValidationState.Invalid ? result.GetFormattedErrorMessage() : "No validation errors.";
             MessageBox.Show((Frame as Window)?.Template as Form, text, action.Caption, MessageBoxButtons.OK,
                 result.State == DevExpress.Persistent.Validation.ValidationState.Invalid ? MessageBoxIcon.Warning : MessageBoxIcon.Information);
+        }
+    }
+}
+
+namespace DevExpress.ExpressApp.Win.SystemModule
+{
+    /// <summary>The Windows side of Previous/Next of a detail view opened from a list: shows the list's previous or next object in the same window.</summary>
+    public class WinRecordsNavigationController : ViewController<DetailView>
+    {
+        private RecordsNavigationController navigation;
+
+        protected override void OnActivated()
+        {
+            base.OnActivated();
+            navigation = Frame?.GetController<RecordsNavigationController>();
+            if (navigation == null) return;
+            navigation.PreviousObjectAction.Execute += OnPrevious;
+            navigation.NextObjectAction.Execute += OnNext;
+            int index = IndexInSource(out System.Collections.IList list);
+            navigation.PreviousObjectAction.Enabled.SetItemValue("Position", index > 0);
+            navigation.NextObjectAction.Enabled.SetItemValue("Position", index >= 0 && index < list.Count - 1);
+        }
+
+        protected override void OnDeactivated()
+        {
+            if (navigation != null) { navigation.PreviousObjectAction.Execute -= OnPrevious; navigation.NextObjectAction.Execute -= OnNext; }
+            navigation = null;
+            base.OnDeactivated();
+        }
+
+        private int IndexInSource(out System.Collections.IList list)
+        {
+            list = new object[0];
+            ListView source = (Application?.ShowViewStrategy as WinShowViewStrategy)?.SourceListOf(View);
+            if (source == null || View.CurrentObject == null) return -1;
+            list = source.CollectionSource.List;
+            object key = View.ObjectSpace.GetKeyValue(View.CurrentObject);
+            for (int i = 0; i < list.Count; i++) if (Equals(source.ObjectSpace.GetKeyValue(list[i]), key)) return i;
+            return -1;
+        }
+
+        private void OnPrevious(object sender, SimpleActionExecuteEventArgs e) { Move(-1, e); }
+        private void OnNext(object sender, SimpleActionExecuteEventArgs e) { Move(1, e); }
+
+        private void Move(int step, SimpleActionExecuteEventArgs e)
+        {
+            int index = IndexInSource(out System.Collections.IList list) + step;
+            if (index < 0 || index >= list.Count) return;
+            if (View.ObjectSpace.IsModified)
+            {
+                var answer = MessageBox.Show((Frame as Window)?.Template as Form, "Do you want to save changes?", View.Caption, MessageBoxButtons.YesNoCancel, MessageBoxIcon.Question);
+                if (answer == DialogResult.Cancel) return;
+                if (answer == DialogResult.Yes) Frame.GetController<ModificationsController>()?.SaveAction.DoExecute();
+            }
+            IObjectSpace os = Application.CreateObjectSpace();
+            e.ShowViewParameters.CreatedView = Application.CreateDetailView(os, os.GetObject(list[index]));
+            e.ShowViewParameters.TargetWindow = TargetWindow.Current;
         }
     }
 }
