@@ -46,6 +46,7 @@ namespace DevExpress.ExpressApp.Win
                 WinActions.Run(NavigationAction, this, item);
             };
             Shown += (s, e) => OpenStartupItem();
+            window.ViewChanged += (s, e) => { if (window.View != null && window is WinWindow w) window.View.Closed += (vs, ve) => w.ViewClosing = true; };
             FormClosed += (s, e) => { View v = window.View; window.SetView(null); WinShowViewStrategy.DisposeView(v); };
         }
 

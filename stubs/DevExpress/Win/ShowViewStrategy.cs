@@ -231,8 +231,20 @@ namespace DevExpress.ExpressApp.Win
         private static readonly List<WinWindow> pending = new List<WinWindow>();
         public WinWindow(XafApplication application, TemplateContext context, bool isMain, params Controller[] controllers) : base(application, context, isMain, controllers) { }
 
+        /// <summary>Set while the view of the window is closing (View.Close): the main window then only drops the view.</summary>
+        internal bool ViewClosing { get; set; }
+
         public override void Close()
         {
+            if (ViewClosing && IsMain)
+            {
+                ViewClosing = false;
+                View v = View;
+                SetView(null);
+                WinShowViewStrategy.DisposeView(v);
+                return;
+            }
+            ViewClosing = false;
             if (System.Windows.Forms.Application.OpenForms.Cast<Form>().Any(f => f.Modal && f != Template)) { if (!pending.Contains(this)) pending.Add(this); return; }
             base.Close();
         }
