@@ -69,7 +69,7 @@ namespace DevExpress.ExpressApp
     public partial class Window : Frame
     {
         public Window(XafApplication application, TemplateContext context, bool isMain, params Controller[] controllers)
-            : base(application, context, controllers) { IsMain = isMain; }
+            : base(application, context) { IsMain = isMain; foreach (Controller c in controllers) RegisterController(c); }
         public bool IsMain { get; }
         public object Template { get; set; }
         public virtual void Close() { (Template as System.Windows.Forms.Form)?.Close(); }
@@ -194,6 +194,12 @@ namespace DevExpress.ExpressApp
 
     public class ViewController<TView> : ViewController where TView : View
     {
+        public ViewController()
+        {
+            if (typeof(ListView).IsAssignableFrom(typeof(TView))) TargetViewType = ViewType.ListView;
+            else if (typeof(DetailView).IsAssignableFrom(typeof(TView))) TargetViewType = ViewType.DetailView;
+            else if (typeof(DashboardView).IsAssignableFrom(typeof(TView))) TargetViewType = ViewType.DashboardView;
+        }
         public new TView View { get { return base.View as TView; } }
     }
 

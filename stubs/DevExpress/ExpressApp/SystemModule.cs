@@ -448,55 +448,74 @@ namespace DevExpress.ExpressApp.Templates
 
 namespace DevExpress.ExpressApp.SystemModule
 {
+    // Stand-in for the framework's navigation controller, written from its callers
+    // (SISShowNavigationItemController, NavigationItemPermission, NavbarTreeList, CountListView).
     /// <summary>
-    /// The main window's navigation: ShowNavigationItemAction holds an item per navigation group of
-    /// the model with the group's items under it; executing an item shows its view (the list view
-    /// of its class, or its object's detail view).
+    /// The navigation of the main window: ShowNavigationItemAction holds one item per navigation
+    /// group of the model with an item per navigation item (Data: the item's model node); running
+    /// it shows the item's view in the main window.
     /// </summary>
     public partial class ShowNavigationItemController : WindowController
     {
         public ShowNavigationItemController()
         {
             TargetWindowType = WindowType.Main;
-            ShowNavigationItemAction = new Actions.SingleChoiceAction(this, "ShowNavigationItem", "ViewsNavigation") { Caption = "Navigation" };
-            ShowNavigationItemAction.Execute += (s, e) => { ShowNavigationItem(e); Application.ShowViewStrategy.ShowView(e.ShowViewParameters, new ShowViewSource(Frame, e.Action)); };
+            ShowNavigationItemAction = new DevExpress.ExpressApp.Actions.SingleChoiceAction(this, "ShowNavigationItem", "ViewsNavigation") { Caption = "Navigation", ItemType = DevExpress.ExpressApp.Actions.SingleChoiceActionItemType.ItemIsMode };
+            ShowNavigationItemAction.Execute += (s, e) => ShowNavigationItem(e);
         }
 
-        public Actions.SingleChoiceAction ShowNavigationItemAction { get; }
+        public DevExpress.ExpressApp.Actions.SingleChoiceAction ShowNavigationItemAction { get; }
         public event EventHandler ItemsInitialized;
 
         protected override void OnActivated()
         {
             base.OnActivated();
             ShowNavigationItemAction.Items.Clear();
-            var root = (Application.Model as Model.IModelApplicationNavigationItems)?.NavigationItems;
-            if (root != null)
-                foreach (Model.IModelNavigationItem group in root.Items) ShowNavigationItemAction.Items.Add(ToItem(group));
+            var root = Application?.Model?.GetNode("NavigationItems") as Model.IModelRootNavigationItems;
+            if (root?.Items != null) foreach (Model.IModelNavigationItem n in root.Items) AddItem(ShowNavigationItemAction.Items, n);
             ItemsInitialized?.Invoke(this, EventArgs.Empty);
         }
 
-        private static Actions.ChoiceActionItem ToItem(Model.IModelNavigationItem node)
+        private static void AddItem(DevExpress.ExpressApp.Actions.ChoiceActionItemCollection target, Model.IModelNavigationItem node)
         {
-            var item = new Actions.ChoiceActionItem(node.Id, node.Caption ?? node.Id, node);
-            item.Active.SetItemValue("Model", node.Visible);
-            foreach (Model.IModelNavigationItem child in node.Items) item.Items.Add(ToItem(child));
-            return item;
+            var item = new DevExpress.ExpressApp.Actions.ChoiceActionItem(node.Id, node.Caption ?? node.Id, node);
+            if (node.GetValue<bool?>("Visible") == false) item.Active.SetItemValue("Visible", false);
+            if (node.Items != null) foreach (Model.IModelNavigationItem child in node.Items) AddItem(item.Items, child);
+            target.Add(item);
         }
 
-        /// <summary>Puts the view of the executed item into the arguments' ShowViewParameters.</summary>
-        protected virtual void ShowNavigationItem(Actions.SingleChoiceActionExecuteEventArgs args)
+        /// <summary>Shows the view of the chosen item (a list, a detail view of ObjectKey or a new object, a dashboard) in the main window.</summary>
+        protected virtual void ShowNavigationItem(DevExpress.ExpressApp.Actions.SingleChoiceActionExecuteEventArgs args)
         {
             var node = args.SelectedChoiceActionItem?.Data as Model.IModelNavigationItem;
-            if (node?.View == null) return;
+            Model.IModelView view = node?.View;
+            if (view == null) return;
             IObjectSpace os = Application.CreateObjectSpace();
-            if (node.View is Model.IModelListView)
-                args.ShowViewParameters.CreatedView = Application.CreateListView(os, node.View.Id, true);
-            else if (node.View is Model.IModelObjectView ov && ov.ModelClass != null)
+            if (view is Model.IModelListView) args.ShowViewParameters.CreatedView = Application.CreateListView(os, view.Id, true);
+            else if (view is Model.IModelDetailView dv)
             {
-                object obj = string.IsNullOrEmpty(node.ObjectKey) ? os.CreateObject(ov.ModelClass.TypeInfoType) : os.GetObjectByKey(ov.ModelClass.TypeInfoType, new Guid(node.ObjectKey));
-                args.ShowViewParameters.CreatedView = Application.CreateDetailView(os, node.View.Id, true, obj);
+                object obj = null;
+                Type t = dv.ModelClass?.TypeInfoType;
+                if (t != null && !string.IsNullOrEmpty(node.ObjectKey))
+                {
+                    object key = node.ObjectKey;
+                    if (Guid.TryParse(node.ObjectKey, out Guid g)) key = g;
+                    obj = os.GetObjectByKey(t, key);
+                }
+                args.ShowViewParameters.CreatedView = Application.CreateDetailView(os, view.Id, true, obj);
             }
+            else if (view is Model.IModelDashboardView) args.ShowViewParameters.CreatedView = Application.CreateDashboardView(os, view.Id, true);
             args.ShowViewParameters.TargetWindow = TargetWindow.Current;
         }
+    }
+}
+
+namespace DevExpress.ExpressApp
+{
+    /// <summary>An action container a window's form shows (Window.ProcessActionContainer).</summary>
+    public class ProcessActionContainerEventArgs : EventArgs
+    {
+        public ProcessActionContainerEventArgs(object actionContainer) { ActionContainer = actionContainer; }
+        public object ActionContainer { get; }
     }
 }

@@ -30,8 +30,13 @@ namespace DevExpress.ExpressApp.Win
             Setup();
             SplashScreen?.Start();
             SplashScreen?.Stop();
-            if (!IsLoggedOn && Security?.Authentication != null && !ShowLogonWindow()) return;
-            ShowMainWindow();
+            if (!errorsShown) { errorsShown = true; Application.ThreadException += (s, e) => WinActions.ShowError(e.Exception); }
+            do
+            {
+                logOffRequested = false;
+                if (!IsLoggedOn && Security?.Authentication != null && !ShowLogonWindow()) return;
+                ShowMainWindow();
+            } while (logOffRequested);
         }
 
         /// <summary>Shows the logon window; true when the user logged on.</summary>
@@ -79,12 +84,14 @@ namespace DevExpress.ExpressApp.Win
         /// <summary>Shows the main window (navigation and views) until it is closed, then logs off.</summary>
         protected virtual void ShowMainWindow()
         {
-            using (var form = new MainForm(this))
+            Window window = new WinWindow(this, TemplateContext.ApplicationWindow, true, CreateControllers(typeof(Controller)).ToArray());
+            MainWindow = window;
+            using (var form = new MainForm(this, window))
             {
-                MainWindow = new Window(this, TemplateContext.ApplicationWindow, true, WinControllers.Create(this, typeof(WindowController))) { Template = form };
-                form.FormClosed += (s, e) => { MainWindow.Dispose(); LogOff(); };
+                form.FormClosed += (s, e) => LogOff();
                 Application.Run(form);
             }
+            window.Dispose();
         }
     }
 
