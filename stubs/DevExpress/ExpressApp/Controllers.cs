@@ -23,7 +23,19 @@ namespace DevExpress.ExpressApp
         {
             Application = application;
             Context = context;
-            foreach (Controller c in controllers) RegisterController(c);
+            RegisterControllers(controllers);
+        }
+
+        private bool registering;
+
+        /// <summary>Gives every controller the frame first, then activates the window controllers, so each finds the others.</summary>
+        protected void RegisterControllers(IEnumerable<Controller> list)
+        {
+            registering = true;
+            var added = list.Where(c => !controllers.Contains(c)).ToList();
+            foreach (Controller c in added) RegisterController(c);
+            registering = false;
+            foreach (WindowController c in added.OfType<WindowController>()) c.UpdateActivity();
         }
 
         public XafApplication Application { get; }
@@ -40,6 +52,7 @@ namespace DevExpress.ExpressApp
             if (controllers.Contains(controller)) return;
             controllers.Add(controller);
             controller.SetFrame(this);
+            if (!registering) (controller as WindowController)?.UpdateActivity();
         }
 
         public T GetController<T>() where T : Controller { return controllers.OfType<T>().FirstOrDefault(); }
@@ -69,7 +82,7 @@ namespace DevExpress.ExpressApp
     public partial class Window : Frame
     {
         public Window(XafApplication application, TemplateContext context, bool isMain, params Controller[] controllers)
-            : base(application, context) { IsMain = isMain; foreach (Controller c in controllers) RegisterController(c); }
+            : base(application, context) { IsMain = isMain; RegisterControllers(controllers); }
         public bool IsMain { get; }
         public object Template { get; set; }
         public virtual void Close() { (Template as System.Windows.Forms.Form)?.Close(); }
@@ -134,9 +147,8 @@ namespace DevExpress.ExpressApp
     {
         public WindowController() { Activate(false); }
         public Window Window { get { return Frame as Window; } }
-        protected override void OnFrameAssigned()
+        internal void UpdateActivity()
         {
-            base.OnFrameAssigned();
             Activate(Window != null && (TargetWindowType == WindowType.Any || (TargetWindowType == WindowType.Main) == Window.IsMain));
         }
     }
