@@ -20,7 +20,7 @@ namespace DevExpress.Xpo
 {
     public enum PersistentCriteriaEvaluationBehavior { BeforeTransaction, InTransaction }
 
-    public class Session : IDisposable
+    public partial class Session : IDisposable
     {
         private static Session defaultSession;
         private static IDataLayer lastDataLayer;

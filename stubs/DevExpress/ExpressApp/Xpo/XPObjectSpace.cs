@@ -12,7 +12,7 @@ using DevExpress.Xpo;
 
 namespace DevExpress.ExpressApp.Xpo
 {
-    public class XPObjectSpace : BaseObjectSpace, IObjectSpace
+    public partial class XPObjectSpace : BaseObjectSpace, IObjectSpace
     {
         public XPObjectSpace(UnitOfWork session)
         {
@@ -45,6 +45,7 @@ namespace DevExpress.ExpressApp.Xpo
         {
             var pb = obj as PersistentBase;
             if (pb == null || ReferenceEquals(pb.Session, Session)) return obj;
+            if (Session is NestedUnitOfWork nested && ReferenceEquals(pb.Session, nested.Parent)) return nested.GetNestedObject(pb);
             if (pb.Session.IsNewObject(pb)) return null;
             return Session.GetObjectByKey(pb.GetType(), Session.GetKeyValue(pb));
         }

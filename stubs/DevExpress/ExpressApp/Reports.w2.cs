@@ -1,0 +1,15 @@
+// Stand-in for the vendor framework's reports controller (DevExpress.ExpressApp.Reports.ReportsController):
+// the controller of the report list whose ShowReportDesigner action opens the report designer. The
+// designer is a visual tool with no stand-in, so the action does nothing when run. Written from the
+// callers (005 NavInvoiceReportVC).
+namespace DevExpress.ExpressApp.Reports
+{
+    public class ReportsController : ViewController
+    {
+        public ReportsController()
+        {
+            ShowReportDesignerAction = new DevExpress.ExpressApp.Actions.SimpleAction(this, "ShowReportDesigner", "RecordEdit") { Caption = "Show Report Designer" };
+        }
+        public DevExpress.ExpressApp.Actions.SimpleAction ShowReportDesignerAction { get; }
+    }
+}
