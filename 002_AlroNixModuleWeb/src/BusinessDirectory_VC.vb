@@ -60,7 +60,7 @@ Partial Public Class BusinessDirectory_VC
                         GeneralFunction.GLOBAL_DASHBOARD_XML_SQLType = "MSSQL"
                     Case AlroNix.[Module].eSQLType.MYSQL
                         GeneralFunction.GLOBAL_DASHBOARD_XML_SQLType = "MYSQL"
-                    Case AlroNix.[Module].eSQLType.PSQL
+                    Case AlroNix.[Module].eSQLType.PostgreSQL
                         GeneralFunction.GLOBAL_DASHBOARD_XML_SQLType = "PSQL"
                 End Select
                 ' This opens the viewer page in a new browser window once the current response

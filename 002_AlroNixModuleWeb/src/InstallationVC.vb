@@ -62,7 +62,7 @@ Partial Public Class InstallationVC
                 Select Case selObjs.XML_SqlType
                     Case eSQLType.MSSQL : GeneralFunction.GLOBAL_DASHBOARD_XML_SQLType = "MSSQL"
                     Case eSQLType.MYSQL : GeneralFunction.GLOBAL_DASHBOARD_XML_SQLType = "MYSQL"
-                    Case eSQLType.PSQL : GeneralFunction.GLOBAL_DASHBOARD_XML_SQLType = "PSQL"
+                    Case eSQLType.PostgreSQL : GeneralFunction.GLOBAL_DASHBOARD_XML_SQLType = "PSQL"
                 End Select
 
                 Dim url As String = "Controls/DashboardViewer.aspx"

@@ -61,7 +61,7 @@ Public Class MobileListDashboardVC
                             GeneralFunction.GLOBAL_DASHBOARD_XML_SQLType = "MSSQL"
                         Case eSQLType.MySQL
                             GeneralFunction.GLOBAL_DASHBOARD_XML_SQLType = "MYSQL"
-                        Case eSQLType.PostgerSQL
+                        Case eSQLType.PostgreSQL
                             GeneralFunction.GLOBAL_DASHBOARD_XML_SQLType = "PSQL"
                     End Select
 

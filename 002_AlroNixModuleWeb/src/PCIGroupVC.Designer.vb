@@ -41,7 +41,7 @@ Partial Class PCIGroupVC
     Me.aViewBill.Shortcut = Nothing
     Me.aViewBill.Tag = Nothing
     Me.aViewBill.TargetObjectsCriteria = Nothing
-    Me.aViewBill.TargetObjectType = GetType(Global.AlroNix.Module.SIS.PCIGroup)
+    Me.aViewBill.TargetObjectType = GetType(Global.AlroNix.Module.PCIGroup)
     Me.aViewBill.TargetViewId = Nothing
     Me.aViewBill.ToolTip = Nothing
     Me.aViewBill.TypeOfView = Nothing

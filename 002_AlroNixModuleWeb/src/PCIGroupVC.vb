@@ -58,7 +58,7 @@ Public Class PCIGroupVC
     Dim xpo As PCIGroup = TryCast(View.SelectedObjects(0), PCIGroup)
 
     If xpo IsNot Nothing Then
-      If xpo.PartnerType = ePartnerType.Customer Then
+      If xpo.PartnerType = ePartnerType.eReceivables Then
         ' The header is matched on sender, receiver and document number together.
         Dim FH As InvoiceHeader = os.FindObject(Of InvoiceHeader)(CriteriaOperator.Parse("CustomersFrom.Oid=? and Customers.Oid=? and DocumentNumber=?", xpo.CustomersFrom.Oid, xpo.Customers.Oid, xpo.DocumentNumber))
         If FH IsNot Nothing Then
@@ -71,7 +71,7 @@ Public Class PCIGroupVC
             Return
           End If
         End If
-      ElseIf xpo.PartnerType = ePartnerType.Subcontractor Then
+      ElseIf xpo.PartnerType = ePartnerType.ePayabels Then
         Dim FH As RegistryHeader = os.FindObject(Of RegistryHeader)(CriteriaOperator.Parse("CustomersFrom.Oid=? and Customers.Oid=? and DocumentNumber=?", xpo.CustomersFrom.Oid, xpo.Customers.Oid, xpo.DocumentNumber))
         If FH IsNot Nothing Then
           If FH.DocumentFile IsNot Nothing Then

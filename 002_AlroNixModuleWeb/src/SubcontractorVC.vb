@@ -345,7 +345,7 @@ Partial Public Class SubcontractorVC
                     GLOBAL_DASHBOARD_XML_SQLType = "MSSQL"
                 Case eSQLType.MYSQL
                     GLOBAL_DASHBOARD_XML_SQLType = "MYSQL"
-                Case eSQLType.PSQL
+                Case eSQLType.PostgreSQL
                     GLOBAL_DASHBOARD_XML_SQLType = "PSQL"
             End Select
             ' The relative URL is resolved by the browser against the current page address.

@@ -398,6 +398,7 @@ namespace DevExpress.ExpressApp.Model.Core
                         g.UpdateNode(v.PropertyNode("Columns", typeof(Model.IModelColumns)));
 
             foreach (Assembly a in assemblies) ModelXml.ApplyResource(root, a);
+            root.TakeBaseline();
             return new ApplicationModelBuilder(root);
         }
 

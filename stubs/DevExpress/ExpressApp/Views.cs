@@ -338,7 +338,7 @@ namespace DevExpress.ExpressApp.DC
         T FindAttribute<T>() where T : Attribute;
     }
 
-    public interface IMemberInfo
+    public partial interface IMemberInfo
     {
         string Name { get; }
         Type MemberType { get; }
@@ -377,7 +377,7 @@ namespace DevExpress.ExpressApp.DC
         public T FindAttribute<T>() where T : Attribute { return (T)Attribute.GetCustomAttribute(Type, typeof(T), true); }
     }
 
-    internal class MemberInfo : IMemberInfo
+    internal partial class MemberInfo : IMemberInfo
     {
         private readonly System.Reflection.PropertyInfo property;
         public MemberInfo(ITypeInfo owner, System.Reflection.PropertyInfo p) { Owner = owner; property = p; }
