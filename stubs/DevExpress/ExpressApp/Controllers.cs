@@ -194,6 +194,8 @@ namespace DevExpress.ExpressApp
 
     public class ViewController<TView> : ViewController where TView : View
     {
+        /// <summary>Active only in views of type TView.</summary>
+        public ViewController() { TypeOfView = typeof(TView); }
         public new TView View { get { return base.View as TView; } }
     }
 

@@ -221,7 +221,7 @@ namespace DevExpress.ExpressApp.Web
                 else HandleMain();
             }
             catch (System.Threading.ThreadAbortException) { throw; }
-            catch (Exception ex) { error = (ex.InnerException ?? ex).Message; }
+            catch (Exception ex) { error = (ex.InnerException ?? ex).Message; Console.Error.WriteLine("XafPage: " + ex); }
         }
 
         private string Arg(string name) { return Request.Form[name] ?? Request.QueryString[name]; }
