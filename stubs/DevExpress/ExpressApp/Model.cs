@@ -238,7 +238,7 @@ namespace DevExpress.ExpressApp.Model.Core
         /// <summary>Whether the node can be seen as the given interface: its own, theirs bases, or an extender of them.</summary>
         internal bool CanCastTo(Type t)
         {
-            if (t == typeof(object) || t.IsAssignableFrom(NodeType)) return true;
+            if (t == typeof(object) || t.IsAssignableFrom(NodeType) || t.IsInstanceOfType(this)) return true;
             if (!t.IsInterface) return false;
             foreach (Type i in new[] { NodeType }.Concat(NodeType.GetInterfaces()))
                 foreach (Type ext in Root.Extenders.GetExtenders(i))
@@ -278,6 +278,8 @@ namespace DevExpress.ExpressApp.Model.Core
                 if (name == "GetHashCode") return node.GetHashCode();
                 if (name == "ToString") return node.Id;
             }
+            // the node's own members, reached through a cast of the proxy to ModelNode
+            if (owner != typeof(object) && owner.IsInstanceOfType(node) && !owner.IsInterface) return m.Invoke(node, args);
             // list behaviour
             if (name == "GetEnumerator")
             {

@@ -1,13 +1,15 @@
 // Stand-in for the vendor framework's model node undo (DevExpress.ExpressApp.Model.Core.ModelNode.Undo):
 // the model remembers each node's values and children as built from the modules (classes, views and
 // the modules' model files); Undo puts a node and its subtree back to that state, dropping what was
-// changed since (a user's customisation of a view). Written from the callers (002 ResetSettingsVC).
+// changed since (a user's customisation of a view). The proxy a node is seen through casts back to
+// ModelNode. Written from the callers (002 ResetSettingsVC: CType(View.Model, ModelNode).Undo()).
 using System.Collections.Generic;
 using System.Linq;
 
 namespace DevExpress.ExpressApp.Model.Core
 {
-    public partial class ModelNode
+    /// <remarks>A node is a MarshalByRefObject so that its proxy can be cast back to ModelNode (as the callers do).</remarks>
+    public partial class ModelNode : System.MarshalByRefObject
     {
         private Dictionary<string, object> baselineValues;
         private List<ModelNode> baselineNodes;
