@@ -1,6 +1,6 @@
-// Stand-in for the vendor's Windows dashboard viewer (DevExpress.DashboardWin.DashboardViewer): the
-// designer-made constructor with a component container and the designer's BeginInit/EndInit (nothing
-// to defer here). Written from the callers (002 DashboardViewerUserControl.Designer.vb).
+// Stand-in for the vendor's Windows dashboard viewer (DevExpress.DashboardWin.DashboardViewer):
+// made by a designer-generated InitializeComponent (with the form's component container) and
+// initialised between BeginInit and EndInit.
 using System.ComponentModel;
 
 namespace DevExpress.DashboardWin
