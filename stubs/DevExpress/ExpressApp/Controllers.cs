@@ -194,8 +194,12 @@ namespace DevExpress.ExpressApp
 
     public class ViewController<TView> : ViewController where TView : View
     {
-        /// <summary>Active only in views of type TView.</summary>
-        public ViewController() { TypeOfView = typeof(TView); }
+        public ViewController()
+        {
+            if (typeof(ListView).IsAssignableFrom(typeof(TView))) TargetViewType = ViewType.ListView;
+            else if (typeof(DetailView).IsAssignableFrom(typeof(TView))) TargetViewType = ViewType.DetailView;
+            else if (typeof(DashboardView).IsAssignableFrom(typeof(TView))) TargetViewType = ViewType.DashboardView;
+        }
         public new TView View { get { return base.View as TView; } }
     }
 

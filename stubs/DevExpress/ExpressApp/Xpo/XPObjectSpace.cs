@@ -44,8 +44,8 @@ namespace DevExpress.ExpressApp.Xpo
         public object GetObject(object obj)
         {
             var pb = obj as PersistentBase;
+            if (pb != null && Session is NestedUnitOfWork nested && ReferenceEquals(pb.Session, nested.Parent)) return nested.GetNestedObject(pb);
             if (pb == null || ReferenceEquals(pb.Session, Session)) return obj;
-            if (Session is NestedUnitOfWork nested && ReferenceEquals(pb.Session, nested.Parent)) return nested.GetNestedObject(pb);
             if (pb.Session.IsNewObject(pb)) return null;
             return Session.GetObjectByKey(pb.GetType(), Session.GetKeyValue(pb));
         }
