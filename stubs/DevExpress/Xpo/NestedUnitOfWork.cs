@@ -2,8 +2,9 @@
 // inside another session. Its objects are copies of the parent's objects (with the parent's unsaved
 // values); its CommitChanges writes nothing to the database but hands the new, changed and deleted
 // objects to the parent, which stores them at its own commit. Rollback copies the parent's values again.
-// Objects the nested unit reads by query come from the database (the parent's copy is used when it
-// already holds the row). Written from the project's callers (XPObjectSpace.CreateNestedObjectSpace).
+// Objects the nested unit reads by query come from the database; once asked for through GetNestedObject
+// (XPObjectSpace.GetObject) they take the parent's values. Written from the project's callers
+// (XPObjectSpace.CreateNestedObjectSpace, 005 ZoomListViewVC).
 using System;
 using System.Collections.Generic;
 using System.Linq;
@@ -55,8 +56,17 @@ namespace DevExpress.Xpo
             var p = parentObject as PersistentBase;
             if (p == null || !ReferenceEquals(p.Session, Parent)) return parentObject;
             if (!ClassMap.Get(p.GetType()).IsMapped) return parentObject;
-            var existing = parentOf.FirstOrDefault(kv => ReferenceEquals(kv.Value, p)).Key ?? FindLoaded(p.GetType(), KeyValueOf(p));
-            if (existing != null) { parentOf[existing] = p; return existing; }
+            var existing = parentOf.FirstOrDefault(kv => ReferenceEquals(kv.Value, p)).Key;
+            if (existing != null) return existing;
+            existing = FindLoaded(p.GetType(), KeyValueOf(p));
+            if (existing != null)
+            {
+                // read by a query of this unit (database values): take the parent's values unless changed here
+                parentOf[existing] = p;
+                if (!ChangedObjects.Contains(existing))
+                    WhileLoading(() => { existing.loading = true; CopyMembers(p, existing, o => GetNestedObject(o)); existing.loading = false; });
+                return existing;
+            }
             PersistentBase copy = null;
             WhileLoading(() =>
             {
