@@ -12,7 +12,7 @@ using DevExpress.Xpo;
 
 namespace DevExpress.ExpressApp.Xpo
 {
-    public class XPObjectSpace : BaseObjectSpace, IObjectSpace
+    public partial class XPObjectSpace : BaseObjectSpace, IObjectSpace
     {
         public XPObjectSpace(UnitOfWork session)
         {
@@ -44,6 +44,7 @@ namespace DevExpress.ExpressApp.Xpo
         public object GetObject(object obj)
         {
             var pb = obj as PersistentBase;
+            if (pb != null && Session is NestedUnitOfWork nested && ReferenceEquals(pb.Session, nested.Parent)) return nested.GetNestedObject(pb);
             if (pb == null || ReferenceEquals(pb.Session, Session)) return obj;
             // A non-persistent object (a popup's input form) has no row: it is the object itself.
             if (pb.GetType().IsDefined(typeof(NonPersistentAttribute), false)) return obj;
