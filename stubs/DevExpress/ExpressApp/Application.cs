@@ -35,12 +35,12 @@ namespace DevExpress.ExpressApp
                 .Select(t => (ModuleUpdater)Activator.CreateInstance(t, objectSpace, versionFromDB)).ToList();
         }
 
-        /// <summary>The classes of the module's assembly that the framework shows and stores.</summary>
+        /// <summary>The classes of the module's assembly that the framework shows and stores: its persistent classes and the classes marked non-persistent.</summary>
         public virtual IEnumerable<Type> GetExportedTypes()
         {
             IEnumerable<Type> own = GetType().Assembly == typeof(ModuleBase).Assembly
                 ? Enumerable.Empty<Type>()
-                : SafeTypes(GetType().Assembly).Where(t => t.IsClass && !t.IsAbstract && typeof(DevExpress.Xpo.PersistentBase).IsAssignableFrom(t));
+                : SafeTypes(GetType().Assembly).Where(t => t.IsClass && !t.IsAbstract && (typeof(DevExpress.Xpo.PersistentBase).IsAssignableFrom(t) || t.IsDefined(typeof(DevExpress.Xpo.NonPersistentAttribute), false)));
             return own.Concat(AdditionalExportedTypes).Distinct();
         }
 
