@@ -381,23 +381,33 @@ namespace DevExpress.ExpressApp.Reports
     /// <summary>Report preview of a stored report, filtered by criteria; the Windows side shows the preview.</summary>
     public partial class ReportServiceController : ViewController
     {
-        public event EventHandler<ReportPreviewEventArgs> CustomShowPreview;
+        public event EventHandler<CustomShowPreviewEventArgs> CustomShowPreview;
 
         public virtual void ShowPreview(object reportData, Data.Filtering.CriteriaOperator criteria, bool canApplyCriteria = true)
         {
-            var args = new ReportPreviewEventArgs(reportData, criteria);
-            CustomShowPreview?.Invoke(this, args);
+            var args = new CustomShowPreviewEventArgs(reportData, criteria);
+            if (CustomShowPreview != null) { args.Report = LoadReport(reportData, criteria); CustomShowPreview(this, args); }
             if (!args.Handled) ShowPreviewCore(reportData, criteria);
         }
         public void ShowPreview(object reportData) { ShowPreview(reportData, null, true); }
         protected virtual void ShowPreviewCore(object reportData, Data.Filtering.CriteriaOperator criteria) { }
+
+        /// <summary>The report of a stored report definition, with the criteria as its filter.</summary>
+        protected object LoadReport(object reportData, Data.Filtering.CriteriaOperator criteria)
+        {
+            object report = reportData is DevExpress.Persistent.BaseImpl.ReportData rd ? rd.LoadReport(View?.ObjectSpace) : reportData;
+            if (report is DevExpress.XtraReports.UI.XtraReport xr && !ReferenceEquals(criteria, null)) xr.FilterString = criteria.ToString();
+            return report;
+        }
     }
 
-    public class ReportPreviewEventArgs : HandledEventArgs
+    public class CustomShowPreviewEventArgs : HandledEventArgs
     {
-        public ReportPreviewEventArgs(object reportData, Data.Filtering.CriteriaOperator criteria) { ReportData = reportData; Criteria = criteria; }
+        public CustomShowPreviewEventArgs(object reportData, Data.Filtering.CriteriaOperator criteria) { ReportData = reportData; Criteria = criteria; }
         public object ReportData { get; }
         public Data.Filtering.CriteriaOperator Criteria { get; }
+        /// <summary>The report about to be shown.</summary>
+        public object Report { get; set; }
     }
 
     /// <summary>A report of the application (stored by ReportData).</summary>

@@ -1,0 +1,19 @@
+// Stand-in for the vendor application framework's object space (DevExpress.ExpressApp.IObjectSpace):
+// all objects of a class, as the Windows module's reset and import controllers read them.
+using System;
+using System.Collections;
+using DevExpress.Data.Filtering;
+
+namespace DevExpress.ExpressApp
+{
+    public partial interface IObjectSpace
+    {
+        IList GetObjects(Type type);
+    }
+
+    public abstract partial class BaseObjectSpace
+    {
+        /// <summary>Every stored object of the class.</summary>
+        public IList GetObjects(Type type) { return ((IObjectSpace)this).GetObjects(type, (CriteriaOperator)null); }
+    }
+}
