@@ -19,6 +19,8 @@ namespace DBUpdater
                 return 2;
             }
             Assembly assembly = Assembly.LoadFrom(args[0]);
+            // The update runs in the program's folder, where the updaters find the data files shipped with it.
+            Environment.CurrentDirectory = System.IO.Path.GetDirectoryName(System.IO.Path.GetFullPath(args[0]));
             Type appType = assembly.GetTypes().First(t => typeof(XafApplication).IsAssignableFrom(t) && !t.IsAbstract);
             using (var application = (XafApplication)Activator.CreateInstance(appType, true))
             {

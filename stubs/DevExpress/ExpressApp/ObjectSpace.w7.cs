@@ -1,5 +1,6 @@
 // Stand-in for the vendor application framework's object space (DevExpress.ExpressApp.IObjectSpace):
-// all objects of a class, as the Windows module's reset and import controllers read them.
+// all objects of a class, as the Windows module's reset and import controllers read them; an object
+// found in the stored data only (inTransaction False), as its updater looks.
 using System;
 using System.Collections;
 using DevExpress.Data.Filtering;
@@ -9,6 +10,7 @@ namespace DevExpress.ExpressApp
     public partial interface IObjectSpace
     {
         IList GetObjects(Type type);
+        T FindObject<T>(CriteriaOperator criteria, bool inTransaction);
     }
 
     public abstract partial class BaseObjectSpace
