@@ -1,0 +1,110 @@
+// Stand-in for the vendor application framework's pieces that the Windows module's controllers
+// call: showing a popup action's window from code (PopupWindowShowActionHelper), the toolbar and
+// file-attachment controllers they switch off, finding a navigation item by id, the application's
+// message pump and model saving, a list view's ControlsCreating event and a collection reset.
+using System;
+using System.Linq;
+using DevExpress.ExpressApp.Actions;
+
+namespace DevExpress.ExpressApp
+{
+    public abstract partial class XafApplication
+    {
+        /// <summary>Lets the windows repaint during a long loop.</summary>
+        public void DoEvents() { System.Windows.Forms.Application.DoEvents(); }
+
+        /// <summary>Writes the user's model changes to the user's model difference store.</summary>
+        public void SaveModelChanges()
+        {
+            if (model != null) CreateUserModelDifferenceStore()?.SaveDifference(model);
+        }
+    }
+
+    public partial class ListView
+    {
+        /// <summary>Raised before the list editor builds its controls.</summary>
+        public event EventHandler ControlsCreating;
+        public void OnControlsCreating() { ControlsCreating?.Invoke(this, EventArgs.Empty); }
+    }
+
+    public partial class CollectionSourceBase
+    {
+        /// <summary>Drops the loaded objects; the next read loads them again.</summary>
+        public void ResetCollection() { Reload(); }
+    }
+}
+
+namespace DevExpress.ExpressApp.Actions
+{
+    public enum ChoiceActionItemFindType { Recursive, NonRecursive }
+    public enum ChoiceActionItemFindTarget { Any, Leaf, Group }
+
+    public static class ChoiceActionItemCollectionExtensions
+    {
+        /// <summary>The item with the id, looked for in the items (and their items when recursive).</summary>
+        public static ChoiceActionItem Find(this ChoiceActionItemCollection items, string id, ChoiceActionItemFindType findType, ChoiceActionItemFindTarget target)
+        {
+            foreach (ChoiceActionItem item in items)
+            {
+                bool leaf = item.Items.Count == 0;
+                if (item.Id == id && (target == ChoiceActionItemFindTarget.Any || leaf == (target == ChoiceActionItemFindTarget.Leaf))) return item;
+                if (findType == ChoiceActionItemFindType.Recursive)
+                {
+                    ChoiceActionItem found = item.Items.Find(id, findType, target);
+                    if (found != null) return found;
+                }
+            }
+            return null;
+        }
+    }
+}
+
+namespace DevExpress.ExpressApp.Win
+{
+    /// <summary>Shows a popup action's window from code, as a click on the action does.</summary>
+    public class PopupWindowShowActionHelper
+    {
+        private readonly PopupWindowShowAction action;
+        public PopupWindowShowActionHelper(PopupWindowShowAction action) { this.action = action; }
+
+        public void ShowPopupWindow()
+        {
+            // The Windows show-view strategy opens the popup's view in a dialog.
+            object strategy = action.Application?.ShowViewStrategy;
+            var show = strategy?.GetType().GetMethod("ShowPopupWindow", new[] { typeof(PopupWindowShowAction), typeof(Frame) });
+            if (show == null) throw new InvalidOperationException("The application shows no popup windows.");
+            show.Invoke(strategy, new object[] { action, action.Frame });
+        }
+    }
+}
+
+namespace DevExpress.ExpressApp.Win.SystemModule
+{
+    /// <summary>Shows or hides the toolbar of the view's window.</summary>
+    public partial class ToolbarVisibilityController : ViewController
+    {
+        public bool ToolbarVisible { get; private set; } = true;
+        public void SetToolbarVisibility(bool visible) { ToolbarVisible = visible; }
+    }
+}
+
+namespace DevExpress.ExpressApp.FileAttachments.Win
+{
+    /// <summary>Opens the file of the current object, or saves it to disk.</summary>
+    public partial class FileAttachmentController : ViewController
+    {
+        public FileAttachmentController()
+        {
+            OpenAction = new SimpleAction(this, "Open", "Edit") { Caption = "Open..." };
+            SaveToAction = new SimpleAction(this, "SaveTo", "Edit") { Caption = "Save To..." };
+        }
+        public SimpleAction OpenAction { get; }
+        public SimpleAction SaveToAction { get; }
+    }
+}
+
+namespace DevExpress.ExpressApp.SystemModule
+{
+    /// <summary>Opens the object of a list view or a detail view's reference in its own view.</summary>
+    public partial class ObjectViewController : ViewController { }
+}
