@@ -82,7 +82,7 @@ Public Class CRM_LeadsVC
 
             ' The documentation list is nested under an opportunity, whose master object supplies
             ' the directory tree.
-            Dim _CRM_Opportunities As CRM_Opportunities = TryCast((TryCast(View, ListView).CollectionSource, PropertyCollectionSource).MasterObject, CRM_Opportunities)
+            Dim _CRM_Opportunities As CRM_Opportunities = TryCast(TryCast(TryCast(View, ListView).CollectionSource, PropertyCollectionSource).MasterObject, CRM_Opportunities)
             Dim _tmpArrayList As New ArrayList
             Dim _BusinessDirectory As BusinessDirectory
             Dim _cs As New CollectionSource(_objectSpace, GetType(BusinessDirectory))
@@ -136,7 +136,7 @@ Public Class CRM_LeadsVC
             ' object space is assigned instead.
             _NewObject.BusinessDirectory = objectSpace.GetObject(Of BusinessDirectory)(_BusinessDirectory)
             _NewObject.RTFText = rtc.RtfText
-            _NewObject.CRM_Opportunities = objectSpace.GetObject(Of CRM_Opportunities)(TryCast((TryCast(View, ListView).CollectionSource, PropertyCollectionSource).MasterObject, CRM_Opportunities))
+            _NewObject.CRM_Opportunities = objectSpace.GetObject(Of CRM_Opportunities)(TryCast(TryCast(TryCast(View, ListView).CollectionSource, PropertyCollectionSource).MasterObject, CRM_Opportunities))
             'Delete temp file
             DeleteTempFile(_BusinessDirectory.FileData)
 

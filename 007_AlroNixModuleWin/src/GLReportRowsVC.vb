@@ -277,7 +277,7 @@ Partial Public Class GLReportRowsVC
         Dim mCustomers As Customers = mObject.Customers
         Dim mConnectInfo As String = mObject.ConnectInfo
 
-        ViewRegistry.ViewRegistry(CType(View.ObjectSpace, XPObjectSpace), Application, e, mCustomersFrom, mCustomers, mConnectInfo)
+        ViewRegistry.vh(CType(View.ObjectSpace, XPObjectSpace), Application, e, mCustomersFrom, mCustomers, mConnectInfo)
 
     End Sub
 #End Region
@@ -295,7 +295,7 @@ Partial Public Class GLReportRowsVC
             mGLMixed = TryCast(mObject.GLRows.GLHeader, GLMixed)
         End If
 
-        ViewAttachments.ViewAttachments(CType(View.ObjectSpace, XPObjectSpace), Frame, mCustomersFrom, mCustomers, mConnectInfo, "", mGLMixed)
+        ViewAttachments.vi(CType(View.ObjectSpace, XPObjectSpace), Frame, mCustomersFrom, mCustomers, mConnectInfo, "", mGLMixed)
     End Sub
 #End Region
 
@@ -653,7 +653,7 @@ Partial Public Class GLReportRowsVC
         Dim mCustomers As Customers = mObject.GLReportRows.Customers
         Dim mConnectInfo As String = mObject.GLReportRows.ConnectInfo
 
-        ViewRegistry.ViewRegistry(CType(View.ObjectSpace, XPObjectSpace), Application, e, mCustomersFrom, mCustomers, mConnectInfo)
+        ViewRegistry.vh(CType(View.ObjectSpace, XPObjectSpace), Application, e, mCustomersFrom, mCustomers, mConnectInfo)
     End Sub
 
 #End Region
@@ -668,7 +668,7 @@ Partial Public Class GLReportRowsVC
         If mObject.GLReportRows.GLRows IsNot Nothing Then
             mGLMixed = TryCast(mObject.GLReportRows.GLRows.GLHeader, GLMixed)
         End If
-        ViewAttachments.ViewAttachments(CType(View.ObjectSpace, XPObjectSpace), Frame, mCustomersFrom, mCustomers, mConnectInfo, "", mGLMixed)
+        ViewAttachments.vi(CType(View.ObjectSpace, XPObjectSpace), Frame, mCustomersFrom, mCustomers, mConnectInfo, "", mGLMixed)
     End Sub
 
 #End Region

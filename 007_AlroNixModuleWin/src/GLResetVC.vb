@@ -76,7 +76,7 @@ Public Class GLResetVC
         Me.aResetAll.Shortcut = Nothing
         Me.aResetAll.Tag = Nothing
         Me.aResetAll.TargetObjectsCriteria = Nothing
-        Me.aResetAll.TargetObjectType = GetType(AlroNix.Module.ResetObjects)
+        Me.aResetAll.TargetObjectType = GetType(ResetObjects)
         Me.aResetAll.TargetViewId = Nothing
         Me.aResetAll.TargetViewType = DevExpress.ExpressApp.ViewType.DetailView
         Me.aResetAll.ToolTip = Nothing
@@ -92,7 +92,7 @@ Public Class GLResetVC
         Me.aResetObject.Shortcut = Nothing
         Me.aResetObject.Tag = Nothing
         Me.aResetObject.TargetObjectsCriteria = Nothing
-        Me.aResetObject.TargetObjectType = GetType(AlroNix.Module.ResetObjects)
+        Me.aResetObject.TargetObjectType = GetType(ResetObjects)
         Me.aResetObject.TargetViewId = ""
         Me.aResetObject.TargetViewType = DevExpress.ExpressApp.ViewType.DetailView
         Me.aResetObject.ToolTip = Nothing

@@ -286,7 +286,7 @@ namespace DevExpress.XtraBars.Ribbon
         public Size ImageSize { get; set; }
         public int RowCount { get; set; }
         public int ColumnCount { get; set; }
-        public Size FixedHoverImageSize { get; set; }
+        public bool FixedHoverImageSize { get; set; }
         public bool AllowHoverImages { get; set; }
         public Utils.Locations ItemImageLocation { get; set; }
         public Utils.Drawing.ImageLayoutMode ItemImageLayout { get; set; }

@@ -1,0 +1,38 @@
+''' <summary>
+''' The template editor's choices: the Contracts and APCSheetByProducts property paths to insert as
+''' document variables (cleared after each insert), and whether contracts of the template have an APC sheet.
+''' </summary>
+Partial Public Class ContractTemplate
+
+    <DevExpress.Xpo.NonPersistent>
+    Public Property ContractsProperties() As String
+        Get
+            Return _ContractsProperties
+        End Get
+        Set(ByVal value As String)
+            SetPropertyValue(Of String)("ContractsProperties", _ContractsProperties, value)
+        End Set
+    End Property
+    Private _ContractsProperties As String
+
+    <DevExpress.Xpo.NonPersistent>
+    Public Property APCSheetByProductsProperties() As String
+        Get
+            Return _APCSheetByProductsProperties
+        End Get
+        Set(ByVal value As String)
+            SetPropertyValue(Of String)("APCSheetByProductsProperties", _APCSheetByProductsProperties, value)
+        End Set
+    End Property
+    Private _APCSheetByProductsProperties As String
+
+    Public Property IsAPCSheet() As Boolean
+        Get
+            Return _IsAPCSheet
+        End Get
+        Set(ByVal value As Boolean)
+            SetPropertyValue(Of Boolean)("IsAPCSheet", _IsAPCSheet, value)
+        End Set
+    End Property
+    Private _IsAPCSheet As Boolean
+End Class
