@@ -67,7 +67,7 @@ Partial Class CRMEstateVC
         Me.aReplyEmail_CRMEstate.Shortcut = Nothing
         Me.aReplyEmail_CRMEstate.Tag = Nothing
         Me.aReplyEmail_CRMEstate.TargetObjectsCriteria = Nothing
-        Me.aReplyEmail_CRMEstate.TargetObjectType = GetType(SISConnector.OutlookEMail)
+        Me.aReplyEmail_CRMEstate.TargetObjectType = GetType(OutlookEMail)
         Me.aReplyEmail_CRMEstate.TargetViewId = "OutlookEMail_DetailView_View"
         Me.aReplyEmail_CRMEstate.ToolTip = Nothing
         Me.aReplyEmail_CRMEstate.TypeOfView = Nothing

@@ -153,7 +153,7 @@ namespace DevExpress.ExpressApp
         }
     }
 
-    public partial class ListView : ObjectView
+    public partial class ListView : CompositeView
     {
         private IList selected = new List<object>();
         public ListView(string id, CollectionSourceBase source, bool isRoot)

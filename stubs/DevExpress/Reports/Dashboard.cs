@@ -43,7 +43,7 @@ namespace DevExpress.DashboardWin
     using DevExpress.DashboardCommon;
 
     /// <summary>Shows a dashboard; loads it from its XML file.</summary>
-    public class DashboardViewer : UserControl
+    public partial class DashboardViewer : UserControl
     {
         Dashboard dashboard;
         public Dashboard Dashboard { get => dashboard; set { dashboard = value; OnDashboardChanged(); } }
