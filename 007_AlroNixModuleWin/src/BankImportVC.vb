@@ -522,7 +522,7 @@ Public Class BankImportVC
                     _GLRows.DebitChartOfAccounts = _CustomersGLParameters.GetChartOfAccounts(_GLRows.GLHeader.DateExecution.Year, eVATMode.BirVat)
                     _GLRows.CreditChartOfAccounts = _BankImportHeaderSum.LiquidAssets.GetChartOfAccounts(_GLRows.GLHeader.DateExecution.Year, 0)
                 End If
-                _GLRows.PartnerType = ePartnerType.None
+                _GLRows.PartnerType = ePartnerType.eNotSet
                 _GLRows.CashType = eCashType.NoCash
 
             Else
@@ -530,14 +530,14 @@ Public Class BankImportVC
                 ' Outgoing money posts as a supplier row using the SupVat account.
                 If _BankImportHeaderSumDetail.CreditAmount <> 0 Then
                     _GLRows.TransactionType = eTransactionType.ICSE_C
-                    _GLRows.PartnerType = ePartnerType.Customers
+                    _GLRows.PartnerType = ePartnerType.eReceivables
                     _GLRows.DebitChartOfAccounts = _BankImportHeaderSum.LiquidAssets.GetChartOfAccounts(_GLRows.GLHeader.DateExecution.Year, 0)
                     _GLRows.CreditChartOfAccounts = _GLRows.Customer.CustomersGLParameters.GetChartOfAccounts(_GLRows.GLHeader.DateExecution.Year, eVATMode.BirVat)
                 End If
 
                 If _BankImportHeaderSumDetail.DebitAmount <> 0 Then
                     _GLRows.TransactionType = eTransactionType.ICSE
-                    _GLRows.PartnerType = ePartnerType.Supliers
+                    _GLRows.PartnerType = ePartnerType.ePayabels
                     _GLRows.DebitChartOfAccounts = _GLRows.Customer.CustomersGLParameters.GetChartOfAccounts(_GLRows.GLHeader.DateExecution.Year, eVATMode.SupVat)
                     _GLRows.CreditChartOfAccounts = _BankImportHeaderSum.LiquidAssets.GetChartOfAccounts(_GLRows.GLHeader.DateExecution.Year, 0)
                 End If
@@ -612,7 +612,7 @@ Public Class BankImportVC
         _GLRows = TryCast(View.SelectedObjects(0), GLRows)
 
         If _GLRows IsNot Nothing Then
-            If _GLRows.PartnerType = ePartnerType.Supliers Or _GLRows.PartnerType = ePartnerType.Customers Then
+            If _GLRows.PartnerType = ePartnerType.ePayabels Or _GLRows.PartnerType = ePartnerType.eReceivables Then
                 _CustObject.GLRows_Oid = _GLRows.Oid
                 ' The customer is fetched into the popup's object space, since the selected row
                 ' belongs to the view's object space.

@@ -820,6 +820,6 @@ Public Class BankVC
         Dim Customers As Customers = oi.RegistryHeader.Customers
         Dim DocumentNumber As String = oi.RegistryHeader.DocumentNumber
 
-        Call ViewPDCI.ViewPDCIDetail(os, Application, e, CustomersFrom, Customers, ePartnerType.Customers, DocumentNumber)
+        Call ViewPDCI.ViewPDCIDetail(os, Application, e, CustomersFrom, Customers, ePartnerType.eReceivables, DocumentNumber)
     End Sub
     End Class

@@ -300,16 +300,16 @@ Partial Public Class BusinessDirectory_VC
             Dim _ExportName As String = System.IO.Path.GetFileName(_CurrObjSelected.FileName)
 
             Select Case _CurrObjSelected.RTFExportFileType
-                Case eRTFExportFileType.PDFDocument
+                Case eRTFExportFileType.ePDF
                     _ExportToFile = _ExportName & ".pdf"
                     _RichEditControl.ExportToPdf(_Path & _ExportToFile)
-                Case eRTFExportFileType.RTFDocument
+                Case eRTFExportFileType.eRTF
                     _ExportToFile = _ExportName & ".rtf"
                     _RichEditControl.SaveDocument(_Path & _ExportToFile, DevExpress.XtraRichEdit.DocumentFormat.Rtf)
-                Case eRTFExportFileType.DOCDocument
+                Case eRTFExportFileType.eWord
                     _ExportToFile = _ExportName & ".doc"
                     _RichEditControl.SaveDocument(_Path & _ExportToFile, DevExpress.XtraRichEdit.DocumentFormat.Doc)
-                Case eRTFExportFileType.DOCXDocument
+                Case eRTFExportFileType.eWordXDoc
                     _ExportToFile = _ExportName & ".docx"
                     _RichEditControl.SaveDocument(_Path & _ExportToFile, DevExpress.XtraRichEdit.DocumentFormat.WordML)
             End Select

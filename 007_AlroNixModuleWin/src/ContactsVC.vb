@@ -229,7 +229,7 @@ Public Class ContactsVC
                     ' In this case application values overwrite the matching Outlook item, and
                     ' nothing in the database changes, so no commit is requested.
                     Select Case _Contacts_SysncOutlook.OverWriteDataType
-                        Case eOverWriteDataType.OutlookToSPZ
+                        Case eOverWriteDataType.OverWriteAlroNixData
                             '1.giu khong thay doi , thay doi data
                             For Each item As Contacts In View.SelectedObjects
                                 Me._WaitFormClass.DoWork()
@@ -276,7 +276,7 @@ Public Class ContactsVC
                             Next
                         ' In this case Outlook values overwrite the contact, so a commit is
                         ' requested afterwards.
-                        Case eOverWriteDataType.SPZtoOutlook
+                        Case eOverWriteDataType.OverWriteOutlookData
                             '2.giu nguyen data thay doi thog tin outlook
 
                             For Each item As Contacts In View.SelectedObjects
@@ -384,7 +384,7 @@ Public Class ContactsVC
             ' including items that get deleted.
             Me._WaitFormClass.Initwork(0, 1, _Items.Count)
             Select Case _Contacts_SysncOutlook.OverWriteDataType
-                Case eOverWriteDataType.OutlookToSPZ
+                Case eOverWriteDataType.OverWriteAlroNixData
                     '1.giu khong thay doi , thay doi data
                     For Each item As ContactItem In _Items
                         Me._WaitFormClass.DoWork()
@@ -432,7 +432,7 @@ Public Class ContactsVC
                             item.Save()
                         End If
                     Next
-                Case eOverWriteDataType.SPZtoOutlook
+                Case eOverWriteDataType.OverWriteOutlookData
                     '2.giu nguyen data thay doi thog tin outlook
                     For Each ItemContact As ContactItem In _Items
                         Me._WaitFormClass.DoWork()

@@ -95,7 +95,7 @@ Public Class ContractRowsVC
 
         ' Suppliers are offered direction 0 and -1, every other partner type 1 and -1. Codes with
         ' direction -1 appear for both.
-        If TryCast(Me.View.SelectedObjects(0), ContractRows).Contracts.ContractTemplate.PartnerType = SisCore.ePartnerType.Supplier Then
+        If TryCast(Me.View.SelectedObjects(0), ContractRows).Contracts.ContractTemplate.PartnerType = SisCore.ePartnerType.ePayabels Then
             TryCast(sender, DevExpress.ExpressApp.Win.Editors.LookupEdit).PopupForm.ListView.CollectionSource.Criteria.Add("ControllingFilter", CriteriaOperator.Parse("Controllingdirection In (0, -1)"))
         Else
             TryCast(sender, DevExpress.ExpressApp.Win.Editors.LookupEdit).PopupForm.ListView.CollectionSource.Criteria.Add("ControllingFilter", CriteriaOperator.Parse("Controllingdirection In (1, -1)"))

@@ -580,7 +580,7 @@ Public Class CornerVC
                     ' HeaderInfo is the server date as yyyy-MM-dd, a four-digit running counter
                     ' and the document number; for example, the 7th document gets 0007.
                     _GLAccounts.HeaderInfo = Format(DateCreated.Date, "yyyy-MM-dd") & " " & Format(i, "0000") & " " & _FpSpread.ActiveSheet.Cells(j, ColumnNumberDokument).Text
-                    _GLAccounts.PartnerType = ePartnerType.Customers
+                    _GLAccounts.PartnerType = ePartnerType.eReceivables
 
                     _GLAccounts.CustomersFrom = _Corner.CustomersFrom
                     KodString = _FpSpread.ActiveSheet.Cells(j, ColumnNumberName).Text
@@ -597,7 +597,7 @@ Public Class CornerVC
                                 _GLAccounts.Customers = _CustomerParameter.Customers
                             End If
                         End If
-                        _GLAccounts.PaymentOption = _Session.FindObject(Of PaymentOption)(CriteriaOperator.Parse("PayMode=?", ePayMode.Cash))
+                        _GLAccounts.PaymentOption = _Session.FindObject(Of PaymentOption)(CriteriaOperator.Parse("PayMode=?", ePayMode.InCash))
                     Else
                         _GLAccounts.Customers = _Corner.Customers_ATM
                         If _CustomerParameter IsNot Nothing Then
@@ -605,7 +605,7 @@ Public Class CornerVC
                                 _GLAccounts.Customers = _CustomerParameter.Customers
                             End If
                         End If
-                        _GLAccounts.PaymentOption = _Session.FindObject(Of PaymentOption)(CriteriaOperator.Parse("PayMode=?", ePayMode.Transfer))
+                        _GLAccounts.PaymentOption = _Session.FindObject(Of PaymentOption)(CriteriaOperator.Parse("PayMode=?", ePayMode.InTransfer))
                     End If
 
 
@@ -752,7 +752,7 @@ Public Class CornerVC
                         _GLRows.GLHeader = _GLAccounts
                         _GLRows.Customer = _GLAccounts.Customers
 
-                        _GLRows.PartnerType = ePartnerType.Customers
+                        _GLRows.PartnerType = ePartnerType.eReceivables
                         _GLRows.NoteRows = KodString
                         ' The header note is overwritten with the customer name on each row,
                         ' replacing "Corner" as soon as a row is added.
@@ -792,7 +792,7 @@ Public Class CornerVC
                         _GLRows.GLHeader = _GLAccounts
                         _GLRows.Customer = _GLAccounts.Customers
 
-                        _GLRows.PartnerType = ePartnerType.Customers
+                        _GLRows.PartnerType = ePartnerType.eReceivables
                         _GLRows.NoteRows = KodString
                         _GLRows.GLHeader.NoteHeader = KodString
                         _GLRows.DateVAT = _GLAccounts.DateExecution
@@ -823,7 +823,7 @@ Public Class CornerVC
         For Each _GLAccounts In GLAccounts
             _WaitFormClass.DoWork()
 
-            GLFunctions.ReconfigurePCI(_Session, _GLAccounts.CustomersFrom, _GLAccounts.Customers, ePartnerType.Customers, _GLAccounts.ConnectInfo)
+            GLFunctions.ReconfigurePCI(_Session, _GLAccounts.CustomersFrom, _GLAccounts.Customers, ePartnerType.eReceivables, _GLAccounts.ConnectInfo)
         Next
 
 

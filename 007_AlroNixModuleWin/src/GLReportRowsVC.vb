@@ -542,7 +542,7 @@ Partial Public Class GLReportRowsVC
         Dim mGLRows As GLRows = mGLReportRows.GLRows
 
         If mGLRows IsNot Nothing Then
-            If mGLRows.PartnerType = ePartnerType.Connection Or mGLRows.PartnerType = ePartnerType.Supplier Then
+            If mGLRows.PartnerType = ePartnerType.Connection Or mGLRows.PartnerType = ePartnerType.ePayabels Then
                 mGLReportRowsDivide.GLRows_Oid = mGLRows.Oid
                 ' GetObject brings the customer into the popup's object space, because the GL
                 ' row belongs to the view's object space.
@@ -596,7 +596,7 @@ Partial Public Class GLReportRowsVC
                 ViewPDCI.ViewPDCIDetail(mNonPersistentObjectSpace, Application, e, mGLReportRows.GLRows.GLHeader.CustomersFrom, mGLReportRows.Customers, mGLReportRows.GLRows.PartnerType, mGLReportRows.ConnectInfo)
             End If
             If mGLReportRows.InvoiceHeader IsNot Nothing Then
-                ViewPDCI.ViewPDCIDetail(mNonPersistentObjectSpace, Application, e, mGLReportRows.InvoiceHeader.CustomersFrom, mGLReportRows.Customers, ePartnerType.Supplier, mGLReportRows.ConnectInfo)
+                ViewPDCI.ViewPDCIDetail(mNonPersistentObjectSpace, Application, e, mGLReportRows.InvoiceHeader.CustomersFrom, mGLReportRows.Customers, ePartnerType.ePayabels, mGLReportRows.ConnectInfo)
             End If
             If mGLReportRows.RegistryHeader IsNot Nothing Then
                 ViewPDCI.ViewPDCIDetail(mNonPersistentObjectSpace, Application, e, mGLReportRows.RegistryHeader.CustomersFrom, mGLReportRows.Customers, ePartnerType.Connection, mGLReportRows.ConnectInfo)
@@ -685,7 +685,7 @@ Partial Public Class GLReportRowsVC
                 ViewPDCI.ViewPDCIDetail(mNonPersistentObjectSpace, Application, e, mGLReportRows.GLReport.CustomersFrom, mGLReportRows.Customers, mGLReportRows.GLRows.PartnerType, mGLReportRows.ConnectInfo)
             End If
             If mGLReportRows.InvoiceHeader IsNot Nothing Then
-                ViewPDCI.ViewPDCIDetail(mNonPersistentObjectSpace, Application, e, mGLReportRows.GLReport.CustomersFrom, mGLReportRows.Customers, ePartnerType.Supplier, mGLReportRows.ConnectInfo)
+                ViewPDCI.ViewPDCIDetail(mNonPersistentObjectSpace, Application, e, mGLReportRows.GLReport.CustomersFrom, mGLReportRows.Customers, ePartnerType.ePayabels, mGLReportRows.ConnectInfo)
             End If
             If mGLReportRows.RegistryHeader IsNot Nothing Then
                 ViewPDCI.ViewPDCIDetail(mNonPersistentObjectSpace, Application, e, mGLReportRows.GLReport.CustomersFrom, mGLReportRows.Customers, ePartnerType.Connection, mGLReportRows.ConnectInfo)

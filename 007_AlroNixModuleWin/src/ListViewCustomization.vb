@@ -41,7 +41,7 @@ Public Class ListViewCustomization
         MyBase.AfterConstruction()
         Me.XMLFileName = ""
         eEditMode = eEditMode.eCentralXML
-        SQLType = eSQLType.SQLServer
+        SQLType = eSQLType.MSSQL
     End Sub
     ''' <summary>
     ''' Posts every change at once, so the appearance rules show or hide the fields while the
@@ -162,7 +162,7 @@ Public Class ListViewCustomization
         Dim ConnectionString As String = ""
         ' Any SQLType outside these three cases leaves the connection string empty.
         Select Case SQLType
-            Case eSQLType.SQLServer
+            Case eSQLType.MSSQL
                 ConnectionString = DevExpress.Xpo.DB.MSSqlConnectionProvider.GetConnectionString(SQLServer, SQLUser, SQLPassword, SQLDatabase)
             Case eSQLType.MySQL
                 ConnectionString = DevExpress.Xpo.DB.MySqlConnectionProvider.GetConnectionString(SQLServer, SQLUser, SQLPassword, SQLDatabase)

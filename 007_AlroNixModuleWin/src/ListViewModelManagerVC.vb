@@ -277,7 +277,7 @@ Public Class ListViewModelManagerVC
     Private Function GetConnectionString(_ListViewCustomization As ListViewCustomization)
         Dim Result As String = ""
         Select Case _ListViewCustomization.SQLType
-            Case eSQLType.MSSqlServer
+            Case eSQLType.MSSQL
                 Result = MSSqlConnectionProvider.GetConnectionString(_ListViewCustomization.SQLServer, _ListViewCustomization.SQLUser, _ListViewCustomization.SQLPassword, _ListViewCustomization.SQLDatabase)
             Case eSQLType.MySql
                 Result = MySqlConnectionProvider.GetConnectionString(_ListViewCustomization.SQLServer, _ListViewCustomization.SQLUser, _ListViewCustomization.SQLPassword, _ListViewCustomization.SQLDatabase)

@@ -347,7 +347,7 @@ Public Class OutlookEmailVC
             _LeadsSchedulerActivity.CRM_Leads = _leadScheduler
             _LeadsSchedulerActivity.Subject = currentEmail.Subject
             _LeadsSchedulerActivity.Email_Oid = currentEmail.Oid.ToString
-            _LeadsSchedulerActivity.EventType = eEventType.Send_Email
+            _LeadsSchedulerActivity.EventType = eEventType.eEmailOut
             If Not _OpportunitiesScheduler Is Nothing Then
                 _LeadsSchedulerActivity.CRM_Opportunities = _OpportunitiesScheduler
             End If
@@ -359,7 +359,7 @@ Public Class OutlookEmailVC
             _CreateCRMEstate_Leads_Scheduler.CRMEstate_Leads = _EstateLeadsScheduler
             _CreateCRMEstate_Leads_Scheduler.Email_Oid = currentEmail.Oid.ToString
             _CreateCRMEstate_Leads_Scheduler.Subject = currentEmail.Subject
-            _CreateCRMEstate_Leads_Scheduler.EventType = eEventType.Send_Email
+            _CreateCRMEstate_Leads_Scheduler.EventType = eEventType.eEmailOut
             _CreateCRMEstate_Leads_Scheduler.HRPerson = _EstateLeadsScheduler.HRPerson
         End If
 
@@ -574,7 +574,7 @@ Public Class OutlookEmailVC
                                     _CreateCRM_Leads_Scheduler.Email_Oid = _CurrentOutLook.Oid.ToString
 
                                     _CreateCRM_Leads_Scheduler.Subject = _CurrentOutLook.EmailSubject
-                                    _CreateCRM_Leads_Scheduler.EventType = eEventType.Receive_Email
+                                    _CreateCRM_Leads_Scheduler.EventType = eEventType.eEMailIn
 
                                 Else
                                     _CreateCRM_Leads_Scheduler.CRM_Leads = _leads
@@ -582,7 +582,7 @@ Public Class OutlookEmailVC
                                     _CreateCRM_Leads_Scheduler.Email_Oid = _CurrentOutLook.Oid.ToString
 
                                     _CreateCRM_Leads_Scheduler.Subject = _CurrentOutLook.EmailSubject
-                                    _CreateCRM_Leads_Scheduler.EventType = eEventType.Receive_Email
+                                    _CreateCRM_Leads_Scheduler.EventType = eEventType.eEMailIn
                                 End If
 
                             End If
@@ -604,7 +604,7 @@ Public Class OutlookEmailVC
 
                         _Header.RegistryType = os.GetObjectByKey(Of RegistryType)(objOutlookEmailIn_To_CRMLeads.RegistryType.Oid)
 
-                        _Header.DeliveryType = eDeliveryType.E_Mail
+                        _Header.DeliveryType = eDeliveryType.eMail
                         _Header.CustomersFrom = os.GetObjectByKey(Of CustomersFrom)(objOutlookEmailIn_To_CRMLeads.CustomersFrom.Oid)
                         Dim _CurrentMessage As Outlook.MailItem = TryCast(_objNS.GetItemFromID(_CurrentOutLook.EntryID), Outlook.MailItem)
                         _CurrentMessage.SaveAs(System.IO.Path.GetTempPath + "EmailMessage.msg")
@@ -630,7 +630,7 @@ Public Class OutlookEmailVC
 
                         End If
                         Dim _CreateCRMEstate_Leads_Scheduler = os.CreateObject(Of CRMEstate_Leads_Activity)()
-                        _CreateCRMEstate_Leads_Scheduler.EventType = eEventType.Receive_Email
+                        _CreateCRMEstate_Leads_Scheduler.EventType = eEventType.eEMailIn
                         _CreateCRMEstate_Leads_Scheduler.CRMEstate_Leads = _Est_osLead
                         _CreateCRMEstate_Leads_Scheduler.Email_Oid = _CurrentOutLook.Oid.ToString
                         _CreateCRMEstate_Leads_Scheduler.HRPerson = _Est_osLead.HRPerson

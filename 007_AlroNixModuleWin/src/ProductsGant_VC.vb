@@ -851,7 +851,7 @@ Public Class ProductsGant_VC
                                 End If
                             End If
 
-                            .BarType = eBarType.Reported
+                            .BarType = eBarType.eReported
                             ' The caption shows the quantity of the report found or created above.
                             .Caption = _ProductsGantCustomersReport2.QTT.ToString
                         End With
@@ -1004,7 +1004,7 @@ Public Class ProductsGant_VC
             ' an item.
             Dim _BarKey As String = Guid.NewGuid.ToString
             Select Case _ProductsGantRowsBar.BarType
-                Case eBarType.Accounted
+                Case eBarType.eAccounted
                     _GanttControl.Items.AddBar(_Item, "Accounted", _ProductsGantRowsBar.FromDate, _ProductsGantRowsBar.ToDate, _BarKey, _ProductsGantRowsBar.Caption)
 
                     ' Bars cannot be moved or resized in the chart. Their dates change only
@@ -1015,7 +1015,7 @@ Public Class ProductsGant_VC
                     _GanttControl.Items.ItemBar(_Item, _BarKey, ItemBarPropertyEnum.exBarShowProgressMark) = False
                     _GanttControl.Items.ItemBar(_Item, _BarKey, ItemBarPropertyEnum.exBarShowOverlaid) = False
 
-                Case eBarType.Ordered
+                Case eBarType.eOrdered
                     _GanttControl.Items.AddBar(_Item, "Ordered", _ProductsGantRowsBar.FromDate, _ProductsGantRowsBar.ToDate, _BarKey, _ProductsGantRowsBar.Caption)
 
                     _GanttControl.Items.ItemBar(_Item, _BarKey, ItemBarPropertyEnum.exBarResizable) = False
@@ -1024,7 +1024,7 @@ Public Class ProductsGant_VC
                     _GanttControl.Items.ItemBar(_Item, _BarKey, ItemBarPropertyEnum.exBarShowProgressMark) = False
                     _GanttControl.Items.ItemBar(_Item, _BarKey, ItemBarPropertyEnum.exBarShowOverlaid) = False
 
-                Case eBarType.Reported
+                Case eBarType.eReported
                     _GanttControl.Items.AddBar(_Item, "Reported", _ProductsGantRowsBar.FromDate, _ProductsGantRowsBar.ToDate, _BarKey, _ProductsGantRowsBar.Caption)
 
                     _GanttControl.Items.ItemBar(_Item, _BarKey, ItemBarPropertyEnum.exBarResizable) = False
@@ -1033,7 +1033,7 @@ Public Class ProductsGant_VC
                     _GanttControl.Items.ItemBar(_Item, _BarKey, ItemBarPropertyEnum.exBarShowProgressMark) = False
                     _GanttControl.Items.ItemBar(_Item, _BarKey, ItemBarPropertyEnum.exBarShowOverlaid) = False
 
-                Case eBarType.OrderArrive
+                Case eBarType.eOrderArrive
                     ' OrderArrive is drawn as a single point at ToDate, and FromDate is not used
                     ' for it.
                     _GanttControl.Items.AddBar(_Item, "OrderArrive", _ProductsGantRowsBar.ToDate, _ProductsGantRowsBar.ToDate, _BarKey, _ProductsGantRowsBar.Caption)

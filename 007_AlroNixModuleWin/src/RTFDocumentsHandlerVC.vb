@@ -159,16 +159,16 @@ Public Class RTFDocumentsHandlerVC
             Dim CombineS As String
 
             Select Case hf.RTFExportFileType
-                Case eRTFExportFileType.pdf
+                Case eRTFExportFileType.ePDF
                     CombineS = hf.FileName & ".pdf"
                     RREC.ExportToPdf(PathS + CombineS)
-                Case eRTFExportFileType.rtf
+                Case eRTFExportFileType.eRTF
                     CombineS = hf.FileName & ".rtf"
                     RREC.SaveDocument(PathS + CombineS, DocumentFormat.Rtf)
-                Case eRTFExportFileType.doc
+                Case eRTFExportFileType.eWord
                     CombineS = hf.FileName & ".doc"
                     RREC.SaveDocument(PathS + CombineS, DocumentFormat.Doc)
-                Case eRTFExportFileType.docx
+                Case eRTFExportFileType.eWordXDoc
                     CombineS = hf.FileName & ".docx"
                     RREC.SaveDocument(PathS + CombineS, DocumentFormat.WordML)
             End Select

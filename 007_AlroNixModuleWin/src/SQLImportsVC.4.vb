@@ -142,7 +142,7 @@ Partial Public Class SQLImportsVC
                         _NumberGenerator.MonthAfterYear = False
                         _NumberGenerator.NewNumberPerYear = True
                         _NumberGenerator.NumberGeneratorGroups = _NumberGeneratorGroups
-                        _NumberGenerator.PrefixString = "R-BE-" & AlignStr(LTrim(RTrim(_SqlDataReader("ID").ToString)), GeneralFunction.eDirection.eLeft, "0", 2)
+                        _NumberGenerator.PrefixString = "R-BE-" & AlignStr(LTrim(RTrim(_SqlDataReader("ID").ToString)), GeneralFunction.eDirection.Left, "0", 2)
                         _NumberGenerator.PrefixTag = "-"
                         _NumberGenerator.SerialNumber = 1
                         _NumberGenerator.SerialNumberDigit = 4
@@ -150,14 +150,14 @@ Partial Public Class SQLImportsVC
                         _NumberGenerator.ShortName = "Betárolás : " & _SqlDataReader("Megnevezés")
                         _NumberGenerator.SuffixString = "-"
                         _NumberGenerator.SuffixTag = ""
-                        _NumberGenerator.YearFormat = eYearFormat.YY
+                        _NumberGenerator.YearFormat = eYearFormat.YearTwoDigit
                         _Storage.NumberGeneratorIn = _NumberGenerator
 
                         _NumberGenerator = New NumberGenerator(uow)
                         _NumberGenerator.MonthAfterYear = False
                         _NumberGenerator.NewNumberPerYear = True
                         _NumberGenerator.NumberGeneratorGroups = _NumberGeneratorGroups
-                        _NumberGenerator.PrefixString = "R-BES-" & AlignStr(LTrim(RTrim(_SqlDataReader("ID").ToString)), GeneralFunction.eDirection.eLeft, "0", 2)
+                        _NumberGenerator.PrefixString = "R-BES-" & AlignStr(LTrim(RTrim(_SqlDataReader("ID").ToString)), GeneralFunction.eDirection.Left, "0", 2)
                         _NumberGenerator.PrefixTag = "-"
                         _NumberGenerator.SerialNumber = 1
                         _NumberGenerator.SerialNumberDigit = 4
@@ -165,14 +165,14 @@ Partial Public Class SQLImportsVC
                         _NumberGenerator.ShortName = "Betárolás stornó : " & _SqlDataReader("Megnevezés")
                         _NumberGenerator.SuffixString = "-"
                         _NumberGenerator.SuffixTag = ""
-                        _NumberGenerator.YearFormat = eYearFormat.YY
+                        _NumberGenerator.YearFormat = eYearFormat.YearTwoDigit
                         _Storage.NumberGeneratorInS = _NumberGenerator
 
                         _NumberGenerator = New NumberGenerator(uow)
                         _NumberGenerator.MonthAfterYear = False
                         _NumberGenerator.NewNumberPerYear = True
                         _NumberGenerator.NumberGeneratorGroups = _NumberGeneratorGroups
-                        _NumberGenerator.PrefixString = "R-KI-" & AlignStr(LTrim(RTrim(_SqlDataReader("ID").ToString)), GeneralFunction.eDirection.eLeft, "0", 2)
+                        _NumberGenerator.PrefixString = "R-KI-" & AlignStr(LTrim(RTrim(_SqlDataReader("ID").ToString)), GeneralFunction.eDirection.Left, "0", 2)
                         _NumberGenerator.PrefixTag = "-"
                         _NumberGenerator.SerialNumber = 1
                         _NumberGenerator.SerialNumberDigit = 4
@@ -180,14 +180,14 @@ Partial Public Class SQLImportsVC
                         _NumberGenerator.ShortName = "Kitárolás : " & _SqlDataReader("Megnevezés")
                         _NumberGenerator.SuffixString = "-"
                         _NumberGenerator.SuffixTag = ""
-                        _NumberGenerator.YearFormat = eYearFormat.YY
+                        _NumberGenerator.YearFormat = eYearFormat.YearTwoDigit
                         _Storage.NumberGeneratorOut = _NumberGenerator
 
                         _NumberGenerator = New NumberGenerator(uow)
                         _NumberGenerator.MonthAfterYear = False
                         _NumberGenerator.NewNumberPerYear = True
                         _NumberGenerator.NumberGeneratorGroups = _NumberGeneratorGroups
-                        _NumberGenerator.PrefixString = "R-KIS-" & AlignStr(LTrim(RTrim(_SqlDataReader("ID").ToString)), GeneralFunction.eDirection.eLeft, "0", 2)
+                        _NumberGenerator.PrefixString = "R-KIS-" & AlignStr(LTrim(RTrim(_SqlDataReader("ID").ToString)), GeneralFunction.eDirection.Left, "0", 2)
                         _NumberGenerator.PrefixTag = "-"
                         _NumberGenerator.SerialNumber = 1
                         _NumberGenerator.SerialNumberDigit = 4
@@ -195,7 +195,7 @@ Partial Public Class SQLImportsVC
                         _NumberGenerator.ShortName = "Kitárolás stornó : " & _SqlDataReader("Megnevezés")
                         _NumberGenerator.SuffixString = "-"
                         _NumberGenerator.SuffixTag = ""
-                        _NumberGenerator.YearFormat = eYearFormat.YY
+                        _NumberGenerator.YearFormat = eYearFormat.YearTwoDigit
                         _Storage.NumberGeneratorOutS = _NumberGenerator
 
                         '** Karton adatok feltöltése. **

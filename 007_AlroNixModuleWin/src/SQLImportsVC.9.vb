@@ -552,7 +552,7 @@ Partial Public Class SQLImportsVC
                         ' replacing whatever was assigned before.
                         t_Customers.Pricing = t_Pricing
                         t_Pricing.ShortName = t_Pricingname
-                        t_Pricing.PartnerType = ePartnerType.Customer
+                        t_Pricing.PartnerType = ePartnerType.eReceivables
 
                         ' A price line is keyed by pricing plus product number, so a re-run
                         ' updates PriceNetto in place.

@@ -635,7 +635,7 @@ Partial Public Class VATReportVC
                 Dim _RowNumber As Long = 1
                 For Each _Item As VATReportGroupCustomers2M In _VATReportGroupCustomers2MCollection
                     If Not String.IsNullOrEmpty(_Item.DocumentNumber) Then
-                        If _Item.PartnerType = ePartnerType.eSupplier Then
+                        If _Item.PartnerType = ePartnerType.ePayabels Then
                             UploadField(_XmlTextWriter, "0D0001C" & _RowNumber.ToString("0000") & "AA", _Item.DocumentNumber)
                             UploadField(_XmlTextWriter, "0D0001C" & _RowNumber.ToString("0000") & "BA", _Item.DateExecution.Year.ToString() & _Item.DateExecution.Month.ToString("00") & _Item.DateExecution.Day.ToString("00"))
                             UploadField(_XmlTextWriter, "0D0001C" & _RowNumber.ToString("0000") & "CA", CStr(Math.Round(_Item.AmountVATInBase / 1000, 0, MidpointRounding.AwayFromZero)))
@@ -643,7 +643,7 @@ Partial Public Class VATReportVC
                             _SumBase += Math.Round(_Item.AmountVATInBase / 1000, 0, MidpointRounding.AwayFromZero)
                             _SumVAT += Math.Round(_Item.AmountVATIn / 1000, 0, MidpointRounding.AwayFromZero)
                         End If
-                        If _Item.PartnerType = ePartnerType.eCustomer Then
+                        If _Item.PartnerType = ePartnerType.eReceivables Then
                             UploadField(_XmlTextWriter, "0B0001C" & _RowNumber.ToString("0000") & "AA", _Item.DocumentNumber)
                             UploadField(_XmlTextWriter, "0B0001C" & _RowNumber.ToString("0000") & "BA", _Item.DateExecution.Year.ToString() & _Item.DateExecution.Month.ToString("00") & _Item.DateExecution.Day.ToString("00"))
                             UploadField(_XmlTextWriter, "0B0001C" & _RowNumber.ToString("0000") & "CA", CStr(Math.Round(_Item.AmountVATOutBase / 1000, 0, MidpointRounding.AwayFromZero)))
@@ -656,7 +656,7 @@ Partial Public Class VATReportVC
                         ' Rows without a document number add only supplier VAT, into the E0006DA
                         ' total. Customer rows without a document number are not counted anywhere
                         ' in this method.
-                        If _Item.PartnerType = ePartnerType.eSupplier Then _SumVATWithoutDocument += Math.Round(_Item.AmountVATIn / 1000, 0, MidpointRounding.AwayFromZero)
+                        If _Item.PartnerType = ePartnerType.ePayabels Then _SumVATWithoutDocument += Math.Round(_Item.AmountVATIn / 1000, 0, MidpointRounding.AwayFromZero)
                     End If
                     _SumVATIn += _Item.AmountVATIn
                     _SumVATInBase += _Item.AmountVATInBase
@@ -1267,13 +1267,13 @@ Partial Public Class VATReportVC
                     If Not String.IsNullOrEmpty(_Item.DocumentNumber) Then
                         UploadField(_XmlTextWriter, "0D0001C" & _RowNumber.ToString("0000") & "AA", _Item.DocumentNumber)
                         UploadField(_XmlTextWriter, "0D0001C" & _RowNumber.ToString("0000") & "BA", _Item.DateExecution.Year.ToString() & _Item.DateExecution.Month.ToString("00") & _Item.DateExecution.Day.ToString("00"))
-                        If _Item.PartnerType = ePartnerType.eSupplier Then
+                        If _Item.PartnerType = ePartnerType.ePayabels Then
                             UploadField(_XmlTextWriter, "0D0001C" & _RowNumber.ToString("0000") & "CA", CStr(Math.Round(_Item.AmountVATInBase / 1000, 0, MidpointRounding.AwayFromZero)))
                             UploadField(_XmlTextWriter, "0D0001C" & _RowNumber.ToString("0000") & "DA", CStr(Math.Round(_Item.AmountVATIn / 1000, 0, MidpointRounding.AwayFromZero)))
                             _SumBase += Math.Round(_Item.AmountVATInBase / 1000, 0, MidpointRounding.AwayFromZero)
                             _SumVAT += Math.Round(_Item.AmountVATIn / 1000, 0, MidpointRounding.AwayFromZero)
                         End If
-                        If _Item.PartnerType = ePartnerType.eCustomer Then
+                        If _Item.PartnerType = ePartnerType.eReceivables Then
                             UploadField(_XmlTextWriter, "0D0001C" & _RowNumber.ToString("0000") & "CA", CStr(Math.Round(_Item.AmountVATOutBase / 1000, 0, MidpointRounding.AwayFromZero)))
                             UploadField(_XmlTextWriter, "0D0001C" & _RowNumber.ToString("0000") & "DA", CStr(Math.Round(_Item.AmountVATOut / 1000, 0, MidpointRounding.AwayFromZero)))
                             _SumBase += Math.Round(_Item.AmountVATOutBase / 1000, 0, MidpointRounding.AwayFromZero)
@@ -1281,10 +1281,10 @@ Partial Public Class VATReportVC
                         End If
                         _RowNumber += 1
                     Else
-                        If _Item.PartnerType = ePartnerType.eSupplier Then
+                        If _Item.PartnerType = ePartnerType.ePayabels Then
                             _SumVATWithoutDocument += Math.Round(_Item.AmountVATIn / 1000, 0, MidpointRounding.AwayFromZero)
                         End If
-                        If _Item.PartnerType = ePartnerType.eCustomer Then
+                        If _Item.PartnerType = ePartnerType.eReceivables Then
                             _SumVATWithoutDocument += Math.Round(_Item.AmountVATOut / 1000, 0, MidpointRounding.AwayFromZero)
                         End If
                     End If

@@ -1154,8 +1154,8 @@ Partial Public Class XLSImportsVC
 
                         ' Partner type values other than these two leave the document's partner
                         ' type at its default.
-                        If _PartnerType = ePartnerType.Customers Then
-                            _GLAccounts.PartnerType = ePartnerType.Customers
+                        If _PartnerType = ePartnerType.eReceivables Then
+                            _GLAccounts.PartnerType = ePartnerType.eReceivables
                         ElseIf _PartnerType = ePartnerType.CustomersFrom Then
                             _GLAccounts.PartnerType = ePartnerType.CustomersFrom
                         End If
@@ -1172,8 +1172,8 @@ Partial Public Class XLSImportsVC
                         ' For partner type Customers the looked-up account goes on the credit side
                         ' of the header, and for any other type on the debit side. The other side
                         ' stays empty.
-                        If _GLAccounts.PartnerType = ePartnerType.Customers Then
-                            _GLAccounts.PartnerType = ePartnerType.Customers
+                        If _GLAccounts.PartnerType = ePartnerType.eReceivables Then
+                            _GLAccounts.PartnerType = ePartnerType.eReceivables
                             _GLHeader.row_CreditChartOfAccounts = _ChartOfAccounts
                         Else
                             _GLAccounts.PartnerType = ePartnerType.CustomersFrom
@@ -1201,7 +1201,7 @@ Partial Public Class XLSImportsVC
                         ' The row amount goes on the debit side for Customers and on the credit
                         ' side otherwise. This is the opposite side to where the header account
                         ' was placed above.
-                        If _GLRows.PartnerType = ePartnerType.Customers Then
+                        If _GLRows.PartnerType = ePartnerType.eReceivables Then
                             _GLRows.DebitAmountHUF = _GLHeader.row_AmountHUF
                             _GLRows.DebitAmountDEV = _GLHeader.row_AmountDEV
                         Else
@@ -1593,7 +1593,7 @@ Partial Public Class XLSImportsVC
                                     ' the new unit's defaults.
                                     Select Case _sqlReader(1).ToString
                                         Case "Eladva"
-                                            .ImmovableSoldState = eImmovableSoldState.Eladva
+                                            .ImmovableSoldState = eImmovableSoldState.eSold
                                             .CanForRent = False
                                             .CanForSale = False
                                         Case "Érdeklődő"
@@ -1669,7 +1669,7 @@ Partial Public Class XLSImportsVC
 
                                     Select Case _sqlReader(1).ToString
                                         Case "Eladva"
-                                            .ImmovableSoldState = eImmovableSoldState.Eladva
+                                            .ImmovableSoldState = eImmovableSoldState.eSold
                                         Case "Érdeklődő"
 
                                         Case Else
@@ -1722,7 +1722,7 @@ Partial Public Class XLSImportsVC
 
                                     Select Case _sqlReader(1).ToString
                                         Case "Eladva"
-                                            .ImmovableSoldState = eImmovableSoldState.Eladva
+                                            .ImmovableSoldState = eImmovableSoldState.eSold
                                         Case "Érdeklődő"
 
                                         Case Else
@@ -1780,7 +1780,7 @@ Partial Public Class XLSImportsVC
 
                                     Select Case _sqlReader(1).ToString
                                         Case "Eladva"
-                                            .ImmovableSoldState = eImmovableSoldState.Eladva
+                                            .ImmovableSoldState = eImmovableSoldState.eSold
                                         Case "Érdeklődő"
 
                                         Case Else
