@@ -104,6 +104,8 @@ Public Enum eMoveType
     NormalInput = 7
     CreditNote
     ReturnBack
+    InventoryIN = 10 ' named by the Windows module
+    InventoryOUT = 11 ' named by the Windows module
 End Enum
 
 Public Enum eFixedAssetsUsingType
@@ -340,6 +342,7 @@ Public Enum ePartnerType
     eNotSet = -1
     ePayabels = 1
     eReceivables = 0
+    Connection = 2 ' named by the Windows module
 End Enum
 
 ''' <summary>
@@ -442,6 +445,7 @@ Public Enum eLeadStatus
     NoLongerInterested
     Canceled
     Qualified
+    newlead = 6 ' named by the Windows module
 End Enum
 
 ''' <summary>
@@ -606,6 +610,8 @@ End Enum
 Public Enum eSyscType
     eNormalSysnc = 1
     eFirstSync = 2
+    SPZtoOutlook = 3 ' named by the Windows module
+    OutlooktoSPZ = 4 ' named by the Windows module
 End Enum
 
 Public Enum eBusinessSyncType
@@ -734,6 +740,7 @@ Public Enum eInvoiceRowType
     FromManual
     FromWorkSheet
     FromContract
+    normal = 4 ' named by the Windows module
 End Enum
 Public Enum eInvoiceRowCorrigendumType
     eNormal
@@ -865,6 +872,10 @@ End Enum
 Public Enum eProductsDocumentationStatus
     ePublic
     ePrivat
+    Draft = 2 ' named by the Windows module
+    Folyamatban = 3 ' named by the Windows module
+    Ok = 4 ' named by the Windows module
+    Removed = 5 ' named by the Windows module
 End Enum
 
 Public Enum ePreferredContactMethod
@@ -997,6 +1008,10 @@ Public Enum eGLDocumentType
     eGLCompensation
     eGLRateDiff
     eLateCharge
+    Payment = 7 ' named by the Windows module
+    Collection = 8 ' named by the Windows module
+    MoveFrom = 9 ' named by the Windows module
+    MoveTo = 10 ' named by the Windows module
 End Enum
 
 Public Enum eGLRowsTypeVAT

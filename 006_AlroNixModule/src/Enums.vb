@@ -211,6 +211,8 @@ Public Enum eEventType
     eEMailIn
     eAlert
     eBusinessDirectory
+    Schedule = 6 ' named by the Windows module
+    Email = 7 ' named by the Windows module
 End Enum
 
 Public Enum eFixedAssestsTransactionType

@@ -25,6 +25,8 @@ Public Enum State
     <ImageName("certificate_delete")> Terminating
     <ImageName("certificate_broken")> Closed
     <ImageName("certificate_warning")> Waiting
+    Code = 6 ' named by the Windows module
+    FirstStatement = 7 ' named by the Windows module
 End Enum
 
 

@@ -716,7 +716,7 @@ Partial Public Class GLReportRowsVC
 
                 Case eGLDocumentType.MoveTo
 
-                Case eGLDocumentType.Mixed
+                Case eGLDocumentType.eGLMixed
 
             End Select
         End If
