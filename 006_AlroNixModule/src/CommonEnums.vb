@@ -230,6 +230,7 @@ Public Enum eIssueType
     eQuestion
     eBugReport
     eRequest
+    NotSet = 3 ' named by the Windows module
 End Enum
 
 ''' <summary>

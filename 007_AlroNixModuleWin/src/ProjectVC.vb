@@ -176,33 +176,33 @@ Partial Public Class ProjectVC
         ' Each bar type maps to a bar name in the chart. Types not listed get no bar.
         Select Case _ProjectRows.ProjectBarType
 
-            Case eProjectBarType.Deadline
+            Case eProjectBarType.eDeadline
                 _GanttControl.Items.AddBar(_item, "Deadline", _ProjectRows.DateStart, _ProjectRows.DateEnd)
-            Case eProjectBarType.Milestone
+            Case eProjectBarType.eMilestone
                 _GanttControl.Items.AddBar(_item, "Milestone", _ProjectRows.DateStart, _ProjectRows.DateEnd)
-            Case eProjectBarType.ProgressBar
+            Case eProjectBarType.eProgress
                 _GanttControl.Items.AddBar(_item, "Progress", _ProjectRows.DateStart, _ProjectRows.DateEnd)
-            Case eProjectBarType.ProjectSummary
+            Case eProjectBarType.eProjectSummary
                 _GanttControl.Items.AddBar(_item, "ProjectSummary", _ProjectRows.DateStart, _ProjectRows.DateEnd)
-            Case eProjectBarType.SplitBar
+            Case eProjectBarType.eSplit
                 _GanttControl.Items.AddBar(_item, "Split", _ProjectRows.DateStart, _ProjectRows.DateEnd)
-            Case eProjectBarType.SummaryBar
+            Case eProjectBarType.eSummary
                 _GanttControl.Items.AddBar(_item, "Summary", _ProjectRows.DateStart, _ProjectRows.DateEnd)
-            Case eProjectBarType.TaskBar
+            Case eProjectBarType.eTask
                 ' Only the task bar gets the key "P1", which the ItemBar calls below use to
                 ' address it.
                 _GanttControl.Items.AddBar(_item, "Task%Progress", _ProjectRows.DateStart, _ProjectRows.DateEnd, "P1")
 
                 Select Case _ProjectRows.TaskDuty
-                    Case eTaskDuty.MyTask_NP
+                    Case eTaskDuty.eMyTask
                         ' Bar colours come from the project type of the row's header, chosen by
                         ' the row's duty.
                         _GanttControl.Items.ItemBar(_item, "P1", ItemBarPropertyEnum.exBarColor) = _ProjectRows.ProjectHeader.ProjectType.DutyColorMyTask_NP
-                    Case eTaskDuty.NotSet_NP
+                    Case eTaskDuty.eNotSet
                         _GanttControl.Items.ItemBar(_item, "P1", ItemBarPropertyEnum.exBarColor) = _ProjectRows.ProjectHeader.ProjectType.DutyColorNotSet_NP
-                    Case eTaskDuty.PartnerTask_NP
+                    Case eTaskDuty.ePartnerTask
                         _GanttControl.Items.ItemBar(_item, "P1", ItemBarPropertyEnum.exBarColor) = _ProjectRows.ProjectHeader.ProjectType.DutyColorPartnerTask_NP
-                    Case eTaskDuty.SubcontractorTask_NP
+                    Case eTaskDuty.eSubcontractorTask
                         _GanttControl.Items.ItemBar(_item, "P1", ItemBarPropertyEnum.exBarColor) = _ProjectRows.ProjectHeader.ProjectType.DutyColorSubcontractorTask_NP
                 End Select
 
@@ -371,8 +371,8 @@ Partial Public Class ProjectVC
                 If _Question Is Nothing Then
                     _Question = New Question(_NewObjectSpace.Session)
                     With _Question
-                        .QuestionStatus = eQuestionStatus.Open
-                        .QuestionClosed = eQuestionClosed.NextAction
+                        .QuestionStatus = eQuestionStatus.eActive
+                        .QuestionClosed = eQuestionClosed.eOpen
                         .IssueType = eIssueType.NotSet
                         .DocumentNumber = _CurrentObject.DocumentNumber
                         .Subject = String.Format("{0} számú project.", _CurrentObject.DocumentNumber)
@@ -392,8 +392,8 @@ Partial Public Class ProjectVC
                 Dim _Events As Events = New Events(_NewObjectSpace.Session)
                 With _Events
                     .Question = _Question
-                    .QuestionStatus = eQuestionStatus.Open
-                    .EventDirection = eEventDirection.Outbound
+                    .QuestionStatus = eQuestionStatus.eActive
+                    .EventDirection = eEventDirection.eOut
                     .Description = String.Format("{0} szmú projekt megnyitása.", _CurrentObject.DocumentNumber)
 
                 End With
@@ -464,8 +464,8 @@ Partial Public Class ProjectVC
                     With _Events
                         .Question = _Question
                         .Description = TryCast(e.PopupWindow.View.SelectedObjects(0), ProjectNewEvents).Description
-                        .EventDirection = eEventDirection.Outbound
-                        .QuestionStatus = eQuestionStatus.Open
+                        .EventDirection = eEventDirection.eOut
+                        .QuestionStatus = eQuestionStatus.eActive
                     End With
                     SendEmail(_Events, _User, _CurrentObject)
                 End If

@@ -59,7 +59,7 @@ Public Class SISChatVC
         If View.Id = "SISChat_DetailView" Then
             AddHandler MyAutoscroll, AddressOf MyAutoscroll_Scroll
 
-            Dim control = CType(TryCast(View, DevExpress.ExpressApp.DetailView).FindItem("HTMLBody"), DevExpress.ExpressApp.Validation.Win.MemoEditStringPropertyEditor)
+            Dim control = CType(TryCast(View, DevExpress.ExpressApp.DetailView).FindItem("HTMLBody"), MemoEditStringPropertyEditor)
             If control IsNot Nothing Then
                 AddHandler control.ControlCreated, AddressOf HTMLBody_ControlCreated
             End If
@@ -131,7 +131,7 @@ Public Class SISChatVC
         Dim OS As XPObjectSpace = TryCast(View.ObjectSpace, XPObjectSpace)
 
         Dim Task As SISChat = TryCast(View.SelectedObjects(0), SISChat)
-        Dim StrJSON As String = Task.CreateJSONSerialize(Task.HTMLBody, eChatDirection.eSend)
+        Dim StrJSON As String = Task.CreateJSONSerialize(Task.HTMLBody, eChatDirection.eOut)
 
         Try
             Dim URL As String = _SISChatURL & StrJSON
@@ -161,7 +161,7 @@ Public Class SISChatVC
     End Sub
 
     Private Sub HTMLBody_ControlCreated(sender As Object, e As EventArgs)
-        Dim propertyEditor As DevExpress.ExpressApp.Validation.Win.MemoEditStringPropertyEditor = TryCast(sender, DevExpress.ExpressApp.Validation.Win.MemoEditStringPropertyEditor)
+        Dim propertyEditor As MemoEditStringPropertyEditor = TryCast(sender, MemoEditStringPropertyEditor)
 
         ' Subscribe to the KeyUp event.   
         If propertyEditor IsNot Nothing Then

@@ -166,12 +166,11 @@ namespace DevExpress.ExpressApp.Actions
 
     public delegate void SingleChoiceActionExecuteEventHandler(object sender, SingleChoiceActionExecuteEventArgs e);
 
-    public partial class SingleChoiceAction : ActionBase
+    public partial class SingleChoiceAction : ChoiceActionBase
     {
         public SingleChoiceAction() { }
         public SingleChoiceAction(IContainer container) : base(container) { }
         public SingleChoiceAction(Controller owner, string id, string category) : base(owner, id, category) { }
-        public ChoiceActionItemCollection Items { get; } = new ChoiceActionItemCollection();
         public ChoiceActionItem SelectedItem { get; set; }
         public SingleChoiceActionItemType ItemType { get; set; }
         public bool ShowItemsOnClick { get; set; }

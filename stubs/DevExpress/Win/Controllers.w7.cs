@@ -39,8 +39,23 @@ namespace DevExpress.ExpressApp.Actions
     public enum ChoiceActionItemFindType { Recursive, NonRecursive }
     public enum ChoiceActionItemFindTarget { Any, Leaf, Group }
 
+    /// <summary>An action offering a choice of items (the navigation, the single choice actions).</summary>
+    public abstract partial class ChoiceActionBase : ActionBase
+    {
+        protected ChoiceActionBase() { }
+        protected ChoiceActionBase(System.ComponentModel.IContainer container) : base(container) { }
+        protected ChoiceActionBase(Controller owner, string id, string category) : base(owner, id, category) { }
+        public ChoiceActionItemCollection Items { get; } = new ChoiceActionItemCollection();
+    }
+
     public static class ChoiceActionItemCollectionExtensions
     {
+        /// <summary>The item with the id, at any depth.</summary>
+        public static ChoiceActionItem Find(this ChoiceActionItemCollection items, string id)
+        {
+            return items.Find(id, ChoiceActionItemFindType.Recursive, ChoiceActionItemFindTarget.Any);
+        }
+
         /// <summary>The item with the id, looked for in the items (and their items when recursive).</summary>
         public static ChoiceActionItem Find(this ChoiceActionItemCollection items, string id, ChoiceActionItemFindType findType, ChoiceActionItemFindTarget target)
         {

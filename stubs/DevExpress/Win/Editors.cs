@@ -110,7 +110,7 @@ namespace DevExpress.ExpressApp.Win.Editors
     public class StringPropertyEditor : DXPropertyEditor
     {
         public StringPropertyEditor(Type objectType, IModelMemberViewItem model) : base(objectType, model) { }
-        public new StringEdit Control { get { return base.Control as StringEdit; } }
+        public new TextEdit Control { get { return base.Control as TextEdit; } }
         protected override object CreateControlCore()
         {
             RepositoryItem item = CreateRepositoryItem();
