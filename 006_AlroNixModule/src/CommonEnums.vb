@@ -12,6 +12,10 @@ Public Enum eSIDChild
     SID_QM1 = 2
     SID_QM2 = 3
     SID_ARAM = 4
+    Két = 5 ' named by the Windows module
+    Hárm = 6 ' named by the Windows module
+    Egy = 7 ' named by the Windows module
+    Ngy = 8 ' named by the Windows module
 End Enum
 
 Public Enum eAmortizationBeginMode
@@ -140,6 +144,7 @@ Public Enum eGLRowsType
     eOpen
     eClose
     eGLDefaultStatement
+    Egyéb = 4 ' named by the Windows module
 End Enum
 
 Public Enum eGLClosingType
@@ -271,6 +276,11 @@ Public Enum eOfferAskInState
     eWait
     eWaitDecisions
     eRejected
+    Bid = 7 ' named by the Windows module
+    NextBid = 8 ' named by the Windows module
+    Feedback = 9 ' named by the Windows module
+    Canceled = 10 ' named by the Windows module
+    Done = 11 ' named by the Windows module
 End Enum
 
 ''' <summary>
@@ -344,6 +354,8 @@ Public Enum ePartnerType
     ePayabels = 1
     eReceivables = 0
     Connection = 2 ' named by the Windows module
+    Forgalmi = 3 ' named by the Windows module
+    CustomersFrom = 4 ' named by the Windows module
 End Enum
 
 ''' <summary>
@@ -460,6 +472,11 @@ Public Enum eTransactionType
     eNotSet
     eCorrectionDebitHUF
     eCorrectionCreditHUF
+    ICSE_C = 7 ' named by the Windows module
+    ICSE_E = 8 ' named by the Windows module
+    ICSE_EO = 9 ' named by the Windows module
+    ICSE = 10 ' named by the Windows module
+    Egyéb = 11 ' named by the Windows module
 End Enum
 
 ''' <summary>
@@ -502,6 +519,22 @@ Public Enum eLiquidAssetsType
     TechnicalTransaction
     SimpleReceipt
     Virtual
+    CassaHUF = 9 ' named by the Windows module
+    CassaMSC = 10 ' named by the Windows module
+    CassaMNB = 11 ' named by the Windows module
+    CassaEGyeb = 12 ' named by the Windows module
+    CassaEUR = 13 ' named by the Windows module
+    CassaBaby = 14 ' named by the Windows module
+    CassaHUN = 15 ' named by the Windows module
+    CassaFrt = 16 ' named by the Windows module
+    Pénztáros = 17 ' named by the Windows module
+    Óvadék = 18 ' named by the Windows module
+    Érték = 19 ' named by the Windows module
+    Áfa_körön_kivül = 20 ' named by the Windows module
+    Önkormányzatok_bevételei = 21 ' named by the Windows module
+    Kezességvállalás_értéke = 22 ' named by the Windows module
+    Kaució = 23 ' named by the Windows module
+    Biztosíték = 24 ' named by the Windows module
 End Enum
 
 Public Enum eVAT2MType
@@ -560,6 +593,7 @@ End Enum
 Public Enum eVATAvowalType
     eGeneral
     eFinancial
+    None = 2 ' named by the Windows module
 End Enum
 
 Public Enum eStoragePDACollectionType
@@ -603,6 +637,10 @@ End Enum
 Public Enum eVATMode
     eIn = 1
     eOut = 0
+    SupVat = 2 ' named by the Windows module
+    BirVat = 3 ' named by the Windows module
+    AFA = 4 ' named by the Windows module
+    Tartalmaz = 5 ' named by the Windows module
 End Enum
 
 ''' <summary>
@@ -666,6 +704,9 @@ Public Enum eImmovablesTypes
     eContainer
     eGarage
     eStudentHostel
+    raktar = 5 ' named by the Windows module
+    FogyasztoiMero = 6 ' named by the Windows module
+    Uzlet = 7 ' named by the Windows module
 End Enum
 Public Enum eImmovablesRentState
     eFree
@@ -1013,12 +1054,15 @@ Public Enum eGLDocumentType
     Collection = 8 ' named by the Windows module
     MoveFrom = 9 ' named by the Windows module
     MoveTo = 10 ' named by the Windows module
+    Invoice = 11 ' named by the Windows module
 End Enum
 
 Public Enum eGLRowsTypeVAT
     eNettoRow
     eVATRow
     eRoundingRow
+    None = 3 ' named by the Windows module
+    Brutto = 4 ' named by the Windows module
 End Enum
 
 

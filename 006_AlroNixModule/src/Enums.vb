@@ -95,6 +95,8 @@ Public Enum eCashType
     ePartner
     eNormal
     eCorrectionHUF
+    NoCash = 3 ' named by the Windows module
+    BankTransfer = 4 ' named by the Windows module
 End Enum
 
 Public Enum eChatDirection
@@ -162,11 +164,16 @@ End Enum
 Public Enum eCostRecordBaseMode
     eFix
     eCosuption
+    Kiírásra = 2 ' named by the Windows module
+    Beállításokban = 3 ' named by the Windows module
 End Enum
 
 Public Enum eCostRecordMode
     eNormal
     eQuarter
+    Egy_Soros = 2 ' named by the Windows module
+    Ertek_Kiolvasos_Erteke = 3 ' named by the Windows module
+    Havi = 4 ' named by the Windows module
 End Enum
 
 Public Enum eCreateContractsFrom

@@ -27,6 +27,7 @@ Public Enum State
     <ImageName("certificate_warning")> Waiting
     Code = 6 ' named by the Windows module
     FirstStatement = 7 ' named by the Windows module
+    Hatályos = 8 ' named by the Windows module
 End Enum
 
 

@@ -797,7 +797,7 @@ Public Class CornerVC
                         _GLRows.GLHeader.NoteHeader = KodString
                         _GLRows.DateVAT = _GLAccounts.DateExecution
                         _GLRows.VAT = VAT
-                        _GLRows.GLRowsTypeVAT = eGLRowsTypeVAT.Netto
+                        _GLRows.GLRowsTypeVAT = eGLRowsTypeVAT.eNettoRow
                         _GLRows.CostHolder = _Corner.CostHolder
                         _GLRows.Controlling = _InvoiceParameter.Controlling
 

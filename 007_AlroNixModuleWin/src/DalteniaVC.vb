@@ -342,7 +342,7 @@ Public Class DalteniaVC
                                     ' DocumentNumber gets the space-stripped number, the same
                                     ' value the lookup above compares against.
                                     _GLAccount.DocumentNumber = _GLAccount.ConnectInfo
-                                    _GLAccount.GLDocumentType = eGLDocumentType.GLAccount
+                                    _GLAccount.GLDocumentType = eGLDocumentType.eGLAccount
                                     ' The Oid of the import record is stored on every header it
                                     ' creates. Remove GL Accounts deletes by exactly this value,
                                     ' so it must stay set.
@@ -437,7 +437,7 @@ Public Class DalteniaVC
                                     _GLRows.DateExecution = _GLAccount.DateExecution
                                     _GLRows.DateVAT = _GLAccount.DateExecution
                                     _GLRows.GLRowsType = eGLRowsType.Egyéb
-                                    _GLRows.GLRowsTypeVAT = eGLRowsTypeVAT.ÁFA_TÉtel
+                                    _GLRows.GLRowsTypeVAT = eGLRowsTypeVAT.eVATRow
                                     _GLRows.NoteRows = ""
                                     _GLRows.PartnerType = ePartnerType.Forgalmi
                                     ' The VAT row takes the next index after the base row.

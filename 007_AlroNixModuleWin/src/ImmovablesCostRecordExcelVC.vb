@@ -429,16 +429,16 @@ Public Class ImmovablesCostRecordExcelVC
                     Dim _NumberAlapterulet As Double = 0
 
                     Select Case _immovable.ImmovablesTypes
-                      Case eImmovablesTypes.Lakas
+                      Case eImmovablesTypes.eApartment
                         _NumberAlapterulet = TryCast(_immovable, Apartments).AreaNettoForCostRecord
 
                       Case eImmovablesTypes.raktar
                         _NumberAlapterulet = TryCast(_immovable, Container).AreaNettoForCostRecord
 
-                      Case eImmovablesTypes.Garazs
+                      Case eImmovablesTypes.eGarage
                         _NumberAlapterulet = TryCast(_immovable, Garages).AreaNettoForCostRecord
 
-                      Case eImmovablesTypes.Iroda
+                      Case eImmovablesTypes.eOffice
                         _NumberAlapterulet = TryCast(_immovable, Offices).AreaNettoForCostRecord
                       Case eImmovablesTypes.FogyasztoiMero
                         ' Meter-type immovables count as one unit, so their value equals the unit
@@ -765,7 +765,7 @@ Public Class ImmovablesCostRecordExcelVC
                         _FpSpread.ActiveSheet.Cells(j, k + 1).Value = Convert.ToDouble(_vez3(i))
                       Case eSIDChild.Ngy
                         _FpSpread.ActiveSheet.Cells(j, k + 1).Value = Convert.ToDouble(_ket4(i))
-                      Case eSIDChild.Nincsen
+                      Case eSIDChild.SID_NONE
                         Continue For
                     End Select
 

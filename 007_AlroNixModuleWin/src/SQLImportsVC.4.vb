@@ -146,7 +146,7 @@ Partial Public Class SQLImportsVC
                         _NumberGenerator.PrefixTag = "-"
                         _NumberGenerator.SerialNumber = 1
                         _NumberGenerator.SerialNumberDigit = 4
-                        _NumberGenerator.SerialNumberPlace = ePlace.eSuffix
+                        _NumberGenerator.SerialNumberPlace = ePlace.Right
                         _NumberGenerator.ShortName = "Betárolás : " & _SqlDataReader("Megnevezés")
                         _NumberGenerator.SuffixString = "-"
                         _NumberGenerator.SuffixTag = ""
@@ -161,7 +161,7 @@ Partial Public Class SQLImportsVC
                         _NumberGenerator.PrefixTag = "-"
                         _NumberGenerator.SerialNumber = 1
                         _NumberGenerator.SerialNumberDigit = 4
-                        _NumberGenerator.SerialNumberPlace = ePlace.eSuffix
+                        _NumberGenerator.SerialNumberPlace = ePlace.Right
                         _NumberGenerator.ShortName = "Betárolás stornó : " & _SqlDataReader("Megnevezés")
                         _NumberGenerator.SuffixString = "-"
                         _NumberGenerator.SuffixTag = ""
@@ -176,7 +176,7 @@ Partial Public Class SQLImportsVC
                         _NumberGenerator.PrefixTag = "-"
                         _NumberGenerator.SerialNumber = 1
                         _NumberGenerator.SerialNumberDigit = 4
-                        _NumberGenerator.SerialNumberPlace = ePlace.eSuffix
+                        _NumberGenerator.SerialNumberPlace = ePlace.Right
                         _NumberGenerator.ShortName = "Kitárolás : " & _SqlDataReader("Megnevezés")
                         _NumberGenerator.SuffixString = "-"
                         _NumberGenerator.SuffixTag = ""
@@ -191,7 +191,7 @@ Partial Public Class SQLImportsVC
                         _NumberGenerator.PrefixTag = "-"
                         _NumberGenerator.SerialNumber = 1
                         _NumberGenerator.SerialNumberDigit = 4
-                        _NumberGenerator.SerialNumberPlace = ePlace.eSuffix
+                        _NumberGenerator.SerialNumberPlace = ePlace.Right
                         _NumberGenerator.ShortName = "Kitárolás stornó : " & _SqlDataReader("Megnevezés")
                         _NumberGenerator.SuffixString = "-"
                         _NumberGenerator.SuffixTag = ""

@@ -241,7 +241,7 @@ Partial Public Class SQLImportsVC
                         Case 0
                             _item.LiquidAssetsType = eLiquidAssetsType.CassaHUF
                         Case 1
-                            _item.LiquidAssetsType = eLiquidAssetsType.Bank
+                            _item.LiquidAssetsType = eLiquidAssetsType.NormalBank
                             Dim _BI As BankInformation = _UW.FindObject(Of BankInformation)(CriteriaOperator.Parse("AccountNumber=?", _sdr("Bankszámlaszám")))
                             If _BI Is Nothing Then
                                 _BI = New BankInformation(_UW)

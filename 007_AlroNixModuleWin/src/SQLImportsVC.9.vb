@@ -153,7 +153,7 @@ Partial Public Class SQLImportsVC
                         Case "01-Döntésre vár"
                             t_OfferAskIn.OfferAskInState = eOfferAskInState.Bid
                         Case "01-Feldolgozás alatt"
-                            t_OfferAskIn.OfferAskInState = eOfferAskInState.InProgress
+                            t_OfferAskIn.OfferAskInState = eOfferAskInState.eInProgress
                         Case "01-Következő körös"
                             t_OfferAskIn.OfferAskInState = eOfferAskInState.NextBid
                         Case "01-Visszajelzést várunk"
@@ -161,7 +161,7 @@ Partial Public Class SQLImportsVC
                         Case "02-Lemondott"
                             t_OfferAskIn.OfferAskInState = eOfferAskInState.Canceled
                         Case "02-Lezárult elvesztett"
-                            t_OfferAskIn.OfferAskInState = eOfferAskInState.Lost
+                            t_OfferAskIn.OfferAskInState = eOfferAskInState.eLost
                         Case "02-Lezárult megnyert"
                             t_OfferAskIn.OfferAskInState = eOfferAskInState.Done
                     End Select

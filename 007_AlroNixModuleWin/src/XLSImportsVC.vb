@@ -831,7 +831,7 @@ Partial Public Class XLSImportsVC
                     ' unchanged, which for a new record is the default.
                     Select Case Reader("Tipus")
                         Case 0
-                            _LiquidAssets.LiquidAssetsType = eLiquidAssetsType.Pénztár
+                            _LiquidAssets.LiquidAssetsType = eLiquidAssetsType.NormalCheckout
                         Case 1
                             _LiquidAssets.LiquidAssetsType = eLiquidAssetsType.Pénztáros
                         Case 2
@@ -1606,7 +1606,7 @@ Partial Public Class XLSImportsVC
                                     .Stairway = _Stairway
                                     .Floor = _Floors
                                     .UniqueTag = "*"
-                                    .ImmovablesTypes = eImmovablesTypes.Apartments
+                                    .ImmovablesTypes = eImmovablesTypes.eApartment
                                     'Room
                                     If Not String.IsNullOrEmpty(_sqlReader(4).ToString) Then .RoomString = _sqlReader(4).ToString
                                     If Not String.IsNullOrEmpty(_sqlReader(5).ToString) Then .AreaNetto = Convert.ToDouble(_sqlReader(5).ToString)
@@ -1664,7 +1664,7 @@ Partial Public Class XLSImportsVC
                                     .UniqueObjects = _UniqueObject
                                     .ImmovableGroups = _ImmovablesGroups
                                     .Floor = _Floors
-                                    .ImmovablesTypes = eImmovablesTypes.Tarolo
+                                    .ImmovablesTypes = eImmovablesTypes.eContainer
                                     .UniqueTag = "*"
 
                                     Select Case _sqlReader(1).ToString
@@ -1717,7 +1717,7 @@ Partial Public Class XLSImportsVC
                                     .UniqueObjects = _UniqueObject
                                     .ImmovableGroups = _ImmovablesGroups
                                     .Floor = _Floors
-                                    .ImmovablesTypes = eImmovablesTypes.Garazs
+                                    .ImmovablesTypes = eImmovablesTypes.eGarage
                                     .UniqueTag = "*"
 
                                     Select Case _sqlReader(1).ToString
@@ -1840,11 +1840,11 @@ Partial Public Class XLSImportsVC
                                     End With
 
                                     Select Case _Immovables.ImmovablesTypes
-                                        Case eImmovablesTypes.Apartments
+                                        Case eImmovablesTypes.eApartment
 
-                                        Case eImmovablesTypes.Tarolo
+                                        Case eImmovablesTypes.eContainer
 
-                                        Case eImmovablesTypes.Garazs
+                                        Case eImmovablesTypes.eGarage
 
                                         Case eImmovablesTypes.Uzlet
 
