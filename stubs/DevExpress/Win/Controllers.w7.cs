@@ -105,16 +105,55 @@ namespace DevExpress.ExpressApp.Win.SystemModule
 
 namespace DevExpress.ExpressApp.FileAttachments.Win
 {
-    /// <summary>Opens the file of the current object, or saves it to disk.</summary>
+    /// <summary>
+    /// Opens the file of the current object of a file attachment class ([FileAttachment]) with the program
+    /// the system associates with it, or saves it to a file the user chooses; shown only on such views.
+    /// </summary>
     public partial class FileAttachmentController : ViewController
     {
         public FileAttachmentController()
         {
-            OpenAction = new SimpleAction(this, "Open", "Edit") { Caption = "Open..." };
-            SaveToAction = new SimpleAction(this, "SaveTo", "Edit") { Caption = "Save To..." };
+            OpenAction = new SimpleAction(this, "Open", "Edit") { Caption = "Open...", SelectionDependencyType = SelectionDependencyType.RequireSingleObject };
+            SaveToAction = new SimpleAction(this, "SaveTo", "Edit") { Caption = "Save To...", SelectionDependencyType = SelectionDependencyType.RequireSingleObject };
+            OpenAction.Execute += (s, e) => Open(e.CurrentObject);
+            SaveToAction.Execute += (s, e) => SaveTo(e.CurrentObject);
         }
         public SimpleAction OpenAction { get; }
         public SimpleAction SaveToAction { get; }
+
+        protected override void OnActivated()
+        {
+            base.OnActivated();
+            bool attachment = View?.ObjectTypeInfo?.Type != null && View.ObjectTypeInfo.Type.IsDefined(typeof(Persistent.Base.FileAttachmentAttribute), true);
+            OpenAction.Active.SetItemValue("FileAttachment", attachment);
+            SaveToAction.Active.SetItemValue("FileAttachment", attachment);
+        }
+
+        private static Persistent.BaseImpl.FileData FileOf(object obj)
+        {
+            var attr = obj?.GetType().GetCustomAttributes(typeof(Persistent.Base.FileAttachmentAttribute), true).Cast<Persistent.Base.FileAttachmentAttribute>().FirstOrDefault();
+            return attr == null ? null : obj.GetType().GetProperty(attr.FileDataPropertyName)?.GetValue(obj, null) as Persistent.BaseImpl.FileData;
+        }
+
+        private static void Open(object obj)
+        {
+            var file = FileOf(obj);
+            if (file == null || file.IsEmpty) return;
+            string path = System.IO.Path.Combine(System.IO.Path.GetTempPath(), System.IO.Path.GetFileName(file.FileName));
+            using (var fs = System.IO.File.Create(path)) file.SaveToStream(fs);
+            System.Diagnostics.Process.Start(path);
+        }
+
+        private static void SaveTo(object obj)
+        {
+            var file = FileOf(obj);
+            if (file == null || file.IsEmpty) return;
+            using (var dialog = new System.Windows.Forms.SaveFileDialog { FileName = file.FileName })
+            {
+                if (dialog.ShowDialog() != System.Windows.Forms.DialogResult.OK) return;
+                using (var fs = System.IO.File.Create(dialog.FileName)) file.SaveToStream(fs);
+            }
+        }
     }
 }
 
