@@ -12,6 +12,10 @@ Public Enum eSIDChild
     SID_QM1 = 2
     SID_QM2 = 3
     SID_ARAM = 4
+    Két = 5 ' named by the Windows module
+    Hárm = 6 ' named by the Windows module
+    Egy = 7 ' named by the Windows module
+    Ngy = 8 ' named by the Windows module
 End Enum
 
 Public Enum eAmortizationBeginMode
@@ -104,6 +108,8 @@ Public Enum eMoveType
     NormalInput = 7
     CreditNote
     ReturnBack
+    InventoryIN = 10 ' named by the Windows module
+    InventoryOUT = 11 ' named by the Windows module
 End Enum
 
 Public Enum eFixedAssetsUsingType
@@ -138,6 +144,7 @@ Public Enum eGLRowsType
     eOpen
     eClose
     eGLDefaultStatement
+    Egyéb = 4 ' named by the Windows module
 End Enum
 
 Public Enum eGLClosingType
@@ -228,6 +235,7 @@ Public Enum eIssueType
     eQuestion
     eBugReport
     eRequest
+    NotSet = 3 ' named by the Windows module
 End Enum
 
 ''' <summary>
@@ -268,6 +276,11 @@ Public Enum eOfferAskInState
     eWait
     eWaitDecisions
     eRejected
+    Bid = 7 ' named by the Windows module
+    NextBid = 8 ' named by the Windows module
+    Feedback = 9 ' named by the Windows module
+    Canceled = 10 ' named by the Windows module
+    Done = 11 ' named by the Windows module
 End Enum
 
 ''' <summary>
@@ -340,6 +353,9 @@ Public Enum ePartnerType
     eNotSet = -1
     ePayabels = 1
     eReceivables = 0
+    Connection = 2 ' named by the Windows module
+    Forgalmi = 3 ' named by the Windows module
+    CustomersFrom = 4 ' named by the Windows module
 End Enum
 
 ''' <summary>
@@ -442,6 +458,7 @@ Public Enum eLeadStatus
     NoLongerInterested
     Canceled
     Qualified
+    newlead = 6 ' named by the Windows module
 End Enum
 
 ''' <summary>
@@ -455,6 +472,11 @@ Public Enum eTransactionType
     eNotSet
     eCorrectionDebitHUF
     eCorrectionCreditHUF
+    ICSE_C = 7 ' named by the Windows module
+    ICSE_E = 8 ' named by the Windows module
+    ICSE_EO = 9 ' named by the Windows module
+    ICSE = 10 ' named by the Windows module
+    Egyéb = 11 ' named by the Windows module
 End Enum
 
 ''' <summary>
@@ -497,6 +519,22 @@ Public Enum eLiquidAssetsType
     TechnicalTransaction
     SimpleReceipt
     Virtual
+    CassaHUF = 9 ' named by the Windows module
+    CassaMSC = 10 ' named by the Windows module
+    CassaMNB = 11 ' named by the Windows module
+    CassaEGyeb = 12 ' named by the Windows module
+    CassaEUR = 13 ' named by the Windows module
+    CassaBaby = 14 ' named by the Windows module
+    CassaHUN = 15 ' named by the Windows module
+    CassaFrt = 16 ' named by the Windows module
+    Pénztáros = 17 ' named by the Windows module
+    Óvadék = 18 ' named by the Windows module
+    Érték = 19 ' named by the Windows module
+    Áfa_körön_kivül = 20 ' named by the Windows module
+    Önkormányzatok_bevételei = 21 ' named by the Windows module
+    Kezességvállalás_értéke = 22 ' named by the Windows module
+    Kaució = 23 ' named by the Windows module
+    Biztosíték = 24 ' named by the Windows module
 End Enum
 
 Public Enum eVAT2MType
@@ -555,6 +593,7 @@ End Enum
 Public Enum eVATAvowalType
     eGeneral
     eFinancial
+    None = 2 ' named by the Windows module
 End Enum
 
 Public Enum eStoragePDACollectionType
@@ -598,6 +637,10 @@ End Enum
 Public Enum eVATMode
     eIn = 1
     eOut = 0
+    SupVat = 2 ' named by the Windows module
+    BirVat = 3 ' named by the Windows module
+    AFA = 4 ' named by the Windows module
+    Tartalmaz = 5 ' named by the Windows module
 End Enum
 
 ''' <summary>
@@ -606,6 +649,8 @@ End Enum
 Public Enum eSyscType
     eNormalSysnc = 1
     eFirstSync = 2
+    SPZtoOutlook = 3 ' named by the Windows module
+    OutlooktoSPZ = 4 ' named by the Windows module
 End Enum
 
 Public Enum eBusinessSyncType
@@ -659,6 +704,9 @@ Public Enum eImmovablesTypes
     eContainer
     eGarage
     eStudentHostel
+    raktar = 5 ' named by the Windows module
+    FogyasztoiMero = 6 ' named by the Windows module
+    Uzlet = 7 ' named by the Windows module
 End Enum
 Public Enum eImmovablesRentState
     eFree
@@ -734,6 +782,7 @@ Public Enum eInvoiceRowType
     FromManual
     FromWorkSheet
     FromContract
+    normal = 4 ' named by the Windows module
 End Enum
 Public Enum eInvoiceRowCorrigendumType
     eNormal
@@ -865,6 +914,10 @@ End Enum
 Public Enum eProductsDocumentationStatus
     ePublic
     ePrivat
+    Draft = 2 ' named by the Windows module
+    Folyamatban = 3 ' named by the Windows module
+    Ok = 4 ' named by the Windows module
+    Removed = 5 ' named by the Windows module
 End Enum
 
 Public Enum ePreferredContactMethod
@@ -997,12 +1050,19 @@ Public Enum eGLDocumentType
     eGLCompensation
     eGLRateDiff
     eLateCharge
+    Payment = 7 ' named by the Windows module
+    Collection = 8 ' named by the Windows module
+    MoveFrom = 9 ' named by the Windows module
+    MoveTo = 10 ' named by the Windows module
+    Invoice = 11 ' named by the Windows module
 End Enum
 
 Public Enum eGLRowsTypeVAT
     eNettoRow
     eVATRow
     eRoundingRow
+    None = 3 ' named by the Windows module
+    Brutto = 4 ' named by the Windows module
 End Enum
 
 

@@ -277,7 +277,7 @@ Partial Public Class GLReportRowsVC
         Dim mCustomers As Customers = mObject.Customers
         Dim mConnectInfo As String = mObject.ConnectInfo
 
-        ViewRegistry.ViewRegistry(CType(View.ObjectSpace, XPObjectSpace), Application, e, mCustomersFrom, mCustomers, mConnectInfo)
+        ViewRegistry.vh(CType(View.ObjectSpace, XPObjectSpace), Application, e, mCustomersFrom, mCustomers, mConnectInfo)
 
     End Sub
 #End Region
@@ -295,7 +295,7 @@ Partial Public Class GLReportRowsVC
             mGLMixed = TryCast(mObject.GLRows.GLHeader, GLMixed)
         End If
 
-        ViewAttachments.ViewAttachments(CType(View.ObjectSpace, XPObjectSpace), Frame, mCustomersFrom, mCustomers, mConnectInfo, "", mGLMixed)
+        ViewAttachments.vi(CType(View.ObjectSpace, XPObjectSpace), Frame, mCustomersFrom, mCustomers, mConnectInfo, "", mGLMixed)
     End Sub
 #End Region
 
@@ -542,7 +542,7 @@ Partial Public Class GLReportRowsVC
         Dim mGLRows As GLRows = mGLReportRows.GLRows
 
         If mGLRows IsNot Nothing Then
-            If mGLRows.PartnerType = ePartnerType.Connection Or mGLRows.PartnerType = ePartnerType.Supplier Then
+            If mGLRows.PartnerType = ePartnerType.Connection Or mGLRows.PartnerType = ePartnerType.ePayabels Then
                 mGLReportRowsDivide.GLRows_Oid = mGLRows.Oid
                 ' GetObject brings the customer into the popup's object space, because the GL
                 ' row belongs to the view's object space.
@@ -596,7 +596,7 @@ Partial Public Class GLReportRowsVC
                 ViewPDCI.ViewPDCIDetail(mNonPersistentObjectSpace, Application, e, mGLReportRows.GLRows.GLHeader.CustomersFrom, mGLReportRows.Customers, mGLReportRows.GLRows.PartnerType, mGLReportRows.ConnectInfo)
             End If
             If mGLReportRows.InvoiceHeader IsNot Nothing Then
-                ViewPDCI.ViewPDCIDetail(mNonPersistentObjectSpace, Application, e, mGLReportRows.InvoiceHeader.CustomersFrom, mGLReportRows.Customers, ePartnerType.Supplier, mGLReportRows.ConnectInfo)
+                ViewPDCI.ViewPDCIDetail(mNonPersistentObjectSpace, Application, e, mGLReportRows.InvoiceHeader.CustomersFrom, mGLReportRows.Customers, ePartnerType.ePayabels, mGLReportRows.ConnectInfo)
             End If
             If mGLReportRows.RegistryHeader IsNot Nothing Then
                 ViewPDCI.ViewPDCIDetail(mNonPersistentObjectSpace, Application, e, mGLReportRows.RegistryHeader.CustomersFrom, mGLReportRows.Customers, ePartnerType.Connection, mGLReportRows.ConnectInfo)
@@ -653,7 +653,7 @@ Partial Public Class GLReportRowsVC
         Dim mCustomers As Customers = mObject.GLReportRows.Customers
         Dim mConnectInfo As String = mObject.GLReportRows.ConnectInfo
 
-        ViewRegistry.ViewRegistry(CType(View.ObjectSpace, XPObjectSpace), Application, e, mCustomersFrom, mCustomers, mConnectInfo)
+        ViewRegistry.vh(CType(View.ObjectSpace, XPObjectSpace), Application, e, mCustomersFrom, mCustomers, mConnectInfo)
     End Sub
 
 #End Region
@@ -668,7 +668,7 @@ Partial Public Class GLReportRowsVC
         If mObject.GLReportRows.GLRows IsNot Nothing Then
             mGLMixed = TryCast(mObject.GLReportRows.GLRows.GLHeader, GLMixed)
         End If
-        ViewAttachments.ViewAttachments(CType(View.ObjectSpace, XPObjectSpace), Frame, mCustomersFrom, mCustomers, mConnectInfo, "", mGLMixed)
+        ViewAttachments.vi(CType(View.ObjectSpace, XPObjectSpace), Frame, mCustomersFrom, mCustomers, mConnectInfo, "", mGLMixed)
     End Sub
 
 #End Region
@@ -685,7 +685,7 @@ Partial Public Class GLReportRowsVC
                 ViewPDCI.ViewPDCIDetail(mNonPersistentObjectSpace, Application, e, mGLReportRows.GLReport.CustomersFrom, mGLReportRows.Customers, mGLReportRows.GLRows.PartnerType, mGLReportRows.ConnectInfo)
             End If
             If mGLReportRows.InvoiceHeader IsNot Nothing Then
-                ViewPDCI.ViewPDCIDetail(mNonPersistentObjectSpace, Application, e, mGLReportRows.GLReport.CustomersFrom, mGLReportRows.Customers, ePartnerType.Supplier, mGLReportRows.ConnectInfo)
+                ViewPDCI.ViewPDCIDetail(mNonPersistentObjectSpace, Application, e, mGLReportRows.GLReport.CustomersFrom, mGLReportRows.Customers, ePartnerType.ePayabels, mGLReportRows.ConnectInfo)
             End If
             If mGLReportRows.RegistryHeader IsNot Nothing Then
                 ViewPDCI.ViewPDCIDetail(mNonPersistentObjectSpace, Application, e, mGLReportRows.GLReport.CustomersFrom, mGLReportRows.Customers, ePartnerType.Connection, mGLReportRows.ConnectInfo)
@@ -716,7 +716,7 @@ Partial Public Class GLReportRowsVC
 
                 Case eGLDocumentType.MoveTo
 
-                Case eGLDocumentType.Mixed
+                Case eGLDocumentType.eGLMixed
 
             End Select
         End If
