@@ -3,13 +3,14 @@ Imports DevExpress.ExpressApp.SystemModule
 
 ''' <summary>
 ''' Controller of the logon window. After a database change (WinChangeDatabaseHelper.SkipLogonDialog)
-''' it fills the logon parameters from LogOnDB.Logon and logs on without waiting for the user.
+''' it fills the logon parameters from LogOnDB.Logon, once, and logs on without waiting for the user.
 ''' </summary>
 Public Class CreateLogonWindowsControllerVC
     Inherits WindowController
 
     Protected Overrides Sub OnActivated()
         MyBase.OnActivated()
+        If Frame.Context <> TemplateContext.LogonWindow Then Return
         If Not WinChangeDatabaseHelper.SkipLogonDialog OrElse LogOnDB.Logon Is Nothing Then Return
 
         Dim _ChangeLogon As ChangeLogon = TryCast(Application.Security.Authentication.LogonParameters, ChangeLogon)
@@ -20,6 +21,8 @@ Public Class CreateLogonWindowsControllerVC
         _ChangeLogon.DBConnection = LogOnDB.Logon.DBConnection
         _ChangeLogon.SQLServer = LogOnDB.Logon.SQLServer
         _ChangeLogon.SQLType = LogOnDB.Logon.SQLType
+        ' Used once: a later logon window (after log off) asks again.
+        LogOnDB.Logon = Nothing
         Frame.GetController(Of DialogController)().AcceptAction.DoExecute()
     End Sub
 End Class

@@ -14,7 +14,11 @@ namespace DevExpress.ExpressApp.Actions
     public enum ActionMeaning { Unknown, Accept, Cancel }
     public enum SingleChoiceActionItemType { ItemIsMode, ItemIsOperation }
 
-    public class ActionList : List<ActionBase> { }
+    public class ActionList : List<ActionBase>
+    {
+        /// <summary>The action of the given id, or null.</summary>
+        public ActionBase this[string id] { get { return this.FirstOrDefault(a => a.Id == id); } }
+    }
 
     public abstract partial class ActionBase : Component
     {
