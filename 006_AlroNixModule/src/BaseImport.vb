@@ -55,10 +55,6 @@ Public Module BaseImport
                            Num(Opt(_r, col_AmountDEV)), Num(Need(_r, col_AmountHUF)), Nothing, Customer(p_uow, Opt(_r, col_CustomerNumber)),
                            _gl.DateExecution, Nothing, Txt(Opt(_r, col_Note)), Nothing, Nothing, Nothing, Nothing, Nothing, "",
                            eGLRowsTypeVAT.eNettoRow, Guid.NewGuid)
-            _row.DebitAmountHUF = _row.AmountHUF
-            _row.CreditAmountHUF = _row.AmountHUF
-            _row.DebitAmountDEV = _row.AmountDEV
-            _row.CreditAmountDEV = _row.AmountDEV
         Next
         _gl.IsEditable = False
         _gl.Save()
@@ -168,9 +164,11 @@ Public Module BaseImport
             _row.AddGLRows(_gl, _Partner, Account(p_uow, p_ConnStr, Need(_r, col_CostID), _year), Num(Opt(_r, col_AmountDEV)), Num(Need(_r, col_AmountHUF)),
                            Nothing, _gl.Customers, _gl.DateExecution, Nothing, Txt(Opt(_r, col_Note)), Nothing, Nothing, Nothing, Nothing, Nothing,
                            _Number, eGLRowsTypeVAT.eNettoRow, Guid.NewGuid, eTransactionType.eNotSet, eCashType.ePartner, ePartnerType.eReceivables)
+            _row.PartnerType = ePartnerType.eReceivables
             _row.DebitAmountHUF = _row.AmountHUF
             _row.DebitAmountDEV = _row.AmountDEV
         Next
+        SetRate(_gl)
         _gl.IsEditable = False
         _gl.RecalculateTotal(False)
         _gl.Save()
@@ -202,21 +200,45 @@ Public Module BaseImport
             End If
             Dim _row As New GLRows(p_uow)
             If _HUF >= 0 Then
+                ' As the cash-desk controller books an inflow: In and Credit amounts.
                 _row.InAmountHUF = _HUF
                 _row.InAmountDEV = Math.Abs(_DEV)
+                _row.CreditAmountHUF = _HUF
+                _row.CreditAmountDEV = Math.Abs(_DEV)
                 _row.AddGLRows(p_gl, _Cash, _Counter, Math.Abs(_DEV), _HUF, p_la, _Partner, p_gl.DateExecution, Nothing, Txt(Opt(_r, col_Note)), Nothing, Nothing, Nothing, Nothing, Nothing,
                                Txt(_r("LinkNumber")).Trim, eGLRowsTypeVAT.eNettoRow, Guid.NewGuid, If(_ct = eCashType.ePartner, eTransactionType.ePartnerCredit, eTransactionType.eNormalCredit), _ct, _pt)
             Else
                 _row.OutAmountHUF = -_HUF
                 _row.OutAmountDEV = Math.Abs(_DEV)
+                _row.DebitAmountHUF = -_HUF
+                _row.DebitAmountDEV = Math.Abs(_DEV)
                 _row.AddGLRows(p_gl, _Counter, _Cash, Math.Abs(_DEV), -_HUF, p_la, _Partner, p_gl.DateExecution, Nothing, Txt(Opt(_r, col_Note)), Nothing, Nothing, Nothing, Nothing, Nothing,
                                Txt(_r("LinkNumber")).Trim, eGLRowsTypeVAT.eNettoRow, Guid.NewGuid, If(_ct = eCashType.ePartner, eTransactionType.ePartnerDebit, eTransactionType.eNormalDebit), _ct, _pt)
             End If
             _Total += _HUF
         Next
+        SetRate(p_gl)
         p_gl.IsEditable = False
         Return _Total >= 0
     End Function
+
+    ''' <summary>
+    ''' A foreign-currency document's rate from its rows: HUF total over currency total, rounded
+    ''' to 4 places (the source rows carry both amounts). HUF documents keep rate 1.
+    ''' </summary>
+    Private Sub SetRate(ByVal p_gl As GLHeader)
+        Dim _HUF As Double = 0
+        Dim _DEV As Double = 0
+        For Each _r As GLRows In p_gl.GLRows
+            _HUF += _r.AmountHUF
+            _DEV += _r.AmountDEV
+        Next
+        If p_gl.CurrencyName IsNot Nothing AndAlso p_gl.CurrencyName.ShortName <> "HUF" AndAlso _DEV <> 0 Then
+            p_gl.CurrencyRate = Math.Round(Math.Abs(_HUF / _DEV), 4, MidpointRounding.AwayFromZero)
+        Else
+            p_gl.CurrencyRate = 1
+        End If
+    End Sub
 
     ''' <summary>
     ''' The document of this type, company and number in the unit of work (also uncommitted ones),
