@@ -56,11 +56,23 @@ Namespace MNBArfolyamService
             Return MyBase.Channel.GetExchangeRates(request)
         End Function
 
+        ''' <summary>
+        ''' Sends the request without the caller's synchronization context. CurrencyRateVC calls from the
+        ''' window's thread, which Mono's WCF blocks until the answer arrives; Mono's HttpWebRequest
+        ''' continues some of its steps on the captured context (that blocked thread) whenever the
+        ''' connection was ready at once, so such a call waited out the send timeout.
+        ''' </summary>
         Public Function GetExchangeRates(ByVal GetExchangeRates1 As AlroNix.Module.MNBArfolyamService.GetExchangeRatesRequestBody) As AlroNix.Module.MNBArfolyamService.GetExchangeRatesResponseBody
             Dim inValue As AlroNix.Module.MNBArfolyamService.GetExchangeRatesRequest = New AlroNix.Module.MNBArfolyamService.GetExchangeRatesRequest()
             inValue.GetExchangeRates = GetExchangeRates1
-            Dim retVal As AlroNix.Module.MNBArfolyamService.GetExchangeRatesResponse = CType(Me, AlroNix.Module.MNBArfolyamService.MNBArfolyamServiceSoap).GetExchangeRates(inValue)
-            Return retVal.GetExchangeRatesResponse1
+            Dim context As System.Threading.SynchronizationContext = System.Threading.SynchronizationContext.Current
+            System.Threading.SynchronizationContext.SetSynchronizationContext(Nothing)
+            Try
+                Dim retVal As AlroNix.Module.MNBArfolyamService.GetExchangeRatesResponse = CType(Me, AlroNix.Module.MNBArfolyamService.MNBArfolyamServiceSoap).GetExchangeRates(inValue)
+                Return retVal.GetExchangeRatesResponse1
+            Finally
+                System.Threading.SynchronizationContext.SetSynchronizationContext(context)
+            End Try
         End Function
     End Class
 End Namespace
