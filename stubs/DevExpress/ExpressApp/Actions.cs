@@ -97,7 +97,9 @@ namespace DevExpress.ExpressApp.Actions
             {
                 var c = Data.Filtering.CriteriaOperator.Parse(TargetObjectsCriteria);
                 var objects = view.SelectedObjects.Cast<object>();
-                return TargetObjectsCriteriaMode == TargetObjectsCriteriaMode.TrueForAll ? objects.All(o => c.Fit(o)) : objects.Any(o => c.Fit(o));
+                // a criteria naming a member the object lacks does not fit it
+                Func<object, bool> fits = o => { try { return c.Fit(o); } catch (InvalidOperationException) { return false; } };
+                return TargetObjectsCriteriaMode == TargetObjectsCriteriaMode.TrueForAll ? objects.All(fits) : objects.Any(fits);
             }
             return true;
         }
