@@ -223,8 +223,36 @@ namespace DevExpress.ExpressApp.SystemModule
     /// <summary>The new-item row of an editable grid.</summary>
     public partial class NewItemRowListViewController : ViewController<ListView> { }
 
-    /// <summary>Actions made from the business class methods marked [Action].</summary>
-    public partial class ObjectMethodActionsViewController : ViewController { }
+    /// <summary>
+    /// Actions made from the business class methods marked [Action]: one per method of the exported
+    /// classes, id "Class.Method", shown on views of that class and calling the method on each
+    /// selected object, then saving.
+    /// </summary>
+    public partial class ObjectMethodActionsViewController : ViewController
+    {
+        protected override void OnFrameAssigned()
+        {
+            base.OnFrameAssigned();
+            if (Application == null || Actions.Count > 0) return;
+            foreach (Type type in Application.ExportedTypes)
+                foreach (var m in type.GetMethods(System.Reflection.BindingFlags.Public | System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.DeclaredOnly))
+                {
+                    var attr = (DevExpress.Persistent.Base.ActionAttribute)Attribute.GetCustomAttribute(m, typeof(DevExpress.Persistent.Base.ActionAttribute));
+                    if (attr == null || m.GetParameters().Length > 0 || Actions[type.Name + "." + m.Name] != null) continue;
+                    var action = new DevExpress.ExpressApp.Actions.SimpleAction(this, type.Name + "." + m.Name, "RecordEdit")
+                    {
+                        Caption = attr.Caption ?? m.Name, TargetObjectType = type,
+                        SelectionDependencyType = DevExpress.ExpressApp.Actions.SelectionDependencyType.RequireMultipleObjects
+                    };
+                    var method = m;
+                    action.Execute += (s, e) =>
+                    {
+                        foreach (object o in e.SelectedObjects) method.Invoke(o, null);
+                        View.ObjectSpace.CommitChanges();
+                    };
+                }
+        }
+    }
 
     /// <summary>Shows a filter chosen from the class's ListViewFilter attributes.</summary>
     public partial class FilterController : ViewController

@@ -155,3 +155,15 @@ namespace DevExpress.Persistent.Base
     /// <summary>How a lookup editor lists its objects.</summary>
     public enum LookupEditorMode { Auto, AllItems, Search, AllItemsWithSearch }
 }
+
+namespace DevExpress.Persistent.Base
+{
+    /// <summary>Marks a business class method that the framework offers as an action.</summary>
+    [AttributeUsage(AttributeTargets.Method)]
+    public sealed class ActionAttribute : Attribute
+    {
+        public string Caption { get; set; }
+        public string ToolTip { get; set; }
+        public string ImageName { get; set; }
+    }
+}

@@ -314,6 +314,7 @@ namespace DevExpress.Persistent.BaseImpl
         }
         public int PercentCompleted { get { return percentCompleted; } set { SetPropertyValue("PercentCompleted", ref percentCompleted, value); } }
         /// <summary>Sets the task completed.</summary>
+        [Base.Action(Caption = "Mark Completed")]
         public void MarkCompleted() { Status = Base.General.TaskStatus.Completed; }
         public override string ToString() { return Subject; }
     }
