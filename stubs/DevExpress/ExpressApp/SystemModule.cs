@@ -224,8 +224,8 @@ namespace DevExpress.ExpressApp.SystemModule
     public partial class NewItemRowListViewController : ViewController<ListView> { }
 
     /// <summary>
-    /// Actions made from the business class methods marked [Action]: one per method of the exported
-    /// classes, id "Class.Method", shown on views of that class and calling the method on each
+    /// Actions made from the business class methods marked [Action]: one per such method of the exported
+    /// classes and their bases, id "DeclaringClass.Method", shown on views of that class and calling the method on each
     /// selected object, then saving.
     /// </summary>
     public partial class ObjectMethodActionsViewController : ViewController
@@ -235,13 +235,13 @@ namespace DevExpress.ExpressApp.SystemModule
             base.OnFrameAssigned();
             if (Application == null || Actions.Count > 0) return;
             foreach (Type type in Application.ExportedTypes)
-                foreach (var m in type.GetMethods(System.Reflection.BindingFlags.Public | System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.DeclaredOnly))
+                foreach (var m in type.GetMethods(System.Reflection.BindingFlags.Public | System.Reflection.BindingFlags.Instance))
                 {
                     var attr = (DevExpress.Persistent.Base.ActionAttribute)Attribute.GetCustomAttribute(m, typeof(DevExpress.Persistent.Base.ActionAttribute));
-                    if (attr == null || m.GetParameters().Length > 0 || Actions[type.Name + "." + m.Name] != null) continue;
-                    var action = new DevExpress.ExpressApp.Actions.SimpleAction(this, type.Name + "." + m.Name, "RecordEdit")
+                    if (attr == null || m.GetParameters().Length > 0 || Actions[m.DeclaringType.Name + "." + m.Name] != null) continue;
+                    var action = new DevExpress.ExpressApp.Actions.SimpleAction(this, m.DeclaringType.Name + "." + m.Name, "RecordEdit")
                     {
-                        Caption = attr.Caption ?? m.Name, TargetObjectType = type,
+                        Caption = attr.Caption ?? m.Name, TargetObjectType = m.DeclaringType,
                         SelectionDependencyType = DevExpress.ExpressApp.Actions.SelectionDependencyType.RequireMultipleObjects
                     };
                     var method = m;
