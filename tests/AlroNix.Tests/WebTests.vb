@@ -2,8 +2,9 @@ Imports System.IO
 Imports System.Net
 
 ''' <summary>
-''' The support web site (001) as its host serves it: a user whose contact has no customer (SysAdmin
-''' has no contact) is refused with the application's message and gets the logon page again.
+''' The two web sites as their host serves them: the support site (001) refuses a user without a
+''' customer (SysAdmin has no contact) with the application's message and the logon page again; the
+''' subcontractor site (004) keeps only a contact of a customer registered as subcontractor.
 ''' </summary>
 Public Class WebTests
     Private Shared Function RepositoryRoot() As String
@@ -37,31 +38,70 @@ Public Class WebTests
         End Using
     End Function
 
-    <Fact>
-    Public Sub SupportSiteRefusesAUserWithoutCustomer()
+    ''' <summary>Serves a copy of a site folder, on the test database, with its host and hands its address to the check.</summary>
+    Private Shared Sub Serve(ByVal part As String, ByVal assembly As String, ByVal port As Integer, ByVal check As Action(Of String))
         TestDatabase.UpdatedApplication().Dispose()
         Dim root As String = RepositoryRoot()
-        Dim site As String = Path.Combine(Path.GetTempPath(), "alronix-support-" & Guid.NewGuid().ToString("N"))
+        Dim site As String = Path.Combine(Path.GetTempPath(), "alronix-site-" & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(Path.Combine(site, "bin"))
         For Each f In {"Default.aspx", "Global.asax", "Web.config"}
-            File.Copy(Path.Combine(root, "001_part", "src", f), Path.Combine(site, f))
+            File.Copy(Path.Combine(root, part, "src", f), Path.Combine(site, f))
         Next
-        For Each f In Directory.GetFiles(Path.Combine(root, "001_part", "src", "bin"))
+        For Each f In Directory.GetFiles(Path.Combine(root, part, "src", "bin"))
             File.Copy(f, Path.Combine(site, "bin", Path.GetFileName(f)))
         Next
         File.WriteAllText(Path.Combine(site, "Web.config"), File.ReadAllText(Path.Combine(site, "Web.config")).Replace("Database=alronix;", "Database=alronix_test;"))
-        Run(Path.Combine(root, "stubs", "DBUpdater", "bin", "Debug", "DBUpdater.exe"), """" & Path.Combine(site, "bin", "AlroNix.Support.Web.dll") & """ """ & TestDatabase.ConnectionString & """")
-        Using host = Process.Start(New ProcessStartInfo("mono", """" & Path.Combine(root, "stubs", "WebHost", "bin", "Debug", "WebHost.exe") & """ --port 8097 --address 127.0.0.1 --root """ & site & """") With {.UseShellExecute = False})
+        Run(Path.Combine(root, "stubs", "DBUpdater", "bin", "Debug", "DBUpdater.exe"), """" & Path.Combine(site, "bin", assembly) & """ """ & TestDatabase.ConnectionString & """")
+        Using host = Process.Start(New ProcessStartInfo("mono", """" & Path.Combine(root, "stubs", "WebHost", "bin", "Debug", "WebHost.exe") & """ --port " & port & " --address 127.0.0.1 --root """ & site & """") With {.UseShellExecute = False})
             Try
                 Threading.Thread.Sleep(3000)
-                Dim cookies As New CookieContainer()
-                Assert.Contains("p_Password", Request("http://127.0.0.1:8097/Default.aspx", cookies))
-                Dim page As String = WebUtility.HtmlDecode(Request("http://127.0.0.1:8097/Default.aspx", cookies, "do=logon&p_UserName=SysAdmin&p_Password=SysAdmin"))
-                Assert.Contains("nem jogosult a rendszer", page)
-                Assert.Contains("p_Password", page)
+                check("http://127.0.0.1:" & port & "/Default.aspx")
             Finally
                 host.Kill()
             End Try
         End Using
+    End Sub
+
+    Private Shared Function LogOn(ByVal url As String, ByVal user As String, ByVal password As String) As String
+        Dim cookies As New CookieContainer()
+        Assert.Contains("p_Password", Request(url, cookies))
+        Return WebUtility.HtmlDecode(Request(url, cookies, "do=logon&p_UserName=" & user & "&p_Password=" & password))
+    End Function
+
+    <Fact>
+    Public Sub SupportSiteRefusesAUserWithoutCustomer()
+        Serve("001_part", "AlroNix.Support.Web.dll", 8097,
+              Sub(url)
+                  Dim page As String = LogOn(url, "SysAdmin", "SysAdmin")
+                  Assert.Contains("nem jogosult a rendszer", page)
+                  Assert.Contains("p_Password", page)
+              End Sub)
+    End Sub
+
+    ''' <summary>A contact of a customer registered as subcontractor stays on; a plain customer's contact is refused.</summary>
+    <Fact>
+    Public Sub SubcontractorSiteKeepsOnlySubcontractorContacts()
+        Dim tag As String = Guid.NewGuid().ToString("N").Substring(0, 8)
+        Using app = TestDatabase.UpdatedApplication(), os = TestDatabase.NewObjectSpace(app)
+            For Each isSubcontractor In {True, False}
+                Dim user = os.CreateObject(Of DevExpress.Persistent.BaseImpl.User)()
+                user.UserName = If(isSubcontractor, "sub", "cust") & tag
+                user.SetPassword("pw")
+                Dim customer = os.CreateObject(Of AlroNix.Module.Customers)()
+                customer.Name = "Customer " & user.UserName
+                Dim contact = os.CreateObject(Of AlroNix.Module.Contacts)()
+                contact.User = user
+                contact.Customers = customer
+                If isSubcontractor Then os.CreateObject(Of AlroNix.Module.Subcontractor)().Customers = customer
+            Next
+            os.CommitChanges()
+        End Using
+        Serve("004_part", "AlroNix.Contractor.Web.dll", 8098,
+              Sub(url)
+                  Dim page As String = LogOn(url, "sub" & tag, "pw")
+                  Assert.DoesNotContain("nem jogosult a rendszer", page)
+                  Assert.DoesNotContain("p_Password", page)
+                  Assert.Contains("nem jogosult a rendszer", LogOn(url, "cust" & tag, "pw"))
+              End Sub)
     End Sub
 End Class
