@@ -12,8 +12,15 @@ for d in "$(dirname "$(readlink -f "$(command -v dotnet)")")"/sdk/*/TestHostNetF
   ln -sf "$PWD/tests/AlroNix.Tests/bin/Debug/AlroNix.Module.dll" "$d/AlroNix.Module.dll"
 done
 log=$(mktemp)
-dotnet test tests/AlroNix.Tests/AlroNix.Tests.vbproj --no-build 2>&1 | tee "$log"
-rc=${PIPESTATUS[0]}
+# --blame names the test that was running if the Mono test host itself crashes; such a run (not a
+# failed test) is repeated once, after stopping the site hosts the crashed run left behind.
+for try in 1 2; do
+  dotnet test tests/AlroNix.Tests/AlroNix.Tests.vbproj --no-build --blame 2>&1 | tee "$log"
+  rc=${PIPESTATUS[0]}
+  grep -q "Test host process crashed" "$log" || break
+  pkill -f "stubs/WebHost/bin" || true
+  [ $try = 1 ] && echo "The test host crashed (see above); running the tests once more."
+done
 passed=$(grep -oE 'Passed: +[0-9]+' "$log" | awk '{s+=$2} END {print s+0}')
 failed=$(grep -oE 'Failed: +[0-9]+' "$log" | awk '{s+=$2} END {print s+0}')
 echo "${passed:-0} passed, ${failed:-0} failed"

@@ -1,5 +1,8 @@
 Imports DevExpress.ExpressApp.Xpo
 
+' The test classes share one database, the program's statics and the sign-in stand-in: they run one after another.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 ''' <summary>
 ''' The test database alronix_test (test.sh starts MariaDB and creates it), brought up to the
 ''' program's modules once per run through the application that Program.Main creates, and the
@@ -33,11 +36,24 @@ Public Module TestDatabase
             Dim t As New Threading.Thread(Sub() SignInService.Program.Main({file}))
             t.IsBackground = True
             t.Start()
-            Threading.Thread.Sleep(500)
+            WaitForPort(8095)
             Net.WebRequest.DefaultWebProxy = New Net.WebProxy("http://127.0.0.1:8095")
             Net.ServicePointManager.DefaultConnectionLimit = 64
             _SignInStarted = True
         End SyncLock
+    End Sub
+
+    ''' <summary>Waits (up to a minute) until a server listens on the port of this machine.</summary>
+    Public Sub WaitForPort(ByVal port As Integer)
+        For i As Integer = 1 To 600
+            Try
+                Using c As New Net.Sockets.TcpClient("127.0.0.1", port)
+                End Using
+                Return
+            Catch ex As Net.Sockets.SocketException
+                Threading.Thread.Sleep(100)
+            End Try
+        Next
     End Sub
 
     Public Function NewObjectSpace(ByVal app As DevExpress.ExpressApp.XafApplication) As XPObjectSpace

@@ -54,7 +54,7 @@ Public Class WebTests
         Run(Path.Combine(root, "stubs", "DBUpdater", "bin", "Debug", "DBUpdater.exe"), """" & Path.Combine(site, "bin", assembly) & """ """ & TestDatabase.ConnectionString & """")
         Using host = Process.Start(New ProcessStartInfo("mono", """" & Path.Combine(root, "stubs", "WebHost", "bin", "Debug", "WebHost.exe") & """ --port " & port & " --address 127.0.0.1 --root """ & site & """") With {.UseShellExecute = False})
             Try
-                Threading.Thread.Sleep(3000)
+                TestDatabase.WaitForPort(port)
                 check("http://127.0.0.1:" & port & "/Default.aspx")
             Finally
                 host.Kill()
