@@ -1,8 +1,9 @@
 #!/usr/bin/env bash
 # Starts the Windows program as a new user would: builds, starts the local MariaDB, the sign-in
 # stand-in and the exchange-rate stand-in (stubs/MNBService), creates and updates the database when
-# needed, then runs AlroNix.Win.exe under Mono (under Xvfb when there is no display). Log on with
-# company ALRONIX (stubs/SignInService/companies.json).
+# needed, starts the SMTP stand-in (stubs/SmtpService/run.sh), then runs AlroNix.Win.exe in its own
+# folder under Mono (under Xvfb when there is no display). Log on with company ALRONIX
+# (stubs/SignInService/companies.json).
 set -euo pipefail
 cd "$(dirname "$0")"
 export MONO_IOMAP=all
@@ -18,4 +19,6 @@ if ! (exec 3<>/dev/tcp/127.0.0.1/8091) 2>/dev/null; then
 fi
 exe=003_AlroNixWin/src/bin/Debug/AlroNix.Win.exe
 mono stubs/DBUpdater/bin/Debug/DBUpdater.exe "$exe" "XpoProvider=MySql;Server=127.0.0.1;User ID=root;Password=;Database=alronix"
-if [ -n "${DISPLAY:-}" ]; then exec mono "$exe" "$@"; else exec xvfb-run -a -s "-screen 0 1280x1024x24" mono "$exe" "$@"; fi
+stubs/SmtpService/run.sh alronix
+cd "$(dirname "$exe")"   # the program starts in its own folder, as an installed one does
+if [ -n "${DISPLAY:-}" ]; then exec mono AlroNix.Win.exe "$@"; else exec xvfb-run -a -s "-screen 0 1280x1024x24" mono AlroNix.Win.exe "$@"; fi

@@ -442,10 +442,10 @@ Public Class DragAndDropBusinessDirectory_VC
 								os.CommitChanges()
 							Catch ex As Exception
 							Finally
-								Marshal.ReleaseComObject(_outlookActiveExplorer)
-								Marshal.ReleaseComObject(_outlookActiveExplorer)
+								If Marshal.IsComObject(_outlookActiveExplorer) Then Marshal.ReleaseComObject(_outlookActiveExplorer)
+								If Marshal.IsComObject(_outlookActiveExplorer) Then Marshal.ReleaseComObject(_outlookActiveExplorer)
 								_outlookActiveExplorer = Nothing
-								Marshal.ReleaseComObject(_outlookApp)
+								If Marshal.IsComObject(_outlookApp) Then Marshal.ReleaseComObject(_outlookApp)
 								_outlookApp = Nothing
 								_WaitFormClass.FinalWork()
 							End Try
@@ -505,10 +505,10 @@ Public Class DragAndDropBusinessDirectory_VC
 							' This branch commits and releases Outlook outside any Try, unlike
 							' the whole-item branch.
 							os.CommitChanges()
-							Marshal.ReleaseComObject(_outlookActiveExplorer)
-							Marshal.ReleaseComObject(_outlookActiveExplorer)
+							If Marshal.IsComObject(_outlookActiveExplorer) Then Marshal.ReleaseComObject(_outlookActiveExplorer)
+							If Marshal.IsComObject(_outlookActiveExplorer) Then Marshal.ReleaseComObject(_outlookActiveExplorer)
 							_outlookActiveExplorer = Nothing
-							Marshal.ReleaseComObject(_outlookApp)
+							If Marshal.IsComObject(_outlookApp) Then Marshal.ReleaseComObject(_outlookApp)
 							_outlookApp = Nothing
 							_WaitFormClass.FinalWork()
 						End If

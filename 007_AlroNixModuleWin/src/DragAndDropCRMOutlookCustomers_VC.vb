@@ -644,8 +644,8 @@ Public Class DragAndDropCRMOutlookCustomers_VC
             ' This releases both the explorer and the Application passed in, so the caller must
             ' not use its Outlook reference after this call. Exceptions from the folder switch are
             ' swallowed, and the release still runs.
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(_Explorer)
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(_OL)
+            If System.Runtime.InteropServices.Marshal.IsComObject(_Explorer) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(_Explorer)
+            If System.Runtime.InteropServices.Marshal.IsComObject(_OL) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(_OL)
         End Try
     End Sub
 

@@ -209,9 +209,9 @@ Public Class InvoiceVC
                 Finally
                     ' Runs on both success and error, so the COM references held here are released
                     ' either way.
-                    If Not IsNothing(_outlookMailRecipient) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(_outlookMailRecipient)
-                    If Not IsNothing(_outlookMailRecipients) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(_outlookMailRecipients)
-                    If Not IsNothing(_outlookMailItem) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(_outlookMailItem)
+                    If Not IsNothing(_outlookMailRecipient) AndAlso System.Runtime.InteropServices.Marshal.IsComObject(_outlookMailRecipient) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(_outlookMailRecipient)
+                    If Not IsNothing(_outlookMailRecipients) AndAlso System.Runtime.InteropServices.Marshal.IsComObject(_outlookMailRecipients) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(_outlookMailRecipients)
+                    If Not IsNothing(_outlookMailItem) AndAlso System.Runtime.InteropServices.Marshal.IsComObject(_outlookMailItem) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(_outlookMailItem)
                 End Try
             End If
         End If

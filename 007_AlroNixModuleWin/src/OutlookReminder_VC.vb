@@ -76,10 +76,7 @@ Public Class OutlookReminder_VC
     Private Sub OutlookReminder_DetailView_Save(ByVal sender As Object, ByVal e As CancelEventArgs)
         Dim XPOS As XPObjectSpace = TryCast(Me.View.ObjectSpace, XPObjectSpace)
 
-        Dim mOutlook As System.Type
-        mOutlook = System.Type.GetTypeFromCLSID(New Guid("0006F03A-0000-0000-C000-000000000046"))
-        Dim newApp As Microsoft.Office.Interop.Outlook.Application
-        newApp = CType(Activator.CreateInstance(mOutlook), Microsoft.Office.Interop.Outlook.Application)
+        Dim newApp As New Microsoft.Office.Interop.Outlook.Application()
 
         Dim omapiNamespace As Microsoft.Office.Interop.Outlook.[NameSpace]
         omapiNamespace = newApp.GetNamespace("MAPI")
