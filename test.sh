@@ -3,6 +3,8 @@
 # and closes with one plain "N passed, N failed" line.
 set -uo pipefail
 cd "$(dirname "$0")"
+# The program's jobs draw windows: without a display the tests run under Xvfb.
+[ -n "${DISPLAY:-}" ] || exec xvfb-run -a -s "-screen 0 1280x1024x24" bash "$PWD/test.sh" "$@"
 export MONO_IOMAP=all
 ./db.sh alronix_test || exit 1
 # The program reads its version from AlroNix.Module.dll beside the program (Application.StartupPath);

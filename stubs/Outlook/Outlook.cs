@@ -247,16 +247,18 @@ namespace Microsoft.Office.Interop.Outlook
         public AddressEntry Sender => new AddressEntry(SenderName, SenderEmailAddress);
         public DateTime ReceivedTime { get; set; } = DateTime.Now;
         DateTime SentOn;
-        /// <summary>Shows the mail: here it is kept among the drafts, ready to be sent.</summary>
-        public void Display(object Modal = null) => Save();
+        /// <summary>Shows the mail: here it is kept among the drafts, ready to be sent, and written as the
+        /// user would see it, an .eml file in the out folder.</summary>
+        public void Display(object Modal = null) { Save(); Write(); }
         /// <summary>Sends the mail: writes it as an .eml file to the out folder and files it under Sent Items.</summary>
         public void Send()
         {
             SentOn = DateTime.Now;
             Save();
-            File.WriteAllText(Path.Combine(Application.OutDir, EntryID + ".eml"), ToMime(), Encoding.UTF8);
+            Write();
             ns.GetDefaultFolder(OlDefaultFolders.olFolderSentMail).Items.Put(this);
         }
+        void Write() => File.WriteAllText(Path.Combine(Application.OutDir, EntryID + ".eml"), ToMime(), Encoding.UTF8);
         internal override string ToMime()
         {
             var sb = new StringBuilder();
