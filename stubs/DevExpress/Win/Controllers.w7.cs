@@ -141,7 +141,9 @@ namespace DevExpress.ExpressApp.FileAttachments.Win
             if (file == null || file.IsEmpty) return;
             string path = System.IO.Path.Combine(System.IO.Path.GetTempPath(), System.IO.Path.GetFileName(file.FileName));
             using (var fs = System.IO.File.Create(path)) file.SaveToStream(fs);
-            System.Diagnostics.Process.Start(path);
+            // Mono's shell execute fails for a document even where xdg-open is found: the file goes to xdg-open itself.
+            if (Environment.OSVersion.Platform == PlatformID.Unix) System.Diagnostics.Process.Start(new System.Diagnostics.ProcessStartInfo("xdg-open", "\"" + path + "\"") { UseShellExecute = false });
+            else System.Diagnostics.Process.Start(path);
         }
 
         private static void SaveTo(object obj)
