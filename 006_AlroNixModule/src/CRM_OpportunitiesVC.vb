@@ -474,7 +474,7 @@ Public Class CRM_OpportunitiesVC
             ' The popup object comes from the popup's own space; GetObject brings it into the
             ' current view's space so its references can be read there.
             Dim oCreateContracts_CustomizePupUp As CreateContracts_CustomizePupUp = os.GetObject(Of CreateContracts_CustomizePupUp)(TryCast(e.PopupWindow.View.SelectedObjects(0), CreateContracts_CustomizePupUp))
-            Dim oContractTemplate As ContractTemplate = os.GetObjectByKey(Of ContractTemplate)(oCreateContracts_CustomizePupUp.ContractTemplate.Oid)
+            Dim oContractTemplate As ContractTemplate = os.GetObject(Of ContractTemplate)(oCreateContracts_CustomizePupUp.ContractTemplate)
 
             If oContractTemplate Is Nothing Then Throw New Exception("*Nem lett beállítva szerződés sablon, a folyamat megszakadt!")
             If oCreateContracts_CustomizePupUp.Controlling Is Nothing Then Throw New Exception("*Nem lett beállítva contollszám, a folyamat megszakadt!")

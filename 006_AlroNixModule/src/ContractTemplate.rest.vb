@@ -1,6 +1,8 @@
 ''' <summary>
 ''' The template editor's choices: the Contracts and APCSheetByProducts property paths to insert as
-''' document variables (cleared after each insert), and whether contracts of the template have an APC sheet.
+''' document variables (cleared after each insert), whether contracts of the template have an APC sheet,
+''' and whether it is a product contract template (IsProducts: ContractProduct_VC picks these, contract
+''' rows of other templates need an execution date).
 ''' </summary>
 Partial Public Class ContractTemplate
 
@@ -35,4 +37,14 @@ Partial Public Class ContractTemplate
         End Set
     End Property
     Private _IsAPCSheet As Boolean
+
+    Public Property IsProducts() As Boolean
+        Get
+            Return _IsProducts
+        End Get
+        Set(ByVal value As Boolean)
+            SetPropertyValue(Of Boolean)("IsProducts", _IsProducts, value)
+        End Set
+    End Property
+    Private _IsProducts As Boolean
 End Class

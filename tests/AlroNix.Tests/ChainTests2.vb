@@ -1,0 +1,130 @@
+Imports DevExpress.ExpressApp.Actions
+Imports AlroNix.Module
+
+''' <summary>
+''' Job chains of CRM and contracts, work sheets and support, fixed assets and the NAV invoice
+''' export, run through the program's own controllers on views of a window, as a user's form
+''' would: objects are filled in code, the controllers' actions run on the view, results are read
+''' back from the database.
+''' </summary>
+Public Class ChainTests2
+    Private Shared Function NewName() As String
+        Return "C" & Guid.NewGuid().ToString("N").Substring(0, 10)
+    End Function
+
+    ''' <summary>A window of the application showing the view, with the modules' controllers.</summary>
+    Private Shared Function Show(ByVal app As XafApplication, ByVal view As DevExpress.ExpressApp.View) As Window
+        Dim window = app.CreateWindow(TemplateContext.View, Nothing, False)
+        window.SetView(view)
+        Return window
+    End Function
+
+    ''' <summary>Runs a popup action as its OK button does: its view is filled, then Execute runs; returns the view the action asks to show.</summary>
+    Private Shared Function RunPopup(ByVal action As PopupWindowShowAction, ByVal fill As Action(Of Object)) As DevExpress.ExpressApp.View
+        Dim params = action.GetPopupWindowParams()
+        fill(params.View.CurrentObject)
+        Dim shown As DevExpress.ExpressApp.View = Nothing
+        Dim handler As EventHandler(Of ActionBaseEventArgs) = Sub(s, e) shown = e.ShowViewParameters.CreatedView
+        AddHandler action.Executed, handler
+        Using popup = action.Application.CreateWindow(TemplateContext.PopupWindow, Nothing, False)
+            popup.SetView(params.View)
+            action.DoExecute(popup)
+        End Using
+        RemoveHandler action.Executed, handler
+        Return shown
+    End Function
+
+    <Fact>
+    Public Sub QualifiedLeadOpensItsOpportunityAndCreateContractsMakesAContract()
+        Dim name As String = NewName()
+        Dim template, controlling, offerOid, fromOid As Guid
+        Using app = TestDatabase.UpdatedApplication()
+            Using os = TestDatabase.NewObjectSpace(app)
+                If os.FindObject(Of CustomersGLParameters)(CriteriaOperator.Parse("DefaultforBusiness=True")) Is Nothing Then
+                    Dim gl = os.CreateObject(Of CustomersGLParameters)()
+                    gl.ShortName = name
+                    gl.DefaultforBusiness = True
+                End If
+                Dim p = os.CreateObject(Of CRM_Opportunities_Probability)()
+                p.ShortName = name
+                p.Probability = 20
+                template = os.CreateObject(Of ContractTemplate)().Oid
+                controlling = os.CreateObject(Of Controlling)().Oid
+                Dim parameters = os.CreateObject(Of OfferOutParameters)()
+                parameters.ShortName = name
+                parameters.NumberGenerator = os.CreateObject(Of NumberGenerator)()
+                parameters.NumberGenerator.ShortName = name
+                Dim ownCompany = os.CreateObject(Of CustomersFrom)()
+                ownCompany.Name = name
+                fromOid = ownCompany.Oid
+                Dim vat = os.CreateObject(Of VAT)()
+                vat.ShortName = name
+                vat.KeyValue = 27
+                Dim units = os.CreateObject(Of Units)()
+                units.ShortName = "db"
+                Dim offer = os.CreateObject(Of OfferOutHeader)()
+                offer.OfferOutParameters = parameters
+                offer.PaymentOption = os.CreateObject(Of PaymentOption)()
+                offer.PaymentOption.ShortName = name
+                For Each row As String In {"design", "build"}
+                    Dim r = os.CreateObject(Of OfferOutRows)()
+                    r.ShortName = row
+                    r.QTT = 2
+                    r.ListPriceHUF = 1000
+                    r.Units = units
+                    r.VAT = vat
+                    offer.OfferOutRows.Add(r)
+                Next
+                offerOid = offer.Oid
+                os.CommitChanges()
+            End Using
+            Dim os1 = TestDatabase.NewObjectSpace(app)
+            Dim lead = os1.CreateObject(Of CRM_Leads)()
+            lead.FirstName = "Anna"
+            lead.LastName = "Kiss"
+            lead.CompanyName = name
+            lead.City = "Pécs"
+            lead.ZIP = "7621"
+            lead.Street1 = name
+            lead.EMail = name & "@example.test"
+            os1.CommitChanges()
+            Dim leadWindow = Show(app, app.CreateDetailView(os1, "CRM_Leads_DetailView", True, lead))
+            Dim opportunityView = RunPopup(leadWindow.GetController(Of CRM_LeadsVC)().Actions("aQualifiedLeads"),
+                Sub(q)
+                    CType(q, CRM_Leads_Qualification).Customers = True
+                    CType(q, CRM_Leads_Qualification).Contact = True
+                    CType(q, CRM_Leads_Qualification).CreateOpportunities = True
+                End Sub)
+            Dim opportunity = CType(opportunityView.CurrentObject, CRM_Opportunities)
+            Assert.Equal(name, opportunity.Customers.Name)
+            Assert.Equal("Kiss", opportunity.Contacts.LastName)
+
+            ' the user picks the own company on the opportunity, then runs Create Contracts on its contract list
+            Dim oos = opportunityView.ObjectSpace
+            opportunity.CustomersFrom = oos.GetObjectByKey(Of CustomersFrom)(fromOid)
+            oos.CommitChanges()
+            Dim member = DevExpress.ExpressApp.XafTypesInfo.Instance.FindTypeInfo(GetType(CRM_Opportunities)).FindMember("Contracts")
+            Dim contracts = app.CreateListView("CRM_Opportunities_Contracts_ListView", New PropertyCollectionSource(oos, GetType(CRM_Opportunities), opportunity, member), False)
+            Dim create = Show(app, contracts).GetController(Of CRM_OpportunitiesVC)().Actions("aCRM_O_CreateContracts")
+            Dim contractView = RunPopup(create,
+                Sub(c)
+                    Dim pop = CType(c, CreateContracts_CustomizePupUp)
+                    pop.ContractTemplate = pop.Session.GetObjectByKey(Of ContractTemplate)(template)
+                    pop.Controlling = pop.Session.GetObjectByKey(Of Controlling)(controlling)
+                    pop.CreateContractsFrom = eCreateContractsFrom.eOfferOutHeader
+                    pop.OfferOutHeader = pop.Session.GetObjectByKey(Of OfferOutHeader)(offerOid)
+                    pop.WithOfferInRows = True
+                End Sub)
+            Dim contract = CType(contractView.CurrentObject, Contracts)
+            Assert.Equal(template, contract.ContractTemplate.Oid)
+            Assert.Equal(name, contract.Customers.Name)
+            contract.ShortName = name
+            Show(app, contractView).GetController(Of DevExpress.ExpressApp.SystemModule.ModificationsController)().SaveAction.DoExecute()
+            Using os = TestDatabase.NewObjectSpace(app)
+                Dim saved = os.FindObject(Of Contracts)(CriteriaOperator.Parse("ShortName=?", name))
+                Assert.Equal({"build", "design"}, saved.ContractRows.Cast(Of ContractRows).Select(Function(r) r.ShortName).OrderBy(Function(n) n))
+                Assert.All(saved.ContractRows.Cast(Of ContractRows), Sub(r) Assert.Equal(controlling, r.Controlling.Oid))
+            End Using
+        End Using
+    End Sub
+End Class
