@@ -1,4 +1,5 @@
 Imports DevExpress.ExpressApp.Actions
+Imports DevExpress.ExpressApp.Xpo
 Imports AlroNix.Module
 
 ''' <summary>
@@ -125,6 +126,52 @@ Public Class ChainTests2
                 Assert.Equal({"build", "design"}, saved.ContractRows.Cast(Of ContractRows).Select(Function(r) r.ShortName).OrderBy(Function(n) n))
                 Assert.All(saved.ContractRows.Cast(Of ContractRows), Sub(r) Assert.Equal(controlling, r.Controlling.Oid))
             End Using
+        End Using
+    End Sub
+    ''' <summary>An invoice of the NAV export's test period, final unless told otherwise.</summary>
+    Private Shared Sub NewInvoice(ByVal os As XPObjectSpace, ByVal number As String, ByVal created As Date, ByVal editable As Boolean, ByVal proforma As Boolean)
+        Dim inv = os.CreateObject(Of InvoiceHeader)()
+        inv.DocumentNumber = number
+        inv.DateCreated = created
+        inv.IsEditable = editable
+        inv.IsProforma = proforma
+        inv.CustomersFrom = os.CreateObject(Of CustomersFrom)()
+        inv.CustomersFrom.Address1 = os.CreateObject(Of DevExpress.Persistent.BaseImpl.Address)()
+        inv.Customers = os.CreateObject(Of Customers)()
+        inv.Customers.Address1 = os.CreateObject(Of DevExpress.Persistent.BaseImpl.Address)()
+        inv.PaymentOption = os.CreateObject(Of PaymentOption)()
+    End Sub
+
+    <Fact>
+    Public Sub NavInvoiceReportWritesTheFinalInvoicesOfThePeriod()
+        Dim name As String = NewName()
+        Dim folder As String = IO.Path.Combine(IO.Path.GetTempPath(), name)
+        Using app = TestDatabase.UpdatedApplication()
+            Using os = TestDatabase.NewObjectSpace(app)
+                NewInvoice(os, name & "-1", New Date(2031, 3, 2), False, False)
+                NewInvoice(os, name & "-2", New Date(2031, 3, 31, 23, 50, 0), False, False)
+                NewInvoice(os, name & "-editable", New Date(2031, 3, 3), True, False)
+                NewInvoice(os, name & "-proforma", New Date(2031, 3, 3), False, True)
+                NewInvoice(os, name & "-april", New Date(2031, 4, 1), False, False)
+                os.CommitChanges()
+            End Using
+            Dim ros = TestDatabase.NewObjectSpace(app)
+            Dim report = ros.CreateObject(Of NAVInvoiceReport)()
+            report.FromDate = New Date(2031, 3, 1)
+            report.ToDate = New Date(2031, 3, 31)
+            report.OutputPath = folder
+            Dim action = CType(Show(app, app.CreateDetailView(ros, report)).GetController(Of NavInvoiceReportVC)().Actions("aCreateNAVInvoiceReportXML"), SimpleAction)
+            ' the output folder does not exist yet: the save rule stops the export
+            Assert.Throws(Of DevExpress.Persistent.Validation.ValidationException)(Sub() action.DoExecute())
+            IO.Directory.CreateDirectory(folder)
+            Try
+                action.DoExecute()
+            Catch ex As TypeInitializationException
+                ' the closing message box needs a display; the file is written before it
+            End Try
+            Dim xml = System.Xml.Linq.XDocument.Load(IO.Directory.GetFiles(folder).Single())
+            Dim numbers = xml.Descendants().Where(Function(x) x.Name.LocalName = "szlasorszam").Select(Function(x) x.Value).Where(Function(n) n.StartsWith(name))
+            Assert.Equal({name & "-1", name & "-2"}, numbers)
         End Using
     End Sub
 End Class

@@ -193,6 +193,16 @@ namespace DevExpress.Persistent.BaseImpl
         public string StateProvince { get { return stateProvince; } set { SetPropertyValue("StateProvince", ref stateProvince, value); } }
         public string ZipPostal { get { return zipPostal; } set { SetPropertyValue("ZipPostal", ref zipPostal, value); } }
         public Country Country { get { return country; } set { SetPropertyValue("Country", ref country, value); } }
+        // the parts of a Hungarian address the NAV invoice export reads by name (GetMemberValue("NameOfStreet")...)
+        private string nameOfStreet, district, typeOfStreet, numberOfStreet, building, stairCase, floor, numberOfDoor;
+        public string NameOfStreet { get { return nameOfStreet; } set { SetPropertyValue("NameOfStreet", ref nameOfStreet, value); } }
+        public string District { get { return district; } set { SetPropertyValue("District", ref district, value); } }
+        public string TypeOfStreet { get { return typeOfStreet; } set { SetPropertyValue("TypeOfStreet", ref typeOfStreet, value); } }
+        public string NumberOfStreet { get { return numberOfStreet; } set { SetPropertyValue("NumberOfStreet", ref numberOfStreet, value); } }
+        public string Building { get { return building; } set { SetPropertyValue("Building", ref building, value); } }
+        public string StairCase { get { return stairCase; } set { SetPropertyValue("StairCase", ref stairCase, value); } }
+        public string Floor { get { return floor; } set { SetPropertyValue("Floor", ref floor, value); } }
+        public string NumberOfDoor { get { return numberOfDoor; } set { SetPropertyValue("NumberOfDoor", ref numberOfDoor, value); } }
         [NonPersistent]
         public string FullAddress
         {
