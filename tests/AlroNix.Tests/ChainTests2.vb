@@ -174,4 +174,73 @@ Public Class ChainTests2
             Assert.Equal({name & "-1", name & "-2"}, numbers)
         End Using
     End Sub
+    ''' <summary>Runs an action whose closing message box needs a display the tests lack; what it did before is kept.</summary>
+    Private Shared Sub WithoutMessageBox(ByVal run As Action)
+        Try
+            run()
+        Catch ex As TypeInitializationException
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub WorkSheetClosedReopenedWithAReasonAndInvoicedFromItsCostRows()
+        Dim name As String = NewName()
+        Using app = TestDatabase.UpdatedApplication()
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim sheet = os.CreateObject(Of WorkSheet_Header)()
+            sheet.Customers = os.CreateObject(Of Customers)()
+            sheet.Customers.Name = name
+            sheet.CustomersFrom = os.CreateObject(Of CustomersFrom)()
+            sheet.CurrencyName = os.FindObject(Of CurrencyName)(CriteriaOperator.Parse("ShortName='HUF'"))
+            For Each work As String In {"repair", "test"}
+                Dim row = os.CreateObject(Of WorkSheet_Rows)()
+                row.ShortName = work
+                row.Quantity = 3
+                row.Services = os.CreateObject(Of Services)()
+                row.Services.ListPriceHUF = 100
+                row.Services.CostPriceHUF = 60
+                sheet.WorkSheet_Rows.Add(row)
+            Next
+            Dim reason = os.CreateObject(Of WorkSheet_ReopenReason_Type)()
+            reason.ShortName = name
+            Dim invoiceType = os.CreateObject(Of InvoiceType)()
+            Dim payment = os.CreateObject(Of PaymentOption)()
+            Dim bank = os.CreateObject(Of BankInformation)()
+            os.CommitChanges()
+            Dim view = app.CreateDetailView(os, "WorkSheet_Header_DetailView", True, sheet)
+            Dim vc = Show(app, view).GetController(Of WorkSheet_VC)()
+            CType(vc.Actions("aCreateWorksheetCostRows"), SimpleAction).DoExecute()
+            Assert.Equal(2, sheet.Worksheet_CostRows.Count)
+            Assert.All(sheet.Worksheet_CostRows.Cast(Of Worksheet_CostRows), Sub(r) Assert.Equal(120.0, r.DifferentHUF))
+            CType(vc.Actions("aCloseWorkSheet"), SimpleAction).DoExecute()
+            Assert.Equal(eWorkSheetState.eClosed, sheet.WorkSheetState)
+            ' no reason type picked: the sheet stays closed
+            WithoutMessageBox(Sub() RunPopup(vc.Actions("aReopenWorkSheet"), Sub(p) CType(p, ReopenWorkSheet_PopUp).Description = "forgot"))
+            Assert.Equal(eWorkSheetState.eClosed, sheet.WorkSheetState)
+            RunPopup(vc.Actions("aReopenWorkSheet"),
+                Sub(p)
+                    CType(p, ReopenWorkSheet_PopUp).WorkSheet_ReopenReason_Type = CType(p, ReopenWorkSheet_PopUp).Session.GetObjectByKey(Of WorkSheet_ReopenReason_Type)(reason.Oid)
+                    CType(p, ReopenWorkSheet_PopUp).Description = "one more row"
+                End Sub)
+            ' the invoice of the cost rows picked in the sheet's cost row list
+            Dim costRows = CType(view.FindItem("Worksheet_CostRows"), DevExpress.ExpressApp.Editors.ListPropertyEditor).ListView
+            costRows.SetSelection(sheet.Worksheet_CostRows.Cast(Of Object).ToList())
+            WithoutMessageBox(Sub() RunPopup(vc.Actions("aCreateInvoiceFromWorksheetCost"),
+                Sub(p)
+                    Dim pop = CType(p, CreateInvoiceFromWorksheetCost_PopUp)
+                    pop.InvoiceType = pop.Session.GetObjectByKey(Of InvoiceType)(invoiceType.Oid)
+                    pop.PaymentOption = pop.Session.GetObjectByKey(Of PaymentOption)(payment.Oid)
+                    pop.BankInformation = pop.Session.GetObjectByKey(Of BankInformation)(bank.Oid)
+                End Sub))
+            Using check = TestDatabase.NewObjectSpace(app)
+                Dim saved = check.GetObjectByKey(Of WorkSheet_Header)(sheet.Oid)
+                Assert.Equal(eWorkSheetState.eReopened, saved.WorkSheetState)
+                Assert.Equal("one more row", saved.WorkSheet_ReopenReason.Cast(Of WorkSheet_ReopenReason).Single().Description)
+                Dim invoiced = saved.Worksheet_CostRows.Cast(Of Worksheet_CostRows).Select(Function(r) r.InvoiceRows).ToList()
+                Assert.All(invoiced, Sub(r) Assert.Equal(300.0, r.ListPriceHUF * r.QTT))
+                Assert.Same(invoiced(0).InvoiceHeader, invoiced(1).InvoiceHeader)
+                Assert.True(invoiced(0).InvoiceHeader.IsProforma)
+            End Using
+        End Using
+    End Sub
 End Class
