@@ -243,4 +243,19 @@ Public Class ChainTests2
             End Using
         End Using
     End Sub
+    <Fact>
+    Public Sub OnlyAClosedWorkSheetIsOfferedForReopeningInTheManageList()
+        Using app = TestDatabase.UpdatedApplication()
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim opened = os.CreateObject(Of WorkSheet_Header)()
+            Dim closed = os.CreateObject(Of WorkSheet_Header)()
+            closed.WorkSheetState = eWorkSheetState.eClosed
+            Dim list = app.CreateListView(os, "WorkSheet_Header_ListView_Subcontractor_Manage", True)
+            Dim reopen = Show(app, list).GetController(Of WorkSheet_VC)().Actions("aReOpenWorksheetHeader")
+            list.SetSelection({closed})
+            Assert.True(reopen.SelectionFits(list))
+            list.SetSelection({opened})
+            Assert.False(reopen.SelectionFits(list))
+        End Using
+    End Sub
 End Class
