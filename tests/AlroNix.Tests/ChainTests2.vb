@@ -20,19 +20,27 @@ Public Class ChainTests2
         Return window
     End Function
 
+    ''' <summary>Runs the action; returns the view it asks to show.</summary>
+    Private Shared Function ViewOf(ByVal action As ActionBase, ByVal run As Action) As DevExpress.ExpressApp.View
+        Dim shown As DevExpress.ExpressApp.View = Nothing
+        Dim handler As EventHandler(Of ActionBaseEventArgs) = Sub(s, e) shown = e.ShowViewParameters.CreatedView
+        AddHandler action.Executed, handler
+        run()
+        RemoveHandler action.Executed, handler
+        Return shown
+    End Function
+
     ''' <summary>Runs a popup action as its OK button does: its view is filled, then Execute runs; returns the view the action asks to show.</summary>
     Private Shared Function RunPopup(ByVal action As PopupWindowShowAction, ByVal fill As Action(Of Object)) As DevExpress.ExpressApp.View
         Dim params = action.GetPopupWindowParams()
         fill(params.View.CurrentObject)
-        Dim shown As DevExpress.ExpressApp.View = Nothing
-        Dim handler As EventHandler(Of ActionBaseEventArgs) = Sub(s, e) shown = e.ShowViewParameters.CreatedView
-        AddHandler action.Executed, handler
-        Using popup = action.Application.CreateWindow(TemplateContext.PopupWindow, Nothing, False)
-            popup.SetView(params.View)
-            action.DoExecute(popup)
-        End Using
-        RemoveHandler action.Executed, handler
-        Return shown
+        Return ViewOf(action,
+            Sub()
+                Using popup = action.Application.CreateWindow(TemplateContext.PopupWindow, Nothing, False)
+                    popup.SetView(params.View)
+                    action.DoExecute(popup)
+                End Using
+            End Sub)
     End Function
 
     <Fact>
@@ -256,6 +264,47 @@ Public Class ChainTests2
             Assert.True(reopen.SelectionFits(list))
             list.SetSelection({opened})
             Assert.False(reopen.SelectionFits(list))
+        End Using
+    End Sub
+    <Fact>
+    Public Sub SupportQuestionGetsAReplyAWorkSheetAndIsClosed()
+        Dim name As String = NewName()
+        TestDatabase.UpdatedApplication().Dispose()
+        TestDatabase.UseSignInService()
+        Using app As AlroNixWindowsFormsApplication = AlroNixWindowsFormsApplication.CreateApplication()
+            app.Setup()
+            Assert.True(app.Logon(New ChangeLogon With {.UserName = "SysAdmin", .Password = "SysAdmin", .Company = "ALRONIX_TEST"}))
+            ' the work sheet from the question is shown through the application's show-view strategy
+            Dim shown As DevExpress.ExpressApp.View = Nothing
+            app.ShowViewStrategy = New ShowViewStrategyBase(app)
+            AddHandler app.ShowViewStrategy.ViewShowing, Sub(s, e) shown = e.ShowViewParameters.CreatedView
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim question = os.CreateObject(Of Question)()
+            question.Subject = name
+            question.Description = "The printer jams."
+            question.Customers = os.CreateObject(Of Customers)()
+            os.CommitChanges()
+            Dim vc = Show(app, app.CreateDetailView(os, "Question_DetailView_Info", True, question)).GetController(Of QuestionVC)()
+            Dim replyView = ViewOf(vc.Actions("aCreateReply"), Sub() CType(vc.Actions("aCreateReply"), SimpleAction).DoExecute())
+            CType(replyView.CurrentObject, Reply).Description = "Restart it."
+            ' the reply's window has no Save actions; closing it saves the reply (its save prompt)
+            Dim replySave = Show(app, replyView).GetController(Of DevExpress.ExpressApp.SystemModule.ModificationsController)()
+            Assert.False(replySave.Active)
+            replySave.SaveAction.DoExecute()
+
+            Dim list = app.CreateListView(os, "Question_ListView", True)
+            Dim fromQuestion = Show(app, list).GetController(Of QuestionVC)().Actions("aCreateWorkSheetfromQuestion")
+            list.SetSelection({question})
+            RunPopup(fromQuestion, Sub(p) CType(p, WorkSheetfromQuestion_PopUp).WorkSheetType = CType(p, WorkSheetfromQuestion_PopUp).Session.FindObject(Of WorkSheetType)(Nothing))
+            Show(app, shown).GetController(Of DevExpress.ExpressApp.SystemModule.ModificationsController)().SaveAction.DoExecute()
+
+            RunPopup(vc.Actions("aCloseQuestion"), Sub(p) CType(p, QuestionClosePopup).Description = "Solved.")
+            Using check = TestDatabase.NewObjectSpace(app)
+                Dim saved = check.GetObjectByKey(Of Question)(question.Oid)
+                Assert.Equal(eQuestionClosed.eClosed, saved.QuestionClosed)
+                Assert.Equal("Restart it.", check.FindObject(Of Reply)(CriteriaOperator.Parse("Question.Oid=?", question.Oid)).Description)
+                Assert.Equal(eWorkSheetState.eOpened, check.FindObject(Of WorkSheet_Header)(CriteriaOperator.Parse("Question.Oid=?", question.Oid)).WorkSheetState)
+            End Using
         End Using
     End Sub
 End Class
