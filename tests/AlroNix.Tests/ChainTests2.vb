@@ -307,4 +307,45 @@ Public Class ChainTests2
             End Using
         End Using
     End Sub
+    <Fact>
+    Public Sub FixedAssetCardActivatedDepreciatesMonthlyIsTerminatedAndItsActivationReversed()
+        Dim name As String = NewName()
+        Dim start As Date = New Date(Today.Year, Today.Month, 1).AddMonths(-3)
+        Using app = TestDatabase.UpdatedApplication()
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim rate = os.CreateObject(Of FixedAssetsDecrepationParameter)()
+            rate.ShortName = name
+            rate.DecrepationPercent = 12
+            rate.FixedAssetsPeriod = eFixedAssetsPeriod.eMonth
+            Dim card = os.CreateObject(Of FixedAssetsCard)()
+            card.ShortName = name
+            card.FixedAssetsGroup1 = os.CreateObject(Of FixedAssetsGroup1)()
+            card.FixedAssetsGroup1.NumberGenerator = os.CreateObject(Of NumberGenerator)()
+            card.FixedAssetsGroup1.NumberGenerator.ShortName = name
+            card.DCPAccounting = rate
+            card.DCPTax = rate
+            card.DateActivation = start
+            card.AmountHUFBrutto = 1200000
+            card.IsNew = True
+            os.CommitChanges()
+            Dim vc = Show(app, app.CreateDetailView(os, card)).GetController(Of FixedassetsCardVC)()
+            CType(vc.Actions("aFixedAssetsCard_Activate"), SimpleAction).DoExecute()
+            ' an activation row, then a month's 1/12 of 12 % of the gross value each month
+            Dim plan = os.GetObjects(Of FixedAssetsCardPlanRows)(CriteriaOperator.Parse("FixedAssetsCard=?", card)).OrderBy(Function(r) r.RowIndex).ToList()
+            Assert.Equal(eFixedAssetsCardPlanRowsType.eActivated, plan(0).FixedAssetsCardPlanRowsType)
+            Assert.Equal({12000.0, 12000.0}, plan.Skip(1).Take(2).Select(Function(r) r.DecrepationHUFACC))
+            Assert.Equal(1176000.0, plan(2).NettoHUFBallanceACC)
+
+            RunPopup(vc.Actions("aFixedAssetsCard_Terminate"), Sub(p) CType(p, FixedAssetsTerminatePopup).DateExecution = start.AddMonths(2).AddDays(10))
+            Dim last = os.GetObjects(Of FixedAssetsCardPlanRows)(CriteriaOperator.Parse("FixedAssetsCard=?", card)).OrderBy(Function(r) r.RowIndex).Last()
+            Assert.Equal(eFixedAssetsCardPlanRowsType.eTerminate, last.FixedAssetsCardPlanRowsType)
+            Assert.Equal(1200000.0, last.BruttoHUFTerminal)
+
+            CType(vc.Actions("aFixedAssetsCard_Activate_Storno"), SimpleAction).DoExecute()
+            Using check = TestDatabase.NewObjectSpace(app)
+                Assert.False(check.GetObjectByKey(Of FixedAssetsCard)(card.Oid).IsActivated)
+                Assert.Empty(check.GetObjects(Of FixedAssetsCardPlanRows)(CriteriaOperator.Parse("FixedAssetsCard.Oid=?", card.Oid)))
+            End Using
+        End Using
+    End Sub
 End Class
