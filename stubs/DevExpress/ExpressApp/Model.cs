@@ -607,6 +607,12 @@ namespace DevExpress.ExpressApp.Model.Core
                 }
                 if (node == null) continue;
                 foreach (var attr in v.Attributes().Where(x => x.Name != "Id" && x.Name != "ClassName")) node.SetValue(attr.Name.LocalName, attr.Value);
+                // an item's settings (the editor of a detail view's property: PropertyEditorType)
+                foreach (var item in v.Elements("Items").Elements())
+                {
+                    ModelNode it = node.FindNode("Items")?.FindNode((string)item.Attribute("Id"));
+                    if (it != null) foreach (var attr in item.Attributes().Where(x => x.Name != "Id")) it.SetValue(attr.Name.LocalName, attr.Value);
+                }
             }
         }
     }

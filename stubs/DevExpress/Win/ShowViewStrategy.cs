@@ -91,7 +91,8 @@ namespace DevExpress.ExpressApp.Win
                 if (!hooked.Add(a)) continue;
                 a.Executed += OnActionExecuted;
             }
-            frame.Disposed += (s, e) => { foreach (var a in frameOf.Where(kv => kv.Value == frame).Select(kv => kv.Key).ToList()) { frameOf.Remove(a); hooked.Remove(a); a.Executed -= OnActionExecuted; } };
+            // the actions stay hooked: one whose handler closed its own view still shows the view it asks for
+            frame.Disposed += (s, e) => { foreach (var a in frameOf.Where(kv => kv.Value == frame).Select(kv => kv.Key).ToList()) frameOf.Remove(a); };
         }
 
         private void OnActionExecuted(object sender, ActionBaseEventArgs e)
@@ -104,7 +105,10 @@ namespace DevExpress.ExpressApp.Win
         private Form OwnerForm(Frame frame)
         {
             Control c = (frame as Window)?.Template as Control ?? ((frame as NestedFrame)?.ViewItem?.View?.Control as Control);
-            return c?.FindForm() ?? Application.MainWindow?.Template as Form;
+            Form f = c?.FindForm();
+            // a window that is closing (an action closed its view as it opened another) owns no new window, or that would close with it
+            if (f == null || f.IsDisposed || (frame as WinWindow)?.IsClosePending == true) f = Application.MainWindow?.Template as Form;
+            return f;
         }
 
         public override void ShowView(ShowViewParameters parameters, ShowViewSource source)
@@ -230,6 +234,9 @@ namespace DevExpress.ExpressApp.Win
     {
         private static readonly List<WinWindow> pending = new List<WinWindow>();
         public WinWindow(XafApplication application, TemplateContext context, bool isMain, params Controller[] controllers) : base(application, context, isMain, controllers) { }
+
+        /// <summary>Whether the window waits to close until a dialog has closed.</summary>
+        internal bool IsClosePending { get { return pending.Contains(this); } }
 
         /// <summary>Set while the view of the window is closing (View.Close): the main window then only drops the view.</summary>
         internal bool ViewClosing { get; set; }
