@@ -50,7 +50,8 @@ namespace DevExpress.ExpressApp.Win
             IMemberInfo mi = plain.MemberInfo;
             Type custom = FindEditorType(view.Application, model, mi);
             if (custom != null)
-                try { return (PropertyEditor)Activator.CreateInstance(custom, objectType, model); }
+                // the constructor by its declared parameters: the model node is a proxy the binder does not match
+                try { return (PropertyEditor)custom.GetConstructor(new[] { typeof(Type), typeof(IModelMemberViewItem) }).Invoke(new object[] { objectType, model }); }
                 catch (Exception e) { Console.Error.WriteLine("Editor " + custom + ": " + e.Message); }
             Type t = Nullable.GetUnderlyingType(mi.MemberType) ?? mi.MemberType;
             if (t == typeof(string)) return new StringPropertyEditor(objectType, model);
