@@ -44,7 +44,7 @@ Public Class ChainTests2
     End Function
 
     <Fact>
-    Public Sub QualifiedLeadOpensItsOpportunityAndCreateContractsMakesAContract()
+    Public Sub QualifiedLeadOpensItsOpportunityWhoseContractRowsAreInvoiced()
         Dim name As String = NewName()
         Dim template, controlling, offerOid, fromOid As Guid
         Using app = TestDatabase.UpdatedApplication()
@@ -133,6 +133,22 @@ Public Class ChainTests2
                 Dim saved = os.FindObject(Of Contracts)(CriteriaOperator.Parse("ShortName=?", name))
                 Assert.Equal({"build", "design"}, saved.ContractRows.Cast(Of ContractRows).Select(Function(r) r.ShortName).OrderBy(Function(n) n))
                 Assert.All(saved.ContractRows.Cast(Of ContractRows), Sub(r) Assert.Equal(controlling, r.Controlling.Oid))
+            End Using
+            ' invoices from the contract rows, picked in the list of rows to invoice
+            Dim ios = TestDatabase.NewObjectSpace(app)
+            Dim bank = ios.CreateObject(Of BankInformation)()
+            ios.GetObjectByKey(Of ContractTemplate)(template).InvoiceType = ios.CreateObject(Of InvoiceType)()
+            ios.CommitChanges()
+            Dim rows = ios.GetObjects(Of ContractRows)(CriteriaOperator.Parse("Contracts.ShortName=?", name))
+            Dim toInvoice = app.CreateListView(ios, "ContractRows_ListView_Invoice_Not_MileStone", True)
+            Dim invoice = Show(app, toInvoice).GetController(Of ContractsVC)().Actions("aGenerateInvoicefromContractsRows")
+            toInvoice.SetSelection(rows.ToList())
+            RunPopup(invoice, Sub(m) CType(m, ContractsRowsToInvoice).BankInformation = CType(m, ContractsRowsToInvoice).Session.GetObjectByKey(Of BankInformation)(bank.Oid))
+            Using os = TestDatabase.NewObjectSpace(app)
+                Dim invoiced = os.GetObjects(Of ContractRows)(CriteriaOperator.Parse("Contracts.ShortName=?", name)).Select(Function(r) r.InvoiceRows).ToList()
+                Assert.Equal({"build", "design"}, invoiced.Select(Function(r) r.ShortName).OrderBy(Function(n) n))
+                Assert.Same(invoiced(0).InvoiceHeader, invoiced(1).InvoiceHeader)
+                Assert.True(invoiced(0).InvoiceHeader.IsProforma)
             End Using
         End Using
     End Sub
