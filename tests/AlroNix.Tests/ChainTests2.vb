@@ -1,0 +1,367 @@
+Imports DevExpress.ExpressApp.Actions
+Imports DevExpress.ExpressApp.Xpo
+Imports AlroNix.Module
+
+''' <summary>
+''' Job chains of CRM and contracts, work sheets and support, fixed assets and the NAV invoice
+''' export, run through the program's own controllers on views of a window, as a user's form
+''' would: objects are filled in code, the controllers' actions run on the view, results are read
+''' back from the database.
+''' </summary>
+Public Class ChainTests2
+    Private Shared Function NewName() As String
+        Return "C" & Guid.NewGuid().ToString("N").Substring(0, 10)
+    End Function
+
+    ''' <summary>A window of the application showing the view, with the modules' controllers.</summary>
+    Private Shared Function Show(ByVal app As XafApplication, ByVal view As DevExpress.ExpressApp.View) As Window
+        Dim window = app.CreateWindow(TemplateContext.View, Nothing, False)
+        window.SetView(view)
+        Return window
+    End Function
+
+    ''' <summary>Runs the action; returns the view it asks to show.</summary>
+    Private Shared Function ViewOf(ByVal action As ActionBase, ByVal run As Action) As DevExpress.ExpressApp.View
+        Dim shown As DevExpress.ExpressApp.View = Nothing
+        Dim handler As EventHandler(Of ActionBaseEventArgs) = Sub(s, e) shown = e.ShowViewParameters.CreatedView
+        AddHandler action.Executed, handler
+        run()
+        RemoveHandler action.Executed, handler
+        Return shown
+    End Function
+
+    ''' <summary>Runs a popup action as its OK button does: its view is filled, then Execute runs; returns the view the action asks to show.</summary>
+    Private Shared Function RunPopup(ByVal action As PopupWindowShowAction, ByVal fill As Action(Of Object)) As DevExpress.ExpressApp.View
+        Dim params = action.GetPopupWindowParams()
+        fill(params.View.CurrentObject)
+        Return ViewOf(action,
+            Sub()
+                Using popup = action.Application.CreateWindow(TemplateContext.PopupWindow, Nothing, False)
+                    popup.SetView(params.View)
+                    action.DoExecute(popup)
+                End Using
+            End Sub)
+    End Function
+
+    <Fact>
+    Public Sub QualifiedLeadOpensItsOpportunityWhoseContractRowsAreInvoiced()
+        Dim name As String = NewName()
+        Dim template, controlling, offerOid, fromOid As Guid
+        Using app = TestDatabase.UpdatedApplication()
+            Using os = TestDatabase.NewObjectSpace(app)
+                If os.FindObject(Of CustomersGLParameters)(CriteriaOperator.Parse("DefaultforBusiness=True")) Is Nothing Then
+                    Dim gl = os.CreateObject(Of CustomersGLParameters)()
+                    gl.ShortName = name
+                    gl.DefaultforBusiness = True
+                End If
+                Dim p = os.CreateObject(Of CRM_Opportunities_Probability)()
+                p.ShortName = name
+                p.Probability = 20
+                template = os.CreateObject(Of ContractTemplate)().Oid
+                controlling = os.CreateObject(Of Controlling)().Oid
+                Dim parameters = os.CreateObject(Of OfferOutParameters)()
+                parameters.ShortName = name
+                parameters.NumberGenerator = os.CreateObject(Of NumberGenerator)()
+                parameters.NumberGenerator.ShortName = name
+                Dim ownCompany = os.CreateObject(Of CustomersFrom)()
+                ownCompany.Name = name
+                fromOid = ownCompany.Oid
+                Dim vat = os.CreateObject(Of VAT)()
+                vat.ShortName = name
+                vat.KeyValue = 27
+                Dim units = os.CreateObject(Of Units)()
+                units.ShortName = "db"
+                Dim offer = os.CreateObject(Of OfferOutHeader)()
+                offer.OfferOutParameters = parameters
+                offer.PaymentOption = os.CreateObject(Of PaymentOption)()
+                offer.PaymentOption.ShortName = name
+                For Each row As String In {"design", "build"}
+                    Dim r = os.CreateObject(Of OfferOutRows)()
+                    r.ShortName = row
+                    r.QTT = 2
+                    r.ListPriceHUF = 1000
+                    r.Units = units
+                    r.VAT = vat
+                    offer.OfferOutRows.Add(r)
+                Next
+                offerOid = offer.Oid
+                os.CommitChanges()
+            End Using
+            Dim os1 = TestDatabase.NewObjectSpace(app)
+            Dim lead = os1.CreateObject(Of CRM_Leads)()
+            lead.FirstName = "Anna"
+            lead.LastName = "Kiss"
+            lead.CompanyName = name
+            lead.City = "Pécs"
+            lead.ZIP = "7621"
+            lead.Street1 = name
+            lead.EMail = name & "@example.test"
+            os1.CommitChanges()
+            Dim leadWindow = Show(app, app.CreateDetailView(os1, "CRM_Leads_DetailView", True, lead))
+            Dim opportunityView = RunPopup(leadWindow.GetController(Of CRM_LeadsVC)().Actions("aQualifiedLeads"),
+                Sub(q)
+                    CType(q, CRM_Leads_Qualification).Customers = True
+                    CType(q, CRM_Leads_Qualification).Contact = True
+                    CType(q, CRM_Leads_Qualification).CreateOpportunities = True
+                End Sub)
+            Dim opportunity = CType(opportunityView.CurrentObject, CRM_Opportunities)
+            Assert.Equal(name, opportunity.Customers.Name)
+            Assert.Equal("Kiss", opportunity.Contacts.LastName)
+
+            ' the user picks the own company on the opportunity, then runs Create Contracts on its contract list
+            Dim oos = opportunityView.ObjectSpace
+            opportunity.CustomersFrom = oos.GetObjectByKey(Of CustomersFrom)(fromOid)
+            oos.CommitChanges()
+            Dim member = DevExpress.ExpressApp.XafTypesInfo.Instance.FindTypeInfo(GetType(CRM_Opportunities)).FindMember("Contracts")
+            Dim contracts = app.CreateListView("CRM_Opportunities_Contracts_ListView", New PropertyCollectionSource(oos, GetType(CRM_Opportunities), opportunity, member), False)
+            Dim create = Show(app, contracts).GetController(Of CRM_OpportunitiesVC)().Actions("aCRM_O_CreateContracts")
+            Dim contractView = RunPopup(create,
+                Sub(c)
+                    Dim pop = CType(c, CreateContracts_CustomizePupUp)
+                    pop.ContractTemplate = pop.Session.GetObjectByKey(Of ContractTemplate)(template)
+                    pop.Controlling = pop.Session.GetObjectByKey(Of Controlling)(controlling)
+                    pop.CreateContractsFrom = eCreateContractsFrom.eOfferOutHeader
+                    pop.OfferOutHeader = pop.Session.GetObjectByKey(Of OfferOutHeader)(offerOid)
+                    pop.WithOfferInRows = True
+                End Sub)
+            Dim contract = CType(contractView.CurrentObject, Contracts)
+            Assert.Equal(template, contract.ContractTemplate.Oid)
+            Assert.Equal(name, contract.Customers.Name)
+            contract.ShortName = name
+            Show(app, contractView).GetController(Of DevExpress.ExpressApp.SystemModule.ModificationsController)().SaveAction.DoExecute()
+            Using os = TestDatabase.NewObjectSpace(app)
+                Dim saved = os.FindObject(Of Contracts)(CriteriaOperator.Parse("ShortName=?", name))
+                Assert.Equal({"build", "design"}, saved.ContractRows.Cast(Of ContractRows).Select(Function(r) r.ShortName).OrderBy(Function(n) n))
+                Assert.All(saved.ContractRows.Cast(Of ContractRows), Sub(r) Assert.Equal(controlling, r.Controlling.Oid))
+            End Using
+            ' invoices from the contract rows, picked in the list of rows to invoice
+            Dim ios = TestDatabase.NewObjectSpace(app)
+            Dim bank = ios.CreateObject(Of BankInformation)()
+            ios.GetObjectByKey(Of ContractTemplate)(template).InvoiceType = ios.CreateObject(Of InvoiceType)()
+            ios.CommitChanges()
+            Dim rows = ios.GetObjects(Of ContractRows)(CriteriaOperator.Parse("Contracts.ShortName=?", name))
+            Dim toInvoice = app.CreateListView(ios, "ContractRows_ListView_Invoice_Not_MileStone", True)
+            Dim invoice = Show(app, toInvoice).GetController(Of ContractsVC)().Actions("aGenerateInvoicefromContractsRows")
+            toInvoice.SetSelection(rows.ToList())
+            RunPopup(invoice, Sub(m) CType(m, ContractsRowsToInvoice).BankInformation = CType(m, ContractsRowsToInvoice).Session.GetObjectByKey(Of BankInformation)(bank.Oid))
+            Using os = TestDatabase.NewObjectSpace(app)
+                Dim invoiced = os.GetObjects(Of ContractRows)(CriteriaOperator.Parse("Contracts.ShortName=?", name)).Select(Function(r) r.InvoiceRows).ToList()
+                Assert.Equal({"build", "design"}, invoiced.Select(Function(r) r.ShortName).OrderBy(Function(n) n))
+                Assert.Same(invoiced(0).InvoiceHeader, invoiced(1).InvoiceHeader)
+                Assert.True(invoiced(0).InvoiceHeader.IsProforma)
+            End Using
+        End Using
+    End Sub
+    ''' <summary>An invoice of the NAV export's test period, final unless told otherwise.</summary>
+    Private Shared Sub NewInvoice(ByVal os As XPObjectSpace, ByVal number As String, ByVal created As Date, ByVal editable As Boolean, ByVal proforma As Boolean)
+        Dim inv = os.CreateObject(Of InvoiceHeader)()
+        inv.DocumentNumber = number
+        inv.DateCreated = created
+        inv.IsEditable = editable
+        inv.IsProforma = proforma
+        inv.CustomersFrom = os.CreateObject(Of CustomersFrom)()
+        inv.CustomersFrom.Address1 = os.CreateObject(Of DevExpress.Persistent.BaseImpl.Address)()
+        inv.Customers = os.CreateObject(Of Customers)()
+        inv.Customers.Address1 = os.CreateObject(Of DevExpress.Persistent.BaseImpl.Address)()
+        inv.PaymentOption = os.CreateObject(Of PaymentOption)()
+    End Sub
+
+    <Fact>
+    Public Sub NavInvoiceReportWritesTheFinalInvoicesOfThePeriod()
+        Dim name As String = NewName()
+        Dim folder As String = IO.Path.Combine(IO.Path.GetTempPath(), name)
+        Using app = TestDatabase.UpdatedApplication()
+            Using os = TestDatabase.NewObjectSpace(app)
+                NewInvoice(os, name & "-1", New Date(2031, 3, 2), False, False)
+                NewInvoice(os, name & "-2", New Date(2031, 3, 31, 23, 50, 0), False, False)
+                NewInvoice(os, name & "-editable", New Date(2031, 3, 3), True, False)
+                NewInvoice(os, name & "-proforma", New Date(2031, 3, 3), False, True)
+                NewInvoice(os, name & "-april", New Date(2031, 4, 1), False, False)
+                os.CommitChanges()
+            End Using
+            Dim ros = TestDatabase.NewObjectSpace(app)
+            Dim report = ros.CreateObject(Of NAVInvoiceReport)()
+            report.FromDate = New Date(2031, 3, 1)
+            report.ToDate = New Date(2031, 3, 31)
+            report.OutputPath = folder
+            Dim action = CType(Show(app, app.CreateDetailView(ros, report)).GetController(Of NavInvoiceReportVC)().Actions("aCreateNAVInvoiceReportXML"), SimpleAction)
+            ' the output folder does not exist yet: the save rule stops the export
+            Assert.Throws(Of DevExpress.Persistent.Validation.ValidationException)(Sub() action.DoExecute())
+            IO.Directory.CreateDirectory(folder)
+            Try
+                action.DoExecute()
+            Catch ex As TypeInitializationException
+                ' the closing message box needs a display; the file is written before it
+            End Try
+            Dim xml = System.Xml.Linq.XDocument.Load(IO.Directory.GetFiles(folder).Single())
+            Dim numbers = xml.Descendants().Where(Function(x) x.Name.LocalName = "szlasorszam").Select(Function(x) x.Value).Where(Function(n) n.StartsWith(name))
+            Assert.Equal({name & "-1", name & "-2"}, numbers)
+        End Using
+    End Sub
+    ''' <summary>Runs an action whose closing message box needs a display the tests lack; what it did before is kept.</summary>
+    Private Shared Sub WithoutMessageBox(ByVal run As Action)
+        Try
+            run()
+        Catch ex As TypeInitializationException
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub WorkSheetClosedReopenedWithAReasonAndInvoicedFromItsCostRows()
+        Dim name As String = NewName()
+        Using app = TestDatabase.UpdatedApplication()
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim sheet = os.CreateObject(Of WorkSheet_Header)()
+            sheet.Customers = os.CreateObject(Of Customers)()
+            sheet.Customers.Name = name
+            sheet.CustomersFrom = os.CreateObject(Of CustomersFrom)()
+            sheet.CurrencyName = os.FindObject(Of CurrencyName)(CriteriaOperator.Parse("ShortName='HUF'"))
+            For Each work As String In {"repair", "test"}
+                Dim row = os.CreateObject(Of WorkSheet_Rows)()
+                row.ShortName = work
+                row.Quantity = 3
+                row.Services = os.CreateObject(Of Services)()
+                row.Services.ListPriceHUF = 100
+                row.Services.CostPriceHUF = 60
+                sheet.WorkSheet_Rows.Add(row)
+            Next
+            Dim reason = os.CreateObject(Of WorkSheet_ReopenReason_Type)()
+            reason.ShortName = name
+            Dim invoiceType = os.CreateObject(Of InvoiceType)()
+            Dim payment = os.CreateObject(Of PaymentOption)()
+            Dim bank = os.CreateObject(Of BankInformation)()
+            os.CommitChanges()
+            Dim view = app.CreateDetailView(os, "WorkSheet_Header_DetailView", True, sheet)
+            Dim vc = Show(app, view).GetController(Of WorkSheet_VC)()
+            CType(vc.Actions("aCreateWorksheetCostRows"), SimpleAction).DoExecute()
+            Assert.Equal(2, sheet.Worksheet_CostRows.Count)
+            Assert.All(sheet.Worksheet_CostRows.Cast(Of Worksheet_CostRows), Sub(r) Assert.Equal(120.0, r.DifferentHUF))
+            CType(vc.Actions("aCloseWorkSheet"), SimpleAction).DoExecute()
+            Assert.Equal(eWorkSheetState.eClosed, sheet.WorkSheetState)
+            ' no reason type picked: the sheet stays closed
+            WithoutMessageBox(Sub() RunPopup(vc.Actions("aReopenWorkSheet"), Sub(p) CType(p, ReopenWorkSheet_PopUp).Description = "forgot"))
+            Assert.Equal(eWorkSheetState.eClosed, sheet.WorkSheetState)
+            RunPopup(vc.Actions("aReopenWorkSheet"),
+                Sub(p)
+                    CType(p, ReopenWorkSheet_PopUp).WorkSheet_ReopenReason_Type = CType(p, ReopenWorkSheet_PopUp).Session.GetObjectByKey(Of WorkSheet_ReopenReason_Type)(reason.Oid)
+                    CType(p, ReopenWorkSheet_PopUp).Description = "one more row"
+                End Sub)
+            ' the invoice of the cost rows picked in the sheet's cost row list
+            Dim costRows = CType(view.FindItem("Worksheet_CostRows"), DevExpress.ExpressApp.Editors.ListPropertyEditor).ListView
+            costRows.SetSelection(sheet.Worksheet_CostRows.Cast(Of Object).ToList())
+            WithoutMessageBox(Sub() RunPopup(vc.Actions("aCreateInvoiceFromWorksheetCost"),
+                Sub(p)
+                    Dim pop = CType(p, CreateInvoiceFromWorksheetCost_PopUp)
+                    pop.InvoiceType = pop.Session.GetObjectByKey(Of InvoiceType)(invoiceType.Oid)
+                    pop.PaymentOption = pop.Session.GetObjectByKey(Of PaymentOption)(payment.Oid)
+                    pop.BankInformation = pop.Session.GetObjectByKey(Of BankInformation)(bank.Oid)
+                End Sub))
+            Using check = TestDatabase.NewObjectSpace(app)
+                Dim saved = check.GetObjectByKey(Of WorkSheet_Header)(sheet.Oid)
+                Assert.Equal(eWorkSheetState.eReopened, saved.WorkSheetState)
+                Assert.Equal("one more row", saved.WorkSheet_ReopenReason.Cast(Of WorkSheet_ReopenReason).Single().Description)
+                Dim invoiced = saved.Worksheet_CostRows.Cast(Of Worksheet_CostRows).Select(Function(r) r.InvoiceRows).ToList()
+                Assert.All(invoiced, Sub(r) Assert.Equal(300.0, r.ListPriceHUF * r.QTT))
+                Assert.Same(invoiced(0).InvoiceHeader, invoiced(1).InvoiceHeader)
+                Assert.True(invoiced(0).InvoiceHeader.IsProforma)
+            End Using
+        End Using
+    End Sub
+    <Fact>
+    Public Sub OnlyAClosedWorkSheetIsOfferedForReopeningInTheManageList()
+        Using app = TestDatabase.UpdatedApplication()
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim opened = os.CreateObject(Of WorkSheet_Header)()
+            Dim closed = os.CreateObject(Of WorkSheet_Header)()
+            closed.WorkSheetState = eWorkSheetState.eClosed
+            Dim list = app.CreateListView(os, "WorkSheet_Header_ListView_Subcontractor_Manage", True)
+            Dim reopen = Show(app, list).GetController(Of WorkSheet_VC)().Actions("aReOpenWorksheetHeader")
+            list.SetSelection({closed})
+            Assert.True(reopen.SelectionFits(list))
+            list.SetSelection({opened})
+            Assert.False(reopen.SelectionFits(list))
+        End Using
+    End Sub
+    <Fact>
+    Public Sub SupportQuestionGetsAReplyAWorkSheetAndIsClosed()
+        Dim name As String = NewName()
+        TestDatabase.UpdatedApplication().Dispose()
+        TestDatabase.UseSignInService()
+        Using app As AlroNixWindowsFormsApplication = AlroNixWindowsFormsApplication.CreateApplication()
+            app.Setup()
+            Assert.True(app.Logon(New ChangeLogon With {.UserName = "SysAdmin", .Password = "SysAdmin", .Company = "ALRONIX_TEST"}))
+            ' the work sheet from the question is shown through the application's show-view strategy
+            Dim shown As DevExpress.ExpressApp.View = Nothing
+            app.ShowViewStrategy = New ShowViewStrategyBase(app)
+            AddHandler app.ShowViewStrategy.ViewShowing, Sub(s, e) shown = e.ShowViewParameters.CreatedView
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim question = os.CreateObject(Of Question)()
+            question.Subject = name
+            question.Description = "The printer jams."
+            question.Customers = os.CreateObject(Of Customers)()
+            os.CommitChanges()
+            Dim vc = Show(app, app.CreateDetailView(os, "Question_DetailView_Info", True, question)).GetController(Of QuestionVC)()
+            Dim replyView = ViewOf(vc.Actions("aCreateReply"), Sub() CType(vc.Actions("aCreateReply"), SimpleAction).DoExecute())
+            CType(replyView.CurrentObject, Reply).Description = "Restart it."
+            ' the reply's window has no Save actions; closing it saves the reply (its save prompt)
+            Dim replySave = Show(app, replyView).GetController(Of DevExpress.ExpressApp.SystemModule.ModificationsController)()
+            Assert.False(replySave.Active)
+            replySave.SaveAction.DoExecute()
+
+            Dim list = app.CreateListView(os, "Question_ListView", True)
+            Dim fromQuestion = Show(app, list).GetController(Of QuestionVC)().Actions("aCreateWorkSheetfromQuestion")
+            list.SetSelection({question})
+            RunPopup(fromQuestion, Sub(p) CType(p, WorkSheetfromQuestion_PopUp).WorkSheetType = CType(p, WorkSheetfromQuestion_PopUp).Session.FindObject(Of WorkSheetType)(Nothing))
+            Show(app, shown).GetController(Of DevExpress.ExpressApp.SystemModule.ModificationsController)().SaveAction.DoExecute()
+
+            RunPopup(vc.Actions("aCloseQuestion"), Sub(p) CType(p, QuestionClosePopup).Description = "Solved.")
+            Using check = TestDatabase.NewObjectSpace(app)
+                Dim saved = check.GetObjectByKey(Of Question)(question.Oid)
+                Assert.Equal(eQuestionClosed.eClosed, saved.QuestionClosed)
+                Assert.Equal("Restart it.", check.FindObject(Of Reply)(CriteriaOperator.Parse("Question.Oid=?", question.Oid)).Description)
+                Assert.Equal(eWorkSheetState.eOpened, check.FindObject(Of WorkSheet_Header)(CriteriaOperator.Parse("Question.Oid=?", question.Oid)).WorkSheetState)
+            End Using
+        End Using
+    End Sub
+    <Fact>
+    Public Sub FixedAssetCardActivatedDepreciatesMonthlyIsTerminatedAndItsActivationReversed()
+        Dim name As String = NewName()
+        Dim start As Date = New Date(Today.Year, Today.Month, 1).AddMonths(-3)
+        Using app = TestDatabase.UpdatedApplication()
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim rate = os.CreateObject(Of FixedAssetsDecrepationParameter)()
+            rate.ShortName = name
+            rate.DecrepationPercent = 12
+            rate.FixedAssetsPeriod = eFixedAssetsPeriod.eMonth
+            Dim card = os.CreateObject(Of FixedAssetsCard)()
+            card.ShortName = name
+            card.FixedAssetsGroup1 = os.CreateObject(Of FixedAssetsGroup1)()
+            card.FixedAssetsGroup1.NumberGenerator = os.CreateObject(Of NumberGenerator)()
+            card.FixedAssetsGroup1.NumberGenerator.ShortName = name
+            card.DCPAccounting = rate
+            card.DCPTax = rate
+            card.DateActivation = start
+            card.AmountHUFBrutto = 1200000
+            card.IsNew = True
+            os.CommitChanges()
+            Dim vc = Show(app, app.CreateDetailView(os, card)).GetController(Of FixedassetsCardVC)()
+            CType(vc.Actions("aFixedAssetsCard_Activate"), SimpleAction).DoExecute()
+            ' an activation row, then a month's 1/12 of 12 % of the gross value each month
+            Dim plan = os.GetObjects(Of FixedAssetsCardPlanRows)(CriteriaOperator.Parse("FixedAssetsCard=?", card)).OrderBy(Function(r) r.RowIndex).ToList()
+            Assert.Equal(eFixedAssetsCardPlanRowsType.eActivated, plan(0).FixedAssetsCardPlanRowsType)
+            Assert.Equal({12000.0, 12000.0}, plan.Skip(1).Take(2).Select(Function(r) r.DecrepationHUFACC))
+            Assert.Equal(1176000.0, plan(2).NettoHUFBallanceACC)
+
+            RunPopup(vc.Actions("aFixedAssetsCard_Terminate"), Sub(p) CType(p, FixedAssetsTerminatePopup).DateExecution = start.AddMonths(2).AddDays(10))
+            Dim last = os.GetObjects(Of FixedAssetsCardPlanRows)(CriteriaOperator.Parse("FixedAssetsCard=?", card)).OrderBy(Function(r) r.RowIndex).Last()
+            Assert.Equal(eFixedAssetsCardPlanRowsType.eTerminate, last.FixedAssetsCardPlanRowsType)
+            Assert.Equal(1200000.0, last.BruttoHUFTerminal)
+
+            CType(vc.Actions("aFixedAssetsCard_Activate_Storno"), SimpleAction).DoExecute()
+            Using check = TestDatabase.NewObjectSpace(app)
+                Assert.False(check.GetObjectByKey(Of FixedAssetsCard)(card.Oid).IsActivated)
+                Assert.Empty(check.GetObjects(Of FixedAssetsCardPlanRows)(CriteriaOperator.Parse("FixedAssetsCard.Oid=?", card.Oid)))
+            End Using
+        End Using
+    End Sub
+End Class
