@@ -89,7 +89,9 @@ namespace DevExpress.ExpressApp
         public bool IsUpToDate()
         {
             IObjectSpaceProvider p = application.ObjectSpaceProvider;
-            return application.Modules.All(m => { Version v = p.GetModuleVersion(m.GetType().Name); return v != null && v >= VersionOf(m); });
+            var xp = p as DevExpress.ExpressApp.Xpo.XPObjectSpaceProvider;
+            return application.Modules.All(m => { Version v = p.GetModuleVersion(m.GetType().Name); return v != null && v >= VersionOf(m); })
+                && (xp == null || !xp.IsSchemaMissing());
         }
 
         public void Update()

@@ -367,16 +367,26 @@ namespace DevExpress.Xpo
             using (var cmd = Sql.Command(c, null, sql, args)) cmd.ExecuteNonQuery();
         }
 
-        private static HashSet<string> Columns(DbConnection c, string table)
+        /// <summary>The columns of every table of the database, by table name.</summary>
+        private static Dictionary<string, HashSet<string>> Tables(DbConnection c)
         {
-            var set = new HashSet<string>(StringComparer.OrdinalIgnoreCase);
-            using (var cmd = Sql.Command(c, null, "SELECT COLUMN_NAME FROM information_schema.COLUMNS WHERE TABLE_SCHEMA = DATABASE() AND TABLE_NAME = @p0", new object[] { table }))
-            using (var r = cmd.ExecuteReader()) while (r.Read()) set.Add(r.GetString(0));
-            return set;
+            var tables = new Dictionary<string, HashSet<string>>(StringComparer.OrdinalIgnoreCase);
+            using (var cmd = Sql.Command(c, null, "SELECT TABLE_NAME, COLUMN_NAME FROM information_schema.COLUMNS WHERE TABLE_SCHEMA = DATABASE()", new object[0]))
+            using (var r = cmd.ExecuteReader())
+                while (r.Read())
+                {
+                    HashSet<string> set;
+                    if (!tables.TryGetValue(r.GetString(0), out set)) tables[r.GetString(0)] = set = new HashSet<string>(StringComparer.OrdinalIgnoreCase);
+                    set.Add(r.GetString(1));
+                }
+            return tables;
         }
 
-        /// <summary>Creates the missing tables and columns of the given classes.</summary>
-        public static void Update(SimpleDataLayer layer, IEnumerable<Type> types)
+        /// <summary>
+        /// Creates the missing tables and columns of the given classes; with checkOnly it creates
+        /// nothing and tells whether any is missing.
+        /// </summary>
+        public static bool Update(SimpleDataLayer layer, IEnumerable<Type> types, bool checkOnly = false)
         {
             // the given classes plus the persistent classes they reference (transitively)
             var all = new List<Type>();
@@ -393,7 +403,8 @@ namespace DevExpress.Xpo
             var maps = all.Select(ClassMap.Get).Where(m => m.IsMapped).ToList();
             using (var c = layer.Open())
             {
-                EnsureObjectTypeTable(c);
+                var tables = Tables(c);
+                if (!checkOnly) EnsureObjectTypeTable(c);
                 // every table of every class (the levels of each class)
                 var levels = maps.SelectMany(m => m.Levels).Distinct().ToList();
                 foreach (var level in levels)
@@ -417,7 +428,9 @@ namespace DevExpress.Xpo
                     if (level == root && root.HasObjectType) add("ObjectType", "INT", true);
                     if (level == root && root.HasGCRecord) { add("OptimisticLockField", "INT", false); add("GCRecord", "INT", true); }
                     string keyCol = level.KeyColumn;
-                    var existing = Columns(c, level.TableName);
+                    HashSet<string> existing;
+                    if (!tables.TryGetValue(level.TableName, out existing)) tables[level.TableName] = existing = new HashSet<string>(StringComparer.OrdinalIgnoreCase);
+                    if (checkOnly && cols.Any(x => !existing.Contains(x.Item1))) return true;
                     if (existing.Count == 0)
                     {
                         string keyDef = Sql.Q(keyCol) + " " + root.KeySqlType + " NOT NULL" + (level == root && root.KeyKind == KeyKind.AutoInt ? " AUTO_INCREMENT" : "") + " PRIMARY KEY";
@@ -429,6 +442,7 @@ namespace DevExpress.Xpo
                     {
                         if (existing.Contains(col.Item1)) continue;
                         Exec(c, "ALTER TABLE " + Sql.Q(level.TableName) + " ADD COLUMN " + Sql.Q(col.Item1) + " " + col.Item2 + " NULL");
+                        existing.Add(col.Item1);
                         if (col.Item3 && indexes++ < 40 && !col.Item2.EndsWith("TEXT") && col.Item2 != "LONGBLOB")
                         {
                             try { Exec(c, "ALTER TABLE " + Sql.Q(level.TableName) + " ADD INDEX " + Sql.Q("i" + col.Item1 + "_" + level.TableName) + " (" + Sql.Q(col.Item1) + ")"); } catch { }
@@ -440,6 +454,7 @@ namespace DevExpress.Xpo
                         foreach (var cm in m.Collections.Select(x => m.FindCollection(x.Name)).Where(x => x.OtherEnd != null))
                         {
                             string a = cm.LinkColumn, b = cm.OtherEnd.LinkColumn;
+                            if (checkOnly) { if (!tables.ContainsKey(cm.LinkTable)) return true; continue; }
                             Exec(c, "CREATE TABLE IF NOT EXISTS " + Sql.Q(cm.LinkTable) + " (`Oid` CHAR(36) NOT NULL PRIMARY KEY, " + Sql.Q(a) + " " + root.KeySqlType + " NULL, " +
                                  (a == b ? "" : Sql.Q(b) + " " + ClassMap.Get(cm.ElementType).Root.KeySqlType + " NULL, ") +
                                  "`OptimisticLockField` INT NULL, `GCRecord` INT NULL, INDEX (" + Sql.Q(a) + ")) DEFAULT CHARSET=utf8mb4");
@@ -447,6 +462,7 @@ namespace DevExpress.Xpo
                     }
                 }
             }
+            return false;
         }
 
         public static void EnsureModuleInfo(DbConnection c)

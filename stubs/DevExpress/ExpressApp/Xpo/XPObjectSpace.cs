@@ -121,6 +121,8 @@ namespace DevExpress.ExpressApp.Xpo
         }
 
         public void UpdateSchema() { Schema.Update((SimpleDataLayer)DataLayer, types); }
+        /// <summary>Whether the database lacks a table or column of the registered classes.</summary>
+        public bool IsSchemaMissing() { return Schema.Update((SimpleDataLayer)DataLayer, types, true); }
         public Version GetModuleVersion(string moduleName) { return Schema.GetModuleVersion((SimpleDataLayer)DataLayer, moduleName); }
         public void SetModuleVersion(string moduleName, Version version) { Schema.SetModuleVersion((SimpleDataLayer)DataLayer, moduleName, version); }
     }
