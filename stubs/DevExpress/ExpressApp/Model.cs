@@ -17,6 +17,8 @@
 // with that LogicalName), plainest form:
 //   <Application><Views><ListView Id="X_ListView_Special" ClassName="Ns.X" Criteria="..."/>
 //   <DetailView Id="X_DetailView_Special" ClassName="Ns.X"/></Views></Application>
+// (a view with only its class gets the class's columns or items, as a generated one), and the values
+// of action nodes: <ActionDesign><Actions><Action Id="a" ValidationContexts="c1;c2"/></Actions></ActionDesign>.
 // An id found nowhere falls back to the default view of the class its id starts with.
 using System;
 using System.Collections;
@@ -449,7 +451,7 @@ namespace DevExpress.ExpressApp.Model.Core
             foreach (object a in p.GetCustomAttributes(true))
                 if (a.GetType().Name == attributeName + "Attribute" || a.GetType().Name == attributeName)
                 {
-                    PropertyInfo v = a.GetType().GetProperty("Value") ?? a.GetType().GetProperty("Visible");
+                    PropertyInfo v = a.GetType().GetProperty("Value") ?? a.GetType().GetProperty("Visible") ?? a.GetType().GetProperty("Browsable");
                     if (v != null && v.GetValue(a, null) is bool b) return !b;
                 }
             if (attributeName == "Browsable") return false;
@@ -481,7 +483,16 @@ namespace DevExpress.ExpressApp.Model.Core
         {
             ModelNode lv = AddListView(views, cls, t.Name + "_ListView", t, false);
             ModelNode lk = AddListView(views, cls, t.Name + "_LookupListView", t, true);
-            ModelNode dv = views.AddChild(typeof(Model.IModelDetailView), t.Name + "_DetailView");
+            ModelNode dv = AddDetailView(views, cls, t.Name + "_DetailView", t);
+            cls.SetValue("DefaultListView", lv.Proxy);
+            cls.SetValue("DefaultLookupListView", lk.Proxy);
+            cls.SetValue("DefaultDetailView", dv.Proxy);
+        }
+
+        /// <summary>A detail view with an editor per shown member of the class (a nested list view for a collection).</summary>
+        internal static ModelNode AddDetailView(ModelNode views, ModelNode cls, string id, Type t)
+        {
+            ModelNode dv = views.AddChild(typeof(Model.IModelDetailView), id);
             dv.SetValue("ModelClass", cls.Proxy);
             dv.SetValue("Caption", CaptionOf(t.Name));
             ModelNode items = dv.PropertyNode("Items", typeof(Model.IModelViewItems));
@@ -506,9 +517,7 @@ namespace DevExpress.ExpressApp.Model.Core
                     }
                 }
             }
-            cls.SetValue("DefaultListView", lv.Proxy);
-            cls.SetValue("DefaultLookupListView", lk.Proxy);
-            cls.SetValue("DefaultDetailView", dv.Proxy);
+            return dv;
         }
 
         internal static Type ElementTypeOf(IMemberInfo mi)
@@ -597,16 +606,18 @@ namespace DevExpress.ExpressApp.Model.Core
                 if (node == null && t != null)
                 {
                     ModelNode cls = bo.FindNode(t.FullName) ?? ApplicationModelBuilder.AddClass(bo, t);
-                    if (v.Name.LocalName == "DetailView")
-                    {
-                        node = views.AddChild(typeof(Model.IModelDetailView), id);
-                        node.SetValue("ModelClass", cls.Proxy);
-                        node.SetValue("Caption", ApplicationModelBuilder.CaptionOf(t.Name));
-                    }
+                    if (v.Name.LocalName == "DetailView") node = ApplicationModelBuilder.AddDetailView(views, cls, id, t);
                     else node = ApplicationModelBuilder.AddListView(views, cls, id, t, false);
                 }
                 if (node == null) continue;
                 foreach (var attr in v.Attributes().Where(x => x.Name != "Id" && x.Name != "ClassName")) node.SetValue(attr.Name.LocalName, attr.Value);
+            }
+            // <ActionDesign><Actions><Action Id="a" ValidationContexts="c"/>: values of the action nodes
+            ModelNode actions = root.PropertyNode("ActionDesign", typeof(Model.IModelActionDesign)).PropertyNode("Actions", typeof(Model.IModelActions));
+            foreach (var a in doc.Root.Elements("ActionDesign").Elements("Actions").Elements("Action"))
+            {
+                ModelNode node = actions.AddChild(typeof(Model.IModelAction), (string)a.Attribute("Id"));
+                foreach (var attr in a.Attributes().Where(x => x.Name != "Id")) node.SetValue(attr.Name.LocalName, attr.Value);
             }
         }
     }

@@ -363,10 +363,32 @@ namespace DevExpress.ExpressApp.Validation
         public bool NeedToValidate { get; set; } = true;
     }
 
-    /// <summary>Checks the validation rules of the objects being saved; NeedToValidateObject may leave an object out.</summary>
+    /// <summary>Checks the Save rules of the objects being saved on every commit of the view's object space; NeedToValidateObject may leave an object out.</summary>
     public partial class PersistenceValidationController : ViewController
     {
         public event EventHandler<NeedToValidateObjectEventArgs> NeedToValidateObject;
+        private Xpo.XPObjectSpace space;
+
+        protected override void OnActivated()
+        {
+            base.OnActivated();
+            // nested views share their root's object space; the root's controller checks it
+            space = View.IsRoot ? View.ObjectSpace as Xpo.XPObjectSpace : null;
+            if (space != null) space.Committing += OnCommitting;
+        }
+
+        protected override void OnDeactivated()
+        {
+            if (space != null) space.Committing -= OnCommitting;
+            space = null;
+            base.OnDeactivated();
+        }
+
+        private void OnCommitting(object sender, CancelEventArgs e)
+        {
+            var targets = space.Session.GetObjectsToSave().Cast<object>().Where(ShouldValidate).ToList();
+            DevExpress.Persistent.Validation.Validator.RuleSet.ValidateAll(space, targets, DevExpress.Persistent.Validation.DefaultContexts.Save);
+        }
 
         /// <summary>Whether the object is to be validated on save.</summary>
         public bool ShouldValidate(object obj)
@@ -374,6 +396,47 @@ namespace DevExpress.ExpressApp.Validation
             var e = new NeedToValidateObjectEventArgs(obj);
             NeedToValidateObject?.Invoke(this, e);
             return e.NeedToValidate;
+        }
+    }
+}
+
+namespace DevExpress.ExpressApp.Validation
+{
+    /// <summary>
+    /// Actions as validation contexts: before an action whose model node names ValidationContexts runs,
+    /// the view's selected objects (else its current object) are checked against the rules of those
+    /// contexts; a broken rule stops the action with the rule's message (ValidationException).
+    /// </summary>
+    public class ActionValidationController : ViewController
+    {
+        private List<ActionBase> hooked = new List<ActionBase>();
+
+        protected override void OnActivated()
+        {
+            base.OnActivated();
+            hooked = Frame.Controllers.SelectMany(c => c.Actions).Where(a => !string.IsNullOrEmpty(ContextsOf(a))).ToList();
+            foreach (ActionBase a in hooked) a.Executing += OnExecuting;
+        }
+
+        protected override void OnDeactivated()
+        {
+            foreach (ActionBase a in hooked) a.Executing -= OnExecuting;
+            hooked.Clear();
+            base.OnDeactivated();
+        }
+
+        private string ContextsOf(ActionBase a)
+        {
+            return string.IsNullOrEmpty(a.Id) ? null : Application?.Model?.ActionDesign?.Actions?[a.Id]?.GetValue<string>("ValidationContexts");
+        }
+
+        private void OnExecuting(object sender, CancelEventArgs e)
+        {
+            var action = (ActionBase)sender;
+            View view = action.View;
+            if (view == null) return;
+            IList targets = view.SelectedObjects.Count > 0 ? view.SelectedObjects : view.CurrentObject != null ? new[] { view.CurrentObject } : new object[0];
+            DevExpress.Persistent.Validation.Validator.RuleSet.ValidateAll(view.ObjectSpace, targets, ContextsOf(action));
         }
     }
 }

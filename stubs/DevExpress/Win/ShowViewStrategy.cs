@@ -316,22 +316,6 @@ namespace DevExpress.ExpressApp.Actions
 
 namespace DevExpress.ExpressApp.Win.SystemModule
 {
-    /// <summary>Save on Windows: the objects being saved are checked against the Save rules first; broken rules stop the save with their messages.</summary>
-    public partial class WinModificationsController
-    {
-        protected override bool Save()
-        {
-            IObjectSpace os = View.ObjectSpace;
-            var targets = new List<object>();
-            if (os is DevExpress.ExpressApp.Xpo.XPObjectSpace xos) targets.AddRange(xos.Session.GetObjectsToSave().Cast<object>());
-            if (View.CurrentObject != null && !targets.Contains(View.CurrentObject)) targets.Add(View.CurrentObject);
-            var filter = Frame?.GetController<DevExpress.ExpressApp.Validation.PersistenceValidationController>();
-            if (filter != null) targets = targets.Where(filter.ShouldValidate).ToList();
-            DevExpress.Persistent.Validation.Validator.RuleSet.ValidateAll(os, targets, DevExpress.Persistent.Validation.DefaultContexts.Save);
-            return base.Save();
-        }
-    }
-
     /// <summary>Log Off in the main window: logs the user off and shows the logon window again.</summary>
     public class LogoffController : WindowController
     {

@@ -137,7 +137,8 @@ namespace DevExpress.Xpo
             return c;
         }
 
-        /// <summary>The number the XPObjectType table gives a class (the ObjectType column's value).</summary>
+        /// <summary>The number the XPObjectType table gives a class (the ObjectType column's value); a class
+        /// another program registered after this one read the table is found there, not added twice.</summary>
         internal int GetTypeId(Type t)
         {
             lock (typeLock)
@@ -150,10 +151,10 @@ namespace DevExpress.Xpo
                     Schema.EnsureObjectTypeTable(c);
                     using (var cmd = c.CreateCommand())
                     {
-                        cmd.CommandText = "INSERT INTO `XPObjectType` (`TypeName`, `AssemblyName`) VALUES (@t, @a)";
+                        cmd.CommandText = "INSERT IGNORE INTO `XPObjectType` (`TypeName`, `AssemblyName`) VALUES (@t, @a)";
                         Sql.AddParam(cmd, "@t", t.FullName); Sql.AddParam(cmd, "@a", t.Assembly.GetName().Name);
                         cmd.ExecuteNonQuery();
-                        cmd.CommandText = "SELECT LAST_INSERT_ID()"; cmd.Parameters.Clear();
+                        cmd.CommandText = "SELECT `OID` FROM `XPObjectType` WHERE `TypeName` = @t";
                         id = Convert.ToInt32(cmd.ExecuteScalar());
                     }
                 }

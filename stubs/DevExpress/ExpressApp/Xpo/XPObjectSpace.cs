@@ -24,6 +24,8 @@ namespace DevExpress.ExpressApp.Xpo
         public UnitOfWork Session { get; private set; }
 
         public event EventHandler Committed;
+        /// <summary>Raised before the changes are stored; a handler may cancel or throw to stop the commit.</summary>
+        public event EventHandler<System.ComponentModel.CancelEventArgs> Committing;
         public event EventHandler<ObjectChangedEventArgs> ObjectChanged;
 
         public T CreateObject<T>() { return (T)CreateObject(typeof(T)); }
@@ -75,6 +77,9 @@ namespace DevExpress.ExpressApp.Xpo
 
         public override void CommitChanges()
         {
+            var e = new System.ComponentModel.CancelEventArgs();
+            Committing?.Invoke(this, e);
+            if (e.Cancel) return;
             Session.CommitChanges();
             Committed?.Invoke(this, EventArgs.Empty);
         }
