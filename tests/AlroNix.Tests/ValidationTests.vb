@@ -4,8 +4,9 @@ Imports AlroNix.Module
 
 ''' <summary>
 ''' Validation as the program's windows run it: an action given a validation context in the model is
-''' stopped by that context's rules, a commit made by an action checks the Save rules, and a class
-''' another program registered in the class-number table is saved without a duplicate.
+''' stopped by that context's rules, a commit made by an action checks the Save rules; detail views
+''' leave hidden members out and a view the model file names gets its class's items; a class another
+''' program registered in the class-number table is saved without a duplicate.
 ''' </summary>
 Public Class ValidationTests
     <Fact>
@@ -37,6 +38,19 @@ Public Class ValidationTests
             Using other = TestDatabase.NewObjectSpace(app)
                 Assert.Null(other.FindObject(Of Question)(CriteriaOperator.Parse("Description = ?", description)))
             End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub DetailViewsLeaveHiddenMembersOutAndModelFileViewsGetTheClassItems()
+        Using app = TestDatabase.UpdatedApplication(), os = app.CreateObjectSpace()
+            Using window = app.CreateWindow(TemplateContext.View, Nothing, False)
+                window.SetView(app.CreateDetailView(os, os.CreateObject(Of RegistryHeader)()))
+                Dim header = CType(window.View, DetailView)
+                Assert.Null(header.FindItem("ChartOfAccountsYearIsClosed"))
+                Assert.NotNull(header.FindItem("ShortName"))
+            End Using
+            Assert.NotNull(app.CreateDetailView(os, "Question_DetailView_Info", True, os.CreateObject(Of Question)()).FindItem("Subject"))
         End Using
     End Sub
 
