@@ -414,7 +414,7 @@ namespace DevExpress.ExpressApp.Validation
         protected override void OnActivated()
         {
             base.OnActivated();
-            hooked = Frame.Controllers.SelectMany(c => c.Actions).Where(a => !string.IsNullOrEmpty(ContextsOf(a))).ToList();
+            hooked = Frame.Controllers.SelectMany(c => c.Actions).ToList();
             foreach (ActionBase a in hooked) a.Executing += OnExecuting;
         }
 
@@ -434,9 +434,10 @@ namespace DevExpress.ExpressApp.Validation
         {
             var action = (ActionBase)sender;
             View view = action.View;
-            if (view == null) return;
+            string contexts = ContextsOf(action);
+            if (view == null || string.IsNullOrEmpty(contexts)) return;
             IList targets = view.SelectedObjects.Count > 0 ? view.SelectedObjects : view.CurrentObject != null ? new[] { view.CurrentObject } : new object[0];
-            DevExpress.Persistent.Validation.Validator.RuleSet.ValidateAll(view.ObjectSpace, targets, ContextsOf(action));
+            DevExpress.Persistent.Validation.Validator.RuleSet.ValidateAll(view.ObjectSpace, targets, contexts);
         }
     }
 }
