@@ -398,10 +398,7 @@ namespace DevExpress.ExpressApp.Validation
             return e.NeedToValidate;
         }
     }
-}
 
-namespace DevExpress.ExpressApp.Validation
-{
     /// <summary>
     /// Actions as validation contexts: before an action whose model node names ValidationContexts runs,
     /// the view's selected objects (else its current object) are checked against the rules of those
