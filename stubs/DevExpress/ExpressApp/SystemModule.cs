@@ -438,11 +438,57 @@ namespace DevExpress.ExpressApp.Reports
         public object Report { get; set; }
     }
 
-    /// <summary>A report of the application (stored by ReportData).</summary>
+    /// <summary>
+    /// A report of the application (stored by ReportData): without a data source it lists the objects
+    /// of its data type in its object space that fit its filter. Without bands it prints them in the
+    /// plainest layout: a reference the filter names that all objects share (the document) once, then
+    /// a line per object; each line holds the list view columns as "caption: value".
+    /// </summary>
     public partial class XafReport : DevExpress.XtraReports.UI.XtraReport
     {
         public IObjectSpace ObjectSpace { get; set; }
         public Type DataType { get; set; }
+        public string ReportName { get { return DisplayName; } set { DisplayName = value; } }
+
+        protected override IEnumerable GetRows()
+        {
+            if (DataSource != null || DataType == null || ObjectSpace == null) return base.GetRows();
+            return ObjectSpace.GetObjects(DataType, Data.Filtering.CriteriaOperator.Parse(FilterString));
+        }
+
+        protected override IEnumerable<string> BodyLines(IList<object> rows)
+        {
+            if (Bands.Count > 0 || DataType == null) return base.BodyLines(rows);
+            string filter = Data.Filtering.CriteriaOperator.Parse(FilterString)?.ToString() ?? "";
+            var headers = System.Text.RegularExpressions.Regex.Matches(filter, @"\[([^\].]+)").Cast<System.Text.RegularExpressions.Match>().Select(m => m.Groups[1].Value).Distinct()
+                .Where(h => rows.Count > 0 && typeof(global::DevExpress.Xpo.PersistentBase).IsAssignableFrom(DataType.GetProperty(h)?.PropertyType ?? typeof(object))
+                    && rows.All(r => Value(r, h) is object v && ReferenceEquals(v, Value(rows[0], h)))).ToList();
+            return headers.Select(h => Line(Value(rows[0], h), null))
+                .Concat(rows.Select(r => Line(r, headers)));
+        }
+
+        private static object Value(object obj, string member)
+        {
+            try { return Data.Filtering.CriteriaEvaluator.GetPath(obj, member); } catch (Exception) { return null; }
+        }
+
+        /// <summary>The object's list view columns (but the header members) as "caption: value", empty values left out.</summary>
+        private static string Line(object obj, List<string> skip)
+        {
+            Type t = obj.GetType();
+            var columns = Utils.CaptionHelper.ApplicationModel?.BOModel?.GetClass(t)?.DefaultListView?.Columns?.Where(c => (c.Index ?? 0) >= 0).OrderBy(c => c.Index ?? 0)
+                .Select(c => Tuple.Create(c.PropertyName, c.Caption))
+                ?? XafTypesInfo.Instance.FindTypeInfo(t).Members.Where(m => m.IsPersistent && !m.IsList && !m.MemberType.IsArray && m.Name != "Oid")
+                    .Select(m => Tuple.Create(m.Name, Utils.CaptionHelper.GetMemberCaption(t, m.Name)));
+            var parts = new List<string>();
+            foreach (var c in columns.Where(c => skip == null || !skip.Contains(c.Item1)))
+            {
+                object v = Value(obj, c.Item1);
+                string text = (v is global::DevExpress.Xpo.PersistentBase ? global::DevExpress.ExpressApp.Win.WinViews.DisplayText(v) : Convert.ToString(v))?.Replace(Environment.NewLine, " ").Replace('\n', ' ');
+                if (!string.IsNullOrEmpty(text)) parts.Add(c.Item2 + ": " + text);
+            }
+            return string.Join("  ", parts);
+        }
     }
 
 }

@@ -1,6 +1,7 @@
 // Stand-in for the vendor's business class library (DevExpress.Persistent.BaseImpl): the stored
 // users, roles and people of the security system and the library classes the modules export.
 using System;
+using System.Linq;
 using System.Security.Cryptography;
 using System.Text;
 using DevExpress.Xpo;
@@ -348,18 +349,24 @@ namespace DevExpress.Persistent.BaseImpl
         public string DataTypeName { get { return dataTypeName; } set { SetPropertyValue("DataTypeName", ref dataTypeName, value); } }
     }
 
-    /// <summary>A stored report layout; an XPObject (integer Oid), as DeliveryNoteInVC reads it.</summary>
+    /// <summary>
+    /// A stored report layout; an XPObject (integer Oid), as DeliveryNoteInVC reads it. Listed in the
+    /// navigation group Reports; the callers find it by Name, DataTypeName names the class it lists.
+    /// </summary>
+    [Base.NavigationItem("Reports"), System.ComponentModel.DefaultProperty("Name")]
     public class ReportData : DevExpress.Xpo.XPObject, Base.General.IReportData
     {
-        private string reportName, dataTypeName; private byte[] content;
+        private string name, dataTypeName; private byte[] content;
         public ReportData(Session session) : base(session) { }
-        public string ReportName { get { return reportName; } set { SetPropertyValue("ReportName", ref reportName, value); } }
+        public string Name { get { return name; } set { SetPropertyValue("Name", ref name, value); } }
+        [NonPersistent, System.ComponentModel.Browsable(false)]
+        public string ReportName { get { return Name; } }
         public string DataTypeName { get { return dataTypeName; } set { SetPropertyValue("DataTypeName", ref dataTypeName, value); } }
-        [Size(SizeAttribute.Unlimited)]
+        [Size(SizeAttribute.Unlimited), System.ComponentModel.Browsable(false)]
         public byte[] Content { get { return content; } set { SetPropertyValue("Content", ref content, value); } }
         /// <summary>
         /// The report object (DevExpress.ExpressApp.Reports.XafReport of the framework stand-in) with
-        /// its stored layout loaded and the object space set.
+        /// its stored layout loaded, its data type and the object space set.
         /// </summary>
         public object LoadReport(DevExpress.ExpressApp.IObjectSpace objectSpace)
         {
@@ -369,16 +376,21 @@ namespace DevExpress.Persistent.BaseImpl
                 t.GetMethod("LoadLayout", new[] { typeof(System.IO.Stream) })?.Invoke(report, new object[] { new System.IO.MemoryStream(content) });
             t.GetProperty("ObjectSpace")?.SetValue(report, objectSpace, null);
             t.GetProperty("ReportName")?.SetValue(report, ReportName, null);
+            t.GetProperty("DataType")?.SetValue(report, DataType, null);
             return report;
         }
-        /// <summary>The class the report lists (found by name in the loaded assemblies).</summary>
-        [NonPersistent]
+        /// <summary>The class the report lists: DataTypeName is its full or its short name.</summary>
+        [NonPersistent, System.ComponentModel.Browsable(false)]
         public Type DataType
         {
             get
             {
                 if (string.IsNullOrEmpty(DataTypeName)) return null;
-                foreach (var a in AppDomain.CurrentDomain.GetAssemblies()) { var t = a.GetType(DataTypeName, false); if (t != null) return t; }
+                foreach (var a in AppDomain.CurrentDomain.GetAssemblies())
+                {
+                    var t = a.GetType(DataTypeName, false) ?? DevExpress.ExpressApp.ModuleBase.SafeTypes(a).FirstOrDefault(x => x.Name == DataTypeName && typeof(PersistentBase).IsAssignableFrom(x));
+                    if (t != null) return t;
+                }
                 return null;
             }
         }

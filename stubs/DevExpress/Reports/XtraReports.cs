@@ -102,11 +102,16 @@ namespace DevExpress.XtraReports.UI
             var lines = PrintingSystem.Lines; lines.Clear();
             if (!string.IsNullOrEmpty(DisplayName ?? Name)) lines.Add(DisplayName ?? Name);
             foreach (var p in Parameters.Where(p => p.Visible && p.Value != null)) lines.Add((p.Description ?? p.Name) + ": " + p.Value);
-            foreach (var b in Bands.Where(b => b is ReportHeaderBand || b is PageHeaderBand)) lines.Add(string.Join("  ", Texts(b, null)));
+            lines.AddRange(BodyLines(GetRows().Cast<object>().ToList()));
+        }
+        /// <summary>The lines of the bands: header bands once, the detail band per row, footer bands once.</summary>
+        protected virtual IEnumerable<string> BodyLines(IList<object> rows)
+        {
+            foreach (var b in Bands.Where(b => b is ReportHeaderBand || b is PageHeaderBand)) yield return string.Join("  ", Texts(b, null));
             var detail = Bands.OfType<DetailBand>().FirstOrDefault();
-            foreach (var row in GetRows())
-                lines.Add(detail != null && detail.Controls.Count > 0 ? string.Join("  ", Texts(detail, row)) : Convert.ToString(row));
-            foreach (var b in Bands.Where(b => b is ReportFooterBand || b is PageFooterBand)) lines.Add(string.Join("  ", Texts(b, null)));
+            foreach (var row in rows)
+                yield return detail != null && detail.Controls.Count > 0 ? string.Join("  ", Texts(detail, row)) : Convert.ToString(row);
+            foreach (var b in Bands.Where(b => b is ReportFooterBand || b is PageFooterBand)) yield return string.Join("  ", Texts(b, null));
         }
         public void ExportToPdf(string fileName) { CreateDocument(); PrintingSystem.ExportToPdf(fileName); }
         public void ExportToPdf(Stream stream) { CreateDocument(); PrintingSystem.ExportToPdf(stream); }
