@@ -420,10 +420,10 @@ namespace DevExpress.ExpressApp.Reports
         public void ShowPreview(object reportData) { ShowPreview(reportData, null, true); }
         protected virtual void ShowPreviewCore(object reportData, Data.Filtering.CriteriaOperator criteria) { }
 
-        /// <summary>The report of a stored report definition, with the criteria as its filter.</summary>
+        /// <summary>The report of a stored report definition on a new object space (the saved data), with the criteria as its filter.</summary>
         protected object LoadReport(object reportData, Data.Filtering.CriteriaOperator criteria)
         {
-            object report = reportData is DevExpress.Persistent.BaseImpl.ReportData rd ? rd.LoadReport(View?.ObjectSpace) : reportData;
+            object report = reportData is DevExpress.Persistent.BaseImpl.ReportData rd ? rd.LoadReport(Application?.CreateObjectSpace() ?? View?.ObjectSpace) : reportData;
             if (report is DevExpress.XtraReports.UI.XtraReport xr && !ReferenceEquals(criteria, null)) xr.FilterString = criteria.ToString();
             return report;
         }

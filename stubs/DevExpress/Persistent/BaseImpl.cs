@@ -359,10 +359,10 @@ namespace DevExpress.Persistent.BaseImpl
         private string name, dataTypeName; private byte[] content;
         public ReportData(Session session) : base(session) { }
         public string Name { get { return name; } set { SetPropertyValue("Name", ref name, value); } }
-        [NonPersistent, System.ComponentModel.Browsable(false)]
+        [NonPersistent, Base.VisibleInListView(false), Base.VisibleInDetailView(false), Base.VisibleInLookupListView(false)]
         public string ReportName { get { return Name; } }
         public string DataTypeName { get { return dataTypeName; } set { SetPropertyValue("DataTypeName", ref dataTypeName, value); } }
-        [Size(SizeAttribute.Unlimited), System.ComponentModel.Browsable(false)]
+        [Size(SizeAttribute.Unlimited), Base.VisibleInListView(false), Base.VisibleInDetailView(false), Base.VisibleInLookupListView(false)]
         public byte[] Content { get { return content; } set { SetPropertyValue("Content", ref content, value); } }
         /// <summary>
         /// The report object (DevExpress.ExpressApp.Reports.XafReport of the framework stand-in) with
@@ -380,7 +380,7 @@ namespace DevExpress.Persistent.BaseImpl
             return report;
         }
         /// <summary>The class the report lists: DataTypeName is its full or its short name.</summary>
-        [NonPersistent, System.ComponentModel.Browsable(false)]
+        [NonPersistent, Base.VisibleInListView(false), Base.VisibleInDetailView(false), Base.VisibleInLookupListView(false)]
         public Type DataType
         {
             get
