@@ -20,7 +20,7 @@ Public Class ReportTests
                 For i As Integer = 1 To 2
                     Dim row = os.CreateObject(Of InvoiceRows)()
                     row.InvoiceHeader = invoice
-                    row.Description = "row " & doc & i
+                    row.Description = "row" & doc & i
                 Next
                 invoices.Add(invoice)
             Next
@@ -30,9 +30,9 @@ Public Class ReportTests
             Dim pdf As String = Text.Encoding.GetEncoding(28591).GetString(invoices(0).PDF_Original.Content)
             Assert.Contains("(" & mark & ") Tj", pdf)
             Assert.Contains("Document Number: " & mark & "/A", pdf)
-            Assert.Contains("row A1", pdf)
-            Assert.Contains("row A2", pdf)
-            Assert.DoesNotContain("row B", pdf)
+            Assert.Contains("rowA1", pdf)
+            Assert.Contains("rowA2", pdf)
+            Assert.DoesNotContain("rowB", pdf)
             Assert.DoesNotContain(mark & "/B", pdf)
         End Using
     End Sub

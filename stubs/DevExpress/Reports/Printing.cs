@@ -108,12 +108,13 @@ namespace DevExpress.XtraPrinting
         public void Dispose() { }
     }
 
-    /// <summary>A window listing the document's lines.</summary>
+    /// <summary>A window listing the document's lines; Escape closes it.</summary>
     internal static class Preview
     {
         public static void Show(IList<string> lines, bool modal)
         {
-            var f = new Form { Text = "Print Preview", Width = 800, Height = 600 };
+            var f = new Form { Text = "Print Preview", Width = 800, Height = 600, KeyPreview = true };
+            f.KeyDown += (s, e) => { if (e.KeyCode == Keys.Escape) f.Close(); };
             f.Controls.Add(new TextBox { Multiline = true, ReadOnly = true, ScrollBars = ScrollBars.Both, Dock = DockStyle.Fill, Font = new Font(FontFamily.GenericMonospace, 9), Text = string.Join(Environment.NewLine, lines) });
             if (modal) f.ShowDialog(); else f.Show();
         }
@@ -144,10 +145,22 @@ namespace DevExpress.XtraPrinting
             }
             return sb.ToString();
         }
+        /// <summary>A line cut at spaces into pieces the page width holds (100 characters of 9 pt Helvetica).</summary>
+        static IEnumerable<string> Wrap(string l)
+        {
+            while (l.Length > 100)
+            {
+                int cut = l.LastIndexOf(' ', 100);
+                if (cut <= 0) cut = 100;
+                yield return l.Substring(0, cut);
+                l = l.Substring(cut).TrimStart();
+            }
+            yield return l;
+        }
         public static void Write(string path, IEnumerable<string> lines) { using (var f = File.Create(path)) Write(f, lines); }
         public static void Write(Stream f, IEnumerable<string> lineSeq)
         {
-            var lines = lineSeq.SelectMany(l => (l ?? "").Replace("\r", "").Split('\n')).ToList();
+            var lines = lineSeq.SelectMany(l => (l ?? "").Replace("\r", "").Split('\n')).SelectMany(Wrap).ToList();
             var enc = Encoding.GetEncoding(28591);
             var objs = new List<string> { "<< /Type /Catalog /Pages 2 0 R >>", null, "<< /Type /Font /Subtype /Type1 /BaseFont /Helvetica /Encoding << /Type /Encoding /BaseEncoding /WinAnsiEncoding /Differences [129 /Ohungarumlaut 141 /ohungarumlaut 143 /Uhungarumlaut 144 /uhungarumlaut] >> >>" };
             var pages = new List<int>();
