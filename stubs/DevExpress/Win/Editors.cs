@@ -44,9 +44,12 @@ namespace DevExpress.ExpressApp.Win.Editors
         protected void ControlChanged()
         {
             if (reading) return;
-            if (AllowEdit && CurrentObject != null && MemberInfo != null && !MemberInfo.IsReadOnly) WriteValue();
+            WriteValue();
             OnControlValueChanged();
         }
+
+        /// <summary>Writes the shown value converted to the member's type; text that does not parse is not written.</summary>
+        public override void WriteValue() { WinViews.WriteValue(this); }
 
         protected override void OnAllowEditChanged() { if (Control != null) Control.Enabled = AllowEdit; }
 
@@ -123,14 +126,18 @@ namespace DevExpress.ExpressApp.Win.Editors
     public class DatePropertyEditor : DXPropertyEditor
     {
         public DatePropertyEditor(Type objectType, IModelMemberViewItem model) : base(objectType, model) { }
-        protected override object CreateControlCore() { return new DateEdit(); }
+        protected override object CreateControlCore() { return new DateTimeEdit(); }
         protected override RepositoryItem CreateRepositoryItem() { return new RepositoryItemDateTimeEdit(); }
         protected override void OnControlCreated()
         {
-            // The date editor's settings come from a date repository item, whatever the control made.
-            if (Control != null && !(Control.Properties is RepositoryItemDateTimeEdit)) SetupRepositoryItem(CreateRepositoryItem());
+            // The date editor's settings come from a date repository item, whatever the control made;
+            // the time of day is kept where the item edits it.
+            var item = Control?.Properties as RepositoryItemDateTimeEdit ?? CreateRepositoryItem() as RepositoryItemDateTimeEdit;
+            if (Control != null && item != Control.Properties) SetupRepositoryItem(item);
             base.OnControlCreated();
+            if (Control is DateEdit edit && item != null) { edit.EditTime = item.VistaEditTime == DevExpress.Utils.DefaultBoolean.True || (item.EditMask ?? "").IndexOfAny(new[] { 'H', 'h', 't' }) >= 0; ReadValue(); }
         }
+        private class DateTimeEdit : DateEdit { protected override RepositoryItem CreateProperties() { return new RepositoryItemDateTimeEdit(); } }
     }
 
     public class DoublePropertyEditor : DXPropertyEditor
@@ -163,31 +170,46 @@ namespace DevExpress.ExpressApp.Win.Editors
         public ListView ListView { get; set; }
     }
 
-    /// <summary>A drop-down that picks an object of the lookup's list view.</summary>
+    /// <summary>A drop-down that picks an object of the lookup's list view (a blank entry first); shows each object's default property.</summary>
     public class LookupEdit : PopupBaseEdit
     {
+        private bool showing;
+        /// <summary>The frame of the lookup's list view, with its controllers.</summary>
         public Frame Frame { get; set; }
         public LookupEditPopupForm PopupForm { get; } = new LookupEditPopupForm();
         public new RepositoryItemLookupEdit Properties { get { return (RepositoryItemLookupEdit)base.Properties; } }
         protected override RepositoryItem CreateProperties() { return new RepositoryItemLookupEdit(); }
-        protected override void ShowValue(object value) { Combo.Items.Clear(); if (value != null) { Combo.Items.Add(value); Combo.SelectedIndex = 0; } }
-        /// <summary>Where the objects come from when no popup list view is set.</summary>
+        protected override void ShowValue(object value)
+        {
+            showing = true;
+            try { Combo.Items.Clear(); if (value != null) { Combo.Items.Add(value); Combo.SelectedIndex = 0; } } finally { showing = false; }
+        }
+        /// <summary>Where the objects come from (the property editor's filtered list), else the popup list view.</summary>
         internal Func<IList> ListSource { get; set; }
 
-        /// <summary>Fills the drop-down with the popup list view's objects.</summary>
+        /// <summary>Fills the drop-down with the lookup's objects.</summary>
         public void FillList()
         {
             object current = EditValue;
-            Combo.Items.Clear();
-            IList list = PopupForm.ListView?.CollectionSource?.List ?? ListSource?.Invoke();
-            if (list != null) foreach (object o in list) Combo.Items.Add(o);
-            if (current != null) Combo.SelectedItem = current;
+            showing = true;
+            try
+            {
+                Combo.Items.Clear();
+                Combo.Items.Add(DBNull.Value);
+                IList list = ListSource?.Invoke() ?? PopupForm.ListView?.CollectionSource?.List;
+                if (list != null) foreach (object o in list) Combo.Items.Add(o);
+                Combo.SelectedItem = current ?? DBNull.Value;
+            }
+            finally { showing = false; }
         }
         public LookupEdit()
         {
             Combo.DropDownStyle = ComboBoxStyle.DropDownList;
+            Combo.FormattingEnabled = true;
+            Combo.Format += (s, e) => e.Value = DevExpress.ExpressApp.Win.WinViews.DisplayText(e.ListItem);
             Popup += (s, e) => FillList();
-            Combo.SelectionChangeCommitted += (s, e) => EditValue = Combo.SelectedItem;
+            // a choice by mouse or keyboard; the blank entry stands for no object
+            Combo.SelectedIndexChanged += (s, e) => { if (!showing && Combo.SelectedIndex >= 0) EditValue = Combo.SelectedItem is DBNull ? null : Combo.SelectedItem; };
         }
     }
 
@@ -207,15 +229,55 @@ namespace DevExpress.ExpressApp.Win.Editors
         public new LookupEdit Control { get { return base.Control as LookupEdit; } }
         protected override object CreateControlCore() { return new LookupEdit { ListSource = LookupObjects }; }
 
-        /// <summary>The objects of the member's class in the object space of the editor's view.</summary>
-        private IList LookupObjects()
+        /// <summary>
+        /// The objects the lookup offers: those of its lookup list view (shown on the control's Frame with
+        /// its controllers, made on first use), narrowed by the member's DataSourceCriteria ('@This.X' is
+        /// the edited object's X) or taken from its DataSourceProperty (when that is empty, as its
+        /// DataSourcePropertyIsNullMode says).
+        /// </summary>
+        public IList LookupObjects()
         {
-            var view = GetType().GetProperty("View")?.GetValue(this, null) as View;
-            Type type = MemberInfo?.MemberType;
-            if (view?.ObjectSpace == null || type == null) return null;
-            return view.ObjectSpace.GetObjects(type, null);
+            Type type = MemberType;
+            if (View?.ObjectSpace == null || type == null) return null;
+            XafApplication app = View.Application;
+            LookupEdit edit = Control;
+            if (edit != null && edit.Frame == null && app != null)
+            {
+                string id = XafApplication.GetLookupListViewId(type);
+                ListView lv = app.FindModelView(id) != null ? app.CreateListView(View.ObjectSpace, id, false) : app.CreateListView(View.ObjectSpace, type, false);
+                edit.Frame = new Frame(app, TemplateContext.LookupWindow, app.CreateControllers(typeof(ViewController)).ToArray());
+                edit.Frame.SetView(lv);
+                edit.PopupForm.ListView = lv;
+            }
+            CollectionSourceBase source = edit?.PopupForm.ListView?.CollectionSource ?? new CollectionSource(View.ObjectSpace, type);
+            var criteria = MemberInfo.FindAttribute<DevExpress.Persistent.Base.DataSourceCriteriaAttribute>();
+            if (criteria != null) source.Criteria["DataSourceCriteria"] = ThisCriteria(criteria.DataSourceCriteria);
+            var property = MemberInfo.FindAttribute<DevExpress.Persistent.Base.DataSourcePropertyAttribute>();
+            if (property == null || string.IsNullOrEmpty(property.DataSourceProperty)) return source.List;
+            if (XtraGrid.Views.Base.ColumnView.ReadValue(CurrentObject, property.DataSourceProperty) is IEnumerable objects)
+            {
+                var total = source.GetTotalCriteria();
+                return objects.Cast<object>().Where(o => ReferenceEquals(total, null) || total.Fit(o)).ToList();
+            }
+            switch (property.DataSourcePropertyIsNullMode)
+            {
+                case DevExpress.Persistent.Base.DataSourcePropertyIsNullMode.SelectAll: return source.List;
+                case DevExpress.Persistent.Base.DataSourcePropertyIsNullMode.CustomCriteria:
+                    source.Criteria["DataSourcePropertyIsNullCriteria"] = ThisCriteria(property.DataSourcePropertyIsNullCriteria);
+                    return source.List;
+                default: return new List<object>();
+            }
+        }
+
+        /// <summary>The criteria with each '@This.X' a parameter holding the edited object's X.</summary>
+        private Data.Filtering.CriteriaOperator ThisCriteria(string text)
+        {
+            var values = new List<object>();
+            text = System.Text.RegularExpressions.Regex.Replace(text ?? "", @"'?@This\.([\w\.]+)'?", m => { values.Add(XtraGrid.Views.Base.ColumnView.ReadValue(CurrentObject, m.Groups[1].Value)); return "?"; });
+            return Data.Filtering.CriteriaOperator.Parse(text, values.ToArray());
         }
         protected override RepositoryItem CreateRepositoryItem() { return new RepositoryItemLookupEdit(); }
+        public override void Dispose() { Control?.Frame?.Dispose(); Control?.PopupForm.ListView?.Dispose(); base.Dispose(); }
     }
 
     /// <summary>A grid column of the grid list editor, by property.</summary>

@@ -200,7 +200,12 @@ namespace DevExpress.ExpressApp.Win
                         editor = pe.Control as Control;
                         if (editor == null) continue;
                         if (pe.MemberInfo == null || pe.MemberInfo.IsReadOnly || !view.AllowEdit) pe.AllowEdit = false;
-                        pe.ControlValueChanged += (s, e) => { if (WriteValue(pe)) { ReadValues(view, pe); ApplyAppearance(view); } };
+                        // a stored change refreshes the other editors and the appearance at once with ImmediatePostData, else when the editor is left
+                        bool immediate = pe.MemberInfo?.FindAttribute<DevExpress.Persistent.Base.ImmediatePostDataAttribute>()?.Value == true, posted = true;
+                        Action post = () => { posted = true; ReadValues(view, pe); ApplyAppearance(view); };
+                        pe.ControlValueChanged += (s, e) => WriteValue(pe);
+                        pe.ValueStored += (s, e) => { if (immediate) post(); else posted = false; };
+                        editor.Leave += (s, e) => { if (!posted) post(); };
                     }
                     else if (item is StaticViewItem st)
                     {
@@ -369,7 +374,7 @@ namespace DevExpress.ExpressApp.Win
 
         private static bool IsObject(object value) { return value is DevExpress.Xpo.PersistentBase; }
 
-        /// <summary>How an object reads in lookups and grid cells: its own ToString, else its default property, else a Name/Caption member.</summary>
+        /// <summary>How an object reads in lookups and grid cells: its own ToString, else its default property, else a Name/Caption member, else the first text member whose name holds Name, Title, Subject, Caption or Description.</summary>
         public static string DisplayText(object obj)
         {
             if (obj == null) return "";
@@ -383,7 +388,8 @@ namespace DevExpress.ExpressApp.Win
                 if (a is System.ComponentModel.DefaultPropertyAttribute dp) name = dp.Name;
                 else if (a.GetType().Name == "XafDefaultPropertyAttribute") name = a.GetType().GetProperty("Name")?.GetValue(a, null) as string;
             }
-            PropertyInfo p = (name == null ? null : t.GetProperty(name)) ?? t.GetProperty("Name") ?? t.GetProperty("Caption") ?? t.GetProperty("FullName") ?? t.GetProperty("Description");
+            PropertyInfo p = (name == null ? null : t.GetProperty(name)) ?? t.GetProperty("Name") ?? t.GetProperty("Caption") ?? t.GetProperty("FullName") ?? t.GetProperty("Description")
+                ?? t.GetProperties().FirstOrDefault(x => x.PropertyType == typeof(string) && new[] { "Name", "Title", "Subject", "Caption", "Description" }.Any(x.Name.Contains));
             if (p != null && p.GetIndexParameters().Length == 0) return Convert.ToString(p.GetValue(obj, null));
             return Convert.ToString(obj);
         }
@@ -413,38 +419,12 @@ namespace DevExpress.ExpressApp.Win.Editors
     }
 
     /// <summary>A lookup whose list is the objects of the reference's class in the view's object space.</summary>
-    public class WinLookupEdit : LookupEdit
-    {
-        public WinLookupEdit()
-        {
-            Combo.FormattingEnabled = true;
-            Combo.Format += (s, e) => e.Value = WinViews.DisplayText(e.ListItem);
-            Popup += (s, e) =>
-            {
-                if (Combo.Items.Contains(DBNull.Value)) return;
-                object current = EditValue;
-                Combo.Items.Insert(0, DBNull.Value);
-                Combo.SelectedItem = current ?? DBNull.Value;
-            };
-        }
-    }
+    public class WinLookupEdit : LookupEdit { }
 
     public class WinLookupPropertyEditor : LookupPropertyEditor
     {
         public WinLookupPropertyEditor(Type objectType, IModelMemberViewItem model) : base(objectType, model) { }
-        protected override object CreateControlCore()
-        {
-            var edit = new WinLookupEdit();
-            XafApplication app = View?.Application;
-            Type t = MemberType;
-            if (app != null && View?.ObjectSpace != null && t != null)
-            {
-                string id = XafApplication.GetLookupListViewId(t);
-                edit.PopupForm.ListView = app.FindModelView(id) != null ? app.CreateListView(View.ObjectSpace, id, false) : app.CreateListView(View.ObjectSpace, t, false);
-            }
-            return edit;
-        }
-        public override void Dispose() { (Control as LookupEdit)?.PopupForm.ListView?.Dispose(); base.Dispose(); }
+        protected override object CreateControlCore() { return new WinLookupEdit { ListSource = LookupObjects }; }
     }
 
     /// <summary>A picture (an image or its bytes).</summary>

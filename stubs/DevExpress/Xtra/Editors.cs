@@ -201,11 +201,34 @@ namespace DevExpress.XtraEditors
         public event EventHandler CheckedChanged;
     }
 
+    /// <summary>A date picker: an empty date shows blank; a pick stores the date alone unless EditTime.</summary>
     public class DateEdit : BaseEdit
     {
-        public DateEdit() : base(new DateTimePicker()) { ((DateTimePicker)Inner).ValueChanged += (s, e) => EditValue = DateTime; }
-        public DateTime DateTime { get { return ((DateTimePicker)Inner).Value; } set { ((DateTimePicker)Inner).Value = value; } }
-        protected override void ShowValue(object value) { if (value is DateTime d && d >= DateTimePicker.MinimumDateTime) ((DateTimePicker)Inner).Value = d; }
+        private bool showing;
+        public DateEdit() : base(new DateTimePicker { Format = DateTimePickerFormat.Custom, CustomFormat = " " })
+        {
+            Picker.ValueChanged += (s, e) => Pick();
+            Picker.CloseUp += (s, e) => { if (EditValue == null || Equals(EditValue, DateTime.MinValue)) Pick(); };
+            Picker.KeyDown += (s, e) => { if (e.KeyCode == Keys.Delete) EditValue = null; };
+        }
+        private DateTimePicker Picker { get { return (DateTimePicker)Inner; } }
+        /// <summary>The time of day is shown and kept.</summary>
+        public bool EditTime { get; set; }
+        private void Pick() { if (!showing) EditValue = EditTime ? Picker.Value : Picker.Value.Date; }
+        public DateTime DateTime { get { return Picker.Value; } set { Picker.Value = value; } }
+        protected override void OnInnerTextChanged() { }
+        protected override void ShowValue(object value)
+        {
+            bool empty = !(value is DateTime d && d >= DateTimePicker.MinimumDateTime);
+            var f = System.Globalization.CultureInfo.CurrentCulture.DateTimeFormat;
+            showing = true;
+            try
+            {
+                Picker.CustomFormat = empty ? " " : EditTime ? f.ShortDatePattern + " " + f.ShortTimePattern : f.ShortDatePattern;
+                if (!empty) Picker.Value = (DateTime)value;
+            }
+            finally { showing = false; }
+        }
     }
 
     public class SpinEdit : BaseEdit
