@@ -105,8 +105,8 @@ namespace DevExpress.ExpressApp.Win.Editors
 
     public class RepositoryItemDateTimeEdit : RepositoryItemDateEdit
     {
-        public DevExpress.Utils.DefaultBoolean VistaDisplayMode { get; set; }
-        public DevExpress.Utils.DefaultBoolean VistaEditTime { get; set; }
+        public DevExpress.Utils.DefaultBoolean VistaDisplayMode { get; set; } = DevExpress.Utils.DefaultBoolean.Default;
+        public DevExpress.Utils.DefaultBoolean VistaEditTime { get; set; } = DevExpress.Utils.DefaultBoolean.Default;
         public string EditMask { get { return Mask.EditMask; } set { Mask.EditMask = value; } }
     }
 
@@ -135,7 +135,7 @@ namespace DevExpress.ExpressApp.Win.Editors
             var item = Control?.Properties as RepositoryItemDateTimeEdit ?? CreateRepositoryItem() as RepositoryItemDateTimeEdit;
             if (Control != null && item != Control.Properties) SetupRepositoryItem(item);
             base.OnControlCreated();
-            if (Control is DateEdit edit && item != null) { edit.EditTime = item.VistaEditTime == DevExpress.Utils.DefaultBoolean.True || (item.EditMask ?? "").IndexOfAny(new[] { 'H', 'h', 't' }) >= 0; ReadValue(); }
+            if (Control is DateEdit edit && item != null) edit.EditTime = item.VistaEditTime == DevExpress.Utils.DefaultBoolean.True || (item.EditMask ?? "").IndexOfAny(new[] { 'H', 'h', 't' }) >= 0;
         }
         private class DateTimeEdit : DateEdit { protected override RepositoryItem CreateProperties() { return new RepositoryItemDateTimeEdit(); } }
     }
@@ -173,7 +173,7 @@ namespace DevExpress.ExpressApp.Win.Editors
     /// <summary>A drop-down that picks an object of the lookup's list view (a blank entry first); shows each object's default property.</summary>
     public class LookupEdit : PopupBaseEdit
     {
-        private bool showing;
+        private bool showing, listed;
         /// <summary>The frame of the lookup's list view, with its controllers.</summary>
         public Frame Frame { get; set; }
         public LookupEditPopupForm PopupForm { get; } = new LookupEditPopupForm();
@@ -182,22 +182,29 @@ namespace DevExpress.ExpressApp.Win.Editors
         protected override void ShowValue(object value)
         {
             showing = true;
-            try { Combo.Items.Clear(); if (value != null) { Combo.Items.Add(value); Combo.SelectedIndex = 0; } } finally { showing = false; }
+            try
+            {
+                if (listed && (value == null || Combo.Items.Contains(value))) Combo.SelectedItem = value ?? DBNull.Value;
+                else { listed = false; Combo.Items.Clear(); if (value != null) { Combo.Items.Add(value); Combo.SelectedIndex = 0; } }
+            }
+            finally { showing = false; }
         }
         /// <summary>Where the objects come from (the property editor's filtered list), else the popup list view.</summary>
         internal Func<IList> ListSource { get; set; }
 
-        /// <summary>Fills the drop-down with the lookup's objects.</summary>
+        /// <summary>Fills the drop-down with the lookup's objects (and the current one); the items stay when they are the same, so an open list stays open.</summary>
         public void FillList()
         {
             object current = EditValue;
+            var items = new List<object> { DBNull.Value };
+            IList list = ListSource?.Invoke() ?? PopupForm.ListView?.CollectionSource?.List;
+            if (list != null) items.AddRange(list.Cast<object>());
+            if (current != null && !items.Contains(current)) items.Add(current);
             showing = true;
             try
             {
-                Combo.Items.Clear();
-                Combo.Items.Add(DBNull.Value);
-                IList list = ListSource?.Invoke() ?? PopupForm.ListView?.CollectionSource?.List;
-                if (list != null) foreach (object o in list) Combo.Items.Add(o);
+                if (!items.SequenceEqual(Combo.Items.Cast<object>())) { Combo.Items.Clear(); Combo.Items.AddRange(items.ToArray()); }
+                listed = true;
                 Combo.SelectedItem = current ?? DBNull.Value;
             }
             finally { showing = false; }
@@ -208,6 +215,7 @@ namespace DevExpress.ExpressApp.Win.Editors
             Combo.FormattingEnabled = true;
             Combo.Format += (s, e) => e.Value = DevExpress.ExpressApp.Win.WinViews.DisplayText(e.ListItem);
             Popup += (s, e) => FillList();
+            Combo.Enter += (s, e) => FillList(); // the arrow keys pick from the list without opening it
             // a choice by mouse or keyboard; the blank entry stands for no object
             Combo.SelectedIndexChanged += (s, e) => { if (!showing && Combo.SelectedIndex >= 0) EditValue = Combo.SelectedItem is DBNull ? null : Combo.SelectedItem; };
         }
@@ -250,6 +258,7 @@ namespace DevExpress.ExpressApp.Win.Editors
                 edit.PopupForm.ListView = lv;
             }
             CollectionSourceBase source = edit?.PopupForm.ListView?.CollectionSource ?? new CollectionSource(View.ObjectSpace, type);
+            source.Reload(); // objects saved since the last opening are listed too
             var criteria = MemberInfo.FindAttribute<DevExpress.Persistent.Base.DataSourceCriteriaAttribute>();
             if (criteria != null) source.Criteria["DataSourceCriteria"] = ThisCriteria(criteria.DataSourceCriteria);
             var property = MemberInfo.FindAttribute<DevExpress.Persistent.Base.DataSourcePropertyAttribute>();

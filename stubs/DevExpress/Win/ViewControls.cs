@@ -374,7 +374,7 @@ namespace DevExpress.ExpressApp.Win
 
         private static bool IsObject(object value) { return value is DevExpress.Xpo.PersistentBase; }
 
-        /// <summary>How an object reads in lookups and grid cells: its own ToString, else its default property, else a Name/Caption member, else the first text member whose name holds Name, Title, Subject, Caption or Description.</summary>
+        /// <summary>How an object reads in lookups and grid cells: its own ToString, else its default property, else the member named, else the first text member whose name holds, Name, Title, Subject, Caption or Description (in that order).</summary>
         public static string DisplayText(object obj)
         {
             if (obj == null) return "";
@@ -388,8 +388,9 @@ namespace DevExpress.ExpressApp.Win
                 if (a is System.ComponentModel.DefaultPropertyAttribute dp) name = dp.Name;
                 else if (a.GetType().Name == "XafDefaultPropertyAttribute") name = a.GetType().GetProperty("Name")?.GetValue(a, null) as string;
             }
-            PropertyInfo p = (name == null ? null : t.GetProperty(name)) ?? t.GetProperty("Name") ?? t.GetProperty("Caption") ?? t.GetProperty("FullName") ?? t.GetProperty("Description")
-                ?? t.GetProperties().FirstOrDefault(x => x.PropertyType == typeof(string) && new[] { "Name", "Title", "Subject", "Caption", "Description" }.Any(x.Name.Contains));
+            PropertyInfo p = name == null ? null : t.GetProperty(name);
+            foreach (string key in new[] { "Name", "Title", "Subject", "Caption", "Description" })
+                p = p ?? t.GetProperty(key) ?? t.GetProperties().FirstOrDefault(x => x.PropertyType == typeof(string) && x.Name.Contains(key));
             if (p != null && p.GetIndexParameters().Length == 0) return Convert.ToString(p.GetValue(obj, null));
             return Convert.ToString(obj);
         }

@@ -204,27 +204,29 @@ namespace DevExpress.XtraEditors
     /// <summary>A date picker: an empty date shows blank; a pick stores the date alone unless EditTime.</summary>
     public class DateEdit : BaseEdit
     {
-        private bool showing;
+        private bool showing, editTime;
         public DateEdit() : base(new DateTimePicker { Format = DateTimePickerFormat.Custom, CustomFormat = " " })
         {
             Picker.ValueChanged += (s, e) => Pick();
             Picker.CloseUp += (s, e) => { if (EditValue == null || Equals(EditValue, DateTime.MinValue)) Pick(); };
             Picker.KeyDown += (s, e) => { if (e.KeyCode == Keys.Delete) EditValue = null; };
+            Picker.Enter += (s, e) => { if (Picker.CustomFormat == " ") Picker.CustomFormat = DateFormat; }; // the date's parts can be typed
+            Picker.Leave += (s, e) => ShowValue(EditValue);
         }
+        private string DateFormat { get { var f = System.Globalization.CultureInfo.CurrentCulture.DateTimeFormat; return EditTime ? f.ShortDatePattern + " " + f.ShortTimePattern : f.ShortDatePattern; } }
         private DateTimePicker Picker { get { return (DateTimePicker)Inner; } }
         /// <summary>The time of day is shown and kept.</summary>
-        public bool EditTime { get; set; }
+        public bool EditTime { get { return editTime; } set { editTime = value; ShowValue(EditValue); } }
         private void Pick() { if (!showing) EditValue = EditTime ? Picker.Value : Picker.Value.Date; }
         public DateTime DateTime { get { return Picker.Value; } set { Picker.Value = value; } }
         protected override void OnInnerTextChanged() { }
         protected override void ShowValue(object value)
         {
             bool empty = !(value is DateTime d && d >= DateTimePicker.MinimumDateTime);
-            var f = System.Globalization.CultureInfo.CurrentCulture.DateTimeFormat;
             showing = true;
             try
             {
-                Picker.CustomFormat = empty ? " " : EditTime ? f.ShortDatePattern + " " + f.ShortTimePattern : f.ShortDatePattern;
+                Picker.CustomFormat = empty ? " " : DateFormat;
                 if (!empty) Picker.Value = (DateTime)value;
             }
             finally { showing = false; }
