@@ -210,9 +210,11 @@ namespace DevExpress.XtraEditors
             Picker.ValueChanged += (s, e) => Pick();
             Picker.CloseUp += (s, e) => { if (EditValue == null || Equals(EditValue, DateTime.MinValue)) Pick(); };
             Picker.KeyDown += (s, e) => { if (e.KeyCode == Keys.Delete) EditValue = null; };
-            Picker.Enter += (s, e) => { if (Picker.CustomFormat == " ") Picker.CustomFormat = DateFormat; }; // the date's parts can be typed
+            Picker.Enter += (s, e) => { if (Picker.CustomFormat == " ") SetFormat(DateFormat); }; // the date's parts can be typed
             Picker.Leave += (s, e) => ShowValue(EditValue);
         }
+        /// <summary>Mono's picker reads a new custom format only when the format kind changes.</summary>
+        private void SetFormat(string format) { Picker.CustomFormat = format; Picker.Format = DateTimePickerFormat.Short; Picker.Format = DateTimePickerFormat.Custom; }
         private string DateFormat { get { var f = System.Globalization.CultureInfo.CurrentCulture.DateTimeFormat; return EditTime ? f.ShortDatePattern + " " + f.ShortTimePattern : f.ShortDatePattern; } }
         private DateTimePicker Picker { get { return (DateTimePicker)Inner; } }
         /// <summary>The time of day is shown and kept.</summary>
@@ -226,7 +228,7 @@ namespace DevExpress.XtraEditors
             showing = true;
             try
             {
-                Picker.CustomFormat = empty ? " " : DateFormat;
+                SetFormat(empty ? " " : DateFormat);
                 if (!empty) Picker.Value = (DateTime)value;
             }
             finally { showing = false; }
