@@ -249,13 +249,12 @@ namespace DevExpress.ExpressApp.Win.Editors
             if (View?.ObjectSpace == null || type == null) return null;
             XafApplication app = View.Application;
             LookupEdit edit = Control;
-            if (edit != null && edit.Frame == null && app != null)
+            if (edit != null && edit.Frame == null)
             {
+                edit.Frame = new Frame(app, TemplateContext.LookupWindow, app?.CreateControllers(typeof(ViewController)).ToArray() ?? new Controller[0]);
                 string id = XafApplication.GetLookupListViewId(type);
-                ListView lv = app.FindModelView(id) != null ? app.CreateListView(View.ObjectSpace, id, false) : app.CreateListView(View.ObjectSpace, type, false);
-                edit.Frame = new Frame(app, TemplateContext.LookupWindow, app.CreateControllers(typeof(ViewController)).ToArray());
-                edit.Frame.SetView(lv);
-                edit.PopupForm.ListView = lv;
+                ListView lv = app == null ? null : app.FindModelView(id) != null ? app.CreateListView(View.ObjectSpace, id, false) : app.CreateListView(View.ObjectSpace, type, false);
+                if (lv != null) { edit.Frame.SetView(lv); edit.PopupForm.ListView = lv; }
             }
             CollectionSourceBase source = edit?.PopupForm.ListView?.CollectionSource ?? new CollectionSource(View.ObjectSpace, type);
             source.Reload(); // objects saved since the last opening are listed too
