@@ -123,11 +123,11 @@ Public Class OfferInHeaderVC
     ''' </summary>
     Public Sub SaveAction_Executing(ByVal sender As Object, ByVal e As CancelEventArgs)
         Dim tmpFileName As String = System.IO.Path.GetTempPath() + "In.xls"
-        Dim stream As New System.IO.FileStream(tmpFileName, System.IO.FileMode.Create)
         Dim _Offer As OfferInHeader = TryCast(View.SelectedObjects(0), OfferInHeader)
         Dim ObjectSpace = TryCast(View.ObjectSpace, XPObjectSpace)
         If _Offer Is Nothing Then Exit Sub
         If _FpSpread Is Nothing Then Exit Sub
+        Dim stream As New System.IO.FileStream(tmpFileName, System.IO.FileMode.Create)
         _FpSpread.SaveExcel(stream)
         ' The writer is closed before the file is reopened for reading.
         stream.Close()

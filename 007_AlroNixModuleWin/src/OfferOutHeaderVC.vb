@@ -111,12 +111,12 @@ Public Class OfferOutHeaderVC
     ''' </summary>
     Public Sub SaveAction_Executing(ByVal sender As Object, ByVal e As CancelEventArgs)
         Dim tmpFileName As String = System.IO.Path.GetTempPath() + "In.xls"
-        Dim stream As New System.IO.FileStream(tmpFileName, System.IO.FileMode.Create)
         Dim _Offer = TryCast(View.SelectedObjects(0), OfferOutHeader)
         Dim ObjectSpace = TryCast(View.ObjectSpace, XPObjectSpace)
 
         If _Offer Is Nothing Then Exit Sub
         If _FpSpread Is Nothing Then Exit Sub
+        Dim stream As New System.IO.FileStream(tmpFileName, System.IO.FileMode.Create)
         _FpSpread.SaveExcel(stream)
         stream.Close()
         Dim ReadStream As New System.IO.FileStream(tmpFileName, System.IO.FileMode.Open)

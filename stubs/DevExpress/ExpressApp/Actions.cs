@@ -277,6 +277,16 @@ namespace DevExpress.ExpressApp.Actions
         }
 
         public void DoCancel() { Cancel?.Invoke(this, EventArgs.Empty); }
+
+        /// <summary>The accept button of the popup: Execute first, then (SaveOnAccept) what is left changed in its detail view is saved; false when the handler keeps it open.</summary>
+        public bool Accept(Window popupWindow, SystemModule.DialogController dialog)
+        {
+            if (!DoExecute(popupWindow)) return false;
+            View v = popupWindow.View;
+            if (dialog.SaveOnAccept && v is DetailView && v.ObjectSpace != null && v.ObjectSpace.IsModified && v.ObjectTypeInfo != null && v.ObjectTypeInfo.IsPersistent)
+                v.ObjectSpace.CommitChanges();
+            return true;
+        }
     }
 }
 

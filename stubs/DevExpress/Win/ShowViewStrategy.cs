@@ -190,7 +190,7 @@ namespace DevExpress.ExpressApp.Win
 
         private static void SuspendAll(Control c) { c.SuspendLayout(); foreach (Control child in c.Controls) SuspendAll(child); }
 
-        /// <summary>Opens the view of a PopupWindowShowAction in a modal dialog: OK runs Execute (and closes unless it says not to), Cancel closes.</summary>
+        /// <summary>Opens the view of a PopupWindowShowAction in a modal dialog: OK runs Execute, then saves (and closes unless it says not to), Cancel closes.</summary>
         public void ShowPopupWindow(PopupWindowShowAction action, Frame source)
         {
             var dialog = new DialogController();
@@ -209,10 +209,7 @@ namespace DevExpress.ExpressApp.Win
                 if (!args.Size.IsEmpty) form.Size = args.Size;
                 dialog.AcceptAction.Execute += (s, e) =>
                 {
-                    View v = window.View;
-                    if (dialog.SaveOnAccept && v is DetailView && v.ObjectSpace != null && v.ObjectSpace.IsModified && v.ObjectTypeInfo != null && v.ObjectTypeInfo.IsPersistent)
-                        v.ObjectSpace.CommitChanges();
-                    if (action.DoExecute(window)) { form.DialogResult = DialogResult.OK; form.Close(); }
+                    if (action.Accept(window, dialog)) { form.DialogResult = DialogResult.OK; form.Close(); }
                 };
                 dialog.CancelAction.Execute += (s, e) => { action.DoCancel(); form.Close(); };
                 form.ShowDialog(OwnerForm(source));

@@ -1,0 +1,131 @@
+Imports DevExpress.ExpressApp.Actions
+Imports DevExpress.ExpressApp.Xpo
+Imports View = DevExpress.ExpressApp.View
+Imports AlroNix.Module
+
+''' <summary>
+''' The job chains of sales, storage, ledger and registry through the program's own controllers:
+''' objects filled in code as a user's form fills them, the controllers' actions executed on the
+''' views of a window the application makes, the results read back from the database.
+''' </summary>
+Public Class ChainTests
+    Private Shared Function NewName() As String
+        Return "C" & Guid.NewGuid().ToString("N").Substring(0, 9)
+    End Function
+
+    ''' <summary>Shows the view in the window and runs the simple action of the controller on it, as its button does.</summary>
+    Private Shared Sub Run(Of T As Controller)(ByVal window As Window, ByVal view As View, ByVal id As String)
+        If window.View IsNot view Then window.SetView(view)
+        CType(window.GetController(Of T)().Actions(id), SimpleAction).DoExecute()
+    End Sub
+
+    Private Shared Function Account(ByVal os As XPObjectSpace, ByVal number As String) As ChartOfAccounts
+        Dim a = os.CreateObject(Of ChartOfAccounts)()
+        a.AccountYear = Today.Year
+        a.AccountNumber = number
+        Return a
+    End Function
+
+    ''' <summary>A cash desk of a new company in HUF, with its number generators, accounts and rounding.</summary>
+    Private Shared Function NewCassa(ByVal os As XPObjectSpace) As LiquidAssets
+        Dim name As String = NewName()
+        Dim company = os.CreateObject(Of CustomersFrom)()
+        company.FullName = name
+        Dim cassa = os.CreateObject(Of LiquidAssets)()
+        cassa.ShortName = name
+        cassa.Description = name
+        cassa.LiquidAssetsType = eLiquidAssetsType.NormalCheckout
+        cassa.CustomerFrom = company
+        cassa.CurrencyName = os.FindObject(Of CurrencyName)(CriteriaOperator.Parse("ShortName='HUF'"))
+        cassa.ChartOfAccounts = Account(os, "381" & name)
+        cassa.ChartOfAccountsMinus = Account(os, "869" & name)
+        cassa.ChartOfAccountsPlus = Account(os, "969" & name)
+        cassa.IsRounding = True
+        cassa.NoPrint = True
+        For Each direction In {"I", "O"}
+            Dim generator = os.CreateObject(Of NumberGenerator)()
+            generator.ShortName = direction & name
+            generator.SerialNumberDigit = 4
+            If direction = "I" Then cassa.NumberGeneratorIn = generator Else cassa.NumberGeneratorOut = generator
+        Next
+        os.CommitChanges()
+        Return cassa
+    End Function
+
+    ''' <summary>A saved cash document of the desk, opened for rows by Make Editable from the cash list, as the program opens it.</summary>
+    Private Shared Function EditableCashDocument(ByVal app As XafApplication, ByVal window As Window, ByVal cassaOid As Guid, ByVal move As eCashMoveType) As DetailView
+        Dim os = TestDatabase.NewObjectSpace(app)
+        Dim cassa = os.GetObjectByKey(Of LiquidAssets)(cassaOid)
+        Dim document = os.CreateObject(Of GLCassa)()
+        document.CustomersFrom = cassa.CustomerFrom
+        document.LiquidAssets_Cassa = cassa
+        document.CashMoveType = move
+        os.CommitChanges()
+        Dim list = app.CreateListView(os, GetType(GLCassa), True)
+        window.SetView(list)
+        list.SetSelection({document})
+        Dim opened As View = Nothing
+        Dim action = window.GetController(Of GLCassaVC)().Actions("aMakeEditable_GLCassa")
+        AddHandler action.Executed, Sub(s, e) opened = e.ShowViewParameters.CreatedView
+        CType(action, SimpleAction).DoExecute()
+        Return CType(opened, DetailView)
+    End Function
+
+    ''' <summary>Types a row into the cash document's row fields and adds it (To table).</summary>
+    Private Shared Sub AddCashRow(ByVal window As Window, ByVal view As DetailView, ByVal account As ChartOfAccounts, ByVal amount As Double)
+        Dim document = CType(view.CurrentObject, GLCassa)
+        document.row_CashType = eCashType.eNormal
+        document.row_ChartOfAccounts = view.ObjectSpace.GetObject(account)
+        document.row_AmountHUF = amount
+        Run(Of GLCassaVC)(window, view, "aToTable_GLCassa")
+    End Sub
+
+    <Fact>
+    Public Sub LedgerChain_CashDocumentWithTwoRowsIsFinalizedRoundedNumberedAndReversed()
+        Using app = TestDatabase.UpdatedApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim cassa = NewCassa(os)
+            Dim income = Account(os, "911" & cassa.ShortName)
+            os.CommitChanges()
+            Dim view = EditableCashDocument(app, window, cassa.Oid, eCashMoveType.eIn)
+            AddCashRow(window, view, income, 1000)
+            AddCashRow(window, view, income, 232)
+            Dim oid = CType(view.CurrentObject, GLCassa).Oid
+            Run(Of GLCassaVC)(window, view, "aFinal_GLCassa")
+            Using check = TestDatabase.NewObjectSpace(app)
+                Dim done = check.GetObjectByKey(Of GLCassa)(oid)
+                Assert.False(done.IsEditable)
+                Assert.StartsWith("0001", done.DocumentNumber)
+                Assert.Equal(3, done.GLRows.Count)
+                Assert.Equal(1230.0, done.TotalInAmountHUF)
+                Dim list = app.CreateListView(check, GetType(GLCassa), True)
+                window.SetView(list)
+                list.SetSelection({done})
+                Run(Of GLCassaVC)(window, list, "aStorno_GLCassa")
+            End Using
+            Using check = TestDatabase.NewObjectSpace(app)
+                Dim reversed = check.GetObjectByKey(Of GLCassa)(oid)
+                Assert.True(reversed.IsStorno)
+                Assert.Equal(0, reversed.GLRows.Count)
+                Assert.Equal(0.0, reversed.TotalInAmountHUF)
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub CashPaidOutBeyondTheDeskBalanceIsRefused()
+        Using app = TestDatabase.UpdatedApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim cassa = NewCassa(os)
+            Dim cost = Account(os, "511" & cassa.ShortName)
+            os.CommitChanges()
+            Dim view = EditableCashDocument(app, window, cassa.Oid, eCashMoveType.eOut)
+            AddCashRow(window, view, cost, 100)
+            Dim ex = Assert.ThrowsAny(Of Exception)(Sub() Run(Of GLCassaVC)(window, view, "aFinal_GLCassa"))
+            Assert.Contains("mínuszba", ex.Message)
+            Using check = TestDatabase.NewObjectSpace(app)
+                Assert.Equal("", check.GetObjectByKey(Of GLCassa)(CType(view.CurrentObject, GLCassa).Oid).DocumentNumber)
+            End Using
+        End Using
+    End Sub
+End Class
