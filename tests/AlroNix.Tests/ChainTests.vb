@@ -19,6 +19,16 @@ Public Class ChainTests
         CType(window.GetController(Of T)().Actions(id), SimpleAction).DoExecute()
     End Sub
 
+    ' The program's application on the test database with SysAdmin logged on, as the program starts it.
+    Private Shared Function LoggedOnApplication() As AlroNixWindowsFormsApplication
+        TestDatabase.UpdatedApplication().Dispose()
+        TestDatabase.UseSignInService()
+        Dim app = AlroNixWindowsFormsApplication.CreateApplication()
+        app.Setup()
+        app.Logon(New ChangeLogon With {.UserName = "SysAdmin", .Password = "SysAdmin", .Company = "ALRONIX_TEST"})
+        Return app
+    End Function
+
     Private Shared Function Account(ByVal os As XPObjectSpace, ByVal number As String) As ChartOfAccounts
         Dim a = os.CreateObject(Of ChartOfAccounts)()
         a.AccountYear = Today.Year
@@ -80,9 +90,82 @@ Public Class ChainTests
         Run(Of GLCassaVC)(window, view, "aToTable_GLCassa")
     End Sub
 
+    Private Shared Function Generator(ByVal os As XPObjectSpace, ByVal name As String) As NumberGenerator
+        Dim g = os.CreateObject(Of NumberGenerator)()
+        g.ShortName = name
+        g.SerialNumberDigit = 4
+        Return g
+    End Function
+
+    ''' <summary>A storage with its number generators and its normal input move type, and two products.</summary>
+    Private Shared Function NewStorage(ByVal os As XPObjectSpace, ByVal products As List(Of Products)) As StorageMoveType
+        Dim name As String = NewName()
+        Dim storage = os.CreateObject(Of Storage)()
+        storage.ShortName = name
+        storage.Description = name
+        storage.NumberGeneratorIn = Generator(os, "SI" & name)
+        storage.NumberGeneratorOut = Generator(os, "SO" & name)
+        storage.NumberGeneratorInS = Generator(os, "SIS" & name)
+        storage.NumberGeneratorOutS = Generator(os, "SOS" & name)
+        storage.ReportIn = New DevExpress.Persistent.BaseImpl.ReportData(os.Session) With {.ReportName = "In " & name}
+        Dim move = os.CreateObject(Of StorageMoveType)()
+        move.Storage = storage
+        move.MoveType = eMoveType.NormalInput
+        For i = 1 To 2
+            Dim product = os.CreateObject(Of Products)()
+            product.ProductNumber = name & i
+            product.ShortName = name & i
+            products.Add(product)
+        Next
+        os.CommitChanges()
+        Return move
+    End Function
+
+    <Fact>
+    Public Sub StorageChain_StorageInWithTwoRowsIsFinalizedIntoStockAndReversed()
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim products As New List(Of Products)
+            Dim move = NewStorage(os, products)
+            Dim header = os.CreateObject(Of StorageInHeader)()
+            header.Storage = move.Storage
+            header.StorageMoveType = move
+            os.CommitChanges()
+            Dim view = app.CreateDetailView(os, header)
+            For Each typed In {Tuple.Create(products(0), 12.0), Tuple.Create(products(1), 3.5)}
+                header.row_Products = typed.Item1
+                header.row_QTT_WILL = typed.Item2
+                Run(Of StorageTransactionsInVC)(window, view, "aToTable_StorageIn")
+            Next
+            Dim previewed As String = Nothing
+            AddHandler window.GetController(Of DevExpress.ExpressApp.Reports.ReportServiceController)().CustomShowPreview, Sub(s, e)
+                                                                                                                          previewed = e.Criteria.ToString()
+                                                                                                                          e.Handled = True
+                                                                                                                      End Sub
+            Run(Of StorageTransactionsInVC)(window, view, "aFinalize_StorageIn")
+            Assert.Contains(header.DocumentNumber, previewed)
+            Using check = TestDatabase.NewObjectSpace(app)
+                Dim stock = check.FindObject(Of StorageComputed)(CriteriaOperator.Parse("Storage.Oid=? and Products.Oid=?", move.Storage.Oid, products(0).Oid))
+                Assert.Equal(12.0, stock.QTTFree)
+                Assert.Equal(0.0, stock.QTTReservedIn)
+                Dim done = check.GetObjectByKey(Of StorageInHeader)(header.Oid)
+                Assert.True(done.IsFinalized)
+                Dim list = app.CreateListView(check, GetType(StorageInHeader), True)
+                window.SetView(list)
+                list.SetSelection({done})
+                Run(Of StorageTransactionsInVC)(window, list, "aStorageInStorno")
+            End Using
+            Using check = TestDatabase.NewObjectSpace(app)
+                Assert.Equal(0.0, check.FindObject(Of StorageComputed)(CriteriaOperator.Parse("Storage.Oid=? and Products.Oid=?", move.Storage.Oid, products(1).Oid)).QTTFree)
+                Dim rows = New XPCollection(Of StorageInRows)(check.Session, CriteriaOperator.Parse("StorageInHeader.Storage.Oid=? and OnStorno=True", move.Storage.Oid))
+                Assert.Equal({-12.0, -3.5}, rows.Select(Function(r) r.QTT).OrderBy(Function(q) q).ToArray())
+            End Using
+        End Using
+    End Sub
+
     <Fact>
     Public Sub LedgerChain_CashDocumentWithTwoRowsIsFinalizedRoundedNumberedAndReversed()
-        Using app = TestDatabase.UpdatedApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
             Dim os = TestDatabase.NewObjectSpace(app)
             Dim cassa = NewCassa(os)
             Dim income = Account(os, "911" & cassa.ShortName)
@@ -114,7 +197,7 @@ Public Class ChainTests
 
     <Fact>
     Public Sub CashPaidOutBeyondTheDeskBalanceIsRefused()
-        Using app = TestDatabase.UpdatedApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
             Dim os = TestDatabase.NewObjectSpace(app)
             Dim cassa = NewCassa(os)
             Dim cost = Account(os, "511" & cassa.ShortName)
