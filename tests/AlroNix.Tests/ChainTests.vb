@@ -163,6 +163,61 @@ Public Class ChainTests
         End Using
     End Sub
 
+    ' An incoming invoice registry type of a new company: VAT check at step 1, controlling at step 2, booking last.
+    Private Shared Function InvoiceRegistryType(ByVal os As XPObjectSpace) As RegistryType
+        Dim type = os.CreateObject(Of RegistryType)()
+        type.ShortName = NewName()
+        type.CustomersFrom = os.CreateObject(Of CustomersFrom)()
+        type.CustomersFrom.FullName = type.ShortName
+        type.NumberGenerator = Generator(os, type.ShortName)
+        type.RegistryDirection = eRegistryDirection.eInput
+        type.RegistryMainType = eRegistryMainType.eAccount
+        type.WorkflowSystem = os.CreateObject(Of WorkflowSystem)()
+        type.WorkflowSystem.ShortName = type.ShortName
+        type.WorkflowSystem.CustomersFrom = type.CustomersFrom
+        type.WorkflowSystem.PartnerType = ePartnerType.ePayabels
+        For Each check In {eStepFinancialType.eCheckVAT, eStepFinancialType.eCheckControlling, eStepFinancialType.eNoCheck}
+            Dim stepOf = os.CreateObject(Of WorkflowSystemSteps)()
+            stepOf.WorkflowSystem = type.WorkflowSystem
+            stepOf.StepFinancialType = check
+            stepOf.StepIndex = type.WorkflowSystem.WorkflowSystemSteps.Count
+            stepOf.ShortName = stepOf.StepIndex & ". " & type.ShortName
+            stepOf.IsLastStep = check = eStepFinancialType.eNoCheck
+        Next
+        os.CommitChanges()
+        Return type
+    End Function
+
+    <Fact>
+    Public Sub RegistryChain_IncomingInvoiceGoesToItsNextStepWithATaskAndTheChoiceIsNotKept()
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim type = InvoiceRegistryType(os)
+            Dim registry = os.CreateObject(Of RegistryHeader)()
+            registry.CustomersFrom = type.CustomersFrom
+            registry.Customers = os.CreateObject(Of Customers)()
+            registry.Customers.FullName = NewName()
+            registry.HRResponsible = os.CreateObject(Of HRPerson)()
+            registry.ShortName = registry.Customers.FullName
+            registry.DocumentNumber = registry.Customers.FullName
+            registry.RegistryType = type
+            os.CommitChanges()
+            window.SetView(app.CreateDetailView(os, "RegistryHeader_DetailView", True, registry))
+            Dim action = CType(window.GetController(Of RegistryVC)().Actions("aRegistryGotoNextStep"), PopupWindowShowAction)
+            Dim popup = app.CreateWindow(TemplateContext.PopupWindow, Nothing, False)
+            popup.SetView(action.GetPopupWindowParams().View)
+            CType(popup.View.CurrentObject, RegistryChoiceNextStep).Description = "check it"
+            Assert.True(action.Accept(popup, New DevExpress.ExpressApp.SystemModule.DialogController()))
+            Using check = TestDatabase.NewObjectSpace(app)
+                Dim moved = check.GetObjectByKey(Of RegistryHeader)(registry.Oid)
+                Assert.Equal(2, moved.CurrentWorkflowSystemSteps.StepIndex)
+                Dim task = check.FindObject(Of RegistryTasks)(CriteriaOperator.Parse("RegistryHeader.Oid=? and Status=?", registry.Oid, DevExpress.Persistent.Base.General.TaskStatus.NotStarted))
+                Assert.Equal("check it", task.Description)
+                Assert.Null(check.FindObject(Of RegistryChoiceNextStep)(CriteriaOperator.Parse("RegistryHeader.Oid=?", registry.Oid)))
+            End Using
+        End Using
+    End Sub
+
     <Fact>
     Public Sub LedgerChain_CashDocumentWithTwoRowsIsFinalizedRoundedNumberedAndReversed()
         Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
