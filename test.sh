@@ -11,11 +11,13 @@ dotnet build tests/AlroNix.Tests/AlroNix.Tests.vbproj -nologo -v q || exit 1
 for d in "$(dirname "$(readlink -f "$(command -v dotnet)")")"/sdk/*/TestHostNetFramework; do
   ln -sf "$PWD/tests/AlroNix.Tests/bin/Debug/AlroNix.Module.dll" "$d/AlroNix.Module.dll"
 done
+# Windows controls (the wait form of long actions, dialogs) need a display: without one the tests run under Xvfb.
+xvfb=; [ -z "${DISPLAY:-}" ] && xvfb="xvfb-run -a"
 log=$(mktemp)
 # --blame names the test that was running if the Mono test host itself crashes; such a run (not a
 # failed test) is repeated once, after stopping the site hosts the crashed run left behind.
 for try in 1 2; do
-  dotnet test tests/AlroNix.Tests/AlroNix.Tests.vbproj --no-build --blame 2>&1 | tee "$log"
+  $xvfb dotnet test tests/AlroNix.Tests/AlroNix.Tests.vbproj --no-build --blame 2>&1 | tee "$log"
   rc=${PIPESTATUS[0]}
   grep -q "Test host process crashed" "$log" || break
   pkill -f "stubs/WebHost/bin" || true

@@ -219,6 +219,42 @@ Public Class ChainTests
     End Sub
 
     <Fact>
+    Public Sub VATReportTakesTheRegistryRowsFromTheFirstDayToTheEndOfTheLastDay()
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim type = InvoiceRegistryType(os)
+            Dim vat = os.CreateObject(Of VAT)()
+            vat.ShortName = type.ShortName
+            vat.KeyValue = 0.27
+            Dim first As New Date(2026, 3, 1)
+            ' A registry a VAT date (its rows share it): the day before, the first day, the last day's afternoon, the day after.
+            For Each typed In {Tuple.Create(first.AddHours(-1), 25400.0), Tuple.Create(first, 12700.0), Tuple.Create(first.AddMonths(1).AddHours(-9), 1270.0), Tuple.Create(first.AddMonths(1), 127.0)}
+                Dim registry = os.CreateObject(Of RegistryHeader)()
+                registry.CustomersFrom = type.CustomersFrom
+                registry.Customers = type.CustomersFrom
+                registry.RegistryType = type
+                registry.IsEditable = False
+                Dim row = os.CreateObject(Of RegistryRowsFinancial)()
+                row.RegistryHeader = registry
+                row.VAT = vat
+                row.BruttoAmount = typed.Item2
+                registry.F_DateVAT = typed.Item1
+            Next
+            Dim report = os.CreateObject(Of VATReport)()
+            report.ShortName = type.ShortName
+            report.CustomersFrom = type.CustomersFrom
+            report.DateFrom = first
+            report.DateTo = first.AddMonths(1).AddDays(-1)
+            os.CommitChanges()
+            Run(Of VATReportVC)(window, app.CreateDetailView(os, "VATReport_DetailView", True, report), "aGenerateVATReport")
+            Using check = TestDatabase.NewObjectSpace(app)
+                Dim rows = New XPCollection(Of VATReportDetail)(check.Session, CriteriaOperator.Parse("VATReport.Oid=?", report.Oid))
+                Assert.Equal({270.0, 2700.0}, rows.Select(Function(r) r.AmountVATIn).OrderBy(Function(a) a).ToArray())
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub LedgerChain_CashDocumentWithTwoRowsIsFinalizedRoundedNumberedAndReversed()
         Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
             Dim os = TestDatabase.NewObjectSpace(app)

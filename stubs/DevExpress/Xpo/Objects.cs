@@ -32,8 +32,14 @@ namespace DevExpress.Xpo
     }
 
     /// <summary>A persistent object: created with new T(session), stored by the session.</summary>
-    public abstract class PersistentBase : IXPSimpleObject, INotifyPropertyChanged
+    public abstract class PersistentBase : IXPSimpleObject, INotifyPropertyChanged, IComparable
     {
+        /// <summary>Objects are ordered by their keys, as a query ordered by a reference is in the database.</summary>
+        public int CompareTo(object other)
+        {
+            return System.Collections.Comparer.Default.Compare(DevExpress.Xpo.Session.KeyValueOf(this), other is PersistentBase o ? DevExpress.Xpo.Session.KeyValueOf(o) : other);
+        }
+
         internal int? gcRecord;
         internal int lockField;
         internal bool isNew, isDeleted, loading;
