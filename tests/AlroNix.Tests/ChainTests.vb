@@ -29,6 +29,16 @@ Public Class ChainTests
         Return app
     End Function
 
+    ''' <summary>Opens the popup of the action in a popup window with its dialog's OK and Cancel, as the program does, lets the user fill it, and presses OK.</summary>
+    Private Shared Function AcceptPopup(Of T As Controller)(ByVal app As XafApplication, ByVal window As Window, ByVal id As String, ByVal fill As Action(Of View)) As Boolean
+        Dim action = CType(window.GetController(Of T)().Actions(id), PopupWindowShowAction)
+        Dim dialog As New DevExpress.ExpressApp.SystemModule.DialogController()
+        Dim popup = app.CreateWindow(TemplateContext.PopupWindow, {dialog}, False)
+        popup.SetView(action.GetPopupWindowParams().View)
+        fill(popup.View)
+        Return action.Accept(popup, dialog)
+    End Function
+
     Private Shared Function Account(ByVal os As XPObjectSpace, ByVal number As String) As ChartOfAccounts
         Dim a = os.CreateObject(Of ChartOfAccounts)()
         a.AccountYear = Today.Year
@@ -122,6 +132,61 @@ Public Class ChainTests
     End Function
 
     <Fact>
+    Public Sub SalesChain_OfferOutWithTwoRowsIsFinalizedAndOrdered()
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim products As New List(Of Products)
+            NewStorage(os, products)
+            Dim offer = os.CreateObject(Of OfferOutHeader)()
+            offer.OfferOutParameters = os.CreateObject(Of OfferOutParameters)()
+            offer.OfferOutParameters.ShortName = products(0).ShortName
+            offer.OfferOutParameters.NumberGenerator = Generator(os, "OO" & products(0).ShortName)
+            offer.CustomersFrom = os.CreateObject(Of CustomersFrom)()
+            offer.Customers = os.CreateObject(Of Customers)()
+            offer.Customers.FullName = products(0).ShortName
+            os.CommitChanges()
+            Dim orderParameters = os.CreateObject(Of OrderInParameters)()
+            orderParameters.ShortName = products(0).ShortName
+            orderParameters.NumberGenerator = Generator(os, "OI" & products(0).ShortName)
+            Dim vat = os.CreateObject(Of VAT)()
+            vat.ShortName = products(0).ShortName
+            vat.KeyValue = 0.27
+            Dim view = app.CreateDetailView(os, "OfferOutHeader_DetailView", True, offer)
+            window.SetView(view)
+            ' Its editors, as the window shows them: adding a row puts the focus back on the product editor.
+            DevExpress.ExpressApp.Win.WinViews.CreateViewControl(view, CType(app.ShowViewStrategy, DevExpress.ExpressApp.Win.WinShowViewStrategy))
+            For Each typed In {Tuple.Create(products(0), 3.0, 1000.0), Tuple.Create(products(1), 2.0, 250.0)}
+                typed.Item1.VAT = vat
+                offer.row_RowType = eRowType.IsProduct
+                offer.row_Products = typed.Item1
+                offer.row_QTT = typed.Item2
+                offer.row_ListPriceHUF = typed.Item3
+                Run(Of OffersOutVC)(window, view, "aTotable_OfferOut")
+            Next
+            Run(Of OffersOutVC)(window, view, "aOffersOutFinal")
+            Using check = TestDatabase.NewObjectSpace(app)
+                Dim done = check.GetObjectByKey(Of OfferOutHeader)(offer.Oid)
+                Assert.False(done.IsEditable)
+                Assert.Equal(4445.0, done.OfferOutVATRows.Cast(Of OfferOutVATRows)().Single().AmountBruttoHUF)
+            End Using
+            Dim reopened = TestDatabase.NewObjectSpace(app)
+            window.SetView(app.CreateDetailView(reopened, "OfferOutHeader_DetailView", True, reopened.GetObjectByKey(Of OfferOutHeader)(offer.Oid)))
+            Assert.True(AcceptPopup(Of OffersOutVC)(app, window, "aCreateOrderIn_From_OfferOut",
+                Sub(v)
+                    Dim choice = CType(v.CurrentObject, OrderInHeaderFromOfferOutRowsHeader)
+                    choice.OrderInParameters = v.ObjectSpace.GetObject(orderParameters)
+                    choice.OrderInHeaderFromOfferOutRowsRows(1).QTT_Process = 1
+                    Dim rows = CType(CType(v, DetailView).FindItem("OrderInHeaderFromOfferOutRowsRows"), DevExpress.ExpressApp.Editors.ListPropertyEditor).ListView
+                    rows.SetSelection(rows.CollectionSource.List.Cast(Of Object)().ToList())
+                End Sub))
+            Using check = TestDatabase.NewObjectSpace(app)
+                Dim order = check.FindObject(Of OrderInHeader)(CriteriaOperator.Parse("OfferOutHeader.Oid=?", offer.Oid))
+                Assert.Equal({1.0, 3.0}, order.OrderInRows.Cast(Of OrderInRows)().Select(Function(r) r.QTT).OrderBy(Function(q) q).ToArray())
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub StorageChain_StorageInWithTwoRowsIsFinalizedIntoStockAndReversed()
         Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
             Dim os = TestDatabase.NewObjectSpace(app)
@@ -203,11 +268,7 @@ Public Class ChainTests
             registry.RegistryType = type
             os.CommitChanges()
             window.SetView(app.CreateDetailView(os, "RegistryHeader_DetailView", True, registry))
-            Dim action = CType(window.GetController(Of RegistryVC)().Actions("aRegistryGotoNextStep"), PopupWindowShowAction)
-            Dim popup = app.CreateWindow(TemplateContext.PopupWindow, Nothing, False)
-            popup.SetView(action.GetPopupWindowParams().View)
-            CType(popup.View.CurrentObject, RegistryChoiceNextStep).Description = "check it"
-            Assert.True(action.Accept(popup, New DevExpress.ExpressApp.SystemModule.DialogController()))
+            Assert.True(AcceptPopup(Of RegistryVC)(app, window, "aRegistryGotoNextStep", Sub(v) CType(v.CurrentObject, RegistryChoiceNextStep).Description = "check it"))
             Using check = TestDatabase.NewObjectSpace(app)
                 Dim moved = check.GetObjectByKey(Of RegistryHeader)(registry.Oid)
                 Assert.Equal(2, moved.CurrentWorkflowSystemSteps.StepIndex)
