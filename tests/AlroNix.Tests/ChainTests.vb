@@ -253,28 +253,58 @@ Public Class ChainTests
         Return type
     End Function
 
+    ''' <summary>A new incoming invoice of 12700 HUF gross with its VAT rows typed and added (To table) on its registry detail view.</summary>
+    Private Shared Function TypedInvoiceRegistry(ByVal app As XafApplication, ByVal window As Window, ByVal vatRows As Double()) As RegistryHeader
+        Dim os = TestDatabase.NewObjectSpace(app)
+        Dim type = InvoiceRegistryType(os)
+        Dim registry = os.CreateObject(Of RegistryHeader)()
+        registry.CustomersFrom = type.CustomersFrom
+        registry.Customers = os.CreateObject(Of Customers)()
+        registry.Customers.FullName = type.ShortName
+        registry.HRResponsible = os.CreateObject(Of HRPerson)()
+        registry.ShortName = type.ShortName
+        registry.DocumentNumber = type.ShortName
+        registry.RegistryType = type
+        registry.F_AmountBruttoHUF = 12700
+        Dim vat = os.CreateObject(Of VAT)()
+        vat.ShortName = type.ShortName
+        vat.KeyValue = 0.27
+        os.CommitChanges()
+        Dim view = app.CreateDetailView(os, "RegistryHeader_DetailView", True, registry)
+        For Each amount In vatRows
+            registry.row_VAT = vat
+            registry.row_VAT_BruttoAmount = amount
+            Run(Of RegistryFinancialVC)(window, view, "aToTable_RRF")
+        Next
+        Return registry
+    End Function
+
     <Fact>
-    Public Sub RegistryChain_IncomingInvoiceGoesToItsNextStepWithATaskAndTheChoiceIsNotKept()
+    Public Sub RegistryChain_IncomingInvoiceWithItsVATRowsGoesToItsNextStepWithATaskAndTheChoiceIsNotKept()
         Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
-            Dim os = TestDatabase.NewObjectSpace(app)
-            Dim type = InvoiceRegistryType(os)
-            Dim registry = os.CreateObject(Of RegistryHeader)()
-            registry.CustomersFrom = type.CustomersFrom
-            registry.Customers = os.CreateObject(Of Customers)()
-            registry.Customers.FullName = NewName()
-            registry.HRResponsible = os.CreateObject(Of HRPerson)()
-            registry.ShortName = registry.Customers.FullName
-            registry.DocumentNumber = registry.Customers.FullName
-            registry.RegistryType = type
-            os.CommitChanges()
-            window.SetView(app.CreateDetailView(os, "RegistryHeader_DetailView", True, registry))
+            Dim registry = TypedInvoiceRegistry(app, window, {10000, 2700})
             Assert.True(AcceptPopup(Of RegistryVC)(app, window, "aRegistryGotoNextStep", Sub(v) CType(v.CurrentObject, RegistryChoiceNextStep).Description = "check it"))
             Using check = TestDatabase.NewObjectSpace(app)
                 Dim moved = check.GetObjectByKey(Of RegistryHeader)(registry.Oid)
                 Assert.Equal(2, moved.CurrentWorkflowSystemSteps.StepIndex)
+                Assert.Equal(2, moved.RegistryRowsFinancial.Count)
                 Dim task = check.FindObject(Of RegistryTasks)(CriteriaOperator.Parse("RegistryHeader.Oid=? and Status=?", registry.Oid, DevExpress.Persistent.Base.General.TaskStatus.NotStarted))
                 Assert.Equal("check it", task.Description)
                 Assert.Null(check.FindObject(Of RegistryChoiceNextStep)(CriteriaOperator.Parse("RegistryHeader.Oid=?", registry.Oid)))
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub InvoiceWhoseVATRowsDoNotCoverItsGrossAmountDoesNotGoOn()
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim registry = TypedInvoiceRegistry(app, window, {10000})
+            Dim ex = Assert.ThrowsAny(Of Exception)(Function() AcceptPopup(Of RegistryVC)(app, window, "aRegistryGotoNextStep", Sub(v)
+                                                                                                                             End Sub))
+            Assert.Contains("Áfára", ex.Message)
+            Using check = TestDatabase.NewObjectSpace(app)
+                Assert.Equal(1, check.GetObjectByKey(Of RegistryHeader)(registry.Oid).CurrentWorkflowSystemSteps.StepIndex)
+                Assert.Null(check.FindObject(Of RegistryTasks)(CriteriaOperator.Parse("RegistryHeader.Oid=?", registry.Oid)))
             End Using
         End Using
     End Sub
