@@ -116,7 +116,13 @@ namespace DevExpress.ExpressApp.SystemModule
                 e.ShowViewParameters.CreatedView = Application.CreateDetailView(os, os.CreateObject(t));
                 e.ShowViewParameters.TargetWindow = TargetWindow.Current;
             };
-            CancelAction.Execute += (s, e) => { View.ObjectSpace.Rollback(); View.Refresh(); };
+            // A new object is gone once rolled back: its detail view closes; another is read again.
+            CancelAction.Execute += (s, e) =>
+            {
+                bool isNew = View is DetailView && View.CurrentObject != null && View.ObjectSpace.IsNewObject(View.CurrentObject);
+                View.ObjectSpace.Rollback();
+                if (isNew) View.Close(); else View.Refresh();
+            };
         }
         public SimpleAction SaveAction { get; }
         public SimpleAction SaveAndCloseAction { get; }
