@@ -118,6 +118,7 @@ Public Class ChainTests
         storage.NumberGeneratorInS = Generator(os, "SIS" & name)
         storage.NumberGeneratorOutS = Generator(os, "SOS" & name)
         storage.ReportIn = New DevExpress.Persistent.BaseImpl.ReportData(os.Session) With {.ReportName = "In " & name}
+        storage.ReportOut = New DevExpress.Persistent.BaseImpl.ReportData(os.Session) With {.ReportName = "Out " & name}
         Dim move = os.CreateObject(Of StorageMoveType)()
         move.Storage = storage
         move.MoveType = eMoveType.NormalInput
@@ -186,47 +187,135 @@ Public Class ChainTests
         End Using
     End Sub
 
+    ''' <summary>The report previews the window is asked for (their criteria), handled instead of shown.</summary>
+    Private Shared Function Previews(ByVal window As Window) As List(Of String)
+        Dim asked As New List(Of String)
+        AddHandler window.GetController(Of DevExpress.ExpressApp.Reports.ReportServiceController)().CustomShowPreview, Sub(s, e)
+                                                                                                                      asked.Add(e.Criteria.ToString())
+                                                                                                                      e.Handled = True
+                                                                                                                  End Sub
+        Return asked
+    End Function
+
+    ''' <summary>A storage in of 12 of the first product and 3.5 of the second, typed row by row (To table) and finalized; its receipt is previewed.</summary>
+    Private Shared Function FinalizedStorageIn(ByVal app As XafApplication, ByVal window As Window, ByVal products As List(Of Products)) As StorageInHeader
+        Dim os = TestDatabase.NewObjectSpace(app)
+        Dim move = NewStorage(os, products)
+        Dim header = os.CreateObject(Of StorageInHeader)()
+        header.Storage = move.Storage
+        header.StorageMoveType = move
+        os.CommitChanges()
+        Dim view = app.CreateDetailView(os, header)
+        For Each typed In {Tuple.Create(products(0), 12.0), Tuple.Create(products(1), 3.5)}
+            header.row_Products = typed.Item1
+            header.row_QTT_WILL = typed.Item2
+            Run(Of StorageTransactionsInVC)(window, view, "aToTable_StorageIn")
+        Next
+        Dim previewed = Previews(window)
+        Run(Of StorageTransactionsInVC)(window, view, "aFinalize_StorageIn")
+        Assert.Contains(header.DocumentNumber, previewed.Single())
+        Return header
+    End Function
+
+    Private Shared Function FreeStock(ByVal app As XafApplication, ByVal storage As Storage, ByVal product As Products) As Double
+        Using check = TestDatabase.NewObjectSpace(app)
+            Return check.FindObject(Of StorageComputed)(CriteriaOperator.Parse("Storage.Oid=? and Products.Oid=?", storage.Oid, product.Oid)).QTTFree
+        End Using
+    End Function
+
+    ''' <summary>A storage out of the storage's stock of the product, the quantity typed and added (To table) on its detail view.</summary>
+    Private Shared Function StorageOutOf(ByVal app As XafApplication, ByVal window As Window, ByVal storage As Storage, ByVal product As Products, ByVal qtt As Double) As DetailView
+        Dim os = TestDatabase.NewObjectSpace(app)
+        Dim header = os.CreateObject(Of StorageOutHeader)()
+        header.Storage = os.GetObject(storage)
+        header.StorageMoveType = os.CreateObject(Of StorageMoveType)()
+        header.StorageMoveType.Storage = header.Storage
+        header.StorageMoveType.MoveType = eMoveType.Sales
+        os.CommitChanges()
+        Dim view = app.CreateDetailView(os, header)
+        header.row_OutMode = eOutMode.eProducts
+        header.row_StorageComputed = os.FindObject(Of StorageComputed)(CriteriaOperator.Parse("Storage.Oid=? and Products.Oid=?", storage.Oid, product.Oid))
+        header.row_QTT_Will = qtt
+        Run(Of StorageTransactionsOutVC)(window, view, "aToTable_StorageOut")
+        Return view
+    End Function
+
     <Fact>
-    Public Sub StorageChain_StorageInWithTwoRowsIsFinalizedIntoStockAndReversed()
+    Public Sub StorageChain_StockTakenInWithTwoRowsIsIssuedAndTheIssueReversed()
         Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
-            Dim os = TestDatabase.NewObjectSpace(app)
             Dim products As New List(Of Products)
-            Dim move = NewStorage(os, products)
-            Dim header = os.CreateObject(Of StorageInHeader)()
-            header.Storage = move.Storage
-            header.StorageMoveType = move
-            os.CommitChanges()
-            Dim view = app.CreateDetailView(os, header)
-            For Each typed In {Tuple.Create(products(0), 12.0), Tuple.Create(products(1), 3.5)}
-                header.row_Products = typed.Item1
-                header.row_QTT_WILL = typed.Item2
-                Run(Of StorageTransactionsInVC)(window, view, "aToTable_StorageIn")
-            Next
-            Dim previewed As String = Nothing
-            AddHandler window.GetController(Of DevExpress.ExpressApp.Reports.ReportServiceController)().CustomShowPreview, Sub(s, e)
-                                                                                                                          previewed = e.Criteria.ToString()
-                                                                                                                          e.Handled = True
-                                                                                                                      End Sub
-            Run(Of StorageTransactionsInVC)(window, view, "aFinalize_StorageIn")
-            Assert.Contains(header.DocumentNumber, previewed)
+            Dim storageIn = FinalizedStorageIn(app, window, products)
+            Assert.Equal(12.0, FreeStock(app, storageIn.Storage, products(0)))
+            Assert.Equal(3.5, FreeStock(app, storageIn.Storage, products(1)))
+            Dim view = StorageOutOf(app, window, storageIn.Storage, products(0), 5)
+            Dim previewed = Previews(window)
+            Run(Of StorageTransactionsOutVC)(window, view, "aFinalize_StorageOut")
+            Dim issue = CType(view.CurrentObject, StorageOutHeader)
+            Assert.Contains(issue.DocumentNumber, previewed.Single())
+            Assert.Equal(7.0, FreeStock(app, storageIn.Storage, products(0)))
             Using check = TestDatabase.NewObjectSpace(app)
-                Dim stock = check.FindObject(Of StorageComputed)(CriteriaOperator.Parse("Storage.Oid=? and Products.Oid=?", move.Storage.Oid, products(0).Oid))
-                Assert.Equal(12.0, stock.QTTFree)
-                Assert.Equal(0.0, stock.QTTReservedIn)
-                Dim done = check.GetObjectByKey(Of StorageInHeader)(header.Oid)
-                Assert.True(done.IsFinalized)
+                Dim list = app.CreateListView(check, GetType(StorageOutHeader), True)
+                window.SetView(list)
+                list.SetSelection({check.GetObjectByKey(Of StorageOutHeader)(issue.Oid)})
+                Run(Of StorageTransactionsOutVC)(window, list, "aStorageOutStorno")
+            End Using
+            Assert.Equal(12.0, FreeStock(app, storageIn.Storage, products(0)))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub StornoOfAStorageInPutsItsRowsBackNegativeAndTakesTheStockOut()
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim products As New List(Of Products)
+            Dim storageIn = FinalizedStorageIn(app, window, products)
+            Using check = TestDatabase.NewObjectSpace(app)
                 Dim list = app.CreateListView(check, GetType(StorageInHeader), True)
                 window.SetView(list)
-                list.SetSelection({done})
+                list.SetSelection({check.GetObjectByKey(Of StorageInHeader)(storageIn.Oid)})
                 Run(Of StorageTransactionsInVC)(window, list, "aStorageInStorno")
             End Using
+            Assert.Equal(0.0, FreeStock(app, storageIn.Storage, products(1)))
             Using check = TestDatabase.NewObjectSpace(app)
-                Assert.Equal(0.0, check.FindObject(Of StorageComputed)(CriteriaOperator.Parse("Storage.Oid=? and Products.Oid=?", move.Storage.Oid, products(1).Oid)).QTTFree)
-                Dim rows = New XPCollection(Of StorageInRows)(check.Session, CriteriaOperator.Parse("StorageInHeader.Storage.Oid=? and OnStorno=True", move.Storage.Oid))
+                Dim rows = New XPCollection(Of StorageInRows)(check.Session, CriteriaOperator.Parse("StorageInHeader.Storage.Oid=? and OnStorno=True", storageIn.Storage.Oid))
                 Assert.Equal({-12.0, -3.5}, rows.Select(Function(r) r.QTT).OrderBy(Function(q) q).ToArray())
             End Using
         End Using
     End Sub
+
+    <Fact>
+    Public Sub IssuingMoreThanTheFreeStockIsRefused()
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False), dialogs As New DialogCloser()
+            Dim products As New List(Of Products)
+            Dim storageIn = FinalizedStorageIn(app, window, products)
+            Dim view = StorageOutOf(app, window, storageIn.Storage, products(0), 20)
+            Assert.Equal(1, dialogs.Shown)
+            Assert.Equal(12.0, FreeStock(app, storageIn.Storage, products(0)))
+            Using check = TestDatabase.NewObjectSpace(app)
+                Assert.Equal(0, check.GetObjectByKey(Of StorageOutHeader)(CType(view.CurrentObject, StorageOutHeader).Oid).StorageOutRows.Count)
+            End Using
+        End Using
+    End Sub
+
+    ''' <summary>Closes the modal dialogs (message boxes) the program shows while it lives, counting them, so a test goes on and can tell.</summary>
+    Private Class DialogCloser
+        Implements IDisposable
+        Private ReadOnly timer As New System.Windows.Forms.Timer With {.Interval = 300}
+        Public Shown As Integer
+
+        Public Sub New()
+            AddHandler timer.Tick, Sub()
+                                       For Each form In System.Windows.Forms.Application.OpenForms.Cast(Of System.Windows.Forms.Form)().Where(Function(f) f.Modal).ToList()
+                                           Shown += 1
+                                           form.Close()
+                                       Next
+                                   End Sub
+            timer.Start()
+        End Sub
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+            timer.Dispose()
+        End Sub
+    End Class
 
     ' An incoming invoice registry type of a new company: VAT check at step 1, controlling at step 2, booking last.
     Private Shared Function InvoiceRegistryType(ByVal os As XPObjectSpace) As RegistryType
