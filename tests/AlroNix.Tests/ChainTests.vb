@@ -122,10 +122,13 @@ Public Class ChainTests
         Dim move = os.CreateObject(Of StorageMoveType)()
         move.Storage = storage
         move.MoveType = eMoveType.NormalInput
+        Dim piece = os.CreateObject(Of Units)()
+        piece.ShortName = "db"
         For i = 1 To 2
             Dim product = os.CreateObject(Of Products)()
             product.ProductNumber = name & i
             product.ShortName = name & i
+            product.Units = piece
             products.Add(product)
         Next
         os.CommitChanges()
@@ -133,11 +136,12 @@ Public Class ChainTests
     End Function
 
     <Fact>
-    Public Sub SalesChain_OfferOutWithTwoRowsIsFinalizedAndOrdered()
-        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+    Public Sub SalesChain_OfferOutWithTwoRowsIsOrderedThenIssuedDeliveredAndInvoiced()
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False), dialogs As New DialogCloser()
+            Dim stocked As New List(Of Products)
+            Dim storageIn = FinalizedStorageIn(app, window, stocked)
             Dim os = TestDatabase.NewObjectSpace(app)
-            Dim products As New List(Of Products)
-            NewStorage(os, products)
+            Dim products = stocked.Select(Function(p) os.GetObject(p)).ToList()
             Dim offer = os.CreateObject(Of OfferOutHeader)()
             offer.OfferOutParameters = os.CreateObject(Of OfferOutParameters)()
             offer.OfferOutParameters.ShortName = products(0).ShortName
@@ -149,6 +153,24 @@ Public Class ChainTests
             Dim orderParameters = os.CreateObject(Of OrderInParameters)()
             orderParameters.ShortName = products(0).ShortName
             orderParameters.NumberGenerator = Generator(os, "OI" & products(0).ShortName)
+            orderParameters.CurrencyName_Invoice = offer.CurrencyName
+            ' What the invoicing popup offers: the invoice and delivery note types, cash payment, shipment, the sales move of the storage.
+            Dim invoiceType = os.CreateObject(Of InvoiceType)()
+            invoiceType.ShortName = products(0).ShortName
+            invoiceType.CustomersFrom = offer.CustomersFrom
+            invoiceType.NumberGenerator = Generator(os, "IN" & products(0).ShortName)
+            invoiceType.ReportData = New DevExpress.Persistent.BaseImpl.ReportData(os.Session) With {.ReportName = "Invoice " & products(0).ShortName}
+            Dim deliveryType = os.CreateObject(Of DeliveryNoteOutType)()
+            deliveryType.ShortName = products(0).ShortName
+            deliveryType.NumberGenerator = Generator(os, "DO" & products(0).ShortName)
+            Dim payment = os.CreateObject(Of PaymentOption)()
+            payment.ShortName = products(0).ShortName
+            payment.PayMode = ePayMode.InCash
+            Dim shipment = os.CreateObject(Of ShipmentOption)()
+            shipment.ShortName = products(0).ShortName
+            Dim sale = os.CreateObject(Of StorageMoveType)()
+            sale.Storage = os.GetObject(storageIn.Storage)
+            sale.MoveType = eMoveType.Sales
             Dim vat = os.CreateObject(Of VAT)()
             vat.ShortName = products(0).ShortName
             vat.KeyValue = 0.27
@@ -176,13 +198,43 @@ Public Class ChainTests
                 Sub(v)
                     Dim choice = CType(v.CurrentObject, OrderInHeaderFromOfferOutRowsHeader)
                     choice.OrderInParameters = v.ObjectSpace.GetObject(orderParameters)
-                    choice.OrderInHeaderFromOfferOutRowsRows(1).QTT_Process = 1
+                    choice.OrderInHeaderFromOfferOutRowsRows.Cast(Of OrderInHeaderFromOfferOutRowsRows)().Single(Function(r) r.QTT_Process = 2).QTT_Process = 1
                     Dim rows = CType(CType(v, DetailView).FindItem("OrderInHeaderFromOfferOutRowsRows"), DevExpress.ExpressApp.Editors.ListPropertyEditor).ListView
                     rows.SetSelection(rows.CollectionSource.List.Cast(Of Object)().ToList())
                 End Sub))
             Using check = TestDatabase.NewObjectSpace(app)
                 Dim order = check.FindObject(Of OrderInHeader)(CriteriaOperator.Parse("OfferOutHeader.Oid=?", offer.Oid))
                 Assert.Equal({1.0, 3.0}, order.OrderInRows.Cast(Of OrderInRows)().Select(Function(r) r.QTT).OrderBy(Function(q) q).ToArray())
+            End Using
+            ' The whole order is issued from the stock, delivered and invoiced in one step: the quantities typed on its rows and saved first.
+            Dim ordered = TestDatabase.NewObjectSpace(app)
+            Dim orderIn = ordered.FindObject(Of OrderInHeader)(CriteriaOperator.Parse("OfferOutHeader.Oid=?", offer.Oid))
+            For Each row As OrderInRows In orderIn.OrderInRows
+                row.QTT_Process = row.QTT
+            Next
+            ordered.CommitChanges()
+            window.SetView(app.CreateDetailView(ordered, "OrderInHeader_DetailView", True, orderIn))
+            Dim previewed = Previews(window)
+            Assert.True(AcceptPopup(Of OrderInVC)(app, window, "aOrderInStorageOutDeliveryNoteOutInvoice",
+                Sub(v)
+                    Dim choice = CType(v.CurrentObject, ORI_Invoice_Popup)
+                    choice.Storage = v.ObjectSpace.GetObject(sale.Storage)
+                    choice.StorageMoveType = v.ObjectSpace.GetObject(sale)
+                    choice.InvoiceType = v.ObjectSpace.GetObject(invoiceType)
+                    choice.DeliveryNoteOutType = v.ObjectSpace.GetObject(deliveryType)
+                    choice.PaymentOption = v.ObjectSpace.GetObject(payment)
+                    choice.ShipmentOption = v.ObjectSpace.GetObject(shipment)
+                    choice.IsFinalInvoice = True
+                End Sub))
+            Assert.Empty(dialogs.Messages)
+            Assert.Equal(9.0, FreeStock(app, storageIn.Storage, stocked(0)))
+            Assert.Equal(2.5, FreeStock(app, storageIn.Storage, stocked(1)))
+            Using check = TestDatabase.NewObjectSpace(app)
+                Dim invoice = check.FindObject(Of InvoiceHeader)(CriteriaOperator.Parse("InvoiceType.Oid=?", invoiceType.Oid))
+                Assert.StartsWith("0001", invoice.DocumentNumber)
+                Assert.Equal({1.0, 3.0}, invoice.InvoiceRows.Cast(Of InvoiceRows)().Select(Function(r) r.QTT).OrderBy(Function(q) q).ToArray())
+                Assert.All(invoice.InvoiceRows.Cast(Of InvoiceRows)(), Sub(r) Assert.Equal(r.QTT, r.DeliveryNoteOutRows.QTT))
+                Assert.Contains(invoice.Oid.ToString(), previewed.Last())
             End Using
         End Using
     End Sub
@@ -288,7 +340,7 @@ Public Class ChainTests
             Dim products As New List(Of Products)
             Dim storageIn = FinalizedStorageIn(app, window, products)
             Dim view = StorageOutOf(app, window, storageIn.Storage, products(0), 20)
-            Assert.Equal(1, dialogs.Shown)
+            Assert.Contains("nem áll", dialogs.Messages.Single())
             Assert.Equal(12.0, FreeStock(app, storageIn.Storage, products(0)))
             Using check = TestDatabase.NewObjectSpace(app)
                 Assert.Equal(0, check.GetObjectByKey(Of StorageOutHeader)(CType(view.CurrentObject, StorageOutHeader).Oid).StorageOutRows.Count)
@@ -296,16 +348,18 @@ Public Class ChainTests
         End Using
     End Sub
 
-    ''' <summary>Closes the modal dialogs (message boxes) the program shows while it lives, counting them, so a test goes on and can tell.</summary>
+    ''' <summary>Closes the modal dialogs (message boxes) the program shows while it lives, keeping their texts, so a test goes on and can tell.</summary>
     Private Class DialogCloser
         Implements IDisposable
         Private ReadOnly timer As New System.Windows.Forms.Timer With {.Interval = 300}
-        Public Shown As Integer
+        Public ReadOnly Messages As New List(Of String)
 
         Public Sub New()
             AddHandler timer.Tick, Sub()
                                        For Each form In System.Windows.Forms.Application.OpenForms.Cast(Of System.Windows.Forms.Form)().Where(Function(f) f.Modal).ToList()
-                                           Shown += 1
+                                           ' Mono's message box keeps its text in a field of its form.
+                                           Dim text = form.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+                                           Messages.Add(If(text?.GetValue(form)?.ToString(), form.Text))
                                            form.Close()
                                        Next
                                    End Sub

@@ -280,8 +280,51 @@ namespace DevExpress.Xpo
 
         public Type ElementType => typeof(T);
         public Expression Expression => inner.Expression;
-        public IQueryProvider Provider => inner.Provider;
+        public IQueryProvider Provider => provider ?? (provider = new NullSafeProvider(inner.Provider));
+        private IQueryProvider provider;
         public IEnumerator<T> GetEnumerator() { return inner.GetEnumerator(); }
         IEnumerator IEnumerable.GetEnumerator() { return GetEnumerator(); }
+    }
+
+    /// <summary>
+    /// Runs the queries of an XPQuery in memory as the database runs them: a member reached through a
+    /// null reference (row.Order.Product.Tariff where Order is null) is null, not an exception.
+    /// </summary>
+    internal sealed class NullSafeProvider : IQueryProvider
+    {
+        private readonly IQueryProvider inner;
+        public NullSafeProvider(IQueryProvider inner) { this.inner = inner; }
+
+        public IQueryable<TElement> CreateQuery<TElement>(Expression expression) { return new Query<TElement>(this, expression); }
+        public IQueryable CreateQuery(Expression expression)
+        {
+            Type element = expression.Type.GetInterfaces().Concat(new[] { expression.Type })
+                .First(i => i.IsGenericType && i.GetGenericTypeDefinition() == typeof(IEnumerable<>)).GetGenericArguments()[0];
+            return (IQueryable)Activator.CreateInstance(typeof(Query<>).MakeGenericType(element), this, expression);
+        }
+        public TResult Execute<TResult>(Expression expression) { return inner.Execute<TResult>(new NullSafe().Visit(expression)); }
+        public object Execute(Expression expression) { return inner.Execute(new NullSafe().Visit(expression)); }
+
+        private sealed class Query<TElement> : IOrderedQueryable<TElement>
+        {
+            private readonly NullSafeProvider provider;
+            public Query(NullSafeProvider provider, Expression expression) { this.provider = provider; Expression = expression; }
+            public Type ElementType => typeof(TElement);
+            public Expression Expression { get; }
+            public IQueryProvider Provider => provider;
+            public IEnumerator<TElement> GetEnumerator() { return provider.inner.CreateQuery<TElement>(new NullSafe().Visit(Expression)).GetEnumerator(); }
+            IEnumerator IEnumerable.GetEnumerator() { return GetEnumerator(); }
+        }
+
+        private sealed class NullSafe : ExpressionVisitor
+        {
+            protected override Expression VisitMember(MemberExpression node)
+            {
+                Expression target = Visit(node.Expression);
+                Expression access = node.Update(target);
+                if (target == null || target.Type.IsValueType || target is ConstantExpression || target is ParameterExpression) return access;
+                return Expression.Condition(Expression.ReferenceEqual(target, Expression.Constant(null, target.Type)), Expression.Default(node.Type), access);
+            }
+        }
     }
 }
