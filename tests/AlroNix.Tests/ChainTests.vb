@@ -19,6 +19,21 @@ Public Class ChainTests
         CType(window.GetController(Of T)().Actions(id), SimpleAction).DoExecute()
     End Sub
 
+    ''' <summary>Selects the saved object in its class's list view and runs the simple action there; returns the view the action opens, if any.</summary>
+    Private Shared Function RunOnSelected(Of T As Controller)(ByVal app As XafApplication, ByVal window As Window, ByVal selected As Object, ByVal id As String) As View
+        Dim os = TestDatabase.NewObjectSpace(app)
+        Dim list = app.CreateListView(os, selected.GetType(), True)
+        window.SetView(list)
+        list.SetSelection({os.GetObject(selected)})
+        Dim opened As View = Nothing
+        Dim action = window.GetController(Of T)().Actions(id)
+        Dim handler As EventHandler(Of DevExpress.ExpressApp.Actions.ActionBaseEventArgs) = Sub(s, e) opened = e.ShowViewParameters.CreatedView
+        AddHandler action.Executed, handler
+        Run(Of T)(window, list, id)
+        RemoveHandler action.Executed, handler
+        Return opened
+    End Function
+
     ' The program's application on the test database with SysAdmin logged on, as the program starts it.
     Private Shared Function LoggedOnApplication() As AlroNixWindowsFormsApplication
         TestDatabase.UpdatedApplication().Dispose()
@@ -72,23 +87,17 @@ Public Class ChainTests
         Return cassa
     End Function
 
-    ''' <summary>A saved cash document of the desk, opened for rows by Make Editable from the cash list, as the program opens it.</summary>
-    Private Shared Function EditableCashDocument(ByVal app As XafApplication, ByVal window As Window, ByVal cassaOid As Guid, ByVal move As eCashMoveType) As DetailView
+    ''' <summary>A saved cash document of a new desk, opened for rows by Make Editable from the cash list, as the program opens it; counter: an account for its rows.</summary>
+    Private Shared Function EditableCashDocument(ByVal app As XafApplication, ByVal window As Window, ByVal move As eCashMoveType, ByRef counter As ChartOfAccounts) As DetailView
         Dim os = TestDatabase.NewObjectSpace(app)
-        Dim cassa = os.GetObjectByKey(Of LiquidAssets)(cassaOid)
+        Dim cassa = NewCassa(os)
+        counter = Account(os, "9" & cassa.ShortName)
         Dim document = os.CreateObject(Of GLCassa)()
         document.CustomersFrom = cassa.CustomerFrom
         document.LiquidAssets_Cassa = cassa
         document.CashMoveType = move
         os.CommitChanges()
-        Dim list = app.CreateListView(os, GetType(GLCassa), True)
-        window.SetView(list)
-        list.SetSelection({document})
-        Dim opened As View = Nothing
-        Dim action = window.GetController(Of GLCassaVC)().Actions("aMakeEditable_GLCassa")
-        AddHandler action.Executed, Sub(s, e) opened = e.ShowViewParameters.CreatedView
-        CType(action, SimpleAction).DoExecute()
-        Return CType(opened, DetailView)
+        Return CType(RunOnSelected(Of GLCassaVC)(app, window, document, "aMakeEditable_GLCassa"), DetailView)
     End Function
 
     ''' <summary>Types a row into the cash document's row fields and adds it (To table).</summary>
@@ -305,12 +314,7 @@ Public Class ChainTests
             Dim issue = CType(view.CurrentObject, StorageOutHeader)
             Assert.Contains(issue.DocumentNumber, previewed.Single())
             Assert.Equal(7.0, FreeStock(app, storageIn.Storage, products(0)))
-            Using check = TestDatabase.NewObjectSpace(app)
-                Dim list = app.CreateListView(check, GetType(StorageOutHeader), True)
-                window.SetView(list)
-                list.SetSelection({check.GetObjectByKey(Of StorageOutHeader)(issue.Oid)})
-                Run(Of StorageTransactionsOutVC)(window, list, "aStorageOutStorno")
-            End Using
+            RunOnSelected(Of StorageTransactionsOutVC)(app, window, issue, "aStorageOutStorno")
             Assert.Equal(12.0, FreeStock(app, storageIn.Storage, products(0)))
         End Using
     End Sub
@@ -320,12 +324,7 @@ Public Class ChainTests
         Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
             Dim products As New List(Of Products)
             Dim storageIn = FinalizedStorageIn(app, window, products)
-            Using check = TestDatabase.NewObjectSpace(app)
-                Dim list = app.CreateListView(check, GetType(StorageInHeader), True)
-                window.SetView(list)
-                list.SetSelection({check.GetObjectByKey(Of StorageInHeader)(storageIn.Oid)})
-                Run(Of StorageTransactionsInVC)(window, list, "aStorageInStorno")
-            End Using
+            RunOnSelected(Of StorageTransactionsInVC)(app, window, storageIn, "aStorageInStorno")
             Assert.Equal(0.0, FreeStock(app, storageIn.Storage, products(1)))
             Using check = TestDatabase.NewObjectSpace(app)
                 Dim rows = New XPCollection(Of StorageInRows)(check.Session, CriteriaOperator.Parse("StorageInHeader.Storage.Oid=? and OnStorno=True", storageIn.Storage.Oid))
@@ -491,11 +490,8 @@ Public Class ChainTests
     <Fact>
     Public Sub LedgerChain_CashDocumentWithTwoRowsIsFinalizedRoundedNumberedAndReversed()
         Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
-            Dim os = TestDatabase.NewObjectSpace(app)
-            Dim cassa = NewCassa(os)
-            Dim income = Account(os, "911" & cassa.ShortName)
-            os.CommitChanges()
-            Dim view = EditableCashDocument(app, window, cassa.Oid, eCashMoveType.eIn)
+            Dim income As ChartOfAccounts = Nothing
+            Dim view = EditableCashDocument(app, window, eCashMoveType.eIn, income)
             AddCashRow(window, view, income, 1000)
             AddCashRow(window, view, income, 232)
             Dim oid = CType(view.CurrentObject, GLCassa).Oid
@@ -506,11 +502,8 @@ Public Class ChainTests
                 Assert.StartsWith("0001", done.DocumentNumber)
                 Assert.Equal(3, done.GLRows.Count)
                 Assert.Equal(1230.0, done.TotalInAmountHUF)
-                Dim list = app.CreateListView(check, GetType(GLCassa), True)
-                window.SetView(list)
-                list.SetSelection({done})
-                Run(Of GLCassaVC)(window, list, "aStorno_GLCassa")
             End Using
+            RunOnSelected(Of GLCassaVC)(app, window, view.CurrentObject, "aStorno_GLCassa")
             Using check = TestDatabase.NewObjectSpace(app)
                 Dim reversed = check.GetObjectByKey(Of GLCassa)(oid)
                 Assert.True(reversed.IsStorno)
@@ -523,11 +516,8 @@ Public Class ChainTests
     <Fact>
     Public Sub CashPaidOutBeyondTheDeskBalanceIsRefused()
         Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
-            Dim os = TestDatabase.NewObjectSpace(app)
-            Dim cassa = NewCassa(os)
-            Dim cost = Account(os, "511" & cassa.ShortName)
-            os.CommitChanges()
-            Dim view = EditableCashDocument(app, window, cassa.Oid, eCashMoveType.eOut)
+            Dim cost As ChartOfAccounts = Nothing
+            Dim view = EditableCashDocument(app, window, eCashMoveType.eOut, cost)
             AddCashRow(window, view, cost, 100)
             Dim ex = Assert.ThrowsAny(Of Exception)(Sub() Run(Of GLCassaVC)(window, view, "aFinal_GLCassa"))
             Assert.Contains("mínuszba", ex.Message)
