@@ -144,6 +144,43 @@ Public Class ChainTests
         Return move
     End Function
 
+    ''' <summary>A saved offer out of a new company to a new customer, numbered by its own parameters.</summary>
+    Private Shared Function NewOfferOut(ByVal os As XPObjectSpace) As OfferOutHeader
+        Dim name As String = NewName()
+        Dim offer = os.CreateObject(Of OfferOutHeader)()
+        offer.OfferOutParameters = os.CreateObject(Of OfferOutParameters)()
+        offer.OfferOutParameters.ShortName = name
+        offer.OfferOutParameters.NumberGenerator = Generator(os, "OO" & name)
+        offer.CustomersFrom = os.CreateObject(Of CustomersFrom)()
+        offer.Customers = os.CreateObject(Of Customers)()
+        offer.Customers.FullName = name
+        os.CommitChanges()
+        Return offer
+    End Function
+
+    <Fact>
+    Public Sub OfferOutIsSavedOnceItsMissingFieldsAreFilledAfterTheCheckStoppedTheSave()
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim offer = NewOfferOut(os)
+            window.SetView(app.CreateDetailView(os, "OfferOutHeader_DetailView", True, offer))
+            Dim save = window.GetController(Of DevExpress.ExpressApp.SystemModule.ModificationsController)().SaveAction
+            offer.Description = "typed"
+            Assert.Throws(Of DevExpress.Persistent.Validation.ValidationException)(Sub() save.DoExecute())
+            Dim contact = os.CreateObject(Of Contacts)()
+            contact.LastName = offer.Customers.FullName
+            contact.Customers = offer.Customers
+            offer.Contact = contact
+            offer.PaymentOption = os.CreateObject(Of PaymentOption)()
+            offer.PaymentOption.ShortName = contact.LastName
+            offer.DateDue = Today.AddDays(30)
+            save.DoExecute()
+            Using check = TestDatabase.NewObjectSpace(app)
+                Assert.Equal("typed", check.GetObjectByKey(Of OfferOutHeader)(offer.Oid).Description)
+            End Using
+        End Using
+    End Sub
+
     <Fact>
     Public Sub SalesChain_OfferOutWithTwoRowsIsOrderedThenIssuedDeliveredAndInvoiced()
         Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False), dialogs As New DialogCloser()
@@ -151,14 +188,7 @@ Public Class ChainTests
             Dim storageIn = FinalizedStorageIn(app, window, stocked)
             Dim os = TestDatabase.NewObjectSpace(app)
             Dim products = stocked.Select(Function(p) os.GetObject(p)).ToList()
-            Dim offer = os.CreateObject(Of OfferOutHeader)()
-            offer.OfferOutParameters = os.CreateObject(Of OfferOutParameters)()
-            offer.OfferOutParameters.ShortName = products(0).ShortName
-            offer.OfferOutParameters.NumberGenerator = Generator(os, "OO" & products(0).ShortName)
-            offer.CustomersFrom = os.CreateObject(Of CustomersFrom)()
-            offer.Customers = os.CreateObject(Of Customers)()
-            offer.Customers.FullName = products(0).ShortName
-            os.CommitChanges()
+            Dim offer = NewOfferOut(os)
             Dim orderParameters = os.CreateObject(Of OrderInParameters)()
             orderParameters.ShortName = products(0).ShortName
             orderParameters.NumberGenerator = Generator(os, "OI" & products(0).ShortName)
