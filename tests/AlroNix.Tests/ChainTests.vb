@@ -530,7 +530,12 @@ Public Class ChainTests
                 Dim done = check.GetObjectByKey(Of GLCassa)(oid)
                 Assert.False(done.IsEditable)
                 Assert.StartsWith("0001", done.DocumentNumber)
-                Assert.Equal(3, done.GLRows.Count)
+                Dim rows = done.GLRows.Cast(Of GLRows)().ToList()
+                Assert.Equal({-2.0, 232.0, 1000.0}, rows.Select(Function(r) r.InAmountHUF).OrderBy(Function(a) a).ToArray())
+                Assert.All(rows.Where(Function(r) r.GLRowsTypeVAT = eGLRowsTypeVAT.eNettoRow), Sub(r)
+                                                                                                 Assert.Equal(done.LiquidAssets_Cassa.ChartOfAccounts.Oid, r.DebitChartOfAccounts.Oid)
+                                                                                                 Assert.Equal(income.Oid, r.CreditChartOfAccounts.Oid)
+                                                                                             End Sub)
                 Assert.Equal(1230.0, done.TotalInAmountHUF)
             End Using
             RunOnSelected(Of GLCassaVC)(app, window, view.CurrentObject, "aStorno_GLCassa")
