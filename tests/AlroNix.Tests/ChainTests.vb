@@ -9,6 +9,14 @@ Imports AlroNix.Module
 ''' views of a window the application makes, the results read back from the database.
 ''' </summary>
 Public Class ChainTests
+    Implements IDisposable
+    ' A test that runs into a message box goes on (and fails on what it reads back) instead of waiting for a click.
+    Private ReadOnly dialogs As New DialogCloser()
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        dialogs.Dispose()
+    End Sub
+
     Private Shared Function NewName() As String
         Return "C" & Guid.NewGuid().ToString("N").Substring(0, 9)
     End Function
@@ -183,7 +191,7 @@ Public Class ChainTests
 
     <Fact>
     Public Sub SalesChain_OfferOutWithTwoRowsIsOrderedThenIssuedDeliveredAndInvoiced()
-        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False), dialogs As New DialogCloser()
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
             Dim stocked As New List(Of Products)
             Dim storageIn = FinalizedStorageIn(app, window, stocked)
             Dim os = TestDatabase.NewObjectSpace(app)
@@ -365,7 +373,7 @@ Public Class ChainTests
 
     <Fact>
     Public Sub IssuingMoreThanTheFreeStockIsRefused()
-        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False), dialogs As New DialogCloser()
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
             Dim products As New List(Of Products)
             Dim storageIn = FinalizedStorageIn(app, window, products)
             Dim view = StorageOutOf(app, window, storageIn.Storage, products(0), 20)
@@ -377,22 +385,27 @@ Public Class ChainTests
         End Using
     End Sub
 
-    ''' <summary>Closes the modal dialogs (message boxes) the program shows while it lives, keeping their texts, so a test goes on and can tell.</summary>
+    ''' <summary>Closes the modal dialogs (message boxes) the program shows while a test runs, keeping their texts, so the test goes on and can tell.</summary>
     Private Class DialogCloser
         Implements IDisposable
-        Private ReadOnly timer As New System.Windows.Forms.Timer With {.Interval = 300}
+        Private ReadOnly timer As Threading.Timer
+        Private ReadOnly closed As New HashSet(Of System.Windows.Forms.Form)
         Public ReadOnly Messages As New List(Of String)
 
         Public Sub New()
-            AddHandler timer.Tick, Sub()
-                                       For Each form In System.Windows.Forms.Application.OpenForms.Cast(Of System.Windows.Forms.Form)().Where(Function(f) f.Modal).ToList()
-                                           ' Mono's message box keeps its text in a field of its form.
-                                           Dim text = form.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
-                                           Messages.Add(If(text?.GetValue(form)?.ToString(), form.Text))
-                                           form.Close()
-                                       Next
-                                   End Sub
-            timer.Start()
+            timer = New Threading.Timer(AddressOf CloseDialogs, Nothing, 300, 300)
+        End Sub
+
+        Private Sub CloseDialogs(ByVal state As Object)
+            SyncLock closed
+                For Each form In System.Windows.Forms.Application.OpenForms.Cast(Of System.Windows.Forms.Form)().Where(Function(f) f.Modal AndAlso Not closed.Contains(f)).ToList()
+                    ' Mono's message box keeps its text in a field of its form.
+                    Dim text = form.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+                    Messages.Add(If(text?.GetValue(form)?.ToString(), form.Text))
+                    closed.Add(form)
+                    form.BeginInvoke(New Action(AddressOf form.Close))
+                Next
+            End SyncLock
         End Sub
 
         Public Sub Dispose() Implements IDisposable.Dispose
