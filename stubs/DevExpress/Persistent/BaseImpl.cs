@@ -267,7 +267,7 @@ namespace DevExpress.Persistent.BaseImpl
     }
 
     /// <summary>A scheduler appointment: subject, time span, place, label and status.</summary>
-    public class Event : BaseObject
+    public class Event : BaseObject, Base.General.IEvent
     {
         private string subject, description, location, recurrenceInfoXml; private DateTime startOn, endOn; private bool allDay;
         private int label, status, type;

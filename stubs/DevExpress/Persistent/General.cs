@@ -20,6 +20,17 @@ namespace DevExpress.Persistent.Base.General
         System.Drawing.Image GetImage(out string imageName);
     }
 
+    /// <summary>A scheduler appointment: the list views of its classes are shown by the scheduler list editors.</summary>
+    public interface IEvent
+    {
+        string Subject { get; set; }
+        string Description { get; set; }
+        System.DateTime StartOn { get; set; }
+        System.DateTime EndOn { get; set; }
+        bool AllDay { get; set; }
+        string Location { get; set; }
+    }
+
     /// <summary>A scheduler resource (a person events are assigned to).</summary>
     public interface IResource
     {

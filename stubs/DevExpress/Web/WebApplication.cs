@@ -6,6 +6,7 @@ using System;
 using System.Collections;
 using System.Collections.Generic;
 using System.Linq;
+using System.Xml.Linq;
 using System.Web;
 using System.Web.SessionState;
 using System.Web.UI;
@@ -103,6 +104,58 @@ namespace DevExpress.ExpressApp.Web
 
         /// <summary>The message the next logon page shows (a refused or failed logon).</summary>
         public string LogonMessage { get; set; }
+
+        public override void Setup()
+        {
+            if (IsSetup) return;
+            base.Setup();
+            ReadSiteNavigation();
+        }
+
+        /// <summary>
+        /// The site's navigation: the navigation items of the site's model file (Model.xafml in the site
+        /// folder, plainest form: NavigationItems/Items/Item with Id, Caption, ViewId, ObjectKey and nested
+        /// Items) take the place of the items generated from the classes.
+        /// </summary>
+        private void ReadSiteNavigation()
+        {
+            string file = System.IO.Path.Combine(System.Web.Hosting.HostingEnvironment.ApplicationPhysicalPath ?? AppDomain.CurrentDomain.BaseDirectory, "Model.xafml");
+            XElement items = System.IO.File.Exists(file) ? XDocument.Load(file).Root.Element("NavigationItems")?.Element("Items") : null;
+            if (items == null) return;
+            var root = (Model.IModelRootNavigationItems)Model.GetNode("NavigationItems");
+            foreach (Model.IModelNavigationItem generated in root.Items.ToList()) generated.Remove();
+            AddNavigationItems(root.Items, items);
+        }
+
+        private void AddNavigationItems(Model.IModelNavigationItems target, XElement items)
+        {
+            foreach (XElement e in items.Elements("Item"))
+            {
+                var item = target.AddNode<Model.IModelNavigationItem>((string)e.Attribute("Id"));
+                string viewId = (string)e.Attribute("ViewId");
+                if (viewId != null) item.View = Model.Views[viewId] ?? throw new InvalidOperationException("Model.xafml: no view " + viewId);
+                item.Caption = (string)e.Attribute("Caption") ?? item.View?.Caption ?? item.Id;
+                if (e.Attribute("ObjectKey") != null) item.ObjectKey = (string)e.Attribute("ObjectKey");
+                if (e.Element("Items") != null) AddNavigationItems(item.Items, e.Element("Items"));
+            }
+        }
+
+        /// <summary>The last logon's settings are the visitor's own: they are kept in cookies of the visitor's browser.</summary>
+        protected override SettingsStorage CreateLogonParameterStoreCore() { return new SettingsStorageOnCookies(); }
+
+        private class SettingsStorageOnCookies : SettingsStorage
+        {
+            private static string Name(string optionPath, string optionName) { return "XafLogon_" + optionPath + "_" + optionName; }
+            public override void SaveOption(string optionPath, string optionName, string optionValue)
+            {
+                HttpContext.Current?.Response.Cookies.Set(new HttpCookie(Name(optionPath, optionName), HttpUtility.UrlEncode(optionValue ?? "")) { Path = "/", Expires = DateTime.Now.AddYears(1) });
+            }
+            public override string LoadOption(string optionPath, string optionName)
+            {
+                HttpCookie cookie = HttpContext.Current?.Request.Cookies[Name(optionPath, optionName)];
+                return cookie == null ? null : HttpUtility.UrlDecode(cookie.Value);
+            }
+        }
 
         /// <summary>
         /// Sets the application up and, when there is no authentication to ask for, logs on at once;
@@ -247,7 +300,13 @@ namespace DevExpress.ExpressApp.Web
                 WebApplication.Redirect(Request.Path);
                 return;
             }
-            if (act == "nav") { ShowList(Type.GetType(Arg("type") ?? "") ?? FindType(Arg("type"))); return; }
+            if (act == "nav")
+            {
+                var navigation = window.GetController<DevExpress.ExpressApp.SystemModule.ShowNavigationItemController>();
+                ChoiceActionItem item = navigation == null ? null : FindItem(navigation.ShowNavigationItemAction.Items, Arg("item"));
+                if (item != null) RunAction(navigation.ShowNavigationItemAction, item);
+                return;
+            }
             if (act == "open" && window.View is ListView lv)
             {
                 object obj = FindByKey(lv, Arg("key"));
@@ -263,6 +322,7 @@ namespace DevExpress.ExpressApp.Web
             if (act == "save" && window.View is DetailView dv)
             {
                 ApplyForm(dv);
+                ValidateForSave(window, dv);
                 dv.ObjectSpace.CommitChanges();
                 return;
             }
@@ -294,11 +354,35 @@ namespace DevExpress.ExpressApp.Web
                 }
                 if (window.View is DetailView detail) ApplyForm(detail);
                 ActionBase action = window.Actions.FirstOrDefault(a => a.Id == Arg("id"));
-                if (action != null) RunAction(action);
+                if (action != null && !action.SelectionFits(window.View)) error = "Select the object(s) this action works on first.";
+                else if (action != null) RunAction(action);
             }
         }
 
-        private void RunAction(ActionBase action)
+        /// <summary>The objects being saved are checked against the Save rules first; broken rules stop the save with their messages.</summary>
+        private static void ValidateForSave(Window window, DetailView view)
+        {
+            var targets = new List<object>();
+            if (view.ObjectSpace is DevExpress.ExpressApp.Xpo.XPObjectSpace xos) targets.AddRange(xos.Session.GetObjectsToSave().Cast<object>());
+            if (view.CurrentObject != null && !targets.Contains(view.CurrentObject)) targets.Add(view.CurrentObject);
+            var filter = window.GetController<DevExpress.ExpressApp.Validation.PersistenceValidationController>();
+            if (filter != null) targets = targets.Where(filter.ShouldValidate).ToList();
+            DevExpress.Persistent.Validation.Validator.RuleSet.ValidateAll(view.ObjectSpace, targets, DevExpress.Persistent.Validation.DefaultContexts.Save);
+        }
+
+        private static ChoiceActionItem FindItem(IEnumerable<ChoiceActionItem> items, string id)
+        {
+            foreach (ChoiceActionItem i in items)
+            {
+                if (!i.Active) continue;
+                if (i.Id == id) return i;
+                ChoiceActionItem found = FindItem(i.Items, id);
+                if (found != null) return found;
+            }
+            return null;
+        }
+
+        private void RunAction(ActionBase action, ChoiceActionItem item = null)
         {
             ShowViewParameters svp = null;
             EventHandler<ActionBaseEventArgs> executed = (s, e) => svp = e.ShowViewParameters;
@@ -316,9 +400,9 @@ namespace DevExpress.ExpressApp.Web
                     app.PopupAction = pw;
                     CreateEditor(p.View);
                     popup.SetView(p.View);
-                    p.View.SetControl(p.View);
+                    p.View.SetControl(ViewControl());
                 }
-                else if (action is SingleChoiceAction sc) sc.DoExecute(sc.Items.FirstOrDefault(i => i.Id == Arg("item")) ?? sc.SelectedItem);
+                else if (action is SingleChoiceAction sc) sc.DoExecute(item ?? sc.Items.FirstOrDefault(i => i.Id == Arg("item")) ?? sc.SelectedItem);
                 else if (action is ParametrizedAction pa) pa.DoExecute(Arg("value"));
                 else error = "This action is not offered on the web page.";
             }
@@ -344,7 +428,15 @@ namespace DevExpress.ExpressApp.Web
         {
             CreateEditor(view);
             app.MainWindow.SetView(view);
-            view.SetControl(view);
+            view.SetControl(ViewControl());
+        }
+
+        /// <summary>The web control of a shown view: a panel in this page's control tree, so its page events reach the view's controllers.</summary>
+        private System.Web.UI.Control ViewControl()
+        {
+            var panel = new System.Web.UI.WebControls.Panel();
+            Controls.Add(panel);
+            return panel;
         }
 
         /// <summary>A list view's web list editor: the scheduler's for event classes, the grid's for the others.</summary>
@@ -352,16 +444,11 @@ namespace DevExpress.ExpressApp.Web
         {
             if (view is ListView lv && lv.Editor == null)
             {
-                bool isEvent = lv.ObjectTypeInfo?.Type.GetInterfaces().Any(i => i.Name == "IEvent") == true;
+                bool isEvent = typeof(DevExpress.Persistent.Base.General.IEvent).IsAssignableFrom(lv.ObjectTypeInfo?.Type);
                 lv.Editor = isEvent ? (DevExpress.ExpressApp.Editors.ListEditor)new DevExpress.ExpressApp.Scheduler.Web.ASPxSchedulerListEditor(lv.Model)
                                     : new Editors.ASPx.ASPxGridListEditor(lv.Model);
                 lv.Editor.CreateControls();
             }
-        }
-
-        private Type FindType(string name)
-        {
-            return app.ExportedTypes.FirstOrDefault(t => t.FullName == name || t.Name == name);
         }
 
         private static object FindByKey(ListView view, string key)
@@ -379,6 +466,15 @@ namespace DevExpress.ExpressApp.Web
             {
                 if (m.IsReadOnly) continue;
                 string text = Request.Form["f_" + m.Name];
+                if (IsFile(m.MemberType))
+                {
+                    HttpPostedFile file = Request.Files["f_" + m.Name];
+                    if (file == null || file.ContentLength == 0) continue;
+                    var data = (DevExpress.Persistent.BaseImpl.FileData)view.ObjectSpace.CreateObject(m.MemberType);
+                    data.LoadFromStream(System.IO.Path.GetFileName(file.FileName), file.InputStream);
+                    m.SetValue(obj, data);
+                    continue;
+                }
                 if (text == null && m.MemberType != typeof(bool)) continue;
                 if (IsReference(m.MemberType))
                 {
@@ -419,6 +515,9 @@ namespace DevExpress.ExpressApp.Web
             return type.GetProperties().Where(p => p.CanWrite && p.GetSetMethod() != null && p.GetIndexParameters().Length == 0)
                 .OrderBy(p => p.DeclaringType == type ? 1 : 0);
         }
+
+        /// <summary>A file member: its editor uploads a file.</summary>
+        private static bool IsFile(Type t) { return typeof(DevExpress.Persistent.BaseImpl.FileData).IsAssignableFrom(t); }
 
         private static bool IsReference(Type t) { return typeof(global::DevExpress.Xpo.PersistentBase).IsAssignableFrom(t); }
 
@@ -470,14 +569,14 @@ namespace DevExpress.ExpressApp.Web
             foreach (string script in (window as WebWindow)?.TakeStartupScripts() ?? new string[0])
                 w.Write("<script>" + script + "</script>\n");
             w.Write("<table><tr><td valign=\"top\" id=\"navigation\"><ul>\n");
-            foreach (Type t in NavigationTypes())
-                w.Write("<li><a href=\"" + H(Request.Path) + "?do=nav&amp;type=" + HttpUtility.UrlEncode(t.FullName) + "\">" + H(Caption(t)) + "</a></li>\n");
+            var navigation = window.GetController<DevExpress.ExpressApp.SystemModule.ShowNavigationItemController>();
+            if (navigation != null) RenderNavigation(w, navigation.ShowNavigationItemAction.Items);
             w.Write("</ul></td><td valign=\"top\" id=\"view\">\n");
             WebWindow popup = app.PopupWindow;
             if (popup?.View != null)
             {
                 w.Write("<div id=\"popup\" style=\"border:2px solid #444;padding:8px;margin:8px\"><h2>" + H(popup.View.Caption ?? popup.View.Id) + "</h2>\n");
-                w.Write("<form method=\"post\" action=\"" + H(Request.Path) + "\">\n");
+                w.Write("<form method=\"post\" enctype=\"multipart/form-data\" action=\"" + H(Request.Path) + "\">\n");
                 if (popup.View is ListView plv) RenderList(w, plv);
                 else if (popup.View is DetailView pdv) RenderDetail(w, pdv);
                 w.Write("<button type=\"submit\" name=\"do\" value=\"popupok\">" + H(app.PopupAction?.AcceptButtonCaption ?? "OK") + "</button>\n");
@@ -488,7 +587,7 @@ namespace DevExpress.ExpressApp.Web
             if (view != null)
             {
                 w.Write("<h2>" + H(view.Caption ?? view.Id) + "</h2>\n");
-                w.Write("<form method=\"post\" action=\"" + H(Request.Path) + "\">\n");
+                w.Write("<form method=\"post\" enctype=\"multipart/form-data\" action=\"" + H(Request.Path) + "\">\n");
                 if (view is ListView lv) RenderList(w, lv);
                 else if (view is DetailView dv) RenderDetail(w, dv);
                 RenderActions(w, window, view);
@@ -497,14 +596,15 @@ namespace DevExpress.ExpressApp.Web
             w.Write("</td></tr></table>\n");
         }
 
-        private IEnumerable<Type> NavigationTypes()
+        /// <summary>The navigation: the active items of the navigation action, groups with their items nested.</summary>
+        private void RenderNavigation(HtmlTextWriter w, IEnumerable<ChoiceActionItem> items)
         {
-            return app.ExportedTypes.Where(t => t.GetCustomAttributes(true).Any(a =>
-                a.GetType().Name == "DefaultClassOptionsAttribute" || a.GetType().Name == "NavigationItemAttribute"))
-                .OrderBy(Caption);
+            foreach (ChoiceActionItem i in items.Where(i => i.Active))
+            {
+                if (i.Items.Count > 0) { w.Write("<li>" + H(i.Caption) + "<ul>\n"); RenderNavigation(w, i.Items); w.Write("</ul></li>\n"); }
+                else w.Write("<li><a href=\"" + H(Request.Path) + "?do=nav&amp;item=" + HttpUtility.UrlEncode(i.Id) + "\">" + H(i.Caption) + "</a></li>\n");
+            }
         }
-
-        private static string Caption(Type t) { return t.Name; }
 
         private void RenderList(HtmlTextWriter w, ListView view)
         {
@@ -542,6 +642,8 @@ namespace DevExpress.ExpressApp.Web
                     foreach (string n in Enum.GetNames(t)) w.Write("<option" + (Convert.ToString(v) == n ? " selected" : "") + ">" + H(n) + "</option>");
                     w.Write("</select>");
                 }
+                else if (IsFile(t))
+                    w.Write(H(Text(v)) + " <input type=\"file\" id=\"" + name + "\" name=\"" + name + "\"" + dis + "/>");
                 else if (IsReference(t))
                 {
                     w.Write("<select id=\"" + name + "\" name=\"" + name + "\"" + dis + "><option value=\"\"></option>");
@@ -557,6 +659,23 @@ namespace DevExpress.ExpressApp.Web
                 w.Write("</td></tr>\n");
             }
             w.Write("</table>\n");
+            // The object's collections, each as a table of its objects.
+            foreach (var list in view.ObjectTypeInfo.Members.Where(m => m.IsList && m.ListElementType != null && IsReference(m.ListElementType)))
+            {
+                var rows = ((list.GetValue(obj) as IEnumerable) ?? new object[0]).Cast<object>().ToList();
+                if (rows.Count == 0) continue;
+                var members = XafTypesInfo.Instance.FindTypeInfo(list.ListElementType).Members.Where(IsShown).ToList();
+                w.Write("<h3>" + H(list.Name) + "</h3><table border=\"1\" class=\"nested\" id=\"list_" + H(list.Name) + "\"><tr>");
+                foreach (var m in members) w.Write("<th>" + H(m.Name) + "</th>");
+                w.Write("</tr>\n");
+                foreach (object o in rows)
+                {
+                    w.Write("<tr>");
+                    foreach (var m in members) w.Write("<td>" + H(Text(m.GetValue(o))) + "</td>");
+                    w.Write("</tr>\n");
+                }
+                w.Write("</table>\n");
+            }
         }
 
         private void RenderActions(HtmlTextWriter w, Window window, View view)

@@ -48,7 +48,7 @@ namespace DevExpress.ExpressApp.Win
             return view;
         }
 
-        /// <summary>The list editor the model names (EditorType), a tree for tree node classes, else the grid.</summary>
+        /// <summary>The list editor the model names (EditorType), a tree for tree node classes, the scheduler for events, else the grid.</summary>
         private static DevExpress.ExpressApp.Editors.ListEditor CreateListEditor(ListView view)
         {
             Type editorType = null;
@@ -58,6 +58,8 @@ namespace DevExpress.ExpressApp.Win
                 catch (Exception e) { Console.Error.WriteLine("List editor " + editorType + ": " + e.Message); }
             if (editorType == null && typeof(DevExpress.Persistent.Base.General.ITreeNode).IsAssignableFrom(view.ObjectTypeInfo?.Type))
                 return new DevExpress.ExpressApp.TreeListEditors.Win.TreeListEditor(view.Model);
+            if (editorType == null && typeof(DevExpress.Persistent.Base.General.IEvent).IsAssignableFrom(view.ObjectTypeInfo?.Type))
+                return new DevExpress.ExpressApp.Scheduler.Win.SchedulerListEditor(view.Model);
             return new Win.Editors.GridListEditor(view.Model) { ListView = view, ObjectSpace = view.ObjectSpace };
         }
 
