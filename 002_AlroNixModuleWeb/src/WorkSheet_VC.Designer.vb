@@ -31,6 +31,6 @@ Partial Class WorkSheet_VC
     ''' <remarks></remarks>
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
-        Me.aCloseWorkSheet_Subcontractor.TargetObjectsCriteria = "WorkSheetState = eWorkSheetState.eOpened"
+        Me.aCloseWorkSheet_Subcontractor.TargetObjectsCriteria = "WorkSheetState = 0"
     End Sub
 End Class

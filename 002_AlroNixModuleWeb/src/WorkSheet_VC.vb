@@ -160,8 +160,12 @@ Partial Public Class WorkSheet_VC
             _WorkSheet_Header.WorkSheetFile_Original = New FileData(os.Session)
             _WorkSheet_Header.WorkSheetFile_Original.LoadFromStream(_WorkSheet_Header.DocumentNumber & "_Munkalap.pdf", newReadFile)
             newReadFile.Close()
-            ' This opens the file with its associated program on the machine running this code.
-            Process.Start(_FileName)
+            ' This opens the file with its associated program on the machine running this code; where
+            ' that machine has none (a web server), the save and close below still run.
+            Try
+                Process.Start(_FileName)
+            Catch ex As System.ComponentModel.Win32Exception
+            End Try
         End If
         ' Runs even without a report, then closes the list view.
         os.CommitChanges()

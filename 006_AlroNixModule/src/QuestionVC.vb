@@ -785,7 +785,11 @@ Partial Public Class QuestionVC
             objWorkSheet_Header.WorkSheetFile_Original = New FileData(osMain.Session)
             objWorkSheet_Header.WorkSheetFile_Original.LoadFromStream(objWorkSheet_Header.DocumentNumber + "_Munkalap.pdf", fs)
             fs.Close()
-            Process.Start(pdfPath)
+            ' Where no program opens the file (a web server), the save and close below still run.
+            Try
+                Process.Start(pdfPath)
+            Catch ex As System.ComponentModel.Win32Exception
+            End Try
         End If
 
         osMain.CommitChanges()

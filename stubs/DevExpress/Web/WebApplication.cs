@@ -339,7 +339,12 @@ namespace DevExpress.ExpressApp.Web
                 WebWindow popup = app.PopupWindow;
                 PopupWindowShowAction popupAction = app.PopupAction;
                 if (act == "popupcancel") { popupAction.DoCancel(); ClosePopup(); return; }
-                if (popup.View is DetailView pdv) ApplyForm(pdv);
+                if (popup.View is DetailView pdv)
+                {
+                    ApplyForm(pdv);
+                    // As a dialog's OK does: the popup's modified persistent object is saved before the action runs.
+                    if (pdv.ObjectSpace != null && pdv.ObjectSpace.IsModified && pdv.ObjectTypeInfo != null && pdv.ObjectTypeInfo.IsPersistent) pdv.ObjectSpace.CommitChanges();
+                }
                 if (popup.View is ListView plv)
                     plv.SetSelection((Request.Form.GetValues("sel") ?? new string[0]).Select(k => FindByKey(plv, k)).Where(o => o != null).ToList());
                 if (popupAction.DoExecute(popup)) ClosePopup();
@@ -353,7 +358,8 @@ namespace DevExpress.ExpressApp.Web
                     list.SetSelection(keys.Select(k => FindByKey(list, k)).Where(o => o != null).ToList());
                 }
                 if (window.View is DetailView detail) ApplyForm(detail);
-                ActionBase action = window.Actions.FirstOrDefault(a => a.Id == Arg("id"));
+                // Of the actions with this id (a controller and the controller derived from it), the one the page offers.
+                ActionBase action = window.Actions.FirstOrDefault(a => a.Id == Arg("id") && a.Active && a.Enabled && a.Fits(window.View));
                 if (action != null && !action.SelectionFits(window.View)) error = "Select the object(s) this action works on first.";
                 else if (action != null) RunAction(action);
             }

@@ -136,7 +136,25 @@ namespace DevExpress.DashboardWeb
             return args;
         }
 
-        protected override void RenderContents(HtmlTextWriter writer) { writer.WriteEncodedText(System.IO.Path.GetFileName(DashboardXmlFile ?? "")); }
+        /// <summary>The dashboard file's name and title, and each data source with the connection the handlers give it.</summary>
+        protected override void RenderContents(HtmlTextWriter writer)
+        {
+            writer.WriteEncodedText(System.IO.Path.GetFileName(DashboardXmlFile ?? ""));
+            if (string.IsNullOrEmpty(DashboardXmlFile) || !System.IO.File.Exists(DashboardXmlFile)) return;
+            var dashboard = new DevExpress.DashboardCommon.Dashboard();
+            dashboard.LoadFromXml(DashboardXmlFile);
+            writer.Write("<h2 class=\"dashboard-title\">");
+            writer.WriteEncodedText(dashboard.Title);
+            writer.Write("</h2><ul>");
+            foreach (var ds in dashboard.DataSources)
+            {
+                var p = OnConfigureDataConnection(ds.ComponentName ?? ds.Name).ConnectionParameters as DevExpress.DataAccess.ConnectionParameters.ServerDataConnectionParametersBase;
+                writer.Write("<li>");
+                writer.WriteEncodedText(ds.Name + ": " + (p == null ? "" : p.GetType().Name + " " + p.ServerName + "/" + p.DatabaseName));
+                writer.Write("</li>");
+            }
+            writer.Write("</ul>");
+        }
     }
 }
 

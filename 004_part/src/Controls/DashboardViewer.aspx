@@ -1,0 +1,1 @@
+<%@ Page Inherits="AlroNix.Module.Web.DashboardViewerPage" %>
