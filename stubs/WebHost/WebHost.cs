@@ -55,6 +55,10 @@ namespace WebHost
 
         public override string GetHttpVerbName() { return req.Verb; }
         public override string GetUriPath() { return req.Path; }
+        // The whole path names the file (SimpleWorkerRequest would take a page in a folder as the folder plus path info).
+        public override string GetFilePath() { return req.Path; }
+        public override string GetPathInfo() { return ""; }
+        public override string GetFilePathTranslated() { return Path.Combine(GetAppPathTranslated(), req.Path.TrimStart('/').Replace('/', Path.DirectorySeparatorChar)); }
         public override string GetQueryString() { return req.Query; }
         public override string GetRawUrl() { return string.IsNullOrEmpty(req.Query) ? req.Path : req.Path + "?" + req.Query; }
         public override string GetRemoteAddress() { return req.RemoteAddress; }
