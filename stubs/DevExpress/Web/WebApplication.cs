@@ -72,6 +72,19 @@ namespace DevExpress.ExpressApp.Web
             HttpContext.Current.ApplicationInstance.CompleteRequest();
         }
 
+        internal const string FileSentKey = "XafFileSent";
+
+        /// <summary>Hands a file to the browser as the answer to the current request, in place of the page.</summary>
+        public static void SendFile(string fileName, string contentType, byte[] content)
+        {
+            HttpResponse response = HttpContext.Current.Response;
+            response.Clear();
+            response.ContentType = contentType;
+            response.AddHeader("Content-Disposition", "inline; filename=\"" + fileName + "\"");
+            response.BinaryWrite(content);
+            HttpContext.Current.Items[FileSentKey] = true;
+        }
+
         public ShowViewStrategy ShowViewStrategy { get; } = new ShowViewStrategy();
 
         private const string MessageCookie = "XafMessage";
@@ -213,15 +226,15 @@ namespace DevExpress.ExpressApp.Web
 
         /// <summary>
         /// A window with the modules' controllers, less the Windows ones (the stand-in keeps every
-        /// platform in one assembly) and the dialog controller (popups have their own OK/Cancel), and
-        /// the web system controllers.
+        /// platform in one assembly), the dialog controller (popups have their own OK/Cancel) and those a
+        /// derived controller replaces, and the web system controllers.
         /// </summary>
         internal WebWindow CreateWebWindow(TemplateContext context, bool isMain)
         {
             var all = CreateControllers(typeof(Controller))
                 .Where(c => !(c.GetType().Namespace ?? "").StartsWith("DevExpress.ExpressApp.Win") && !(c is DevExpress.ExpressApp.SystemModule.DialogController)).ToList();
-            // A web controller of the framework replaces the framework controller it derives from.
-            var replaced = all.Where(c => (c.GetType().Namespace ?? "").StartsWith("DevExpress.ExpressApp.Web")).Select(c => c.GetType().BaseType).ToList();
+            // A controller replaces the controller it derives from (the web module's controllers those of the module).
+            var replaced = all.Select(c => c.GetType().BaseType).ToList();
             var controllers = all.Where(c => !replaced.Contains(c.GetType())).ToArray();
             var window = new WebWindow(this, context, isMain, controllers);
             WebSystemControllers.AddTo(window);
@@ -539,7 +552,7 @@ namespace DevExpress.ExpressApp.Web
 
         protected override void Render(HtmlTextWriter w)
         {
-            if (Response.IsRequestBeingRedirected) return;
+            if (Response.IsRequestBeingRedirected || Context.Items[WebApplication.FileSentKey] != null) return;
             w.Write("<!DOCTYPE html>\n<html><head><meta charset=\"utf-8\"/><title>");
             w.Write(H(app?.ApplicationName ?? "Application"));
             w.Write("</title></head><body>\n");
@@ -614,6 +627,7 @@ namespace DevExpress.ExpressApp.Web
 
         private void RenderList(HtmlTextWriter w, ListView view)
         {
+            if (view.Editor is DevExpress.ExpressApp.Scheduler.Web.ASPxSchedulerListEditor scheduler) scheduler.Render(w, view.CollectionSource.List, view.ObjectSpace);
             var members = view.ObjectTypeInfo.Members.Where(IsShown).ToList();
             w.Write("<table border=\"1\" class=\"list\"><tr><th></th>");
             foreach (var m in members) w.Write("<th>" + H(m.Name) + "</th>");

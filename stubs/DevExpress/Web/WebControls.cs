@@ -271,6 +271,33 @@ namespace DevExpress.ExpressApp.Scheduler.Web
         {
             ResourceDataSourceCreated?.Invoke(this, new ResourceDataSourceCreatedEventArgs(new DevExpress.ExpressApp.Web.Editors.WebDataSource(collection)));
         }
+
+        /// <summary>
+        /// The scheduler as the page shows it: the visible hours of the day view, the resources (the
+        /// events' Resources collection's class; the handlers may filter them) and each event as an
+        /// appointment with the images the handlers give it.
+        /// </summary>
+        public void Render(HtmlTextWriter writer, IEnumerable events, IObjectSpace objectSpace)
+        {
+            if (SchedulerControl == null) CreateControls();
+            var time = SchedulerControl.Views.DayView.VisibleTime;
+            writer.Write("<div class=\"scheduler\"><p>" + (time == null ? "" : "Visible time: " + time.Start + " - " + time.End) + "</p>");
+            Type resourceType = Model?.ModelClass?.TypeInfo?.FindMember("Resources")?.ListElementType;
+            if (resourceType != null)
+            {
+                var resources = objectSpace.CreateCollection(resourceType);
+                OnResourceDataSourceCreated(resources);
+                writer.Write("<p class=\"resources\">Resources: " + System.Web.HttpUtility.HtmlEncode(string.Join(", ", resources.Cast<object>().Select(r => (r as DevExpress.Persistent.Base.General.IResource)?.Caption ?? Convert.ToString(r)))) + "</p>");
+            }
+            foreach (var e in events.OfType<DevExpress.Persistent.Base.General.IEvent>())
+            {
+                var appointment = new DevExpress.XtraScheduler.Appointment { Id = objectSpace.GetKeyValue(e), Subject = e.Subject, Start = e.StartOn, End = e.EndOn, Tag = e };
+                writer.Write("<p class=\"appointment\">" + System.Web.HttpUtility.HtmlEncode(appointment.Start + " - " + appointment.End + " " + appointment.Subject));
+                foreach (var image in SchedulerControl.GetAppointmentImages(appointment)) writer.Write(" <img src=\"" + System.Web.HttpUtility.HtmlAttributeEncode(image.ImageProperties?.Url) + "\"/>");
+                writer.Write("</p>");
+            }
+            writer.Write("</div>\n");
+        }
     }
 
     /// <summary>The scheduler's series actions on the web; they are offered on list views shown by the scheduler.</summary>
@@ -323,10 +350,18 @@ namespace DevExpress.ExpressApp.HtmlPropertyEditor.Web
 
 namespace DevExpress.ExpressApp.Reports.Web
 {
-    /// <summary>The web report service; the preview is visual only and renders nothing here.</summary>
-    public class WebReportServiceController : ViewController
+    /// <summary>The web report service: the report, printed as PDF, is handed to the browser as the answer to the request.</summary>
+    public class WebReportServiceController : DevExpress.ExpressApp.Reports.ReportServiceController
     {
-        public void ShowPreview(DevExpress.Persistent.BaseImpl.ReportData reportData, DevExpress.Data.Filtering.CriteriaOperator criteria) { }
+        protected override void ShowPreviewCore(object reportData, DevExpress.Data.Filtering.CriteriaOperator criteria)
+        {
+            if (!(LoadReport(reportData, criteria) is DevExpress.XtraReports.UI.XtraReport report)) return;
+            using (var pdf = new System.IO.MemoryStream())
+            {
+                report.ExportToPdf(pdf);
+                DevExpress.ExpressApp.Web.WebApplication.SendFile((report.DisplayName ?? report.Name ?? "Report") + ".pdf", "application/pdf", pdf.ToArray());
+            }
+        }
     }
 }
 
