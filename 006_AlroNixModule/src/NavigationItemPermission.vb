@@ -53,6 +53,8 @@ Public Class NavigationItemPermission
     Private _ID As Long = 1
     Protected Overrides Sub OnFrameAssigned()
         MyBase.OnFrameAssigned()
+        _navigationController = Frame.GetController(Of ShowNavigationItemController)()
+        AddHandler _navigationController.ItemsInitialized, AddressOf ItemsInitialized
     End Sub
     Protected Overrides Sub OnActivated()
         MyBase.OnActivated()

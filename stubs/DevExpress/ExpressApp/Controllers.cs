@@ -28,12 +28,13 @@ namespace DevExpress.ExpressApp
 
         private bool registering;
 
-        /// <summary>Gives every controller the frame first, then activates the window controllers, so each finds the others.</summary>
+        /// <summary>Puts every controller in the frame, then gives each the frame, then activates the window controllers, so each finds the others.</summary>
         protected void RegisterControllers(IEnumerable<Controller> list)
         {
             registering = true;
-            var added = list.Where(c => !controllers.Contains(c)).ToList();
-            foreach (Controller c in added) RegisterController(c);
+            var added = list.Where(c => !controllers.Contains(c)).Distinct().ToList();
+            controllers.AddRange(added);
+            foreach (Controller c in added) c.SetFrame(this);
             registering = false;
             foreach (WindowController c in added.OfType<WindowController>()) c.UpdateActivity();
         }

@@ -16,7 +16,9 @@
 // file of the part: each module assembly may embed "Model.DesignedDiffs.xafml" (an EmbeddedResource
 // with that LogicalName), plainest form:
 //   <Application><Views><ListView Id="X_ListView_Special" ClassName="Ns.X" Criteria="..."/>
-//   <DetailView Id="X_DetailView_Special" ClassName="Ns.X"/></Views></Application>
+//   <DetailView Id="X_DetailView_Special" ClassName="Ns.X"/></Views>
+//   <NavigationItems><Items><Item Id="Group"><Items><Item Id="X_ListView_Special" ViewId="X_ListView_Special"/>
+//   </Items></Item></Items></NavigationItems></Application>
 // An id found nowhere falls back to the default view of the class its id starts with.
 using System;
 using System.Collections;
@@ -51,7 +53,7 @@ namespace DevExpress.ExpressApp.Model
 
     public partial interface IModelList<T> : IEnumerable<T> { T this[string id] { get; } T this[int index] { get; } int Count { get; } }
 
-    public partial interface IModelApplication : IModelNode
+    public partial interface IModelApplication : IModelNode, IModelApplicationNavigationItems
     {
         IModelOptions Options { get; }
         IModelViews Views { get; }
@@ -519,35 +521,34 @@ namespace DevExpress.ExpressApp.Model.Core
             return attr?.GetType().GetProperty("ElementType")?.GetValue(attr, null) as Type;
         }
 
-        /// <summary>Navigation items: one group per NavigationItem group name ("Default" for DefaultClassOptions), one item per class.</summary>
+        /// <summary>Navigation items: one group per NavigationItem group name ("Default" for DefaultClassOptions), one item per class.
+        /// The most derived class that declares NavigationItem decides (a derived group wins over a base's False).</summary>
         private static void AddNavigation(ModelNode root, List<Type> types)
         {
             ModelNode rootItems = root.PropertyNode("NavigationItems", typeof(Model.IModelRootNavigationItems)).PropertyNode("Items", typeof(Model.IModelNavigationItems));
             foreach (Type t in types)
             {
-                string group = null;
-                bool defaultOptions = false;
-                foreach (object a in t.GetCustomAttributes(true))
-                {
-                    string n = a.GetType().Name;
-                    if (n == "NavigationItemAttribute")
-                    {
-                        object g = a.GetType().GetProperty("GroupName")?.GetValue(a, null);
-                        object shown = a.GetType().GetProperty("IsNavigationItem")?.GetValue(a, null);
-                        if (shown is bool b && !b) { group = null; defaultOptions = false; goto next; }
-                        group = g as string ?? group;
-                        defaultOptions = true;
-                    }
-                    else if (n == "DefaultClassOptionsAttribute") defaultOptions = true;
-                }
-                if (!defaultOptions) continue;
-                ModelNode grp = rootItems.AddChild(typeof(Model.IModelNavigationItem), string.IsNullOrEmpty(group) ? "Default" : group);
-                if (!grp.HasValue("Caption")) grp.SetValue("Caption", grp.Id);
-                ModelNode item = grp.PropertyNode("Items", typeof(Model.IModelNavigationItems)).AddChild(typeof(Model.IModelNavigationItem), t.Name + "_ListView");
-                item.SetValue("Caption", CaptionOf(t.Name));
-                item.SetValue("View", root.FindNode("Views")?.FindNode(t.Name + "_ListView")?.Proxy);
-            next:;
+                object decided = null;
+                for (Type c = t; c != null && decided == null; c = c.BaseType)
+                    decided = c.GetCustomAttributes(false).FirstOrDefault(a => a.GetType().Name == "NavigationItemAttribute");
+                if (decided != null && decided.GetType().GetProperty("IsNavigationItem")?.GetValue(decided, null) is bool shown && !shown) continue;
+                if (decided == null && !t.GetCustomAttributes(true).Any(a => a.GetType().Name == "DefaultClassOptionsAttribute")) continue;
+                string group = decided?.GetType().GetProperty("GroupName")?.GetValue(decided, null) as string;
+                AddNavigationItem(root, rootItems, string.IsNullOrEmpty(group) ? "Default" : group, t.Name + "_ListView", t.Name + "_ListView");
             }
+        }
+
+        /// <summary>The item of a view under its group (both made when missing); Caption from the view.</summary>
+        internal static ModelNode AddNavigationItem(ModelNode root, ModelNode rootItems, string group, string id, string viewId)
+        {
+            ModelNode grp = rootItems.AddChild(typeof(Model.IModelNavigationItem), group);
+            if (!grp.HasValue("Caption")) grp.SetValue("Caption", grp.Id);
+            ModelNode item = grp.PropertyNode("Items", typeof(Model.IModelNavigationItems)).AddChild(typeof(Model.IModelNavigationItem), id);
+            ModelNode view = viewId == null ? null : root.FindNode("Views")?.FindNode(viewId);
+            item.SetValue("ViewId", viewId);
+            item.SetValue("View", view?.Proxy);
+            if (!item.HasValue("Caption")) item.SetValue("Caption", view?.GetValue<string>("Caption") ?? CaptionOf(id.TrimStart('@')));
+            return item;
         }
 
         /// <summary>Action nodes: the actions the controllers of the modules' assemblies declare.</summary>
@@ -608,6 +609,16 @@ namespace DevExpress.ExpressApp.Model.Core
                 if (node == null) continue;
                 foreach (var attr in v.Attributes().Where(x => x.Name != "Id" && x.Name != "ClassName")) node.SetValue(attr.Name.LocalName, attr.Value);
             }
+            ModelNode rootItems = root.PropertyNode("NavigationItems", typeof(Model.IModelRootNavigationItems)).PropertyNode("Items", typeof(Model.IModelNavigationItems));
+            foreach (var g in doc.Root.Elements("NavigationItems").Elements("Items").Elements("Item"))
+                foreach (var i in g.Elements("Items").Elements("Item")) ApplyItem(root, rootItems, (string)g.Attribute("Id"), i);
+        }
+
+        /// <summary>A navigation item of a group: Id, ViewId (the view it opens), other attributes as values (Caption, Visible).</summary>
+        private static void ApplyItem(ModelApplication root, ModelNode rootItems, string group, XElement e)
+        {
+            ModelNode item = ApplicationModelBuilder.AddNavigationItem(root, rootItems, group, (string)e.Attribute("Id"), (string)e.Attribute("ViewId"));
+            foreach (var attr in e.Attributes().Where(x => x.Name != "Id" && x.Name != "ViewId")) item.SetValue(attr.Name.LocalName, attr.Value);
         }
     }
 }

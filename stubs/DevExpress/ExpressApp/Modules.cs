@@ -1,6 +1,9 @@
 // Stand-in for the vendor application framework: the framework's own modules and the localizer
-// types that the applications and modules register. They carry no behaviour of their own here.
+// types that the applications and modules register. They carry no behaviour of their own here, but
+// the security module, which exports the security's user and role classes.
 using System;
+using System.Collections.Generic;
+using System.Linq;
 
 namespace DevExpress.ExpressApp.SystemModule { public class SystemModule : ModuleBase { } }
 namespace DevExpress.ExpressApp.Win.SystemModule { public class SystemWindowsFormsModule : ModuleBase { } }
@@ -21,7 +24,15 @@ namespace DevExpress.ExpressApp.ConditionalAppearance { public class Conditional
 namespace DevExpress.ExpressApp.ViewVariantsModule { public class ViewVariantsModule : ModuleBase { public bool ShowAdditionalNavigation { get; set; } public bool GenerateVariantsNode { get; set; } } }
 namespace DevExpress.ExpressApp.Security
 {
-    public class SecurityModule : ModuleBase { }
+    /// <summary>Exports the user and role classes of the application's security, so that their views exist.</summary>
+    public class SecurityModule : ModuleBase
+    {
+        public override IEnumerable<Type> GetExportedTypes()
+        {
+            var security = Application?.Security as SecurityStrategyBase;
+            return base.GetExportedTypes().Concat(new[] { security?.UserType, security?.RoleType }.Where(t => t != null));
+        }
+    }
     public class ServerDataLogLocalizer { }
 }
 namespace DevExpress.ExpressApp.AuditTrail

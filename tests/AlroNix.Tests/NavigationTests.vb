@@ -1,0 +1,68 @@
+Imports DevExpress.ExpressApp.Actions
+Imports DevExpress.ExpressApp.Model
+Imports DevExpress.ExpressApp.Security
+Imports DevExpress.ExpressApp.SystemModule
+Imports DevExpress.Persistent.BaseImpl
+
+''' <summary>
+''' The main window's navigation: the most derived class's NavigationItem decides its group, a
+''' NavigationItemRole hides its item from the users of its role (006 NavigationItemPermission), and
+''' an item of the model opens the view its ViewId names (007 SISShowNavigationItemController).
+''' </summary>
+Public Class NavigationTests
+    <Fact>
+    Public Sub DerivedNavigationItemWinsOverTheBaseClassFalse()
+        Using app = TestDatabase.UpdatedApplication()
+            Dim group As IModelNavigationItem = CType(app.Model, IModelApplicationNavigationItems).NavigationItems.Items("FinancialTransactions")
+            Assert.NotNull(group.Items("GLCassa_ListView"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub NavigationItemRoleHidesItsItemForAUserOfTheRole()
+        Using app = TestDatabase.UpdatedApplication(), os = app.CreateObjectSpace()
+            Dim name As String = "Nav" & Guid.NewGuid().ToString("N").Substring(0, 8)
+            Dim role = os.CreateObject(Of Role)()
+            role.Name = name
+            Dim inRole = os.CreateObject(Of User)()
+            inRole.UserName = name
+            inRole.SetPassword("pw")
+            inRole.Roles.Add(role)
+            Dim other = os.CreateObject(Of User)()
+            other.UserName = name & "x"
+            other.SetPassword("pw")
+            Dim rule = os.CreateObject(Of NavigationItemRole)()
+            rule.Role = role
+            rule.ChoiceActionItemId = "GLCassa_ListView"
+            os.CommitChanges()
+            Assert.False(ItemShown(app, name, "GLCassa_ListView"))
+            Assert.True(ItemShown(app, name & "x", "GLCassa_ListView"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub NavigationItemOpensItsViewId()
+        Using app = TestDatabase.UpdatedApplication(), window = MainWindow(app)
+            Dim action = window.GetController(Of ShowNavigationItemController)().ShowNavigationItemAction
+            Dim opened As DevExpress.ExpressApp.View = Nothing
+            AddHandler action.Executed, Sub(s, e) opened = e.ShowViewParameters.CreatedView
+            action.DoExecute(action.Items.Find("StorageInHeader_ListView_Editable"))
+            Assert.Equal("StorageInHeader_ListView_Editable", opened.Id)
+        End Using
+    End Sub
+
+    ''' <summary>A main window with the program's navigation controllers (the others need a display).</summary>
+    Private Function MainWindow(ByVal app As XafApplication) As Window
+        Return New Window(app, TemplateContext.ApplicationWindow, True, New AlroNix.Module.Win.SISShowNavigationItemController(), New NavigationItemPermission())
+    End Function
+
+    ''' <summary>Logs the user on and tells whether the main window's navigation shows the item.</summary>
+    Private Function ItemShown(ByVal app As XafApplication, ByVal userName As String, ByVal id As String) As Boolean
+        Using os = app.CreateObjectSpace()
+            app.Security.Logon(os, New AuthenticationStandardLogonParameters With {.UserName = userName, .Password = "pw"})
+        End Using
+        Using window = MainWindow(app)
+            Return window.GetController(Of ShowNavigationItemController)().ShowNavigationItemAction.Items.Find(id).Active
+        End Using
+    End Function
+End Class
