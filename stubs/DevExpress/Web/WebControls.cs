@@ -280,14 +280,15 @@ namespace DevExpress.ExpressApp.Scheduler.Web
         public void Render(HtmlTextWriter writer, IEnumerable events, IObjectSpace objectSpace)
         {
             if (SchedulerControl == null) CreateControls();
-            var time = SchedulerControl.Views.DayView.VisibleTime;
-            writer.Write("<div class=\"scheduler\"><p>" + (time == null ? "" : "Visible time: " + time.Start + " - " + time.End) + "</p>");
+            writer.Write("<div class=\"scheduler\">");
+            foreach (var view in new DevExpress.Web.ASPxScheduler.DayView[] { SchedulerControl.Views.DayView, SchedulerControl.Views.WorkWeekView })
+                if (view.VisibleTime != null) writer.Write("<p>" + view.GetType().Name + " visible time: " + view.VisibleTime.Start + " - " + view.VisibleTime.End + "</p>");
             Type resourceType = Model?.ModelClass?.TypeInfo?.FindMember("Resources")?.ListElementType;
             if (resourceType != null)
             {
                 var resources = objectSpace.CreateCollection(resourceType);
                 OnResourceDataSourceCreated(resources);
-                writer.Write("<p class=\"resources\">Resources: " + System.Web.HttpUtility.HtmlEncode(string.Join(", ", resources.Cast<object>().Select(r => (r as DevExpress.Persistent.Base.General.IResource)?.Caption ?? Convert.ToString(r)))) + "</p>");
+                writer.Write("<p class=\"resources\">Resources: " + System.Web.HttpUtility.HtmlEncode(string.Join(", ", resources.Cast<object>().Select(r => r is DevExpress.Persistent.Base.General.IResource res && !string.IsNullOrEmpty(res.Caption) ? res.Caption : Convert.ToString(objectSpace.GetKeyValue(r))))) + "</p>");
             }
             foreach (var e in events.OfType<DevExpress.Persistent.Base.General.IEvent>())
             {
