@@ -21,7 +21,7 @@ Public Class WebTests
         End Using
     End Sub
 
-    Private Shared Function Request(ByVal url As String, ByVal cookies As CookieContainer, Optional ByVal form As String = Nothing) As String
+    Friend Shared Function Request(ByVal url As String, ByVal cookies As CookieContainer, Optional ByVal form As String = Nothing) As String
         Dim r = CType(WebRequest.Create(url), HttpWebRequest)
         r.Proxy = Nothing
         r.CookieContainer = cookies
@@ -39,12 +39,12 @@ Public Class WebTests
     End Function
 
     ''' <summary>Serves a copy of a site folder, on the test database, with its host and hands its address to the check.</summary>
-    Private Shared Sub Serve(ByVal part As String, ByVal assembly As String, ByVal port As Integer, ByVal check As Action(Of String))
+    Friend Shared Sub Serve(ByVal part As String, ByVal assembly As String, ByVal port As Integer, ByVal check As Action(Of String))
         TestDatabase.UpdatedApplication().Dispose()
         Dim root As String = RepositoryRoot()
         Dim site As String = Path.Combine(Path.GetTempPath(), "alronix-site-" & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(Path.Combine(site, "bin"))
-        For Each f In {"Default.aspx", "Global.asax", "Web.config"}
+        For Each f In {"Default.aspx", "Global.asax", "Web.config", "Model.xafml"}
             File.Copy(Path.Combine(root, part, "src", f), Path.Combine(site, f))
         Next
         For Each f In Directory.GetFiles(Path.Combine(root, part, "src", "bin"))
