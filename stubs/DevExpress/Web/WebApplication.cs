@@ -379,7 +379,7 @@ namespace DevExpress.ExpressApp.Web
         }
 
         /// <summary>The objects being saved are checked against the Save rules first; broken rules stop the save with their messages.</summary>
-        private static void ValidateForSave(Window window, DetailView view)
+        internal static void ValidateForSave(Frame window, View view)
         {
             var targets = new List<object>();
             if (view.ObjectSpace is DevExpress.ExpressApp.Xpo.XPObjectSpace xos) targets.AddRange(xos.Session.GetObjectsToSave().Cast<object>());

@@ -232,6 +232,16 @@ namespace DevExpress.ExpressApp.Web.SystemModule
         public SimpleAction EditAction { get; }
     }
 
+    /// <summary>Save on the web: the objects being saved are checked against the Save rules first, as on Windows.</summary>
+    public partial class WebModificationsController : DevExpress.ExpressApp.SystemModule.ModificationsController
+    {
+        protected override bool Save()
+        {
+            XafPage.ValidateForSave(Frame, View);
+            return base.Save();
+        }
+    }
+
     /// <summary>The web New controller; its quick-create action makes a new object of the list's type in its own object space.</summary>
     public partial class WebNewObjectViewController : DevExpress.ExpressApp.SystemModule.NewObjectViewController
     {
