@@ -6,6 +6,7 @@ using System;
 using System.Collections;
 using System.Collections.Generic;
 using System.Linq;
+using System.Xml.Linq;
 using System.Web;
 using System.Web.SessionState;
 using System.Web.UI;
@@ -71,6 +72,19 @@ namespace DevExpress.ExpressApp.Web
             HttpContext.Current.ApplicationInstance.CompleteRequest();
         }
 
+        internal const string FileSentKey = "XafFileSent";
+
+        /// <summary>Hands a file to the browser as the answer to the current request, in place of the page.</summary>
+        public static void SendFile(string fileName, string contentType, byte[] content)
+        {
+            HttpResponse response = HttpContext.Current.Response;
+            response.Clear();
+            response.ContentType = contentType;
+            response.AddHeader("Content-Disposition", "inline; filename=\"" + fileName + "\"");
+            response.BinaryWrite(content);
+            HttpContext.Current.Items[FileSentKey] = true;
+        }
+
         public ShowViewStrategy ShowViewStrategy { get; } = new ShowViewStrategy();
 
         private const string MessageCookie = "XafMessage";
@@ -103,6 +117,58 @@ namespace DevExpress.ExpressApp.Web
 
         /// <summary>The message the next logon page shows (a refused or failed logon).</summary>
         public string LogonMessage { get; set; }
+
+        public override void Setup()
+        {
+            if (IsSetup) return;
+            base.Setup();
+            ReadSiteNavigation();
+        }
+
+        /// <summary>
+        /// The site's navigation: the navigation items of the site's model file (Model.xafml in the site
+        /// folder, plainest form: NavigationItems/Items/Item with Id, Caption, ViewId, ObjectKey and nested
+        /// Items) take the place of the items generated from the classes.
+        /// </summary>
+        private void ReadSiteNavigation()
+        {
+            string file = System.IO.Path.Combine(System.Web.Hosting.HostingEnvironment.ApplicationPhysicalPath ?? AppDomain.CurrentDomain.BaseDirectory, "Model.xafml");
+            XElement items = System.IO.File.Exists(file) ? XDocument.Load(file).Root.Element("NavigationItems")?.Element("Items") : null;
+            if (items == null) return;
+            var root = (Model.IModelRootNavigationItems)Model.GetNode("NavigationItems");
+            foreach (Model.IModelNavigationItem generated in root.Items.ToList()) generated.Remove();
+            AddNavigationItems(root.Items, items);
+        }
+
+        private void AddNavigationItems(Model.IModelNavigationItems target, XElement items)
+        {
+            foreach (XElement e in items.Elements("Item"))
+            {
+                var item = target.AddNode<Model.IModelNavigationItem>((string)e.Attribute("Id"));
+                string viewId = (string)e.Attribute("ViewId");
+                if (viewId != null) item.View = Model.Views[viewId] ?? throw new InvalidOperationException("Model.xafml: no view " + viewId);
+                item.Caption = (string)e.Attribute("Caption") ?? item.View?.Caption ?? item.Id;
+                if (e.Attribute("ObjectKey") != null) item.ObjectKey = (string)e.Attribute("ObjectKey");
+                if (e.Element("Items") != null) AddNavigationItems(item.Items, e.Element("Items"));
+            }
+        }
+
+        /// <summary>The last logon's settings are the visitor's own: they are kept in cookies of the visitor's browser.</summary>
+        protected override SettingsStorage CreateLogonParameterStoreCore() { return new SettingsStorageOnCookies(); }
+
+        private class SettingsStorageOnCookies : SettingsStorage
+        {
+            private static string Name(string optionPath, string optionName) { return "XafLogon_" + optionPath + "_" + optionName; }
+            public override void SaveOption(string optionPath, string optionName, string optionValue)
+            {
+                HttpContext.Current?.Response.Cookies.Set(new HttpCookie(Name(optionPath, optionName), HttpUtility.UrlEncode(optionValue ?? "")) { Path = "/", Expires = DateTime.Now.AddYears(1) });
+            }
+            public override string LoadOption(string optionPath, string optionName)
+            {
+                HttpCookie cookie = HttpContext.Current?.Request.Cookies[Name(optionPath, optionName)];
+                return cookie == null ? null : HttpUtility.UrlDecode(cookie.Value);
+            }
+        }
 
         /// <summary>
         /// Sets the application up and, when there is no authentication to ask for, logs on at once;
@@ -160,15 +226,15 @@ namespace DevExpress.ExpressApp.Web
 
         /// <summary>
         /// A window with the modules' controllers, less the Windows ones (the stand-in keeps every
-        /// platform in one assembly) and the dialog controller (popups have their own OK/Cancel), and
-        /// the web system controllers.
+        /// platform in one assembly), the dialog controller (popups have their own OK/Cancel) and those a
+        /// derived controller replaces, and the web system controllers.
         /// </summary>
         internal WebWindow CreateWebWindow(TemplateContext context, bool isMain)
         {
             var all = CreateControllers(typeof(Controller))
                 .Where(c => !(c.GetType().Namespace ?? "").StartsWith("DevExpress.ExpressApp.Win") && !(c is DevExpress.ExpressApp.SystemModule.DialogController)).ToList();
-            // A web controller of the framework replaces the framework controller it derives from.
-            var replaced = all.Where(c => (c.GetType().Namespace ?? "").StartsWith("DevExpress.ExpressApp.Web")).Select(c => c.GetType().BaseType).ToList();
+            // A controller replaces the controller it derives from (the web module's controllers those of the module).
+            var replaced = all.Select(c => c.GetType().BaseType).ToList();
             var controllers = all.Where(c => !replaced.Contains(c.GetType())).ToArray();
             var window = new WebWindow(this, context, isMain, controllers);
             WebSystemControllers.AddTo(window);
@@ -247,7 +313,13 @@ namespace DevExpress.ExpressApp.Web
                 WebApplication.Redirect(Request.Path);
                 return;
             }
-            if (act == "nav") { ShowList(Type.GetType(Arg("type") ?? "") ?? FindType(Arg("type"))); return; }
+            if (act == "nav")
+            {
+                var navigation = window.GetController<DevExpress.ExpressApp.SystemModule.ShowNavigationItemController>();
+                ChoiceActionItem item = navigation == null ? null : FindItem(navigation.ShowNavigationItemAction.Items, Arg("item"));
+                if (item != null) RunAction(navigation.ShowNavigationItemAction, item);
+                return;
+            }
             if (act == "open" && window.View is ListView lv)
             {
                 object obj = FindByKey(lv, Arg("key"));
@@ -263,6 +335,7 @@ namespace DevExpress.ExpressApp.Web
             if (act == "save" && window.View is DetailView dv)
             {
                 ApplyForm(dv);
+                ValidateForSave(window, dv);
                 dv.ObjectSpace.CommitChanges();
                 return;
             }
@@ -279,7 +352,12 @@ namespace DevExpress.ExpressApp.Web
                 WebWindow popup = app.PopupWindow;
                 PopupWindowShowAction popupAction = app.PopupAction;
                 if (act == "popupcancel") { popupAction.DoCancel(); ClosePopup(); return; }
-                if (popup.View is DetailView pdv) ApplyForm(pdv);
+                if (popup.View is DetailView pdv)
+                {
+                    ApplyForm(pdv);
+                    // As a dialog's OK does: the popup's modified persistent object is saved before the action runs.
+                    if (pdv.ObjectSpace != null && pdv.ObjectSpace.IsModified && pdv.ObjectTypeInfo != null && pdv.ObjectTypeInfo.IsPersistent) pdv.ObjectSpace.CommitChanges();
+                }
                 if (popup.View is ListView plv)
                     plv.SetSelection((Request.Form.GetValues("sel") ?? new string[0]).Select(k => FindByKey(plv, k)).Where(o => o != null).ToList());
                 if (popupAction.DoExecute(popup)) ClosePopup();
@@ -293,12 +371,37 @@ namespace DevExpress.ExpressApp.Web
                     list.SetSelection(keys.Select(k => FindByKey(list, k)).Where(o => o != null).ToList());
                 }
                 if (window.View is DetailView detail) ApplyForm(detail);
-                ActionBase action = window.Actions.FirstOrDefault(a => a.Id == Arg("id"));
-                if (action != null) RunAction(action);
+                // Of the actions with this id (a controller and the controller derived from it), the one the page offers.
+                ActionBase action = window.Actions.FirstOrDefault(a => a.Id == Arg("id") && a.Active && a.Enabled && a.Fits(window.View));
+                if (action != null && !action.SelectionFits(window.View)) error = "Select the object(s) this action works on first.";
+                else if (action != null) RunAction(action);
             }
         }
 
-        private void RunAction(ActionBase action)
+        /// <summary>The objects being saved are checked against the Save rules first; broken rules stop the save with their messages.</summary>
+        internal static void ValidateForSave(Frame window, View view)
+        {
+            var targets = new List<object>();
+            if (view.ObjectSpace is DevExpress.ExpressApp.Xpo.XPObjectSpace xos) targets.AddRange(xos.Session.GetObjectsToSave().Cast<object>());
+            if (view.CurrentObject != null && !targets.Contains(view.CurrentObject)) targets.Add(view.CurrentObject);
+            var filter = window.GetController<DevExpress.ExpressApp.Validation.PersistenceValidationController>();
+            if (filter != null) targets = targets.Where(filter.ShouldValidate).ToList();
+            DevExpress.Persistent.Validation.Validator.RuleSet.ValidateAll(view.ObjectSpace, targets, DevExpress.Persistent.Validation.DefaultContexts.Save);
+        }
+
+        private static ChoiceActionItem FindItem(IEnumerable<ChoiceActionItem> items, string id)
+        {
+            foreach (ChoiceActionItem i in items)
+            {
+                if (!i.Active) continue;
+                if (i.Id == id) return i;
+                ChoiceActionItem found = FindItem(i.Items, id);
+                if (found != null) return found;
+            }
+            return null;
+        }
+
+        private void RunAction(ActionBase action, ChoiceActionItem item = null)
         {
             ShowViewParameters svp = null;
             EventHandler<ActionBaseEventArgs> executed = (s, e) => svp = e.ShowViewParameters;
@@ -316,9 +419,9 @@ namespace DevExpress.ExpressApp.Web
                     app.PopupAction = pw;
                     CreateEditor(p.View);
                     popup.SetView(p.View);
-                    p.View.SetControl(p.View);
+                    p.View.SetControl(ViewControl());
                 }
-                else if (action is SingleChoiceAction sc) sc.DoExecute(sc.Items.FirstOrDefault(i => i.Id == Arg("item")) ?? sc.SelectedItem);
+                else if (action is SingleChoiceAction sc) sc.DoExecute(item ?? sc.Items.FirstOrDefault(i => i.Id == Arg("item")) ?? sc.SelectedItem);
                 else if (action is ParametrizedAction pa) pa.DoExecute(Arg("value"));
                 else error = "This action is not offered on the web page.";
             }
@@ -344,7 +447,15 @@ namespace DevExpress.ExpressApp.Web
         {
             CreateEditor(view);
             app.MainWindow.SetView(view);
-            view.SetControl(view);
+            view.SetControl(ViewControl());
+        }
+
+        /// <summary>The web control of a shown view: a panel in this page's control tree, so its page events reach the view's controllers.</summary>
+        private System.Web.UI.Control ViewControl()
+        {
+            var panel = new System.Web.UI.WebControls.Panel();
+            Controls.Add(panel);
+            return panel;
         }
 
         /// <summary>A list view's web list editor: the scheduler's for event classes, the grid's for the others.</summary>
@@ -352,16 +463,11 @@ namespace DevExpress.ExpressApp.Web
         {
             if (view is ListView lv && lv.Editor == null)
             {
-                bool isEvent = lv.ObjectTypeInfo?.Type.GetInterfaces().Any(i => i.Name == "IEvent") == true;
+                bool isEvent = typeof(DevExpress.Persistent.Base.General.IEvent).IsAssignableFrom(lv.ObjectTypeInfo?.Type);
                 lv.Editor = isEvent ? (DevExpress.ExpressApp.Editors.ListEditor)new DevExpress.ExpressApp.Scheduler.Web.ASPxSchedulerListEditor(lv.Model)
                                     : new Editors.ASPx.ASPxGridListEditor(lv.Model);
                 lv.Editor.CreateControls();
             }
-        }
-
-        private Type FindType(string name)
-        {
-            return app.ExportedTypes.FirstOrDefault(t => t.FullName == name || t.Name == name);
         }
 
         private static object FindByKey(ListView view, string key)
@@ -379,6 +485,15 @@ namespace DevExpress.ExpressApp.Web
             {
                 if (m.IsReadOnly) continue;
                 string text = Request.Form["f_" + m.Name];
+                if (IsFile(m.MemberType))
+                {
+                    HttpPostedFile file = Request.Files["f_" + m.Name];
+                    if (file == null || file.ContentLength == 0) continue;
+                    var data = (DevExpress.Persistent.BaseImpl.FileData)view.ObjectSpace.CreateObject(m.MemberType);
+                    data.LoadFromStream(System.IO.Path.GetFileName(file.FileName), file.InputStream);
+                    m.SetValue(obj, data);
+                    continue;
+                }
                 if (text == null && m.MemberType != typeof(bool)) continue;
                 if (IsReference(m.MemberType))
                 {
@@ -420,6 +535,9 @@ namespace DevExpress.ExpressApp.Web
                 .OrderBy(p => p.DeclaringType == type ? 1 : 0);
         }
 
+        /// <summary>A file member: its editor uploads a file.</summary>
+        private static bool IsFile(Type t) { return typeof(DevExpress.Persistent.BaseImpl.FileData).IsAssignableFrom(t); }
+
         private static bool IsReference(Type t) { return typeof(global::DevExpress.Xpo.PersistentBase).IsAssignableFrom(t); }
 
         private static bool IsShown(DC.IMemberInfo m)
@@ -434,7 +552,7 @@ namespace DevExpress.ExpressApp.Web
 
         protected override void Render(HtmlTextWriter w)
         {
-            if (Response.IsRequestBeingRedirected) return;
+            if (Response.IsRequestBeingRedirected || Context.Items[WebApplication.FileSentKey] != null) return;
             w.Write("<!DOCTYPE html>\n<html><head><meta charset=\"utf-8\"/><title>");
             w.Write(H(app?.ApplicationName ?? "Application"));
             w.Write("</title></head><body>\n");
@@ -470,14 +588,14 @@ namespace DevExpress.ExpressApp.Web
             foreach (string script in (window as WebWindow)?.TakeStartupScripts() ?? new string[0])
                 w.Write("<script>" + script + "</script>\n");
             w.Write("<table><tr><td valign=\"top\" id=\"navigation\"><ul>\n");
-            foreach (Type t in NavigationTypes())
-                w.Write("<li><a href=\"" + H(Request.Path) + "?do=nav&amp;type=" + HttpUtility.UrlEncode(t.FullName) + "\">" + H(Caption(t)) + "</a></li>\n");
+            var navigation = window.GetController<DevExpress.ExpressApp.SystemModule.ShowNavigationItemController>();
+            if (navigation != null) RenderNavigation(w, navigation.ShowNavigationItemAction.Items);
             w.Write("</ul></td><td valign=\"top\" id=\"view\">\n");
             WebWindow popup = app.PopupWindow;
             if (popup?.View != null)
             {
                 w.Write("<div id=\"popup\" style=\"border:2px solid #444;padding:8px;margin:8px\"><h2>" + H(popup.View.Caption ?? popup.View.Id) + "</h2>\n");
-                w.Write("<form method=\"post\" action=\"" + H(Request.Path) + "\">\n");
+                w.Write("<form method=\"post\" enctype=\"multipart/form-data\" action=\"" + H(Request.Path) + "\">\n");
                 if (popup.View is ListView plv) RenderList(w, plv);
                 else if (popup.View is DetailView pdv) RenderDetail(w, pdv);
                 w.Write("<button type=\"submit\" name=\"do\" value=\"popupok\">" + H(app.PopupAction?.AcceptButtonCaption ?? "OK") + "</button>\n");
@@ -488,7 +606,7 @@ namespace DevExpress.ExpressApp.Web
             if (view != null)
             {
                 w.Write("<h2>" + H(view.Caption ?? view.Id) + "</h2>\n");
-                w.Write("<form method=\"post\" action=\"" + H(Request.Path) + "\">\n");
+                w.Write("<form method=\"post\" enctype=\"multipart/form-data\" action=\"" + H(Request.Path) + "\">\n");
                 if (view is ListView lv) RenderList(w, lv);
                 else if (view is DetailView dv) RenderDetail(w, dv);
                 RenderActions(w, window, view);
@@ -497,17 +615,19 @@ namespace DevExpress.ExpressApp.Web
             w.Write("</td></tr></table>\n");
         }
 
-        private IEnumerable<Type> NavigationTypes()
+        /// <summary>The navigation: the active items of the navigation action, groups with their items nested.</summary>
+        private void RenderNavigation(HtmlTextWriter w, IEnumerable<ChoiceActionItem> items)
         {
-            return app.ExportedTypes.Where(t => t.GetCustomAttributes(true).Any(a =>
-                a.GetType().Name == "DefaultClassOptionsAttribute" || a.GetType().Name == "NavigationItemAttribute"))
-                .OrderBy(Caption);
+            foreach (ChoiceActionItem i in items.Where(i => i.Active))
+            {
+                if (i.Items.Count > 0) { w.Write("<li>" + H(i.Caption) + "<ul>\n"); RenderNavigation(w, i.Items); w.Write("</ul></li>\n"); }
+                else w.Write("<li><a href=\"" + H(Request.Path) + "?do=nav&amp;item=" + HttpUtility.UrlEncode(i.Id) + "\">" + H(i.Caption) + "</a></li>\n");
+            }
         }
-
-        private static string Caption(Type t) { return t.Name; }
 
         private void RenderList(HtmlTextWriter w, ListView view)
         {
+            if (view.Editor is DevExpress.ExpressApp.Scheduler.Web.ASPxSchedulerListEditor scheduler) scheduler.Render(w, view.CollectionSource.List, view.ObjectSpace);
             var members = view.ObjectTypeInfo.Members.Where(IsShown).ToList();
             w.Write("<table border=\"1\" class=\"list\"><tr><th></th>");
             foreach (var m in members) w.Write("<th>" + H(m.Name) + "</th>");
@@ -542,6 +662,8 @@ namespace DevExpress.ExpressApp.Web
                     foreach (string n in Enum.GetNames(t)) w.Write("<option" + (Convert.ToString(v) == n ? " selected" : "") + ">" + H(n) + "</option>");
                     w.Write("</select>");
                 }
+                else if (IsFile(t))
+                    w.Write(H(Text(v)) + " <input type=\"file\" id=\"" + name + "\" name=\"" + name + "\"" + dis + "/>");
                 else if (IsReference(t))
                 {
                     w.Write("<select id=\"" + name + "\" name=\"" + name + "\"" + dis + "><option value=\"\"></option>");
@@ -557,6 +679,23 @@ namespace DevExpress.ExpressApp.Web
                 w.Write("</td></tr>\n");
             }
             w.Write("</table>\n");
+            // The object's collections, each as a table of its objects.
+            foreach (var list in view.ObjectTypeInfo.Members.Where(m => m.IsList && m.ListElementType != null && IsReference(m.ListElementType)))
+            {
+                var rows = ((list.GetValue(obj) as IEnumerable) ?? new object[0]).Cast<object>().ToList();
+                if (rows.Count == 0) continue;
+                var members = XafTypesInfo.Instance.FindTypeInfo(list.ListElementType).Members.Where(IsShown).ToList();
+                w.Write("<h3>" + H(list.Name) + "</h3><table border=\"1\" class=\"nested\" id=\"list_" + H(list.Name) + "\"><tr>");
+                foreach (var m in members) w.Write("<th>" + H(m.Name) + "</th>");
+                w.Write("</tr>\n");
+                foreach (object o in rows)
+                {
+                    w.Write("<tr>");
+                    foreach (var m in members) w.Write("<td>" + H(Text(m.GetValue(o))) + "</td>");
+                    w.Write("</tr>\n");
+                }
+                w.Write("</table>\n");
+            }
         }
 
         private void RenderActions(HtmlTextWriter w, Window window, View view)

@@ -136,7 +136,25 @@ namespace DevExpress.DashboardWeb
             return args;
         }
 
-        protected override void RenderContents(HtmlTextWriter writer) { writer.WriteEncodedText(System.IO.Path.GetFileName(DashboardXmlFile ?? "")); }
+        /// <summary>The dashboard file's name and title, and each data source with the connection the handlers give it.</summary>
+        protected override void RenderContents(HtmlTextWriter writer)
+        {
+            writer.WriteEncodedText(System.IO.Path.GetFileName(DashboardXmlFile ?? ""));
+            if (string.IsNullOrEmpty(DashboardXmlFile) || !System.IO.File.Exists(DashboardXmlFile)) return;
+            var dashboard = new DevExpress.DashboardCommon.Dashboard();
+            dashboard.LoadFromXml(DashboardXmlFile);
+            writer.Write("<h2 class=\"dashboard-title\">");
+            writer.WriteEncodedText(dashboard.Title);
+            writer.Write("</h2><ul>");
+            foreach (var ds in dashboard.DataSources)
+            {
+                var p = OnConfigureDataConnection(ds.ComponentName ?? ds.Name).ConnectionParameters as DevExpress.DataAccess.ConnectionParameters.ServerDataConnectionParametersBase;
+                writer.Write("<li>");
+                writer.WriteEncodedText(ds.Name + ": " + (p == null ? "" : p.GetType().Name + " " + p.ServerName + "/" + p.DatabaseName));
+                writer.Write("</li>");
+            }
+            writer.Write("</ul>");
+        }
     }
 }
 
@@ -214,6 +232,16 @@ namespace DevExpress.ExpressApp.Web.SystemModule
         public SimpleAction EditAction { get; }
     }
 
+    /// <summary>Save on the web: the objects being saved are checked against the Save rules first, as on Windows.</summary>
+    public partial class WebModificationsController : DevExpress.ExpressApp.SystemModule.ModificationsController
+    {
+        protected override bool Save()
+        {
+            XafPage.ValidateForSave(Frame, View);
+            return base.Save();
+        }
+    }
+
     /// <summary>The web New controller; its quick-create action makes a new object of the list's type in its own object space.</summary>
     public partial class WebNewObjectViewController : DevExpress.ExpressApp.SystemModule.NewObjectViewController
     {
@@ -252,6 +280,34 @@ namespace DevExpress.ExpressApp.Scheduler.Web
         public void OnResourceDataSourceCreated(object collection)
         {
             ResourceDataSourceCreated?.Invoke(this, new ResourceDataSourceCreatedEventArgs(new DevExpress.ExpressApp.Web.Editors.WebDataSource(collection)));
+        }
+
+        /// <summary>
+        /// The scheduler as the page shows it: the visible hours of the day view, the resources (the
+        /// events' Resources collection's class; the handlers may filter them) and each event as an
+        /// appointment with the images the handlers give it.
+        /// </summary>
+        public void Render(HtmlTextWriter writer, IEnumerable events, IObjectSpace objectSpace)
+        {
+            if (SchedulerControl == null) CreateControls();
+            writer.Write("<div class=\"scheduler\">");
+            foreach (var view in new DevExpress.Web.ASPxScheduler.DayView[] { SchedulerControl.Views.DayView, SchedulerControl.Views.WorkWeekView })
+                if (view.VisibleTime != null) writer.Write("<p>" + view.GetType().Name + " visible time: " + view.VisibleTime.Start + " - " + view.VisibleTime.End + "</p>");
+            Type resourceType = Model?.ModelClass?.TypeInfo?.FindMember("Resources")?.ListElementType;
+            if (resourceType != null)
+            {
+                var resources = objectSpace.CreateCollection(resourceType);
+                OnResourceDataSourceCreated(resources);
+                writer.Write("<p class=\"resources\">Resources: " + System.Web.HttpUtility.HtmlEncode(string.Join(", ", resources.Cast<object>().Select(r => r is DevExpress.Persistent.Base.General.IResource res && !string.IsNullOrEmpty(res.Caption) ? res.Caption : Convert.ToString(objectSpace.GetKeyValue(r))))) + "</p>");
+            }
+            foreach (var e in events.OfType<DevExpress.Persistent.Base.General.IEvent>())
+            {
+                var appointment = new DevExpress.XtraScheduler.Appointment { Id = objectSpace.GetKeyValue(e), Subject = e.Subject, Start = e.StartOn, End = e.EndOn, Tag = e };
+                writer.Write("<p class=\"appointment\">" + System.Web.HttpUtility.HtmlEncode(appointment.Start + " - " + appointment.End + " " + appointment.Subject));
+                foreach (var image in SchedulerControl.GetAppointmentImages(appointment)) writer.Write(" <img src=\"" + System.Web.HttpUtility.HtmlAttributeEncode(image.ImageProperties?.Url) + "\"/>");
+                writer.Write("</p>");
+            }
+            writer.Write("</div>\n");
         }
     }
 
@@ -305,10 +361,18 @@ namespace DevExpress.ExpressApp.HtmlPropertyEditor.Web
 
 namespace DevExpress.ExpressApp.Reports.Web
 {
-    /// <summary>The web report service; the preview is visual only and renders nothing here.</summary>
-    public class WebReportServiceController : ViewController
+    /// <summary>The web report service: the report, printed as PDF, is handed to the browser as the answer to the request.</summary>
+    public class WebReportServiceController : DevExpress.ExpressApp.Reports.ReportServiceController
     {
-        public void ShowPreview(DevExpress.Persistent.BaseImpl.ReportData reportData, DevExpress.Data.Filtering.CriteriaOperator criteria) { }
+        protected override void ShowPreviewCore(object reportData, DevExpress.Data.Filtering.CriteriaOperator criteria)
+        {
+            if (!(LoadReport(reportData, criteria) is DevExpress.XtraReports.UI.XtraReport report)) return;
+            using (var pdf = new System.IO.MemoryStream())
+            {
+                report.ExportToPdf(pdf);
+                DevExpress.ExpressApp.Web.WebApplication.SendFile((report.DisplayName ?? report.Name ?? "Report") + ".pdf", "application/pdf", pdf.ToArray());
+            }
+        }
     }
 }
 
