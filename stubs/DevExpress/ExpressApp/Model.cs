@@ -538,7 +538,7 @@ namespace DevExpress.ExpressApp.Model.Core
             }
         }
 
-        /// <summary>The item of a view under its group (both made when missing); Caption from the view.</summary>
+        /// <summary>The item of a view under its group (both made when missing); Caption from its id (GLCassa_ListView_Editable: "GLCassa Editable").</summary>
         internal static ModelNode AddNavigationItem(ModelNode root, ModelNode rootItems, string group, string id, string viewId)
         {
             ModelNode grp = rootItems.AddChild(typeof(Model.IModelNavigationItem), group);
@@ -547,7 +547,7 @@ namespace DevExpress.ExpressApp.Model.Core
             ModelNode view = viewId == null ? null : root.FindNode("Views")?.FindNode(viewId);
             item.SetValue("ViewId", viewId);
             item.SetValue("View", view?.Proxy);
-            if (!item.HasValue("Caption")) item.SetValue("Caption", view?.GetValue<string>("Caption") ?? CaptionOf(id.TrimStart('@')));
+            if (!item.HasValue("Caption")) item.SetValue("Caption", CaptionOf(id.TrimStart('@').Replace("_ListView", "").Replace("_DetailView", "")));
             return item;
         }
 
