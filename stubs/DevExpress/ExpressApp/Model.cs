@@ -16,7 +16,8 @@
 // file of the part: each module assembly may embed "Model.DesignedDiffs.xafml" (an EmbeddedResource
 // with that LogicalName), plainest form:
 //   <Application><Views><ListView Id="X_ListView_Special" ClassName="Ns.X" Criteria="..."/>
-//   <DetailView Id="X_DetailView_Special" ClassName="Ns.X"/></Views>
+//   <DetailView Id="X_DetailView_Special" ClassName="Ns.X"/>
+//   <DashboardView Id="D"><Items><DashboardViewItem Id="i" View="X_ListView"/></Items></DashboardView></Views>
 //   <NavigationItems><Items><Item Id="Group"><Items><Item Id="X_ListView_Special" ViewId="X_ListView_Special"/>
 //   </Items></Item></Items></NavigationItems></Application>
 // An id found nowhere falls back to the default view of the class its id starts with.
@@ -592,6 +593,7 @@ namespace DevExpress.ExpressApp.Model.Core
             foreach (var v in doc.Root.Elements("Views").Elements())
             {
                 string id = (string)v.Attribute("Id");
+                if (v.Name.LocalName == "DashboardView") { ApplyDashboard(views, v, id); continue; }
                 string className = (string)v.Attribute("ClassName");
                 Type t = className == null ? null : XafTypesInfo.Instance.FindTypeInfo(className)?.Type;
                 ModelNode node = views.FindNode(id);
@@ -612,6 +614,20 @@ namespace DevExpress.ExpressApp.Model.Core
             ModelNode rootItems = root.PropertyNode("NavigationItems", typeof(Model.IModelRootNavigationItems)).PropertyNode("Items", typeof(Model.IModelNavigationItems));
             foreach (var g in doc.Root.Elements("NavigationItems").Elements("Items").Elements("Item"))
                 foreach (var i in g.Elements("Items").Elements("Item")) ApplyItem(root, rootItems, (string)g.Attribute("Id"), i);
+        }
+
+        /// <summary>A dashboard view: its items (Id, View: the view each shows), other attributes as values.</summary>
+        private static void ApplyDashboard(ModelNode views, XElement v, string id)
+        {
+            ModelNode d = views.AddChild(typeof(Model.IModelDashboardView), id);
+            d.SetValue("Caption", ApplicationModelBuilder.CaptionOf(id));
+            ModelNode items = d.PropertyNode("Items", typeof(Model.IModelViewItems));
+            foreach (var i in v.Elements("Items").Elements())
+            {
+                ModelNode item = items.AddChild(typeof(Model.IModelViewItem), (string)i.Attribute("Id"));
+                foreach (var attr in i.Attributes().Where(x => x.Name != "Id")) item.SetValue(attr.Name.LocalName, attr.Value);
+            }
+            foreach (var attr in v.Attributes().Where(x => x.Name != "Id")) d.SetValue(attr.Name.LocalName, attr.Value);
         }
 
         /// <summary>A navigation item of a group: Id, ViewId (the view it opens), other attributes as values (Caption, Visible).</summary>
