@@ -134,8 +134,8 @@ Public Class ChainTests
         storage.NumberGeneratorOut = Generator(os, "SO" & name)
         storage.NumberGeneratorInS = Generator(os, "SIS" & name)
         storage.NumberGeneratorOutS = Generator(os, "SOS" & name)
-        storage.ReportIn = New DevExpress.Persistent.BaseImpl.ReportData(os.Session) With {.ReportName = "In " & name}
-        storage.ReportOut = New DevExpress.Persistent.BaseImpl.ReportData(os.Session) With {.ReportName = "Out " & name}
+        storage.ReportIn = New DevExpress.Persistent.BaseImpl.ReportData(os.Session) With {.Name = "In " & name}
+        storage.ReportOut = New DevExpress.Persistent.BaseImpl.ReportData(os.Session) With {.Name = "Out " & name}
         Dim move = os.CreateObject(Of StorageMoveType)()
         move.Storage = storage
         move.MoveType = eMoveType.NormalInput
@@ -206,7 +206,7 @@ Public Class ChainTests
             invoiceType.ShortName = products(0).ShortName
             invoiceType.CustomersFrom = offer.CustomersFrom
             invoiceType.NumberGenerator = Generator(os, "IN" & products(0).ShortName)
-            invoiceType.ReportData = New DevExpress.Persistent.BaseImpl.ReportData(os.Session) With {.ReportName = "Invoice " & products(0).ShortName}
+            invoiceType.ReportData = New DevExpress.Persistent.BaseImpl.ReportData(os.Session) With {.Name = "Invoice " & products(0).ShortName}
             Dim deliveryType = os.CreateObject(Of DeliveryNoteOutType)()
             deliveryType.ShortName = products(0).ShortName
             deliveryType.NumberGenerator = Generator(os, "DO" & products(0).ShortName)
