@@ -9,12 +9,11 @@ Imports AlroNix.Module
 ''' views of a window the application makes, the results read back from the database.
 ''' </summary>
 Public Class ChainTests
-    Implements IDisposable
     ' A test that runs into a message box goes on (and fails on what it reads back) instead of waiting for a click.
-    Private ReadOnly dialogs As New DialogCloser()
+    Private ReadOnly dialogs As DialogCloser = TestDatabase.Dialogs
 
-    Public Sub Dispose() Implements IDisposable.Dispose
-        dialogs.Dispose()
+    Public Sub New()
+        dialogs.Messages.Clear()
     End Sub
 
     Private Shared Function NewName() As String
@@ -385,33 +384,6 @@ Public Class ChainTests
         End Using
     End Sub
 
-    ''' <summary>Closes the modal dialogs (message boxes) the program shows while a test runs, keeping their texts, so the test goes on and can tell.</summary>
-    Private Class DialogCloser
-        Implements IDisposable
-        Private ReadOnly timer As Threading.Timer
-        Private ReadOnly closed As New HashSet(Of System.Windows.Forms.Form)
-        Public ReadOnly Messages As New List(Of String)
-
-        Public Sub New()
-            timer = New Threading.Timer(AddressOf CloseDialogs, Nothing, 300, 300)
-        End Sub
-
-        Private Sub CloseDialogs(ByVal state As Object)
-            SyncLock closed
-                For Each form In System.Windows.Forms.Application.OpenForms.Cast(Of System.Windows.Forms.Form)().Where(Function(f) f.Modal AndAlso Not closed.Contains(f)).ToList()
-                    ' Mono's message box keeps its text in a field of its form.
-                    Dim text = form.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
-                    Messages.Add(If(text?.GetValue(form)?.ToString(), form.Text))
-                    closed.Add(form)
-                    form.BeginInvoke(New Action(AddressOf form.Close))
-                Next
-            End SyncLock
-        End Sub
-
-        Public Sub Dispose() Implements IDisposable.Dispose
-            timer.Dispose()
-        End Sub
-    End Class
 
     ' An incoming invoice registry type of a new company: VAT check at step 1, controlling at step 2, booking last.
     Private Shared Function InvoiceRegistryType(ByVal os As XPObjectSpace) As RegistryType

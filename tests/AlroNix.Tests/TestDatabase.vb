@@ -12,9 +12,21 @@ Public Module TestDatabase
     Public Const ConnectionString As String = "XpoProvider=MySql;Server=127.0.0.1;User ID=root;Password=;Database=alronix_test"
     Private _Updated As Boolean
     Private _SignInStarted As Boolean
+    Private _Dialogs As DialogCloser
+
+    ''' <summary>The message boxes the program shows while the tests run, closed with their texts kept.</summary>
+    Public ReadOnly Property Dialogs As DialogCloser
+        Get
+            SyncLock GetType(DialogCloser)
+                If _Dialogs Is Nothing Then _Dialogs = New DialogCloser()
+                Return _Dialogs
+            End SyncLock
+        End Get
+    End Property
 
     ''' <summary>A set-up application of the program on the updated test database.</summary>
     Public Function UpdatedApplication() As AlroNixWindowsFormsApplication
+        Dialogs.Messages.TrimExcess() ' from the first test on, the message boxes are closed
         Dim app As AlroNixWindowsFormsApplication = AlroNixWindowsFormsApplication.CreateApplication()
         app.ConnectionString = ConnectionString
         app.Setup()
@@ -60,3 +72,26 @@ Public Module TestDatabase
         Return CType(app.CreateObjectSpace(), XPObjectSpace)
     End Function
 End Module
+
+''' <summary>Closes the modal dialogs (message boxes) the program shows while a test runs, keeping their texts, so the test goes on and can tell.</summary>
+Public Class DialogCloser
+    Private ReadOnly timer As Threading.Timer
+    Private ReadOnly closed As New HashSet(Of System.Windows.Forms.Form)
+    Public ReadOnly Messages As New List(Of String)
+
+    Public Sub New()
+        timer = New Threading.Timer(AddressOf CloseDialogs, Nothing, 300, 300)
+    End Sub
+
+    Private Sub CloseDialogs(ByVal state As Object)
+        SyncLock closed
+            For Each form In System.Windows.Forms.Application.OpenForms.Cast(Of System.Windows.Forms.Form)().Where(Function(f) f.Modal AndAlso Not closed.Contains(f)).ToList()
+                ' Mono's message box keeps its text in a field of its form.
+                Dim text = form.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+                Messages.Add(If(text?.GetValue(form)?.ToString(), form.Text))
+                closed.Add(form)
+                form.BeginInvoke(New Action(AddressOf form.Close))
+            Next
+        End SyncLock
+    End Sub
+End Class
