@@ -95,6 +95,8 @@ Public Class ChainTests2
             lead.City = "Pécs"
             lead.ZIP = "7621"
             lead.Street1 = name
+            lead.Country = os1.CreateObject(Of DevExpress.Persistent.BaseImpl.Country)()
+            lead.CRM_FirstMeet = os1.CreateObject(Of CRM_FirstMeet)()
             lead.EMail = name & "@example.test"
             os1.CommitChanges()
             Dim leadWindow = Show(app, app.CreateDetailView(os1, "CRM_Leads_DetailView", True, lead))
@@ -188,22 +190,11 @@ Public Class ChainTests2
             ' the output folder does not exist yet: the save rule stops the export
             Assert.Throws(Of DevExpress.Persistent.Validation.ValidationException)(Sub() action.DoExecute())
             IO.Directory.CreateDirectory(folder)
-            Try
-                action.DoExecute()
-            Catch ex As TypeInitializationException
-                ' the closing message box needs a display; the file is written before it
-            End Try
+            action.DoExecute()
             Dim xml = System.Xml.Linq.XDocument.Load(IO.Directory.GetFiles(folder).Single())
             Dim numbers = xml.Descendants().Where(Function(x) x.Name.LocalName = "szlasorszam").Select(Function(x) x.Value).Where(Function(n) n.StartsWith(name))
             Assert.Equal({name & "-1", name & "-2"}, numbers)
         End Using
-    End Sub
-    ''' <summary>Runs an action whose closing message box needs a display the tests lack; what it did before is kept.</summary>
-    Private Shared Sub WithoutMessageBox(ByVal run As Action)
-        Try
-            run()
-        Catch ex As TypeInitializationException
-        End Try
     End Sub
 
     <Fact>
@@ -216,11 +207,15 @@ Public Class ChainTests2
             sheet.Customers.Name = name
             sheet.CustomersFrom = os.CreateObject(Of CustomersFrom)()
             sheet.CurrencyName = os.FindObject(Of CurrencyName)(CriteriaOperator.Parse("ShortName='HUF'"))
+            Dim units = os.CreateObject(Of Units)()
+            Dim vat = os.CreateObject(Of VAT)()
             For Each work As String In {"repair", "test"}
                 Dim row = os.CreateObject(Of WorkSheet_Rows)()
                 row.ShortName = work
                 row.Quantity = 3
+                row.Units = units
                 row.Services = os.CreateObject(Of Services)()
+                row.Services.VAT = vat
                 row.Services.ListPriceHUF = 100
                 row.Services.CostPriceHUF = 60
                 sheet.WorkSheet_Rows.Add(row)
@@ -228,6 +223,7 @@ Public Class ChainTests2
             Dim reason = os.CreateObject(Of WorkSheet_ReopenReason_Type)()
             reason.ShortName = name
             Dim invoiceType = os.CreateObject(Of InvoiceType)()
+            invoiceType.ReportData = New DevExpress.Persistent.BaseImpl.ReportData(os.Session) With {.Name = name}
             Dim payment = os.CreateObject(Of PaymentOption)()
             Dim bank = os.CreateObject(Of BankInformation)()
             os.CommitChanges()
@@ -239,7 +235,7 @@ Public Class ChainTests2
             CType(vc.Actions("aCloseWorkSheet"), SimpleAction).DoExecute()
             Assert.Equal(eWorkSheetState.eClosed, sheet.WorkSheetState)
             ' no reason type picked: the sheet stays closed
-            WithoutMessageBox(Sub() RunPopup(vc.Actions("aReopenWorkSheet"), Sub(p) CType(p, ReopenWorkSheet_PopUp).Description = "forgot"))
+            RunPopup(vc.Actions("aReopenWorkSheet"), Sub(p) CType(p, ReopenWorkSheet_PopUp).Description = "forgot")
             Assert.Equal(eWorkSheetState.eClosed, sheet.WorkSheetState)
             RunPopup(vc.Actions("aReopenWorkSheet"),
                 Sub(p)
@@ -249,13 +245,13 @@ Public Class ChainTests2
             ' the invoice of the cost rows picked in the sheet's cost row list
             Dim costRows = CType(view.FindItem("Worksheet_CostRows"), DevExpress.ExpressApp.Editors.ListPropertyEditor).ListView
             costRows.SetSelection(sheet.Worksheet_CostRows.Cast(Of Object).ToList())
-            WithoutMessageBox(Sub() RunPopup(vc.Actions("aCreateInvoiceFromWorksheetCost"),
+            RunPopup(vc.Actions("aCreateInvoiceFromWorksheetCost"),
                 Sub(p)
                     Dim pop = CType(p, CreateInvoiceFromWorksheetCost_PopUp)
                     pop.InvoiceType = pop.Session.GetObjectByKey(Of InvoiceType)(invoiceType.Oid)
                     pop.PaymentOption = pop.Session.GetObjectByKey(Of PaymentOption)(payment.Oid)
                     pop.BankInformation = pop.Session.GetObjectByKey(Of BankInformation)(bank.Oid)
-                End Sub))
+                End Sub)
             Using check = TestDatabase.NewObjectSpace(app)
                 Dim saved = check.GetObjectByKey(Of WorkSheet_Header)(sheet.Oid)
                 Assert.Equal(eWorkSheetState.eReopened, saved.WorkSheetState)
@@ -335,6 +331,8 @@ Public Class ChainTests2
             rate.FixedAssetsPeriod = eFixedAssetsPeriod.eMonth
             Dim card = os.CreateObject(Of FixedAssetsCard)()
             card.ShortName = name
+            card.Description = name
+            card.CustomersFrom = os.CreateObject(Of CustomersFrom)()
             card.FixedAssetsGroup1 = os.CreateObject(Of FixedAssetsGroup1)()
             card.FixedAssetsGroup1.NumberGenerator = os.CreateObject(Of NumberGenerator)()
             card.FixedAssetsGroup1.NumberGenerator.ShortName = name

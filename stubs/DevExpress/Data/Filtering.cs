@@ -299,15 +299,28 @@ namespace DevExpress.Data.Filtering
         public static object GetPath(object target, string path)
         {
             if (target == null || string.IsNullOrEmpty(path)) return target;
-            object cur = target;
-            foreach (string rawPart in path.Split('.'))
+            object cur = target, owner = null;
+            string[] parts = path.Split('.').Select(x => x.Trim().Trim('[', ']')).ToArray();
+            for (int i = 0; i < parts.Length; i++)
             {
-                if (cur == null) return null;
-                string part = rawPart.Trim().Trim('[', ']');
-                if (part.Equals("This", StringComparison.OrdinalIgnoreCase) || part == "^") continue;
-                cur = GetMember(cur, part);
+                if (cur == null) return CountThroughNull(owner.GetType(), parts, i - 1);
+                if (parts[i].Equals("This", StringComparison.OrdinalIgnoreCase) || parts[i] == "^") continue;
+                owner = cur;
+                cur = GetMember(cur, parts[i]);
             }
             return cur;
+        }
+
+        /// <summary>
+        /// A path through an unset reference is null, but the Count of a collection reached through it
+        /// counts no objects (as an aggregate does): 0 ("ChartOfAccounts.Children.Count=0" with no account).
+        /// </summary>
+        private static object CountThroughNull(Type type, string[] parts, int from)
+        {
+            for (int i = from; i < parts.Length - 1 && type != null; i++)
+                type = type.GetProperties().FirstOrDefault(x => string.Equals(x.Name, parts[i], StringComparison.OrdinalIgnoreCase))?.PropertyType;
+            bool count = parts[parts.Length - 1].Equals("Count", StringComparison.OrdinalIgnoreCase);
+            return count && type != null && type != typeof(string) && typeof(IEnumerable).IsAssignableFrom(type) ? (object)0 : null;
         }
 
         public static object GetMember(object obj, string name)
