@@ -103,6 +103,7 @@ Public Class ChainTests
         document.CustomersFrom = cassa.CustomerFrom
         document.LiquidAssets_Cassa = cassa
         document.CashMoveType = move
+        document.CashHandler = cassa.ShortName
         os.CommitChanges()
         Return CType(RunOnSelected(Of GLCassaVC)(app, window, document, "aMakeEditable_GLCassa"), DetailView)
     End Function
@@ -220,10 +221,20 @@ Public Class ChainTests
             Dim vat = os.CreateObject(Of VAT)()
             vat.ShortName = products(0).ShortName
             vat.KeyValue = 0.27
+            ' The offer's contact, payment and due date, as its form asks for them; the settings above saved first.
+            Dim contact = os.CreateObject(Of Contacts)()
+            contact.LastName = offer.Customers.FullName
+            contact.Customers = offer.Customers
+            offer.Contact = contact
+            offer.PaymentOption = payment
+            offer.DateDue = Today.AddDays(30)
+            os.CommitChanges()
             Dim view = app.CreateDetailView(os, "OfferOutHeader_DetailView", True, offer)
             window.SetView(view)
             ' Its editors, as the window shows them: adding a row puts the focus back on the product editor.
             DevExpress.ExpressApp.Win.WinViews.CreateViewControl(view, CType(app.ShowViewStrategy, DevExpress.ExpressApp.Win.WinShowViewStrategy))
+            ' The VAT the rows start with (a new offer takes the business default one).
+            offer.row_VAT = vat
             For Each typed In {Tuple.Create(products(0), 3.0, 1000.0), Tuple.Create(products(1), 2.0, 250.0)}
                 typed.Item1.VAT = vat
                 offer.row_RowType = eRowType.IsProduct
@@ -423,6 +434,12 @@ Public Class ChainTests
         registry.DocumentNumber = type.ShortName
         registry.RegistryType = type
         registry.F_AmountBruttoHUF = 12700
+        ' Paid in cash on the day it came (the execution and payment dates follow), with its scanned copy, in an open ledger year.
+        registry.F_DateCreated = Today
+        registry.F_PayMode = ePayMode.InCash
+        registry.DocumentFile = New DevExpress.Persistent.BaseImpl.FileData(os.Session)
+        registry.DocumentFile.LoadFromStream("invoice.pdf", New IO.MemoryStream({37, 80, 68, 70}))
+        If os.FindObject(Of ChartOfAccountsYear)(CriteriaOperator.Parse("AccountYear=?", Today.Year)) Is Nothing Then os.CreateObject(Of ChartOfAccountsYear)().AccountYear = Today.Year
         Dim vat = os.CreateObject(Of VAT)()
         vat.ShortName = type.ShortName
         vat.KeyValue = 0.27
@@ -493,6 +510,7 @@ Public Class ChainTests
             report.CustomersFrom = type.CustomersFrom
             report.DateFrom = first
             report.DateTo = first.AddMonths(1).AddDays(-1)
+            report.DateVAT = report.DateTo
             os.CommitChanges()
             Run(Of VATReportVC)(window, app.CreateDetailView(os, "VATReport_DetailView", True, report), "aGenerateVATReport")
             Using check = TestDatabase.NewObjectSpace(app)

@@ -86,7 +86,7 @@ namespace DevExpress.Persistent.Validation
             if (!string.IsNullOrWhiteSpace(TargetCriteria) && !CriteriaOperator.Parse(TargetCriteria).Fit(target))
                 return new ValidationResult(this, target, propertyName, ValidationState.Skipped, null);
             object value = propertyName == null ? null : GetValue(target, propertyName);
-            if (propertyName != null && SkipNullOrEmptyValues && UsesSkip && IsEmptyValue(value))
+            if (SkipNullOrEmptyValues && SkipsEmpty(target, propertyName, value))
                 return new ValidationResult(this, target, propertyName, ValidationState.Skipped, null);
             bool ok = IsValid(target, propertyName, value);
             string msg = null;
@@ -100,6 +100,8 @@ namespace DevExpress.Persistent.Validation
         }
 
         protected virtual bool UsesSkip { get { return true; } }
+        /// <summary>Whether the rule is not checked for an empty value (SkipNullOrEmptyValues).</summary>
+        protected virtual bool SkipsEmpty(object target, string propertyName, object value) { return propertyName != null && UsesSkip && IsEmptyValue(value); }
         protected abstract bool IsValid(object target, string propertyName, object value);
         protected abstract string DefaultMessage { get; }
 
@@ -190,6 +192,28 @@ namespace DevExpress.Persistent.Validation
             return string.IsNullOrWhiteSpace(Criteria) || CriteriaOperator.Parse(Criteria).Fit(target);
         }
         protected override string DefaultMessage { get { return "The object does not satisfy the criteria: " + Criteria; } }
+        /// <summary>Skipped when a member the criteria reads (ClientAddress.House) is empty on the object.</summary>
+        protected override bool SkipsEmpty(object target, string propertyName, object value)
+        {
+            return !string.IsNullOrWhiteSpace(Criteria) && UsedMembers(CriteriaOperator.Parse(Criteria)).Any(m => IsEmptyValue(m.Evaluate(target)));
+        }
+        /// <summary>The members of the object an expression reads; an aggregate's condition reads its collection's elements.</summary>
+        private static IEnumerable<OperandProperty> UsedMembers(CriteriaOperator op)
+        {
+            IEnumerable<CriteriaOperator> parts;
+            switch (op)
+            {
+                case OperandProperty p: return new[] { p };
+                case BinaryOperator b: parts = new[] { b.LeftOperand, b.RightOperand }; break;
+                case GroupOperator g: parts = g.Operands; break;
+                case UnaryOperator u: parts = new[] { u.Operand }; break;
+                case InOperator i: parts = new[] { i.LeftOperand }.Concat(i.Operands); break;
+                case BetweenOperator w: parts = new[] { w.TestExpression, w.BeginExpression, w.EndExpression }; break;
+                case FunctionOperator f: parts = f.Operands; break;
+                default: return Enumerable.Empty<OperandProperty>();
+            }
+            return parts.Where(x => !ReferenceEquals(x, null)).SelectMany(UsedMembers);
+        }
     }
 
     /// <summary>The member's value compares with a given value as required.</summary>
