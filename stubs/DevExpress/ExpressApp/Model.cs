@@ -390,10 +390,13 @@ namespace DevExpress.ExpressApp.Model.Core
             root.SetValue("Title", application.Title ?? application.ApplicationName);
 
             var types = application.ExportedTypes.Where(t => t.IsClass).ToList();
+            // The persistent classes the exported ones reference (e.g. BaseImpl's Address) get their class and views too, for their lookups.
+            var modelTypes = types.Concat(types.SelectMany(t => XafTypesInfo.Instance.FindTypeInfo(t).Members.Select(m => m.MemberType))
+                .Where(t => t != null && t.IsClass && !t.IsAbstract && typeof(DevExpress.Xpo.PersistentBase).IsAssignableFrom(t))).Distinct().ToList();
             ModelNode bo = root.PropertyNode("BOModel", typeof(Model.IModelBOModel));
-            foreach (Type t in types) AddClass(bo, t);
+            foreach (Type t in modelTypes) AddClass(bo, t);
             ModelNode views = root.PropertyNode("Views", typeof(Model.IModelViews));
-            foreach (Type t in types) AddViews(views, bo.FindNode(t.FullName), t);
+            foreach (Type t in modelTypes) AddViews(views, bo.FindNode(t.FullName), t);
             AddNavigation(root, types);
             AddActions(root, application, assemblies);
 
