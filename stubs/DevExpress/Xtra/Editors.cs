@@ -204,11 +204,14 @@ namespace DevExpress.XtraEditors
     /// <summary>A date picker: an empty date shows blank; a pick stores the date alone unless EditTime.</summary>
     public class DateEdit : BaseEdit
     {
-        private bool showing, editTime;
+        private bool showing, editTime, dropped;
         public DateEdit() : base(new DateTimePicker { Format = DateTimePickerFormat.Custom, CustomFormat = " " })
         {
             Picker.ValueChanged += (s, e) => Pick();
-            Picker.CloseUp += (s, e) => { if (EditValue == null || Equals(EditValue, DateTime.MinValue)) Pick(); };
+            Picker.CloseUp += (s, e) => PickShown();
+            // Mono's picker raises no CloseUp: the focus coming back from its calendar closes it
+            Picker.DropDown += (s, e) => dropped = true;
+            Picker.GotFocus += (s, e) => { if (dropped) { dropped = false; PickShown(); } };
             Picker.KeyDown += (s, e) => { if (e.KeyCode == Keys.Delete) EditValue = null; };
             Picker.Enter += (s, e) => { if (Picker.CustomFormat == " ") SetFormat(DateFormat); }; // the date's parts can be typed
             Picker.Leave += (s, e) => ShowValue(EditValue);
@@ -220,6 +223,8 @@ namespace DevExpress.XtraEditors
         /// <summary>The time of day is shown and kept.</summary>
         public bool EditTime { get { return editTime; } set { editTime = value; ShowValue(EditValue); } }
         private void Pick() { if (!showing) EditValue = EditTime ? Picker.Value : Picker.Value.Date; }
+        /// <summary>The date the closed calendar shows is the one picked, also when it was shown already.</summary>
+        private void PickShown() { if (EditValue == null || Equals(EditValue, DateTime.MinValue)) Pick(); }
         public DateTime DateTime { get { return Picker.Value; } set { Picker.Value = value; } }
         protected override void OnInnerTextChanged() { }
         protected override void ShowValue(object value)
