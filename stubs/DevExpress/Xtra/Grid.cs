@@ -400,6 +400,8 @@ namespace DevExpress.XtraGrid.Views.Base
                 }
             }
             finally { binding = false; }
+            // the rows the table selected while it was filled are the view's selection too
+            if (t.SelectedRows.Count > 0 || t.SelectedCells.Count > 0) SelectionChanged?.Invoke(this, new Data.SelectionChangedEventArgs(Data.CollectionChangeAction.Refresh, -1));
         }
 
         /// <summary>Writes an edited cell back into its row object.</summary>
