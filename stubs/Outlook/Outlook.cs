@@ -222,7 +222,7 @@ namespace Microsoft.Office.Interop.Outlook
         public void Delete() => Parent?.Items.RemoveItem(this);
         /// <summary>Moves the item into another folder and returns it.</summary>
         public object Move(MAPIFolder destination) { if (EntryID == "") EntryID = Guid.NewGuid().ToString("N").ToUpperInvariant(); destination.Items.Put(this); return this; }
-        public void SaveAs(string path, object type = null) => File.WriteAllText(path, ToMime(), Encoding.UTF8);
+        public void SaveAs(string path, object type = null) => File.WriteAllText(path, ToMime(), new UTF8Encoding(false));
         internal virtual string ToMime()
         {
             var sb = new StringBuilder();
@@ -258,7 +258,7 @@ namespace Microsoft.Office.Interop.Outlook
             Write();
             ns.GetDefaultFolder(OlDefaultFolders.olFolderSentMail).Items.Put(this);
         }
-        void Write() => File.WriteAllText(Path.Combine(Application.OutDir, EntryID + ".eml"), ToMime(), Encoding.UTF8);
+        void Write() => File.WriteAllText(Path.Combine(Application.OutDir, EntryID + ".eml"), ToMime(), new UTF8Encoding(false));
         internal override string ToMime()
         {
             var sb = new StringBuilder();
