@@ -379,6 +379,7 @@ namespace DevExpress.XtraGrid.Views.Base
         {
             DataGridView t = Table;
             if (t == null || GridControl.MainView != this) return;
+            var kept = t.SelectedRows.Cast<DataGridViewRow>().Select(r => r.Tag).Where(o => o != null).ToList();
             binding = true;
             try
             {
@@ -398,6 +399,8 @@ namespace DevExpress.XtraGrid.Views.Base
                     foreach (DataGridViewColumn dc in t.Columns) t.Rows[i].Cells[dc.Index].Value = ReadValue(row, ((GridColumn)dc.Tag).FieldName);
                     t.Rows[i].Tag = row;
                 }
+                // a refill keeps the rows that were selected (a nested list refreshed after its master's editor changed)
+                if (t.Rows.Cast<DataGridViewRow>().Any(r => kept.Contains(r.Tag))) foreach (DataGridViewRow r in t.Rows) r.Selected = kept.Contains(r.Tag);
             }
             finally { binding = false; }
             // the rows the table selected while it was filled are the view's selection too
