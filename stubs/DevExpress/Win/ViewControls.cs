@@ -63,6 +63,7 @@ namespace DevExpress.ExpressApp.Win
             if (t == typeof(double) || t == typeof(float)) return new DoublePropertyEditor(objectType, model);
             if (t == typeof(byte[]) || typeof(Image).IsAssignableFrom(t)) return new ImagePropertyEditor(objectType, model);
             if (typeof(DevExpress.Persistent.BaseImpl.FileData).IsAssignableFrom(t)) return new FileDataPropertyEditor(objectType, model);
+            if (mi.FindAttribute<DevExpress.Xpo.AggregatedAttribute>() != null && typeof(DevExpress.Xpo.PersistentBase).IsAssignableFrom(t)) return new ObjectPropertyEditor(objectType, model);
             if (t.IsClass && t != typeof(object) && typeof(DevExpress.Xpo.PersistentBase).IsAssignableFrom(t)) return new WinLookupPropertyEditor(objectType, model);
             return new WinPropertyEditor(objectType, model);
         }
@@ -427,6 +428,32 @@ namespace DevExpress.ExpressApp.Win.Editors
     {
         public WinLookupPropertyEditor(Type objectType, IModelMemberViewItem model) : base(objectType, model) { }
         protected override object CreateControlCore() { return new WinLookupEdit { ListSource = LookupObjects }; }
+    }
+
+    /// <summary>An aggregated reference (Party's Address1): its text and a button that opens its detail view in a dialog, making the object when there is none.</summary>
+    public class ObjectPropertyEditor : WinPropertyEditor
+    {
+        public ObjectPropertyEditor(Type objectType, IModelMemberViewItem model) : base(objectType, model) { }
+        protected override object CreateControlCore()
+        {
+            var edit = new UserControl { Height = 24 };
+            var text = new TextBox { ReadOnly = true, Dock = DockStyle.Fill, Name = "ObjectText" };
+            var open = new Button { Text = "...", Dock = DockStyle.Right, Width = 30, Name = "OpenObject" };
+            open.Click += (s, e) =>
+            {
+                if (View?.ObjectSpace == null || View.Application == null) return;
+                object obj = PropertyValue;
+                if (obj == null) { obj = View.ObjectSpace.CreateObject(MemberType); PropertyValue = obj; }
+                var parameters = new ShowViewParameters { CreatedView = View.Application.CreateDetailView(View.ObjectSpace, obj, false), TargetWindow = TargetWindow.NewModalWindow };
+                View.Application.ShowViewStrategy.ShowView(parameters, new ShowViewSource(null, null));
+                ReadValue();
+            };
+            edit.Controls.Add(text); edit.Controls.Add(open);
+            return edit;
+        }
+        protected override object GetControlValueCore() { return PropertyValue; }
+        protected override void ReadValueCore() { if (Control != null) Control.Controls["ObjectText"].Text = PropertyValue?.ToString() ?? ""; }
+        protected override void OnAllowEditChanged() { }
     }
 
     /// <summary>A picture (an image or its bytes).</summary>
