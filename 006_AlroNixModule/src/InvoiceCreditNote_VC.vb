@@ -382,7 +382,7 @@ Public Class InvoiceCreditNote_VC
                     End If
 
                     For Each row As StorageInRows In _newStorageInHeader.StorageInRows
-                        Dim _StorageComputed As StorageComputed = _objectSpace.FindObject(Of StorageComputed)(DevExpress.Data.Filtering.CriteriaOperator.Parse("Products=? and Storage=?", _objectSpace.GetObject(row.Products), _objectSpace.GetObject(_newStorageInHeader.Storage)))
+                        Dim _StorageComputed As StorageComputed = __ObjectSpace.FindObject(Of StorageComputed)(DevExpress.Data.Filtering.CriteriaOperator.Parse("Products=? and Storage=?", __ObjectSpace.GetObject(row.Products), __ObjectSpace.GetObject(_newStorageInHeader.Storage)))
                         If row.QTT_Will > 0 Then
                             ' Finalizing moves the quantity from reserved to free. The row's QTT
                             ' takes the planned amount, and QTT_Will is cleared further down.
@@ -393,9 +393,9 @@ Public Class InvoiceCreditNote_VC
 
 
                             '--- MoveEvents
-                            Dim MoveEvents = New StorageMoveEvents(_objectSpace.Session)
+                            Dim MoveEvents = New StorageMoveEvents(__ObjectSpace.Session)
                             With MoveEvents
-                                .StorageInRows = _objectSpace.GetObject(row)
+                                .StorageInRows = row
                                 .QTT = row.QTT_Will
                                 .QTT_Free_After = _StorageComputed.QTTFree
 

@@ -1,0 +1,205 @@
+Imports DevExpress.ExpressApp.Actions
+Imports DevExpress.ExpressApp.Xpo
+Imports View = DevExpress.ExpressApp.View
+Imports AlroNix.Module
+
+''' <summary>
+''' Sales job chains after the invoice: its credit note and factoring, run through the program's
+''' own controllers in the frames of the views, as their buttons run them; results read back from
+''' the database.
+''' </summary>
+Public Class SalesChainTests
+    Private ReadOnly dialogs As DialogCloser = TestDatabase.Dialogs
+
+    Public Sub New()
+        dialogs.Messages.Clear()
+    End Sub
+
+    Private Shared Function NewName() As String
+        Return "S" & Guid.NewGuid().ToString("N").Substring(0, 9)
+    End Function
+
+    Private Shared Function LoggedOnApplication() As AlroNixWindowsFormsApplication
+        TestDatabase.UpdatedApplication().Dispose()
+        TestDatabase.UseSignInService()
+        Dim app = AlroNixWindowsFormsApplication.CreateApplication()
+        app.Setup()
+        app.Logon(New ChangeLogon With {.UserName = "SysAdmin", .Password = "SysAdmin", .Company = "ALRONIX_TEST"})
+        Return app
+    End Function
+
+    Private Shared Function Generator(ByVal os As XPObjectSpace, ByVal name As String) As NumberGenerator
+        Dim g = os.CreateObject(Of NumberGenerator)()
+        g.ShortName = name
+        g.SerialNumberDigit = 4
+        Return g
+    End Function
+
+    ''' <summary>
+    ''' Presses the action of the controller in the frame as its button does: a popup action's view
+    ''' opens in a popup window with the controllers, is filled, and its OK pressed. Returns the view
+    ''' the action shows, if any.
+    ''' </summary>
+    Private Shared Function Press(Of T As Controller)(ByVal frame As Frame, ByVal id As String, Optional ByVal fill As Action(Of View) = Nothing) As View
+        Dim action = frame.GetController(Of T)().Actions(id)
+        Dim shown As View = Nothing
+        Dim handler As EventHandler(Of ActionBaseEventArgs) = Sub(s, e) shown = e.ShowViewParameters.CreatedView
+        AddHandler action.Executed, handler
+        If TypeOf action Is SimpleAction Then
+            CType(action, SimpleAction).DoExecute()
+        Else
+            Dim popupAction = CType(action, PopupWindowShowAction)
+            Dim dialog As New DevExpress.ExpressApp.SystemModule.DialogController()
+            Dim controllers = frame.Application.CreateControllers(GetType(Controller))
+            controllers.Add(dialog)
+            Using popup = frame.Application.CreateWindow(TemplateContext.PopupWindow, controllers, False)
+                popup.SetView(popupAction.GetPopupWindowParams().View)
+                fill(popup.View)
+                AddHandler dialog.AcceptAction.Execute, Sub(s, e) popupAction.Accept(popup, dialog)
+                dialog.AcceptAction.DoExecute()
+            End Using
+        End If
+        RemoveHandler action.Executed, handler
+        Return shown
+    End Function
+
+    ''' <summary>A window showing the list view (by id) of the object's class with the object selected.</summary>
+    Private Shared Function Selected(ByVal app As XafApplication, ByVal listViewId As String, ByVal obj As Object) As Window
+        Dim os = TestDatabase.NewObjectSpace(app)
+        Dim list = app.CreateListView(listViewId, New CollectionSource(os, obj.GetType()), True)
+        Dim window = app.CreateWindow(TemplateContext.View, Nothing, False)
+        window.SetView(list)
+        list.SetSelection({os.GetObject(obj)})
+        Return window
+    End Function
+
+    ''' <summary>A final invoice of an order of a new customer in HUF: 3 × 1000 and 2 × 250 at 27% VAT, paid in cash; the storage its goods came from, 5 of each left there.</summary>
+    Private Shared Function FinalInvoice(ByVal os As XPObjectSpace, ByRef storage As Storage) As InvoiceHeader
+        Dim name As String = NewName()
+        Dim vat = os.CreateObject(Of VAT)()
+        vat.ShortName = name
+        vat.KeyValue = 0.27
+        Dim parameters = os.CreateObject(Of OrderInParameters)()
+        parameters.ShortName = name
+        parameters.NumberGenerator = Generator(os, "OI" & name)
+        parameters.CurrencyName = os.FindObject(Of CurrencyName)(CriteriaOperator.Parse("ShortName='HUF'"))
+        parameters.ShipmentOption = os.CreateObject(Of ShipmentOption)()
+        parameters.ShipmentOption.ShortName = name
+        parameters.InvoiceType = os.CreateObject(Of InvoiceType)()
+        parameters.InvoiceType.ShortName = name
+        parameters.InvoiceType.NumberGenerator = Generator(os, "IN" & name)
+        storage = os.CreateObject(Of Storage)()
+        storage.ShortName = name
+        storage.NumberGeneratorIn = Generator(os, "SI" & name)
+        storage.ReportIn = New DevExpress.Persistent.BaseImpl.ReportData(os.Session) With {.Name = "In " & name}
+        Dim piece = os.CreateObject(Of Units)()
+        piece.ShortName = "db"
+        Dim stockIn = os.CreateObject(Of StorageInHeader)()
+        stockIn.Storage = storage
+        Dim order = os.CreateObject(Of OrderInHeader)()
+        order.OrderInParameters = parameters
+        Dim invoice = os.CreateObject(Of InvoiceHeader)()
+        invoice.InvoiceType = parameters.InvoiceType
+        invoice.CustomersFrom = os.CreateObject(Of CustomersFrom)()
+        invoice.CustomersFrom.FullName = name
+        invoice.Customers = os.CreateObject(Of Customers)()
+        invoice.Customers.FullName = name
+        invoice.PaymentOption = os.CreateObject(Of PaymentOption)()
+        invoice.PaymentOption.ShortName = name
+        invoice.PaymentOption.PayMode = ePayMode.InCash
+        invoice.CurrencyName = parameters.CurrencyName
+        invoice.DocumentNumber = name
+        invoice.IsEditable = False
+        For Each sold In {Tuple.Create(3.0, 1000.0), Tuple.Create(2.0, 250.0)}
+            Dim row = os.CreateObject(Of OrderInRows)()
+            row.OrderInHeader = order
+            row.Products = os.CreateObject(Of Products)()
+            row.Products.ShortName = name & sold.Item1
+            row.QTT = sold.Item1
+            Dim kept = os.CreateObject(Of StorageInRows)()
+            kept.StorageInHeader = stockIn
+            kept.Products = row.Products
+            kept.QTT = 5
+            Dim invoiced = os.CreateObject(Of InvoiceRows)()
+            invoiced.InvoiceHeader = invoice
+            invoiced.OrderInRows = row
+            invoiced.ShortName = row.Products.ShortName
+            invoiced.Units = piece
+            invoiced.VAT = vat
+            invoiced.QTT = sold.Item1
+            invoiced.ListPriceHUF = sold.Item2
+        Next
+        os.CommitChanges()
+        Return invoice
+    End Function
+
+    <Fact>
+    Public Sub CreditNoteChain_TwoRowsOfAFinalInvoiceComeBackNegativeIntoTheStockAndTheInvoiceIsFactored()
+        Using app = LoggedOnApplication()
+            Dim storage As Storage = Nothing
+            Dim invoice = FinalInvoice(TestDatabase.NewObjectSpace(app), storage)
+            Dim note = CType(Press(Of InvoiceVC)(Selected(app, "InvoiceHeader_ListView", invoice), "aCreateInvoiceCreditNote"), DetailView)
+            Dim window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            window.SetView(note)
+            Dim header = CType(note.CurrentObject, InvoiceCreditNoteHeader)
+            header.Storage = note.ObjectSpace.GetObject(storage)
+            header.StorageMoveType = note.ObjectSpace.CreateObject(Of StorageMoveType)()
+            header.StorageMoveType.Storage = header.Storage
+            header.StorageMoveType.MoveType = eMoveType.NormalInput
+            header.DateExecution = Today
+            window.GetController(Of DevExpress.ExpressApp.SystemModule.ModificationsController)().SaveAction.DoExecute()
+            Dim rows = CType(note.FindItem("InvoiceCreditNoteRows"), DevExpress.ExpressApp.Editors.ListPropertyEditor).ListView.Frame
+            ' Giving back more than was sold is refused: nothing is added.
+            Dim giveBack = Function(first As Double, second As Double) New Action(Of View)(
+                Sub(v)
+                    For Each row As InvoiceRows In CType(v, DevExpress.ExpressApp.ListView).CollectionSource.List
+                        row.QTT_Will = If(row.QTT = 3, first, second)
+                    Next
+                End Sub)
+            Press(Of InvoiceCreditNote_VC)(rows, "aInvoiceCreditNoteHeader_AddRows", giveBack(4, 0))
+            Assert.Contains(dialogs.Messages, Function(m) m.Contains(invoice.DocumentNumber))
+            Assert.Equal(0, header.InvoiceCreditNoteRows.Count)
+            Press(Of InvoiceCreditNote_VC)(rows, "aInvoiceCreditNoteHeader_AddRows", giveBack(1, 2))
+            Dim previewed As New List(Of String)
+            AddHandler window.GetController(Of DevExpress.ExpressApp.Reports.ReportServiceController)().CustomShowPreview,
+                Sub(s, e)
+                    previewed.Add(e.Criteria.ToString())
+                    e.Handled = True
+                End Sub
+            Press(Of InvoiceCreditNote_VC)(window, "aInvoiceCreditNoteHeader_Finalize")
+            Assert.All(dialogs.Messages, Sub(m) Assert.Contains(invoice.DocumentNumber, m))
+            Using check = TestDatabase.NewObjectSpace(app)
+                Dim credit = check.FindObject(Of InvoiceHeader)(CriteriaOperator.Parse("IsCreditNote=True And ConnectInfo=?", invoice.DocumentNumber))
+                Assert.StartsWith("0001", credit.DocumentNumber)
+                Assert.StartsWith("[StorageInHeader.DocumentNumber] = '0002", previewed.Single())
+                Assert.Equal({-2.0, -1.0}, credit.InvoiceRows.Cast(Of InvoiceRows)().Select(Function(r) r.QTT).OrderBy(Function(q) q).ToArray())
+                Assert.Equal(-1905.0, credit.InvoiceVATRows.Cast(Of InvoiceVATRows)().Single().AmountBruttoHUF)
+                Dim stocks = New XPCollection(Of StorageComputed)(check.Session, CriteriaOperator.Parse("Storage.Oid=?", storage.Oid))
+                Assert.Equal({6.0, 7.0}, stocks.Select(Function(c) c.QTTFree).OrderBy(Function(q) q).ToArray())
+                Assert.All(stocks, Sub(c) Assert.Equal(0.0, c.QTTReservedIn))
+                Assert.Equal({6.0, 7.0}, New XPCollection(Of StorageMoveEvents)(check.Session, CriteriaOperator.Parse("StorageInRows.StorageInHeader.Storage.Oid=?", storage.Oid)).Select(Function(m) m.QTT_Free_After).OrderBy(Function(q) q).ToArray())
+            End Using
+            ' The invoice is marked for factoring, sent to the bank and put into a factoring contract.
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim factoring = os.CreateObject(Of InvoiceFactoringParameter)()
+            factoring.NumberGenerator = Generator(os, "F" & invoice.DocumentNumber)
+            os.CommitChanges()
+            Press(Of InvoiceFactoring_VC)(Selected(app, "InvoiceHeader_ListView", invoice), "aFactoringSet")
+            Press(Of InvoiceFactoring_VC)(Selected(app, "InvoiceHeader_ListView_Factoring_Not_Send", invoice), "aFactoringSendToBank",
+                Sub(v) CType(v.CurrentObject, InvoiceFactoringPopup).InvoiceFactoringParameter = v.ObjectSpace.GetObject(factoring))
+            Press(Of InvoiceFactoring_VC)(Selected(app, "InvoiceHeader_ListView_Factoring_Sended", invoice), "aFactoringCreate",
+                Sub(v)
+                    Dim contract = CType(v.CurrentObject, InvoiceFactoringHeaderPopup)
+                    contract.DocumentNumber = invoice.DocumentNumber
+                    contract.InterestPercent = 12
+                End Sub)
+            Using check = TestDatabase.NewObjectSpace(app)
+                Dim factored = check.GetObjectByKey(Of InvoiceHeader)(invoice.Oid)
+                Assert.True(factored.Factoring_Send)
+                Assert.StartsWith("0001", factored.Factoring_Send_Number)
+                Assert.Equal(invoice.DocumentNumber, factored.InvoiceFactoringRows.InvoiceFactoringHeader.DocumentNumber)
+            End Using
+            Assert.All(dialogs.Messages, Sub(m) Assert.Contains(invoice.DocumentNumber, m))
+        End Using
+    End Sub
+End Class
