@@ -145,7 +145,7 @@ Public Class SalesChainTests
             header.Storage = note.ObjectSpace.GetObject(storage)
             header.StorageMoveType = note.ObjectSpace.CreateObject(Of StorageMoveType)()
             header.StorageMoveType.Storage = header.Storage
-            header.StorageMoveType.MoveType = eMoveType.NormalInput
+            header.StorageMoveType.MoveType = eMoveType.CreditNote
             header.DateExecution = Today
             window.GetController(Of DevExpress.ExpressApp.SystemModule.ModificationsController)().SaveAction.DoExecute()
             Dim rows = CType(note.FindItem("InvoiceCreditNoteRows"), DevExpress.ExpressApp.Editors.ListPropertyEditor).ListView.Frame
@@ -200,6 +200,23 @@ Public Class SalesChainTests
                 Assert.Equal(invoice.DocumentNumber, factored.InvoiceFactoringRows.InvoiceFactoringHeader.DocumentNumber)
             End Using
             Assert.All(dialogs.Messages, Sub(m) Assert.Contains(invoice.DocumentNumber, m))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub OfferRowKeepsItsTypedPriceOverItsProductsListPriceWhenReadAgain()
+        Using app = TestDatabase.UpdatedApplication(), os = TestDatabase.NewObjectSpace(app)
+            Dim product = os.CreateObject(Of Products)()
+            product.ShortName = NewName()
+            product.ListPriceOutHUF = 900
+            Dim row = os.CreateObject(Of OfferOutRows)()
+            row.Product = product
+            Assert.Equal(900.0, row.ListPriceHUF)
+            row.ListPriceHUF = 1000
+            os.CommitChanges()
+            Using check = TestDatabase.NewObjectSpace(app)
+                Assert.Equal(1000.0, check.GetObjectByKey(Of OfferOutRows)(row.Oid).ListPriceHUF)
+            End Using
         End Using
     End Sub
 End Class

@@ -365,7 +365,8 @@ namespace DevExpress.Xpo
                     LoadRows(kv.Key, where, chunk, true);
                 }
             }
-            foreach (var raw in raws) ApplyValues(raw.Obj, raw.Map, raw.Values, true);
+            // a reference's setter may copy members of the object it is given (a chosen product's price): the stored values win
+            foreach (var raw in raws) { ApplyValues(raw.Obj, raw.Map, raw.Values, true); ApplyValues(raw.Obj, raw.Map, raw.Values, false); }
         }
 
         private static object ToDbKey(object key) { return key is Guid g ? g.ToString("D") : key; }
