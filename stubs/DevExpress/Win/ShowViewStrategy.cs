@@ -60,7 +60,8 @@ namespace DevExpress.ExpressApp.Win
                 return new DevExpress.ExpressApp.TreeListEditors.Win.TreeListEditor(view.Model);
             if (editorType == null && typeof(DevExpress.Persistent.Base.General.IEvent).IsAssignableFrom(view.ObjectTypeInfo?.Type))
                 return new DevExpress.ExpressApp.Scheduler.Win.SchedulerListEditor(view.Model);
-            return new Win.Editors.GridListEditor(view.Model) { ListView = view, ObjectSpace = view.ObjectSpace };
+            // the cells are typed into where the model lets the list view edit (AllowEdit)
+            return new Win.Editors.GridListEditor(view.Model) { ListView = view, ObjectSpace = view.ObjectSpace, AllowEdit = view.Model?.GetValue<bool>("AllowEdit") == true };
         }
 
         /// <summary>Logs off: the main window closes and the logon window is shown again.</summary>
