@@ -219,4 +219,109 @@ Public Class SalesChainTests
             End Using
         End Using
     End Sub
+
+    <Fact>
+    Public Sub OrderOutChain_TwoRowsOrderedAndPartlyReceivedOnADeliveryNoteInRaiseTheStock()
+        Using app = LoggedOnApplication()
+            Dim name As String = NewName()
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim huf = os.FindObject(Of CurrencyName)(CriteriaOperator.Parse("ShortName='HUF'"))
+            Dim supplier = os.CreateObject(Of CustomersOrder)()
+            supplier.FullName = name
+            Dim documents = os.CreateObject(Of CustomersOrderDocuments)()
+            documents.CustomersOrder = supplier
+            documents.NumberGenerator = Generator(os, "OO" & name)
+            documents.CurrencyName = huf
+            Dim noteType = os.CreateObject(Of DeliveryNoteInType)()
+            noteType.ShortName = name
+            noteType.NumberGenerator = Generator(os, "DI" & name)
+            Dim storage = os.CreateObject(Of Storage)()
+            storage.ShortName = name
+            storage.NumberGeneratorIn = Generator(os, "SI" & name)
+            storage.ReportIn = New DevExpress.Persistent.BaseImpl.ReportData(os.Session) With {.Name = "In " & name}
+            Dim input = os.CreateObject(Of StorageMoveType)()
+            input.Storage = storage
+            input.MoveType = eMoveType.NormalInput
+            Dim group = os.CreateObject(Of ProductsGroups)()
+            group.Name = name
+            group.Parent = os.CreateObject(Of ProductsGroups)()
+            group.Parent.Name = "P" & name
+            Dim piece = os.CreateObject(Of Units)()
+            piece.ShortName = "db"
+            Dim vat = os.CreateObject(Of VAT)()
+            vat.ShortName = name
+            vat.KeyValue = 0.27
+            Dim order = os.CreateObject(Of OrderOutHeader)()
+            order.CustomersFrom = os.CreateObject(Of CustomersFrom)()
+            order.CustomersOrder = supplier
+            order.CustomersOrderDocuments = documents
+            order.Contacts = os.CreateObject(Of Contacts)()
+            order.Contacts.LastName = name
+            order.Contacts.Customers = supplier
+            order.CurrencyName = huf
+            Dim products As New List(Of Products)
+            For i = 1 To 2
+                Dim product = os.CreateObject(Of Products)()
+                product.ShortName = name & i
+                product.ProductNumber = name & i
+                product.Units = piece
+                product.ProductGroups = group
+                product.VAT = vat
+                products.Add(product)
+                ' The storage has held the products before: their balance rows stand.
+                Dim balance = os.CreateObject(Of StorageComputed)()
+                balance.Storage = storage
+                balance.Products = product
+            Next
+            os.CommitChanges()
+            Dim window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim orderView = app.CreateDetailView(os, "OrderOutHeader_DetailView", True, order)
+            window.SetView(orderView)
+            ' Its editors, as the window shows them: adding a row puts the focus back on the product editor.
+            DevExpress.ExpressApp.Win.WinViews.CreateViewControl(orderView, CType(app.ShowViewStrategy, DevExpress.ExpressApp.Win.WinShowViewStrategy))
+            order.row_Products = products(0)
+            Assert.ThrowsAny(Of Exception)(Sub() Press(Of OrderOutVC)(window, "aToTable_OrderOut"))
+            For Each typed In {Tuple.Create(products(0), 10.0, 100.0), Tuple.Create(products(1), 4.0, 250.0)}
+                order.row_Products = typed.Item1
+                order.row_QTT = typed.Item2
+                order.row_ListPriceHUF = typed.Item3
+                Press(Of OrderOutVC)(window, "aToTable_OrderOut")
+            Next
+            Press(Of OrderOutVC)(window, "aFinalizeOrderOut")
+            Using check = TestDatabase.NewObjectSpace(app)
+                Dim finalized = check.GetObjectByKey(Of OrderOutHeader)(order.Oid)
+                Assert.StartsWith("0001", finalized.DocumentNumber)
+                Assert.Equal(2000.0, finalized.TotalNettoHUF)
+            End Using
+            ' 6 of the 10 and all 4 arrive on the supplier's delivery note.
+            Press(Of OrderOutVC)(Selected(app, "OrderOutHeader_ListView", order), "aGenerateDeliveryNoteIn_From_OrderOut",
+                Sub(v)
+                    CType(v.CurrentObject, DeliveryNoteInFromOrderOutRowsHeader).DeliveryNoteInType = v.ObjectSpace.GetObject(noteType)
+                    Dim rows = CType(CType(v, DetailView).FindItem("DeliveryNoteInFromOrderOutRowsRows"), DevExpress.ExpressApp.Editors.ListPropertyEditor).ListView
+                    Dim choices = rows.CollectionSource.List.Cast(Of DeliveryNoteInFromOrderOutRowsRows)().ToList()
+                    choices.Single(Function(r) r.QTT_Process = 10).QTT_Process = 6
+                    rows.SetSelection(choices)
+                End Sub)
+            Dim noteSpace = TestDatabase.NewObjectSpace(app)
+            Dim note = noteSpace.FindObject(Of DeliveryNoteInHeader)(CriteriaOperator.Parse("DeliveryNoteInType.Oid=?", noteType.Oid))
+            Assert.Equal({4.0, 6.0}, note.DeliveryNoteInrows.Cast(Of DeliveryNoteInRows)().Select(Function(r) r.QTT).OrderBy(Function(q) q).ToArray())
+            note.DocumentNumberIn = "SUP-" & name
+            noteSpace.CommitChanges()
+            Dim noteWindow = app.CreateWindow(TemplateContext.View, Nothing, False)
+            noteWindow.SetView(app.CreateDetailView(noteSpace, "DeliveryNoteInHeader_DetailView", True, note))
+            AddHandler noteWindow.GetController(Of DevExpress.ExpressApp.Reports.ReportServiceController)().CustomShowPreview, Sub(s, e) e.Handled = True
+            Press(Of DeliveryNoteInVC)(noteWindow, "aFinalize_And_Storage_DeliveryNoteIn",
+                Sub(v)
+                    Dim target = CType(v.CurrentObject, DeliveryNoteInToStorageInHeader)
+                    target.Storage = v.ObjectSpace.GetObject(storage)
+                    target.StorageMoveType = v.ObjectSpace.GetObject(input)
+                End Sub)
+            Assert.Empty(dialogs.Messages)
+            Using check = TestDatabase.NewObjectSpace(app)
+                Dim stocks = New XPCollection(Of StorageComputed)(check.Session, CriteriaOperator.Parse("Storage.Oid=?", storage.Oid))
+                Assert.Equal({4.0, 6.0}, stocks.Select(Function(c) c.QTTFree).OrderBy(Function(q) q).ToArray())
+                Assert.False(check.GetObjectByKey(Of DeliveryNoteInHeader)(note.Oid).IsEditable)
+            End Using
+        End Using
+    End Sub
 End Class
