@@ -24,7 +24,8 @@ namespace DevExpress.Data.Filtering
         None, Iif, IsNull, IsNullOrEmpty, Now, Today, UtcNow, GetDate, GetYear, GetMonth, GetDay, GetHour, GetMinute, GetSecond,
         GetDayOfWeek, GetDayOfYear, AddDays, AddMonths, AddYears, AddHours, AddMinutes, Round, Abs, Len, Upper, Lower, Trim,
         Concat, Substring, Contains, StartsWith, EndsWith, ToStr, ToInt, ToLong, ToDouble, ToDecimal, Floor, Ceiling,
-        LocalDateTimeToday, DateDiffDay, Max, Min
+        LocalDateTimeToday, DateDiffDay, Max, Min,
+        CurrentUserId // the security system's function: the logged-on user's key
     }
 
     /// <summary>A filter or expression over objects, parsed from the criteria language or built from operators.</summary>
@@ -436,6 +437,7 @@ namespace DevExpress.Data.Filtering
                 case FunctionOperatorType.Now: return DateTime.Now;
                 case FunctionOperatorType.UtcNow: return DateTime.UtcNow;
                 case FunctionOperatorType.Today: case FunctionOperatorType.LocalDateTimeToday: return DateTime.Today;
+                case FunctionOperatorType.CurrentUserId: return ExpressApp.SecuritySystem.CurrentUserId;
                 case FunctionOperatorType.IsNull: return a.Length >= 2 ? (a0 ?? a[1]) : (object)(a0 == null);
                 case FunctionOperatorType.IsNullOrEmpty: return a0 == null || a0.ToString().Length == 0;
                 case FunctionOperatorType.Iif:
