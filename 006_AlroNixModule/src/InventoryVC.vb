@@ -495,8 +495,8 @@ Public Class InventoryVC
 
     ''' <summary>
     ''' Rebuilds the comparison from scratch. Existing InventoryDifferent rows are deleted, one row
-    ''' is created per SC row carrying QTT_SC_Found, and then scanned quantities and post-opening
-    ''' moves are filled in. Nothing is saved until the single commit at the end.
+    ''' is created per SC row carrying its product, QTT (as QTT_SC_Free) and QTT_Found, and then
+    ''' scanned quantities and post-opening moves are filled in. Nothing is saved until the single commit at the end.
     ''' </summary>
     Private Sub aCreateDifferent_Execute(ByVal sender As Object, ByVal e As SimpleActionExecuteEventArgs) Handles aCreateDifferent.Execute
         Try
@@ -518,6 +518,8 @@ Public Class InventoryVC
                 For Each xec_InventorySC As InventorySC In xec_InventoryHeader.InventorySC
                     With _XPObjectSpace.CreateObject(Of InventoryDifferent)()
                         .InventoryHeader = xec_InventoryHeader
+                        .Products = xec_InventorySC.Products
+                        .QTT_SC_Free = xec_InventorySC.QTT
                         .QTT_SC_Found = xec_InventorySC.QTT_Found
                     End With
                 Next

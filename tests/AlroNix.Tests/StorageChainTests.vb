@@ -1,0 +1,230 @@
+Imports DevExpress.ExpressApp.Actions
+Imports DevExpress.ExpressApp.Xpo
+Imports View = DevExpress.ExpressApp.View
+Imports AlroNix.Module
+
+''' <summary>
+''' The storage chains after the stock is taken in: an inventory count with a difference booked as
+''' an inventory storage out, and a recipe executed (its components issued, its product taken in),
+''' through the program's own controllers on the views of a window the application makes.
+''' </summary>
+Public Class StorageChainTests
+    Private ReadOnly dialogs As DialogCloser = TestDatabase.Dialogs
+
+    Public Sub New()
+        dialogs.Messages.Clear()
+    End Sub
+
+    Private Shared Function Logon() As AlroNixWindowsFormsApplication
+        TestDatabase.UpdatedApplication().Dispose()
+        TestDatabase.UseSignInService()
+        Dim app = AlroNixWindowsFormsApplication.CreateApplication()
+        app.Setup()
+        app.Logon(New ChangeLogon With {.UserName = "SysAdmin", .Password = "SysAdmin", .Company = "ALRONIX_TEST"})
+        Return app
+    End Function
+
+    ''' <summary>The criteria of the report previews the window is asked for, handled instead of shown.</summary>
+    Private Shared Function Previews(ByVal window As Window) As List(Of String)
+        Dim asked As New List(Of String)
+        AddHandler window.GetController(Of DevExpress.ExpressApp.Reports.ReportServiceController)().CustomShowPreview,
+            Sub(s, e)
+                asked.Add(e.Criteria.ToString())
+                e.Handled = True
+            End Sub
+        Return asked
+    End Function
+
+    Private Shared Sub Run(Of T As Controller)(ByVal window As Window, ByVal view As View, ByVal id As String)
+        If window.View IsNot view Then window.SetView(view)
+        CType(window.GetController(Of T)().Actions(id), SimpleAction).DoExecute()
+    End Sub
+
+    ''' <summary>Shows the view, opens the action's popup with OK and Cancel, lets the user fill it and presses OK.</summary>
+    Private Shared Sub Accept(Of T As Controller)(ByVal app As XafApplication, ByVal window As Window, ByVal view As View, ByVal id As String, ByVal fill As Action(Of Object))
+        If window.View IsNot view Then window.SetView(view)
+        Dim action = CType(window.GetController(Of T)().Actions(id), PopupWindowShowAction)
+        Dim dialog As New DevExpress.ExpressApp.SystemModule.DialogController()
+        Dim popup = app.CreateWindow(TemplateContext.PopupWindow, {dialog}, False)
+        popup.SetView(action.GetPopupWindowParams().View)
+        fill(popup.View.CurrentObject)
+        action.Accept(popup, dialog)
+    End Sub
+
+    Private Shared Function Generator(ByVal os As XPObjectSpace, ByVal name As String) As NumberGenerator
+        Dim g = os.CreateObject(Of NumberGenerator)()
+        g.ShortName = name
+        g.SerialNumberDigit = 4
+        Return g
+    End Function
+
+    ''' <summary>A storage of a new own company, three products, and 12 of the first and 3.5 of the second taken in (typed row by row, finalized).</summary>
+    Private Shared Function StockedStorage(ByVal app As XafApplication, ByVal window As Window, ByVal products As List(Of Products)) As Storage
+        Dim os = TestDatabase.NewObjectSpace(app)
+        Dim name As String = "S" & Guid.NewGuid().ToString("N").Substring(0, 9)
+        Dim storage = os.CreateObject(Of Storage)()
+        storage.ShortName = name
+        storage.CustomersFrom = os.CreateObject(Of CustomersFrom)()
+        storage.CustomersFrom.FullName = name
+        storage.NumberGeneratorIn = Generator(os, "SI" & name)
+        storage.NumberGeneratorOut = Generator(os, "SO" & name)
+        storage.NumberGeneratorInS = Generator(os, "SIS" & name)
+        storage.NumberGeneratorOutS = Generator(os, "SOS" & name)
+        storage.ReportIn = New DevExpress.Persistent.BaseImpl.ReportData(os.Session) With {.Name = "In " & name}
+        storage.ReportOut = New DevExpress.Persistent.BaseImpl.ReportData(os.Session) With {.Name = "Out " & name}
+        Dim piece = os.CreateObject(Of Units)()
+        piece.ShortName = "db"
+        For i = 1 To 3
+            products.Add(os.CreateObject(Of Products)())
+            products(i - 1).ProductNumber = name & i
+            products(i - 1).ShortName = name & i
+            products(i - 1).Units = piece
+        Next
+        Dim header = os.CreateObject(Of StorageInHeader)()
+        header.Storage = storage
+        header.StorageMoveType = MoveType(os, storage, eMoveType.NormalInput)
+        os.CommitChanges()
+        Dim view = app.CreateDetailView(os, header)
+        For Each typed In {Tuple.Create(products(0), 12.0), Tuple.Create(products(1), 3.5)}
+            header.row_Products = typed.Item1
+            header.row_QTT_WILL = typed.Item2
+            Run(Of StorageTransactionsInVC)(window, view, "aToTable_StorageIn")
+        Next
+        Run(Of StorageTransactionsInVC)(window, view, "aFinalize_StorageIn")
+        Return storage
+    End Function
+
+    Private Shared Function MoveType(ByVal os As XPObjectSpace, ByVal storage As Storage, ByVal type As eMoveType) As StorageMoveType
+        Dim move = os.CreateObject(Of StorageMoveType)()
+        move.Storage = storage
+        move.MoveType = type
+        Return move
+    End Function
+
+    Private Shared Function FreeStock(ByVal app As XafApplication, ByVal storage As Storage, ByVal product As Products) As Double
+        Using check = TestDatabase.NewObjectSpace(app)
+            Return check.FindObject(Of StorageComputed)(CriteriaOperator.Parse("Storage.Oid=? and Products.Oid=?", storage.Oid, product.Oid)).QTTFree
+        End Using
+    End Function
+
+    <Fact>
+    Public Sub InventoryChain_CountWithAShortageGivesItsDifferenceRowAndTheShortageIsIssuedAsAnInventoryOut()
+        Using app = Logon(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim previewed = Previews(window)
+            Dim products As New List(Of Products)
+            Dim storage = StockedStorage(app, window, products)
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim parameters = os.CreateObject(Of InventoryParameters)()
+            parameters.Storage = os.GetObject(storage)
+            parameters.CustomersFrom = parameters.Storage.CustomersFrom
+            parameters.NumberGenerator = Generator(os, "L" & storage.ShortName)
+            Dim counter = os.CreateObject(Of HRPerson)()
+            counter.LastName = storage.ShortName
+            os.CommitChanges()
+            ' Create inventory on the inventory list: the popup's storage and closing time
+            Accept(Of InventoryVC)(app, window, app.CreateListView(os, GetType(InventoryHeader), True), "aCreateInventoryHeader",
+                Sub(p)
+                    Dim popup = CType(p, CreateInventoryHeader_PopUp)
+                    popup.Storage = popup.Session.GetObjectByKey(Of Storage)(storage.Oid)
+                    popup.InventoryParameters = popup.Session.GetObjectByKey(Of InventoryParameters)(parameters.Oid)
+                    popup.DateClose = Now.AddMinutes(1)
+                    popup.InventoryCreator = popup.Session.GetObjectByKey(Of HRPerson)(counter.Oid)
+                    popup.InventoryInspector = popup.InventoryCreator
+                End Sub)
+            Dim header = os.FindObject(Of InventoryHeader)(CriteriaOperator.Parse("Storage.Oid=?", storage.Oid))
+            Assert.Equal({12.0, 3.5}, header.InventorySC.Cast(Of InventorySC).OrderByDescending(Function(r) r.QTT).Select(Function(r) r.QTT).ToArray())
+            ' the count found 10 of the first product and all of the second
+            For Each row As InventorySC In header.InventorySC
+                row.QTT_Found = If(row.Products.Oid = products(0).Oid, 10.0, row.QTT)
+            Next
+            os.CommitChanges()
+            Dim member = DevExpress.ExpressApp.XafTypesInfo.Instance.FindTypeInfo(GetType(InventoryHeader)).FindMember("InventoryDifferent")
+            Dim differences = app.CreateListView("InventoryHeader_InventoryDifferent_ListView", New PropertyCollectionSource(os, GetType(InventoryHeader), header, member), False)
+            Run(Of InventoryVC)(window, differences, "aCreateDifferent")
+            Dim shortage = header.InventoryDifferent.Cast(Of InventoryDifferent).Single(Function(d) d.QTT_SC_Found <> d.QTT_SC_Free)
+            Assert.Equal(products(0).Oid, shortage.Products.Oid)
+            Assert.Equal(-2.0, shortage.QTT_SC_Found - shortage.QTT_SC_Free)
+
+            ' the shortage is issued as an inventory storage out
+            Dim out = os.CreateObject(Of StorageOutHeader)()
+            out.Storage = os.GetObject(storage)
+            out.StorageMoveType = MoveType(os, out.Storage, eMoveType.Inventory)
+            os.CommitChanges()
+            Dim view = app.CreateDetailView(os, out)
+            out.row_OutMode = eOutMode.eProducts
+            out.row_StorageComputed = os.FindObject(Of StorageComputed)(CriteriaOperator.Parse("Storage.Oid=? and Products.Oid=?", storage.Oid, products(0).Oid))
+            out.row_QTT_Will = shortage.QTT_SC_Free - shortage.QTT_SC_Found
+            Run(Of StorageTransactionsOutVC)(window, view, "aToTable_StorageOut")
+            Run(Of StorageTransactionsOutVC)(window, view, "aFinalize_StorageOut")
+            Assert.Equal(10.0, FreeStock(app, storage, products(0)))
+        End Using
+    End Sub
+
+    ''' <summary>A recipe making one of the third product from 2 of the first and 0.5 of the second, and an execution of it in the given quantity, shown in its detail view.</summary>
+    Private Shared Function RecipeExecution(ByVal app As XafApplication, ByVal storage As Storage, ByVal products As List(Of Products), ByVal qtt As Double) As DetailView
+        Dim os = TestDatabase.NewObjectSpace(app)
+        Dim recipe = os.CreateObject(Of Recipe)()
+        For Each part In {Tuple.Create(0, 2.0), Tuple.Create(1, 0.5)}
+            Dim from = os.CreateObject(Of RecipeFrom)()
+            from.Recipe = recipe
+            from.Products = os.GetObject(products(part.Item1))
+            from.Storage = os.GetObject(storage)
+            from.QTT = part.Item2
+        Next
+        Dim made = os.CreateObject(Of RecipeTo)()
+        made.Recipe = recipe
+        made.Products = os.GetObject(products(2))
+        made.Storage = os.GetObject(storage)
+        made.QTT = 1
+        made.ListPriceHUF = 450
+        Dim type = os.CreateObject(Of RecipeExecutionSimpleType)()
+        type.CustomersFrom = os.GetObject(storage.CustomersFrom)
+        type.NumberGenerator = Generator(os, "R" & storage.ShortName)
+        type.StorageMoveType = MoveType(os, made.Storage, eMoveType.Production)
+        Dim execution = os.CreateObject(Of RecipeExecutionSimple)()
+        execution.Recipe = recipe
+        execution.RecipeExecutionSimpleType = type
+        execution.CustomersFrom = type.CustomersFrom
+        execution.QTT = qtt
+        os.CommitChanges()
+        Return app.CreateDetailView(os, "RecipeExecutionSimple_DetailView", True, execution)
+    End Function
+
+    <Fact>
+    Public Sub RecipeChain_ExecutionIssuesTheComponentsInTheRecipesQuantitiesAndTakesTheProductIn()
+        Using app = Logon(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim previewed = Previews(window)
+            Dim products As New List(Of Products)
+            Dim storage = StockedStorage(app, window, products)
+            Dim view = RecipeExecution(app, storage, products, 3)
+            Accept(Of RecipeExecutionSimpleVC)(app, window, view, "aRecipeExecutionFrom", Sub(p) Return)
+            Assert.Empty(dialogs.Messages)
+            Assert.Equal(6.0, FreeStock(app, storage, products(0)))
+            Assert.Equal(2.0, FreeStock(app, storage, products(1)))
+            Assert.Equal(3.0, FreeStock(app, storage, products(2)))
+            Using check = TestDatabase.NewObjectSpace(app)
+                Dim issued = New XPCollection(Of StorageOutRows)(check.Session, CriteriaOperator.Parse("StorageOutHeader.RecipeExecutionSimple.Oid=?", view.CurrentObject))
+                Assert.Equal({1.5, 6.0}, issued.Select(Function(r) r.QTT).OrderBy(Function(q) q).ToArray())
+                Dim document = issued.Select(Function(r) r.StorageOutHeader).Distinct().Single()
+                Assert.False(document.IsEditable)
+                Assert.Contains(previewed, Function(c) c.Contains(document.DocumentNumber))
+                Assert.Equal(450.0, check.FindObject(Of StorageInRows)(CriteriaOperator.Parse("Products.Oid=?", products(2).Oid)).AveragePriceInHUF)
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub RecipeNeedingMoreOfAComponentThanIsFreeIsNotExecuted()
+        Using app = Logon(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim previewed = Previews(window)
+            Dim products As New List(Of Products)
+            Dim storage = StockedStorage(app, window, products)
+            Accept(Of RecipeExecutionSimpleVC)(app, window, RecipeExecution(app, storage, products, 7), "aRecipeExecutionFrom", Sub(p) Return)
+            Assert.Contains("Nem kivitelezhető", dialogs.Messages.Single())
+            Assert.Equal(12.0, FreeStock(app, storage, products(0)))
+            Using check = TestDatabase.NewObjectSpace(app)
+                Assert.Null(check.FindObject(Of StorageComputed)(CriteriaOperator.Parse("Products.Oid=?", products(2).Oid)))
+            End Using
+        End Using
+    End Sub
+End Class
