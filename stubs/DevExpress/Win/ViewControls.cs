@@ -376,7 +376,7 @@ namespace DevExpress.ExpressApp.Win
 
         private static bool IsObject(object value) { return value is DevExpress.Xpo.PersistentBase; }
 
-        /// <summary>How an object reads in lookups and grid cells: its own ToString, else its default property, else the member named, else the first text member whose name holds, Name, Title, Subject, Caption or Description (in that order).</summary>
+        /// <summary>How an object reads in lookups and grid cells: its own ToString, else its default property (read in turn when it is an object), else the member named, else the first text member whose name holds, Name, Title, Subject, Caption or Description (in that order).</summary>
         public static string DisplayText(object obj)
         {
             if (obj == null) return "";
@@ -393,7 +393,7 @@ namespace DevExpress.ExpressApp.Win
             PropertyInfo p = name == null ? null : t.GetProperty(name);
             foreach (string key in new[] { "Name", "Title", "Subject", "Caption", "Description" })
                 p = p ?? t.GetProperty(key) ?? t.GetProperties().FirstOrDefault(x => x.PropertyType == typeof(string) && x.Name.Contains(key));
-            if (p != null && p.GetIndexParameters().Length == 0) return Convert.ToString(p.GetValue(obj, null));
+            if (p != null && p.GetIndexParameters().Length == 0) { object v = p.GetValue(obj, null); return IsObject(v) ? DisplayText(v) : Convert.ToString(v); }
             return Convert.ToString(obj);
         }
     }
