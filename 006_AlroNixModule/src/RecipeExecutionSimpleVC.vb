@@ -24,7 +24,7 @@ Public Class RecipeExecutionSimpleVC
     Private _RecipeExecutionFrom_Collection As ArrayList = New ArrayList
     Private _RecipeExecutionTo_Collection As ArrayList = New ArrayList
     ''' <summary>
-    ''' Cleared by either popup on any missing or short line and checked by both execute handlers.
+    ''' Set by each popup as it is prepared, cleared on any missing or short line, and checked by both execute handlers.
     ''' </summary>
     Private _VaildData As Boolean = True
 
@@ -77,6 +77,7 @@ Public Class RecipeExecutionSimpleVC
         ' The list is cleared first, so reopening the popup does not pile up lines from an earlier
         ' opening.
         _RecipeExecutionFrom_Collection.Clear()
+        _VaildData = True
         For Each _RecipeFrom As RecipeFrom In _CurrentObject.Recipe.RecipeFrom
             ' Popup lines are made in a fresh object space that is never committed. They exist
             ' only for display.
@@ -460,6 +461,7 @@ Public Class RecipeExecutionSimpleVC
         'CollectionSource
         Dim _CollectionSource As CollectionSource = New CollectionSource(_ObjectSpace, GetType(RecipeExecutionSimplePopupTo))
         _RecipeExecutionTo_Collection.Clear()
+        _VaildData = True
         For Each _RecipeTo As RecipeTo In _CurrentObject.Recipe.RecipeTo
             Dim _RecipeExecutionSimplePopupTo As RecipeExecutionSimplePopupTo = _ObjectSpace.CreateObject(Of RecipeExecutionSimplePopupTo)()
             _RecipeExecutionSimplePopupTo.RecipeTo = _ObjectSpace.GetObject(Of RecipeTo)(_RecipeTo)

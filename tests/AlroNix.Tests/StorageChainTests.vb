@@ -214,17 +214,24 @@ Public Class StorageChainTests
     End Sub
 
     <Fact>
-    Public Sub RecipeNeedingMoreOfAComponentThanIsFreeIsNotExecuted()
+    Public Sub RecipeNeedingMoreOfAComponentThanIsFreeIsRefusedAndRunsOnceLoweredToTheStock()
         Using app = Logon(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
             Dim previewed = Previews(window)
             Dim products As New List(Of Products)
             Dim storage = StockedStorage(app, window, products)
-            Accept(Of RecipeExecutionSimpleVC)(app, window, RecipeExecution(app, storage, products, 7), "aRecipeExecutionFrom", Sub(p) Return)
+            Dim view = RecipeExecution(app, storage, products, 7)
+            Accept(Of RecipeExecutionSimpleVC)(app, window, view, "aRecipeExecutionFrom", Sub(p) Return)
             Assert.Contains("Nem kivitelezhető", dialogs.Messages.Single())
             Assert.Equal(12.0, FreeStock(app, storage, products(0)))
             Using check = TestDatabase.NewObjectSpace(app)
                 Assert.Null(check.FindObject(Of StorageComputed)(CriteriaOperator.Parse("Products.Oid=?", products(2).Oid)))
             End Using
+            ' the same execution, lowered to what the stock covers, is run again from its window
+            CType(view.CurrentObject, RecipeExecutionSimple).QTT = 5
+            view.ObjectSpace.CommitChanges()
+            Accept(Of RecipeExecutionSimpleVC)(app, window, view, "aRecipeExecutionFrom", Sub(p) Return)
+            Assert.Equal(2.0, FreeStock(app, storage, products(0)))
+            Assert.Equal(5.0, FreeStock(app, storage, products(2)))
         End Using
     End Sub
 End Class

@@ -393,6 +393,8 @@ namespace DevExpress.XtraGrid.Views.Base
                     dc.ReadOnly = !OptionsBehavior.Editable || OptionsBehavior.ReadOnly || !c.OptionsColumn.AllowEdit || c.OptionsColumn.ReadOnly;
                     t.Columns.Add(dc);
                 }
+                // a class without shown members still lists its rows (a table holds no rows without a column)
+                if (t.Columns.Count == 0) t.Columns.Add(new DataGridViewTextBoxColumn { ReadOnly = true, Tag = new GridColumn() });
                 foreach (object row in rows)
                 {
                     int i = t.Rows.Add();
