@@ -180,10 +180,7 @@ namespace DevExpress.ExpressApp.Editors
         protected ListEditor(IModelListView model) { Model = model; }
         public IModelListView Model { get; set; }
         public object Control { get; protected set; }
-        private bool allowEdit;
-        /// <summary>Whether the rows can be edited in place; the UI side's control follows it (OnAllowEditChanged).</summary>
-        public bool AllowEdit { get { return allowEdit; } set { if (allowEdit == value) return; allowEdit = value; OnAllowEditChanged(); } }
-        protected virtual void OnAllowEditChanged() { }
+        public bool AllowEdit { get; set; }
         public virtual IList List { get; set; }
         public ListView ListView { get; set; }
         public virtual object FocusedObject { get; set; }

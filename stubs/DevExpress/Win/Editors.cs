@@ -357,7 +357,6 @@ namespace DevExpress.ExpressApp.Win.Editors
             GridView.FocusedRowChanged += (s, e) => OnFocusedObjectChanged();
             return Grid;
         }
-        protected override void OnAllowEditChanged() { if (GridView != null) { GridView.OptionsBehavior.Editable = AllowEdit; GridView.Rebind(); } }
 
         /// <summary>Adds a grid column for a model column and tells the handlers of ColumnCreated.</summary>
         public ColumnWrapper AddColumn(IModelColumn mc)
