@@ -610,8 +610,8 @@ Public Class GLMixedVC
                 newGLMixed.row_CreditChartOfAccounts = GLRows1.CreditChartOfAccounts
                 ' Amounts are negated to reverse the entry, for example 1500 becomes -1500 in both
                 ' HUF and DEV.
-                newGLMixed.row_AmountHUF = GLRows1.AmountHUF * -1
                 newGLMixed.row_AmountDEV = GLRows1.AmountDEV * -1
+                newGLMixed.row_AmountHUF = GLRows1.AmountHUF * -1
                 newGLMixed.row_LiquidAssets = GLRows1.LiquidAssets
                 newGLMixed.row_Customer = GLRows1.Customer
                 newGLMixed.row_DateVAT = GLRows1.DateVAT

@@ -1,0 +1,185 @@
+Imports DevExpress.ExpressApp.Actions
+Imports DevExpress.ExpressApp.Xpo
+Imports View = DevExpress.ExpressApp.View
+Imports AlroNix.Module
+
+''' <summary>
+''' The ledger's bank, compensation and mixed documents through the program's own controllers: a
+''' document opened for rows from its list (Make Editable), rows typed into its row fields and added
+''' (To table), the document finalized or reversed, the result read back from the database.
+''' </summary>
+Public Class LedgerChainTests
+    Private ReadOnly dialogs As DialogCloser = TestDatabase.Dialogs
+
+    Private Shared Function NewName() As String
+        Return "L" & Guid.NewGuid().ToString("N").Substring(0, 9)
+    End Function
+
+    Private Shared Function LoggedOnApplication() As AlroNixWindowsFormsApplication
+        TestDatabase.UpdatedApplication().Dispose()
+        TestDatabase.UseSignInService()
+        Dim app = AlroNixWindowsFormsApplication.CreateApplication()
+        app.Setup()
+        app.Logon(New ChangeLogon With {.UserName = "SysAdmin", .Password = "SysAdmin", .Company = "ALRONIX_TEST"})
+        Return app
+    End Function
+
+    Private Shared Sub Run(Of T As Controller)(ByVal window As Window, ByVal view As View, ByVal id As String)
+        If window.View IsNot view Then window.SetView(view)
+        CType(window.GetController(Of T)().Actions(id), SimpleAction).DoExecute()
+    End Sub
+
+    ''' <summary>Saves the new document, selects it in its list and runs the action there (Make Editable, Storno); returns the view the action opens.</summary>
+    Private Shared Function RunOnSaved(Of T As Controller)(ByVal app As XafApplication, ByVal window As Window, ByVal saving As XPObjectSpace, ByVal document As Object, ByVal id As String) As View
+        saving.CommitChanges()
+        Dim os = TestDatabase.NewObjectSpace(app)
+        Dim list = app.CreateListView(os, document.GetType(), True)
+        list.Editor.CreateControls() ' the grid the list shows (the bank list's controller hooks it)
+        window.SetView(list)
+        list.SetSelection({os.GetObject(document)})
+        Dim opened As View = Nothing
+        Dim action = window.GetController(Of T)().Actions(id)
+        Dim handler As EventHandler(Of ActionBaseEventArgs) = Sub(s, e) opened = e.ShowViewParameters.CreatedView
+        AddHandler action.Executed, handler
+        Run(Of T)(window, list, id)
+        RemoveHandler action.Executed, handler
+        Return opened
+    End Function
+
+    Private Shared Function Account(ByVal os As XPObjectSpace, ByVal number As String) As ChartOfAccounts
+        Dim a = os.CreateObject(Of ChartOfAccounts)()
+        a.AccountYear = Today.Year
+        a.AccountNumber = number
+        Return a
+    End Function
+
+    ''' <summary>A bank account or compensation desk in HUF of a new company, with its account and incoming number generator.</summary>
+    Private Shared Function NewDesk(ByVal os As XPObjectSpace, ByVal type As eLiquidAssetsType) As LiquidAssets
+        Dim name As String = NewName()
+        Dim desk = os.CreateObject(Of LiquidAssets)()
+        desk.ShortName = name
+        desk.Description = name
+        desk.LiquidAssetsType = type
+        desk.CustomerFrom = os.CreateObject(Of CustomersFrom)()
+        desk.CustomerFrom.FullName = name
+        desk.CurrencyName = os.FindObject(Of CurrencyName)(CriteriaOperator.Parse("ShortName='HUF'"))
+        desk.ChartOfAccounts = Account(os, "384" & name)
+        desk.NumberGeneratorIn = os.CreateObject(Of NumberGenerator)()
+        desk.NumberGeneratorIn.ShortName = "I" & name
+        desk.NumberGeneratorIn.SerialNumberDigit = 4
+        Return desk
+    End Function
+
+    ''' <summary>Types a normal row (account, amount, credit or debit) into the document's row fields and adds it.</summary>
+    Private Shared Sub AddRow(Of T As Controller)(ByVal window As Window, ByVal view As DetailView, ByVal type As eTransactionType, ByVal account As ChartOfAccounts, ByVal amount As Double)
+        Dim document = view.CurrentObject
+        document.row_TransactionType = type
+        document.row_PartnerType = ePartnerType.eNotSet
+        document.row_ChartOfAccounts = view.ObjectSpace.GetObject(account)
+        document.row_AmountHUF = amount
+        Run(Of T)(window, view, "aToTable_" & GetType(T).Name.Replace("VC", ""))
+    End Sub
+
+    ''' <summary>A compensation of a new desk with a credit row of 700 and a debit row of the given amount, ready to finalize.</summary>
+    Private Shared Function CompensationWithRows(ByVal app As XafApplication, ByVal window As Window, ByVal debit As Double) As DetailView
+        Dim os = TestDatabase.NewObjectSpace(app)
+        Dim desk = NewDesk(os, eLiquidAssetsType.Compensatory)
+        Dim counter = Account(os, "46" & desk.ShortName)
+        Dim document = os.CreateObject(Of GLCompensation)()
+        document.CustomersFrom = desk.CustomerFrom
+        document.LiquidAssets_Main = desk
+        document.DateExecution = Today
+        Dim view = CType(RunOnSaved(Of GLCompensationVC)(app, window, os, document, "aMakeEditable_GLCompensation"), DetailView)
+        AddRow(Of GLCompensationVC)(window, view, eTransactionType.eNormalCredit, counter, 700)
+        AddRow(Of GLCompensationVC)(window, view, eTransactionType.eNormalDebit, counter, debit)
+        Return view
+    End Function
+
+    <Fact>
+    Public Sub LedgerChain_BankDocumentWithTwoRowsIsFinalizedOnItsAccount()
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim bank = NewDesk(os, eLiquidAssetsType.NormalBank)
+            Dim income = Account(os, "91" & bank.ShortName)
+            Dim cost = Account(os, "52" & bank.ShortName)
+            Dim document = os.CreateObject(Of GLBank)()
+            document.CustomersFrom = bank.CustomerFrom
+            document.LiquidAssets_Main = bank
+            document.DocumentNumber = "K-" & bank.ShortName
+            document.DateExecution = Today
+            Dim view = CType(RunOnSaved(Of GLBankVC)(app, window, os, document, "aMakeEditable_GLBank"), DetailView)
+            AddRow(Of GLBankVC)(window, view, eTransactionType.eNormalCredit, income, 5000)
+            AddRow(Of GLBankVC)(window, view, eTransactionType.eNormalDebit, cost, 1200)
+            Run(Of GLBankVC)(window, view, "aFinal_GLBank")
+            Using check = TestDatabase.NewObjectSpace(app)
+                Dim done = check.GetObjectByKey(Of GLBank)(document.Oid)
+                Assert.False(done.IsEditable)
+                Assert.Equal(5000.0, done.TotalInAmountHUF)
+                Assert.Equal(1200.0, done.TotalOutAmountHUF)
+                Dim rows = done.GLRows.Cast(Of GLRows)().OrderBy(Function(r) r.AmountHUF).ToList()
+                Assert.All(rows, Sub(r) Assert.Equal(bank.Oid, r.LiquidAssets.Oid))
+                Assert.Equal({cost.Oid, bank.ChartOfAccounts.Oid}, {rows(0).DebitChartOfAccounts.Oid, rows(0).CreditChartOfAccounts.Oid})
+                Assert.Equal({bank.ChartOfAccounts.Oid, income.Oid}, {rows(1).DebitChartOfAccounts.Oid, rows(1).CreditChartOfAccounts.Oid})
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub LedgerChain_BalancedCompensationIsFinalizedAndNumbered()
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim view = CompensationWithRows(app, window, 700)
+            Run(Of GLCompensationVC)(window, view, "aFinal_GLCompensation")
+            Using check = TestDatabase.NewObjectSpace(app)
+                Dim done = check.GetObjectByKey(Of GLCompensation)(CType(view.CurrentObject, GLCompensation).Oid)
+                Assert.False(done.IsEditable)
+                Assert.StartsWith("0001", done.DocumentNumber)
+                Assert.Equal(2, done.GLRows.Count)
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub UnbalancedCompensationIsNotFinalized()
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim view = CompensationWithRows(app, window, 500)
+            Dim ex = Assert.Throws(Of DevExpress.Persistent.Validation.ValidationException)(Sub() Run(Of GLCompensationVC)(window, view, "aFinal_GLCompensation"))
+            Assert.Contains("CloseHUF", ex.Message)
+            Using check = TestDatabase.NewObjectSpace(app)
+                Dim kept = check.GetObjectByKey(Of GLCompensation)(CType(view.CurrentObject, GLCompensation).Oid)
+                Assert.True(kept.IsEditable)
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub MixedDocumentStornoBooksItsRowsReversed()
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim company = os.CreateObject(Of CustomersFrom)()
+            company.FullName = NewName()
+            Dim document = os.CreateObject(Of GLMixed)()
+            document.CustomersFrom = company
+            document.DateExecution = Today
+            Dim view = CType(RunOnSaved(Of GLMixedVC)(app, window, os, document, "aMakeEditable_GLMixed"), DetailView)
+            Dim mixed = CType(view.CurrentObject, GLMixed)
+            Dim debit = Account(CType(view.ObjectSpace, XPObjectSpace), "T" & company.FullName)
+            Dim credit = Account(CType(view.ObjectSpace, XPObjectSpace), "K" & company.FullName)
+            For Each amount In {300.0, 45.0}
+                mixed.row_TransactionType = eTransactionType.eNormalDebit
+                mixed.row_DebitChartOfAccounts = debit
+                mixed.row_CreditChartOfAccounts = credit
+                mixed.row_AmountHUF = amount
+                Run(Of GLMixedVC)(window, view, "aToTable_GLMixed")
+            Next
+            Run(Of GLMixedVC)(window, view, "aFinal_GLMixed")
+            RunOnSaved(Of GLMixedVC)(app, window, os, document, "aStorno_GLMixed")
+            Using check = TestDatabase.NewObjectSpace(app)
+                Dim both = New XPCollection(Of GLMixed)(check.Session, CriteriaOperator.Parse("CustomersFrom.Oid=?", company.Oid)).ToList()
+                Assert.Equal(2, both.Count)
+                Assert.All(both, Sub(d) Assert.True(d.IsStorno))
+                Dim reversal = both.Single(Function(d) d.Oid <> document.Oid)
+                Assert.Equal({-300.0, -45.0}, reversal.GLRows.Cast(Of GLRows)().Select(Function(r) r.AmountHUF).OrderBy(Function(a) a).ToArray())
+            End Using
+        End Using
+    End Sub
+End Class
