@@ -182,4 +182,48 @@ Public Class LedgerChainTests
             End Using
         End Using
     End Sub
+
+    ''' <summary>A fixed-width line of the bank's statement file: each field's text at its column.</summary>
+    Private Shared Function StatementLine(ByVal length As Integer, ParamArray fields As Object()) As String
+        Dim line As New Text.StringBuilder(New String(" "c, length))
+        For i As Integer = 0 To fields.Length - 1 Step 2
+            line.Remove(CInt(fields(i)), CStr(fields(i + 1)).Length).Insert(CInt(fields(i)), CStr(fields(i + 1)))
+        Next
+        Return line.ToString()
+    End Function
+
+    <Fact>
+    Public Sub LedgerChain_BankStatementFileIsImportedIntoABankDocument()
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim bank = NewDesk(os, eLiquidAssetsType.NormalBank)
+            Dim account As String = Guid.NewGuid().ToString("N").Substring(0, 8)
+            Dim info = os.CreateObject(Of BankInformation)()
+            info.LiquidAssests = bank
+            info.AccountNumber = account & "-01234567-00000000"
+            ' The statement (11) opening 0 and closing 3800 on 2026.12.10, a credit of 5000 from a
+            ' partner's account and a debit of 1200 (12).
+            Dim file = String.Join(vbCrLf, {
+                StatementLine(140, 0, "11K-" & account.Substring(0, 4), 10, account & "0123456700000000", 34, "HUF", 85, "20261210", 93, "2026121", 100, "10", 102, "000000000000000000", 120, "000000000000038000"),
+                StatementLine(920, 0, "12", 182, "Vevo Kft", 322, "1040000512345678", 356, "Invoice 2026/17", 851, "0000000000500000"),
+                StatementLine(920, 0, "12", 356, "Account fee", 902, "0000000000120000")})
+            Dim header = os.CreateObject(Of BankImportHeader)()
+            header.ShortName = "K-" & account
+            header.FileData = New DevExpress.Persistent.BaseImpl.FileData(os.Session)
+            header.FileData.LoadFromStream("statement.txt", New IO.MemoryStream(Text.Encoding.ASCII.GetBytes(file)))
+            os.CommitChanges()
+            Run(Of AlroNix.Module.Win.BankImportVC)(window, app.CreateDetailView(os, "BankImportHeader_DetailView", True, header), "aBankImport")
+            Using check = TestDatabase.NewObjectSpace(app)
+                Dim statement = check.GetObjectByKey(Of BankImportHeader)(header.Oid).BankImportHeaderSum.Cast(Of BankImportHeaderSum)().Single()
+                Assert.Equal(3800.0, statement.AmountClose)
+                Assert.Equal(bank.Oid, statement.LiquidAssets.Oid)
+                Assert.Equal({"Account fee", "Invoice 2026/17"}, statement.BankImportHeaderSumDetail.Cast(Of BankImportHeaderSumDetail)().Select(Function(d) d.NoteRow.Trim()).OrderBy(Function(n) n).ToArray())
+                Assert.Equal({1200.0, 5000.0}, statement.BankImportHeaderSumDetail.Cast(Of BankImportHeaderSumDetail)().Select(Function(d) d.CreditAmount + d.DebitAmount).OrderBy(Function(a) a).ToArray())
+                Assert.Equal("10400005-12345678-00000000", statement.BankImportHeaderSumDetail.Cast(Of BankImportHeaderSumDetail)().Single(Function(d) d.CreditAmount = 5000).AccountNumber)
+                Assert.Equal("K-" & account.Substring(0, 4), statement.GLBank.DocumentNumber)
+                Assert.Equal(bank.Oid, statement.GLBank.LiquidAssets_Main.Oid)
+                Assert.Equal(New Date(2026, 12, 10), statement.GLBank.DateExecution)
+            End Using
+        End Using
+    End Sub
 End Class
