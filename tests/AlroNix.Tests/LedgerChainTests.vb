@@ -96,7 +96,7 @@ Public Class LedgerChainTests
     End Function
 
     <Fact>
-    Public Sub LedgerChain_BankDocumentWithTwoRowsIsFinalizedOnItsAccount()
+    Public Sub LedgerChain_BankDocumentWithTwoRowsIsFinalizedOnItsAccountAndItsCardIsQueried()
         Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
             Dim os = TestDatabase.NewObjectSpace(app)
             Dim bank = NewDesk(os, eLiquidAssetsType.NormalBank)
@@ -120,6 +120,20 @@ Public Class LedgerChainTests
                 Assert.All(rows, Sub(r) Assert.Equal(bank.Oid, r.LiquidAssets.Oid))
                 Assert.Equal({cost.Oid, bank.ChartOfAccounts.Oid}, {rows(0).DebitChartOfAccounts.Oid, rows(0).CreditChartOfAccounts.Oid})
                 Assert.Equal({bank.ChartOfAccounts.Oid, income.Oid}, {rows(1).DebitChartOfAccounts.Oid, rows(1).CreditChartOfAccounts.Oid})
+            End Using
+            ' The bank account's card for the year: its opening, the 5000 in and the 1200 out, running to 3800.
+            Dim card = os.CreateObject(Of GLCardsHeader)()
+            card.CustomersFrom = bank.CustomerFrom
+            card.ChartOfAccount = bank.ChartOfAccounts
+            card.DateFrom = New Date(Today.Year, 1, 1)
+            card.DateTo = Today
+            os.CommitChanges()
+            Run(Of GLCardVC)(window, app.CreateDetailView(os, "GLCardsHeader_DetailView", True, card), "aGLCardsQuery")
+            Using check = TestDatabase.NewObjectSpace(app)
+                Dim lines = check.GetObjectByKey(Of GLCardsHeader)(card.Oid).GLCardsRows.Cast(Of GLCardsRows)().OrderBy(Function(r) r.RowIndex).ToList()
+                Assert.Equal({0.0, 5000.0, 0.0}, lines.Select(Function(r) r.DebitAmountHUF).ToArray())
+                Assert.Equal({0.0, 0.0, 1200.0}, lines.Select(Function(r) r.CreditAmountHUF).ToArray())
+                Assert.Equal(3800.0, lines.Last().BallanceRulliringHUF)
             End Using
         End Using
     End Sub

@@ -18,7 +18,8 @@ namespace DevExpress.Xpo
     public class SortProperty
     {
         public SortProperty() { }
-        public SortProperty(string propertyName, SortingDirection direction) : this(new OperandProperty(propertyName), direction) { }
+        // a name may be an expression over properties ("GetDate(GLHeader.DateExecution)"): it is parsed as criteria
+        public SortProperty(string propertyName, SortingDirection direction) : this(propertyName.Contains("(") ? CriteriaOperator.Parse(propertyName) : new OperandProperty(propertyName), direction) { }
         public SortProperty(CriteriaOperator property, SortingDirection direction) { Property = property; Direction = direction; }
         public CriteriaOperator Property { get; set; }
         public string PropertyName
