@@ -38,14 +38,26 @@ namespace DevExpress.ExpressApp.Actions
         public string ConfirmationMessage { get; set; }
         public string TargetViewId { get; set; }
         public string Shortcut { get; set; }
-        /// <summary>The class of view the action is shown on (a View subclass), or null for any.</summary>
-        public Type TypeOfView { get; set; }
+        /// <summary>The class of view the action is shown on (a View subclass), or null for any: the older name of
+        /// TargetViewType, so the one set last decides (the designers set TargetViewType ListView, then TypeOfView DetailView).</summary>
+        public Type TypeOfView
+        {
+            get { return typeOfView; }
+            set
+            {
+                typeOfView = value;
+                if (typeof(ListView).IsAssignableFrom(value)) targetViewType = ViewType.ListView;
+                else if (typeof(DetailView).IsAssignableFrom(value)) targetViewType = ViewType.DetailView;
+            }
+        }
+        private Type typeOfView;
         /// <summary>Criteria the selected objects must fit for the action to be enabled.</summary>
         public string TargetObjectsCriteria { get; set; }
         public TargetObjectsCriteriaMode TargetObjectsCriteriaMode { get; set; }
         public ActionMeaning ActionMeaning { get; set; }
         public Type TargetObjectType { get; set; }
-        public ViewType TargetViewType { get; set; }
+        public ViewType TargetViewType { get { return targetViewType; } set { targetViewType = value; typeOfView = null; } }
+        private ViewType targetViewType;
         public Nesting TargetViewNesting { get; set; }
         public SelectionDependencyType SelectionDependencyType { get; set; }
         public ActionItemPaintStyle PaintStyle { get; set; }
