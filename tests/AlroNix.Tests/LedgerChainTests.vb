@@ -240,4 +240,38 @@ Public Class LedgerChainTests
             End Using
         End Using
     End Sub
+    <Fact>
+    Public Sub YearIsClosedToTheBalanceAccountAndReopened()
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim bank = NewDesk(os, eLiquidAssetsType.NormalBank)
+            If os.FindObject(Of ChartOfAccounts)(CriteriaOperator.Parse("AccountNumber='492' and AccountYear=?", Today.Year)) Is Nothing Then Account(os, "492")
+            ' The year's booking: 5000 in on the bank account.
+            Dim booked = os.CreateObject(Of GLMixed)()
+            booked.CustomersFrom = bank.CustomerFrom
+            booked.DateExecution = Today
+            booked.IsEditable = False
+            os.CreateObject(Of GLRows)().AddGLRows(booked, bank.ChartOfAccounts, Account(os, "91" & bank.ShortName), 0, 5000, Nothing, Nothing, Today, Nothing, "", Nothing, Nothing, Nothing, Nothing, Nothing, "", eGLRowsTypeVAT.eNettoRow, Guid.NewGuid())
+            Dim year = os.CreateObject(Of GLOpenCloseHeader)()
+            year.ShortName = bank.ShortName
+            year.CustomersFrom = bank.CustomerFrom
+            year.AccountYearClose = Today.Year
+            year.AccountYearOpen = Today.Year + 1
+            os.CommitChanges()
+            Dim view = app.CreateDetailView(os, "GLOpenCloseHeader_DetailView", True, year)
+            Run(Of GLOpenCloseVC)(window, view, "aGenerateTrialBalanceDividend")
+            Run(Of GLOpenCloseVC)(window, view, "aCloseAccountYearBallance")
+            Using check = TestDatabase.NewObjectSpace(app)
+                Dim closed = check.GetObjectByKey(Of GLOpenCloseHeader)(year.Oid)
+                Assert.True(closed.IsClosedBallance)
+                Dim row = closed.GLMixed_AfterClose_Ballance.GLRows.Cast(Of GLRows)().Single(Function(r) r.CreditChartOfAccounts.Oid = bank.ChartOfAccounts.Oid)
+                Assert.Equal({"492", 5000.0}, {CObj(row.DebitChartOfAccounts.AccountNumber), CObj(row.AmountHUF)})
+            End Using
+            Run(Of GLOpenCloseVC)(window, view, "aReopenAccountYear")
+            Using check = TestDatabase.NewObjectSpace(app)
+                Assert.False(check.GetObjectByKey(Of GLOpenCloseHeader)(year.Oid).IsClosedBallance)
+                Assert.Empty(New XPCollection(Of GLMixed)(check.Session, CriteriaOperator.Parse("GLOpenCloseHeader.Oid=?", year.Oid)))
+            End Using
+        End Using
+    End Sub
 End Class
