@@ -274,4 +274,54 @@ Public Class LedgerChainTests
             End Using
         End Using
     End Sub
+    <Fact>
+    Public Sub ForeignCurrencyPaymentAtAnotherRateThanItsInvoiceBooksARateDifference()
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim eur = os.FindObject(Of CurrencyName)(CriteriaOperator.Parse("ShortName='EUR'"))
+            Dim bank = NewDesk(os, eLiquidAssetsType.NormalBank)
+            bank.CurrencyName = eur
+            Dim customer = os.CreateObject(Of Customers)()
+            customer.FullName = NewName()
+            Dim receivable = Account(os, "311" & bank.ShortName)
+            ' The rate difference accounts of the year, in the parameters the program reads (the first there is).
+            Dim parameter = If(os.FindObject(Of GLHeader_RateDiffParameter)(CriteriaOperator.Parse("1=1")), os.CreateObject(Of GLHeader_RateDiffParameter)())
+            Dim year = parameter.GLHeader_RateDiffParameterYear.Cast(Of GLHeader_RateDiffParameterYear)().FirstOrDefault(Function(y) y.AccountYear = Today.Year)
+            If year Is Nothing Then
+                year = os.CreateObject(Of GLHeader_RateDiffParameterYear)()
+                year.GLHeader_RateDiffParameter = parameter
+                year.AccountYear = Today.Year
+                year.ChartOfAccounts_RateDiff_Win = Account(os, "976" & bank.ShortName)
+                year.ChartOfAccounts_RateDiff_Loss = Account(os, "876" & bank.ShortName)
+            End If
+            ' The customer's invoice item: 100 EUR booked at 390; the bank receives the 100 EUR at 400.
+            Dim item = os.CreateObject(Of PCIDetail)()
+            item.CustomersFrom = bank.CustomerFrom
+            item.Customers = customer
+            item.PartnerType = ePartnerType.eReceivables
+            item.ConnectInfo = "INV-" & bank.ShortName
+            item.MainType = "01-Account"
+            item.CurrencyName = eur
+            item.AmountDEV_Account = 100
+            item.AmountHUF_Account = 39000
+            Dim document = os.CreateObject(Of GLBank)()
+            document.CustomersFrom = bank.CustomerFrom
+            document.LiquidAssets_Main = bank
+            document.CurrencyName = eur
+            document.DocumentNumber = "K-" & bank.ShortName
+            document.DateExecution = Today
+            document.IsEditable = False
+            Dim row = os.CreateObject(Of GLRows)()
+            row.InAmountDEV = 100
+            row.InAmountHUF = 40000
+            row.AddGLRows(document, bank.ChartOfAccounts, receivable, 100, 40000, bank, customer, Today, Nothing, "", Nothing, Nothing, Nothing, Nothing, Nothing, item.ConnectInfo, eGLRowsTypeVAT.eNettoRow, Guid.NewGuid(), eTransactionType.ePartnerCredit, eCashType.ePartner, ePartnerType.eReceivables)
+            os.CommitChanges()
+            Run(Of GLBankVC)(window, app.CreateDetailView(os, "GLBank_DetailView", True, document), "aGenerateGLBankRateDiff")
+            Using check = TestDatabase.NewObjectSpace(app)
+                Dim difference = check.GetObjectByKey(Of GLBank)(document.Oid).GLHeader_RateDiff.GLRows.Cast(Of GLRows)().Single()
+                Assert.Equal(1000.0, difference.AmountHUF)
+                Assert.Equal({receivable.Oid, year.ChartOfAccounts_RateDiff_Win.Oid}, {difference.DebitChartOfAccounts.Oid, difference.CreditChartOfAccounts.Oid})
+            End Using
+        End Using
+    End Sub
 End Class
