@@ -1,0 +1,327 @@
+Imports DevExpress.ExpressApp.Actions
+Imports DevExpress.ExpressApp.Xpo
+Imports View = DevExpress.ExpressApp.View
+Imports AlroNix.Module
+
+''' <summary>
+''' The ledger's bank, compensation and mixed documents through the program's own controllers: a
+''' document opened for rows from its list (Make Editable), rows typed into its row fields and added
+''' (To table), the document finalized or reversed, the result read back from the database.
+''' </summary>
+Public Class LedgerChainTests
+    Private ReadOnly dialogs As DialogCloser = TestDatabase.Dialogs
+
+    Private Shared Function NewName() As String
+        Return "L" & Guid.NewGuid().ToString("N").Substring(0, 9)
+    End Function
+
+    Private Shared Function LoggedOnApplication() As AlroNixWindowsFormsApplication
+        TestDatabase.UpdatedApplication().Dispose()
+        TestDatabase.UseSignInService()
+        Dim app = AlroNixWindowsFormsApplication.CreateApplication()
+        app.Setup()
+        app.Logon(New ChangeLogon With {.UserName = "SysAdmin", .Password = "SysAdmin", .Company = "ALRONIX_TEST"})
+        Return app
+    End Function
+
+    Private Shared Sub Run(Of T As Controller)(ByVal window As Window, ByVal view As View, ByVal id As String)
+        If window.View IsNot view Then window.SetView(view)
+        CType(window.GetController(Of T)().Actions(id), SimpleAction).DoExecute()
+    End Sub
+
+    ''' <summary>Saves the new document, selects it in its list and runs the action there (Make Editable, Storno); returns the view the action opens.</summary>
+    Private Shared Function RunOnSaved(Of T As Controller)(ByVal app As XafApplication, ByVal window As Window, ByVal saving As XPObjectSpace, ByVal document As Object, ByVal id As String) As View
+        saving.CommitChanges()
+        Dim os = TestDatabase.NewObjectSpace(app)
+        Dim list = app.CreateListView(os, document.GetType(), True)
+        list.Editor.CreateControls() ' the grid the list shows (the bank list's controller hooks it)
+        window.SetView(list)
+        list.SetSelection({os.GetObject(document)})
+        Dim opened As View = Nothing
+        Dim action = window.GetController(Of T)().Actions(id)
+        Dim handler As EventHandler(Of ActionBaseEventArgs) = Sub(s, e) opened = e.ShowViewParameters.CreatedView
+        AddHandler action.Executed, handler
+        Run(Of T)(window, list, id)
+        RemoveHandler action.Executed, handler
+        Return opened
+    End Function
+
+    Private Shared Function Account(ByVal os As XPObjectSpace, ByVal number As String) As ChartOfAccounts
+        Dim a = os.CreateObject(Of ChartOfAccounts)()
+        a.AccountYear = Today.Year
+        a.AccountNumber = number
+        Return a
+    End Function
+
+    ''' <summary>A bank account or compensation desk in HUF of a new company, with its account and incoming number generator.</summary>
+    Private Shared Function NewDesk(ByVal os As XPObjectSpace, ByVal type As eLiquidAssetsType) As LiquidAssets
+        Dim name As String = NewName()
+        Dim desk = os.CreateObject(Of LiquidAssets)()
+        desk.ShortName = name
+        desk.Description = name
+        desk.LiquidAssetsType = type
+        desk.CustomerFrom = os.CreateObject(Of CustomersFrom)()
+        desk.CustomerFrom.FullName = name
+        desk.CurrencyName = os.FindObject(Of CurrencyName)(CriteriaOperator.Parse("ShortName='HUF'"))
+        desk.ChartOfAccounts = Account(os, "384" & name)
+        desk.NumberGeneratorIn = os.CreateObject(Of NumberGenerator)()
+        desk.NumberGeneratorIn.ShortName = "I" & name
+        desk.NumberGeneratorIn.SerialNumberDigit = 4
+        Return desk
+    End Function
+
+    ''' <summary>Types a normal row (account, amount, credit or debit) into the document's row fields and adds it.</summary>
+    Private Shared Sub AddRow(Of T As Controller)(ByVal window As Window, ByVal view As DetailView, ByVal type As eTransactionType, ByVal account As ChartOfAccounts, ByVal amount As Double)
+        Dim document = view.CurrentObject
+        document.row_TransactionType = type
+        document.row_PartnerType = ePartnerType.eNotSet
+        document.row_ChartOfAccounts = view.ObjectSpace.GetObject(account)
+        document.row_AmountHUF = amount
+        Run(Of T)(window, view, "aToTable_" & GetType(T).Name.Replace("VC", ""))
+    End Sub
+
+    ''' <summary>A compensation of a new desk with a credit row of 700 and a debit row of the given amount, ready to finalize.</summary>
+    Private Shared Function CompensationWithRows(ByVal app As XafApplication, ByVal window As Window, ByVal debit As Double) As DetailView
+        Dim os = TestDatabase.NewObjectSpace(app)
+        Dim desk = NewDesk(os, eLiquidAssetsType.Compensatory)
+        Dim counter = Account(os, "46" & desk.ShortName)
+        Dim document = os.CreateObject(Of GLCompensation)()
+        document.CustomersFrom = desk.CustomerFrom
+        document.LiquidAssets_Main = desk
+        document.DateExecution = Today
+        Dim view = CType(RunOnSaved(Of GLCompensationVC)(app, window, os, document, "aMakeEditable_GLCompensation"), DetailView)
+        AddRow(Of GLCompensationVC)(window, view, eTransactionType.eNormalCredit, counter, 700)
+        AddRow(Of GLCompensationVC)(window, view, eTransactionType.eNormalDebit, counter, debit)
+        Return view
+    End Function
+
+    <Fact>
+    Public Sub LedgerChain_BankDocumentWithTwoRowsIsFinalizedOnItsAccountAndItsCardIsQueried()
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim bank = NewDesk(os, eLiquidAssetsType.NormalBank)
+            Dim income = Account(os, "91" & bank.ShortName)
+            Dim cost = Account(os, "52" & bank.ShortName)
+            Dim document = os.CreateObject(Of GLBank)()
+            document.CustomersFrom = bank.CustomerFrom
+            document.LiquidAssets_Main = bank
+            document.DocumentNumber = "K-" & bank.ShortName
+            document.DateExecution = Today
+            Dim view = CType(RunOnSaved(Of GLBankVC)(app, window, os, document, "aMakeEditable_GLBank"), DetailView)
+            AddRow(Of GLBankVC)(window, view, eTransactionType.eNormalCredit, income, 5000)
+            AddRow(Of GLBankVC)(window, view, eTransactionType.eNormalDebit, cost, 1200)
+            Run(Of GLBankVC)(window, view, "aFinal_GLBank")
+            Using check = TestDatabase.NewObjectSpace(app)
+                Dim done = check.GetObjectByKey(Of GLBank)(document.Oid)
+                Assert.False(done.IsEditable)
+                Assert.Equal(5000.0, done.TotalInAmountHUF)
+                Assert.Equal(1200.0, done.TotalOutAmountHUF)
+                Dim rows = done.GLRows.Cast(Of GLRows)().OrderBy(Function(r) r.AmountHUF).ToList()
+                Assert.All(rows, Sub(r) Assert.Equal(bank.Oid, r.LiquidAssets.Oid))
+                Assert.Equal({cost.Oid, bank.ChartOfAccounts.Oid}, {rows(0).DebitChartOfAccounts.Oid, rows(0).CreditChartOfAccounts.Oid})
+                Assert.Equal({bank.ChartOfAccounts.Oid, income.Oid}, {rows(1).DebitChartOfAccounts.Oid, rows(1).CreditChartOfAccounts.Oid})
+            End Using
+            ' The bank account's card for the year: its opening, the 5000 in and the 1200 out, running to 3800.
+            Dim card = os.CreateObject(Of GLCardsHeader)()
+            card.CustomersFrom = bank.CustomerFrom
+            card.ChartOfAccount = bank.ChartOfAccounts
+            card.DateFrom = New Date(Today.Year, 1, 1)
+            card.DateTo = Today
+            os.CommitChanges()
+            Run(Of GLCardVC)(window, app.CreateDetailView(os, "GLCardsHeader_DetailView", True, card), "aGLCardsQuery")
+            Using check = TestDatabase.NewObjectSpace(app)
+                Dim lines = check.GetObjectByKey(Of GLCardsHeader)(card.Oid).GLCardsRows.Cast(Of GLCardsRows)().OrderBy(Function(r) r.RowIndex).ToList()
+                Assert.Equal({0.0, 5000.0, 0.0}, lines.Select(Function(r) r.DebitAmountHUF).ToArray())
+                Assert.Equal({0.0, 0.0, 1200.0}, lines.Select(Function(r) r.CreditAmountHUF).ToArray())
+                Assert.Equal(3800.0, lines.Last().BallanceRulliringHUF)
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub LedgerChain_BalancedCompensationIsFinalizedAndNumbered()
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim view = CompensationWithRows(app, window, 700)
+            Run(Of GLCompensationVC)(window, view, "aFinal_GLCompensation")
+            Using check = TestDatabase.NewObjectSpace(app)
+                Dim done = check.GetObjectByKey(Of GLCompensation)(CType(view.CurrentObject, GLCompensation).Oid)
+                Assert.False(done.IsEditable)
+                Assert.StartsWith("0001", done.DocumentNumber)
+                Assert.Equal(2, done.GLRows.Count)
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub UnbalancedCompensationIsNotFinalized()
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim view = CompensationWithRows(app, window, 500)
+            Dim ex = Assert.Throws(Of DevExpress.Persistent.Validation.ValidationException)(Sub() Run(Of GLCompensationVC)(window, view, "aFinal_GLCompensation"))
+            Assert.Contains("CloseHUF", ex.Message)
+            Using check = TestDatabase.NewObjectSpace(app)
+                Dim kept = check.GetObjectByKey(Of GLCompensation)(CType(view.CurrentObject, GLCompensation).Oid)
+                Assert.True(kept.IsEditable)
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub MixedDocumentStornoBooksItsRowsReversed()
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim company = os.CreateObject(Of CustomersFrom)()
+            company.FullName = NewName()
+            Dim document = os.CreateObject(Of GLMixed)()
+            document.CustomersFrom = company
+            document.DateExecution = Today
+            Dim view = CType(RunOnSaved(Of GLMixedVC)(app, window, os, document, "aMakeEditable_GLMixed"), DetailView)
+            Dim mixed = CType(view.CurrentObject, GLMixed)
+            Dim debit = Account(CType(view.ObjectSpace, XPObjectSpace), "T" & company.FullName)
+            Dim credit = Account(CType(view.ObjectSpace, XPObjectSpace), "K" & company.FullName)
+            For Each amount In {300.0, 45.0}
+                mixed.row_TransactionType = eTransactionType.eNormalDebit
+                mixed.row_DebitChartOfAccounts = debit
+                mixed.row_CreditChartOfAccounts = credit
+                mixed.row_AmountHUF = amount
+                Run(Of GLMixedVC)(window, view, "aToTable_GLMixed")
+            Next
+            Run(Of GLMixedVC)(window, view, "aFinal_GLMixed")
+            RunOnSaved(Of GLMixedVC)(app, window, os, document, "aStorno_GLMixed")
+            Using check = TestDatabase.NewObjectSpace(app)
+                Dim both = New XPCollection(Of GLMixed)(check.Session, CriteriaOperator.Parse("CustomersFrom.Oid=?", company.Oid)).ToList()
+                Assert.Equal(2, both.Count)
+                Assert.All(both, Sub(d) Assert.True(d.IsStorno))
+                Dim reversal = both.Single(Function(d) d.Oid <> document.Oid)
+                Assert.Equal({-300.0, -45.0}, reversal.GLRows.Cast(Of GLRows)().Select(Function(r) r.AmountHUF).OrderBy(Function(a) a).ToArray())
+            End Using
+        End Using
+    End Sub
+
+    ''' <summary>A fixed-width line of the bank's statement file: each field's text at its column.</summary>
+    Private Shared Function StatementLine(ByVal length As Integer, ParamArray fields As Object()) As String
+        Dim line As New Text.StringBuilder(New String(" "c, length))
+        For i As Integer = 0 To fields.Length - 1 Step 2
+            line.Remove(CInt(fields(i)), CStr(fields(i + 1)).Length).Insert(CInt(fields(i)), CStr(fields(i + 1)))
+        Next
+        Return line.ToString()
+    End Function
+
+    <Fact>
+    Public Sub LedgerChain_BankStatementFileIsImportedIntoABankDocument()
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim bank = NewDesk(os, eLiquidAssetsType.NormalBank)
+            Dim account As String = Guid.NewGuid().ToString("N").Substring(0, 8)
+            Dim info = os.CreateObject(Of BankInformation)()
+            info.LiquidAssests = bank
+            info.AccountNumber = account & "-01234567-00000000"
+            ' The statement (11) opening 0 and closing 3800 on 2026.12.10, a credit of 5000 from a
+            ' partner's account and a debit of 1200 (12).
+            Dim file = String.Join(vbCrLf, {
+                StatementLine(140, 0, "11K-" & account.Substring(0, 4), 10, account & "0123456700000000", 34, "HUF", 85, "20261210", 93, "2026121", 100, "10", 102, "000000000000000000", 120, "000000000000038000"),
+                StatementLine(920, 0, "12", 182, "Vevo Kft", 322, "1040000512345678", 356, "Invoice 2026/17", 851, "0000000000500000"),
+                StatementLine(920, 0, "12", 356, "Account fee", 902, "0000000000120000")})
+            Dim header = os.CreateObject(Of BankImportHeader)()
+            header.ShortName = "K-" & account
+            header.FileData = New DevExpress.Persistent.BaseImpl.FileData(os.Session)
+            header.FileData.LoadFromStream("statement.txt", New IO.MemoryStream(Text.Encoding.ASCII.GetBytes(file)))
+            os.CommitChanges()
+            Run(Of AlroNix.Module.Win.BankImportVC)(window, app.CreateDetailView(os, "BankImportHeader_DetailView", True, header), "aBankImport")
+            Using check = TestDatabase.NewObjectSpace(app)
+                Dim statement = check.GetObjectByKey(Of BankImportHeader)(header.Oid).BankImportHeaderSum.Cast(Of BankImportHeaderSum)().Single()
+                Assert.Equal(3800.0, statement.AmountClose)
+                Assert.Equal(bank.Oid, statement.LiquidAssets.Oid)
+                Assert.Equal({"Account fee", "Invoice 2026/17"}, statement.BankImportHeaderSumDetail.Cast(Of BankImportHeaderSumDetail)().Select(Function(d) d.NoteRow.Trim()).OrderBy(Function(n) n).ToArray())
+                Assert.Equal({1200.0, 5000.0}, statement.BankImportHeaderSumDetail.Cast(Of BankImportHeaderSumDetail)().Select(Function(d) d.CreditAmount + d.DebitAmount).OrderBy(Function(a) a).ToArray())
+                Assert.Equal("10400005-12345678-00000000", statement.BankImportHeaderSumDetail.Cast(Of BankImportHeaderSumDetail)().Single(Function(d) d.CreditAmount = 5000).AccountNumber)
+                Assert.Equal("K-" & account.Substring(0, 4), statement.GLBank.DocumentNumber)
+                Assert.Equal(bank.Oid, statement.GLBank.LiquidAssets_Main.Oid)
+                Assert.Equal(New Date(2026, 12, 10), statement.GLBank.DateExecution)
+            End Using
+        End Using
+    End Sub
+    <Fact>
+    Public Sub YearIsClosedToTheBalanceAccountAndReopened()
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim bank = NewDesk(os, eLiquidAssetsType.NormalBank)
+            If os.FindObject(Of ChartOfAccounts)(CriteriaOperator.Parse("AccountNumber='492' and AccountYear=?", Today.Year)) Is Nothing Then Account(os, "492")
+            ' The year's booking: 5000 in on the bank account.
+            Dim booked = os.CreateObject(Of GLMixed)()
+            booked.CustomersFrom = bank.CustomerFrom
+            booked.DateExecution = Today
+            booked.IsEditable = False
+            os.CreateObject(Of GLRows)().AddGLRows(booked, bank.ChartOfAccounts, Account(os, "91" & bank.ShortName), 0, 5000, Nothing, Nothing, Today, Nothing, "", Nothing, Nothing, Nothing, Nothing, Nothing, "", eGLRowsTypeVAT.eNettoRow, Guid.NewGuid())
+            Dim year = os.CreateObject(Of GLOpenCloseHeader)()
+            year.ShortName = bank.ShortName
+            year.CustomersFrom = bank.CustomerFrom
+            year.AccountYearClose = Today.Year
+            year.AccountYearOpen = Today.Year + 1
+            os.CommitChanges()
+            Dim view = app.CreateDetailView(os, "GLOpenCloseHeader_DetailView", True, year)
+            Run(Of GLOpenCloseVC)(window, view, "aGenerateTrialBalanceDividend")
+            Run(Of GLOpenCloseVC)(window, view, "aCloseAccountYearBallance")
+            Using check = TestDatabase.NewObjectSpace(app)
+                Dim closed = check.GetObjectByKey(Of GLOpenCloseHeader)(year.Oid)
+                Assert.True(closed.IsClosedBallance)
+                Dim row = closed.GLMixed_AfterClose_Ballance.GLRows.Cast(Of GLRows)().Single(Function(r) r.CreditChartOfAccounts.Oid = bank.ChartOfAccounts.Oid)
+                Assert.Equal({"492", 5000.0}, {CObj(row.DebitChartOfAccounts.AccountNumber), CObj(row.AmountHUF)})
+            End Using
+            Run(Of GLOpenCloseVC)(window, view, "aReopenAccountYear")
+            Using check = TestDatabase.NewObjectSpace(app)
+                Assert.False(check.GetObjectByKey(Of GLOpenCloseHeader)(year.Oid).IsClosedBallance)
+                Assert.Empty(New XPCollection(Of GLMixed)(check.Session, CriteriaOperator.Parse("GLOpenCloseHeader.Oid=?", year.Oid)))
+            End Using
+        End Using
+    End Sub
+    <Fact>
+    Public Sub ForeignCurrencyPaymentAtAnotherRateThanItsInvoiceBooksARateDifference()
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim eur = os.FindObject(Of CurrencyName)(CriteriaOperator.Parse("ShortName='EUR'"))
+            Dim bank = NewDesk(os, eLiquidAssetsType.NormalBank)
+            bank.CurrencyName = eur
+            Dim customer = os.CreateObject(Of Customers)()
+            customer.FullName = NewName()
+            Dim receivable = Account(os, "311" & bank.ShortName)
+            ' The rate difference accounts of the year, in the parameters the program reads (the first there is).
+            Dim parameter = If(os.FindObject(Of GLHeader_RateDiffParameter)(CriteriaOperator.Parse("1=1")), os.CreateObject(Of GLHeader_RateDiffParameter)())
+            Dim year = parameter.GLHeader_RateDiffParameterYear.Cast(Of GLHeader_RateDiffParameterYear)().FirstOrDefault(Function(y) y.AccountYear = Today.Year)
+            If year Is Nothing Then
+                year = os.CreateObject(Of GLHeader_RateDiffParameterYear)()
+                year.GLHeader_RateDiffParameter = parameter
+                year.AccountYear = Today.Year
+                year.ChartOfAccounts_RateDiff_Win = Account(os, "976" & bank.ShortName)
+                year.ChartOfAccounts_RateDiff_Loss = Account(os, "876" & bank.ShortName)
+            End If
+            ' The customer's invoice item: 100 EUR booked at 390; the bank receives the 100 EUR at 400.
+            Dim item = os.CreateObject(Of PCIDetail)()
+            item.CustomersFrom = bank.CustomerFrom
+            item.Customers = customer
+            item.PartnerType = ePartnerType.eReceivables
+            item.ConnectInfo = "INV-" & bank.ShortName
+            item.MainType = "01-Account"
+            item.CurrencyName = eur
+            item.AmountDEV_Account = 100
+            item.AmountHUF_Account = 39000
+            Dim document = os.CreateObject(Of GLBank)()
+            document.CustomersFrom = bank.CustomerFrom
+            document.LiquidAssets_Main = bank
+            document.CurrencyName = eur
+            document.DocumentNumber = "K-" & bank.ShortName
+            document.DateExecution = Today
+            document.IsEditable = False
+            Dim row = os.CreateObject(Of GLRows)()
+            row.InAmountDEV = 100
+            row.InAmountHUF = 40000
+            row.AddGLRows(document, bank.ChartOfAccounts, receivable, 100, 40000, bank, customer, Today, Nothing, "", Nothing, Nothing, Nothing, Nothing, Nothing, item.ConnectInfo, eGLRowsTypeVAT.eNettoRow, Guid.NewGuid(), eTransactionType.ePartnerCredit, eCashType.ePartner, ePartnerType.eReceivables)
+            os.CommitChanges()
+            Run(Of GLBankVC)(window, app.CreateDetailView(os, "GLBank_DetailView", True, document), "aGenerateGLBankRateDiff")
+            Using check = TestDatabase.NewObjectSpace(app)
+                Dim difference = check.GetObjectByKey(Of GLBank)(document.Oid).GLHeader_RateDiff.GLRows.Cast(Of GLRows)().Single()
+                Assert.Equal(1000.0, difference.AmountHUF)
+                Assert.Equal({receivable.Oid, year.ChartOfAccounts_RateDiff_Win.Oid}, {difference.DebitChartOfAccounts.Oid, difference.CreditChartOfAccounts.Oid})
+            End Using
+        End Using
+    End Sub
+End Class
