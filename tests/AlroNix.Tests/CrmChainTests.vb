@@ -1,0 +1,218 @@
+Imports DevExpress.ExpressApp.Actions
+Imports DevExpress.ExpressApp.Xpo
+Imports AlroNix.Module
+Imports Outlook = Microsoft.Office.Interop.Outlook
+
+''' <summary>
+''' Job chains of CRM and contracts run through the program's own controllers on views of a
+''' window: contacts synced to and from Outlook (the stand-in's store), a customer meeting printed,
+''' contract rows invoiced through the receivables list.
+''' </summary>
+Public Class CrmChainTests
+    Private Shared Function NewName() As String
+        Return "M" & Guid.NewGuid().ToString("N").Substring(0, 10)
+    End Function
+
+    Private Shared Function Show(ByVal app As XafApplication, ByVal view As DevExpress.ExpressApp.View) As Window
+        Dim window = app.CreateWindow(TemplateContext.View, Nothing, False)
+        window.SetView(view)
+        Return window
+    End Function
+
+    ''' <summary>Runs a popup action as its OK button does: its view is filled, then Execute runs.</summary>
+    Private Shared Sub RunPopup(ByVal action As PopupWindowShowAction, ByVal fill As Action(Of Object))
+        Dim params = action.GetPopupWindowParams()
+        fill(params.View.CurrentObject)
+        Using popup = action.Application.CreateWindow(TemplateContext.PopupWindow, Nothing, False)
+            popup.SetView(params.View)
+            action.DoExecute(popup)
+        End Using
+    End Sub
+
+    ''' <summary>The Outlook contact folder as the sync dialog's lookup offers it.</summary>
+    Private Shared Function ContactsFolder(ByVal sync As Contacts_SysncOutlook) As Contacts_OutlookFolderContact
+        Dim offered = GetType(Contacts_SysncOutlook).GetProperty("Contacts_OutlookFolderContactCollection", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(sync)
+        Return CType(offered, IEnumerable).Cast(Of Contacts_OutlookFolderContact)().First(Function(f) f.FolderName = "Contacts")
+    End Function
+
+    <Fact>
+    Public Sub ContactsAreCopiedToOutlookAndTakeBackWhatWasChangedOrAddedThere()
+        Dim name As String = NewName()
+        Using app = TestDatabase.UpdatedApplication()
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim synced = os.CreateObject(Of Contacts)()
+            synced.FirstName = "Anna"
+            synced.LastName = name
+            synced.Email = name & "@example.test"
+            synced.IsOutlookSync = True
+            Dim local = os.CreateObject(Of Contacts)()
+            local.FirstName = "Béla"
+            local.LastName = name
+            os.CommitChanges()
+            Dim list = app.CreateListView(os, GetType(Contacts), True)
+            Dim vc = Show(app, list).GetController(Of AlroNix.Module.Win.ContactsVC)()
+            list.SetSelection({synced, local}.ToList())
+            RunPopup(vc.Actions("aContacts_SysncToOutlook"),
+                Sub(p)
+                    Dim sync = CType(p, Contacts_SysncOutlook)
+                    sync.SyscType = eSyscType.SPZtoOutlook
+                    sync.Contacts_OutlookFolderContact = ContactsFolder(sync)
+                End Sub)
+            ' only the contact marked for Outlook is copied, stamped with its key
+            Dim folder = New Outlook.Application().GetNamespace("MAPI").GetDefaultFolder(Outlook.OlDefaultFolders.olFolderContacts)
+            Dim copied = folder.Items.Cast(Of Outlook.ContactItem)().Where(Function(c) c.LastName = name).ToList()
+            Assert.Equal({synced.Oid.ToString()}, copied.Select(Function(c) c.User1))
+            Assert.Equal(name & "@example.test", copied(0).Email1Address)
+            ' in Outlook the copy gets a job title, and a new contact is added
+            copied(0).JobTitle = "buyer"
+            copied(0).Save()
+            Dim added = CType(folder.Items.Add(Outlook.OlItemType.olContactItem), Outlook.ContactItem)
+            added.FirstName = "Cecil"
+            added.LastName = name
+            added.MobileTelephoneNumber = "+36 30 123 4567"
+            added.Save()
+            RunPopup(vc.Actions("aContacts_SysncFromOutlook"),
+                Sub(p)
+                    Dim sync = CType(p, Contacts_SysncOutlook)
+                    sync.OverWriteDataType = eOverWriteDataType.OverWriteOutlookData
+                    sync.Contacts_OutlookFolderContact = ContactsFolder(sync)
+                End Sub)
+            Using check = TestDatabase.NewObjectSpace(app)
+                Dim back = check.GetObjects(Of Contacts)(CriteriaOperator.Parse("LastName=?", name)).ToDictionary(Function(c) c.FirstName)
+                Assert.Equal("buyer", back("Anna").Position)
+                Assert.Null(back("Béla").Position)
+                Assert.Equal("+36 30 123 4567", back("Cecil").MobileTelephoneNumber)
+                Assert.True(back("Cecil").IsOutlookSync)
+                Assert.Equal(back("Cecil").Oid.ToString(), added.User1)
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AnOutlookContactOfNoContactIsDeletedWhenTheProgramsDataWins()
+        Dim name As String = NewName()
+        Using app = TestDatabase.UpdatedApplication()
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim list = app.CreateListView(os, GetType(Contacts), True)
+            Dim vc = Show(app, list).GetController(Of AlroNix.Module.Win.ContactsVC)()
+            Dim folder = New Outlook.Application().GetNamespace("MAPI").GetDefaultFolder(Outlook.OlDefaultFolders.olFolderContacts)
+            Dim stray = CType(folder.Items.Add(Outlook.OlItemType.olContactItem), Outlook.ContactItem)
+            stray.LastName = name
+            stray.User1 = Guid.NewGuid().ToString()
+            stray.Save()
+            RunPopup(vc.Actions("aContacts_SysncFromOutlook"),
+                Sub(p)
+                    Dim sync = CType(p, Contacts_SysncOutlook)
+                    sync.OverWriteDataType = eOverWriteDataType.OverWriteAlroNixData
+                    sync.Contacts_OutlookFolderContact = ContactsFolder(sync)
+                End Sub)
+            Assert.DoesNotContain(stray, folder.Items.Cast(Of Object)())
+            Assert.Null(os.FindObject(Of Contacts)(CriteriaOperator.Parse("LastName=?", name)))
+        End Using
+    End Sub
+    ''' <summary>The report previews the window is asked for (their criteria), handled instead of shown.</summary>
+    Private Shared Function Previews(ByVal window As Window) As List(Of String)
+        Dim asked As New List(Of String)
+        AddHandler window.GetController(Of DevExpress.ExpressApp.Reports.ReportServiceController)().CustomShowPreview,
+            Sub(s, e)
+                asked.Add(e.Criteria.ToString())
+                e.Handled = True
+            End Sub
+        Return asked
+    End Function
+
+    <Fact>
+    Public Sub CustomerMeetingIsPrintedWithItsTypesReportAndATypelessOneIsRefused()
+        Dim name As String = NewName()
+        Using app = TestDatabase.UpdatedApplication()
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim customer = os.CreateObject(Of Customers)()
+            customer.Name = name
+            Dim type = os.CreateObject(Of CustomersMeetingType)()
+            type.ShortName = name
+            type.ReportData = New DevExpress.Persistent.BaseImpl.ReportData(os.Session) With {.Name = name, .DataTypeName = GetType(CustomersMeeting).FullName}
+            Dim typed = os.CreateObject(Of CustomersMeeting)()
+            typed.Customers = customer
+            typed.ShortName = "typed"
+            typed.CustomersMeetingState = type
+            Dim typeless = os.CreateObject(Of CustomersMeeting)()
+            typeless.Customers = customer
+            typeless.ShortName = "typeless"
+            os.CommitChanges()
+            Dim window = Show(app, app.CreateDetailView(os, "CustomersMeeting_DetailView", True, typed))
+            Dim previewed = Previews(window)
+            Dim print = CType(window.GetController(Of CustomersMeeting_VC)().Actions("aCustomersMeeting_Print"), SimpleAction)
+            print.DoExecute()
+            Assert.Contains(typed.Oid.ToString(), previewed.Single())
+            Dim messages = TestDatabase.Dialogs.Messages.Count
+            window.SetView(app.CreateDetailView(os, "CustomersMeeting_DetailView", True, typeless))
+            CType(window.GetController(Of CustomersMeeting_VC)().Actions("aCustomersMeeting_Print"), SimpleAction).DoExecute()
+            Assert.Single(previewed)
+            Threading.Thread.Sleep(1000)
+            Assert.Contains("egyeztetés típusa", String.Join("|", TestDatabase.Dialogs.Messages.Skip(messages)))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ContractRowsOfTwoCustomersBecomeAnInvoiceEachInTheReceivablesList()
+        Dim name As String = NewName()
+        Using app = TestDatabase.UpdatedApplication()
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim template = os.CreateObject(Of ContractTemplate)()
+            template.InvoiceType = os.CreateObject(Of InvoiceType)()
+            template.InvoiceType.NumberGenerator = os.CreateObject(Of NumberGenerator)()
+            template.InvoiceType.NumberGenerator.ShortName = name
+            Dim payment = os.CreateObject(Of PaymentOption)()
+            payment.ShortName = name
+            payment.PayDay = 8
+            Dim vat = os.CreateObject(Of VAT)()
+            vat.ShortName = name
+            vat.KeyValue = 27
+            Dim own = os.CreateObject(Of CustomersFrom)()
+            own.Name = name
+            Dim bank = os.CreateObject(Of BankInformation)()
+            Dim euro = os.FindObject(Of CurrencyName)(CriteriaOperator.Parse("ShortName='EUR'"))
+            Dim rows As New Dictionary(Of String, ContractRows)
+            For Each c In {"Alfa", "Beta", "Euro"}
+                Dim contract = os.CreateObject(Of Contracts)()
+                contract.ShortName = name
+                contract.ContractTemplate = template
+                contract.CustomersFrom = own
+                contract.Customers = os.CreateObject(Of Customers)()
+                contract.Customers.Name = c & name
+                contract.CurrencyName_Invoice = If(c = "Euro", euro, contract.CurrencyName)
+                contract.BankInformation = bank
+                For Each price In If(c = "Alfa", {1000.0, 500.0}, {300.0})
+                    Dim r = os.CreateObject(Of ContractRows)()
+                    r.Contracts = contract
+                    r.ShortName = c & price
+                    r.QTT = 2
+                    r.NettoPriceHUF = price
+                    r.VAT = vat
+                    r.PaymentOption = payment
+                    r.CurrencyName = contract.CurrencyName
+                    r.DateExecution = Today
+                    rows.Add(r.ShortName, r)
+                Next
+            Next
+            os.CommitChanges()
+            Dim list = app.CreateListView(os, "ContractRows_ListView_Invoice_Not_MileStone", True)
+            Dim window = Show(app, list)
+            Dim invoice = CType(window.GetController(Of ContractReceivablesVC)().Actions("aCreateInvoicefromContractRowsReceivables"), PopupWindowShowAction)
+            ' a row invoiced in another currency is not invoiced together with the others
+            list.SetSelection({rows("Alfa1000"), rows("Euro300")}.ToList())
+            Assert.False(invoice.Enabled)
+            list.SetSelection({rows("Alfa1000"), rows("Beta300"), rows("Alfa500")}.ToList())
+            Assert.True(invoice.Enabled)
+            RunPopup(invoice, Sub(p) CType(p, ContractsRowsToInvoice).Description = name)
+            Using check = TestDatabase.NewObjectSpace(app)
+                Dim invoices = check.GetObjects(Of InvoiceHeader)(CriteriaOperator.Parse("Description=?", name)).OrderBy(Function(i) i.Customers.Name).ToList()
+                Assert.Equal({"Alfa" & name, "Beta" & name}, invoices.Select(Function(i) i.Customers.Name))
+                Assert.Equal({3000.0, 600.0}, invoices.Select(Function(i) i.TotalNettoHUF))
+                Assert.All(invoices, Sub(i) Assert.False(i.IsProforma))
+                Assert.NotEqual(invoices(0).DocumentNumber, invoices(1).DocumentNumber)
+                Assert.Equal(invoices(0).Oid, check.GetObjectByKey(Of ContractRows)(rows("Alfa500").Oid).InvoiceRows.InvoiceHeader.Oid)
+            End Using
+        End Using
+    End Sub
+End Class
