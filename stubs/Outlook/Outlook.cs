@@ -1,7 +1,8 @@
 // Stand-in for the Outlook interop (Microsoft.Office.Interop.Outlook). There is no Outlook here:
 // one in-memory store per process holds folders and items; sent mail and items saved with SaveAs
 // are written as .eml (MIME text) files to the folder named by ALRONIX_OUTLOOK_DIR
-// (default: <temp>/AlroNixOutlook).
+// (default: <temp>/AlroNixOutlook); mail (.eml) in its Inbox subfolder and vCards (.vcf) in its Contacts subfolder
+// are the Inbox's and the Contacts folder's items at start.
 using System;
 using System.Collections;
 using System.Collections.Generic;
@@ -58,6 +59,32 @@ namespace Microsoft.Office.Interop.Outlook
                 root.Folders.Add(new Folder(this, n));
             Explorer = new Explorer(root.Folders[1] as MAPIFolder);
             LoadInbox();
+            LoadContacts();
+        }
+        /// <summary>vCards (.vcf) put in the out folder's "Contacts" subfolder are the Contacts folder's items.</summary>
+        void LoadContacts()
+        {
+            var dir = Path.Combine(Application.OutDir, "Contacts");
+            if (!Directory.Exists(dir)) return;
+            var folder = GetDefaultFolder(OlDefaultFolders.olFolderContacts);
+            foreach (var file in Directory.GetFiles(dir, "*.vcf").OrderBy(f => f))
+            {
+                var c = new ContactItem(this) { EntryID = Path.GetFileNameWithoutExtension(file) };
+                foreach (var line in File.ReadAllLines(file))
+                {
+                    int colon = line.IndexOf(':'); if (colon < 0) continue;
+                    var key = line.Substring(0, colon).ToUpperInvariant(); var value = line.Substring(colon + 1).Trim();
+                    var parts = value.Split(';');
+                    if (key == "N") { c.LastName = parts[0]; c.FirstName = parts.Length > 1 ? parts[1] : null; }
+                    else if (key == "ORG") c.CompanyName = c.Companies = value;
+                    else if (key == "TITLE") c.JobTitle = value;
+                    else if (key.StartsWith("EMAIL")) c.Email1Address = value;
+                    else if (key.StartsWith("TEL")) { if (key.Contains("CELL")) c.MobileTelephoneNumber = value; else c.BusinessTelephoneNumber = value; }
+                    else if (key.StartsWith("ADR") && parts.Length >= 7) { c.BusinessAddressStreet = parts[2]; c.BusinessAddressCity = parts[3]; c.BusinessAddressState = parts[4]; c.BusinessAddressPostalCode = parts[5]; c.BusinessAddressCountry = parts[6]; }
+                    else if (key == "X-USER1") c.User1 = value;
+                }
+                folder.Items.Put(c);
+            }
         }
         /// <summary>Mail files (.eml) put in the out folder's "Inbox" subfolder arrive in the Inbox.</summary>
         void LoadInbox()

@@ -269,7 +269,9 @@ namespace DevExpress.ExpressApp.Win.Editors
             if (criteria != null) source.Criteria["DataSourceCriteria"] = ThisCriteria(criteria.DataSourceCriteria);
             var property = MemberInfo.FindAttribute<DevExpress.Persistent.Base.DataSourcePropertyAttribute>();
             if (property == null || string.IsNullOrEmpty(property.DataSourceProperty)) return source.List;
-            if (XtraGrid.Views.Base.ColumnView.ReadValue(CurrentObject, property.DataSourceProperty) is IEnumerable objects)
+            // the list property may be private to the class
+            var listProperty = CurrentObject?.GetType().GetProperty(property.DataSourceProperty, System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.Public | System.Reflection.BindingFlags.NonPublic);
+            if ((listProperty != null ? listProperty.GetValue(CurrentObject, null) : XtraGrid.Views.Base.ColumnView.ReadValue(CurrentObject, property.DataSourceProperty)) is IEnumerable objects)
             {
                 var total = source.GetTotalCriteria();
                 return objects.Cast<object>().Where(o => ReferenceEquals(total, null) || total.Fit(o)).ToList();
