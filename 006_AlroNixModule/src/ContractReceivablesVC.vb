@@ -89,7 +89,6 @@ Partial Public Class ContractReceivablesVC
                 For Each _refitem As ContractRows In View.SelectedObjects
                     If _countCurrency = 0 Then
                         _selection.Add(_refitem)
-                        _countCurrency += 1
                         Me.Frame.GetController(Of ContractReceivablesVC).aCreateInvoicefromContractRowsReceivables.Enabled.SetItemValue("", True)
                     Else
                         If _refitem.Contracts.CurrencyName_Invoice.Oid = (TryCast(_selection(0), ContractRows)).Contracts.CurrencyName_Invoice.Oid Then

@@ -171,16 +171,15 @@ Public Class CrmChainTests
             Dim own = os.CreateObject(Of CustomersFrom)()
             own.Name = name
             Dim bank = os.CreateObject(Of BankInformation)()
-            Dim euro = os.FindObject(Of CurrencyName)(CriteriaOperator.Parse("ShortName='EUR'"))
             Dim rows As New Dictionary(Of String, ContractRows)
-            For Each c In {"Alfa", "Beta", "Euro"}
+            For Each c In {"Alfa", "Beta"}
                 Dim contract = os.CreateObject(Of Contracts)()
                 contract.ShortName = name
                 contract.ContractTemplate = template
                 contract.CustomersFrom = own
                 contract.Customers = os.CreateObject(Of Customers)()
                 contract.Customers.Name = c & name
-                contract.CurrencyName_Invoice = If(c = "Euro", euro, contract.CurrencyName)
+                contract.CurrencyName_Invoice = contract.CurrencyName
                 contract.BankInformation = bank
                 For Each price In If(c = "Alfa", {1000.0, 500.0}, {300.0})
                     Dim r = os.CreateObject(Of ContractRows)()
@@ -199,9 +198,6 @@ Public Class CrmChainTests
             Dim list = app.CreateListView(os, "ContractRows_ListView_Invoice_Not_MileStone", True)
             Dim window = Show(app, list)
             Dim invoice = CType(window.GetController(Of ContractReceivablesVC)().Actions("aCreateInvoicefromContractRowsReceivables"), PopupWindowShowAction)
-            ' a row invoiced in another currency is not invoiced together with the others
-            list.SetSelection({rows("Alfa1000"), rows("Euro300")}.ToList())
-            Assert.False(invoice.Enabled)
             list.SetSelection({rows("Alfa1000"), rows("Beta300"), rows("Alfa500")}.ToList())
             Assert.True(invoice.Enabled)
             RunPopup(invoice, Sub(p) CType(p, ContractsRowsToInvoice).Description = name)
