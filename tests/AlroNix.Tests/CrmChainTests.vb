@@ -211,4 +211,31 @@ Public Class CrmChainTests
             End Using
         End Using
     End Sub
+    <Fact>
+    Public Sub CreateContractsOffersTheCrmTemplatesOfTheOpportunitysOwnCompany()
+        Dim name As String = NewName()
+        Using app = TestDatabase.UpdatedApplication()
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim own = os.CreateObject(Of CustomersFrom)()
+            own.Name = name
+            Dim other = os.CreateObject(Of CustomersFrom)()
+            other.Name = name & "x"
+            Dim templates As New List(Of ContractTemplate)
+            For Each t In {Tuple.Create(own, True), Tuple.Create(own, False), Tuple.Create(other, True)}
+                Dim template = os.CreateObject(Of ContractTemplate)()
+                template.CustomersFrom = t.Item1
+                template.IsCRM = t.Item2
+                templates.Add(template)
+            Next
+            Dim opportunity = os.CreateObject(Of CRM_Opportunities)()
+            opportunity.CustomersFrom = own
+            os.CommitChanges()
+            Dim member = DevExpress.ExpressApp.XafTypesInfo.Instance.FindTypeInfo(GetType(CRM_Opportunities)).FindMember("Contracts")
+            Dim contracts = app.CreateListView("CRM_Opportunities_Contracts_ListView", New PropertyCollectionSource(os, GetType(CRM_Opportunities), opportunity, member), False)
+            Dim create = CType(Show(app, contracts).GetController(Of CRM_OpportunitiesVC)().Actions("aCRM_O_CreateContracts"), PopupWindowShowAction)
+            Dim popup = CType(create.GetPopupWindowParams().View, DetailView)
+            Dim lookup = CType(popup.FindItem("ContractTemplate"), DevExpress.ExpressApp.Win.Editors.LookupPropertyEditor)
+            Assert.Equal({templates(0).Oid}, lookup.LookupObjects().Cast(Of ContractTemplate)().Select(Function(t) t.Oid))
+        End Using
+    End Sub
 End Class
