@@ -3,7 +3,8 @@
 ''' document variables (cleared after each insert), whether contracts of the template have an APC sheet,
 ''' and whether it is a product contract template (IsProducts: ContractProduct_VC picks these, contract
 ''' rows of other templates need an execution date); the own company and CRM mark that Create Contracts
-''' offers a template by (CreateContracts_CustomizePupUp's template criteria).
+''' offers a template by (CreateContracts_CustomizePupUp's template criteria), and whether it is for immovables
+''' (Contracts' appearance rules, CRMEstateVC's contract lists).
 ''' </summary>
 Partial Public Class ContractTemplate
 
@@ -68,4 +69,14 @@ Partial Public Class ContractTemplate
         End Set
     End Property
     Private _IsCRM As Boolean
+
+    Public Property IsImmovables() As Boolean
+        Get
+            Return _IsImmovables
+        End Get
+        Set(ByVal value As Boolean)
+            SetPropertyValue(Of Boolean)("IsImmovables", _IsImmovables, value)
+        End Set
+    End Property
+    Private _IsImmovables As Boolean
 End Class
