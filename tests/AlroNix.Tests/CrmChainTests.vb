@@ -167,7 +167,7 @@ Public Class CrmChainTests
             payment.PayDay = 8
             Dim vat = os.CreateObject(Of VAT)()
             vat.ShortName = name
-            vat.KeyValue = 27
+            vat.KeyValue = 0.27
             Dim own = os.CreateObject(Of CustomersFrom)()
             own.Name = name
             Dim bank = os.CreateObject(Of BankInformation)()
