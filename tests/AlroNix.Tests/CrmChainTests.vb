@@ -238,4 +238,48 @@ Public Class CrmChainTests
             Assert.Equal({templates(0).Oid}, lookup.LookupObjects().Cast(Of ContractTemplate)().Select(Function(t) t.Oid))
         End Using
     End Sub
+
+    ''' <summary>
+    ''' A received mail dropped on an opportunity of the Outlook list (the drop the grid hands to the
+    ''' controller's handler: the mail rows in the drag's data, the point on the opportunity's row)
+    ''' becomes an e-mail activity of the opportunity and its lead, and is marked qualified.
+    ''' </summary>
+    <Fact>
+    Public Sub AMailDroppedOnAnOpportunityBecomesItsActivity()
+        Dim name As String = NewName()
+        Using app = TestDatabase.UpdatedApplication()
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim lead = os.CreateObject(Of CRM_Leads)()
+            lead.LastName = name
+            Dim opportunity = os.CreateObject(Of CRM_Opportunities)()
+            opportunity.ShortName = name
+            opportunity.CRM_Leads = lead
+            Dim mail = os.CreateObject(Of AlroNix.Module.Win.OutlookEMailIn)()
+            mail.EmailSubject = name
+            os.CommitChanges()
+            Dim list = app.CreateListView(os, "CRM_Opportunities_ListView_CRM_Outlook", True)
+            list.CollectionSource.Criteria("test") = CriteriaOperator.Parse("Oid=?", opportunity.Oid)
+            Dim window = Show(app, list)
+            Using form As New System.Windows.Forms.Form With {.Width = 800, .Height = 400}
+                Dim control = CType(DevExpress.ExpressApp.Win.WinViews.CreateViewControl(list, CType(app.ShowViewStrategy, DevExpress.ExpressApp.Win.WinShowViewStrategy)), System.Windows.Forms.Control)
+                control.Dock = System.Windows.Forms.DockStyle.Fill
+                form.Controls.Add(control)
+                form.Show()
+                System.Windows.Forms.Application.DoEvents()
+                Dim grid = CType(CType(list.Editor, DevExpress.ExpressApp.Win.Editors.GridListEditor).Grid, System.Windows.Forms.Control)
+                Dim table = grid.Controls.OfType(Of System.Windows.Forms.DataGridView)().Single()
+                Dim cell = table.GetCellDisplayRectangle(0, 0, False)
+                Dim onRow = table.PointToScreen(New Drawing.Point(cell.X + 2, cell.Y + 2))
+                Dim data As New System.Windows.Forms.DataObject(New ArrayList From {mail})
+                Dim drop = GetType(AlroNix.Module.Win.DragAndDropCRMOutlookCRM_VC).GetMethod("_ToDragGridControlCRM_Opportunities_DragDrop", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+                drop.Invoke(window.GetController(Of AlroNix.Module.Win.DragAndDropCRMOutlookCRM_VC)(), {grid, New System.Windows.Forms.DragEventArgs(data, 0, onRow.X, onRow.Y, System.Windows.Forms.DragDropEffects.Copy, System.Windows.Forms.DragDropEffects.Copy)})
+            End Using
+            Using check = TestDatabase.NewObjectSpace(app)
+                Dim activity = check.FindObject(Of CRM_Leads_Activity)(CriteriaOperator.Parse("Email_Oid=?", mail.Oid.ToString()))
+                Assert.Equal(opportunity.Oid, activity.CRM_Opportunities.Oid)
+                Assert.Equal(lead.Oid, activity.CRM_Leads.Oid)
+                Assert.True(check.GetObjectByKey(Of AlroNix.Module.Win.OutlookEMailIn)(mail.Oid).Qualified)
+            End Using
+        End Using
+    End Sub
 End Class
