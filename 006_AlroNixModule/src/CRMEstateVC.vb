@@ -285,8 +285,12 @@ Partial Public Class CRMEstateVC
                     mehet = False
                 End If
             Next
-            ' This is thrown before Save and CommitChanges, so the reservation is not stored.
-            If Not mehet Then Throw New Exception("*Hibás foglalási időtartamot adott meg, valószínű van már foglalás erre az intervallumra!")
+            ' This is thrown before Save and CommitChanges, and the refused reservation is taken out
+            ' of the view's object space, so a later save of the lead does not store it.
+            If Not mehet Then
+                xx.Delete(immo_res)
+                Throw New Exception("*Hibás foglalási időtartamot adott meg, valószínű van már foglalás erre az intervallumra!")
+            End If
             immo_res.Save()
             xx.CommitChanges()
             ' The event is raised after the commit, so handlers receive a reservation that is
