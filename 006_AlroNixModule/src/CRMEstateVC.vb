@@ -689,7 +689,7 @@ Partial Public Class CRMEstateVC
     Private Sub CRMEstate_Leads_CRMEstate_Opportunity_ListView_DeleteAction_Executing(ByVal sender As System.Object, ByVal e As System.ComponentModel.CancelEventArgs)
         Try
             Dim xpos As XPObjectSpace = DirectCast(View.ObjectSpace, XPObjectSpace)
-            For Each os As CRMEstate_Opportunity In View.SelectedObjects
+            For Each os As CRMEstate_Opportunity In View.SelectedObjects.OfType(Of CRMEstate_Opportunity)()
                 ' A single opportunity with contracts blocks the delete of the whole selection.
                 If os.Contracts.Count > 0 Then Throw New Exception("*Nem lehet törölni egy vagy több CRM ügyet, készült(ek) szerződés(ek)!" & vbCrLf & "Előbb a szerződéseket kell törölnie!")
             Next

@@ -74,6 +74,13 @@ namespace FarPoint.Win.Spread
         public object Tag { get => R?.Tag; set => D.Tag = value; }
         public Column Column => area.Columns[col];
         public Row Row => area.Rows[row];
+        /// <summary>The cell's A1 reference, which callers join into formulas ("B1-A1").</summary>
+        public override string ToString()
+        {
+            string letters = "";
+            for (int c = col + 1; c > 0; c = (c - 1) / 26) letters = (char)('A' + (c - 1) % 26) + letters;
+            return letters + (row + 1);
+        }
     }
 
     internal class CellData

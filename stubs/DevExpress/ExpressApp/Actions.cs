@@ -38,8 +38,19 @@ namespace DevExpress.ExpressApp.Actions
         public string ConfirmationMessage { get; set; }
         public string TargetViewId { get; set; }
         public string Shortcut { get; set; }
-        /// <summary>The class of view the action is shown on (a View subclass), or null for any.</summary>
-        public Type TypeOfView { get; set; }
+        /// <summary>The class of view the action is shown on (a View subclass), or null for any; a list or detail
+        /// view class also sets TargetViewType, so the designers' later TypeOfView decides where both are set.</summary>
+        public Type TypeOfView
+        {
+            get { return typeOfView; }
+            set
+            {
+                typeOfView = value;
+                if (typeof(ListView).IsAssignableFrom(value)) TargetViewType = ViewType.ListView;
+                else if (typeof(DetailView).IsAssignableFrom(value)) TargetViewType = ViewType.DetailView;
+            }
+        }
+        private Type typeOfView;
         /// <summary>Criteria the selected objects must fit for the action to be enabled.</summary>
         public string TargetObjectsCriteria { get; set; }
         public TargetObjectsCriteriaMode TargetObjectsCriteriaMode { get; set; }

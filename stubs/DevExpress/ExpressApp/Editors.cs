@@ -46,7 +46,14 @@ namespace DevExpress.ExpressApp.Editors
         public object Control { get; private set; }
         public bool IsDisposed { get; private set; }
         public virtual object CurrentObject { get; set; }
-        public event EventHandler ControlCreated;
+        /// <summary>Raised when the item's control is made; a handler added once it is made (the controllers'
+        /// OnViewControlsCreated, which the framework raises before it makes the items' controls) runs at once.</summary>
+        public event EventHandler ControlCreated
+        {
+            add { controlCreated += value; if (Control != null) value(this, EventArgs.Empty); }
+            remove { controlCreated -= value; }
+        }
+        private EventHandler controlCreated;
         public event EventHandler ControlCreating;
 
         public void SetView(View view) { View = view as CompositeView; }
@@ -65,7 +72,7 @@ namespace DevExpress.ExpressApp.Editors
             Control = control;
             OnControlCreated();
         }
-        protected virtual void OnControlCreated() { ControlCreated?.Invoke(this, EventArgs.Empty); }
+        protected virtual void OnControlCreated() { controlCreated?.Invoke(this, EventArgs.Empty); }
         public virtual void Refresh() { }
         public virtual void Dispose() { IsDisposed = true; (Control as IDisposable)?.Dispose(); }
     }
