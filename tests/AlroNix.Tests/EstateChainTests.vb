@@ -165,4 +165,109 @@ Public Class EstateChainTests
             Assert.Equal({10, 13}, stored.Select(Function(r) r.DateFrom.Day).OrderBy(Function(d) d))
         End Using
     End Sub
+    ''' <summary>Writes the meter readings workbook as the meter reader delivers it: sheet Munka1, a header row, then per meter its label, serial number and four readings.</summary>
+    Private Shared Function ReadingsWorkbook(ParamArray readings As Tuple(Of String, Double)()) As String
+        Dim file As String = IO.Path.Combine(IO.Path.GetTempPath(), NewName() & ".xlsx")
+        Using book As New ClosedXML.Excel.XLWorkbook()
+            Dim sheet = book.AddWorksheet("Munka1")
+            sheet.Cell(1, 1).Value = "Label" : sheet.Cell(1, 2).Value = "SID" : sheet.Cell(1, 3).Value = "V1"
+            For i As Integer = 0 To readings.Length - 1
+                sheet.Cell(i + 2, 1).Value = "M" & i
+                sheet.Cell(i + 2, 2).Value = readings(i).Item1
+                sheet.Cell(i + 2, 3).Value = readings(i).Item2
+                For c As Integer = 4 To 6
+                    sheet.Cell(i + 2, c).Value = 0
+                Next
+            Next
+            book.SaveAs(file)
+        End Using
+        Return file
+    End Function
+
+    ''' <summary>Runs the action while answering the file dialog it opens with the file, as the user picks it (the dialog closer waits meanwhile).</summary>
+    Private Sub RunPickingFile(ByVal action As SimpleAction, ByVal file As String)
+        Dim closed = GetType(DialogCloser).GetField("closed", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(dialogs)
+        Dim answer As New Threading.Timer(Sub(state)
+                                              For Each form In System.Windows.Forms.Application.OpenForms.Cast(Of System.Windows.Forms.Form)().Where(Function(f) f.Modal).ToList()
+                                                  form.BeginInvoke(New Action(Sub() PickFile(form, file)))
+                                              Next
+                                          End Sub, Nothing, 200, 200)
+        SyncLock closed
+            action.DoExecute()
+        End SyncLock
+        answer.Dispose()
+    End Sub
+
+    Private Shared Sub PickFile(ByVal form As System.Windows.Forms.Form, ByVal file As String)
+        Dim all As New List(Of System.Windows.Forms.Control)
+        Dim walk As Action(Of System.Windows.Forms.Control) = Sub(c)
+                                                                   all.Add(c)
+                                                                   For Each child As System.Windows.Forms.Control In c.Controls
+                                                                       walk(child)
+                                                                   Next
+                                                               End Sub
+        walk(form)
+        Dim name = all.OfType(Of System.Windows.Forms.ComboBox)().FirstOrDefault(Function(c) c.DropDownStyle <> System.Windows.Forms.ComboBoxStyle.DropDownList AndAlso c.Visible)
+        Dim open = all.OfType(Of System.Windows.Forms.Button)().FirstOrDefault(Function(b) b.Text.Replace("&", "") = "Open")
+        If name Is Nothing OrElse open Is Nothing Then Return
+        name.Text = file
+        open.PerformClick()
+    End Sub
+
+    <Fact>
+    Public Sub CostRecordChain_MeterReadingsAreImportedFromTheWorkbookPricedAndFinalized()
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim group = os.GetObject(NewGroup(os, Tuple.Create(50.0, 1000.0, True), Tuple.Create(65.0, 1000.0, True)))
+            Dim water = os.CreateObject(Of ImmovablesCostRecordMainGroup)()
+            water.GroupName = NewName()
+            Dim cold = os.CreateObject(Of ImmovablesCostRecordGroup)()
+            cold.ShortName = water.GroupName
+            cold.ImmovablesCostRecordMainGroup = water
+            cold.eCostRecordMode = eCostRecordMode.Egy_Soros
+            cold.CostRecordBaseMode = eCostRecordBaseMode.Beállításokban
+            os.CommitChanges() ' a new sheet takes the main groups there are
+            Dim flats = os.GetObjects(Of Apartments)(CriteriaOperator.Parse("ImmovableGroups=?", group)).OrderBy(Function(a) a.UniqueTag).ToList()
+            Dim sheet = os.CreateObject(Of ImmovablesCostRecordExcel)()
+            sheet.ShortName = water.GroupName
+            For Each flat In flats
+                Dim meter = os.CreateObject(Of ImmovablesCostRecord)()
+                meter.Immovables = flat
+                meter.ImmovablesCostRecordGroup = cold
+                meter.SID = water.GroupName & flat.UniqueTag
+                meter.SIDChild = eSIDChild.Két
+                Dim row = os.CreateObject(Of ImmovablesCostRecordExcelImmovables)()
+                row.ImmovablesCostRecordExcel = sheet
+                row.Immovables = flat
+            Next
+            os.CommitChanges()
+            Dim view = app.CreateDetailView(os, "ImmovablesCostRecordExcel_DetailView", True, os.GetObject(sheet))
+            For Each link In sheet.ImmovablesCostRecordExcelMainGroup
+                link.IsUseInExcel = (link.ImmovablesCostRecordMainGroup Is water)
+            Next
+            window.SetView(view)
+            DevExpress.ExpressApp.Win.WinViews.CreateViewControl(view, CType(app.ShowViewStrategy, DevExpress.ExpressApp.Win.WinShowViewStrategy))
+            Dim controller = window.GetController(Of AlroNix.Module.Win.ImmovablesCostRecordExcelVC)()
+            CType(controller.Actions("aInsertCostRecords"), SimpleAction).DoExecute()
+            ' a reading whose serial number belongs to no meter is left out
+            Dim file = ReadingsWorkbook(Tuple.Create(water.GroupName & "01", 1250.5), Tuple.Create("unknown", 99.0), Tuple.Create(water.GroupName & "02", 2310.0))
+            RunPickingFile(CType(controller.Actions("aImportCostRecords"), SimpleAction), file)
+            Dim price = CType(controller.Actions("aSetUnitPrice"), PopupWindowShowAction)
+            Dim dialog As New DevExpress.ExpressApp.SystemModule.DialogController()
+            Dim popup = app.CreateWindow(TemplateContext.PopupWindow, {dialog}, False)
+            popup.SetView(price.GetPopupWindowParams().View)
+            Dim unit = CType(popup.View.CurrentObject, AlroNix.Module.Win.SetUnitPrice_PopUp)
+            unit.ImmovablesCostRecordGroup = popup.View.ObjectSpace.GetObject(cold)
+            unit.UnitPrice = 350
+            Assert.True(price.Accept(popup, dialog))
+            CType(controller.Actions("aFinalizeCostRecords"), SimpleAction).DoExecute()
+
+            Dim events = TestDatabase.NewObjectSpace(app).GetObjects(Of ImmovablesCostRecordEvents)(CriteriaOperator.Parse("ImmovablesCostRecordExcel.Oid=?", sheet.Oid)).OrderBy(Function(e) e.ReadedValue).ToList()
+            Assert.Equal({1250.5, 2310.0}, events.Select(Function(e) e.ReadedValue))
+            Assert.Equal({1250.5, 2310.0}, events.Select(Function(e) e.ReadedValueDiff)) ' no reading before: the whole reading is used
+            Assert.Equal({437675.0, 808500.0}, events.Select(Function(e) e.ReadedValueSumPrice))
+            Assert.Equal({flats(0).Oid, flats(1).Oid}, events.Select(Function(e) e.ImmovablesCostRecord.Immovables.Oid))
+            Assert.Empty(dialogs.Messages)
+        End Using
+    End Sub
 End Class
