@@ -105,11 +105,15 @@ Public Class EstateChainTests
     Private Shared Function Reserve(ByVal app As XafApplication, ByVal window As Window, ByVal fill As Action(Of CRMEstate_Leads_Immovables_Reservation_Popup)) As Boolean
         Dim chosen = Nested(window, "CRMEstate_Leads_Immovables").ListView
         chosen.SetSelection({chosen.CollectionSource.List(0)})
-        Dim action = CType(window.GetController(Of CRMEstateVC)().Actions("aCreateImmovablesReservation"), PopupWindowShowAction)
+        Return Accept(app, CType(window.GetController(Of CRMEstateVC)().Actions("aCreateImmovablesReservation"), PopupWindowShowAction), fill)
+    End Function
+
+    ''' <summary>Opens the action's popup in a popup window with OK and Cancel, as the program does, lets the user fill its object, and presses OK.</summary>
+    Private Shared Function Accept(Of T)(ByVal app As XafApplication, ByVal action As PopupWindowShowAction, ByVal fill As Action(Of T)) As Boolean
         Dim dialog As New DevExpress.ExpressApp.SystemModule.DialogController()
         Dim popup = app.CreateWindow(TemplateContext.PopupWindow, {dialog}, False)
         popup.SetView(action.GetPopupWindowParams().View)
-        fill(CType(popup.View.CurrentObject, CRMEstate_Leads_Immovables_Reservation_Popup))
+        fill(CType(popup.View.CurrentObject, T))
         Return action.Accept(popup, dialog)
     End Function
 
@@ -215,6 +219,21 @@ Public Class EstateChainTests
     End Sub
 
     <Fact>
+    Public Sub ALeadsImmovableIsDeletedFromTheLead()
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim group = NewGroup(TestDatabase.NewObjectSpace(app), Tuple.Create(30.0, 100000.0, True), Tuple.Create(35.0, 100000.0, True))
+            Dim lead = LeadWithApartments(app, window, GeneratedPriceList(app, window, group))
+            Dim taken = Nested(window, "CRMEstate_Leads_Immovables")
+            taken.ListView.SetSelection({taken.ListView.CollectionSource.List(0)})
+            taken.Frame.GetController(Of DevExpress.ExpressApp.SystemModule.DeleteObjectsViewController)().DeleteAction.DoExecute()
+            window.GetController(Of DevExpress.ExpressApp.SystemModule.ModificationsController)().SaveAction.DoExecute()
+
+            Assert.Empty(dialogs.Messages) ' the check of the lead's opportunities lets it through
+            Assert.Equal(1, TestDatabase.NewObjectSpace(app).GetObjects(Of CRMEstate_Leads_Immovables)(CriteriaOperator.Parse("CRMEstate_Leads.Oid=?", lead.Oid)).Count)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub CostRecordChain_MeterReadingsAreImportedFromTheWorkbookPricedAndFinalized()
         Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
             Dim os = TestDatabase.NewObjectSpace(app)
@@ -252,14 +271,11 @@ Public Class EstateChainTests
             ' a reading whose serial number belongs to no meter is left out
             Dim file = ReadingsWorkbook(Tuple.Create(water.GroupName & "01", 1250.5), Tuple.Create("unknown", 99.0), Tuple.Create(water.GroupName & "02", 2310.0))
             RunPickingFile(CType(controller.Actions("aImportCostRecords"), SimpleAction), file)
-            Dim price = CType(controller.Actions("aSetUnitPrice"), PopupWindowShowAction)
-            Dim dialog As New DevExpress.ExpressApp.SystemModule.DialogController()
-            Dim popup = app.CreateWindow(TemplateContext.PopupWindow, {dialog}, False)
-            popup.SetView(price.GetPopupWindowParams().View)
-            Dim unit = CType(popup.View.CurrentObject, AlroNix.Module.Win.SetUnitPrice_PopUp)
-            unit.ImmovablesCostRecordGroup = popup.View.ObjectSpace.GetObject(cold)
-            unit.UnitPrice = 350
-            Assert.True(price.Accept(popup, dialog))
+            Assert.True(Accept(Of AlroNix.Module.Win.SetUnitPrice_PopUp)(app, CType(controller.Actions("aSetUnitPrice"), PopupWindowShowAction),
+                               Sub(unit)
+                                   unit.ImmovablesCostRecordGroup = unit.Session.GetObjectByKey(Of ImmovablesCostRecordGroup)(cold.Oid)
+                                   unit.UnitPrice = 350
+                               End Sub))
             CType(controller.Actions("aFinalizeCostRecords"), SimpleAction).DoExecute()
 
             Dim events = TestDatabase.NewObjectSpace(app).GetObjects(Of ImmovablesCostRecordEvents)(CriteriaOperator.Parse("ImmovablesCostRecordExcel.Oid=?", sheet.Oid)).OrderBy(Function(e) e.ReadedValue).ToList()
