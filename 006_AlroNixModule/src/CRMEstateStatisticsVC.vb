@@ -115,8 +115,8 @@ Public Class CRMEstateStatisticsVC
             If _CRMEstateStatistics.NettoPriceHUF = 0 Then
                 _CRMEstateStatistics.NettoPriceHUF = _Apartments.PriceNettoHUF
             Else
-                If _CRMEstateStatistics.Immovables.ImmovableSoldState <> eImmovableSoldState.eSold Then
-                    _CRMEstateStatistics.Immovables.ImmovableSoldState = eImmovableSoldState.eSold
+                If _Imm.ImmovableSoldState <> eImmovableSoldState.eSold Then
+                    _Imm.ImmovableSoldState = eImmovableSoldState.eSold
                 End If
             End If
 
@@ -142,8 +142,8 @@ Public Class CRMEstateStatisticsVC
             If _CRMEstateStatistics.NettoPriceHUF = 0 Then
                 _CRMEstateStatistics.NettoPriceHUF = _Grg.PriceNettoHUF
             Else
-                If _CRMEstateStatistics.Immovables.ImmovableSoldState <> eImmovableSoldState.eSold Then
-                    _CRMEstateStatistics.Immovables.ImmovableSoldState = eImmovableSoldState.eSold
+                If _Imm.ImmovableSoldState <> eImmovableSoldState.eSold Then
+                    _Imm.ImmovableSoldState = eImmovableSoldState.eSold
                 End If
             End If
 
@@ -171,8 +171,8 @@ Public Class CRMEstateStatisticsVC
             If _CRMEstateStatistics.NettoPriceHUF = 0 Then
                 _CRMEstateStatistics.NettoPriceHUF = _Ofc.PriceNettoHUF
             Else
-                If _CRMEstateStatistics.Immovables.ImmovableSoldState <> eImmovableSoldState.eSold Then
-                    _CRMEstateStatistics.Immovables.ImmovableSoldState = eImmovableSoldState.eSold
+                If _Imm.ImmovableSoldState <> eImmovableSoldState.eSold Then
+                    _Imm.ImmovableSoldState = eImmovableSoldState.eSold
                 End If
             End If
             _CRMEstateStatistics.Immovables = _Imm
@@ -191,8 +191,8 @@ Public Class CRMEstateStatisticsVC
             If _CRMEstateStatistics Is Nothing Then
                 _CRMEstateStatistics = _os.CreateObject(Of CRMEstateStatistics)()
             Else
-                If _CRMEstateStatistics.Immovables.ImmovableSoldState <> eImmovableSoldState.eSold Then
-                    _CRMEstateStatistics.Immovables.ImmovableSoldState = eImmovableSoldState.eSold
+                If _Imm.ImmovableSoldState <> eImmovableSoldState.eSold Then
+                    _Imm.ImmovableSoldState = eImmovableSoldState.eSold
                 End If
             End If
             _CRMEstateStatistics.QTT_Sold = 1

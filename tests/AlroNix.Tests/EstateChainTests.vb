@@ -234,6 +234,33 @@ Public Class EstateChainTests
     End Sub
 
     <Fact>
+    Public Sub StatisticsTakeASoldUnitsPriceFromItsContractRowsAndMarkItSold()
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim group = os.GetObject(NewGroup(os, Tuple.Create(60.0, 500000.0, True), Tuple.Create(40.0, 500000.0, True)))
+            Dim flats = os.GetObjects(Of Apartments)(CriteriaOperator.Parse("ImmovableGroups=?", group)).OrderBy(Function(a) a.UniqueTag).ToList()
+            Dim estate = os.CreateObject(Of Controlling)()
+            estate.IsEstateStatistics = True
+            Dim sold = os.CreateObject(Of ContractRows)()
+            sold.ShortName = group.ShortName
+            sold.Units = If(sold.Units, os.CreateObject(Of Units)())
+            sold.UniqueObjects = flats(0).UniqueObjects
+            sold.Controlling = estate
+            sold.NettoPriceHUF = 28500000
+            os.CommitChanges()
+            Dim list = app.CreateListView(TestDatabase.NewObjectSpace(app), GetType(CRMEstateStatistics), True)
+            window.SetView(list)
+            CType(window.GetController(Of AlroNix.Module.CRMEstateStatisticsVC)().Actions("aCRMEstateStatisticsCreate"), SimpleAction).DoExecute()
+
+            Dim check = TestDatabase.NewObjectSpace(app)
+            Dim stats = flats.Select(Function(f) check.FindObject(Of CRMEstateStatistics)(CriteriaOperator.Parse("Immovables.Oid=?", f.Oid))).ToList()
+            Assert.Equal({28500000.0, 20000000.0}, stats.Select(Function(x) x.NettoPriceHUF)) ' the contract's price, else the list price
+            Assert.Equal({60.0, 40.0}, stats.Select(Function(x) x.AreaNettoForSale_Sold))
+            Assert.Equal({"eSold", "eFree"}, stats.Select(Function(x) x.Immovables.ImmovableSoldState.ToString()))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub CostRecordChain_MeterReadingsAreImportedFromTheWorkbookPricedAndFinalized()
         Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
             Dim os = TestDatabase.NewObjectSpace(app)
