@@ -285,8 +285,12 @@ Partial Public Class CRMEstateVC
                     mehet = False
                 End If
             Next
-            ' This is thrown before Save and CommitChanges, so the reservation is not stored.
-            If Not mehet Then Throw New Exception("*Hibás foglalási időtartamot adott meg, valószínű van már foglalás erre az intervallumra!")
+            ' This is thrown before Save and CommitChanges, and the refused reservation is taken out
+            ' of the view's object space, so a later save of the lead does not store it.
+            If Not mehet Then
+                xx.Delete(immo_res)
+                Throw New Exception("*Hibás foglalási időtartamot adott meg, valószínű van már foglalás erre az intervallumra!")
+            End If
             immo_res.Save()
             xx.CommitChanges()
             ' The event is raised after the commit, so handlers receive a reservation that is
@@ -685,7 +689,7 @@ Partial Public Class CRMEstateVC
     Private Sub CRMEstate_Leads_CRMEstate_Opportunity_ListView_DeleteAction_Executing(ByVal sender As System.Object, ByVal e As System.ComponentModel.CancelEventArgs)
         Try
             Dim xpos As XPObjectSpace = DirectCast(View.ObjectSpace, XPObjectSpace)
-            For Each os As CRMEstate_Opportunity In View.SelectedObjects
+            For Each os As CRMEstate_Opportunity In View.SelectedObjects.OfType(Of CRMEstate_Opportunity)()
                 ' A single opportunity with contracts blocks the delete of the whole selection.
                 If os.Contracts.Count > 0 Then Throw New Exception("*Nem lehet törölni egy vagy több CRM ügyet, készült(ek) szerződés(ek)!" & vbCrLf & "Előbb a szerződéseket kell törölnie!")
             Next
