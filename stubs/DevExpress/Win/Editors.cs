@@ -478,7 +478,13 @@ namespace DevExpress.ExpressApp.PivotGrid.Win
         {
             PivotGridControl = new PivotGridControl { Dock = DockStyle.Fill };
             if (Model?.Columns != null)
-                foreach (IModelColumn mc in Model.Columns) PivotGridControl.Fields.Add(new PivotGridField(mc.PropertyName, PivotArea.RowArea) { Name = "Field_" + mc.PropertyName, Caption = mc.Caption });
+                foreach (IModelColumn mc in Model.Columns)
+                {
+                    // an amount (a fractional number) is summed in the data area, the other columns group the rows
+                    Type t = mc.ModelMember?.Type;
+                    PivotArea area = t == typeof(double) || t == typeof(decimal) || t == typeof(float) ? PivotArea.DataArea : PivotArea.RowArea;
+                    PivotGridControl.Fields.Add(new PivotGridField(mc.PropertyName, area) { Name = "Field_" + mc.PropertyName, Caption = mc.Caption });
+                }
             return PivotGridControl;
         }
         protected override void AssignDataSourceToControl(object dataSource) { PivotGridControl.DataSource = dataSource; }
@@ -495,13 +501,29 @@ namespace DevExpress.ExpressApp.Scheduler.Win
         public SchedulerListEditor(IModelListView model) : base(model) { }
         public SchedulerControl SchedulerControl { get; private set; }
         public object ResourcesDataSource { get; set; }
-        protected override object CreateControlsCore() { SchedulerControl = new SchedulerControl { Dock = DockStyle.Fill }; return SchedulerControl; }
+        protected override object CreateControlsCore()
+        {
+            SchedulerControl = new SchedulerControl { Dock = DockStyle.Fill };
+            // the resources: the objects the events' Resources collection holds, all of them until a criteria narrows them
+            Type resourceType = ListView?.ObjectTypeInfo?.FindMember("Resources")?.ListElementType;
+            if (ResourcesDataSource == null && resourceType != null && ListView.ObjectSpace is DevExpress.ExpressApp.Xpo.XPObjectSpace os)
+            {
+                var resources = new DevExpress.Xpo.XPCollection(os.Session, resourceType);
+                resources.ListChanged += (s, e) => Refresh();
+                ResourcesDataSource = resources;
+            }
+            return SchedulerControl;
+        }
         protected override void AssignDataSourceToControl(object dataSource)
         {
             SchedulerControl.Storage.ResourcesDataSource = ResourcesDataSource;
             SchedulerControl.Storage.Appointments.Clear();
+            // a narrowed resource list shows only the events of those resources
+            var shown = ResourcesDataSource as DevExpress.Xpo.XPBaseCollection;
+            var visible = shown?.Criteria is null ? null : new HashSet<object>(shown.Cast<object>());
             foreach (object o in (dataSource as IEnumerable)?.Cast<object>() ?? new object[0])
             {
+                if (visible != null && !((o.GetType().GetProperty("Resources")?.GetValue(o, null) as IEnumerable)?.Cast<object>().Any(visible.Contains) ?? false)) continue;
                 object Read(string p) { return o.GetType().GetProperty(p)?.GetValue(o, null); }
                 SchedulerControl.Storage.Appointments.Add(new Appointment
                 {
@@ -589,7 +611,7 @@ namespace DevExpress.ExpressApp.HtmlPropertyEditor.Win
             TabControl = new XtraTab.XtraTabControl { Dock = DockStyle.Fill };
             var design = new XtraTab.XtraTabPage { Text = "Design" };
             var source = new XtraTab.XtraTabPage { Text = "HTML" };
-            BrowserControl = new WebBrowser { Dock = DockStyle.Fill };
+            BrowserControl = new HtmlBrowser { Dock = DockStyle.Fill };
             SourceBox = new TextBox { Dock = DockStyle.Fill, Multiline = true, ScrollBars = ScrollBars.Both };
             design.Controls.Add(BrowserControl);
             source.Controls.Add(SourceBox);
@@ -598,7 +620,7 @@ namespace DevExpress.ExpressApp.HtmlPropertyEditor.Win
             Controls.Add(TabControl);
         }
         public XtraTab.XtraTabControl TabControl { get; }
-        public WebBrowser BrowserControl { get; }
+        public HtmlBrowser BrowserControl { get; }
         internal TextBox SourceBox { get; }
         public string HtmlText
         {
@@ -608,6 +630,42 @@ namespace DevExpress.ExpressApp.HtmlPropertyEditor.Win
         /// <summary>The edited HTML (same as HtmlText).</summary>
         public string Html { get { return HtmlText; } set { HtmlText = value; } }
         internal string Header { get; set; } = "";
+    }
+
+    /// <summary>The editor's browser: shows the HTML's text (Mono's WebBrowser renders none and has no Document), a line per paragraph or break.</summary>
+    public class HtmlBrowser : TextBox
+    {
+        private string html = "";
+        public HtmlBrowser() { Multiline = true; ReadOnly = true; ScrollBars = ScrollBars.Vertical; Document = new HtmlBrowserDocument(this); }
+        public HtmlBrowserDocument Document { get; }
+        public string DocumentText
+        {
+            get { return html; }
+            set
+            {
+                html = value ?? "";
+                string body = System.Text.RegularExpressions.Regex.Replace(html, "<head>.*?</head>", "", System.Text.RegularExpressions.RegexOptions.Singleline | System.Text.RegularExpressions.RegexOptions.IgnoreCase);
+                body = System.Text.RegularExpressions.Regex.Replace(body, @"<br\s*/?>|</p>", "\r\n", System.Text.RegularExpressions.RegexOptions.IgnoreCase);
+                Text = System.Net.WebUtility.HtmlDecode(System.Text.RegularExpressions.Regex.Replace(body, "<[^>]*>", ""));
+            }
+        }
+    }
+    public class HtmlBrowserDocument
+    {
+        internal HtmlBrowserDocument(HtmlBrowser browser) { Window = new HtmlBrowserWindow(browser); }
+        public HtmlBrowserWindow Window { get; }
+    }
+    public class HtmlBrowserWindow
+    {
+        private readonly HtmlBrowser browser;
+        internal HtmlBrowserWindow(HtmlBrowser browser) { this.browser = browser; }
+        /// <summary>Scrolls to the line at y (a line is a pixel row's font height); past the end shows the last line.</summary>
+        public void ScrollTo(int x, int y)
+        {
+            int line = Math.Max(0, y / Math.Max(1, browser.Font.Height));
+            browser.SelectionStart = line >= browser.Lines.Length ? browser.TextLength : browser.GetFirstCharIndexFromLine(line);
+            browser.ScrollToCaret();
+        }
     }
 
     public class HtmlPropertyEditor : DevExpress.ExpressApp.Win.Editors.WinPropertyEditor

@@ -59,7 +59,7 @@ namespace DevExpress.ExpressApp.Win
             if (editorType == null && typeof(DevExpress.Persistent.Base.General.ITreeNode).IsAssignableFrom(view.ObjectTypeInfo?.Type))
                 return new DevExpress.ExpressApp.TreeListEditors.Win.TreeListEditor(view.Model);
             if (editorType == null && typeof(DevExpress.Persistent.Base.General.IEvent).IsAssignableFrom(view.ObjectTypeInfo?.Type))
-                return new DevExpress.ExpressApp.Scheduler.Win.SchedulerListEditor(view.Model);
+                return new DevExpress.ExpressApp.Scheduler.Win.SchedulerListEditor(view.Model) { ListView = view };
             return new Win.Editors.GridListEditor(view.Model) { ListView = view, ObjectSpace = view.ObjectSpace };
         }
 

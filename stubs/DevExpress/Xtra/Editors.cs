@@ -86,6 +86,7 @@ namespace DevExpress.XtraEditors
             Size = new Size(150, 21);
             Inner.TextChanged += (s, e) => OnInnerTextChanged();
             Inner.KeyDown += (s, e) => OnKeyDown(e);
+            Inner.KeyUp += (s, e) => OnKeyUp(e);
             Inner.LostFocus += (s, e) => OnLostFocus(e);
         }
 
