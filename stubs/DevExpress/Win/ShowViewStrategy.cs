@@ -54,7 +54,8 @@ namespace DevExpress.ExpressApp.Win
             Type editorType = null;
             try { editorType = view.Model?.GetValue<Type>("EditorType"); } catch (Exception) { }
             if (editorType != null && typeof(DevExpress.ExpressApp.Editors.ListEditor).IsAssignableFrom(editorType) && editorType != typeof(Win.Editors.GridListEditor))
-                try { return (DevExpress.ExpressApp.Editors.ListEditor)Activator.CreateInstance(editorType, view.Model); }
+                // the constructor by its declared parameter: the model node is a proxy the binder does not match
+                try { return (DevExpress.ExpressApp.Editors.ListEditor)editorType.GetConstructor(new[] { typeof(DevExpress.ExpressApp.Model.IModelListView) }).Invoke(new object[] { view.Model }); }
                 catch (Exception e) { Console.Error.WriteLine("List editor " + editorType + ": " + e.Message); }
             if (editorType == null && typeof(DevExpress.Persistent.Base.General.ITreeNode).IsAssignableFrom(view.ObjectTypeInfo?.Type))
                 return new DevExpress.ExpressApp.TreeListEditors.Win.TreeListEditor(view.Model);

@@ -915,8 +915,12 @@ namespace DevExpress.Xpo
         public int ExecuteNonQuery(string sql, object[] parameterValues)
         {
             using (var c = Layer.Open())
-            using (var cmd = Sql.Command(c, null, sql, parameterValues))
-                return cmd.ExecuteNonQuery();
+            {
+                // the project's SQL is written for SQL Server and PostgreSQL, where "Name" is a quoted name (ANSI quotes)
+                if (sql.Contains("\"")) using (var mode = Sql.Command(c, null, "SET SESSION sql_mode = CONCAT(@@sql_mode, ',ANSI_QUOTES')", null)) mode.ExecuteNonQuery();
+                using (var cmd = Sql.Command(c, null, sql, parameterValues))
+                    return cmd.ExecuteNonQuery();
+            }
         }
 
         public object ExecuteScalar(string sql) { return ExecuteScalar(sql, null); }

@@ -1,0 +1,227 @@
+Imports DevExpress.ExpressApp.Actions
+Imports DevExpress.ExpressApp.Xpo
+Imports AlroNix.Module
+
+''' <summary>
+''' Job chains of projects, support chat, HR and fixed assets, run through the program's own
+''' controllers on views of a window, as a user's form would: objects are filled in code, the
+''' controllers' actions run on the view, results are read back from the database.
+''' </summary>
+Public Class HrProjectChainTests
+    Private Shared Function NewName() As String
+        Return "H" & Guid.NewGuid().ToString("N").Substring(0, 10)
+    End Function
+
+    ''' <summary>A window of the application showing the view, with the modules' controllers.</summary>
+    Private Shared Function Show(ByVal app As XafApplication, ByVal view As DevExpress.ExpressApp.View) As Window
+        Dim window = app.CreateWindow(TemplateContext.View, Nothing, False)
+        window.SetView(view)
+        Return window
+    End Function
+
+    ''' <summary>Runs a popup action as its OK button does: its view is filled, then Execute runs.</summary>
+    Private Shared Sub RunPopup(ByVal action As PopupWindowShowAction, ByVal fill As Action(Of DevExpress.ExpressApp.View))
+        Dim params = action.GetPopupWindowParams()
+        fill(params.View)
+        Using popup = action.Application.CreateWindow(TemplateContext.PopupWindow, Nothing, False)
+            popup.SetView(params.View)
+            action.DoExecute(popup)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ProjectPlanGathersThePostedLedgerByAccountAndMonthAndOpensTheFacts()
+        Dim name As String = NewName()
+        Using app = TestDatabase.UpdatedApplication()
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim company = os.CreateObject(Of CustomersFrom)()
+            company.Name = name
+            Dim cost = os.CreateObject(Of ChartOfAccounts)()
+            cost.AccountNumber = name & "5"
+            Dim supplier = os.CreateObject(Of ChartOfAccounts)()
+            supplier.AccountNumber = name & "4"
+            ' two posted entries in March, one in April, one still editable (not counted)
+            For Each entry In {New With {.Day = New Date(2032, 3, 5), .Amount = 1000.0, .Posted = True},
+                               New With {.Day = New Date(2032, 3, 20), .Amount = 500.0, .Posted = True},
+                               New With {.Day = New Date(2032, 4, 2), .Amount = 300.0, .Posted = True},
+                               New With {.Day = New Date(2032, 3, 9), .Amount = 70.0, .Posted = False}}
+                Dim header = os.CreateObject(Of GLHeader)()
+                header.CustomersFrom = company
+                header.DateExecution = entry.Day
+                header.IsEditable = Not entry.Posted
+                Dim row = os.CreateObject(Of GLRows)()
+                row.GLHeader = header
+                row.DebitChartOfAccounts = cost
+                row.CreditChartOfAccounts = supplier
+                row.AmountHUF = entry.Amount
+            Next
+            Dim plan = os.CreateObject(Of ProjectPlan)()
+            plan.ShortName = name
+            plan.CustomersFrom = company
+            plan.DateFrom = New Date(2032, 1, 1)
+            plan.DateTo = New Date(2033, 1, 1)
+            os.CommitChanges()
+            Dim window = Show(app, app.CreateDetailView(os, "ProjectPlan_DetailView", True, plan))
+            CType(window.GetController(Of AlroNix.Module.ProjectPlanVC)().Actions("aProjectPlanGenerateFact"), SimpleAction).DoExecute()
+
+            Dim check = TestDatabase.NewObjectSpace(app)
+            Dim rows = check.GetObjects(Of ProjectPlanRows)(CriteriaOperator.Parse("ProjectPlan.Oid=?", plan.Oid)).ToList()
+            Dim march = rows.Single(Function(r) r.AccountNumber = cost.AccountNumber AndAlso r.DateMonth = 3)
+            Assert.Equal(1500.0, march.DebitAmountFactHUF)
+            Assert.Equal(300.0, rows.Single(Function(r) r.AccountNumber = cost.AccountNumber AndAlso r.DateMonth = 4).DebitAmountFactHUF)
+            Assert.Equal(1500.0, rows.Single(Function(r) r.AccountNumber = supplier.AccountNumber AndAlso r.DateMonth = 3).CreditAmountFactHUF)
+            ' the plan's rows are shown in the pivot; a row's facts are its month's posted ledger rows
+            Dim member = DevExpress.ExpressApp.XafTypesInfo.Instance.FindTypeInfo(GetType(ProjectPlan)).FindMember("ProjectPlanRows")
+            Dim pivot = app.CreateListView("ProjectPlan_ProjectPlanRows_ListView_Pivot", New PropertyCollectionSource(check, GetType(ProjectPlan), check.GetObject(plan), member), False)
+            Assert.IsType(Of DevExpress.ExpressApp.PivotGrid.Win.PivotGridListEditor)(pivot.Editor)
+            Dim shown As DevExpress.ExpressApp.View = Nothing
+            Dim list = app.CreateListView(check, GetType(ProjectPlanRows), True)
+            Dim vc = Show(app, list).GetController(Of AlroNix.Module.ProjectPlanVC)()
+            list.SetSelection({march})
+            AddHandler vc.Actions("aProjectPlanViewFact").Executed, Sub(s, e) shown = e.ShowViewParameters.CreatedView
+            CType(vc.Actions("aProjectPlanViewFact"), SimpleAction).DoExecute()
+            Assert.Equal({500.0, 1000.0}, CType(shown, DevExpress.ExpressApp.ListView).CollectionSource.List.Cast(Of GLRows).Select(Function(r) r.AmountHUF).OrderBy(Function(a) a))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub SupportChatSendsTheTypedMessageAndShowsTheConversation()
+        TestDatabase.UpdatedApplication().Dispose()
+        TestDatabase.UseSignInService()
+        Using app As AlroNixWindowsFormsApplication = AlroNixWindowsFormsApplication.CreateApplication()
+            app.Setup()
+            Assert.True(app.Logon(New ChangeLogon With {.UserName = "SysAdmin", .Password = "SysAdmin", .Company = "ALRONIX_TEST"}))
+            Dim shown As DevExpress.ExpressApp.View = Nothing
+            app.ShowViewStrategy = New ShowViewStrategyBase(app)
+            AddHandler app.ShowViewStrategy.ViewShowing, Sub(s, e) shown = e.ShowViewParameters.CreatedView
+            Dim list = app.CreateListView(app.CreateObjectSpace(), GetType(Question), True)
+            CType(Show(app, list).GetController(Of AlroNix.Module.SISChatVC)().Actions("aSISChat"), SimpleAction).DoExecute()
+            Dim chat = CType(shown.CurrentObject, SISChat)
+            Dim text As String = "The printer jams " & NewName()
+            chat.HTMLBody = text
+            CType(Show(app, shown).GetController(Of AlroNix.Module.SISChatVC)().Actions("aSISChatSubmit"), SimpleAction).DoExecute()
+            Assert.Equal("", chat.HTMLBody)
+            Assert.Contains(Net.WebUtility.HtmlEncode(text), chat.HTMLEvents)
+            Assert.Contains("SysAdmin", chat.HTMLEvents)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub SchedulerShowsTheEventsOfThePeoplePicked()
+        Dim name As String = NewName()
+        Using app = TestDatabase.UpdatedApplication()
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim people As New List(Of HRPerson)
+            For Each who As String In {"Anna", "Bela"}
+                Dim person = os.CreateObject(Of HRPerson)()
+                person.ShortName = name & who
+                Dim ev = os.CreateObject(Of HRPersonEvent)()
+                ev.Subject = name & " meets " & who
+                ev.StartOn = New Date(2032, 5, 3, 9, 0, 0)
+                ev.EndOn = New Date(2032, 5, 3, 10, 0, 0)
+                ev.Resources.Add(person)
+                people.Add(person)
+            Next
+            os.CommitChanges()
+            Dim list = app.CreateListView(os, "HRPersonEvent_ListView_All", True)
+            Dim vc = Show(app, list).GetController(Of AlroNix.Module.Win.HRPersonEventVC)()
+            Dim scheduler = CType(list.Editor, DevExpress.ExpressApp.Scheduler.Win.SchedulerListEditor)
+            scheduler.SetDataSource(list.CollectionSource.List)
+            scheduler.CreateControls()
+            RunPopup(vc.Actions("aSelectHRPersonToScheduler"), Sub(v) CType(v, DevExpress.ExpressApp.ListView).SetSelection({v.ObjectSpace.GetObject(people(1))}))
+            Dim subjects = scheduler.SchedulerControl.Storage.Appointments.Select(Function(a) a.Subject).Where(Function(s) s.StartsWith(name))
+            Assert.Equal({name & " meets Bela"}, subjects)
+            ' the pick is kept for the user and view
+            Using check = TestDatabase.NewObjectSpace(app)
+                Dim kept = check.FindObject(Of HRPersonEventCriteria)(CriteriaOperator.Parse("ViewID='HRPersonEvent_ListView_All'"))
+                Assert.Contains(people(1).Oid.ToString(), kept.Criteria)
+            End Using
+        End Using
+    End Sub
+
+    ''' <summary>Clones a task due on the given day with the clone popup's frequency, day and count; returns the copies' due dates.</summary>
+    Private Shared Function CloneTask(ByVal due As Date, ByVal frequency As eActionFrequency, ByVal day As eDayOfMonth, ByVal count As Long) As List(Of Date)
+        Dim name As String = NewName()
+        Using app = TestDatabase.UpdatedApplication()
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim person = os.CreateObject(Of HRPerson)()
+            Dim task = os.CreateObject(Of HRPersonTasks)()
+            task.Subject = name
+            task.HRPerson = person
+            task.HRPersonAlias = person
+            task.DueDate = due
+            os.CommitChanges()
+            Dim vc = Show(app, app.CreateDetailView(os, task)).GetController(Of HRPerson_VC)()
+            RunPopup(vc.Actions("aCloneHRPersonTasks"),
+                Sub(v)
+                    Dim p = CType(v.CurrentObject, ContractRowsCloneView)
+                    p.ActionFrequency = frequency
+                    p.DayOfExecution = day
+                    p.ActionCount = count
+                End Sub)
+            Using check = TestDatabase.NewObjectSpace(app)
+                Return check.GetObjects(Of HRPersonTasks)(CriteriaOperator.Parse("Subject=? and Oid<>?", name, task.Oid)).Select(Function(t) t.DueDate).OrderBy(Function(d) d).ToList()
+            End Using
+        End Using
+    End Function
+
+    <Fact>
+    Public Sub TaskClonedMonthlyFallsOnTheChosenDayOfTheNextMonths()
+        Assert.Equal({New Date(2032, 2, 5), New Date(2032, 3, 5), New Date(2032, 4, 5)}, CloneTask(New Date(2032, 1, 20), eActionFrequency.eMonthly, eDayOfMonth.e5, 3))
+    End Sub
+
+    <Fact>
+    Public Sub TaskClonedForTheLastDayFallsOnTheMonthsEnds()
+        Assert.Equal({New Date(2032, 2, 29), New Date(2032, 3, 31)}, CloneTask(New Date(2032, 1, 20), eActionFrequency.eMonthly, eDayOfMonth.eLastDay, 2))
+    End Sub
+
+    <Fact>
+    Public Sub FixedAssetsQueryGivesEachActiveCardsBalanceAtTheClosingDay()
+        Dim name As String = NewName()
+        Dim start As Date = New Date(Today.Year, Today.Month, 1).AddMonths(-3)
+        Using app = TestDatabase.UpdatedApplication()
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim company = os.CreateObject(Of CustomersFrom)()
+            company.Name = name
+            Dim rate = os.CreateObject(Of FixedAssetsDecrepationParameter)()
+            rate.DecrepationPercent = 12
+            rate.FixedAssetsPeriod = eFixedAssetsPeriod.eMonth
+            Dim group = os.CreateObject(Of FixedAssetsGroup1)()
+            group.NumberGenerator = os.CreateObject(Of NumberGenerator)()
+            group.NumberGenerator.ShortName = name
+            Dim cards As New List(Of FixedAssetsCard)
+            For Each gross As Double In {1200000.0, 600000.0}
+                Dim card = os.CreateObject(Of FixedAssetsCard)()
+                card.ShortName = name
+                card.Description = name
+                card.CustomersFrom = company
+                card.FixedAssetsGroup1 = group
+                card.DCPAccounting = rate
+                card.DCPTax = rate
+                card.DateActivation = start
+                card.AmountHUFBrutto = gross
+                card.IsNew = True
+                cards.Add(card)
+            Next
+            os.CommitChanges()
+            Dim list = app.CreateListView(os, GetType(FixedAssetsCard), True)
+            Dim activate = CType(Show(app, list).GetController(Of FixedassetsCardVC)().Actions("aFixedAssetsCard_Activate"), SimpleAction)
+            list.SetSelection(cards)
+            activate.DoExecute()
+
+            Dim query = os.CreateObject(Of FixedAssetsQueryHeader)()
+            query.CustomersFrom = company
+            query.DateClose = start.AddMonths(2).AddDays(-1)
+            os.CommitChanges()
+            Dim view = app.CreateDetailView(os, query)
+            CType(Show(app, view).GetController(Of FixedAssetsQueryVC)().Actions("aGenerateFixedAssetsQuery"), SimpleAction).DoExecute()
+            Using check = TestDatabase.NewObjectSpace(app)
+                Dim rows = check.GetObjectByKey(Of FixedAssetsQueryHeader)(query.Oid).FixedAssetsQueryRows.Cast(Of FixedAssetsQueryRows).OrderByDescending(Function(r) r.AmountHUFBrutto).ToList()
+                ' two months of 1 % a month: 24,000 of 1,200,000 and 12,000 of 600,000
+                Assert.Equal({1200000.0, 600000.0}, rows.Select(Function(r) r.AmountHUFBrutto))
+                Assert.Equal({24000.0, 12000.0}, rows.Select(Function(r) r.AmountHUFDecrepationA))
+                Assert.Equal({1176000.0, 588000.0}, rows.Select(Function(r) r.AmountHUFNettoA))
+            End Using
+        End Using
+    End Sub
+End Class
