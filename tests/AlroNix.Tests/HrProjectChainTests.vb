@@ -224,4 +224,33 @@ Public Class HrProjectChainTests
             End Using
         End Using
     End Sub
+
+    <Fact>
+    Public Sub AssetActivatedMidMonthDepreciatesTheDaysLeftOfThatMonth()
+        Dim name As String = NewName()
+        Using app = TestDatabase.UpdatedApplication()
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim rate = os.CreateObject(Of FixedAssetsDecrepationParameter)()
+            rate.DecrepationPercent = 12
+            rate.FixedAssetsPeriod = eFixedAssetsPeriod.eMonth
+            Dim card = os.CreateObject(Of FixedAssetsCard)()
+            card.ShortName = name
+            card.Description = name
+            card.CustomersFrom = os.CreateObject(Of CustomersFrom)()
+            card.FixedAssetsGroup1 = os.CreateObject(Of FixedAssetsGroup1)()
+            card.FixedAssetsGroup1.NumberGenerator = os.CreateObject(Of NumberGenerator)()
+            card.FixedAssetsGroup1.NumberGenerator.ShortName = name
+            card.DCPAccounting = rate
+            card.DCPTax = rate
+            card.DateActivation = New Date(Today.Year - 1, 4, 16)
+            card.AmountHUFBrutto = 1200000
+            card.IsNew = True
+            os.CommitChanges()
+            CType(Show(app, app.CreateDetailView(os, card)).GetController(Of FixedassetsCardVC)().Actions("aFixedAssetsCard_Activate"), SimpleAction).DoExecute()
+            Dim plan = os.GetObjects(Of FixedAssetsCardPlanRows)(CriteriaOperator.Parse("FixedAssetsCard=?", card)).OrderBy(Function(r) r.RowIndex).ToList()
+            ' 15 of April's 30 days of the monthly 12,000, then whole months
+            Assert.Equal({6000.0, 12000.0}, plan.Skip(1).Take(2).Select(Function(r) r.DecrepationHUFACC))
+            Assert.Equal(New Date(Today.Year - 1, 4, 30), plan(1).DateTo)
+        End Using
+    End Sub
 End Class

@@ -38,14 +38,25 @@ namespace DevExpress.ExpressApp.Actions
         public string ConfirmationMessage { get; set; }
         public string TargetViewId { get; set; }
         public string Shortcut { get; set; }
-        /// <summary>The class of view the action is shown on (a View subclass), or null for any.</summary>
-        public Type TypeOfView { get; set; }
+        private Type typeOfView;
+        private ViewType targetViewType;
+        /// <summary>The class of view the action is shown on (a View subclass), or null for any; TargetViewType follows it (the one set last counts).</summary>
+        public Type TypeOfView
+        {
+            get { return typeOfView; }
+            set { typeOfView = value; targetViewType = value == typeof(ListView) ? ViewType.ListView : value == typeof(DetailView) ? ViewType.DetailView : value == typeof(DashboardView) ? ViewType.DashboardView : ViewType.Any; }
+        }
         /// <summary>Criteria the selected objects must fit for the action to be enabled.</summary>
         public string TargetObjectsCriteria { get; set; }
         public TargetObjectsCriteriaMode TargetObjectsCriteriaMode { get; set; }
         public ActionMeaning ActionMeaning { get; set; }
         public Type TargetObjectType { get; set; }
-        public ViewType TargetViewType { get; set; }
+        /// <summary>The kind of view the action is shown on; TypeOfView follows it (the one set last counts).</summary>
+        public ViewType TargetViewType
+        {
+            get { return targetViewType; }
+            set { targetViewType = value; typeOfView = value == ViewType.ListView ? typeof(ListView) : value == ViewType.DetailView ? typeof(DetailView) : value == ViewType.DashboardView ? typeof(DashboardView) : null; }
+        }
         public Nesting TargetViewNesting { get; set; }
         public SelectionDependencyType SelectionDependencyType { get; set; }
         public ActionItemPaintStyle PaintStyle { get; set; }
