@@ -175,34 +175,41 @@ Public Class HrProjectChainTests
         Assert.Equal({New Date(2032, 2, 29), New Date(2032, 3, 31)}, CloneTask(New Date(2032, 1, 20), eActionFrequency.eMonthly, eDayOfMonth.eLastDay, 2))
     End Sub
 
+    ''' <summary>New cards of one company and group, with a 12 % a year rate depreciated monthly, activated on the given day.</summary>
+    Private Shared Function NewCards(ByVal os As XPObjectSpace, ByVal name As String, ByVal activation As Date, ByVal ParamArray gross As Double()) As List(Of FixedAssetsCard)
+        Dim company = os.CreateObject(Of CustomersFrom)()
+        company.Name = name
+        Dim rate = os.CreateObject(Of FixedAssetsDecrepationParameter)()
+        rate.DecrepationPercent = 12
+        rate.FixedAssetsPeriod = eFixedAssetsPeriod.eMonth
+        Dim group = os.CreateObject(Of FixedAssetsGroup1)()
+        group.NumberGenerator = os.CreateObject(Of NumberGenerator)()
+        group.NumberGenerator.ShortName = name
+        Dim cards As New List(Of FixedAssetsCard)
+        For Each amount As Double In gross
+            Dim card = os.CreateObject(Of FixedAssetsCard)()
+            card.ShortName = name
+            card.Description = name
+            card.CustomersFrom = company
+            card.FixedAssetsGroup1 = group
+            card.DCPAccounting = rate
+            card.DCPTax = rate
+            card.DateActivation = activation
+            card.AmountHUFBrutto = amount
+            card.IsNew = True
+            cards.Add(card)
+        Next
+        Return cards
+    End Function
+
     <Fact>
     Public Sub FixedAssetsQueryGivesEachActiveCardsBalanceAtTheClosingDay()
         Dim name As String = NewName()
         Dim start As Date = New Date(Today.Year, Today.Month, 1).AddMonths(-3)
         Using app = TestDatabase.UpdatedApplication()
             Dim os = TestDatabase.NewObjectSpace(app)
-            Dim company = os.CreateObject(Of CustomersFrom)()
-            company.Name = name
-            Dim rate = os.CreateObject(Of FixedAssetsDecrepationParameter)()
-            rate.DecrepationPercent = 12
-            rate.FixedAssetsPeriod = eFixedAssetsPeriod.eMonth
-            Dim group = os.CreateObject(Of FixedAssetsGroup1)()
-            group.NumberGenerator = os.CreateObject(Of NumberGenerator)()
-            group.NumberGenerator.ShortName = name
-            Dim cards As New List(Of FixedAssetsCard)
-            For Each gross As Double In {1200000.0, 600000.0}
-                Dim card = os.CreateObject(Of FixedAssetsCard)()
-                card.ShortName = name
-                card.Description = name
-                card.CustomersFrom = company
-                card.FixedAssetsGroup1 = group
-                card.DCPAccounting = rate
-                card.DCPTax = rate
-                card.DateActivation = start
-                card.AmountHUFBrutto = gross
-                card.IsNew = True
-                cards.Add(card)
-            Next
+            Dim cards = NewCards(os, name, start, 1200000.0, 600000.0)
+            Dim company = cards(0).CustomersFrom
             os.CommitChanges()
             Dim list = app.CreateListView(os, GetType(FixedAssetsCard), True)
             Dim activate = CType(Show(app, list).GetController(Of FixedassetsCardVC)().Actions("aFixedAssetsCard_Activate"), SimpleAction)
@@ -230,21 +237,7 @@ Public Class HrProjectChainTests
         Dim name As String = NewName()
         Using app = TestDatabase.UpdatedApplication()
             Dim os = TestDatabase.NewObjectSpace(app)
-            Dim rate = os.CreateObject(Of FixedAssetsDecrepationParameter)()
-            rate.DecrepationPercent = 12
-            rate.FixedAssetsPeriod = eFixedAssetsPeriod.eMonth
-            Dim card = os.CreateObject(Of FixedAssetsCard)()
-            card.ShortName = name
-            card.Description = name
-            card.CustomersFrom = os.CreateObject(Of CustomersFrom)()
-            card.FixedAssetsGroup1 = os.CreateObject(Of FixedAssetsGroup1)()
-            card.FixedAssetsGroup1.NumberGenerator = os.CreateObject(Of NumberGenerator)()
-            card.FixedAssetsGroup1.NumberGenerator.ShortName = name
-            card.DCPAccounting = rate
-            card.DCPTax = rate
-            card.DateActivation = New Date(Today.Year - 1, 4, 16)
-            card.AmountHUFBrutto = 1200000
-            card.IsNew = True
+            Dim card = NewCards(os, name, New Date(Today.Year - 1, 4, 16), 1200000.0).Single()
             os.CommitChanges()
             CType(Show(app, app.CreateDetailView(os, card)).GetController(Of FixedassetsCardVC)().Actions("aFixedAssetsCard_Activate"), SimpleAction).DoExecute()
             Dim plan = os.GetObjects(Of FixedAssetsCardPlanRows)(CriteriaOperator.Parse("FixedAssetsCard=?", card)).OrderBy(Function(r) r.RowIndex).ToList()
