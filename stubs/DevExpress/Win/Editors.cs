@@ -480,10 +480,11 @@ namespace DevExpress.ExpressApp.PivotGrid.Win
             if (Model?.Columns != null)
                 foreach (IModelColumn mc in Model.Columns)
                 {
-                    // an amount (a fractional number) is summed in the data area, the other columns group the rows
+                    // an amount (a fractional number) is summed in the data area, the other values group the rows; a reference to an object is no value to group by
                     Type t = mc.ModelMember?.Type;
                     PivotArea area = t == typeof(double) || t == typeof(decimal) || t == typeof(float) ? PivotArea.DataArea : PivotArea.RowArea;
-                    PivotGridControl.Fields.Add(new PivotGridField(mc.PropertyName, area) { Name = "Field_" + mc.PropertyName, Caption = mc.Caption });
+                    bool reference = t != null && typeof(DevExpress.Xpo.PersistentBase).IsAssignableFrom(t);
+                    PivotGridControl.Fields.Add(new PivotGridField(mc.PropertyName, area) { Name = "Field_" + mc.PropertyName, Caption = mc.Caption, Visible = !reference });
                 }
             return PivotGridControl;
         }
