@@ -19,11 +19,11 @@ Public Class HrProjectChainTests
         Return window
     End Function
 
-    ''' <summary>Runs a popup action as its OK button does: its view is filled, then Execute runs.</summary>
+    ''' <summary>Runs a popup action as its OK button does: its view is filled in a dialog window, then Execute runs.</summary>
     Private Shared Sub RunPopup(ByVal action As PopupWindowShowAction, ByVal fill As Action(Of DevExpress.ExpressApp.View))
         Dim params = action.GetPopupWindowParams()
         fill(params.View)
-        Using popup = action.Application.CreateWindow(TemplateContext.PopupWindow, Nothing, False)
+        Using popup = action.Application.CreateWindow(TemplateContext.PopupWindow, {New DevExpress.ExpressApp.SystemModule.DialogController()}, False)
             popup.SetView(params.View)
             action.DoExecute(popup)
         End Using
@@ -244,6 +244,28 @@ Public Class HrProjectChainTests
             ' 15 of April's 30 days of the monthly 12,000, then whole months
             Assert.Equal({6000.0, 12000.0}, plan.Skip(1).Take(2).Select(Function(r) r.DecrepationHUFACC))
             Assert.Equal(New Date(Today.Year - 1, 4, 30), plan(1).DateTo)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub YearOpenedAddsAYearlyRowOfTheRateOfTheGrossValue()
+        Dim name As String = NewName()
+        Using app = TestDatabase.UpdatedApplication()
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim card = NewCards(os, name, New Date(Today.Year, 1, 1), 50000000.0).Single()
+            card.DCPAccounting.DecrepationPercent = 2
+            card.DCPAccounting.FixedAssetsPeriod = eFixedAssetsPeriod.eYear
+            os.CommitChanges()
+            Dim vc = Show(app, app.CreateDetailView(os, card)).GetController(Of FixedassetsCardVC)()
+            CType(vc.Actions("aFixedAssetsCard_Activate"), SimpleAction).DoExecute()
+            RunPopup(vc.Actions("aFixedAssetsCard_OpenYear"), Sub(v) CType(v.CurrentObject, FixedAssetsCard_OpenYear_PopUp).TargetYear = Today.Year + 2)
+            Using check = TestDatabase.NewObjectSpace(app)
+                Dim plan = check.GetObjects(Of FixedAssetsCardPlanRows)(CriteriaOperator.Parse("FixedAssetsCard.Oid=?", card.Oid)).OrderBy(Function(r) r.RowIndex).Skip(1).ToList()
+                ' this year's row, then one row for each year opened: 2 % of 50,000,000 a year
+                Assert.Equal({Today.Year, Today.Year + 1, Today.Year + 2}, plan.Select(Function(r) r.DateTo.Year))
+                Assert.Equal({1000000.0, 1000000.0, 1000000.0}, plan.Select(Function(r) r.DecrepationHUFACC))
+                Assert.Equal(47000000.0, plan.Last().NettoHUFBallanceACC)
+            End Using
         End Using
     End Sub
 End Class
