@@ -1,0 +1,242 @@
+Imports DevExpress.ExpressApp.Actions
+Imports DevExpress.ExpressApp.Xpo
+Imports View = DevExpress.ExpressApp.View
+Imports AlroNix.Module
+
+''' <summary>
+''' The registry chain past its workflow: an incoming invoice with VAT and controlling rows typed,
+''' stepped to its booking step, booked from the registry booking list (BookEntryVC), and the
+''' trial balance reading the GL rows it made; through the program's own controllers.
+''' </summary>
+Public Class RegistryChainTests
+    Private ReadOnly dialogs As DialogCloser = TestDatabase.Dialogs
+
+    Public Sub New()
+        dialogs.Messages.Clear()
+    End Sub
+
+    Private Shared Function LoggedOnApplication() As AlroNixWindowsFormsApplication
+        TestDatabase.UpdatedApplication().Dispose()
+        TestDatabase.UseSignInService()
+        Dim app = AlroNixWindowsFormsApplication.CreateApplication()
+        app.Setup()
+        app.Logon(New ChangeLogon With {.UserName = "SysAdmin", .Password = "SysAdmin", .Company = "ALRONIX_TEST"})
+        Return app
+    End Function
+
+    Private Shared Sub Run(Of T As Controller)(ByVal window As Window, ByVal view As View, ByVal id As String)
+        If window.View IsNot view Then window.SetView(view)
+        CType(window.GetController(Of T)().Actions(id), SimpleAction).DoExecute()
+    End Sub
+
+    Private Shared Function AcceptPopup(Of T As Controller)(ByVal app As XafApplication, ByVal window As Window, ByVal id As String) As Boolean
+        Dim action = CType(window.GetController(Of T)().Actions(id), PopupWindowShowAction)
+        Dim dialog As New DevExpress.ExpressApp.SystemModule.DialogController()
+        Dim popup = app.CreateWindow(TemplateContext.PopupWindow, {dialog}, False)
+        popup.SetView(action.GetPopupWindowParams().View)
+        Return action.Accept(popup, dialog)
+    End Function
+
+    ''' <summary>Selects the objects in the list view and runs the controller's simple action there.</summary>
+    Private Shared Sub RunOnList(Of T As Controller)(ByVal app As XafApplication, ByVal window As Window, ByVal viewId As String, ByVal type As Type, ByVal selected As Object(), ByVal id As String)
+        Dim os = TestDatabase.NewObjectSpace(app)
+        Dim list = app.CreateListView(viewId, app.CreateCollectionSource(os, type, viewId), True)
+        window.SetView(list)
+        list.SetSelection(selected.Select(Function(o) os.GetObject(o)).ToArray())
+        Run(Of T)(window, list, id)
+    End Sub
+
+    Private Shared Function Account(ByVal os As XPObjectSpace, ByVal number As String) As ChartOfAccounts
+        Dim a = os.CreateObject(Of ChartOfAccounts)()
+        a.AccountYear = Today.Year
+        a.AccountNumber = number
+        a.Name = number
+        Return a
+    End Function
+
+    ''' <summary>
+    ''' A new company's incoming invoice type (VAT check, controlling check, booking step ready for import),
+    ''' a supplier with its account, a 27% VAT and two controlling numbers with their accounts for this year.
+    ''' </summary>
+    Private Class Books
+        Public Type As RegistryType
+        Public Supplier As Customers
+        Public VAT As VAT
+        Public Controlling As New List(Of Controlling)
+        Public ContractRows As New List(Of ContractRows)
+        Public Prefix As String
+
+        Public Sub New(ByVal os As XPObjectSpace)
+            Prefix = Guid.NewGuid().ToString("N").Substring(0, 6)
+            Type = os.CreateObject(Of RegistryType)()
+            Type.ShortName = "R" & Prefix
+            Type.CustomersFrom = os.CreateObject(Of CustomersFrom)()
+            Type.CustomersFrom.FullName = Type.ShortName
+            Type.NumberGenerator = os.CreateObject(Of NumberGenerator)()
+            Type.NumberGenerator.ShortName = Type.ShortName
+            Type.NumberGenerator.SerialNumberDigit = 4
+            Type.RegistryDirection = eRegistryDirection.eInput
+            Type.RegistryMainType = eRegistryMainType.eAccount
+            Type.WorkflowSystem = os.CreateObject(Of WorkflowSystem)()
+            Type.WorkflowSystem.ShortName = Type.ShortName
+            Type.WorkflowSystem.CustomersFrom = Type.CustomersFrom
+            Type.WorkflowSystem.PartnerType = ePartnerType.ePayabels
+            For Each check In {eStepFinancialType.eCheckVAT, eStepFinancialType.eCheckControlling, eStepFinancialType.eNoCheck}
+                Dim stepOf = os.CreateObject(Of WorkflowSystemSteps)()
+                stepOf.WorkflowSystem = Type.WorkflowSystem
+                stepOf.StepFinancialType = check
+                stepOf.StepIndex = Type.WorkflowSystem.WorkflowSystemSteps.Count
+                stepOf.ShortName = stepOf.StepIndex & ". " & Type.ShortName
+                stepOf.IsLastStep = check = eStepFinancialType.eNoCheck
+                stepOf.IsReadyForImport = stepOf.IsLastStep
+            Next
+            Supplier = os.CreateObject(Of Customers)()
+            Supplier.FullName = Type.ShortName
+            Supplier.CustomersGLParameters = os.CreateObject(Of CustomersGLParameters)()
+            Supplier.CustomersGLParameters.ShortName = Type.ShortName
+            Dim year = os.CreateObject(Of CustomersGLParametersYear)()
+            year.CustomersGLParameters = Supplier.CustomersGLParameters
+            year.AccountYear = Today.Year
+            year.ChartOfAccountsIn = Account(os, "454" & Prefix)
+            year.ChartOfAccountsOut = Account(os, "311" & Prefix)
+            VAT = os.CreateObject(Of VAT)()
+            VAT.ShortName = Type.ShortName
+            VAT.KeyValue = 0.27
+            VAT.ChartOfAccountsIn = Account(os, "466" & Prefix)
+            VAT.ChartOfAccountsOut = Account(os, "467" & Prefix)
+            For Each number In {"51", "52"}
+                Dim c = os.CreateObject(Of Controlling)()
+                c.Name = number & Prefix
+                c.ChartOfAccounts = Account(os, number & Prefix)
+                Controlling.Add(c)
+            Next
+            ' The supplier's contract, a row per controlling number, that the registry's controlling rows are written on.
+            Dim huf = os.FindObject(Of CurrencyName)(CriteriaOperator.Parse("ShortName='HUF'"))
+            Dim contract = os.CreateObject(Of Contracts)()
+            contract.CustomersFrom = Type.CustomersFrom
+            contract.Customers = Supplier
+            contract.ShortName = Type.ShortName
+            contract.CurrencyName = huf
+            Dim unit = os.CreateObject(Of Units)()
+            unit.ShortName = "db" & Prefix
+            For Each c In Controlling
+                Dim r = os.CreateObject(Of ContractRows)()
+                r.NettoPriceHUF = If(ContractRows.Count = 0, 6000, 4000)
+                r.Contracts = contract
+                r.ShortName = c.Name
+                r.Units = unit
+                r.CurrencyName = huf
+                r.DateExecution = Today
+                r.Controlling = c
+                ContractRows.Add(r)
+            Next
+            If os.FindObject(Of ChartOfAccountsYear)(CriteriaOperator.Parse("AccountYear=?", Today.Year)) Is Nothing Then os.CreateObject(Of ChartOfAccountsYear)().AccountYear = Today.Year
+            os.CommitChanges()
+        End Sub
+    End Class
+
+    ''' <summary>An incoming invoice of 12700 HUF gross: two VAT rows and two controlling rows (on the supplier's contract rows) typed and added (To table) on its detail view.</summary>
+    Private Shared Function TypedInvoice(ByVal app As XafApplication, ByVal window As Window, ByVal books As Books) As RegistryHeader
+        Dim os = TestDatabase.NewObjectSpace(app)
+        Dim registry = os.CreateObject(Of RegistryHeader)()
+        registry.CustomersFrom = os.GetObject(books.Type.CustomersFrom)
+        registry.Customers = os.GetObject(books.Supplier)
+        registry.HRResponsible = os.CreateObject(Of HRPerson)()
+        registry.ShortName = books.Type.ShortName
+        registry.DocumentNumber = books.Type.ShortName
+        registry.RegistryType = os.GetObject(books.Type)
+        registry.F_AmountBruttoHUF = 12700
+        registry.F_DateCreated = Today
+        registry.F_PayMode = ePayMode.InCash
+        registry.DocumentFile = New DevExpress.Persistent.BaseImpl.FileData(os.Session)
+        registry.DocumentFile.LoadFromStream("invoice.pdf", New IO.MemoryStream({37, 80, 68, 70}))
+        os.CommitChanges()
+        Dim view = app.CreateDetailView(os, "RegistryHeader_DetailView", True, registry)
+        For Each amount In {6350.0, 6350.0}
+            registry.row_VAT = os.GetObject(books.VAT)
+            registry.row_VAT_BruttoAmount = amount
+            Run(Of RegistryFinancialVC)(window, view, "aToTable_RRF")
+        Next
+        For Each typed In {Tuple.Create(6000.0, 0), Tuple.Create(4000.0, 1)}
+            registry.row_RRFC_ContractRows = os.GetObject(books.ContractRows(typed.Item2))
+            registry.row_RRFC_Amount = typed.Item1
+            registry.row_RRFC_Controlling = os.GetObject(books.Controlling(typed.Item2))
+            registry.row_RRFC_Note = "row " & typed.Item2
+            Run(Of RegistryFinancialVC)(window, view, "aToTable_RRFC")
+        Next
+        Return registry
+    End Function
+
+    ''' <summary>Steps the registry from its first step (next-step popup) and its task on to the booking step.</summary>
+    Private Shared Sub ToBookingStep(ByVal app As XafApplication, ByVal window As Window, ByVal registry As RegistryHeader)
+        Assert.True(AcceptPopup(Of RegistryVC)(app, window, "aRegistryGotoNextStep"))
+        Dim os = TestDatabase.NewObjectSpace(app)
+        Dim task = os.FindObject(Of RegistryTasks)(CriteriaOperator.Parse("RegistryHeader.Oid=? and Status=?", registry.Oid, DevExpress.Persistent.Base.General.TaskStatus.NotStarted))
+        window.SetView(app.CreateDetailView(os, "RegistryTasks_DetailView", True, task))
+        Assert.True(AcceptPopup(Of RegistryVC)(app, window, "aRegistryTaskGotoNextStep"))
+    End Sub
+
+    ''' <summary>Ticks the registry's VAT and controlling rows ready for booking, as the user does in the rows.</summary>
+    Private Shared Sub MarkReady(ByVal app As XafApplication, ByVal registry As RegistryHeader)
+        Using os = TestDatabase.NewObjectSpace(app)
+            Dim header = os.GetObjectByKey(Of RegistryHeader)(registry.Oid)
+            For Each row As RegistryRowsFinancial In header.RegistryRowsFinancial
+                row.F_ReadyforBookEntryRows = True
+            Next
+            For Each row As RegistryRowsFinancialControlling In header.RegistryRowsFinancialControlling
+                row.F_ReadyforBookEntryRows = True
+            Next
+            os.CommitChanges()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub RegistryChain_InvoiceOnItsBookingStepIsBookedAndTheTrialBalanceReadsItsGLRows()
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim books = New Books(TestDatabase.NewObjectSpace(app))
+            Dim registry = TypedInvoice(app, window, books)
+            ToBookingStep(app, window, registry)
+            MarkReady(app, registry)
+            RunOnList(Of BookEntryVC)(app, window, "RegistryHeader_ListView_GLAccounts", GetType(RegistryHeader), {registry}, "aBookEntryPayables")
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim booked = os.GetObjectByKey(Of RegistryHeader)(registry.Oid)
+            Assert.Equal(3, booked.CurrentWorkflowSystemSteps.StepIndex)
+            Assert.NotNull(booked.F_GLAccounts)
+            Dim rows = New XPCollection(Of GLRows)(os.Session, CriteriaOperator.Parse("GLHeader.Oid=?", booked.F_GLAccounts.Oid)).ToList()
+            Dim supplier = "454" & books.Prefix
+            Assert.Equal({1350.0, 1350.0, 4000.0, 6000.0}, rows.Select(Function(r) r.AmountHUF).OrderBy(Function(a) a).ToArray())
+            Assert.All(rows, Sub(r) Assert.Equal(supplier, r.CreditChartOfAccounts.AccountNumber))
+            Assert.Equal({"466", "466", "51", "52"}, rows.Select(Function(r) r.DebitChartOfAccounts.AccountNumber.Replace(books.Prefix, "")).OrderBy(Function(a) a).ToArray())
+
+            Dim balance = os.CreateObject(Of TrialBalanceHeader)()
+            balance.CustomersFrom = os.GetObject(books.Type.CustomersFrom)
+            balance.DateFrom = New Date(Today.Year, 1, 1)
+            balance.DateTo = New Date(Today.Year, 12, 31)
+            os.CommitChanges()
+            Run(Of TrialBalanceVC)(window, app.CreateDetailView(os, "TrialBalanceHeader_DetailView", True, balance), "aTrialBalanceQuery")
+            Using check = TestDatabase.NewObjectSpace(app)
+                Dim lines = New XPCollection(Of TrialBalance)(check.Session, CriteriaOperator.Parse("TrialBalanceHeader.Oid=?", balance.Oid)).ToDictionary(Function(l) l.AccountNumber.Replace(books.Prefix, ""))
+                Assert.Equal(12700.0, lines("454").CreditAmountHUF)
+                Assert.Equal(2700.0, lines("466").DebitAmountHUF)
+                Assert.Equal(6000.0, lines("51").DebitAmountHUF)
+                Assert.Equal(4000.0, lines("52").DebitAmountHUF)
+                Assert.Equal(lines.Values.Sum(Function(l) l.DebitAmountHUF), lines.Values.Sum(Function(l) l.CreditAmountHUF))
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub InvoiceWhoseRowsAreNotReadyIsNotBookedAndSaysWhy()
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim books = New Books(TestDatabase.NewObjectSpace(app))
+            Dim registry = TypedInvoice(app, window, books)
+            ToBookingStep(app, window, registry)
+            RunOnList(Of BookEntryVC)(app, window, "RegistryHeader_ListView_GLAccounts", GetType(RegistryHeader), {registry}, "aBookEntryPayables")
+            Using check = TestDatabase.NewObjectSpace(app)
+                Dim header = check.GetObjectByKey(Of RegistryHeader)(registry.Oid)
+                Assert.Null(header.F_GLAccounts)
+                Assert.Contains("nettó sora", header.F_BookEntryErrorString)
+            End Using
+        End Using
+    End Sub
+End Class
