@@ -222,6 +222,22 @@ Public Class RegistryChainTests
                 Assert.Equal(4000.0, lines("52").DebitAmountHUF)
                 Assert.Equal(lines.Values.Sum(Function(l) l.DebitAmountHUF), lines.Values.Sum(Function(l) l.CreditAmountHUF))
             End Using
+
+            ' Partner balance: the supplier's items rebuilt (PCI check), then the open items query for the supplier.
+            RunOnList(Of RegistryVC)(app, window, "RegistryHeader_ListView", GetType(RegistryHeader), {registry}, "aPCICheck_RegistryHeader")
+            Dim query = os.CreateObject(Of PartnerAccountConnectionInfoQueryHeader)()
+            query.ShortName = books.Prefix
+            query.PartnerType = ePartnerType.ePayabels
+            query.InfoType = eInfoType.eOpen
+            os.CreateObject(Of PartnerAccountConnectionInfoQuerySelectedCustomers)().PartnerAccountConnectionInfoQueryHeader = query
+            query.PartnerAccountConnectionInfoQuerySelectedCustomers(0).Customers = os.GetObject(books.Supplier)
+            os.CommitChanges()
+            Run(Of PartnerAccountConnectionInfoQueryVC)(window, app.CreateDetailView(os, "PartnerAccountConnectionInfoQueryHeader_DetailView", True, query), "aGenerateReport")
+            Using check = TestDatabase.NewObjectSpace(app)
+                Dim open = New XPCollection(Of PartnerAccountConnectionInfoQueryRows)(check.Session, CriteriaOperator.Parse("PartnerAccountConnectionInfoQueryHeader.Oid=?", query.Oid)).Single()
+                Assert.Equal(books.Supplier.Oid, open.Customers.Oid)
+                Assert.Equal(12700.0, Math.Abs(open.BallanceHUF))
+            End Using
         End Using
     End Sub
 
