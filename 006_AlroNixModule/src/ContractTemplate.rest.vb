@@ -2,7 +2,8 @@
 ''' The template editor's choices: the Contracts and APCSheetByProducts property paths to insert as
 ''' document variables (cleared after each insert), whether contracts of the template have an APC sheet,
 ''' and whether it is a product contract template (IsProducts: ContractProduct_VC picks these, contract
-''' rows of other templates need an execution date).
+''' rows of other templates need an execution date). Its own company and name: the contracts' template
+''' lookup, the technical contract of the registry rows and the imports find a template by CustomersFrom.
 ''' </summary>
 Partial Public Class ContractTemplate
 
@@ -47,4 +48,24 @@ Partial Public Class ContractTemplate
         End Set
     End Property
     Private _IsProducts As Boolean
+
+    Public Property CustomersFrom() As CustomersFrom
+        Get
+            Return _CustomersFrom
+        End Get
+        Set(ByVal value As CustomersFrom)
+            SetPropertyValue(Of CustomersFrom)("CustomersFrom", _CustomersFrom, value)
+        End Set
+    End Property
+    Private _CustomersFrom As CustomersFrom
+
+    Public Property ShortName() As String
+        Get
+            Return _ShortName
+        End Get
+        Set(ByVal value As String)
+            SetPropertyValue(Of String)("ShortName", _ShortName, value)
+        End Set
+    End Property
+    Private _ShortName As String
 End Class

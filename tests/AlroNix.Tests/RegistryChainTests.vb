@@ -64,6 +64,7 @@ Public Class RegistryChainTests
         Public VAT As VAT
         Public Controlling As New List(Of Controlling)
         Public ContractRows As New List(Of ContractRows)
+        Public Technical As ContractTemplate
         Public Prefix As String
 
         Public Sub New(ByVal os As XPObjectSpace)
@@ -130,6 +131,14 @@ Public Class RegistryChainTests
                 r.Controlling = c
                 ContractRows.Add(r)
             Next
+            ' The company's technical contract template, that controlling rows without a contract row are written on.
+            Technical = os.CreateObject(Of ContractTemplate)()
+            Technical.CustomersFrom = Type.CustomersFrom
+            Technical.IsTechnical = True
+            Technical.PartnerType = ePartnerType.ePayabels
+            Technical.NumberGenerator = os.CreateObject(Of NumberGenerator)()
+            Technical.NumberGenerator.ShortName = "T" & Prefix
+            Technical.NumberGenerator.SerialNumberDigit = 4
             If os.FindObject(Of ChartOfAccountsYear)(CriteriaOperator.Parse("AccountYear=?", Today.Year)) Is Nothing Then os.CreateObject(Of ChartOfAccountsYear)().AccountYear = Today.Year
             os.CommitChanges()
         End Sub
@@ -252,6 +261,30 @@ Public Class RegistryChainTests
                 Dim header = check.GetObjectByKey(Of RegistryHeader)(registry.Oid)
                 Assert.Null(header.F_GLAccounts)
                 Assert.Contains("nettó sora", header.F_BookEntryErrorString)
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ControllingRowOnTheTechnicalContractIsKeptWithinTheControllingLimit()
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim books = New Books(TestDatabase.NewObjectSpace(app))
+            Dim registry = TypedInvoice(app, window, books)
+            Dim view = DirectCast(window.View, DetailView)
+            registry.row_RRFC_Controlling = view.ObjectSpace.GetObject(books.Controlling(1))
+            registry.row_RRFC_Note = "extra"
+            registry.row_RRFC_Controlling.TechnicalContractLimit = 1000
+            registry.row_RRFC_Amount = 1500
+            Assert.Contains("Technikai limit", Assert.ThrowsAny(Of Exception)(Sub() Run(Of RegistryFinancialVC)(window, view, "aToTable_RRFC_With_TContract")).Message)
+            registry.row_RRFC_Amount = 1000
+            Run(Of RegistryFinancialVC)(window, view, "aToTable_RRFC_With_TContract")
+            Using check = TestDatabase.NewObjectSpace(app)
+                Dim rows = check.GetObjectByKey(Of RegistryHeader)(registry.Oid).RegistryRowsFinancialControlling.Cast(Of RegistryRowsFinancialControlling)().ToList()
+                Dim extra = rows.Single(Function(r) r.Note = "extra")
+                Assert.Equal(3, rows.Count)
+                Assert.Equal(1000.0, extra.ContractRows.NettoPriceHUF)
+                Assert.Equal(books.Technical.Oid, extra.ContractRows.Contracts.ContractTemplate.Oid)
+                Assert.StartsWith("0001", extra.ContractRows.Contracts.DocumentNumber)
             End Using
         End Using
     End Sub
