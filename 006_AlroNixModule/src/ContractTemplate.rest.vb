@@ -3,7 +3,9 @@
 ''' document variables (cleared after each insert), whether contracts of the template have an APC sheet,
 ''' and whether it is a product contract template (IsProducts: ContractProduct_VC picks these, contract
 ''' rows of other templates need an execution date). Its own company and name: the contracts' template
-''' lookup, the technical contract of the registry rows and the imports find a template by CustomersFrom.
+''' lookup, the technical contract of the registry rows and the imports find a template by CustomersFrom;
+''' whether it is a CRM or a real estate template (the contracts' and rows' appearance rules read IsCRM and
+''' IsImmovables).
 ''' </summary>
 Partial Public Class ContractTemplate
 
@@ -68,4 +70,24 @@ Partial Public Class ContractTemplate
         End Set
     End Property
     Private _ShortName As String
+
+    Public Property IsCRM() As Boolean
+        Get
+            Return _IsCRM
+        End Get
+        Set(ByVal value As Boolean)
+            SetPropertyValue(Of Boolean)("IsCRM", _IsCRM, value)
+        End Set
+    End Property
+    Private _IsCRM As Boolean
+
+    Public Property IsImmovables() As Boolean
+        Get
+            Return _IsImmovables
+        End Get
+        Set(ByVal value As Boolean)
+            SetPropertyValue(Of Boolean)("IsImmovables", _IsImmovables, value)
+        End Set
+    End Property
+    Private _IsImmovables As Boolean
 End Class
