@@ -29,11 +29,12 @@ Public Class RegistryChainTests
         CType(window.GetController(Of T)().Actions(id), SimpleAction).DoExecute()
     End Sub
 
-    Private Shared Function AcceptPopup(Of T As Controller)(ByVal app As XafApplication, ByVal window As Window, ByVal id As String) As Boolean
+    Private Shared Function AcceptPopup(Of T As Controller)(ByVal app As XafApplication, ByVal window As Window, ByVal id As String, Optional ByVal fill As Action(Of View) = Nothing) As Boolean
         Dim action = CType(window.GetController(Of T)().Actions(id), PopupWindowShowAction)
         Dim dialog As New DevExpress.ExpressApp.SystemModule.DialogController()
         Dim popup = app.CreateWindow(TemplateContext.PopupWindow, {dialog}, False)
         popup.SetView(action.GetPopupWindowParams().View)
+        If fill IsNot Nothing Then fill(popup.View)
         Return action.Accept(popup, dialog)
     End Function
 
@@ -144,8 +145,8 @@ Public Class RegistryChainTests
         End Sub
     End Class
 
-    ''' <summary>An incoming invoice of 12700 HUF gross: two VAT rows and two controlling rows (on the supplier's contract rows) typed and added (To table) on its detail view.</summary>
-    Private Shared Function TypedInvoice(ByVal app As XafApplication, ByVal window As Window, ByVal books As Books) As RegistryHeader
+    ''' <summary>An incoming invoice of 12700 HUF gross: two VAT rows and (controlling) two controlling rows on the supplier's contract rows, typed and added (To table) on its detail view.</summary>
+    Private Shared Function TypedInvoice(ByVal app As XafApplication, ByVal window As Window, ByVal books As Books, Optional ByVal controlling As Boolean = True) As RegistryHeader
         Dim os = TestDatabase.NewObjectSpace(app)
         Dim registry = os.CreateObject(Of RegistryHeader)()
         registry.CustomersFrom = os.GetObject(books.Type.CustomersFrom)
@@ -166,7 +167,7 @@ Public Class RegistryChainTests
             registry.row_VAT_BruttoAmount = amount
             Run(Of RegistryFinancialVC)(window, view, "aToTable_RRF")
         Next
-        For Each typed In {Tuple.Create(6000.0, 0), Tuple.Create(4000.0, 1)}
+        For Each typed In If(controlling, {Tuple.Create(6000.0, 0), Tuple.Create(4000.0, 1)}, {})
             registry.row_RRFC_ContractRows = os.GetObject(books.ContractRows(typed.Item2))
             registry.row_RRFC_Amount = typed.Item1
             registry.row_RRFC_Controlling = os.GetObject(books.Controlling(typed.Item2))
@@ -185,7 +186,7 @@ Public Class RegistryChainTests
         Assert.True(AcceptPopup(Of RegistryVC)(app, window, "aRegistryTaskGotoNextStep"))
     End Sub
 
-    ''' <summary>Ticks the registry's VAT and controlling rows ready for booking, as the user does in the rows.</summary>
+    ''' <summary>Marks the registry's VAT and controlling rows ready for booking, as the book-entry list's Ready for Book Entry does.</summary>
     Private Shared Sub MarkReady(ByVal app As XafApplication, ByVal registry As RegistryHeader)
         Using os = TestDatabase.NewObjectSpace(app)
             Dim header = os.GetObjectByKey(Of RegistryHeader)(registry.Oid)
@@ -285,6 +286,29 @@ Public Class RegistryChainTests
                 Assert.Equal(1000.0, extra.ContractRows.NettoPriceHUF)
                 Assert.Equal(books.Technical.Oid, extra.ContractRows.Contracts.ContractTemplate.Oid)
                 Assert.StartsWith("0001", extra.ContractRows.Contracts.DocumentNumber)
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub InvoiceCertifiedFromItsTaskOnTheTechnicalContractIsBookedAtOnce()
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim books = New Books(TestDatabase.NewObjectSpace(app))
+            Dim registry = TypedInvoice(app, window, books, False)
+            Assert.True(AcceptPopup(Of RegistryVC)(app, window, "aRegistryGotoNextStep"))
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim id = "RegistryTasks_ListView_Not_Completed_Full"
+            Dim list = app.CreateListView(id, app.CreateCollectionSource(os, GetType(RegistryTasks), id), True)
+            window.SetView(list)
+            list.SetSelection({os.FindObject(Of RegistryTasks)(CriteriaOperator.Parse("RegistryHeader.Oid=?", registry.Oid))})
+            Assert.True(AcceptPopup(Of RegistryVC)(app, window, "aRegistryTaskGroupGotoNextStepWithGLAccount", Sub(v) CType(v.CurrentObject, RegistryTaskGoToNewtStepWithGLAccount).Controlling = v.ObjectSpace.GetObject(books.Controlling(0))))
+            Using check = TestDatabase.NewObjectSpace(app)
+                Dim booked = check.GetObjectByKey(Of RegistryHeader)(registry.Oid)
+                Assert.True(booked.CurrentWorkflowSystemSteps.IsLastStep)
+                Dim rows = New XPCollection(Of GLRows)(check.Session, CriteriaOperator.Parse("GLHeader.Oid=?", booked.F_GLAccounts.Oid))
+                Assert.Equal({1350.0, 1350.0, 10000.0}, rows.Select(Function(r) r.AmountHUF).OrderBy(Function(a) a).ToArray())
+                Dim certified = booked.RegistryRowsFinancialControlling.Cast(Of RegistryRowsFinancialControlling)().Single()
+                Assert.Equal(books.Technical.Oid, certified.ContractRows.Contracts.ContractTemplate.Oid)
             End Using
         End Using
     End Sub
