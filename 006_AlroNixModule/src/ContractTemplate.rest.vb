@@ -2,9 +2,10 @@
 ''' The template editor's choices: the Contracts and APCSheetByProducts property paths to insert as
 ''' document variables (cleared after each insert), whether contracts of the template have an APC sheet,
 ''' and whether it is a product contract template (IsProducts: ContractProduct_VC picks these, contract
-''' rows of other templates need an execution date); the own company and CRM mark that Create Contracts
-''' offers a template by (CreateContracts_CustomizePupUp's template criteria), and whether it is for immovables
-''' (Contracts' appearance rules, CRMEstateVC's contract lists).
+''' rows of other templates need an execution date). Its own company and name: the contracts' template
+''' lookup, the technical contract of the registry rows and the imports find a template by CustomersFrom;
+''' whether it is a CRM or a real estate template (the contracts' and rows' appearance rules read IsCRM and
+''' IsImmovables).
 ''' </summary>
 Partial Public Class ContractTemplate
 
@@ -59,6 +60,16 @@ Partial Public Class ContractTemplate
         End Set
     End Property
     Private _CustomersFrom As CustomersFrom
+
+    Public Property ShortName() As String
+        Get
+            Return _ShortName
+        End Get
+        Set(ByVal value As String)
+            SetPropertyValue(Of String)("ShortName", _ShortName, value)
+        End Set
+    End Property
+    Private _ShortName As String
 
     Public Property IsCRM() As Boolean
         Get
