@@ -37,7 +37,12 @@ namespace DevExpress.ExpressApp.Security
 }
 namespace DevExpress.ExpressApp.AuditTrail
 {
-    public class AuditTrailModule : ModuleBase { public Type AuditDataItemPersistentType { get; set; } }
+    public class AuditTrailModule : ModuleBase
+    {
+        public Type AuditDataItemPersistentType { get; set; }
+        /// <summary>From now on the sessions store the changes they write (AuditDataItemPersistent).</summary>
+        public override void Setup(XafApplication application) { base.Setup(application); DevExpress.Persistent.AuditTrail.AuditTrailService.Instance.Enabled = true; }
+    }
 }
 namespace DevExpress.ExpressApp.Kpi { public class KpiModule : ModuleBase { } }
 namespace DevExpress.ExpressApp.Notifications

@@ -81,6 +81,8 @@ namespace DevExpress.Persistent.AuditTrail
     public class AuditTrailService
     {
         public static AuditTrailService Instance { get; } = new AuditTrailService();
+        /// <summary>Set by the audit trail module of an application: sessions then store the changes they write.</summary>
+        public bool Enabled { get; set; }
         public ObjectAuditingMode ObjectAuditingMode { get; set; }
         public IAuditTimestampStrategy TimestampStrategy { get; set; }
         public event EventHandler<SaveAuditTrailDataEventArgs> SaveAuditTrailData;

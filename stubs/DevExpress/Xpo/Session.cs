@@ -151,6 +151,7 @@ namespace DevExpress.Xpo
         internal void OnObjectChanged(PersistentBase o, string propertyName, object oldValue, object newValue)
         {
             MarkModified(o);
+            RememberOriginal(o, propertyName, oldValue);
             var map = ClassMap.Get(o.GetType());
             var mm = propertyName == null ? null : map.Members.FirstOrDefault(x => x.Name == propertyName);
             if (mm != null && mm.IsReference && mm.Association != null)
@@ -648,6 +649,7 @@ namespace DevExpress.Xpo
                 }
                 var work = changed.ToList();
                 if (work.Count == 0 && !linkChanges.Any()) return;
+                var audit = AuditItems(work);
                 using (var c = Layer.Open())
                 using (var tx = c.BeginTransaction())
                 {
@@ -659,6 +661,7 @@ namespace DevExpress.Xpo
                         else WriteUpdate(c, tx, o);
                     }
                     WriteLinks(c, tx);
+                    work.AddRange(WriteAudit(c, tx, audit));
                     tx.Commit();
                 }
                 foreach (var o in work)
@@ -810,7 +813,7 @@ namespace DevExpress.Xpo
         public virtual void Rollback()
         {
             var work = changed.ToList();
-            changed.Clear(); changedSet.Clear(); linkChanges.Clear();
+            changed.Clear(); changedSet.Clear(); linkChanges.Clear(); auditOriginals.Clear();
             foreach (var o in work)
             {
                 if (o.isNew) { RemoveFromIdentity(o); continue; }

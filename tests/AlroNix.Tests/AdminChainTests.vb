@@ -1,0 +1,167 @@
+Imports DevExpress.ExpressApp.Actions
+Imports DevExpress.ExpressApp.Editors
+Imports DevExpress.ExpressApp.Security
+Imports DevExpress.ExpressApp.SystemModule
+Imports DevExpress.ExpressApp.Xpo
+Imports DevExpress.Persistent.BaseImpl
+Imports AlroNix.Module
+Imports View = DevExpress.ExpressApp.View
+Imports ListView = DevExpress.ExpressApp.ListView
+
+''' <summary>
+''' Administration chains through the program's own controllers: a role's navigation rule set in the
+''' role editor hides an item from the role's user, queued e-mails of an HTML mail template are sent
+''' to the mail server, a changed record shows its audit trail, a central list view layout is saved
+''' and reset.
+''' </summary>
+Public Class AdminChainTests
+    Private ReadOnly dialogs As DialogCloser = TestDatabase.Dialogs
+
+    Public Sub New()
+        dialogs.Messages.Clear()
+    End Sub
+
+    Private Shared Function NewName() As String
+        Return "A" & Guid.NewGuid().ToString("N").Substring(0, 9)
+    End Function
+
+    ' The program's application on the test database with SysAdmin logged on.
+    Private Shared Function LoggedOnApplication() As AlroNixWindowsFormsApplication
+        TestDatabase.UpdatedApplication().Dispose()
+        TestDatabase.UseSignInService()
+        Dim app = AlroNixWindowsFormsApplication.CreateApplication()
+        app.Setup()
+        app.Logon(New ChangeLogon With {.UserName = "SysAdmin", .Password = "SysAdmin", .Company = "ALRONIX_TEST"})
+        Return app
+    End Function
+
+    ''' <summary>Shows the objects selected in their class's list view in the window.</summary>
+    Private Shared Function ShowSelected(ByVal app As XafApplication, ByVal window As Window, ByVal type As Type, ByVal selected As IEnumerable(Of Object)) As ListView
+        Dim os = TestDatabase.NewObjectSpace(app)
+        Dim list = app.CreateListView(os, type, True)
+        window.SetView(list)
+        list.SetSelection(selected.Select(Function(o) os.GetObject(o)).ToList())
+        Return list
+    End Function
+
+    ''' <summary>Opens the action's popup as the program does, lets the user fill it and presses OK.</summary>
+    Private Shared Function AcceptPopup(Of T As Controller)(ByVal app As XafApplication, ByVal window As Window, ByVal id As String, ByVal fill As Action(Of View)) As Boolean
+        Dim action = CType(window.GetController(Of T)().Actions(id), PopupWindowShowAction)
+        Dim dialog As New DialogController()
+        Dim popup = app.CreateWindow(TemplateContext.PopupWindow, {dialog}, False)
+        popup.SetView(action.GetPopupWindowParams().View)
+        fill(popup.View)
+        Return action.Accept(popup, dialog)
+    End Function
+
+    ''' <summary>Logs the user on and tells whether the main window's navigation shows the item.</summary>
+    Private Shared Function ItemShown(ByVal app As XafApplication, ByVal userName As String, ByVal id As String) As Boolean
+        Using os = app.CreateObjectSpace()
+            app.Security.Logon(os, New AuthenticationStandardLogonParameters With {.UserName = userName, .Password = "pw"})
+        End Using
+        Using window As New Window(app, TemplateContext.ApplicationWindow, True, New AlroNix.Module.Win.SISShowNavigationItemController(), New NavigationItemPermission())
+            Return window.GetController(Of ShowNavigationItemController)().ShowNavigationItemAction.Items.Find(id).Active
+        End Using
+    End Function
+
+    <Fact>
+    Public Sub RoleNavigationDisableHidesTheGroupFromTheRolesUserAndEnableShowsItAgain()
+        Dim name As String = NewName()
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim role = os.CreateObject(Of Role)()
+            role.Name = name
+            Dim user = os.CreateObject(Of User)()
+            user.UserName = name
+            user.SetPassword("pw")
+            user.Roles.Add(role)
+            os.CommitChanges()
+            Dim pick As Action(Of View) = Sub(v) CType(v, ListView).SetSelection(CType(v, ListView).CollectionSource.List.Cast(Of ModelNavigation)().Where(Function(n) n.Name = "Support").ToList())
+            ShowSelected(app, window, GetType(Role), {role})
+            Assert.True(AcceptPopup(Of RolesModelSecurity)(app, window, "aRoleNavigationDisable", pick))
+            Assert.False(ItemShown(app, name, "Support"))
+            ShowSelected(app, window, GetType(Role), {role})
+            Assert.True(AcceptPopup(Of RolesModelSecurity)(app, window, "aRoleNavigationEnable", pick))
+            Assert.True(ItemShown(app, name, "Support"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub QueuedMailsOfAnHTMLTemplateAreSentToTheMailServer()
+        Dim name As String = NewName()
+        Dim folder As String = IO.Path.Combine(IO.Path.GetTempPath(), name)
+        Dim server As New Threading.Thread(Sub() SmtpService.Program.Main({folder, "2527"}))
+        server.IsBackground = True
+        server.Start()
+        TestDatabase.WaitForPort(2527)
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim settings = os.FindObject(Of WebParameters)(CriteriaOperator.Parse("1=1"))
+            settings.SMTPHost = "127.0.0.1"
+            settings.SMTPPort = 2527
+            settings.SMTPUserName = "alronix"
+            settings.SMTPPassword = "pw"
+            settings.EnableSsl = False
+            settings.Email_SupportAdmin = "office@alronix.example"
+            Dim template = os.CreateObject(Of HTMLMailTemplate)()
+            template.ShortName = name
+            template.HTMLMailTemplateState = eHTMLMailTemplateState.eReady
+            template.HTMLBody = "<p>Dear {FirstName} {LastName},</p>"
+            Dim parameters = os.CreateObject(Of EMailSendQueueParameters)()
+            parameters.ShortName = name
+            parameters.NumberGenerator = os.CreateObject(Of NumberGenerator)()
+            parameters.NumberGenerator.ShortName = name
+            ' the third contact has no e-mail address: its row keeps the error, the others are sent
+            Dim contacts = {"Anna", "Bela", "Cili"}.Select(Function(first)
+                                                                Dim c = os.CreateObject(Of Contacts)()
+                                                                c.FirstName = first
+                                                                c.LastName = name
+                                                                If first <> "Cili" Then c.Email = first & "@" & name & ".example"
+                                                                Return c
+                                                            End Function).ToList()
+            os.CommitChanges()
+            ShowSelected(app, window, GetType(Contacts), contacts)
+            Assert.True(AcceptPopup(Of ContactsVC)(app, window, "aCreateEmailSendQueue",
+                Sub(v)
+                    Dim popup = CType(v.CurrentObject, Contact_EmailSendQueue_PopUp)
+                    popup.EMailSendQueueParameters = v.ObjectSpace.GetObject(parameters)
+                    Dim templates = CType(CType(v, DetailView).FindItem("HTMLMailTemplate"), ListPropertyEditor).ListView
+                    templates.SetSelection(templates.CollectionSource.List.Cast(Of HTMLMailTemplate)().Where(Function(x) x.ShortName = name).ToList())
+                End Sub))
+            Dim queue = os.FindObject(Of EMailSendQueueHeader)(CriteriaOperator.Parse("ShortName = ?", name))
+            Assert.Equal(3, queue.EMailSendQueueRows.Count)
+            ShowSelected(app, window, GetType(EMailSendQueueHeader), {queue})
+            CType(window.GetController(Of EMailSendQueueVC)().Actions("aEMailSendQueue_Send"), SimpleAction).DoExecute()
+        End Using
+        Using app = TestDatabase.UpdatedApplication(), os = TestDatabase.NewObjectSpace(app)
+            Dim queue = os.FindObject(Of EMailSendQueueHeader)(CriteriaOperator.Parse("ShortName = ?", name))
+            Assert.True(queue.IsExecuted)
+            Assert.NotEmpty(queue.EMailSendQueueRows.Single(Function(r) String.IsNullOrEmpty(r.EMailTo)).ExceptionMessage)
+        End Using
+        Dim mails = IO.Directory.GetFiles(folder, "*.eml").Select(Function(f) IO.File.ReadAllText(f)).ToList()
+        Assert.Equal(2, mails.Count)
+        Assert.Contains(mails, Function(m) m.Contains("To: Anna@" & name & ".example") AndAlso m.Contains("From: office@alronix.example") AndAlso m.Contains("Dear Anna " & name))
+    End Sub
+
+    <Fact>
+    Public Sub ChangedRecordShowsItsAuditTrail()
+        Dim name As String = NewName()
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim text = os.CreateObject(Of HTMLMailTemplate)()
+            text.ShortName = name
+            os.CommitChanges()
+            text.ShortName = name & "-2"
+            os.CommitChanges()
+            Dim detail = app.CreateDetailView(os, text, True)
+            window.SetView(detail)
+            Dim action = window.GetController(Of AuditTrailVC)().Actions("aGetAuditTrail")
+            Dim shown As ListView = Nothing
+            AddHandler action.Executed, Sub(s, e) shown = CType(e.ShowViewParameters.CreatedView, ListView)
+            CType(action, SimpleAction).DoExecute()
+            Dim items = shown.CollectionSource.List.Cast(Of AuditDataItemPersistent)().ToList()
+            Assert.Contains(items, Function(i) i.OperationType = "ObjectCreated" AndAlso i.UserName = "SysAdmin")
+            Assert.Contains(items, Function(i) i.OperationType = "ObjectChanged" AndAlso i.PropertyName = "ShortName" AndAlso i.OldValue = name AndAlso i.NewValue = name & "-2")
+        End Using
+    End Sub
+End Class
