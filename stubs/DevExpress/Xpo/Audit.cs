@@ -1,5 +1,6 @@
 // Stand-in for the vendor ORM (DevExpress.Xpo), the audit trail part: while an application with the
-// audit trail module runs (AuditTrailService.Enabled), a session remembers the first old value of each
+// audit trail module runs (AuditTrailService.Enabled), the session of an object space (the unit of
+// work of an XPObjectSpace; not one the code makes itself) remembers the first old value of each
 // changed property of a stored object and, in the transaction that writes the objects, stores one
 // AuditDataItemPersistent per change (ObjectCreated, ObjectChanged with old and new value,
 // ObjectDeleted) with the time and the signed-in user, unless a SaveAuditTrailData handler marks the
@@ -16,11 +17,14 @@ namespace DevExpress.Xpo
 {
     public partial class Session
     {
+        /// <summary>Set for the unit of work of an object space: its saves are audited.</summary>
+        internal bool Audited;
+        private bool Auditing => Audited && AuditTrailService.Instance.Enabled;
         private readonly Dictionary<PersistentBase, Dictionary<string, object>> auditOriginals = new Dictionary<PersistentBase, Dictionary<string, object>>();
 
         private void RememberOriginal(PersistentBase o, string propertyName, object oldValue)
         {
-            if (!AuditTrailService.Instance.Enabled || o.isNew || propertyName == null || o is AuditDataItemPersistent) return;
+            if (!Auditing || o.isNew || propertyName == null || o is AuditDataItemPersistent) return;
             if (!auditOriginals.TryGetValue(o, out var values)) auditOriginals[o] = values = new Dictionary<string, object>();
             if (!values.ContainsKey(propertyName)) values[propertyName] = oldValue;
         }
@@ -29,7 +33,7 @@ namespace DevExpress.Xpo
         private List<object> AuditItems(List<PersistentBase> work)
         {
             var items = new List<object>();
-            if (!AuditTrailService.Instance.Enabled) return items;
+            if (!Auditing) return items;
             foreach (var o in work)
             {
                 if (o is AuditDataItemPersistent || (o.isNew && o.isDeleted)) continue;

@@ -17,6 +17,7 @@ namespace DevExpress.ExpressApp.Xpo
         public XPObjectSpace(UnitOfWork session)
         {
             Session = session;
+            Session.Audited = true;
             Session.ObjectChanged += (s, e) => ObjectChanged?.Invoke(this, new ObjectChangedEventArgs(e.Object, e.PropertyName, e.OldValue, e.NewValue));
         }
 
