@@ -164,4 +164,29 @@ Public Class AdminChainTests
             Assert.Contains(items, Function(i) i.OperationType = "ObjectChanged" AndAlso i.PropertyName = "ShortName" AndAlso i.OldValue = name AndAlso i.NewValue = name & "-2")
         End Using
     End Sub
+
+    <Fact>
+    Public Sub CentralListViewLayoutIsSavedForEveryoneAndReset()
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim model = app.Model.Views("Contacts_ListView")
+            CType(model, IModelListViewExtender).IsCentralListView = True
+            Dim column = CType(model, DevExpress.ExpressApp.Model.IModelListView).Columns.First(Function(c) c.Index >= 0)
+            Dim opened As Func(Of ListView) = Function()
+                                                   Dim list = app.CreateListView(TestDatabase.NewObjectSpace(app), GetType(Contacts), True)
+                                                   window.SetView(list)
+                                                   DevExpress.ExpressApp.Win.WinViews.CreateViewControl(list, Nothing)
+                                                   Return list
+                                               End Function
+            column.Width = 321 ' the administrator widens a column and saves the layout
+            opened()
+            CType(window.GetController(Of AlroNix.Module.Win.CentralListViewVC)().Actions("aSaveCentralListViewSettings"), SimpleAction).DoExecute()
+            column.Width = 50
+            opened()
+            Assert.Equal(321, column.Width) ' the stored layout is applied when the list opens
+            CType(window.GetController(Of AlroNix.Module.Win.CentralListViewVC)().Actions("aResetCentralListViewSettings"), SimpleAction).DoExecute()
+            Using os = TestDatabase.NewObjectSpace(app)
+                Assert.Null(os.FindObject(Of ModelListView)(CriteriaOperator.Parse("Id = 'Contacts_ListView'")))
+            End Using
+        End Using
+    End Sub
 End Class

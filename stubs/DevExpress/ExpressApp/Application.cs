@@ -169,7 +169,7 @@ namespace DevExpress.ExpressApp
 
         /// <summary>
         /// Runs the logon: the LoggingOn hook, then the security strategy's authentication against a
-        /// new object space, the database check and the LoggedOn hook. Returns false when it failed;
+        /// new object space, the database check, the user's model differences and the LoggedOn hook. Returns false when it failed;
         /// the failure is passed to OnLogonFailed and, unless handled, thrown.
         /// </summary>
         public virtual bool Logon(object logonParameters)
@@ -184,6 +184,8 @@ namespace DevExpress.ExpressApp
                         Security.Logon(os, logonParameters);
                 }
                 IsLoggedOn = true;
+                // the signed-in user's model differences (a custom store's, when one is given)
+                if (Model != null) CreateUserModelDifferenceStore()?.Load(model);
                 WriteLastLogonParameters(logonParameters);
                 OnLoggedOn(new LogonEventArgs(logonParameters));
                 return true;

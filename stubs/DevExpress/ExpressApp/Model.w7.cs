@@ -10,7 +10,8 @@ namespace DevExpress.ExpressApp
 
 namespace DevExpress.ExpressApp.Model
 {
-    public partial interface IModelListView
+    /// <summary>The system modules' settings of a list view (auto filter row, find panel) belong to every list view.</summary>
+    public partial interface IModelListView : SystemModule.IModelListViewShowAutoFilterRow, Win.SystemModule.IModelListViewShowFindPanel
     {
         /// <summary>The list editor class that shows the view.</summary>
         Type EditorType { get; set; }

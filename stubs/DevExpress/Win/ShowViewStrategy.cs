@@ -48,8 +48,16 @@ namespace DevExpress.ExpressApp.Win
             return view;
         }
 
-        /// <summary>The list editor the model names (EditorType), a tree for tree node classes, the scheduler for events, else the grid.</summary>
+        /// <summary>The list view's editor; a model that names none then names the one made (its default, which controllers compare).</summary>
         private static DevExpress.ExpressApp.Editors.ListEditor CreateListEditor(ListView view)
+        {
+            var editor = ChooseListEditor(view);
+            if (view.Model != null && view.Model.EditorType == null) view.Model.EditorType = editor.GetType();
+            return editor;
+        }
+
+        /// <summary>The list editor the model names (EditorType), a tree for tree node classes, the scheduler for events, else the grid.</summary>
+        private static DevExpress.ExpressApp.Editors.ListEditor ChooseListEditor(ListView view)
         {
             Type editorType = null;
             try { editorType = view.Model?.GetValue<Type>("EditorType"); } catch (Exception) { }

@@ -115,6 +115,7 @@ namespace DevExpress.ExpressApp.Win
 
         private static Control CreateListControl(ListView view, WinShowViewStrategy strategy)
         {
+            view.OnControlsCreating(); // the controllers may change the view's model before its editor is built
             ListEditor editor = view.Editor;
             if (editor == null) return new Label { Text = view.Caption };
             editor.ListView = view;
