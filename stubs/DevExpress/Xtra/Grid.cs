@@ -131,6 +131,7 @@ namespace DevExpress.XtraGrid.Columns
         public bool Visible { get { return visible; } set { visible = value; if (value && visibleIndex < 0) visibleIndex = View?.Columns.Count ?? 0; View?.Rebind(); } }
         public int VisibleIndex { get { return visible ? visibleIndex : -1; } set { visibleIndex = value; visible = value >= 0; View?.Rebind(); } }
         public int Width { get { return width; } set { width = value; View?.Rebind(); } }
+        internal void KeepWidth(int value) { width = value; }
         public int AbsoluteIndex { get { return View == null ? -1 : View.Columns.IndexOf(this); } }
         public int ImageIndex { get; set; } = -1;
         public int GroupIndex { get; set; } = -1;
@@ -305,6 +306,8 @@ namespace DevExpress.XtraGrid.Views.Base
                 CellValueChanged?.Invoke(this, new CellValueChangedEventArgs(e.RowIndex, col, t.Rows[e.RowIndex].Cells[e.ColumnIndex].Value));
             };
             t.SelectionChanged += (s, e) => { if (!binding) SelectionChanged?.Invoke(this, new Data.SelectionChangedEventArgs(Data.CollectionChangeAction.Refresh, -1)); };
+            // a column the user widens keeps its width (the column's layout is read and saved from it)
+            t.ColumnWidthChanged += (s, e) => { if (!binding && e.Column.Tag is GridColumn c) c.KeepWidth(e.Column.Width); };
             t.CurrentCellChanged += (s, e) =>
             {
                 if (binding) return;
