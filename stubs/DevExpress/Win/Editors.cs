@@ -35,13 +35,13 @@ namespace DevExpress.ExpressApp.Win.Editors
             if (Control != null)
             {
                 Control.TextChanged += (s, e) => { if (ControlBindingProperty == "Text") ControlChanged(); };
-                if (ControlBindingProperty == "RtfText") WatchInnerText(Control);
+                if (ControlBindingProperty == "RtfText" || ControlBindingProperty == "FilterString") WatchInnerText(Control);
                 Control.Enabled = AllowEdit;
             }
             base.OnControlCreated();
         }
 
-        /// <summary>A rich text editor bound by its RtfText changes its value as the text of the controls it is made of changes.</summary>
+        /// <summary>A rich text editor bound by its RtfText (a filter editor by its FilterString) changes its value as the text of the controls it is made of changes.</summary>
         private void WatchInnerText(Control c)
         {
             foreach (Control child in c.Controls) { child.TextChanged += (s, e) => ControlChanged(); WatchInnerText(child); }

@@ -54,6 +54,7 @@ namespace DevExpress.ExpressApp.Win
                 try { return (PropertyEditor)custom.GetConstructor(new[] { typeof(Type), typeof(IModelMemberViewItem) }).Invoke(new object[] { objectType, model }); }
                 catch (Exception e) { Console.Error.WriteLine("Editor " + custom + ": " + e.Message); }
             Type t = Nullable.GetUnderlyingType(mi.MemberType) ?? mi.MemberType;
+            if (t == typeof(string) && mi.FindAttribute<CriteriaOptionsAttribute>() != null) return new CriteriaPropertyEditor(objectType, model);
             if (t == typeof(string)) return new StringPropertyEditor(objectType, model);
             if (t == typeof(bool)) return new BooleanPropertyEditor(objectType, model);
             if (t == typeof(DateTime)) return new DatePropertyEditor(objectType, model);
