@@ -189,4 +189,22 @@ Public Class AdminChainTests
             End Using
         End Using
     End Sub
+
+    <Fact>
+    Public Sub CustomRoleEditorLoadsARolesObjectPermissionsIntoTheMatrix()
+        Dim name As String = NewName()
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim role = os.CreateObject(Of Role)()
+            role.Name = name
+            role.AddPermission(New ObjectAccessPermission(GetType(Contacts), ObjectAccess.Read Or ObjectAccess.Navigate))
+            os.CommitChanges()
+            window.SetView(app.CreateListView(TestDatabase.NewObjectSpace(app), "PermissionMatrix_ListView", True))
+            CType(window.GetController(Of AlroNix.Module.Win.CustomRoleEditorVC)().Actions("aCustomRoleLoad"), SimpleAction).DoExecute()
+            Dim row = TestDatabase.NewObjectSpace(app).FindObject(Of AlroNix.Module.Win.PermissionMatrix)(CriteriaOperator.Parse("Role.Name = ?", name))
+            Assert.Equal("Contacts", row.ObjectType)
+            Assert.Equal(AlroNix.Module.Win.ePermissionType.Allow, row.IsNavigate)
+            Assert.Equal(AlroNix.Module.Win.ePermissionType.NotSet, row.IsWrite)
+        End Using
+    End Sub
 End Class

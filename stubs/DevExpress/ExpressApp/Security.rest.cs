@@ -47,6 +47,16 @@ namespace DevExpress.ExpressApp.Security
             e.AddAttribute("version", "1");
             if (ObjectType != null) e.AddAttribute("objectType", SecurityElement.Escape(ObjectType.AssemblyQualifiedName));
             e.AddAttribute("access", Access.ToString().Replace(" ", ""));
+            // one item per granted access, as the custom role editor reads them (type, access, Allow)
+            foreach (ObjectAccess a in new[] { ObjectAccess.Read, ObjectAccess.Write, ObjectAccess.Create, ObjectAccess.Delete, ObjectAccess.Navigate })
+            {
+                if ((Access & a) != a || ObjectType == null) continue;
+                var item = new SecurityElement("ParticularAccessItem");
+                item.AddAttribute("objectType", SecurityElement.Escape(ObjectType.FullName));
+                item.AddAttribute("access", a.ToString());
+                item.AddAttribute("modifier", "Allow");
+                e.AddChild(item);
+            }
             return e;
         }
         public void FromXml(SecurityElement e)

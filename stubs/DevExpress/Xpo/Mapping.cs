@@ -202,6 +202,8 @@ namespace DevExpress.Xpo
             // one member per column: an explicitly [Persistent] member wins over a plain property
             Members = Members.GroupBy(x => x.Table + "." + x.Column, StringComparer.OrdinalIgnoreCase)
                 .Select(g => g.FirstOrDefault(x => x.Explicit) ?? g.First()).ToList();
+            // a class with its own ObjectType member (PermissionMatrix) stores that, not the type id, in the column
+            if (this == Root && Members.Any(x => string.Equals(x.Column, "ObjectType", StringComparison.OrdinalIgnoreCase))) HasObjectType = false;
             if (Key == null)
             {
                 Key = Members.FirstOrDefault(x => x.Name == "Oid");
