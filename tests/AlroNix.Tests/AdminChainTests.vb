@@ -54,6 +54,12 @@ Public Class AdminChainTests
         Return action.Accept(popup, dialog)
     End Function
 
+    Private Shared Function NewRole(ByVal os As DevExpress.ExpressApp.Xpo.XPObjectSpace, ByVal name As String) As Role
+        Dim role = os.CreateObject(Of Role)()
+        role.Name = name
+        Return role
+    End Function
+
     ''' <summary>Logs the user on and tells whether the main window's navigation shows the item.</summary>
     Private Shared Function ItemShown(ByVal app As XafApplication, ByVal userName As String, ByVal id As String) As Boolean
         Using os = app.CreateObjectSpace()
@@ -69,8 +75,7 @@ Public Class AdminChainTests
         Dim name As String = NewName()
         Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
             Dim os = TestDatabase.NewObjectSpace(app)
-            Dim role = os.CreateObject(Of Role)()
-            role.Name = name
+            Dim role = NewRole(os, name)
             Dim user = os.CreateObject(Of User)()
             user.UserName = name
             user.SetPassword("pw")
@@ -195,9 +200,7 @@ Public Class AdminChainTests
         Dim name As String = NewName()
         Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
             Dim os = TestDatabase.NewObjectSpace(app)
-            Dim role = os.CreateObject(Of Role)()
-            role.Name = name
-            role.AddPermission(New ObjectAccessPermission(GetType(Contacts), ObjectAccess.Read Or ObjectAccess.Navigate))
+            NewRole(os, name).AddPermission(New ObjectAccessPermission(GetType(Contacts), ObjectAccess.Read Or ObjectAccess.Navigate))
             os.CommitChanges()
             window.SetView(app.CreateListView(TestDatabase.NewObjectSpace(app), "PermissionMatrix_ListView", True))
             CType(window.GetController(Of AlroNix.Module.Win.CustomRoleEditorVC)().Actions("aCustomRoleLoad"), SimpleAction).DoExecute()
