@@ -258,9 +258,8 @@ Partial Public Class CustomRoleEditorVC
                         End If
                         i = i + 1
                     Next
-                    ' Each IPermission node needs at least one ParticularAccessItem. Otherwise
-                    ' rec still holds the previous node's row, or Nothing for the first node.
-                    rec.Save()
+                    ' A node without ParticularAccessItem (the model-edit permission) makes no row.
+                    If i > 0 Then rec.Save()
                 Next
 
             Next

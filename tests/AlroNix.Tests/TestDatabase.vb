@@ -50,7 +50,8 @@ Public Module TestDatabase
             t.Start()
             WaitForPort(8095)
             Net.WebRequest.DefaultWebProxy = New Net.WebProxy("http://127.0.0.1:8095")
-            Net.ServicePointManager.DefaultConnectionLimit = 64
+            ' each logon leaves the program's sign-in responses unclosed, holding their connections
+            Net.ServicePointManager.DefaultConnectionLimit = 1024
             _SignInStarted = True
         End SyncLock
     End Sub
