@@ -26,15 +26,6 @@ Public Class AdminChainTests
     End Function
 
     ' The program's application on the test database with SysAdmin logged on.
-    Private Shared Function LoggedOnApplication() As AlroNixWindowsFormsApplication
-        TestDatabase.UpdatedApplication().Dispose()
-        TestDatabase.UseSignInService()
-        Dim app = AlroNixWindowsFormsApplication.CreateApplication()
-        app.Setup()
-        app.Logon(New ChangeLogon With {.UserName = "SysAdmin", .Password = "SysAdmin", .Company = "ALRONIX_TEST"})
-        Return app
-    End Function
-
     ''' <summary>Shows the objects selected in their class's list view in the window.</summary>
     Private Shared Function ShowSelected(ByVal app As XafApplication, ByVal window As Window, ByVal type As Type, ByVal selected As IEnumerable(Of Object)) As ListView
         Dim os = TestDatabase.NewObjectSpace(app)
@@ -42,16 +33,6 @@ Public Class AdminChainTests
         window.SetView(list)
         list.SetSelection(selected.Select(Function(o) os.GetObject(o)).ToList())
         Return list
-    End Function
-
-    ''' <summary>Opens the action's popup as the program does, lets the user fill it and presses OK.</summary>
-    Private Shared Function AcceptPopup(Of T As Controller)(ByVal app As XafApplication, ByVal window As Window, ByVal id As String, ByVal fill As Action(Of View)) As Boolean
-        Dim action = CType(window.GetController(Of T)().Actions(id), PopupWindowShowAction)
-        Dim dialog As New DialogController()
-        Dim popup = app.CreateWindow(TemplateContext.PopupWindow, {dialog}, False)
-        popup.SetView(action.GetPopupWindowParams().View)
-        fill(popup.View)
-        Return action.Accept(popup, dialog)
     End Function
 
     Private Shared Function NewRole(ByVal os As DevExpress.ExpressApp.Xpo.XPObjectSpace, ByVal name As String) As Role

@@ -20,12 +20,6 @@ Public Class ChainTests
         Return "C" & Guid.NewGuid().ToString("N").Substring(0, 9)
     End Function
 
-    ''' <summary>Shows the view in the window and runs the simple action of the controller on it, as its button does.</summary>
-    Private Shared Sub Run(Of T As Controller)(ByVal window As Window, ByVal view As View, ByVal id As String)
-        If window.View IsNot view Then window.SetView(view)
-        CType(window.GetController(Of T)().Actions(id), SimpleAction).DoExecute()
-    End Sub
-
     ''' <summary>Selects the saved object in its class's list view and runs the simple action there; returns the view the action opens, if any.</summary>
     Private Shared Function RunOnSelected(Of T As Controller)(ByVal app As XafApplication, ByVal window As Window, ByVal selected As Object, ByVal id As String) As View
         Dim os = TestDatabase.NewObjectSpace(app)
@@ -42,32 +36,6 @@ Public Class ChainTests
     End Function
 
     ' The program's application on the test database with SysAdmin logged on, as the program starts it.
-    Private Shared Function LoggedOnApplication() As AlroNixWindowsFormsApplication
-        TestDatabase.UpdatedApplication().Dispose()
-        TestDatabase.UseSignInService()
-        Dim app = AlroNixWindowsFormsApplication.CreateApplication()
-        app.Setup()
-        app.Logon(New ChangeLogon With {.UserName = "SysAdmin", .Password = "SysAdmin", .Company = "ALRONIX_TEST"})
-        Return app
-    End Function
-
-    ''' <summary>Opens the popup of the action in a popup window with its dialog's OK and Cancel, as the program does, lets the user fill it, and presses OK.</summary>
-    Private Shared Function AcceptPopup(Of T As Controller)(ByVal app As XafApplication, ByVal window As Window, ByVal id As String, ByVal fill As Action(Of View)) As Boolean
-        Dim action = CType(window.GetController(Of T)().Actions(id), PopupWindowShowAction)
-        Dim dialog As New DevExpress.ExpressApp.SystemModule.DialogController()
-        Dim popup = app.CreateWindow(TemplateContext.PopupWindow, {dialog}, False)
-        popup.SetView(action.GetPopupWindowParams().View)
-        fill(popup.View)
-        Return action.Accept(popup, dialog)
-    End Function
-
-    Private Shared Function Account(ByVal os As XPObjectSpace, ByVal number As String) As ChartOfAccounts
-        Dim a = os.CreateObject(Of ChartOfAccounts)()
-        a.AccountYear = Today.Year
-        a.AccountNumber = number
-        Return a
-    End Function
-
     ''' <summary>A cash desk of a new company in HUF, with its number generators, accounts and rounding.</summary>
     Private Shared Function NewCassa(ByVal os As XPObjectSpace) As LiquidAssets
         Dim name As String = NewName()
@@ -116,13 +84,6 @@ Public Class ChainTests
         document.row_AmountHUF = amount
         Run(Of GLCassaVC)(window, view, "aToTable_GLCassa")
     End Sub
-
-    Private Shared Function Generator(ByVal os As XPObjectSpace, ByVal name As String) As NumberGenerator
-        Dim g = os.CreateObject(Of NumberGenerator)()
-        g.ShortName = name
-        g.SerialNumberDigit = 4
-        Return g
-    End Function
 
     ''' <summary>A storage with its number generators and its normal input move type, and two products.</summary>
     Private Shared Function NewStorage(ByVal os As XPObjectSpace, ByVal products As List(Of Products)) As StorageMoveType
@@ -296,16 +257,6 @@ Public Class ChainTests
         End Using
     End Sub
 
-    ''' <summary>The report previews the window is asked for (their criteria), handled instead of shown.</summary>
-    Private Shared Function Previews(ByVal window As Window) As List(Of String)
-        Dim asked As New List(Of String)
-        AddHandler window.GetController(Of DevExpress.ExpressApp.Reports.ReportServiceController)().CustomShowPreview, Sub(s, e)
-                                                                                                                      asked.Add(e.Criteria.ToString())
-                                                                                                                      e.Handled = True
-                                                                                                                  End Sub
-        Return asked
-    End Function
-
     ''' <summary>A storage in of 12 of the first product and 3.5 of the second, typed row by row (To table) and finalized; its receipt is previewed.</summary>
     Private Shared Function FinalizedStorageIn(ByVal app As XafApplication, ByVal window As Window, ByVal products As List(Of Products)) As StorageInHeader
         Dim os = TestDatabase.NewObjectSpace(app)
@@ -324,12 +275,6 @@ Public Class ChainTests
         Run(Of StorageTransactionsInVC)(window, view, "aFinalize_StorageIn")
         Assert.Contains(header.DocumentNumber, previewed.Single())
         Return header
-    End Function
-
-    Private Shared Function FreeStock(ByVal app As XafApplication, ByVal storage As Storage, ByVal product As Products) As Double
-        Using check = TestDatabase.NewObjectSpace(app)
-            Return check.FindObject(Of StorageComputed)(CriteriaOperator.Parse("Storage.Oid=? and Products.Oid=?", storage.Oid, product.Oid)).QTTFree
-        End Using
     End Function
 
     ''' <summary>A storage out of the storage's stock of the product, the quantity typed and added (To table) on its detail view.</summary>

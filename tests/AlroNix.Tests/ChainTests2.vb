@@ -13,13 +13,6 @@ Public Class ChainTests2
         Return "C" & Guid.NewGuid().ToString("N").Substring(0, 10)
     End Function
 
-    ''' <summary>A window of the application showing the view, with the modules' controllers.</summary>
-    Private Shared Function Show(ByVal app As XafApplication, ByVal view As DevExpress.ExpressApp.View) As Window
-        Dim window = app.CreateWindow(TemplateContext.View, Nothing, False)
-        window.SetView(view)
-        Return window
-    End Function
-
     ''' <summary>Runs the action; returns the view it asks to show.</summary>
     Private Shared Function ViewOf(ByVal action As ActionBase, ByVal run As Action) As DevExpress.ExpressApp.View
         Dim shown As DevExpress.ExpressApp.View = Nothing

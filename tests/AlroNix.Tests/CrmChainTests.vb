@@ -13,12 +13,6 @@ Public Class CrmChainTests
         Return "M" & Guid.NewGuid().ToString("N").Substring(0, 10)
     End Function
 
-    Private Shared Function Show(ByVal app As XafApplication, ByVal view As DevExpress.ExpressApp.View) As Window
-        Dim window = app.CreateWindow(TemplateContext.View, Nothing, False)
-        window.SetView(view)
-        Return window
-    End Function
-
     ''' <summary>Runs a popup action as its OK button does: its view is filled, then Execute runs.</summary>
     Private Shared Sub RunPopup(ByVal action As PopupWindowShowAction, ByVal fill As Action(Of Object))
         Dim params = action.GetPopupWindowParams()
@@ -110,17 +104,6 @@ Public Class CrmChainTests
             Assert.Null(os.FindObject(Of Contacts)(CriteriaOperator.Parse("LastName=?", name)))
         End Using
     End Sub
-    ''' <summary>The report previews the window is asked for (their criteria), handled instead of shown.</summary>
-    Private Shared Function Previews(ByVal window As Window) As List(Of String)
-        Dim asked As New List(Of String)
-        AddHandler window.GetController(Of DevExpress.ExpressApp.Reports.ReportServiceController)().CustomShowPreview,
-            Sub(s, e)
-                asked.Add(e.Criteria.ToString())
-                e.Handled = True
-            End Sub
-        Return asked
-    End Function
-
     <Fact>
     Public Sub CustomerMeetingIsPrintedWithItsTypesReportAndATypelessOneIsRefused()
         Dim name As String = NewName()

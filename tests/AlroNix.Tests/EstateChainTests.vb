@@ -19,15 +19,6 @@ Public Class EstateChainTests
         Return "E" & Guid.NewGuid().ToString("N").Substring(0, 9)
     End Function
 
-    Private Shared Function LoggedOnApplication() As AlroNixWindowsFormsApplication
-        TestDatabase.UpdatedApplication().Dispose()
-        TestDatabase.UseSignInService()
-        Dim app = AlroNixWindowsFormsApplication.CreateApplication()
-        app.Setup()
-        app.Logon(New ChangeLogon With {.UserName = "SysAdmin", .Password = "SysAdmin", .Company = "ALRONIX_TEST"})
-        Return app
-    End Function
-
     ''' <summary>A group with one stairway and floor, its parameters for the owner company (VAT 27%), and an apartment per (net area, net HUF price per m², for sale).</summary>
     Private Shared Function NewGroup(ByVal os As XPObjectSpace, ParamArray apartments As Tuple(Of Double, Double, Boolean)()) As ImmovablesGroups
         Dim name As String = NewName()

@@ -12,13 +12,6 @@ Public Class HrProjectChainTests
         Return "H" & Guid.NewGuid().ToString("N").Substring(0, 10)
     End Function
 
-    ''' <summary>A window of the application showing the view, with the modules' controllers.</summary>
-    Private Shared Function Show(ByVal app As XafApplication, ByVal view As DevExpress.ExpressApp.View) As Window
-        Dim window = app.CreateWindow(TemplateContext.View, Nothing, False)
-        window.SetView(view)
-        Return window
-    End Function
-
     ''' <summary>Runs a popup action as its OK button does: its view is filled in a dialog window, then Execute runs.</summary>
     Private Shared Sub RunPopup(ByVal action As PopupWindowShowAction, ByVal fill As Action(Of DevExpress.ExpressApp.View))
         Dim params = action.GetPopupWindowParams()

@@ -15,20 +15,6 @@ Public Class LedgerChainTests
         Return "L" & Guid.NewGuid().ToString("N").Substring(0, 9)
     End Function
 
-    Private Shared Function LoggedOnApplication() As AlroNixWindowsFormsApplication
-        TestDatabase.UpdatedApplication().Dispose()
-        TestDatabase.UseSignInService()
-        Dim app = AlroNixWindowsFormsApplication.CreateApplication()
-        app.Setup()
-        app.Logon(New ChangeLogon With {.UserName = "SysAdmin", .Password = "SysAdmin", .Company = "ALRONIX_TEST"})
-        Return app
-    End Function
-
-    Private Shared Sub Run(Of T As Controller)(ByVal window As Window, ByVal view As View, ByVal id As String)
-        If window.View IsNot view Then window.SetView(view)
-        CType(window.GetController(Of T)().Actions(id), SimpleAction).DoExecute()
-    End Sub
-
     ''' <summary>Saves the new document, selects it in its list and runs the action there (Make Editable, Storno); returns the view the action opens.</summary>
     Private Shared Function RunOnSaved(Of T As Controller)(ByVal app As XafApplication, ByVal window As Window, ByVal saving As XPObjectSpace, ByVal document As Object, ByVal id As String) As View
         saving.CommitChanges()
@@ -44,13 +30,6 @@ Public Class LedgerChainTests
         Run(Of T)(window, list, id)
         RemoveHandler action.Executed, handler
         Return opened
-    End Function
-
-    Private Shared Function Account(ByVal os As XPObjectSpace, ByVal number As String) As ChartOfAccounts
-        Dim a = os.CreateObject(Of ChartOfAccounts)()
-        a.AccountYear = Today.Year
-        a.AccountNumber = number
-        Return a
     End Function
 
     ''' <summary>A bank account or compensation desk in HUF of a new company, with its account and incoming number generator.</summary>

@@ -15,29 +15,6 @@ Public Class RegistryChainTests
         dialogs.Messages.Clear()
     End Sub
 
-    Private Shared Function LoggedOnApplication() As AlroNixWindowsFormsApplication
-        TestDatabase.UpdatedApplication().Dispose()
-        TestDatabase.UseSignInService()
-        Dim app = AlroNixWindowsFormsApplication.CreateApplication()
-        app.Setup()
-        app.Logon(New ChangeLogon With {.UserName = "SysAdmin", .Password = "SysAdmin", .Company = "ALRONIX_TEST"})
-        Return app
-    End Function
-
-    Private Shared Sub Run(Of T As Controller)(ByVal window As Window, ByVal view As View, ByVal id As String)
-        If window.View IsNot view Then window.SetView(view)
-        CType(window.GetController(Of T)().Actions(id), SimpleAction).DoExecute()
-    End Sub
-
-    Private Shared Function AcceptPopup(Of T As Controller)(ByVal app As XafApplication, ByVal window As Window, ByVal id As String, Optional ByVal fill As Action(Of View) = Nothing) As Boolean
-        Dim action = CType(window.GetController(Of T)().Actions(id), PopupWindowShowAction)
-        Dim dialog As New DevExpress.ExpressApp.SystemModule.DialogController()
-        Dim popup = app.CreateWindow(TemplateContext.PopupWindow, {dialog}, False)
-        popup.SetView(action.GetPopupWindowParams().View)
-        If fill IsNot Nothing Then fill(popup.View)
-        Return action.Accept(popup, dialog)
-    End Function
-
     ''' <summary>Selects the objects in the list view and runs the controller's simple action there.</summary>
     Private Shared Sub RunOnList(Of T As Controller)(ByVal app As XafApplication, ByVal window As Window, ByVal viewId As String, ByVal type As Type, ByVal selected As Object(), ByVal id As String)
         Dim os = TestDatabase.NewObjectSpace(app)

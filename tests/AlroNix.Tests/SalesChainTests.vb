@@ -19,22 +19,6 @@ Public Class SalesChainTests
         Return "S" & Guid.NewGuid().ToString("N").Substring(0, 9)
     End Function
 
-    Private Shared Function LoggedOnApplication() As AlroNixWindowsFormsApplication
-        TestDatabase.UpdatedApplication().Dispose()
-        TestDatabase.UseSignInService()
-        Dim app = AlroNixWindowsFormsApplication.CreateApplication()
-        app.Setup()
-        app.Logon(New ChangeLogon With {.UserName = "SysAdmin", .Password = "SysAdmin", .Company = "ALRONIX_TEST"})
-        Return app
-    End Function
-
-    Private Shared Function Generator(ByVal os As XPObjectSpace, ByVal name As String) As NumberGenerator
-        Dim g = os.CreateObject(Of NumberGenerator)()
-        g.ShortName = name
-        g.SerialNumberDigit = 4
-        Return g
-    End Function
-
     ''' <summary>
     ''' Presses the action of the controller in the frame as its button does: a popup action's view
     ''' opens in a popup window with the controllers, is filled, and its OK pressed. Returns the view

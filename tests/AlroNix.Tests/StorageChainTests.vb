@@ -15,31 +15,6 @@ Public Class StorageChainTests
         dialogs.Messages.Clear()
     End Sub
 
-    Private Shared Function Logon() As AlroNixWindowsFormsApplication
-        TestDatabase.UpdatedApplication().Dispose()
-        TestDatabase.UseSignInService()
-        Dim app = AlroNixWindowsFormsApplication.CreateApplication()
-        app.Setup()
-        app.Logon(New ChangeLogon With {.UserName = "SysAdmin", .Password = "SysAdmin", .Company = "ALRONIX_TEST"})
-        Return app
-    End Function
-
-    ''' <summary>The criteria of the report previews the window is asked for, handled instead of shown.</summary>
-    Private Shared Function Previews(ByVal window As Window) As List(Of String)
-        Dim asked As New List(Of String)
-        AddHandler window.GetController(Of DevExpress.ExpressApp.Reports.ReportServiceController)().CustomShowPreview,
-            Sub(s, e)
-                asked.Add(e.Criteria.ToString())
-                e.Handled = True
-            End Sub
-        Return asked
-    End Function
-
-    Private Shared Sub Run(Of T As Controller)(ByVal window As Window, ByVal view As View, ByVal id As String)
-        If window.View IsNot view Then window.SetView(view)
-        CType(window.GetController(Of T)().Actions(id), SimpleAction).DoExecute()
-    End Sub
-
     ''' <summary>Shows the view, opens the action's popup with OK and Cancel, lets the user fill it and presses OK.</summary>
     Private Shared Sub Accept(Of T As Controller)(ByVal app As XafApplication, ByVal window As Window, ByVal view As View, ByVal id As String, ByVal fill As Action(Of Object))
         If window.View IsNot view Then window.SetView(view)
@@ -50,13 +25,6 @@ Public Class StorageChainTests
         fill(popup.View.CurrentObject)
         action.Accept(popup, dialog)
     End Sub
-
-    Private Shared Function Generator(ByVal os As XPObjectSpace, ByVal name As String) As NumberGenerator
-        Dim g = os.CreateObject(Of NumberGenerator)()
-        g.ShortName = name
-        g.SerialNumberDigit = 4
-        Return g
-    End Function
 
     ''' <summary>A storage of a new own company, three products, and 12 of the first and 3.5 of the second taken in (typed row by row, finalized).</summary>
     Private Shared Function StockedStorage(ByVal app As XafApplication, ByVal window As Window, ByVal products As List(Of Products)) As Storage
@@ -101,15 +69,9 @@ Public Class StorageChainTests
         Return move
     End Function
 
-    Private Shared Function FreeStock(ByVal app As XafApplication, ByVal storage As Storage, ByVal product As Products) As Double
-        Using check = TestDatabase.NewObjectSpace(app)
-            Return check.FindObject(Of StorageComputed)(CriteriaOperator.Parse("Storage.Oid=? and Products.Oid=?", storage.Oid, product.Oid)).QTTFree
-        End Using
-    End Function
-
     <Fact>
     Public Sub InventoryChain_CountWithAShortageGivesItsDifferenceRowAndTheShortageIsIssuedAsAnInventoryOut()
-        Using app = Logon(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
             Dim previewed = Previews(window)
             Dim products As New List(Of Products)
             Dim storage = StockedStorage(app, window, products)
@@ -192,7 +154,7 @@ Public Class StorageChainTests
 
     <Fact>
     Public Sub RecipeChain_ExecutionIssuesTheComponentsInTheRecipesQuantitiesAndTakesTheProductIn()
-        Using app = Logon(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
             Dim previewed = Previews(window)
             Dim products As New List(Of Products)
             Dim storage = StockedStorage(app, window, products)
@@ -215,7 +177,7 @@ Public Class StorageChainTests
 
     <Fact>
     Public Sub RecipeNeedingMoreOfAComponentThanIsFreeIsRefusedAndRunsOnceLoweredToTheStock()
-        Using app = Logon(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
             Dim previewed = Previews(window)
             Dim products As New List(Of Products)
             Dim storage = StockedStorage(app, window, products)

@@ -72,6 +72,68 @@ Public Module TestDatabase
     Public Function NewObjectSpace(ByVal app As DevExpress.ExpressApp.XafApplication) As XPObjectSpace
         Return CType(app.CreateObjectSpace(), XPObjectSpace)
     End Function
+    ''' <summary>The program's application on the test database, logged on as SysAdmin of company ALRONIX_TEST through the sign-in stand-in.</summary>
+    Public Function LoggedOnApplication() As AlroNixWindowsFormsApplication
+        UpdatedApplication().Dispose()
+        UseSignInService()
+        Dim app = AlroNixWindowsFormsApplication.CreateApplication()
+        app.Setup()
+        app.Logon(New ChangeLogon With {.UserName = "SysAdmin", .Password = "SysAdmin", .Company = "ALRONIX_TEST"})
+        Return app
+    End Function
+
+    ''' <summary>Opens the popup of the action in a popup window with its dialog's OK and Cancel, as the program does, lets the user fill it, and presses OK.</summary>
+    Public Function AcceptPopup(Of T As Controller)(ByVal app As XafApplication, ByVal window As Window, ByVal id As String, Optional ByVal fill As Action(Of DevExpress.ExpressApp.View) = Nothing) As Boolean
+        Dim action = CType(window.GetController(Of T)().Actions(id), DevExpress.ExpressApp.Actions.PopupWindowShowAction)
+        Dim dialog As New DevExpress.ExpressApp.SystemModule.DialogController()
+        Dim popup = app.CreateWindow(TemplateContext.PopupWindow, {dialog}, False)
+        popup.SetView(action.GetPopupWindowParams().View)
+        If fill IsNot Nothing Then fill(popup.View)
+        Return action.Accept(popup, dialog)
+    End Function
+
+    ''' <summary>A window of the application showing the view, with the modules' controllers.</summary>
+    Public Function Show(ByVal app As XafApplication, ByVal view As DevExpress.ExpressApp.View) As Window
+        Dim window = app.CreateWindow(TemplateContext.View, Nothing, False)
+        window.SetView(view)
+        Return window
+    End Function
+
+    ''' <summary>Shows the view in the window and runs the simple action of the controller on it, as its button does.</summary>
+    Public Sub Run(Of T As Controller)(ByVal window As Window, ByVal view As DevExpress.ExpressApp.View, ByVal id As String)
+        If window.View IsNot view Then window.SetView(view)
+        CType(window.GetController(Of T)().Actions(id), DevExpress.ExpressApp.Actions.SimpleAction).DoExecute()
+    End Sub
+
+    ''' <summary>The criteria of the reports the window's actions ask to preview; the previews are not shown.</summary>
+    Public Function Previews(ByVal window As Window) As List(Of String)
+        Dim asked As New List(Of String)
+        AddHandler window.GetController(Of DevExpress.ExpressApp.Reports.ReportServiceController)().CustomShowPreview, Sub(s, e)
+                                                                                                                      asked.Add(e.Criteria.ToString())
+                                                                                                                      e.Handled = True
+                                                                                                                  End Sub
+        Return asked
+    End Function
+
+    Public Function Generator(ByVal os As XPObjectSpace, ByVal name As String) As NumberGenerator
+        Dim g = os.CreateObject(Of NumberGenerator)()
+        g.ShortName = name
+        g.SerialNumberDigit = 4
+        Return g
+    End Function
+
+    Public Function Account(ByVal os As XPObjectSpace, ByVal number As String) As ChartOfAccounts
+        Dim a = os.CreateObject(Of ChartOfAccounts)()
+        a.AccountYear = Today.Year
+        a.AccountNumber = number
+        Return a
+    End Function
+
+    Public Function FreeStock(ByVal app As XafApplication, ByVal storage As Storage, ByVal product As Products) As Double
+        Using check = NewObjectSpace(app)
+            Return check.FindObject(Of StorageComputed)(CriteriaOperator.Parse("Storage.Oid=? and Products.Oid=?", storage.Oid, product.Oid)).QTTFree
+        End Using
+    End Function
 End Module
 
 ''' <summary>Closes the modal dialogs (message boxes) the program shows while a test runs, keeping their texts, so the test goes on and can tell.</summary>
