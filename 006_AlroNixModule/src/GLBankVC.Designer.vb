@@ -130,9 +130,9 @@ Partial Class GLBankVC
         Me.aGenerateGLBankRateDiff.Tag = Nothing
         Me.aGenerateGLBankRateDiff.TargetObjectsCriteria = Nothing
         Me.aGenerateGLBankRateDiff.TargetViewId = "GLBank_ListView"
-        Me.aGenerateGLBankRateDiff.TargetViewType = DevExpress.ExpressApp.ViewType.DetailView
+        Me.aGenerateGLBankRateDiff.TargetViewType = DevExpress.ExpressApp.ViewType.ListView
         Me.aGenerateGLBankRateDiff.ToolTip = Nothing
-        Me.aGenerateGLBankRateDiff.TypeOfView = GetType(DevExpress.ExpressApp.DetailView)
+        Me.aGenerateGLBankRateDiff.TypeOfView = GetType(DevExpress.ExpressApp.ListView)
         '
         'aGLBankDivideRows
         '
