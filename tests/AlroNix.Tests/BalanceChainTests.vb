@@ -1,0 +1,73 @@
+Imports DevExpress.ExpressApp.Xpo
+Imports AlroNix.Module
+Imports R = AlroNix.Tests.RegistryChainTests
+
+''' <summary>
+''' Partner balances past the booking of an incoming invoice: the partner items rebuilt (PCI check) and
+''' the group aging table generated, its buckets chosen by the invoice's due date; through the program's
+''' own controllers.
+''' </summary>
+Public Class BalanceChainTests
+    Private ReadOnly dialogs As DialogCloser = TestDatabase.Dialogs
+
+    Public Sub New()
+        dialogs.Messages.Clear()
+    End Sub
+
+    ''' <summary>Types an invoice due in the given days, books it from its task (Goto Next Step With GLAccount) and rebuilds its partner items.</summary>
+    Private Shared Function BookedInvoice(ByVal app As XafApplication, ByVal window As Window, ByVal books As R.Books, ByVal dueInDays As Integer) As RegistryHeader
+        Dim registry = R.TypedInvoice(app, window, books, False)
+        Using os = TestDatabase.NewObjectSpace(app)
+            os.GetObjectByKey(Of RegistryHeader)(registry.Oid).F_DatePayment = Today.AddDays(dueInDays)
+            ' The unit DB, that a new contract row (the one written on the technical contract) takes.
+            If os.FindObject(Of Units)(CriteriaOperator.Parse("ShortName='DB'")) Is Nothing Then os.CreateObject(Of Units)().ShortName = "DB"
+            os.CommitChanges()
+        End Using
+        window.SetView(app.CreateDetailView(TestDatabase.NewObjectSpace(app), "RegistryHeader_DetailView", True, registry))
+        Assert.True(R.AcceptPopup(Of RegistryVC)(app, window, "aRegistryGotoNextStep"))
+        Dim tasks = TestDatabase.NewObjectSpace(app)
+        Dim id = "RegistryTasks_ListView_Not_Completed_Full"
+        Dim list = app.CreateListView(id, app.CreateCollectionSource(tasks, GetType(RegistryTasks), id), True)
+        window.SetView(list)
+        list.SetSelection({tasks.FindObject(Of RegistryTasks)(CriteriaOperator.Parse("RegistryHeader.Oid=?", registry.Oid))})
+        Assert.True(R.AcceptPopup(Of RegistryVC)(app, window, "aRegistryTaskGroupGotoNextStepWithGLAccount", Sub(v) CType(v.CurrentObject, RegistryTaskGoToNewtStepWithGLAccount).Controlling = v.ObjectSpace.GetObject(books.Controlling(0))))
+        R.RunOnList(Of RegistryVC)(app, window, "RegistryHeader_ListView", GetType(RegistryHeader), {registry}, "aPCICheck_RegistryHeader")
+        Return registry
+    End Function
+
+    ''' <summary>Generates the group aging table from its list view and returns the supplier's rows.</summary>
+    Private Shared Function Aging(ByVal app As XafApplication, ByVal window As Window, ByVal books As R.Books) As List(Of PCIGroupAging)
+        R.RunOnList(Of PCIGroupAgingVC)(app, window, "PCIGroupAging_ListView", GetType(PCIGroupAging), {}, "aGeneratePCIGroupAging")
+        Dim os = TestDatabase.NewObjectSpace(app)
+        Return New XPCollection(Of PCIGroupAging)(os.Session, CriteriaOperator.Parse("Customers.Oid=?", books.Supplier.Oid)).ToList()
+    End Function
+
+    <Fact>
+    Public Sub BookedInvoiceIsAgedInTheBucketOfItsDueDate()
+        Using app = R.LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim books = New R.Books(TestDatabase.NewObjectSpace(app))
+            Dim registry = BookedInvoice(app, window, books, 40)
+            Dim row = Aging(app, window, books).Single()
+            Assert.Equal(registry.Oid, row.PCIGroup.RegistryHeader.Oid)
+            Assert.Equal(12700.0, Math.Abs(row.BallanceHUF))
+            Assert.False(row.IsExpired)
+            Assert.Equal(row.BallanceHUF, row.F03_90HUF)
+            Assert.Equal(0.0, row.F02_30HUF + row.F04_1YEARHUF + row.F01_EXPIREDHUF)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub PastDueInvoiceIsAgedExpiredAndALaterOneInTheYearBucket()
+        Using app = R.LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim late = New R.Books(TestDatabase.NewObjectSpace(app)), later = New R.Books(TestDatabase.NewObjectSpace(app))
+            BookedInvoice(app, window, late, -5)
+            BookedInvoice(app, window, later, 100)
+            Dim expired = Aging(app, window, late).Single()
+            Assert.True(expired.IsExpired)
+            Assert.Equal(expired.BallanceHUF, expired.F01_EXPIREDHUF)
+            Dim year = Aging(app, window, later).Single()
+            Assert.Equal(year.BallanceHUF, year.F04_1YEARHUF)
+            Assert.Equal(0.0, year.F01_EXPIREDHUF + year.F03_90HUF)
+        End Using
+    End Sub
+End Class
