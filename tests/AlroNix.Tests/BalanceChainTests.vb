@@ -1,4 +1,5 @@
 Imports DevExpress.ExpressApp.Xpo
+Imports DevExpress.Persistent.BaseImpl
 Imports AlroNix.Module
 Imports R = AlroNix.Tests.RegistryChainTests
 
@@ -68,6 +69,60 @@ Public Class BalanceChainTests
             Dim year = Aging(app, window, later).Single()
             Assert.Equal(year.BallanceHUF, year.F04_1YEARHUF)
             Assert.Equal(0.0, year.F01_EXPIREDHUF + year.F03_90HUF)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub PartnerItemsOfABookedInvoiceAgreeWithItsSupplierAccount()
+        Using app = R.LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim books = New R.Books(TestDatabase.NewObjectSpace(app))
+            BookedInvoice(app, window, books, 8)
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim checker = os.CreateObject(Of PCIGLChecker)()
+            checker.ShortName = books.Prefix
+            checker.CustomersFrom = os.GetObject(books.Type.CustomersFrom)
+            checker.PartnerType = ePartnerType.ePayabels
+            checker.DateClose = Today
+            os.CommitChanges()
+            R.Run(Of PCICheckerVC)(window, app.CreateDetailView(os, "PCIGLChecker_DetailView", True, checker), "aGeneratePCIChecker")
+            Using check = TestDatabase.NewObjectSpace(app)
+                Dim row = New XPCollection(Of PCIGLCheckerRows)(check.Session, CriteriaOperator.Parse("PCIGLChecker.Oid=? and Customers.Oid=?", checker.Oid, books.Supplier.Oid)).Single()
+                Assert.Equal(12700.0, row.BallanceHUF_GL)
+                Assert.Equal(12700.0, Math.Abs(row.BallanceHUF_PCI))
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub VATReportOfABookedInvoiceIsPrintedWithTheVATReportForm()
+        Using app = R.LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim books = New R.Books(TestDatabase.NewObjectSpace(app))
+            BookedInvoice(app, window, books, 8)
+            Dim os = TestDatabase.NewObjectSpace(app)
+            If os.FindObject(Of ReportData)(CriteriaOperator.Parse("Name=?", "ÁFA Riport")) Is Nothing Then
+                Dim form = os.CreateObject(Of ReportData)()
+                form.Name = "ÁFA Riport"
+                form.DataTypeName = GetType(VATReportDetail).FullName
+            End If
+            Dim report = os.CreateObject(Of VATReport)()
+            report.ShortName = books.Prefix
+            report.CustomersFrom = os.GetObject(books.Type.CustomersFrom)
+            report.DateFrom = New Date(Today.Year, Today.Month, 1)
+            report.DateTo = report.DateFrom.AddMonths(1).AddDays(-1)
+            report.DateVAT = report.DateTo
+            os.CommitChanges()
+            Dim view = app.CreateDetailView(os, "VATReport_DetailView", True, report)
+            R.Run(Of VATReportVC)(window, view, "aGenerateVATReport")
+            Dim printed As New IO.MemoryStream()
+            AddHandler window.GetController(Of DevExpress.ExpressApp.Reports.ReportServiceController)().CustomShowPreview,
+                Sub(s, e)
+                    CType(e.Report, DevExpress.XtraReports.UI.XtraReport).ExportToPdf(printed)
+                    e.Handled = True
+                End Sub
+            R.Run(Of VATReportVC)(window, view, "aVATReportPrint")
+            Dim pdf As String = Text.Encoding.GetEncoding(28591).GetString(printed.ToArray())
+            Assert.Contains("1350", pdf)
+            Assert.Contains(books.Type.ShortName & ", " & books.Type.ShortName, pdf)
         End Using
     End Sub
 End Class
