@@ -94,6 +94,29 @@ Public Class BalanceChainTests
     End Sub
 
     <Fact>
+    Public Sub AgedPayablesQueryPutsAnInvoiceTwentyDaysLateInTheSixteenToThirtyDaysColumn()
+        Using app = R.LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim books = New R.Books(TestDatabase.NewObjectSpace(app))
+            BookedInvoice(app, window, books, -20)
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim query = os.CreateObject(Of ABRQueryHeader)()
+            query.ShortName = books.Prefix
+            query.PartnerType = ePartnerType.ePayabels
+            query.ABRQueryDateType = eABRQueryDateType.eFromDateExecution
+            query.DateClose = Today
+            os.CommitChanges()
+            R.Run(Of ABRQueryVC)(window, app.CreateDetailView(os, "ABRQueryHeader_DetailView", True, query), "aGenerateABRQuery")
+            Using check = TestDatabase.NewObjectSpace(app)
+                Dim detail = New XPCollection(Of ABRQueryRowsDetail)(check.Session, CriteriaOperator.Parse("ABRQueryHeader.Oid=? and Customers.Oid=?", query.Oid, books.Supplier.Oid)).Single()
+                Assert.Equal(20L, detail.DelayedDay)
+                Assert.Equal(12700.0, Math.Abs(detail.D03_016_030HUF))
+                Dim row = New XPCollection(Of ABRQueryRows)(check.Session, CriteriaOperator.Parse("ABRQueryHeader.Oid=? and Customers.Oid=?", query.Oid, books.Supplier.Oid)).Single()
+                Assert.Equal(detail.D03_016_030HUF, row.D03_016_030HUF)
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub VATReportOfABookedInvoiceIsPrintedWithTheVATReportForm()
         Using app = R.LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
             Dim books = New R.Books(TestDatabase.NewObjectSpace(app))
@@ -123,6 +146,59 @@ Public Class BalanceChainTests
             Dim pdf As String = Text.Encoding.GetEncoding(28591).GetString(printed.ToArray())
             Assert.Contains("1350", pdf)
             Assert.Contains(books.Type.ShortName & ", " & books.Type.ShortName, pdf)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub IntrastatSumsTheMonthsDeliveryNoteRowsFromEUSendersByTariff()
+        Using app = R.LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim mark = Guid.NewGuid().ToString("N").Substring(0, 6)
+            Dim countries As New Dictionary(Of String, CountryExtend)
+            Dim tariffs As New Dictionary(Of String, CustomsTariffs)
+            Dim type = os.CreateObject(Of DeliveryNoteInType)()
+            type.NumberGenerator = os.CreateObject(Of NumberGenerator)()
+            type.NumberGenerator.ShortName = "I" & mark
+            type.NumberGenerator.SerialNumberDigit = 4
+            For Each typed In {Tuple.Create("DE", 2.0, 0.0, 5.0), Tuple.Create("DE", 3.0, 100.0, 7.0), Tuple.Create("US", 1.0, 0.0, 1.0)}
+                If Not countries.ContainsKey(typed.Item1) Then
+                    countries(typed.Item1) = os.CreateObject(Of CountryExtend)()
+                    countries(typed.Item1).ShortName = typed.Item1
+                    tariffs(typed.Item1) = os.CreateObject(Of CustomsTariffs)()
+                    tariffs(typed.Item1).CustomsTariffNumber = mark & typed.Item1
+                End If
+                Dim supplier = os.CreateObject(Of Customers)()
+                supplier.FullName = mark & typed.Item1
+                supplier.Address1 = os.CreateObject(Of Address)()
+                supplier.Address1.Country = countries(typed.Item1)
+                Dim product = os.CreateObject(Of Products)()
+                product.ShortName = mark & typed.Item1
+                product.CustomsTariff = tariffs(typed.Item1)
+                Dim note = os.CreateObject(Of DeliveryNoteInHeader)()
+                note.Customers = supplier
+                note.DeliveryNoteInType = type
+                note.DateExecution = Today
+                Dim row = os.CreateObject(Of DeliveryNoteInRows)()
+                row.DeliveryNoteInHeader = note
+                row.Products = product
+                row.QTT = typed.Item2
+                row.ListPriceHUF = 1000
+                row.DiscountPriceHUF = typed.Item3
+                row.Weight = typed.Item4
+            Next
+            Dim header = os.CreateObject(Of IntrastatHeader)()
+            header.DateExecution = Today
+            header.IntrastatParameters = os.CreateObject(Of IntrastatParameters)()
+            header.IntrastatParameters.NumberGenerator = type.NumberGenerator
+            os.CommitChanges()
+            R.Run(Of IntrastatHeader_VC)(window, app.CreateDetailView(os, "IntrastatHeader_DetailView", True, header), "aIntrastatHeader_GenerateIntrastatRows")
+            Using check = TestDatabase.NewObjectSpace(app)
+                Dim rows = New XPCollection(Of IntrastatRows)(check.Session, CriteriaOperator.Parse("IntrastatHeader.Oid=? and CustomsTariffs.CustomsTariffNumber like ?", header.Oid, mark & "%")).ToList()
+                Assert.Empty(dialogs.Messages)
+                Assert.Equal(mark & "DE", rows.Single().CustomsTariffs.CustomsTariffNumber)
+                Assert.Equal(2 * 1000.0 + 3 * 900.0, rows.Single().AmountHUF)
+                Assert.Equal(12.0, rows.Single().Weight)
+            End Using
         End Using
     End Sub
 End Class
