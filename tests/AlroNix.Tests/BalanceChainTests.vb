@@ -20,8 +20,6 @@ Public Class BalanceChainTests
         Dim registry = R.TypedInvoice(app, window, books, False)
         Using os = TestDatabase.NewObjectSpace(app)
             os.GetObjectByKey(Of RegistryHeader)(registry.Oid).F_DatePayment = Today.AddDays(dueInDays)
-            ' The unit DB, that a new contract row (the one written on the technical contract) takes.
-            If os.FindObject(Of Units)(CriteriaOperator.Parse("ShortName='DB'")) Is Nothing Then os.CreateObject(Of Units)().ShortName = "DB"
             os.CommitChanges()
         End Using
         window.SetView(app.CreateDetailView(TestDatabase.NewObjectSpace(app), "RegistryHeader_DetailView", True, registry))

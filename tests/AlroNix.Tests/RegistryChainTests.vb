@@ -140,6 +140,8 @@ Public Class RegistryChainTests
             Technical.NumberGenerator = os.CreateObject(Of NumberGenerator)()
             Technical.NumberGenerator.ShortName = "T" & Prefix
             Technical.NumberGenerator.SerialNumberDigit = 4
+            ' The unit DB, that a new contract row (the one written on the technical contract) takes.
+            If os.FindObject(Of Units)(CriteriaOperator.Parse("ShortName='DB'")) Is Nothing Then os.CreateObject(Of Units)().ShortName = "DB"
             If os.FindObject(Of ChartOfAccountsYear)(CriteriaOperator.Parse("AccountYear=?", Today.Year)) Is Nothing Then os.CreateObject(Of ChartOfAccountsYear)().AccountYear = Today.Year
             os.CommitChanges()
         End Sub

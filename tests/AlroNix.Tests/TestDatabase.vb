@@ -50,7 +50,7 @@ Public Module TestDatabase
             t.Start()
             WaitForPort(8095)
             Net.WebRequest.DefaultWebProxy = New Net.WebProxy("http://127.0.0.1:8095")
-            Net.ServicePointManager.DefaultConnectionLimit = 64
+            Net.ServicePointManager.DefaultConnectionLimit = 256
             _SignInStarted = True
         End SyncLock
     End Sub
