@@ -16,7 +16,7 @@ Public Class RegistryChainTests
     End Sub
 
     ''' <summary>Selects the objects in the list view and runs the controller's simple action there.</summary>
-    Private Shared Sub RunOnList(Of T As Controller)(ByVal app As XafApplication, ByVal window As Window, ByVal viewId As String, ByVal type As Type, ByVal selected As Object(), ByVal id As String)
+    Friend Shared Sub RunOnList(Of T As Controller)(ByVal app As XafApplication, ByVal window As Window, ByVal viewId As String, ByVal type As Type, ByVal selected As Object(), ByVal id As String)
         Dim os = TestDatabase.NewObjectSpace(app)
         Dim list = app.CreateListView(viewId, app.CreateCollectionSource(os, type, viewId), True)
         window.SetView(list)
@@ -36,7 +36,7 @@ Public Class RegistryChainTests
     ''' A new company's incoming invoice type (VAT check, controlling check, booking step ready for import),
     ''' a supplier with its account, a 27% VAT and two controlling numbers with their accounts for this year.
     ''' </summary>
-    Private Class Books
+    Friend Class Books
         Public Type As RegistryType
         Public Supplier As Customers
         Public VAT As VAT
@@ -117,13 +117,15 @@ Public Class RegistryChainTests
             Technical.NumberGenerator = os.CreateObject(Of NumberGenerator)()
             Technical.NumberGenerator.ShortName = "T" & Prefix
             Technical.NumberGenerator.SerialNumberDigit = 4
+            ' The unit DB, that a new contract row (the one written on the technical contract) takes.
+            If os.FindObject(Of Units)(CriteriaOperator.Parse("ShortName='DB'")) Is Nothing Then os.CreateObject(Of Units)().ShortName = "DB"
             If os.FindObject(Of ChartOfAccountsYear)(CriteriaOperator.Parse("AccountYear=?", Today.Year)) Is Nothing Then os.CreateObject(Of ChartOfAccountsYear)().AccountYear = Today.Year
             os.CommitChanges()
         End Sub
     End Class
 
     ''' <summary>An incoming invoice of 12700 HUF gross: two VAT rows and (controlling) two controlling rows on the supplier's contract rows, typed and added (To table) on its detail view.</summary>
-    Private Shared Function TypedInvoice(ByVal app As XafApplication, ByVal window As Window, ByVal books As Books, Optional ByVal controlling As Boolean = True) As RegistryHeader
+    Friend Shared Function TypedInvoice(ByVal app As XafApplication, ByVal window As Window, ByVal books As Books, Optional ByVal controlling As Boolean = True) As RegistryHeader
         Dim os = TestDatabase.NewObjectSpace(app)
         Dim registry = os.CreateObject(Of RegistryHeader)()
         registry.CustomersFrom = os.GetObject(books.Type.CustomersFrom)
