@@ -1,0 +1,77 @@
+Imports System.IO
+Imports AlroNix.Module.Win
+Imports DevExpress.ExpressApp.Actions
+Imports DevExpress.Persistent.BaseImpl
+Imports View = DevExpress.ExpressApp.View
+
+''' <summary>
+''' The document jobs through the program's own controllers: a spreadsheet of the business directory
+''' opened, computed and saved, and the texts used before offered again on an invoice.
+''' </summary>
+Public Class DocumentChainTests
+    Private ReadOnly dialogs As DialogCloser = TestDatabase.Dialogs
+    Private ReadOnly name As String = "D" & Guid.NewGuid().ToString("N").Substring(0, 9)
+
+    Public Sub New()
+        dialogs.Messages.Clear()
+    End Sub
+
+    ''' <summary>Selects the object in its list view in a window and runs the action there; returns the view it opens.</summary>
+    Private Shared Function OpenFromList(Of T As Controller)(ByVal app As XafApplication, ByVal selected As Object, ByVal id As String) As View
+        Dim os = TestDatabase.NewObjectSpace(app)
+        Dim list = app.CreateListView(os, selected.GetType(), True)
+        Dim window = app.CreateWindow(TemplateContext.View, Nothing, False)
+        window.SetView(list)
+        list.SetSelection({os.GetObject(selected)})
+        Dim opened As View = Nothing
+        Dim action = window.GetController(Of T)().Actions(id)
+        AddHandler action.Executed, Sub(s, e) opened = e.ShowViewParameters.CreatedView
+        CType(action, SimpleAction).DoExecute()
+        Return opened
+    End Function
+
+    Private Function Document(ByVal os As IObjectSpace, ByVal fileName As String, ByVal content As Stream) As BusinessDirectory
+        Dim doc = os.CreateObject(Of BusinessDirectory)()
+        doc.ShortName = name
+        doc.FileData = os.CreateObject(Of FileData)()
+        doc.FileData.LoadFromStream(fileName, content)
+        Return doc
+    End Function
+
+    <Fact>
+    Public Sub SpreadsheetDocumentOpenedComputedAndSaved()
+        Dim book As New DevExpress.Spreadsheet.Workbook()
+        Dim sheet = book.Worksheets(0)
+        sheet.Cells("A1").SetValue(2)
+        sheet.Cells("A2").SetValue(3)
+        sheet.Cells("A3").Formula = "=A1*A2"
+        Dim bytes As New MemoryStream()
+        book.SaveDocument(bytes, DevExpress.Spreadsheet.DocumentFormat.OpenXml)
+        Using app = TestDatabase.UpdatedApplication()
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim sheetDoc = Document(os, name & ".xlsx", New MemoryStream(bytes.ToArray()))
+            Dim text = Document(os, name & ".txt", New MemoryStream(New Byte() {65}))
+            os.CommitChanges()
+            ' a plain text file is no spreadsheet: the action opens nothing
+            Assert.Null(OpenFromList(Of BusinessDirectory_VC)(app, text, "aBusinessDirectory_OpenSpreadDocument"))
+            Dim popup = CType(OpenFromList(Of BusinessDirectory_VC)(app, sheetDoc, "aBusinessDirectory_OpenSpreadDocument"), DetailView)
+            app.CreateWindow(TemplateContext.View, Nothing, False).SetView(popup)
+            Dim item = popup.FindItem("SpreadXML")
+            item.CreateControl()
+            Dim control = CType(item.Control, Control).Controls.OfType(Of DevExpress.XtraSpreadsheet.SpreadsheetControl)().Single()
+            Assert.Equal("6", control.Document.Worksheets(0).Cells("A3").DisplayText)
+            control.Document.Worksheets(0).Cells("A1").SetValue(5)
+            ' Ctrl+S: the save command the program puts in the control's command factory
+            control.GetService(Of DevExpress.XtraSpreadsheet.Services.ISpreadsheetCommandFactoryService)().CreateCommand(DevExpress.XtraSpreadsheet.Commands.SpreadsheetCommandId.FileSave).Execute()
+        End Using
+        Using app = TestDatabase.UpdatedApplication()
+            Dim saved As New MemoryStream()
+            TestDatabase.NewObjectSpace(app).FindObject(Of BusinessDirectory)(CriteriaOperator.Parse("ShortName = ? And FileData.FileName = ?", name, name & ".xlsx")).FileData.SaveToStream(saved)
+            saved.Position = 0
+            Dim back As New DevExpress.Spreadsheet.Workbook()
+            back.LoadDocument(saved, DevExpress.Spreadsheet.DocumentFormat.OpenXml)
+            Assert.Equal("=A1*A2", back.Worksheets(0).Cells("A3").Formula)
+            Assert.Equal(15.0, back.Worksheets(0).Cells("A3").Value.NumericValue)
+        End Using
+    End Sub
+End Class
