@@ -74,4 +74,38 @@ Public Class DocumentChainTests
             Assert.Equal(15.0, back.Worksheets(0).Cells("A3").Value.NumericValue)
         End Using
     End Sub
+
+    <Fact>
+    Public Sub InvoiceDescriptionTakenFromTheTextsUsedBeforeForTheCompany()
+        Using app = TestDatabase.UpdatedApplication()
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim company = os.CreateObject(Of CustomersFrom)()
+            company.FullName = name
+            For Each text As String In {"first " & name, "second " & name, "first " & name, ""}
+                Dim inv = os.CreateObject(Of InvoiceHeader)()
+                inv.CustomersFrom = company
+                inv.Description = text
+            Next
+            os.CommitChanges()
+            Dim popup = os.CreateObject(Of ORI_Invoice_Popup)()
+            popup.CustomersFrom = company
+            ' the invoice popup of the incoming order, in its dialog window as the program opens it
+            Dim window = app.CreateWindow(TemplateContext.PopupWindow, {New DevExpress.ExpressApp.SystemModule.DialogController()}, False)
+            window.SetView(app.CreateDetailView(os, "ORI_Invoice_Popup_DetailView", False, popup))
+            Dim action = CType(window.GetController(Of TextCollection_VC)().Actions("aInvoiceHeader_Description"), PopupWindowShowAction)
+            Dim picker = CType(action.GetPopupWindowParams().View, DevExpress.ExpressApp.ListView)
+            Dim texts = picker.CollectionSource.List.Cast(Of TextCollection)().ToList()
+            Assert.Equal({"first " & name, "second " & name}, texts.Select(Function(t) t.RowGroup).OrderBy(Function(t) t))
+            Dim pick = app.CreateWindow(TemplateContext.PopupWindow, Nothing, False)
+            pick.SetView(picker)
+            ' nothing picked: the program says so and leaves the description as it was
+            action.DoExecute(pick)
+            Assert.Contains("*Nem lett kiválasztva egyetlen sor sem!", dialogs.Messages)
+            Assert.Null(popup.Description)
+            picker.SetSelection(texts)
+            action.DoExecute(pick)
+            ' each picked text on its own line, in the order picked
+            Assert.Equal(String.Join(vbCrLf, texts.Select(Function(t) t.RowGroup)), popup.Description)
+        End Using
+    End Sub
 End Class
