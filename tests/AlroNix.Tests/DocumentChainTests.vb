@@ -108,4 +108,43 @@ Public Class DocumentChainTests
             Assert.Equal(String.Join(vbCrLf, texts.Select(Function(t) t.RowGroup)), popup.Description)
         End Using
     End Sub
+
+    <Fact>
+    Public Sub LeadsApartmentsGridInsertedIntoItsOfferDocument()
+        Using app = TestDatabase.UpdatedApplication()
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim group = os.CreateObject(Of ImmovablesGroups)()
+            group.ShortName = name
+            os.CreateObject(Of ImmovablesGroupsParameters)().ImmovablesGroups = group
+            Dim lead = os.CreateObject(Of CRMEstate_Leads)()
+            lead.LastName = "Lead" & name
+            lead.ImmovablesPriceListHeader = os.CreateObject(Of ImmovablesPriceListHeader)()
+            lead.ImmovablesPriceListHeader.ImmovablesGroups = group
+            Dim stair = os.CreateObject(Of Stairways)()
+            stair.ImmovablesGroups = group
+            Dim floor = os.CreateObject(Of Floors)()
+            floor.ImmovablesGroups = group
+            For Each tag As String In {"A" & name, "B" & name}
+                Dim flat = os.CreateObject(Of Apartments)()
+                flat.ImmovableGroups = group
+                flat.UniqueTag = tag
+                flat.Stairway = stair
+                flat.Floor = floor
+                Dim chosen = os.CreateObject(Of CRMEstate_Leads_Immovables)()
+                chosen.CRMEstate_Leads = lead
+                chosen.Immovables = flat
+            Next
+            os.CommitChanges()
+            Dim window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            window.SetView(app.CreateDetailView(os, "CRMEstate_Leads_DetailView", True, lead))
+            ' the lead's form with the grids of its lists, as the program shows it
+            DevExpress.ExpressApp.Win.WinViews.CreateViewControl(window.View, CType(app.ShowViewStrategy, DevExpress.ExpressApp.Win.WinShowViewStrategy))
+            CType(window.GetController(Of InsertGridToRTF_VC)().Actions("aInsertGridToRTF"), SimpleAction).DoExecute()
+            ' the group's parameters hold no document: the built-in offer template takes the lead's apartments as a table
+            Dim body = lead.DocumentBody
+            Assert.DoesNotContain("imapartmentsim", body)
+            Assert.Contains("\intbl", body)
+            Assert.True(body.IndexOf("A" & name) < body.IndexOf("B" & name) AndAlso body.IndexOf("A" & name) > 0, body)
+        End Using
+    End Sub
 End Class
