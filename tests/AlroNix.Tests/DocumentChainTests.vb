@@ -147,4 +147,41 @@ Public Class DocumentChainTests
             Assert.True(body.IndexOf("A" & name) < body.IndexOf("B" & name) AndAlso body.IndexOf("A" & name) > 0, body)
         End Using
     End Sub
+
+    <Fact>
+    Public Sub GridCopiedAndInsertedIntoAnRTFDocumentOfTheDirectory()
+        TestDatabase.UpdatedApplication().Dispose()
+        TestDatabase.UseSignInService()
+        Using app = AlroNixWindowsFormsApplication.CreateApplication()
+            app.Setup()
+            app.Logon(New ChangeLogon With {.UserName = "SysAdmin", .Password = "SysAdmin", .Company = "ALRONIX_TEST"})
+            Dim strategy = CType(app.ShowViewStrategy, DevExpress.ExpressApp.Win.WinShowViewStrategy)
+            Dim os = TestDatabase.NewObjectSpace(app)
+            For Each group As String In {"first " & name, "second " & name}
+                os.CreateObject(Of ImmovablesGroups)().ShortName = group
+            Next
+            Dim doc = Document(os, name & ".rtf", New MemoryStream(Text.Encoding.ASCII.GetBytes("{\rtf1 Offer\par}")))
+            os.CommitChanges()
+            ' the grid of a list: Get grid to RTF text keeps it for the user
+            Dim list = app.CreateListView(os, GetType(ImmovablesGroups), True)
+            list.CollectionSource.Criteria("test") = CriteriaOperator.Parse("EndsWith(ShortName, ?)", name)
+            Dim window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            window.SetView(list)
+            DevExpress.ExpressApp.Win.WinViews.CreateViewControl(list, strategy)
+            CType(window.GetController(Of RTFCopy_VC)().Actions("aGetGridToRTFText"), SimpleAction).DoExecute()
+            ' the directory's RTF document opened, the grid inserted at the caret and saved
+            Dim popup = OpenFromList(Of BusinessDirectory_VC)(app, doc, "aBusinessDirectory_OpenRTFDocument")
+            window.SetView(popup)
+            DevExpress.ExpressApp.Win.WinViews.CreateViewControl(popup, strategy)
+            CType(window.GetController(Of BusinessDirectory_VC)().Actions("aOpenRTFDocument_InsertTable"), SimpleAction).DoExecute()
+            CType(window.GetController(Of BusinessDirectory_VC)().Actions("aOpenRTFDocument_SaveBusinessDiretory"), SimpleAction).DoExecute()
+            Assert.Empty(dialogs.Messages)
+        End Using
+        Using app = TestDatabase.UpdatedApplication()
+            Dim saved As New MemoryStream()
+            TestDatabase.NewObjectSpace(app).FindObject(Of BusinessDirectory)(CriteriaOperator.Parse("ShortName = ?", name)).FileData.SaveToStream(saved)
+            Dim rtf = Text.Encoding.UTF8.GetString(saved.ToArray())
+            Assert.True(rtf.IndexOf("Offer") >= 0 AndAlso rtf.IndexOf("first " & name) > 0 AndAlso rtf.IndexOf("second " & name) > 0, rtf)
+        End Using
+    End Sub
 End Class

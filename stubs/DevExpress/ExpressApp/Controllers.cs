@@ -160,11 +160,22 @@ namespace DevExpress.ExpressApp
 
         public View View { get; private set; }
         public Type TargetObjectType { get; set; }
-        public ViewType TargetViewType { get; set; }
+        public ViewType TargetViewType { get { return targetViewType; } set { targetViewType = value; typeOfView = null; } }
+        private ViewType targetViewType;
         public string TargetViewId { get; set; }
         public Nesting TargetViewNesting { get; set; }
-        /// <summary>The designer's view type filter (DetailView or ListView).</summary>
-        public Type TypeOfView { get; set; }
+        /// <summary>The designer's view type filter (DetailView or ListView): the older name of TargetViewType, so the one set last decides, as on an action.</summary>
+        public Type TypeOfView
+        {
+            get { return typeOfView; }
+            set
+            {
+                typeOfView = value;
+                if (typeof(ListView).IsAssignableFrom(value)) targetViewType = ViewType.ListView;
+                else if (typeof(DetailView).IsAssignableFrom(value)) targetViewType = ViewType.DetailView;
+            }
+        }
+        private Type typeOfView;
         public IObjectSpace ObjectSpace { get { return View?.ObjectSpace; } }
 
         public event EventHandler ViewControlsCreated;
