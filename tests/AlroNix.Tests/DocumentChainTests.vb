@@ -144,7 +144,8 @@ Public Class DocumentChainTests
             Dim body = lead.DocumentBody
             Assert.DoesNotContain("imapartmentsim", body)
             Assert.Contains("\intbl", body)
-            Assert.True(body.IndexOf("A" & name) < body.IndexOf("B" & name) AndAlso body.IndexOf("A" & name) > 0, body)
+            Assert.Contains("{\fs16\cf0 A" & name & "}\cell", body)
+            Assert.Contains("{\fs16\cf0 B" & name & "}\cell", body)
         End Using
     End Sub
 

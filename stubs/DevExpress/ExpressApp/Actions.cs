@@ -46,11 +46,17 @@ namespace DevExpress.ExpressApp.Actions
             set
             {
                 typeOfView = value;
-                if (typeof(ListView).IsAssignableFrom(value)) targetViewType = ViewType.ListView;
-                else if (typeof(DetailView).IsAssignableFrom(value)) targetViewType = ViewType.DetailView;
+                targetViewType = ViewTypeOf(value, targetViewType);
             }
         }
         private Type typeOfView;
+        /// <summary>The view type a TypeOfView names (ListView or DetailView), else the one given.</summary>
+        internal static ViewType ViewTypeOf(Type view, ViewType otherwise)
+        {
+            if (typeof(ListView).IsAssignableFrom(view)) return ViewType.ListView;
+            if (typeof(DetailView).IsAssignableFrom(view)) return ViewType.DetailView;
+            return otherwise;
+        }
         /// <summary>Criteria the selected objects must fit for the action to be enabled.</summary>
         public string TargetObjectsCriteria { get; set; }
         public TargetObjectsCriteriaMode TargetObjectsCriteriaMode { get; set; }

@@ -171,8 +171,7 @@ namespace DevExpress.ExpressApp
             set
             {
                 typeOfView = value;
-                if (typeof(ListView).IsAssignableFrom(value)) targetViewType = ViewType.ListView;
-                else if (typeof(DetailView).IsAssignableFrom(value)) targetViewType = ViewType.DetailView;
+                targetViewType = Actions.ActionBase.ViewTypeOf(value, targetViewType);
             }
         }
         private Type typeOfView;
