@@ -171,7 +171,7 @@ namespace DevExpress.ExpressApp
             set
             {
                 typeOfView = value;
-                targetViewType = Actions.ActionBase.ViewTypeOf(value, targetViewType);
+                targetViewType = DevExpress.ExpressApp.Actions.ActionBase.ViewTypeOf(value, targetViewType);
             }
         }
         private Type typeOfView;
