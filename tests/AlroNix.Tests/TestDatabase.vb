@@ -50,7 +50,8 @@ Public Module TestDatabase
             t.Start()
             WaitForPort(8095)
             Net.WebRequest.DefaultWebProxy = New Net.WebProxy("http://127.0.0.1:8095")
-            Net.ServicePointManager.DefaultConnectionLimit = 64
+            ' the program's sign-in requests leave their responses open: each logon holds its connections until they are collected
+            Net.ServicePointManager.DefaultConnectionLimit = 1024
             _SignInStarted = True
         End SyncLock
     End Sub
