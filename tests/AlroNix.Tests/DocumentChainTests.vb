@@ -1,0 +1,188 @@
+Imports System.IO
+Imports AlroNix.Module.Win
+Imports DevExpress.ExpressApp.Actions
+Imports DevExpress.Persistent.BaseImpl
+Imports View = DevExpress.ExpressApp.View
+
+''' <summary>
+''' The document jobs through the program's own controllers: a spreadsheet of the business directory
+''' opened, computed and saved, and the texts used before offered again on an invoice.
+''' </summary>
+Public Class DocumentChainTests
+    Private ReadOnly dialogs As DialogCloser = TestDatabase.Dialogs
+    Private ReadOnly name As String = "D" & Guid.NewGuid().ToString("N").Substring(0, 9)
+
+    Public Sub New()
+        dialogs.Messages.Clear()
+    End Sub
+
+    ''' <summary>Selects the object in its list view in a window and runs the action there; returns the view it opens.</summary>
+    Private Shared Function OpenFromList(Of T As Controller)(ByVal app As XafApplication, ByVal selected As Object, ByVal id As String) As View
+        Dim os = TestDatabase.NewObjectSpace(app)
+        Dim list = app.CreateListView(os, selected.GetType(), True)
+        Dim window = app.CreateWindow(TemplateContext.View, Nothing, False)
+        window.SetView(list)
+        list.SetSelection({os.GetObject(selected)})
+        Dim opened As View = Nothing
+        Dim action = window.GetController(Of T)().Actions(id)
+        AddHandler action.Executed, Sub(s, e) opened = e.ShowViewParameters.CreatedView
+        CType(action, SimpleAction).DoExecute()
+        Return opened
+    End Function
+
+    Private Function Document(ByVal os As IObjectSpace, ByVal fileName As String, ByVal content As Stream) As BusinessDirectory
+        Dim doc = os.CreateObject(Of BusinessDirectory)()
+        doc.ShortName = name
+        doc.FileData = os.CreateObject(Of FileData)()
+        doc.FileData.LoadFromStream(fileName, content)
+        Return doc
+    End Function
+
+    <Fact>
+    Public Sub SpreadsheetDocumentOpenedComputedAndSaved()
+        Dim book As New DevExpress.Spreadsheet.Workbook()
+        Dim sheet = book.Worksheets(0)
+        sheet.Cells("A1").SetValue(2)
+        sheet.Cells("A2").SetValue(3)
+        sheet.Cells("A3").Formula = "=A1*A2"
+        Dim bytes As New MemoryStream()
+        book.SaveDocument(bytes, DevExpress.Spreadsheet.DocumentFormat.OpenXml)
+        Using app = TestDatabase.UpdatedApplication()
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim sheetDoc = Document(os, name & ".xlsx", New MemoryStream(bytes.ToArray()))
+            Dim text = Document(os, name & ".txt", New MemoryStream(New Byte() {65}))
+            os.CommitChanges()
+            ' a plain text file is no spreadsheet: the action opens nothing
+            Assert.Null(OpenFromList(Of BusinessDirectory_VC)(app, text, "aBusinessDirectory_OpenSpreadDocument"))
+            Dim popup = CType(OpenFromList(Of BusinessDirectory_VC)(app, sheetDoc, "aBusinessDirectory_OpenSpreadDocument"), DetailView)
+            app.CreateWindow(TemplateContext.View, Nothing, False).SetView(popup)
+            Dim item = popup.FindItem("SpreadXML")
+            item.CreateControl()
+            Dim control = CType(item.Control, Control).Controls.OfType(Of DevExpress.XtraSpreadsheet.SpreadsheetControl)().Single()
+            Assert.Equal("6", control.Document.Worksheets(0).Cells("A3").DisplayText)
+            control.Document.Worksheets(0).Cells("A1").SetValue(5)
+            ' Ctrl+S: the save command the program puts in the control's command factory
+            control.GetService(Of DevExpress.XtraSpreadsheet.Services.ISpreadsheetCommandFactoryService)().CreateCommand(DevExpress.XtraSpreadsheet.Commands.SpreadsheetCommandId.FileSave).Execute()
+        End Using
+        Using app = TestDatabase.UpdatedApplication()
+            Dim saved As New MemoryStream()
+            TestDatabase.NewObjectSpace(app).FindObject(Of BusinessDirectory)(CriteriaOperator.Parse("ShortName = ? And FileData.FileName = ?", name, name & ".xlsx")).FileData.SaveToStream(saved)
+            saved.Position = 0
+            Dim back As New DevExpress.Spreadsheet.Workbook()
+            back.LoadDocument(saved, DevExpress.Spreadsheet.DocumentFormat.OpenXml)
+            Assert.Equal("=A1*A2", back.Worksheets(0).Cells("A3").Formula)
+            Assert.Equal(15.0, back.Worksheets(0).Cells("A3").Value.NumericValue)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub InvoiceDescriptionTakenFromTheTextsUsedBeforeForTheCompany()
+        Using app = TestDatabase.UpdatedApplication()
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim company = os.CreateObject(Of CustomersFrom)()
+            company.FullName = name
+            For Each text As String In {"first " & name, "second " & name, "first " & name, ""}
+                Dim inv = os.CreateObject(Of InvoiceHeader)()
+                inv.CustomersFrom = company
+                inv.Description = text
+            Next
+            os.CommitChanges()
+            Dim popup = os.CreateObject(Of ORI_Invoice_Popup)()
+            popup.CustomersFrom = company
+            ' the invoice popup of the incoming order, in its dialog window as the program opens it
+            Dim window = app.CreateWindow(TemplateContext.PopupWindow, {New DevExpress.ExpressApp.SystemModule.DialogController()}, False)
+            window.SetView(app.CreateDetailView(os, "ORI_Invoice_Popup_DetailView", False, popup))
+            Dim action = CType(window.GetController(Of TextCollection_VC)().Actions("aInvoiceHeader_Description"), PopupWindowShowAction)
+            Dim picker = CType(action.GetPopupWindowParams().View, DevExpress.ExpressApp.ListView)
+            Dim texts = picker.CollectionSource.List.Cast(Of TextCollection)().ToList()
+            Assert.Equal({"first " & name, "second " & name}, texts.Select(Function(t) t.RowGroup).OrderBy(Function(t) t))
+            Dim pick = app.CreateWindow(TemplateContext.PopupWindow, Nothing, False)
+            pick.SetView(picker)
+            ' nothing picked: the program says so and leaves the description as it was
+            action.DoExecute(pick)
+            Assert.Contains("*Nem lett kiválasztva egyetlen sor sem!", dialogs.Messages)
+            Assert.Null(popup.Description)
+            picker.SetSelection(texts)
+            action.DoExecute(pick)
+            ' each picked text on its own line, in the order picked
+            Assert.Equal(String.Join(vbCrLf, texts.Select(Function(t) t.RowGroup)), popup.Description)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub LeadsApartmentsGridInsertedIntoItsOfferDocument()
+        Using app = TestDatabase.UpdatedApplication()
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim group = os.CreateObject(Of ImmovablesGroups)()
+            group.ShortName = name
+            os.CreateObject(Of ImmovablesGroupsParameters)().ImmovablesGroups = group
+            Dim lead = os.CreateObject(Of CRMEstate_Leads)()
+            lead.LastName = "Lead" & name
+            lead.ImmovablesPriceListHeader = os.CreateObject(Of ImmovablesPriceListHeader)()
+            lead.ImmovablesPriceListHeader.ImmovablesGroups = group
+            Dim stair = os.CreateObject(Of Stairways)()
+            stair.ImmovablesGroups = group
+            Dim floor = os.CreateObject(Of Floors)()
+            floor.ImmovablesGroups = group
+            For Each tag As String In {"A" & name, "B" & name}
+                Dim flat = os.CreateObject(Of Apartments)()
+                flat.ImmovableGroups = group
+                flat.UniqueTag = tag
+                flat.Stairway = stair
+                flat.Floor = floor
+                Dim chosen = os.CreateObject(Of CRMEstate_Leads_Immovables)()
+                chosen.CRMEstate_Leads = lead
+                chosen.Immovables = flat
+            Next
+            os.CommitChanges()
+            Dim window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            window.SetView(app.CreateDetailView(os, "CRMEstate_Leads_DetailView", True, lead))
+            ' the lead's form with the grids of its lists, as the program shows it
+            DevExpress.ExpressApp.Win.WinViews.CreateViewControl(window.View, CType(app.ShowViewStrategy, DevExpress.ExpressApp.Win.WinShowViewStrategy))
+            CType(window.GetController(Of InsertGridToRTF_VC)().Actions("aInsertGridToRTF"), SimpleAction).DoExecute()
+            ' the group's parameters hold no document: the built-in offer template takes the lead's apartments as a table
+            Dim body = lead.DocumentBody
+            Assert.DoesNotContain("imapartmentsim", body)
+            Assert.Contains("\intbl", body)
+            Assert.Contains("{\fs16\cf0 A" & name & "}\cell", body)
+            Assert.Contains("{\fs16\cf0 B" & name & "}\cell", body)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub GridCopiedAndInsertedIntoAnRTFDocumentOfTheDirectory()
+        TestDatabase.UpdatedApplication().Dispose()
+        TestDatabase.UseSignInService()
+        Using app = AlroNixWindowsFormsApplication.CreateApplication()
+            app.Setup()
+            app.Logon(New ChangeLogon With {.UserName = "SysAdmin", .Password = "SysAdmin", .Company = "ALRONIX_TEST"})
+            Dim strategy = CType(app.ShowViewStrategy, DevExpress.ExpressApp.Win.WinShowViewStrategy)
+            Dim os = TestDatabase.NewObjectSpace(app)
+            For Each group As String In {"first " & name, "second " & name}
+                os.CreateObject(Of ImmovablesGroups)().ShortName = group
+            Next
+            Dim doc = Document(os, name & ".rtf", New MemoryStream(Text.Encoding.ASCII.GetBytes("{\rtf1 Offer\par}")))
+            os.CommitChanges()
+            ' the grid of a list: Get grid to RTF text keeps it for the user
+            Dim list = app.CreateListView(os, GetType(ImmovablesGroups), True)
+            list.CollectionSource.Criteria("test") = CriteriaOperator.Parse("EndsWith(ShortName, ?)", name)
+            Dim window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            window.SetView(list)
+            DevExpress.ExpressApp.Win.WinViews.CreateViewControl(list, strategy)
+            CType(window.GetController(Of RTFCopy_VC)().Actions("aGetGridToRTFText"), SimpleAction).DoExecute()
+            ' the directory's RTF document opened, the grid inserted at the caret and saved
+            Dim popup = OpenFromList(Of BusinessDirectory_VC)(app, doc, "aBusinessDirectory_OpenRTFDocument")
+            window.SetView(popup)
+            DevExpress.ExpressApp.Win.WinViews.CreateViewControl(popup, strategy)
+            CType(window.GetController(Of BusinessDirectory_VC)().Actions("aOpenRTFDocument_InsertTable"), SimpleAction).DoExecute()
+            CType(window.GetController(Of BusinessDirectory_VC)().Actions("aOpenRTFDocument_SaveBusinessDiretory"), SimpleAction).DoExecute()
+            Assert.Empty(dialogs.Messages)
+        End Using
+        Using app = TestDatabase.UpdatedApplication()
+            Dim saved As New MemoryStream()
+            TestDatabase.NewObjectSpace(app).FindObject(Of BusinessDirectory)(CriteriaOperator.Parse("ShortName = ?", name)).FileData.SaveToStream(saved)
+            Dim rtf = Text.Encoding.UTF8.GetString(saved.ToArray())
+            Assert.True(rtf.IndexOf("Offer") >= 0 AndAlso rtf.IndexOf("first " & name) > 0 AndAlso rtf.IndexOf("second " & name) > 0, rtf)
+        End Using
+    End Sub
+End Class
