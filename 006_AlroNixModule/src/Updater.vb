@@ -22,6 +22,11 @@ Public Class Updater
     ''' </summary>
     Public Overrides Sub UpdateDatabaseAfterUpdateSchema()
         MyBase.UpdateDatabaseAfterUpdateSchema()
+        ' The database views of the read-only classes (Views.sql) take the place of the tables the
+        ' schema update made for them.
+        Using sql As New IO.StreamReader(GetType(Updater).Assembly.GetManifestResourceStream("Views.sql"))
+            CType(ObjectSpace, DevExpress.ExpressApp.Xpo.XPObjectSpace).Session.ExecuteNonQuery(sql.ReadToEnd())
+        End Using
         ' The administrator account and its initial password are set only when no user of that
         ' name exists. An existing account keeps its current password but still gets the
         ' Administrators role below.

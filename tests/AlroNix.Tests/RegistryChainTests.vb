@@ -15,7 +15,7 @@ Public Class RegistryChainTests
         dialogs.Messages.Clear()
     End Sub
 
-    Private Shared Function LoggedOnApplication() As AlroNixWindowsFormsApplication
+    Friend Shared Function LoggedOnApplication() As AlroNixWindowsFormsApplication
         TestDatabase.UpdatedApplication().Dispose()
         TestDatabase.UseSignInService()
         Dim app = AlroNixWindowsFormsApplication.CreateApplication()
@@ -24,7 +24,7 @@ Public Class RegistryChainTests
         Return app
     End Function
 
-    Private Shared Sub Run(Of T As Controller)(ByVal window As Window, ByVal view As View, ByVal id As String)
+    Friend Shared Sub Run(Of T As Controller)(ByVal window As Window, ByVal view As View, ByVal id As String)
         If window.View IsNot view Then window.SetView(view)
         CType(window.GetController(Of T)().Actions(id), SimpleAction).DoExecute()
     End Sub
@@ -39,7 +39,7 @@ Public Class RegistryChainTests
     End Function
 
     ''' <summary>Selects the objects in the list view and runs the controller's simple action there.</summary>
-    Private Shared Sub RunOnList(Of T As Controller)(ByVal app As XafApplication, ByVal window As Window, ByVal viewId As String, ByVal type As Type, ByVal selected As Object(), ByVal id As String)
+    Friend Shared Sub RunOnList(Of T As Controller)(ByVal app As XafApplication, ByVal window As Window, ByVal viewId As String, ByVal type As Type, ByVal selected As Object(), ByVal id As String)
         Dim os = TestDatabase.NewObjectSpace(app)
         Dim list = app.CreateListView(viewId, app.CreateCollectionSource(os, type, viewId), True)
         window.SetView(list)
@@ -59,7 +59,7 @@ Public Class RegistryChainTests
     ''' A new company's incoming invoice type (VAT check, controlling check, booking step ready for import),
     ''' a supplier with its account, a 27% VAT and two controlling numbers with their accounts for this year.
     ''' </summary>
-    Private Class Books
+    Friend Class Books
         Public Type As RegistryType
         Public Supplier As Customers
         Public VAT As VAT
@@ -146,7 +146,7 @@ Public Class RegistryChainTests
     End Class
 
     ''' <summary>An incoming invoice of 12700 HUF gross: two VAT rows and (controlling) two controlling rows on the supplier's contract rows, typed and added (To table) on its detail view.</summary>
-    Private Shared Function TypedInvoice(ByVal app As XafApplication, ByVal window As Window, ByVal books As Books, Optional ByVal controlling As Boolean = True) As RegistryHeader
+    Friend Shared Function TypedInvoice(ByVal app As XafApplication, ByVal window As Window, ByVal books As Books, Optional ByVal controlling As Boolean = True) As RegistryHeader
         Dim os = TestDatabase.NewObjectSpace(app)
         Dim registry = os.CreateObject(Of RegistryHeader)()
         registry.CustomersFrom = os.GetObject(books.Type.CustomersFrom)
@@ -178,7 +178,7 @@ Public Class RegistryChainTests
     End Function
 
     ''' <summary>Steps the registry from its first step (next-step popup) and its task on to the booking step.</summary>
-    Private Shared Sub ToBookingStep(ByVal app As XafApplication, ByVal window As Window, ByVal registry As RegistryHeader)
+    Friend Shared Sub ToBookingStep(ByVal app As XafApplication, ByVal window As Window, ByVal registry As RegistryHeader)
         Assert.True(AcceptPopup(Of RegistryVC)(app, window, "aRegistryGotoNextStep"))
         Dim os = TestDatabase.NewObjectSpace(app)
         Dim task = os.FindObject(Of RegistryTasks)(CriteriaOperator.Parse("RegistryHeader.Oid=? and Status=?", registry.Oid, DevExpress.Persistent.Base.General.TaskStatus.NotStarted))
