@@ -75,7 +75,7 @@ FROM `Products` p WHERE p.`GCRecord` IS NULL;
 
 -- RateDiffView: partner rows of bank and cash documents in a foreign currency (under the row's Oid) not yet
 -- settled by a rate difference, paid at another rate than their item was booked at on its GL account
--- document; the difference in HUF is the paid amount at the booked rate against the paid amount in HUF.
+-- document (a GLAccounts header); the difference in HUF is the paid amount at the booked rate against the paid amount in HUF.
 DROP TABLE IF EXISTS `vv_WaitforRateDiff`;
 CREATE OR REPLACE VIEW `vv_WaitforRateDiff` AS
 SELECT x.*, ROUND(x.`InAmountHUF` - x.`InAmountHUF_Account`, 2) AS `InAmountHUF_Diff`,
@@ -91,7 +91,7 @@ FROM (SELECT r.`Oid`, g.`CustomersFrom`, r.`PartnerType`, r.`Customer` AS `Custo
     JOIN (SELECT ar.`Customer`, ar.`PartnerType`, ar.`ConnectInfo`, MIN(ah.`DateExecution`) AS `DateExecution`,
             MIN(ah.`CurrencyName`) AS `CurrencyName`, SUM(ar.`AmountDEV`) AS `AmountDEV`, SUM(ar.`AmountHUF`) / SUM(ar.`AmountDEV`) AS `CurrencyRate`
           FROM `GLRows` ar JOIN `GLHeader` ah ON ah.`Oid` = ar.`GLHeader`
-          WHERE ah.`GLDocumentType` = 1 AND ar.`CashType` = 0 AND ar.`AmountDEV` <> 0 AND ar.`GCRecord` IS NULL AND ah.`GCRecord` IS NULL
+          WHERE ah.`ObjectType` = (SELECT `OID` FROM `XPObjectType` WHERE `TypeName` = 'AlroNix.Module.GLAccounts') AND ar.`CashType` = 0 AND ar.`AmountDEV` <> 0 AND ar.`GCRecord` IS NULL AND ah.`GCRecord` IS NULL
           GROUP BY ar.`Customer`, ar.`PartnerType`, ar.`ConnectInfo`) a
       ON a.`Customer` = r.`Customer` AND a.`PartnerType` = r.`PartnerType` AND a.`ConnectInfo` = r.`ConnectInfo`
     LEFT JOIN (SELECT pr.`Customer`, pr.`PartnerType`, pr.`ConnectInfo`, SUM(pr.`InAmountDEV` + pr.`OutAmountDEV`) AS `PaidDEV`

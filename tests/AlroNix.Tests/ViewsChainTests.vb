@@ -60,4 +60,31 @@ Public Class ViewsChainTests
             End Using
         End Using
     End Sub
+
+    <Fact>
+    Public Sub BankTransferLists_ShowWhatTheEntrysTransfersLeaveAndEachBatchNameOnce()
+        Using app = R.LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim books = New R.Books(TestDatabase.NewObjectSpace(app))
+            Dim registry = R.TypedInvoice(app, window, books, False)
+            Dim batch = "B" & books.Prefix
+            Using os = TestDatabase.NewObjectSpace(app)
+                For Each amount In {5000.0, 3000.0}
+                    Dim transfer = os.CreateObject(Of RegistryBankTransfer)()
+                    transfer.RegistryHeader = os.GetObjectByKey(Of RegistryHeader)(registry.Oid)
+                    transfer.AmountHUF = amount
+                    transfer.BankPrepareName = batch
+                Next
+                os.CommitChanges()
+            End Using
+            Using os = TestDatabase.NewObjectSpace(app)
+                Dim rows = New XPCollection(Of RegistryBankTransferView)(os.Session, CriteriaOperator.Parse("RegistryHeader.Oid=?", registry.Oid)).ToList()
+                Assert.Equal({3000.0, 5000.0}, rows.Select(Function(r) r.AmountHUF).OrderBy(Function(a) a).ToArray())
+                Assert.All(rows, Sub(r) Assert.Equal(4700.0, r.DifferenceHUF))
+                Assert.All(rows, Sub(r) Assert.Equal(12700.0, r.OfferedHUF))
+                ' The bank document's batch-name list (GLBankPrepareName) offers the batch once.
+                Dim names = os.CreateObject(Of GLBankPrepareName)().GLBankPrepareNameGroup.Select(Function(g) g.BankPrepareName).ToList()
+                Assert.Equal(1, names.Where(Function(n) n = batch).Count())
+            End Using
+        End Using
+    End Sub
 End Class
