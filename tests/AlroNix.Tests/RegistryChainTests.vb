@@ -157,7 +157,7 @@ Public Class RegistryChainTests
     End Function
 
     ''' <summary>Steps the registry from its first step (next-step popup) and its task on to the booking step.</summary>
-    Private Shared Sub ToBookingStep(ByVal app As XafApplication, ByVal window As Window, ByVal registry As RegistryHeader)
+    Friend Shared Sub ToBookingStep(ByVal app As XafApplication, ByVal window As Window, ByVal registry As RegistryHeader)
         Assert.True(AcceptPopup(Of RegistryVC)(app, window, "aRegistryGotoNextStep"))
         Dim os = TestDatabase.NewObjectSpace(app)
         Dim task = os.FindObject(Of RegistryTasks)(CriteriaOperator.Parse("RegistryHeader.Oid=? and Status=?", registry.Oid, DevExpress.Persistent.Base.General.TaskStatus.NotStarted))
