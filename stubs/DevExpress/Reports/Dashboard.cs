@@ -1,9 +1,12 @@
 // Stand-in for the dashboard components (DevExpress.DashboardCommon, DevExpress.DashboardWin) and the
 // data-connection parameters they raise (DevExpress.DataAccess): a dashboard is kept as its XML
-// layout; the designer and viewer hold one and let the callers supply the SQL connection.
+// layout; the designer and viewer hold one, let the callers supply the SQL connection and show each
+// item of the layout as a grid of the rows its data source's custom SQL query reads (MySQL).
 using System;
 using System.Collections.Generic;
+using System.Data;
 using System.IO;
+using System.Linq;
 using System.Windows.Forms;
 using System.Xml.Linq;
 
@@ -21,8 +24,10 @@ namespace DevExpress.DashboardCommon
             layout = XDocument.Load(stream).Root;
             DataSources.Clear();
             foreach (var ds in layout.Element("DataSources")?.Elements() ?? new XElement[0])
-                DataSources.Add(new DashboardSqlDataSource((string)ds.Attribute("Name") ?? (string)ds.Attribute("ComponentName") ?? "") { ComponentName = (string)ds.Attribute("ComponentName") });
+                DataSources.Add(new DashboardSqlDataSource((string)ds.Attribute("Name") ?? (string)ds.Element("Name") ?? (string)ds.Attribute("ComponentName") ?? "") { ComponentName = (string)ds.Attribute("ComponentName"), Sql = (string)ds.Element("Query")?.Element("Sql") });
         }
+        /// <summary>The layout's items (grids, charts...): each names its data source and the columns (DataItems) it shows.</summary>
+        internal IEnumerable<XElement> Items => layout.Element("Items")?.Elements() ?? Enumerable.Empty<XElement>();
         public void SaveToXml(string fileName) { using (var f = File.Create(fileName)) SaveToXml(f); }
         public void SaveToXml(Stream stream) => new XDocument(layout).Save(stream);
         public void Dispose() { }
@@ -35,6 +40,18 @@ namespace DevExpress.DashboardCommon
         public string Name { get; set; }
         public string ComponentName { get; set; }
         public DevExpress.DataAccess.ConnectionParameters.DataConnectionParametersBase ConnectionParameters { get; set; }
+        internal string Sql { get; set; }
+
+        /// <summary>The rows of the custom SQL query, read through the connection the callers gave.</summary>
+        internal DataTable Fill()
+        {
+            if (!(ConnectionParameters is DevExpress.DataAccess.ConnectionParameters.MySqlConnectionParameters p))
+                throw new InvalidOperationException("Data source " + Name + ": no MySQL connection");
+            var cs = new MySqlConnector.MySqlConnectionStringBuilder { Server = p.ServerName, Database = p.DatabaseName, UserID = p.UserName, Password = p.Password ?? "" };
+            var table = new DataTable(Name);
+            using (var a = new MySqlConnector.MySqlDataAdapter(Sql, cs.ConnectionString)) a.Fill(table);
+            return table;
+        }
     }
 }
 
@@ -59,7 +76,30 @@ namespace DevExpress.DashboardWin
                 ConfigureDataConnection?.Invoke(this, e);
                 ds.ConnectionParameters = e.ConnectionParameters;
             }
-            Invalidate();
+            ShowItems();
+        }
+
+        FlowLayoutPanel items;
+        /// <summary>Each item of the layout: its name over a grid of its data source's rows (its DataItems' columns), or the error reading them.</summary>
+        void ShowItems()
+        {
+            if (items == null) Controls.Add(items = new FlowLayoutPanel { Dock = DockStyle.Fill, AutoScroll = true, FlowDirection = FlowDirection.TopDown, WrapContents = false });
+            items.Controls.Clear();
+            items.Controls.Add(new Label { Text = dashboard.Title, AutoSize = true, Font = new System.Drawing.Font(Font.FontFamily, 12f) });
+            foreach (var item in dashboard.Items)
+            {
+                items.Controls.Add(new Label { Text = (string)item.Attribute("Name") ?? item.Name.LocalName, AutoSize = true });
+                var source = dashboard.DataSources.FirstOrDefault(d => d.ComponentName == (string)item.Attribute("DataSource"));
+                DataTable table;
+                try { table = source?.Fill() ?? new DataTable(); }
+                catch (Exception ex) { items.Controls.Add(new Label { Text = ex.Message, AutoSize = true, ForeColor = System.Drawing.Color.Red }); continue; }
+                var columns = item.Element("DataItems")?.Elements().Select(d => (string)d.Attribute("DataMember")).Where(table.Columns.Contains).ToList();
+                if (columns == null || columns.Count == 0) columns = table.Columns.Cast<DataColumn>().Select(c => c.ColumnName).ToList();
+                var grid = new DataGridView { ReadOnly = true, AllowUserToAddRows = false, RowHeadersVisible = false, Width = 600, Height = 60 + 22 * Math.Min(table.Rows.Count, 15) };
+                foreach (var c in columns) grid.Columns.Add(c, c);
+                foreach (DataRow row in table.Rows) grid.Rows.Add(columns.Select(c => row[c]).ToArray());
+                items.Controls.Add(grid);
+            }
         }
     }
 

@@ -123,10 +123,12 @@ namespace DevExpress.XtraBars
         }
     }
 
-    public class PopupMenu : Component
+    public class PopupMenu : Component, ISupportInitialize
     {
         public PopupMenu() { }
         public PopupMenu(IContainer container) { container?.Add(this); }
+        public void BeginInit() { }
+        public void EndInit() { }
         public BarManager Manager { get; set; }
         public string Name { get; set; }
         public LinksInfo LinksPersistInfo { get; } = new LinksInfo();
@@ -197,10 +199,12 @@ namespace DevExpress.XtraBars
     public class BarDockControls : List<BarDockControl> { }
 
     public class BarAndDockingControllerPropertiesBar { public Size DefaultGlyphSize { get; set; } public Size DefaultLargeGlyphSize { get; set; } }
-    public class BarAndDockingController : Component
+    public class BarAndDockingController : Component, ISupportInitialize
     {
         public BarAndDockingController() { }
         public BarAndDockingController(IContainer container) { container?.Add(this); }
+        public void BeginInit() { }
+        public void EndInit() { }
         public BarAndDockingControllerPropertiesBar PropertiesBar { get; } = new BarAndDockingControllerPropertiesBar();
     }
 
