@@ -28,7 +28,7 @@ Public Class DashboardChainTests
 
     ''' <summary>Runs the action of the window's controllers in the view; returns the view it shows, its control made as the window makes it.</summary>
     Private Shared Function Open(ByVal app As XafApplication, ByVal view As View, ByVal id As String) As Window
-        Dim window = app.CreateWindow(TemplateContext.View, Nothing, True)
+        Dim window = app.CreateWindow(TemplateContext.View, Nothing, False)
         window.SetView(view)
         Return Open(app, window, id)
     End Function
@@ -39,7 +39,7 @@ Public Class DashboardChainTests
         AddHandler action.Executed, Sub(s, e) shown = e.ShowViewParameters.CreatedView
         action.DoExecute()
         If shown Is Nothing Then Return Nothing
-        Dim target = app.CreateWindow(TemplateContext.View, Nothing, True)
+        Dim target = app.CreateWindow(TemplateContext.View, Nothing, False)
         target.SetView(shown)
         DevExpress.ExpressApp.Win.WinViews.CreateViewControl(shown, CType(app.ShowViewStrategy, DevExpress.ExpressApp.Win.WinShowViewStrategy))
         Return target
