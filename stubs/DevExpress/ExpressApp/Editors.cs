@@ -84,6 +84,18 @@ namespace DevExpress.ExpressApp.Editors
         public string Text { get; set; }
     }
 
+    /// <summary>An item showing a control of the class its model names (ControlTypeName), made when the view's controls are.</summary>
+    public class ControlViewItem : ViewItem
+    {
+        private readonly string controlTypeName;
+        public ControlViewItem(Type objectType, string id, string controlTypeName) : base(objectType, id) { this.controlTypeName = controlTypeName; }
+        protected override object CreateControlCore()
+        {
+            Type t = AppDomain.CurrentDomain.GetAssemblies().Select(a => a.GetType(controlTypeName)).FirstOrDefault(x => x != null);
+            return t == null ? null : Activator.CreateInstance(t);
+        }
+    }
+
     /// <summary>Edits one member of the view's current object.</summary>
     public partial class PropertyEditor : ViewItem
     {

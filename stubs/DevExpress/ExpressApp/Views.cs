@@ -143,7 +143,9 @@ namespace DevExpress.ExpressApp
                 var member = mi as global::DevExpress.ExpressApp.Model.IModelMemberViewItem;
                 IMemberInfo info = member == null ? null : ObjectTypeInfo?.FindMember(member.PropertyName);
                 ViewItem item;
-                if (info == null) item = new StaticViewItem(ObjectTypeInfo?.Type, mi.Id);
+                string control = (mi as global::DevExpress.ExpressApp.Model.IModelNode)?.GetValue<string>("ControlTypeName");
+                if (!string.IsNullOrEmpty(control)) item = new ControlViewItem(ObjectTypeInfo?.Type, mi.Id, control);
+                else if (info == null) item = new StaticViewItem(ObjectTypeInfo?.Type, mi.Id);
                 else if (info.IsList) item = new ListPropertyEditor(ObjectTypeInfo.Type, member) { ParentView = this };
                 else item = new PropertyEditor(ObjectTypeInfo.Type, member);
                 item.View = this;

@@ -1,0 +1,145 @@
+Imports DevExpress.ExpressApp.Actions
+Imports DevExpress.ExpressApp.Xpo
+Imports View = DevExpress.ExpressApp.View
+Imports AlroNix.Module
+
+''' <summary>
+''' The stock charts: the product gantt of a company drawn from its invoiced orders, and the
+''' storage date ledger giving the stock of a product at a past date, through the program's own
+''' controllers on the views of a window the application makes.
+''' </summary>
+Public Class StockChainTests
+    Private ReadOnly dialogs As DialogCloser = TestDatabase.Dialogs
+
+    Public Sub New()
+        dialogs.Messages.Clear()
+    End Sub
+
+    Private Shared Function Logon() As AlroNixWindowsFormsApplication
+        TestDatabase.UpdatedApplication().Dispose()
+        TestDatabase.UseSignInService()
+        Dim app = AlroNixWindowsFormsApplication.CreateApplication()
+        app.Setup()
+        app.Logon(New ChangeLogon With {.UserName = "SysAdmin", .Password = "SysAdmin", .Company = "ALRONIX_TEST"})
+        Return app
+    End Function
+
+    Private Shared Sub Run(Of T As Controller)(ByVal window As Window, ByVal id As String)
+        CType(window.GetController(Of T)().Actions(id), SimpleAction).DoExecute()
+    End Sub
+
+    ''' <summary>Opens the action's popup with OK and Cancel, lets the user fill it and presses OK.</summary>
+    Private Shared Sub Accept(Of T As Controller)(ByVal window As Window, ByVal id As String, ByVal fill As Action(Of View))
+        Dim action = CType(window.GetController(Of T)().Actions(id), PopupWindowShowAction)
+        Dim dialog As New DevExpress.ExpressApp.SystemModule.DialogController()
+        Dim popup = window.Application.CreateWindow(TemplateContext.PopupWindow, {dialog}, False)
+        popup.SetView(action.GetPopupWindowParams().View)
+        fill(popup.View)
+        action.Accept(popup, dialog)
+    End Sub
+
+    ''' <summary>An order of two products of a new company's customer, and its invoice of the quantities, dated days ago (final unless told).</summary>
+    Private Shared Function InvoicedOrder(ByVal os As XPObjectSpace, ByVal company As CustomersFrom, ByVal products As Products(), ByVal qtts As Double(), ByVal daysAgo As Integer, Optional ByVal final As Boolean = True) As InvoiceHeader
+        Dim name As String = "K" & Guid.NewGuid().ToString("N").Substring(0, 9)
+        Dim order = os.CreateObject(Of OrderInHeader)()
+        order.OrderInParameters = os.CreateObject(Of OrderInParameters)()
+        order.OrderInParameters.ShortName = name
+        order.OrderInParameters.NumberGenerator = os.CreateObject(Of NumberGenerator)()
+        order.OrderInParameters.NumberGenerator.ShortName = name
+        order.Customers = os.CreateObject(Of Customers)()
+        order.Customers.FullName = name
+        order.DateExecution = Today.AddDays(-daysAgo)
+        Dim invoice = os.CreateObject(Of InvoiceHeader)()
+        invoice.CustomersFrom = company
+        invoice.Customers = order.Customers
+        invoice.DocumentNumber = If(final, name, "")
+        invoice.IsEditable = Not final
+        invoice.DateExecution = order.DateExecution
+        For i = 0 To products.Length - 1
+            Dim row = os.CreateObject(Of OrderInRows)()
+            row.OrderInHeader = order
+            row.Products = products(i)
+            row.QTT = qtts(i)
+            Dim invoiced = os.CreateObject(Of InvoiceRows)()
+            invoiced.InvoiceHeader = invoice
+            invoiced.OrderInRows = row
+            invoiced.ShortName = products(i).ShortName
+            invoiced.QTT = qtts(i)
+        Next
+        Return invoice
+    End Function
+
+    Private Shared Function NewProducts(ByVal os As XPObjectSpace, ByVal count As Integer) As Products()
+        Dim name As String = "P" & Guid.NewGuid().ToString("N").Substring(0, 9)
+        Return Enumerable.Range(1, count).Select(
+            Function(i)
+                Dim p = os.CreateObject(Of Products)()
+                p.ShortName = name & i
+                p.ProductNumber = name & i
+                Return p
+            End Function).ToArray()
+    End Function
+
+    Private Shared Sub UpdateDatabase()
+        Using updating = AlroNixWindowsFormsApplication.CreateApplication()
+            updating.ConnectionString = TestDatabase.ConnectionString
+            updating.Setup()
+            Call New DevExpress.ExpressApp.DatabaseUpdater(updating).Update()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub GanttChain_ACompanysInvoicedOrderIsDrawnOnItsChartGroupedByCustomerOnceTheUpdateMadeTheChart()
+        Using app = Logon(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim company = os.CreateObject(Of CustomersFrom)()
+            company.FullName = "G" & Guid.NewGuid().ToString("N").Substring(0, 9)
+            Dim products = NewProducts(os, 2)
+            Dim invoice = InvoicedOrder(os, company, products, {3.0, 2.0}, 2)
+            ' an invoice still being edited is left off the chart
+            InvoicedOrder(os, company, {products(0)}, {7.0}, 1, False)
+            os.CommitChanges()
+            ' a company made after the update has no chart until the update runs again
+            Assert.Null(os.FindObject(Of ProductsGant)(CriteriaOperator.Parse("CustomersFrom.Oid=?", company.Oid)))
+            UpdateDatabase()
+            Dim chartSpace = TestDatabase.NewObjectSpace(app)
+            Dim chart = chartSpace.FindObject(Of ProductsGant)(CriteriaOperator.Parse("CustomersFrom.Oid=?", company.Oid))
+            Dim view = app.CreateDetailView(chartSpace, "ProductsGant_DetailView", True, chart)
+            window.SetView(view)
+            Run(Of ProductsGant_VC)(window, "aProductsGant_GerenrateProductsGantRows")
+            Using check = TestDatabase.NewObjectSpace(app)
+                Dim rows = New XPCollection(Of ProductsGantRows)(check.Session, CriteriaOperator.Parse("ProductsGant.Oid=?", chart.Oid))
+                Assert.Equal(products.Select(Function(p) p.Oid).OrderBy(Function(o) o), rows.Select(Function(r) r.Products.Oid).OrderBy(Function(o) o))
+                Assert.All(rows, Sub(r) Assert.Equal(invoice.Customers.Oid, r.Customers.Oid))
+                ' one invoiced and one ordered bar a row, over the invoice's day, captioned with its quantity
+                Dim bars = rows.SelectMany(Function(r) r.ProductsGantRowsBar.Cast(Of ProductsGantRowsBar)()).ToList()
+                Assert.Equal({"2", "2", "3", "3"}, bars.Select(Function(b) b.Caption).OrderBy(Function(c) c).ToArray())
+                Assert.Equal(2, bars.Where(Function(b) b.BarType = eBarType.eAccounted).Count())
+                Assert.All(bars, Sub(b) Assert.Equal(Today.AddDays(-2), b.FromDate))
+            End Using
+            ' the chart, as the window shows it, grouped by customer as the user sets its columns
+            DevExpress.ExpressApp.Win.WinViews.CreateViewControl(view, CType(app.ShowViewStrategy, DevExpress.ExpressApp.Win.WinShowViewStrategy))
+            Accept(Of AlroNix.Module.Win.ProductsGant_VC)(window, "aProductsGant_SetGantItemColumn",
+                Sub(v)
+                    For Each c As ProductsGant_SetGantItemColumn_PopUp In CType(v, DevExpress.ExpressApp.ListView).CollectionSource.List
+                        c.IsGroupColumn = c.ColumnCaption = CaptionOf(app, "Customers")
+                        c.GroupIndex = If(c.IsGroupColumn, 0, -1)
+                    Next
+                End Sub)
+            Run(Of AlroNix.Module.Win.ProductsGant_VC)(window, "aProductsGant_Refresh")
+            Dim gantt As Object = CType(CType(view.FindItem("G2antt"), DevExpress.ExpressApp.Editors.ViewItem).Control, System.Windows.Forms.Control).Controls.Cast(Of Object)().Single(Function(c) c.GetType().Name = "exg2antt")
+            Dim customer = gantt.Items.FindItem(invoice.Customers.FullName, 1)
+            Assert.NotEqual(0, customer)
+            For Each row As ProductsGantRows In chart.ProductsGantRows
+                Assert.NotEqual(0, gantt.Items.FindItem(row.Oid.ToString(), 0))
+            Next
+            Assert.Empty(dialogs.Messages)
+        End Using
+    End Sub
+
+    ''' <summary>The caption of the column of the chart rows' list view, which the column popup shows.</summary>
+    Private Shared Function CaptionOf(ByVal app As XafApplication, ByVal id As String) As String
+        Dim rows = CType(CType(app.Model.Views, DevExpress.ExpressApp.Model.IModelNode).GetNode("ProductsGant_ProductsGantRows_ListView"), DevExpress.ExpressApp.Model.IModelListView)
+        Return rows.Columns.Cast(Of DevExpress.ExpressApp.Model.IModelColumn)().Single(Function(c) c.Id = id).Caption
+    End Function
+End Class
