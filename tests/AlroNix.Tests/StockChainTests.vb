@@ -137,6 +137,55 @@ Public Class StockChainTests
         End Using
     End Sub
 
+    ''' <summary>A final production storage in of the quantity at the unit price into the storage, made days ago.</summary>
+    Private Shared Sub TakenIn(ByVal os As XPObjectSpace, ByVal storage As Storage, ByVal product As Products, ByVal qtt As Double, ByVal price As Double, ByVal daysAgo As Integer)
+        Dim header = os.CreateObject(Of StorageInHeader)()
+        header.Storage = storage
+        header.StorageMoveType = os.CreateObject(Of StorageMoveType)()
+        header.StorageMoveType.Storage = storage
+        header.StorageMoveType.MoveType = eMoveType.Production
+        header.DocumentNumber = product.ShortName & daysAgo
+        header.IsEditable = False
+        header.CreateDate = Today.AddDays(-daysAgo).AddHours(10)
+        Dim row = os.CreateObject(Of StorageInRows)()
+        row.StorageInHeader = header
+        row.Products = product
+        row.QTT = qtt
+        row.AveragePriceInHUF = price
+    End Sub
+
+    <Fact>
+    Public Sub StorageDateChain_TheLedgerOfAProductGivesItsStockAndMovingAverageAtAPastDate()
+        Using app = Logon(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim company = os.CreateObject(Of CustomersFrom)()
+            company.FullName = "D" & Guid.NewGuid().ToString("N").Substring(0, 9)
+            Dim storage = os.CreateObject(Of Storage)()
+            storage.ShortName = company.FullName
+            storage.CustomersFrom = company
+            Dim product = NewProducts(os, 1)(0)
+            ' 10 at 90 taken in ten days ago, 4 invoiced a week ago, 5 at 120 taken in three days ago
+            TakenIn(os, storage, product, 10, 90, 10)
+            Dim invoice = InvoicedOrder(os, company, {product}, {4.0}, 7)
+            TakenIn(os, storage, product, 5, 120, 3)
+            os.CommitChanges()
+            window.SetView(app.CreateListView(TestDatabase.NewObjectSpace(app), GetType(StorageDateClearingPrice), True))
+            Accept(Of StorageDateVC)(window, "aGenerateStorageDateClearingPrice_Products",
+                Sub(v) CType(v, DevExpress.ExpressApp.ListView).SetSelection({v.ObjectSpace.GetObjectByKey(Of Products)(product.Oid)}))
+            Assert.Empty(dialogs.Messages)
+            Using check = TestDatabase.NewObjectSpace(app)
+                Dim ledger = New XPCollection(Of StorageDateClearingPrice)(check.Session, CriteriaOperator.Parse("Products.Oid=?", product.Oid)).OrderBy(Function(r) r.DateExecution).ToList()
+                Assert.Equal({10.0, 6.0, 11.0}, ledger.Select(Function(r) r.QTT_After).ToArray())
+                ' the average stays on the issue and is taken again on the next receipt: (6 × 90 + 5 × 120) / 11 rounded
+                Assert.Equal({90.0, 90.0, 104.0}, ledger.Select(Function(r) r.AveragePriceHUF_After).ToArray())
+                ' the stock five days ago: the last ledger row on or before that day
+                Assert.Equal(6.0, ledger.Last(Function(r) r.DateExecution <= Today.AddDays(-5)).QTT_After)
+                ' the invoice row is costed at the average it left at
+                Assert.Equal(360.0, check.GetObjectByKey(Of InvoiceHeader)(invoice.Oid).InvoiceRows.Cast(Of InvoiceRows)().Single().SumAveragePriceHUF)
+            End Using
+        End Using
+    End Sub
+
     ''' <summary>The caption of the column of the chart rows' list view, which the column popup shows.</summary>
     Private Shared Function CaptionOf(ByVal app As XafApplication, ByVal id As String) As String
         Dim rows = CType(CType(app.Model.Views, DevExpress.ExpressApp.Model.IModelNode).GetNode("ProductsGant_ProductsGantRows_ListView"), DevExpress.ExpressApp.Model.IModelListView)
