@@ -1,7 +1,8 @@
 // Stand-in for the framework's separate database update tool: loads an application assembly (the
 // Windows program or a web site), creates its application class with the modules it registers,
 // and brings the database up to them: the schema of every exported class, then each module's
-// updaters. Usage: DBUpdater <application assembly> <connection string>
+// updaters. Usage: DBUpdater <application assembly> <connection string> [-forceUpdate]; -forceUpdate (as the
+// tool's last parameter) runs the update also on a database that is up to date.
 using System;
 using System.Linq;
 using System.Reflection;
@@ -13,9 +14,10 @@ namespace DBUpdater
     {
         public static int Main(string[] args)
         {
-            if (args.Length != 2)
+            bool force = args.Length == 3 && args[2] == "-forceUpdate";
+            if (args.Length != 2 && !force)
             {
-                Console.Error.WriteLine("usage: DBUpdater <application assembly> <connection string>");
+                Console.Error.WriteLine("usage: DBUpdater <application assembly> <connection string> [-forceUpdate]");
                 return 2;
             }
             Assembly assembly = Assembly.LoadFrom(args[0]);
@@ -27,7 +29,7 @@ namespace DBUpdater
                 application.ConnectionString = args[1];
                 application.Setup();
                 var updater = new DatabaseUpdater(application);
-                if (updater.IsUpToDate())
+                if (!force && updater.IsUpToDate())
                 {
                     Console.WriteLine("The database is up to date.");
                     return 0;
