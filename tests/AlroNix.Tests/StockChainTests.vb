@@ -169,15 +169,21 @@ Public Class StockChainTests
             Dim invoice = InvoicedOrder(os, company, {product}, {4.0}, 7)
             TakenIn(os, storage, product, 5, 120, 3)
             os.CommitChanges()
-            window.SetView(app.CreateListView(TestDatabase.NewObjectSpace(app), GetType(StorageDateClearingPrice), True))
+            Dim list = app.CreateListView(TestDatabase.NewObjectSpace(app), GetType(StorageDateClearingPrice), True)
+            window.SetView(list)
             Accept(Of StorageDateVC)(window, "aGenerateStorageDateClearingPrice_Products",
                 Sub(v) CType(v, DevExpress.ExpressApp.ListView).SetSelection({v.ObjectSpace.GetObjectByKey(Of Products)(product.Oid)}))
             Assert.Empty(dialogs.Messages)
+            ' the price of the second receipt typed again on its ledger row: 150 instead of 120
+            list.ObjectSpace.Refresh()
+            list.SetSelection({list.ObjectSpace.FindObject(Of StorageDateClearingPrice)(CriteriaOperator.Parse("Products.Oid=? and QTT_In=5", product.Oid))})
+            Accept(Of StorageDateVC)(window, "aStorageDateClearingPrice_SetSIRPrice", Sub(v) CType(v.CurrentObject, SetSIRPrice_PopUp).AveragePriceInHUF = 150)
             Using check = TestDatabase.NewObjectSpace(app)
                 Dim ledger = New XPCollection(Of StorageDateClearingPrice)(check.Session, CriteriaOperator.Parse("Products.Oid=?", product.Oid)).OrderBy(Function(r) r.DateExecution).ToList()
                 Assert.Equal({10.0, 6.0, 11.0}, ledger.Select(Function(r) r.QTT_After).ToArray())
-                ' the average stays on the issue and is taken again on the next receipt: (6 × 90 + 5 × 120) / 11 rounded
-                Assert.Equal({90.0, 90.0, 104.0}, ledger.Select(Function(r) r.AveragePriceHUF_After).ToArray())
+                ' the average stays on the issue and is taken again on the next receipt: (6 × 90 + 5 × 150) / 11 rounded
+                Assert.Equal({90.0, 90.0, 117.0}, ledger.Select(Function(r) r.AveragePriceHUF_After).ToArray())
+                Assert.Equal(150.0, ledger.Last().StorageInRows.AveragePriceInHUF)
                 ' the stock five days ago: the last ledger row on or before that day
                 Assert.Equal(6.0, ledger.Last(Function(r) r.DateExecution <= Today.AddDays(-5)).QTT_After)
                 ' the invoice row is costed at the average it left at
