@@ -192,6 +192,46 @@ Public Class StockChainTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub LocationChain_TwoOfThreePacketsMoveToAnotherShelfThenThatWholeShelfMovesOn()
+        Using app = Logon(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim storage = os.CreateObject(Of Storage)()
+            storage.ShortName = "L" & Guid.NewGuid().ToString("N").Substring(0, 9)
+            Dim shelves = {"A", "B", "C"}.Select(
+                Function(n)
+                    Dim l = os.CreateObject(Of StorageLocation)()
+                    l.Storage = storage
+                    l.ShortName = storage.ShortName & n
+                    Return l
+                End Function).ToArray()
+            ' three packets on shelf A, as the PDA collection puts them there
+            Dim placed = Enumerable.Range(1, 3).Select(
+                Function(i)
+                    Dim c = os.CreateObject(Of StorageComputedLocations)()
+                    c.StorageLocation = shelves(0)
+                    c.QTT = 1
+                    c.PacketNumber = storage.ShortName & i
+                    Return c
+                End Function).ToArray()
+            os.CommitChanges()
+            Dim list = app.CreateListView(TestDatabase.NewObjectSpace(app), GetType(StorageComputedLocations), True)
+            window.SetView(list)
+            list.SetSelection(placed.Take(2).Select(Function(c) list.ObjectSpace.GetObject(c)).ToList())
+            Accept(Of StorageComputedLocations_VC)(window, "aMoveProductsOtherLocation",
+                Sub(v) CType(v.CurrentObject, MoveProductsOtherLocation_PopUp).NewStorageLocation = v.ObjectSpace.GetObject(shelves(1)))
+            list.ObjectSpace.Refresh()
+            list.SetSelection({list.ObjectSpace.GetObject(placed(0))})
+            Accept(Of StorageComputedLocations_VC)(window, "aMoveLocationOtherLocation",
+                Sub(v) CType(v.CurrentObject, MoveLocationOtherLocation_PopUp).NewStorageLocation = v.ObjectSpace.GetObject(shelves(2)))
+            Assert.Empty(dialogs.Messages)
+            Using check = TestDatabase.NewObjectSpace(app)
+                Assert.Equal({shelves(2).ShortName, shelves(2).ShortName, shelves(0).ShortName},
+                             placed.Select(Function(c) check.GetObjectByKey(Of StorageComputedLocations)(c.Oid).StorageLocation.ShortName).ToArray())
+            End Using
+        End Using
+    End Sub
+
     ''' <summary>The caption of the column of the chart rows' list view, which the column popup shows.</summary>
     Private Shared Function CaptionOf(ByVal app As XafApplication, ByVal id As String) As String
         Dim rows = CType(CType(app.Model.Views, DevExpress.ExpressApp.Model.IModelNode).GetNode("ProductsGant_ProductsGantRows_ListView"), DevExpress.ExpressApp.Model.IModelListView)
