@@ -232,6 +232,42 @@ Public Class StockChainTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub MoveEventsChain_RecalculatedFromTheStockListTheEventsCarryTheRunningFreeQuantityInDateOrder()
+        Using app = Logon(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim storage = os.CreateObject(Of Storage)()
+            storage.ShortName = "E" & Guid.NewGuid().ToString("N").Substring(0, 9)
+            Dim product = NewProducts(os, 1)(0)
+            Dim received = os.CreateObject(Of StorageInRows)()
+            received.Storage = storage
+            received.Products = product
+            ' taken in 10, issued 4, taken in 5, saved out of order and with no running quantity
+            Dim events = {Tuple.Create(5.0, 1), Tuple.Create(10.0, 3), Tuple.Create(-4.0, 2)}.Select(
+                Function(t)
+                    Dim m = os.CreateObject(Of StorageMoveEvents)()
+                    m.StorageInRows = received
+                    m.QTT = t.Item1
+                    m.ExecutionDate = Today.AddDays(-t.Item2)
+                    Return m
+                End Function).ToArray()
+            Dim stock = os.CreateObject(Of StorageComputed)()
+            stock.Storage = storage
+            stock.Products = product
+            os.CommitChanges()
+            Dim list = app.CreateListView(TestDatabase.NewObjectSpace(app), GetType(StorageComputed), True)
+            window.SetView(list)
+            list.SetSelection({list.ObjectSpace.GetObject(stock)})
+            Run(Of StorageMoveEventsVC)(window, "aRecalcStorageMoveEvents_StorageComputed")
+            Using check = TestDatabase.NewObjectSpace(app)
+                Dim done = events.Select(Function(m) check.GetObjectByKey(Of StorageMoveEvents)(m.Oid)).OrderBy(Function(m) m.FullIndex).ToList()
+                Assert.Equal({10.0, -4.0, 5.0}, done.Select(Function(m) m.QTT).ToArray())
+                Assert.Equal({10.0, 6.0, 11.0}, done.Select(Function(m) m.QTT_Free_After).ToArray())
+                Assert.Equal({0.0, 10.0, 6.0}, done.Select(Function(m) m.QTT_Free_Before).ToArray())
+            End Using
+        End Using
+    End Sub
+
     ''' <summary>The caption of the column of the chart rows' list view, which the column popup shows.</summary>
     Private Shared Function CaptionOf(ByVal app As XafApplication, ByVal id As String) As String
         Dim rows = CType(CType(app.Model.Views, DevExpress.ExpressApp.Model.IModelNode).GetNode("ProductsGant_ProductsGantRows_ListView"), DevExpress.ExpressApp.Model.IModelListView)
