@@ -268,6 +268,75 @@ Public Class StockChainTests
         End Using
     End Sub
 
+    Private Shared Function NewGenerator(ByVal os As XPObjectSpace, ByVal name As String) As NumberGenerator
+        Dim g = os.CreateObject(Of NumberGenerator)()
+        g.ShortName = name
+        g.SerialNumberDigit = 4
+        Return g
+    End Function
+
+    <Fact>
+    Public Sub TakeoverChain_TwoInstallationsHandedOverOnAFinalProtocolThenItsStornoFreesThem()
+        Using app = Logon(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim previewed As New List(Of String)
+            AddHandler window.GetController(Of DevExpress.ExpressApp.Reports.ReportServiceController)().CustomShowPreview,
+                Sub(s, e)
+                    previewed.Add(e.Criteria.ToString())
+                    e.Handled = True
+                End Sub
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim name As String = "T" & Guid.NewGuid().ToString("N").Substring(0, 9)
+            Dim installationType = os.CreateObject(Of InstallationType)()
+            installationType.NumberGenerator = NewGenerator(os, "I" & name)
+            Dim installations = {1, 2}.Select(
+                Function(i)
+                    Dim inst = os.CreateObject(Of Installation)()
+                    inst.InstallationType = installationType
+                    inst.Description = name & i
+                    Return inst
+                End Function).ToArray()
+            Dim header = os.CreateObject(Of TakeoverProtocolHeader)()
+            header.TakeoverProtocolType = os.CreateObject(Of TakeoverProtocolType)()
+            header.TakeoverProtocolType.ShortName = name
+            header.TakeoverProtocolType.NumberGenerator = NewGenerator(os, "H" & name)
+            header.TakeoverProtocolType.ReportData = New DevExpress.Persistent.BaseImpl.ReportData(os.Session) With {.Name = "Takeover " & name}
+            header.CustomersFrom = os.CreateObject(Of CustomersFrom)()
+            header.Customers = os.CreateObject(Of Customers)()
+            header.Customers.FullName = name
+            header.DateExecution = Today
+            os.CommitChanges()
+            Dim view = app.CreateDetailView(os, "TakeoverProtocolHeader_DetailView", True, header)
+            window.SetView(view)
+            ' its editors, as the window shows them: adding a row puts the focus back on the installation editor
+            DevExpress.ExpressApp.Win.WinViews.CreateViewControl(view, CType(app.ShowViewStrategy, DevExpress.ExpressApp.Win.WinShowViewStrategy))
+            ' an empty protocol is not finalized
+            Run(Of TakeOverProtocolVC)(window, "aFinalize_TPR")
+            Assert.Contains(dialogs.Messages, Function(m) m.Contains("*Legalább egy sornak"))
+            Assert.True(header.IsEditable)
+            For Each inst In installations
+                header.row_Installation = inst
+                Run(Of TakeOverProtocolVC)(window, "aToTable_TPR")
+            Next
+            Run(Of TakeOverProtocolVC)(window, "aFinalize_TPR")
+            Using check = TestDatabase.NewObjectSpace(app)
+                Dim done = check.GetObjectByKey(Of TakeoverProtocolHeader)(header.Oid)
+                Assert.False(done.IsEditable)
+                Assert.StartsWith("0001", done.DocumentNumber)
+                Assert.All(installations, Sub(i) Assert.Equal(header.Oid, check.GetObjectByKey(Of Installation)(i.Oid).TakeoverProtocolRows.TakeoverProtocolHeader.Oid))
+            End Using
+            Assert.Contains(header.DocumentNumber, previewed.Single())
+            ' the final protocol is cancelled on its list
+            Dim list = app.CreateListView(TestDatabase.NewObjectSpace(app), GetType(TakeoverProtocolHeader), True)
+            window.SetView(list)
+            list.SetSelection({list.ObjectSpace.GetObject(header)})
+            Run(Of TakeOverProtocolVC)(window, "aStorno_TPR")
+            Using check = TestDatabase.NewObjectSpace(app)
+                Assert.True(check.GetObjectByKey(Of TakeoverProtocolHeader)(header.Oid).IsStorno)
+                Assert.All(installations, Sub(i) Assert.Null(check.GetObjectByKey(Of Installation)(i.Oid).TakeoverProtocolRows))
+            End Using
+        End Using
+    End Sub
+
     ''' <summary>The caption of the column of the chart rows' list view, which the column popup shows.</summary>
     Private Shared Function CaptionOf(ByVal app As XafApplication, ByVal id As String) As String
         Dim rows = CType(CType(app.Model.Views, DevExpress.ExpressApp.Model.IModelNode).GetNode("ProductsGant_ProductsGantRows_ListView"), DevExpress.ExpressApp.Model.IModelListView)
