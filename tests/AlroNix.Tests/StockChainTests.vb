@@ -337,6 +337,41 @@ Public Class StockChainTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub DirectoryChain_TwoProductGroupsAndAServiceEachGetTheirFolderUnderItsKindsRootOnce()
+        Using app = Logon(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim name As String = "B" & Guid.NewGuid().ToString("N").Substring(0, 9)
+            Dim groups = {1, 2}.Select(
+                Function(i)
+                    Dim g = os.CreateObject(Of ProductsGroups)()
+                    g.ShortName = name & i
+                    Return g
+                End Function).ToArray()
+            Dim service = os.CreateObject(Of Services)()
+            service.ShortName = name
+            service.ListPriceHUF = 1000
+            service.Units = os.CreateObject(Of Units)()
+            service.Units.ShortName = "h"
+            service.VAT = os.CreateObject(Of VAT)()
+            service.VAT.ShortName = name
+            os.CommitChanges()
+            For Each g In groups.Concat({groups(0)})
+                window.SetView(app.CreateDetailView(os, g))
+                Run(Of ProductsGroups_VC)(window, "aProductsGroups_CreateBusinessDirectory")
+            Next
+            window.SetView(app.CreateDetailView(os, service))
+            Run(Of Services_VC)(window, "aServices_CreateBusinessDirectory")
+            Using check = TestDatabase.NewObjectSpace(app)
+                Dim folders = New XPCollection(Of BusinessDirectory)(check.Session, CriteriaOperator.Parse("StartsWith(ShortName, ?)", name)).ToList()
+                Assert.Equal({name, name & 1, name & 2}, folders.Select(Function(f) f.ShortName).OrderBy(Function(n) n).ToArray())
+                Assert.Equal({"Szolgáltatások", "Termékek", "Termékek"}, folders.OrderBy(Function(f) f.ShortName).Select(Function(f) f.BusinessDirectory_Parent.ShortName).ToArray())
+                Assert.Equal(1, folders.Where(Function(f) f.BusinessDirectory_Parent.ShortName = "Termékek").Select(Function(f) f.BusinessDirectory_Parent.Oid).Distinct().Count())
+                Assert.Equal(folders.Single(Function(f) f.ShortName = name & 1).Oid, check.GetObjectByKey(Of ProductsGroups)(groups(0).Oid).MasterBusinessDirectory.Oid)
+            End Using
+        End Using
+    End Sub
+
     ''' <summary>The caption of the column of the chart rows' list view, which the column popup shows.</summary>
     Private Shared Function CaptionOf(ByVal app As XafApplication, ByVal id As String) As String
         Dim rows = CType(CType(app.Model.Views, DevExpress.ExpressApp.Model.IModelNode).GetNode("ProductsGant_ProductsGantRows_ListView"), DevExpress.ExpressApp.Model.IModelListView)
