@@ -24,12 +24,12 @@ Public Class StockChainTests
         Return app
     End Function
 
-    Private Shared Sub Run(Of T As Controller)(ByVal window As Window, ByVal id As String)
+    Private Shared Sub Run(Of T As Controller)(ByVal window As Frame, ByVal id As String)
         CType(window.GetController(Of T)().Actions(id), SimpleAction).DoExecute()
     End Sub
 
     ''' <summary>Opens the action's popup with OK and Cancel, lets the user fill it and presses OK.</summary>
-    Private Shared Sub Accept(Of T As Controller)(ByVal window As Window, ByVal id As String, ByVal fill As Action(Of View))
+    Private Shared Sub Accept(Of T As Controller)(ByVal window As Frame, ByVal id As String, ByVal fill As Action(Of View))
         Dim action = CType(window.GetController(Of T)().Actions(id), PopupWindowShowAction)
         Dim dialog As New DevExpress.ExpressApp.SystemModule.DialogController()
         Dim popup = window.Application.CreateWindow(TemplateContext.PopupWindow, {dialog}, False)
@@ -368,6 +368,31 @@ Public Class StockChainTests
                 Assert.Equal({"Szolgáltatások", "Termékek", "Termékek"}, folders.OrderBy(Function(f) f.ShortName).Select(Function(f) f.BusinessDirectory_Parent.ShortName).ToArray())
                 Assert.Equal(1, folders.Where(Function(f) f.BusinessDirectory_Parent.ShortName = "Termékek").Select(Function(f) f.BusinessDirectory_Parent.Oid).Distinct().Count())
                 Assert.Equal(folders.Single(Function(f) f.ShortName = name & 1).Oid, check.GetObjectByKey(Of ProductsGroups)(groups(0).Oid).MasterBusinessDirectory.Oid)
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub TechnologyChain_TwoProductsAddedToATechnologyOneTakenOffAgain()
+        Using app = Logon(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim products = NewProducts(os, 2)
+            Dim technology = os.CreateObject(Of Technologies)()
+            technology.ShortName = products(0).ShortName
+            technology.TechnologiesParameters = os.CreateObject(Of TechnologiesParameters)()
+            technology.TechnologiesParameters.ShortName = technology.ShortName
+            technology.TechnologiesParameters.NumberGenerator = NewGenerator(os, technology.ShortName)
+            os.CommitChanges()
+            Dim view = app.CreateDetailView(os, technology)
+            window.SetView(view)
+            Dim nested = CType(view.FindItem("Products"), DevExpress.ExpressApp.Editors.ListPropertyEditor).ListView
+            Accept(Of Technologies_VC)(nested.Frame, "aTechnologies_AddProducts",
+                Sub(v) CType(v, DevExpress.ExpressApp.ListView).SetSelection(products.Select(Function(p) v.ObjectSpace.GetObjectByKey(Of Products)(p.Oid)).ToList()))
+            nested.CollectionSource.Reload()
+            nested.SetSelection({nested.CollectionSource.List.Cast(Of Products)().Single(Function(p) p.Oid = products(0).Oid)})
+            Run(Of Technologies_VC)(nested.Frame, "aTechnologies_RemoveProducts")
+            Using check = TestDatabase.NewObjectSpace(app)
+                Assert.Equal({products(1).Oid}, check.GetObjectByKey(Of Technologies)(technology.Oid).Products.Cast(Of Products)().Select(Function(p) p.Oid).ToArray())
             End Using
         End Using
     End Sub
