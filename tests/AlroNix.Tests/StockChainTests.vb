@@ -397,6 +397,40 @@ Public Class StockChainTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub InstallationChain_TheFirstGroupOfTwoOfThreeDocumentationsChangedTheUntickedSecondGroupKept()
+        Using app = Logon(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim name As String = "D" & Guid.NewGuid().ToString("N").Substring(0, 9)
+            Dim docs = {1, 2, 3}.Select(
+                Function(i)
+                    Dim d = os.CreateObject(Of InstallationDocumentations)()
+                    d.RowGroup1 = name
+                    d.RowGroup2 = "old" & i
+                    Return d
+                End Function).ToArray()
+            os.CommitChanges()
+            Dim list = app.CreateListView(TestDatabase.NewObjectSpace(app), GetType(InstallationDocumentations), True)
+            window.SetView(list)
+            list.SetSelection(docs.Take(2).Select(Function(d) list.ObjectSpace.GetObject(d)).ToList())
+            Accept(Of InstallationVC)(window, "aInstallation_ChangeGroups",
+                Sub(v)
+                    Dim change = CType(v.CurrentObject, Installation_ChangeGroups_PopUp)
+                    Assert.Equal(name, change.RowGroup1)
+                    ' both groups come ticked; the second is unticked
+                    Assert.True(change.Change_RowGroup1 And change.Change_RowGroup2)
+                    change.RowGroup1 = name & "new"
+                    change.RowGroup2 = "not ticked"
+                    change.Change_RowGroup2 = False
+                End Sub)
+            Using check = TestDatabase.NewObjectSpace(app)
+                Dim done = docs.Select(Function(d) check.GetObjectByKey(Of InstallationDocumentations)(d.Oid)).ToList()
+                Assert.Equal({name & "new", name & "new", name}, done.Select(Function(d) d.RowGroup1).ToArray())
+                Assert.Equal({"old1", "old2", "old3"}, done.Select(Function(d) d.RowGroup2).ToArray())
+            End Using
+        End Using
+    End Sub
+
     ''' <summary>The caption of the column of the chart rows' list view, which the column popup shows.</summary>
     Private Shared Function CaptionOf(ByVal app As XafApplication, ByVal id As String) As String
         Dim rows = CType(CType(app.Model.Views, DevExpress.ExpressApp.Model.IModelNode).GetNode("ProductsGant_ProductsGantRows_ListView"), DevExpress.ExpressApp.Model.IModelListView)
