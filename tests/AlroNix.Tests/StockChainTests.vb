@@ -431,6 +431,43 @@ Public Class StockChainTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub StorageInPriceChain_PricesTypedIntoTheRowsGridOfAStorageInAreSavedOnTheRows()
+        Using app = Logon(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim storage = os.CreateObject(Of Storage)()
+            storage.ShortName = "R" & Guid.NewGuid().ToString("N").Substring(0, 9)
+            Dim products = NewProducts(os, 2)
+            TakenIn(os, storage, products(0), 10, 0, 0)
+            Dim header = os.FindObject(Of StorageInRows)(CriteriaOperator.Parse("Products.Oid=?", products(0).Oid), True).StorageInHeader
+            Dim second = os.CreateObject(Of StorageInRows)()
+            second.StorageInHeader = header
+            second.Products = products(1)
+            second.QTT = 4
+            os.CommitChanges()
+            Dim view = app.CreateDetailView(os, header)
+            window.SetView(view)
+            Using form As New System.Windows.Forms.Form With {.Width = 900, .Height = 700}
+                Dim control = CType(DevExpress.ExpressApp.Win.WinViews.CreateViewControl(view, CType(app.ShowViewStrategy, DevExpress.ExpressApp.Win.WinShowViewStrategy)), System.Windows.Forms.Control)
+                form.Controls.Add(control)
+                form.Show()
+                System.Windows.Forms.Application.DoEvents()
+                Dim rows = CType(view.FindItem("StorageInRows"), DevExpress.ExpressApp.Editors.ListPropertyEditor).ListView
+                Dim grid = CType(CType(rows.Editor, DevExpress.ExpressApp.Win.Editors.GridListEditor).Grid, System.Windows.Forms.Control)
+                Dim table = grid.Controls.OfType(Of System.Windows.Forms.DataGridView)().Single()
+                Dim price = table.Columns.Cast(Of System.Windows.Forms.DataGridViewColumn)().Single(Function(c) CType(c.Tag, DevExpress.XtraGrid.Columns.GridColumn).FieldName = "AveragePriceInHUF")
+                Assert.False(price.ReadOnly)
+                For Each r As System.Windows.Forms.DataGridViewRow In table.Rows
+                    r.Cells(price.Index).Value = If(CType(r.Tag, StorageInRows).QTT = 10, "90", "120")
+                Next
+            End Using
+            window.GetController(Of DevExpress.ExpressApp.SystemModule.ModificationsController)().SaveAction.DoExecute()
+            Using check = TestDatabase.NewObjectSpace(app)
+                Assert.Equal({90.0, 120.0}, products.Select(Function(p) check.FindObject(Of StorageInRows)(CriteriaOperator.Parse("Products.Oid=?", p.Oid)).AveragePriceInHUF).ToArray())
+            End Using
+        End Using
+    End Sub
+
     ''' <summary>The caption of the column of the chart rows' list view, which the column popup shows.</summary>
     Private Shared Function CaptionOf(ByVal app As XafApplication, ByVal id As String) As String
         Dim rows = CType(CType(app.Model.Views, DevExpress.ExpressApp.Model.IModelNode).GetNode("ProductsGant_ProductsGantRows_ListView"), DevExpress.ExpressApp.Model.IModelListView)
