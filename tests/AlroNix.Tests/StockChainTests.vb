@@ -40,7 +40,7 @@ Public Class StockChainTests
 
     ''' <summary>An order of two products of a new company's customer, and its invoice of the quantities, dated days ago (final unless told).</summary>
     Private Shared Function InvoicedOrder(ByVal os As XPObjectSpace, ByVal company As CustomersFrom, ByVal products As Products(), ByVal qtts As Double(), ByVal daysAgo As Integer, Optional ByVal final As Boolean = True) As InvoiceHeader
-        Dim name As String = "K" & Guid.NewGuid().ToString("N").Substring(0, 9)
+        Dim name As String = NewName("K")
         Dim order = os.CreateObject(Of OrderInHeader)()
         order.OrderInParameters = os.CreateObject(Of OrderInParameters)()
         order.OrderInParameters.ShortName = name
@@ -69,8 +69,12 @@ Public Class StockChainTests
         Return invoice
     End Function
 
+    Private Shared Function NewName(ByVal prefix As String) As String
+        Return prefix & Guid.NewGuid().ToString("N").Substring(0, 9)
+    End Function
+
     Private Shared Function NewProducts(ByVal os As XPObjectSpace, ByVal count As Integer) As Products()
-        Dim name As String = "P" & Guid.NewGuid().ToString("N").Substring(0, 9)
+        Dim name As String = NewName("P")
         Return Enumerable.Range(1, count).Select(
             Function(i)
                 Dim p = os.CreateObject(Of Products)()
@@ -93,7 +97,7 @@ Public Class StockChainTests
         Using app = Logon(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
             Dim os = TestDatabase.NewObjectSpace(app)
             Dim company = os.CreateObject(Of CustomersFrom)()
-            company.FullName = "G" & Guid.NewGuid().ToString("N").Substring(0, 9)
+            company.FullName = NewName("G")
             Dim products = NewProducts(os, 2)
             Dim invoice = InvoicedOrder(os, company, products, {3.0, 2.0}, 2)
             ' an invoice still being edited is left off the chart
@@ -159,7 +163,7 @@ Public Class StockChainTests
         Using app = Logon(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
             Dim os = TestDatabase.NewObjectSpace(app)
             Dim company = os.CreateObject(Of CustomersFrom)()
-            company.FullName = "D" & Guid.NewGuid().ToString("N").Substring(0, 9)
+            company.FullName = NewName("D")
             Dim storage = os.CreateObject(Of Storage)()
             storage.ShortName = company.FullName
             storage.CustomersFrom = company
@@ -197,7 +201,7 @@ Public Class StockChainTests
         Using app = Logon(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
             Dim os = TestDatabase.NewObjectSpace(app)
             Dim storage = os.CreateObject(Of Storage)()
-            storage.ShortName = "L" & Guid.NewGuid().ToString("N").Substring(0, 9)
+            storage.ShortName = NewName("L")
             Dim shelves = {"A", "B", "C"}.Select(
                 Function(n)
                     Dim l = os.CreateObject(Of StorageLocation)()
@@ -237,7 +241,7 @@ Public Class StockChainTests
         Using app = Logon(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
             Dim os = TestDatabase.NewObjectSpace(app)
             Dim storage = os.CreateObject(Of Storage)()
-            storage.ShortName = "E" & Guid.NewGuid().ToString("N").Substring(0, 9)
+            storage.ShortName = NewName("E")
             Dim product = NewProducts(os, 1)(0)
             Dim received = os.CreateObject(Of StorageInRows)()
             received.Storage = storage
@@ -285,7 +289,7 @@ Public Class StockChainTests
                     e.Handled = True
                 End Sub
             Dim os = TestDatabase.NewObjectSpace(app)
-            Dim name As String = "T" & Guid.NewGuid().ToString("N").Substring(0, 9)
+            Dim name As String = NewName("T")
             Dim installationType = os.CreateObject(Of InstallationType)()
             installationType.NumberGenerator = NewGenerator(os, "I" & name)
             Dim installations = {1, 2}.Select(
@@ -341,7 +345,7 @@ Public Class StockChainTests
     Public Sub DirectoryChain_TwoProductGroupsAndAServiceEachGetTheirFolderUnderItsKindsRootOnce()
         Using app = Logon(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
             Dim os = TestDatabase.NewObjectSpace(app)
-            Dim name As String = "B" & Guid.NewGuid().ToString("N").Substring(0, 9)
+            Dim name As String = NewName("B")
             Dim groups = {1, 2}.Select(
                 Function(i)
                     Dim g = os.CreateObject(Of ProductsGroups)()
@@ -401,7 +405,7 @@ Public Class StockChainTests
     Public Sub InstallationChain_TheFirstGroupOfTwoOfThreeDocumentationsChangedTheUntickedSecondGroupKept()
         Using app = Logon(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
             Dim os = TestDatabase.NewObjectSpace(app)
-            Dim name As String = "D" & Guid.NewGuid().ToString("N").Substring(0, 9)
+            Dim name As String = NewName("D")
             Dim docs = {1, 2, 3}.Select(
                 Function(i)
                     Dim d = os.CreateObject(Of InstallationDocumentations)()
@@ -436,7 +440,7 @@ Public Class StockChainTests
         Using app = Logon(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
             Dim os = TestDatabase.NewObjectSpace(app)
             Dim storage = os.CreateObject(Of Storage)()
-            storage.ShortName = "R" & Guid.NewGuid().ToString("N").Substring(0, 9)
+            storage.ShortName = NewName("R")
             Dim products = NewProducts(os, 2)
             TakenIn(os, storage, products(0), 10, 0, 0)
             Dim header = os.FindObject(Of StorageInRows)(CriteriaOperator.Parse("Products.Oid=?", products(0).Oid), True).StorageInHeader
