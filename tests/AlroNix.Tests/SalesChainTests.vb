@@ -15,11 +15,11 @@ Public Class SalesChainTests
         dialogs.Messages.Clear()
     End Sub
 
-    Private Shared Function NewName() As String
+    Friend Shared Function NewName() As String
         Return "S" & Guid.NewGuid().ToString("N").Substring(0, 9)
     End Function
 
-    Private Shared Function LoggedOnApplication() As AlroNixWindowsFormsApplication
+    Friend Shared Function LoggedOnApplication() As AlroNixWindowsFormsApplication
         TestDatabase.UpdatedApplication().Dispose()
         TestDatabase.UseSignInService()
         Dim app = AlroNixWindowsFormsApplication.CreateApplication()
@@ -28,7 +28,7 @@ Public Class SalesChainTests
         Return app
     End Function
 
-    Private Shared Function Generator(ByVal os As XPObjectSpace, ByVal name As String) As NumberGenerator
+    Friend Shared Function Generator(ByVal os As XPObjectSpace, ByVal name As String) As NumberGenerator
         Dim g = os.CreateObject(Of NumberGenerator)()
         g.ShortName = name
         g.SerialNumberDigit = 4
@@ -40,7 +40,7 @@ Public Class SalesChainTests
     ''' opens in a popup window with the controllers, is filled, and its OK pressed. Returns the view
     ''' the action shows, if any.
     ''' </summary>
-    Private Shared Function Press(Of T As Controller)(ByVal frame As Frame, ByVal id As String, Optional ByVal fill As Action(Of View) = Nothing) As View
+    Friend Shared Function Press(Of T As Controller)(ByVal frame As Frame, ByVal id As String, Optional ByVal fill As Action(Of View) = Nothing) As View
         Dim action = frame.GetController(Of T)().Actions(id)
         Dim shown As View = Nothing
         Dim handler As EventHandler(Of ActionBaseEventArgs) = Sub(s, e) shown = e.ShowViewParameters.CreatedView
@@ -64,7 +64,7 @@ Public Class SalesChainTests
     End Function
 
     ''' <summary>A window showing the list view (by id) of the object's class with the object selected.</summary>
-    Private Shared Function Selected(ByVal app As XafApplication, ByVal listViewId As String, ByVal obj As Object) As Window
+    Friend Shared Function Selected(ByVal app As XafApplication, ByVal listViewId As String, ByVal obj As Object) As Window
         Dim os = TestDatabase.NewObjectSpace(app)
         Dim list = app.CreateListView(listViewId, New CollectionSource(os, obj.GetType()), True)
         Dim window = app.CreateWindow(TemplateContext.View, Nothing, False)

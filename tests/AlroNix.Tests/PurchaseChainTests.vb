@@ -1,0 +1,71 @@
+Imports DevExpress.ExpressApp.Xpo
+Imports AlroNix.Module
+Imports Sales = AlroNix.Tests.SalesChainTests
+
+''' <summary>
+''' Purchase job chains: a supplier's delivery note in finalized into a storage that never held its
+''' products, run through the program's own controller as its button runs it; the stock read back.
+''' </summary>
+Public Class PurchaseChainTests
+    Private ReadOnly dialogs As DialogCloser = TestDatabase.Dialogs
+
+    Public Sub New()
+        dialogs.Messages.Clear()
+    End Sub
+
+    <Fact>
+    Public Sub DeliveryNoteIn_TwoRowsOfProductsNewToTheStorageAreFinalizedIntoIt()
+        Using app = Sales.LoggedOnApplication()
+            Dim name As String = Sales.NewName()
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim storage = os.CreateObject(Of Storage)()
+            storage.ShortName = name
+            storage.NumberGeneratorIn = Sales.Generator(os, "SI" & name)
+            storage.ReportIn = New DevExpress.Persistent.BaseImpl.ReportData(os.Session) With {.Name = "In " & name}
+            Dim input = os.CreateObject(Of StorageMoveType)()
+            input.Storage = storage
+            input.MoveType = eMoveType.NormalInput
+            Dim note = os.CreateObject(Of DeliveryNoteInHeader)()
+            note.DeliveryNoteInType = os.CreateObject(Of DeliveryNoteInType)()
+            note.DeliveryNoteInType.ShortName = name
+            note.DeliveryNoteInType.NumberGenerator = Sales.Generator(os, "DI" & name)
+            note.DocumentNumberIn = "SUP-" & name
+            note.Customers = os.CreateObject(Of Customers)()
+            note.Customers.FullName = name
+            note.CustomersFrom = os.CreateObject(Of CustomersFrom)()
+            note.CustomersFrom.FullName = name
+            Dim piece = os.CreateObject(Of Units)()
+            piece.ShortName = "db"
+            Dim group = os.CreateObject(Of ProductsGroups)()
+            group.Name = name
+            group.Parent = os.CreateObject(Of ProductsGroups)()
+            group.Parent.Name = "P" & name
+            For Each qtt In {3.0, 8.0}
+                Dim row = os.CreateObject(Of DeliveryNoteInRows)()
+                row.DeliveryNoteInHeader = note
+                row.Products = os.CreateObject(Of Products)()
+                row.Products.ShortName = name & qtt
+                row.Products.Units = piece
+                row.Products.ProductGroups = group
+                row.QTT = qtt
+            Next
+            os.CommitChanges()
+            Dim window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            window.SetView(app.CreateDetailView(os, "DeliveryNoteInHeader_DetailView", True, note))
+            AddHandler window.GetController(Of DevExpress.ExpressApp.Reports.ReportServiceController)().CustomShowPreview, Sub(s, e) e.Handled = True
+            Sales.Press(Of DeliveryNoteInVC)(window, "aFinalize_And_Storage_DeliveryNoteIn",
+                Sub(v)
+                    Dim target = CType(v.CurrentObject, DeliveryNoteInToStorageInHeader)
+                    target.Storage = v.ObjectSpace.GetObject(storage)
+                    target.StorageMoveType = v.ObjectSpace.GetObject(input)
+                End Sub)
+            Assert.Empty(dialogs.Messages)
+            Using check = TestDatabase.NewObjectSpace(app)
+                Dim stocks = New XPCollection(Of StorageComputed)(check.Session, CriteriaOperator.Parse("Storage.Oid=?", storage.Oid))
+                Assert.Equal({3.0, 8.0}, stocks.Select(Function(c) c.QTTFree).OrderBy(Function(q) q).ToArray())
+                Assert.All(stocks, Sub(c) Assert.Equal(0.0, c.QTTReservedIn))
+                Assert.False(check.GetObjectByKey(Of DeliveryNoteInHeader)(note.Oid).IsEditable)
+            End Using
+        End Using
+    End Sub
+End Class
