@@ -68,4 +68,24 @@ Public Class PurchaseChainTests
             End Using
         End Using
     End Sub
+
+    <Fact>
+    Public Sub InvoiceRowsPivot_ShowsTheClosedInvoiceRowsOfItsCompanyInAPivotGrid()
+        Using app = Sales.LoggedOnApplication()
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim invoice = Sales.FinalInvoice(os, Nothing)
+            Dim pivot = os.CreateObject(Of InvoiceRowsPivot)()
+            pivot.ShortName = invoice.DocumentNumber
+            pivot.CustomersFrom = invoice.CustomersFrom
+            pivot.ViewMode = eViewMode.ePivotView
+            os.CommitChanges()
+            Dim window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim view = app.CreateDetailView(os, "InvoiceRowsPivot_DetailView", True, pivot)
+            window.SetView(view)
+            DevExpress.ExpressApp.Win.WinViews.CreateViewControl(view, CType(app.ShowViewStrategy, DevExpress.ExpressApp.Win.WinShowViewStrategy))
+            Dim rows = CType(view.FindItem("InvoiceRows_Pivot"), DevExpress.ExpressApp.Editors.ListPropertyEditor).ListView
+            Dim grid = CType(rows.Editor, DevExpress.ExpressApp.PivotGrid.Win.PivotGridListEditor).PivotGridControl
+            Assert.Equal({2.0, 3.0}, CType(grid.DataSource, IEnumerable).Cast(Of InvoiceRows)().Select(Function(r) r.QTT).OrderBy(Function(q) q).ToArray())
+        End Using
+    End Sub
 End Class

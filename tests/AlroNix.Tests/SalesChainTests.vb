@@ -74,7 +74,7 @@ Public Class SalesChainTests
     End Function
 
     ''' <summary>A final invoice of an order of a new customer in HUF: 3 × 1000 and 2 × 250 at 27% VAT, paid in cash; the storage its goods came from, 5 of each left there.</summary>
-    Private Shared Function FinalInvoice(ByVal os As XPObjectSpace, ByRef storage As Storage) As InvoiceHeader
+    Friend Shared Function FinalInvoice(ByVal os As XPObjectSpace, ByRef storage As Storage) As InvoiceHeader
         Dim name As String = NewName()
         Dim vat = os.CreateObject(Of VAT)()
         vat.ShortName = name
