@@ -52,18 +52,10 @@ Public Class PurchaseChainTests
             os.CommitChanges()
             Dim window = app.CreateWindow(TemplateContext.View, Nothing, False)
             window.SetView(app.CreateDetailView(os, "DeliveryNoteInHeader_DetailView", True, note))
-            AddHandler window.GetController(Of DevExpress.ExpressApp.Reports.ReportServiceController)().CustomShowPreview, Sub(s, e) e.Handled = True
-            Sales.Press(Of DeliveryNoteInVC)(window, "aFinalize_And_Storage_DeliveryNoteIn",
-                Sub(v)
-                    Dim target = CType(v.CurrentObject, DeliveryNoteInToStorageInHeader)
-                    target.Storage = v.ObjectSpace.GetObject(storage)
-                    target.StorageMoveType = v.ObjectSpace.GetObject(input)
-                End Sub)
+            Assert.Equal({3.0, 8.0}, Sales.FinalizedIntoStorage(app, window, storage, input))
             Assert.Empty(dialogs.Messages)
             Using check = TestDatabase.NewObjectSpace(app)
-                Dim stocks = New XPCollection(Of StorageComputed)(check.Session, CriteriaOperator.Parse("Storage.Oid=?", storage.Oid))
-                Assert.Equal({3.0, 8.0}, stocks.Select(Function(c) c.QTTFree).OrderBy(Function(q) q).ToArray())
-                Assert.All(stocks, Sub(c) Assert.Equal(0.0, c.QTTReservedIn))
+                Assert.All(New XPCollection(Of StorageComputed)(check.Session, CriteriaOperator.Parse("Storage.Oid=?", storage.Oid)), Sub(c) Assert.Equal(0.0, c.QTTReservedIn))
                 Assert.False(check.GetObjectByKey(Of DeliveryNoteInHeader)(note.Oid).IsEditable)
             End Using
         End Using

@@ -133,6 +133,20 @@ Public Class SalesChainTests
         Return invoice
     End Function
 
+    ''' <summary>Finalizes the delivery note in of the window into the storage by the move type, as its button does; returns the free quantities the storage then holds, smallest first.</summary>
+    Friend Shared Function FinalizedIntoStorage(ByVal app As XafApplication, ByVal window As Window, ByVal storage As Storage, ByVal input As StorageMoveType) As Double()
+        AddHandler window.GetController(Of DevExpress.ExpressApp.Reports.ReportServiceController)().CustomShowPreview, Sub(s, e) e.Handled = True
+        Press(Of DeliveryNoteInVC)(window, "aFinalize_And_Storage_DeliveryNoteIn",
+            Sub(v)
+                Dim target = CType(v.CurrentObject, DeliveryNoteInToStorageInHeader)
+                target.Storage = v.ObjectSpace.GetObject(storage)
+                target.StorageMoveType = v.ObjectSpace.GetObject(input)
+            End Sub)
+        Using check = TestDatabase.NewObjectSpace(app)
+            Return New XPCollection(Of StorageComputed)(check.Session, CriteriaOperator.Parse("Storage.Oid=?", storage.Oid)).Select(Function(c) c.QTTFree).OrderBy(Function(q) q).ToArray()
+        End Using
+    End Function
+
     <Fact>
     Public Sub CreditNoteChain_TwoRowsOfAFinalInvoiceComeBackNegativeIntoTheStockAndTheInvoiceIsFactored()
         Using app = LoggedOnApplication()
@@ -309,17 +323,9 @@ Public Class SalesChainTests
             noteSpace.CommitChanges()
             Dim noteWindow = app.CreateWindow(TemplateContext.View, Nothing, False)
             noteWindow.SetView(app.CreateDetailView(noteSpace, "DeliveryNoteInHeader_DetailView", True, note))
-            AddHandler noteWindow.GetController(Of DevExpress.ExpressApp.Reports.ReportServiceController)().CustomShowPreview, Sub(s, e) e.Handled = True
-            Press(Of DeliveryNoteInVC)(noteWindow, "aFinalize_And_Storage_DeliveryNoteIn",
-                Sub(v)
-                    Dim target = CType(v.CurrentObject, DeliveryNoteInToStorageInHeader)
-                    target.Storage = v.ObjectSpace.GetObject(storage)
-                    target.StorageMoveType = v.ObjectSpace.GetObject(input)
-                End Sub)
+            Assert.Equal({4.0, 6.0}, FinalizedIntoStorage(app, noteWindow, storage, input))
             Assert.Empty(dialogs.Messages)
             Using check = TestDatabase.NewObjectSpace(app)
-                Dim stocks = New XPCollection(Of StorageComputed)(check.Session, CriteriaOperator.Parse("Storage.Oid=?", storage.Oid))
-                Assert.Equal({4.0, 6.0}, stocks.Select(Function(c) c.QTTFree).OrderBy(Function(q) q).ToArray())
                 Assert.False(check.GetObjectByKey(Of DeliveryNoteInHeader)(note.Oid).IsEditable)
             End Using
         End Using
