@@ -15,7 +15,7 @@ Public Class SalesChainTests
         dialogs.Messages.Clear()
     End Sub
 
-    Private Shared Function NewName() As String
+    Friend Shared Function NewName() As String
         Return "S" & Guid.NewGuid().ToString("N").Substring(0, 9)
     End Function
 
@@ -24,7 +24,7 @@ Public Class SalesChainTests
     ''' opens in a popup window with the controllers, is filled, and its OK pressed. Returns the view
     ''' the action shows, if any.
     ''' </summary>
-    Private Shared Function Press(Of T As Controller)(ByVal frame As Frame, ByVal id As String, Optional ByVal fill As Action(Of View) = Nothing) As View
+    Friend Shared Function Press(Of T As Controller)(ByVal frame As Frame, ByVal id As String, Optional ByVal fill As Action(Of View) = Nothing) As View
         Dim action = frame.GetController(Of T)().Actions(id)
         Dim shown As View = Nothing
         Dim handler As EventHandler(Of ActionBaseEventArgs) = Sub(s, e) shown = e.ShowViewParameters.CreatedView
@@ -48,7 +48,7 @@ Public Class SalesChainTests
     End Function
 
     ''' <summary>A window showing the list view (by id) of the object's class with the object selected.</summary>
-    Private Shared Function Selected(ByVal app As XafApplication, ByVal listViewId As String, ByVal obj As Object) As Window
+    Friend Shared Function Selected(ByVal app As XafApplication, ByVal listViewId As String, ByVal obj As Object) As Window
         Dim os = TestDatabase.NewObjectSpace(app)
         Dim list = app.CreateListView(listViewId, New CollectionSource(os, obj.GetType()), True)
         Dim window = app.CreateWindow(TemplateContext.View, Nothing, False)
@@ -58,7 +58,7 @@ Public Class SalesChainTests
     End Function
 
     ''' <summary>A final invoice of an order of a new customer in HUF: 3 × 1000 and 2 × 250 at 27% VAT, paid in cash; the storage its goods came from, 5 of each left there.</summary>
-    Private Shared Function FinalInvoice(ByVal os As XPObjectSpace, ByRef storage As Storage) As InvoiceHeader
+    Friend Shared Function FinalInvoice(ByVal os As XPObjectSpace, ByRef storage As Storage) As InvoiceHeader
         Dim name As String = NewName()
         Dim vat = os.CreateObject(Of VAT)()
         vat.ShortName = name
@@ -115,6 +115,20 @@ Public Class SalesChainTests
         Next
         os.CommitChanges()
         Return invoice
+    End Function
+
+    ''' <summary>Finalizes the delivery note in of the window into the storage by the move type, as its button does; returns the free quantities the storage then holds, smallest first.</summary>
+    Friend Shared Function FinalizedIntoStorage(ByVal app As XafApplication, ByVal window As Window, ByVal storage As Storage, ByVal input As StorageMoveType) As Double()
+        AddHandler window.GetController(Of DevExpress.ExpressApp.Reports.ReportServiceController)().CustomShowPreview, Sub(s, e) e.Handled = True
+        Press(Of DeliveryNoteInVC)(window, "aFinalize_And_Storage_DeliveryNoteIn",
+            Sub(v)
+                Dim target = CType(v.CurrentObject, DeliveryNoteInToStorageInHeader)
+                target.Storage = v.ObjectSpace.GetObject(storage)
+                target.StorageMoveType = v.ObjectSpace.GetObject(input)
+            End Sub)
+        Using check = TestDatabase.NewObjectSpace(app)
+            Return New XPCollection(Of StorageComputed)(check.Session, CriteriaOperator.Parse("Storage.Oid=?", storage.Oid)).Select(Function(c) c.QTTFree).OrderBy(Function(q) q).ToArray()
+        End Using
     End Function
 
     <Fact>
@@ -293,17 +307,9 @@ Public Class SalesChainTests
             noteSpace.CommitChanges()
             Dim noteWindow = app.CreateWindow(TemplateContext.View, Nothing, False)
             noteWindow.SetView(app.CreateDetailView(noteSpace, "DeliveryNoteInHeader_DetailView", True, note))
-            AddHandler noteWindow.GetController(Of DevExpress.ExpressApp.Reports.ReportServiceController)().CustomShowPreview, Sub(s, e) e.Handled = True
-            Press(Of DeliveryNoteInVC)(noteWindow, "aFinalize_And_Storage_DeliveryNoteIn",
-                Sub(v)
-                    Dim target = CType(v.CurrentObject, DeliveryNoteInToStorageInHeader)
-                    target.Storage = v.ObjectSpace.GetObject(storage)
-                    target.StorageMoveType = v.ObjectSpace.GetObject(input)
-                End Sub)
+            Assert.Equal({4.0, 6.0}, FinalizedIntoStorage(app, noteWindow, storage, input))
             Assert.Empty(dialogs.Messages)
             Using check = TestDatabase.NewObjectSpace(app)
-                Dim stocks = New XPCollection(Of StorageComputed)(check.Session, CriteriaOperator.Parse("Storage.Oid=?", storage.Oid))
-                Assert.Equal({4.0, 6.0}, stocks.Select(Function(c) c.QTTFree).OrderBy(Function(q) q).ToArray())
                 Assert.False(check.GetObjectByKey(Of DeliveryNoteInHeader)(note.Oid).IsEditable)
             End Using
         End Using
