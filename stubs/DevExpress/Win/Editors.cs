@@ -373,7 +373,7 @@ namespace DevExpress.ExpressApp.Win.Editors
         }
 
         protected override void AssignDataSourceToControl(object dataSource) { Grid.DataSource = dataSource; }
-        public override object FocusedObject { get { return GridView?.GetFocusedRow(); } set { if (GridView != null && List != null) GridView.FocusedRowHandle = List.IndexOf(value); } }
+        public override object FocusedObject { get { return GridView?.GetFocusedRow(); } set { if (GridView != null && List != null) GridView.FocusedRowHandle = GridView.GetRowHandle(List.IndexOf(value)); } }
         public override IList GetSelectedObjects() { return GridView == null ? new object[0] : GridView.SelectedObjects; }
     }
 }

@@ -202,39 +202,53 @@ namespace DevExpress.XtraEditors
         public event EventHandler CheckedChanged;
     }
 
-    /// <summary>A date picker: an empty date shows blank; a pick stores the date alone unless EditTime.</summary>
+    /// <summary>
+    /// A date editor: a text box taking a typed date (the culture's or another plain date form), with a
+    /// picker beside it whose calendar picks one; an empty date shows blank; the date alone is stored unless EditTime.
+    /// </summary>
     public class DateEdit : BaseEdit
     {
         private bool showing, editTime, dropped;
-        public DateEdit() : base(new DateTimePicker { Format = DateTimePickerFormat.Custom, CustomFormat = " " })
+        private readonly DateTimePicker Picker = new DateTimePicker { Dock = DockStyle.Right, Width = 22, Format = DateTimePickerFormat.Custom, CustomFormat = " ", TabStop = false };
+        public DateEdit() : base(new TextBox())
         {
+            Controls.Add(Picker);
             Picker.ValueChanged += (s, e) => Pick();
             Picker.CloseUp += (s, e) => PickShown();
             // Mono's picker raises no CloseUp: the focus coming back from its calendar closes it
             Picker.DropDown += (s, e) => dropped = true;
             Picker.GotFocus += (s, e) => { if (dropped) { dropped = false; PickShown(); } };
-            Picker.KeyDown += (s, e) => { if (e.KeyCode == Keys.Delete) EditValue = null; };
-            Picker.Enter += (s, e) => { if (Picker.CustomFormat == " ") SetFormat(DateFormat); }; // the date's parts can be typed
-            Picker.Leave += (s, e) => ShowValue(EditValue);
+            Inner.KeyDown += (s, e) => { if (e.KeyCode == Keys.Enter) { Typed(false); ShowValue(EditValue); } };
+            Inner.Leave += (s, e) => { Typed(false); ShowValue(EditValue); };
         }
-        /// <summary>Mono's picker reads a new custom format only when the format kind changes.</summary>
-        private void SetFormat(string format) { Picker.CustomFormat = format; Picker.Format = DateTimePickerFormat.Short; Picker.Format = DateTimePickerFormat.Custom; }
         private string DateFormat { get { var f = System.Globalization.CultureInfo.CurrentCulture.DateTimeFormat; return EditTime ? f.ShortDatePattern + " " + f.ShortTimePattern : f.ShortDatePattern; } }
-        private DateTimePicker Picker { get { return (DateTimePicker)Inner; } }
         /// <summary>The time of day is shown and kept.</summary>
         public bool EditTime { get { return editTime; } set { editTime = value; ShowValue(EditValue); } }
         private void Pick() { if (!showing) EditValue = EditTime ? Picker.Value : Picker.Value.Date; }
         /// <summary>The date the closed calendar shows is the one picked, also when it was shown already.</summary>
         private void PickShown() { if (EditValue == null || Equals(EditValue, DateTime.MinValue)) Pick(); }
         public DateTime DateTime { get { return Picker.Value; } set { Picker.Value = value; } }
-        protected override void OnInnerTextChanged() { }
+        protected override void OnInnerTextChanged() { if (!showing) Typed(true); }
+        /// <summary>Stores the typed date (while typing, once its whole year is typed); a cleared text stores no date.</summary>
+        private void Typed(bool typing)
+        {
+            string text = Inner.Text.Trim();
+            DateTime d;
+            if (text.Length == 0) EditValue = null;
+            else if (DateTime.TryParse(text, System.Globalization.CultureInfo.CurrentCulture, System.Globalization.DateTimeStyles.AllowWhiteSpaces, out d) && d >= DateTimePicker.MinimumDateTime && (!typing || text.Contains(d.Year.ToString())))
+            {
+                showing = typing; // the text being typed stays as it is
+                try { EditValue = EditTime ? d : d.Date; } finally { showing = false; }
+            }
+        }
         protected override void ShowValue(object value)
         {
             bool empty = !(value is DateTime d && d >= DateTimePicker.MinimumDateTime);
+            bool typing = showing;
             showing = true;
             try
             {
-                SetFormat(empty ? " " : DateFormat);
+                if (!typing) Inner.Text = empty ? "" : ((DateTime)value).ToString(DateFormat);
                 if (!empty) Picker.Value = (DateTime)value;
             }
             finally { showing = false; }

@@ -441,10 +441,22 @@ namespace DevExpress.XtraGrid.Views.Base
         public int RowCount { get { return rows.Count; } }
         public int DataRowCount { get { return rows.Count; } }
         public int SelectedRowsCount { get { return GetSelectedRows().Length; } }
-        public override object GetRow(int rowHandle) { return rowHandle >= 0 && rowHandle < rows.Count ? rows[rowHandle] : null; }
+        /// <summary>The object of a shown row: a table the user sorted by a header shows its rows in another order than the list.</summary>
+        public override object GetRow(int rowHandle)
+        {
+            DataGridView t = Table;
+            if (t != null && t.Rows.Count == rows.Count && rowHandle >= 0 && rowHandle < t.Rows.Count && t.Rows[rowHandle].Tag != null) return t.Rows[rowHandle].Tag;
+            return rowHandle >= 0 && rowHandle < rows.Count ? rows[rowHandle] : null;
+        }
         public object GetFocusedRow() { return GetRow(FocusedRowHandle); }
-        public int GetDataSourceRowIndex(int rowHandle) { return rowHandle; }
-        public int GetRowHandle(int dataSourceIndex) { return dataSourceIndex; }
+        public int GetDataSourceRowIndex(int rowHandle) { object row = GetRow(rowHandle); return row == null ? GridControl.InvalidRowHandle : rows.IndexOf(row); }
+        public int GetRowHandle(int dataSourceIndex)
+        {
+            DataGridView t = Table;
+            if (t == null || t.Rows.Count != rows.Count || dataSourceIndex < 0 || dataSourceIndex >= rows.Count) return dataSourceIndex;
+            foreach (DataGridViewRow r in t.Rows) if (r.Tag == rows[dataSourceIndex]) return r.Index;
+            return GridControl.InvalidRowHandle;
+        }
         public int GetVisibleRowHandle(int visibleIndex) { return visibleIndex >= 0 && visibleIndex < rows.Count ? visibleIndex : GridControl.InvalidRowHandle; }
         public bool IsDataRow(int rowHandle) { return rowHandle >= 0 && rowHandle < rows.Count; }
         public bool IsGroupRow(int rowHandle) { return false; }

@@ -1,0 +1,60 @@
+Imports System.Windows.Forms
+Imports DevExpress.ExpressApp.Editors
+Imports DevExpress.ExpressApp.Win
+Imports AlroNix.Module
+
+''' <summary>
+''' The Windows editors as a user works them: a date typed into a date field is stored in the
+''' object (a cleared one leaves it blank); a list sorted by a column header selects and opens the
+''' object of the row shown.
+''' </summary>
+Public Class EditorChainTests
+    <Fact>
+    Public Sub TypedDateIsStoredInTheDateMember()
+        Using app = TestDatabase.UpdatedApplication(), os = app.CreateObjectSpace()
+            Dim offer = os.CreateObject(Of OfferOutHeader)()
+            Dim view = app.CreateDetailView(os, offer)
+            WinViews.UseWindowsEditors(view)
+            Dim dateDue = view.GetItems(Of PropertyEditor)().First(Function(pe) pe.PropertyName = "DateDue")
+            dateDue.CreateControl()
+            Dim edit = CType(dateDue.Control, Control)
+            edit.Text = "2026.12.20"
+            Assert.Equal(New DateTime(2026, 12, 20), offer.DateDue)
+            edit.Text = "2026.13.45"
+            Assert.Equal(New DateTime(2026, 12, 20), offer.DateDue)
+            edit.Text = ""
+            Assert.Equal(DateTime.MinValue, offer.DateDue)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub SortedListSelectsTheRowShown()
+        Using app = TestDatabase.UpdatedApplication(), os = app.CreateObjectSpace()
+            Dim first = os.CreateObject(Of NumberGenerator)(), second = os.CreateObject(Of NumberGenerator)()
+            first.ShortName = "ZZ-" & Guid.NewGuid().ToString("N").Substring(0, 6)
+            second.ShortName = "AA-" & Guid.NewGuid().ToString("N").Substring(0, 6)
+            os.CommitChanges()
+            Dim list = app.CreateListView(os, GetType(NumberGenerator), True)
+            list.CollectionSource.Criteria("test") = DevExpress.Data.Filtering.CriteriaOperator.Parse("Oid in (?, ?)", first.Oid, second.Oid)
+            Dim window = app.CreateWindow(DevExpress.ExpressApp.TemplateContext.View, Nothing, False)
+            window.SetView(list)
+            Using form As New Form With {.Width = 800, .Height = 400}
+                Dim control = CType(WinViews.CreateViewControl(list, CType(app.ShowViewStrategy, WinShowViewStrategy)), Control)
+                control.Dock = DockStyle.Fill
+                form.Controls.Add(control)
+                form.Show()
+                Application.DoEvents()
+                ' the header sorts the shown rows so that the list's first object is shown last
+                Dim listed = CType(list.CollectionSource.List(0), NumberGenerator)
+                Dim table = CType(list.Editor, DevExpress.ExpressApp.Win.Editors.GridListEditor).Grid.Controls.OfType(Of DataGridView)().Single()
+                Dim column = table.Columns.Cast(Of DataGridViewColumn)().First(Function(c) CType(c.Tag, DevExpress.XtraGrid.Columns.GridColumn).FieldName = "ShortName")
+                table.Sort(column, If(listed Is second, System.ComponentModel.ListSortDirection.Descending, System.ComponentModel.ListSortDirection.Ascending))
+                table.CurrentCell = table.Rows(0).Cells(column.Index)
+                Dim shown = If(listed Is second, first, second)
+                Assert.Equal(shown.ShortName, table.Rows(0).Cells(column.Index).Value)
+                Assert.Same(shown, list.CurrentObject)
+                Assert.Equal(New Object() {shown}, list.SelectedObjects.Cast(Of Object)().ToArray())
+            End Using
+        End Using
+    End Sub
+End Class
