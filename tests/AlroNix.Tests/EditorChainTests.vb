@@ -20,7 +20,10 @@ Public Class EditorChainTests
             Dim edit = CType(dateDue.Control, Control)
             edit.Text = "2026.12.20"
             Assert.Equal(New DateTime(2026, 12, 20), offer.DateDue)
-            edit.Text = "2026.13.45"
+            Dim mistake = "2026.13.45"
+            For i = 1 To mistake.Length
+                edit.Text = mistake.Substring(0, i)
+            Next
             Assert.Equal(New DateTime(2026, 12, 20), offer.DateDue)
             edit.Text = ""
             Assert.Equal(DateTime.MinValue, offer.DateDue)

@@ -229,13 +229,14 @@ namespace DevExpress.XtraEditors
         private void PickShown() { if (EditValue == null || Equals(EditValue, DateTime.MinValue)) Pick(); }
         public DateTime DateTime { get { return Picker.Value; } set { Picker.Value = value; } }
         protected override void OnInnerTextChanged() { if (!showing) Typed(true); }
-        /// <summary>Stores the typed date (while typing, once its whole year is typed); a cleared text stores no date.</summary>
+        /// <summary>Stores the typed date (while typing, once its day, month and whole year are typed); a cleared text stores no date.</summary>
         private void Typed(bool typing)
         {
             string text = Inner.Text.Trim();
             DateTime d;
             if (text.Length == 0) EditValue = null;
-            else if (DateTime.TryParse(text, System.Globalization.CultureInfo.CurrentCulture, System.Globalization.DateTimeStyles.AllowWhiteSpaces, out d) && d >= DateTimePicker.MinimumDateTime && (!typing || text.Contains(d.Year.ToString())))
+            else if (DateTime.TryParse(text, System.Globalization.CultureInfo.CurrentCulture, System.Globalization.DateTimeStyles.AllowWhiteSpaces, out d) && d >= DateTimePicker.MinimumDateTime
+                && (!typing || (text.Contains(d.Year.ToString()) && System.Text.RegularExpressions.Regex.Matches(text, @"\d+").Count >= 3)))
             {
                 showing = typing; // the text being typed stays as it is
                 try { EditValue = EditTime ? d : d.Date; } finally { showing = false; }
