@@ -7,6 +7,8 @@ cd "$(dirname "$0")"
 [ -n "${DISPLAY:-}" ] || exec xvfb-run -a -s "-screen 0 1280x1024x24" bash "$PWD/test.sh" "$@"
 export MONO_IOMAP=all
 ./db.sh alronix_test || exit 1
+# Each run starts from an empty test database: the tests read what the program finds there.
+mysql --protocol=tcp -h127.0.0.1 -P3306 -uroot -e 'DROP DATABASE alronix_test; CREATE DATABASE alronix_test CHARACTER SET utf8mb4' || exit 1
 # The program reads its version from AlroNix.Module.dll beside the program (Application.StartupPath);
 # under `dotnet test` that is the folder of the SDK's test host, so the module is linked there.
 dotnet build tests/AlroNix.Tests/AlroNix.Tests.vbproj -nologo -v q || exit 1
