@@ -76,6 +76,8 @@ Public Class BalanceChainTests
             Dim books = New R.Books(TestDatabase.NewObjectSpace(app))
             BookedInvoice(app, window, books, 8)
             Dim os = TestDatabase.NewObjectSpace(app)
+            ' the checker reads the payables account of every partner parameter year: years other tests left without one go
+            os.Delete(New XPCollection(Of CustomersGLParametersYear)(os.Session, CriteriaOperator.Parse("IsNull(ChartOfAccountsIn)")))
             Dim checker = os.CreateObject(Of PCIGLChecker)()
             checker.ShortName = books.Prefix
             checker.CustomersFrom = os.GetObject(books.Type.CustomersFrom)
