@@ -15,15 +15,6 @@ Public Class StockChainTests
         dialogs.Messages.Clear()
     End Sub
 
-    Private Shared Function Logon() As AlroNixWindowsFormsApplication
-        TestDatabase.UpdatedApplication().Dispose()
-        TestDatabase.UseSignInService()
-        Dim app = AlroNixWindowsFormsApplication.CreateApplication()
-        app.Setup()
-        app.Logon(New ChangeLogon With {.UserName = "SysAdmin", .Password = "SysAdmin", .Company = "ALRONIX_TEST"})
-        Return app
-    End Function
-
     Private Shared Sub Run(Of T As Controller)(ByVal window As Frame, ByVal id As String)
         CType(window.GetController(Of T)().Actions(id), SimpleAction).DoExecute()
     End Sub
@@ -94,7 +85,7 @@ Public Class StockChainTests
 
     <Fact>
     Public Sub GanttChain_ACompanysInvoicedOrderIsDrawnOnItsChartGroupedByCustomerOnceTheUpdateMadeTheChart()
-        Using app = Logon(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
             Dim os = TestDatabase.NewObjectSpace(app)
             Dim company = os.CreateObject(Of CustomersFrom)()
             company.FullName = NewName("G")
@@ -160,7 +151,7 @@ Public Class StockChainTests
 
     <Fact>
     Public Sub StorageDateChain_TheLedgerOfAProductGivesItsStockAndMovingAverageAtAPastDate()
-        Using app = Logon(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
             Dim os = TestDatabase.NewObjectSpace(app)
             Dim company = os.CreateObject(Of CustomersFrom)()
             company.FullName = NewName("D")
@@ -198,7 +189,7 @@ Public Class StockChainTests
 
     <Fact>
     Public Sub LocationChain_TwoOfThreePacketsMoveToAnotherShelfThenThatWholeShelfMovesOn()
-        Using app = Logon(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
             Dim os = TestDatabase.NewObjectSpace(app)
             Dim storage = os.CreateObject(Of Storage)()
             storage.ShortName = NewName("L")
@@ -238,7 +229,7 @@ Public Class StockChainTests
 
     <Fact>
     Public Sub MoveEventsChain_RecalculatedFromTheStockListTheEventsCarryTheRunningFreeQuantityInDateOrder()
-        Using app = Logon(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
             Dim os = TestDatabase.NewObjectSpace(app)
             Dim storage = os.CreateObject(Of Storage)()
             storage.ShortName = NewName("E")
@@ -281,7 +272,7 @@ Public Class StockChainTests
 
     <Fact>
     Public Sub TakeoverChain_TwoInstallationsHandedOverOnAFinalProtocolThenItsStornoFreesThem()
-        Using app = Logon(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
             Dim previewed As New List(Of String)
             AddHandler window.GetController(Of DevExpress.ExpressApp.Reports.ReportServiceController)().CustomShowPreview,
                 Sub(s, e)
@@ -343,7 +334,7 @@ Public Class StockChainTests
 
     <Fact>
     Public Sub DirectoryChain_TwoProductGroupsAndAServiceEachGetTheirFolderUnderItsKindsRootOnce()
-        Using app = Logon(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
             Dim os = TestDatabase.NewObjectSpace(app)
             Dim name As String = NewName("B")
             Dim groups = {1, 2}.Select(
@@ -378,7 +369,7 @@ Public Class StockChainTests
 
     <Fact>
     Public Sub TechnologyChain_TwoProductsAddedToATechnologyOneTakenOffAgain()
-        Using app = Logon(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
             Dim os = TestDatabase.NewObjectSpace(app)
             Dim products = NewProducts(os, 2)
             Dim technology = os.CreateObject(Of Technologies)()
@@ -403,7 +394,7 @@ Public Class StockChainTests
 
     <Fact>
     Public Sub InstallationChain_TheFirstGroupOfTwoOfThreeDocumentationsChangedTheUntickedSecondGroupKept()
-        Using app = Logon(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
             Dim os = TestDatabase.NewObjectSpace(app)
             Dim name As String = NewName("D")
             Dim docs = {1, 2, 3}.Select(
@@ -437,7 +428,7 @@ Public Class StockChainTests
 
     <Fact>
     Public Sub StorageInPriceChain_PricesTypedIntoTheRowsGridOfAStorageInAreSavedOnTheRows()
-        Using app = Logon(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
             Dim os = TestDatabase.NewObjectSpace(app)
             Dim storage = os.CreateObject(Of Storage)()
             storage.ShortName = NewName("R")
