@@ -181,6 +181,8 @@ Public Class EstateChainTests
 
     ''' <summary>Runs the action while answering the file dialog it opens with the file, as the user picks it (the dialog closer waits meanwhile).</summary>
     Private Sub RunPickingFile(ByVal action As SimpleAction, ByVal file As String)
+        ' Mono's file dialog opens on the user's desktop folder and stops with a warning where there is none
+        IO.Directory.CreateDirectory(Environment.GetFolderPath(Environment.SpecialFolder.Desktop))
         Dim closed = GetType(DialogCloser).GetField("closed", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(dialogs)
         Dim answer As New Threading.Timer(Sub(state)
                                               For Each form In System.Windows.Forms.Application.OpenForms.Cast(Of System.Windows.Forms.Form)().Where(Function(f) f.Modal).ToList()
