@@ -369,10 +369,14 @@ namespace DevExpress.ExpressApp.DC
             {
                 if (members == null)
                     members = Type.GetProperties(System.Reflection.BindingFlags.Public | System.Reflection.BindingFlags.Instance)
-                        .GroupBy(p => p.Name).Select(g => (IMemberInfo)new MemberInfo(this, g.OrderByDescending(p => Depth(p.DeclaringType)).First())).ToList();
+                        .GroupBy(p => p.Name).Select(g => (IMemberInfo)new MemberInfo(this, g.OrderByDescending(p => Depth(p.DeclaringType)).First()))
+                        // a persistent class's public fields are members too (the classes over database views declare their columns as fields)
+                        .Concat(Type.GetFields(System.Reflection.BindingFlags.Public | System.Reflection.BindingFlags.Instance)
+                            .Where(f => IsPersistentClass && !Type.GetProperties().Any(p => p.Name == f.Name)).Select(f => (IMemberInfo)new MemberInfo(this, f))).ToList();
                 return members;
             }
         }
+        private bool IsPersistentClass { get { return typeof(DevExpress.Xpo.PersistentBase).IsAssignableFrom(Type); } }
         private static int Depth(Type t) { int d = 0; while (t != null) { d++; t = t.BaseType; } return d; }
         public IMemberInfo FindMember(string name) { return Members.FirstOrDefault(m => m.Name == name); }
         public IMemberInfo KeyMember { get { return FindMember("Oid"); } }
@@ -382,19 +386,22 @@ namespace DevExpress.ExpressApp.DC
     internal partial class MemberInfo : IMemberInfo
     {
         private readonly System.Reflection.PropertyInfo property;
+        private readonly System.Reflection.FieldInfo fieldInfo;
         public MemberInfo(ITypeInfo owner, System.Reflection.PropertyInfo p) { Owner = owner; property = p; }
-        public string Name { get { return property.Name; } }
-        public Type MemberType { get { return property.PropertyType; } }
+        public MemberInfo(ITypeInfo owner, System.Reflection.FieldInfo f) { Owner = owner; fieldInfo = f; }
+        private System.Reflection.MemberInfo Member { get { return (System.Reflection.MemberInfo)property ?? fieldInfo; } }
+        public string Name { get { return Member.Name; } }
+        public Type MemberType { get { return property?.PropertyType ?? fieldInfo.FieldType; } }
         public ITypeInfo Owner { get; }
         public bool IsPublic { get { return true; } }
-        public bool IsReadOnly { get { return !property.CanWrite || property.GetSetMethod() == null; } }
-        public bool IsPersistent { get { return !IsReadOnly && property.GetCustomAttributes(typeof(DevExpress.Xpo.NonPersistentAttribute), true).Length == 0; } }
+        public bool IsReadOnly { get { return property != null ? !property.CanWrite || property.GetSetMethod() == null : fieldInfo.IsInitOnly; } }
+        public bool IsPersistent { get { return !IsReadOnly && Member.GetCustomAttributes(typeof(DevExpress.Xpo.NonPersistentAttribute), true).Length == 0; } }
         public bool IsList { get { return MemberType != typeof(string) && !MemberType.IsArray && (typeof(IList).IsAssignableFrom(MemberType) || MemberType.Name.StartsWith("XPCollection")); } }
-        internal bool DeclaredHere { get { return property.DeclaringType == Owner.Type; } }
+        internal bool DeclaredHere { get { return Member.DeclaringType == Owner.Type; } }
         public Type ListElementType { get { return IsList ? global::DevExpress.ExpressApp.Model.Core.ApplicationModelBuilder.ElementTypeOf(this) : null; } }
-        public object GetValue(object obj) { return property.GetValue(obj, null); }
-        public void SetValue(object obj, object value) { property.SetValue(obj, value, null); }
-        public T FindAttribute<T>() where T : Attribute { return (T)property.GetCustomAttributes(typeof(T), true).FirstOrDefault(); }
+        public object GetValue(object obj) { return property != null ? property.GetValue(obj, null) : fieldInfo.GetValue(obj); }
+        public void SetValue(object obj, object value) { if (property != null) property.SetValue(obj, value, null); else fieldInfo.SetValue(obj, value); }
+        public T FindAttribute<T>() where T : Attribute { return (T)Member.GetCustomAttributes(typeof(T), true).FirstOrDefault(); }
     }
 
     public interface ITypesInfo

@@ -373,7 +373,7 @@ namespace DevExpress.XtraGrid.Views.Base
         internal Type FieldType(string field)
         {
             Type t = ItemType();
-            foreach (string part in (field ?? "").Split('.')) { var p = t?.GetProperty(part); if (p == null) return null; t = p.PropertyType; }
+            foreach (string part in (field ?? "").Split('.')) { var p = t?.GetProperty(part); var f = p == null ? t?.GetField(part) : null; if (p == null && f == null) return null; t = p?.PropertyType ?? f.FieldType; }
             return t;
         }
 
@@ -420,6 +420,8 @@ namespace DevExpress.XtraGrid.Views.Base
             if (row is System.Data.DataRowView drv) { drv[col.FieldName] = value ?? DBNull.Value; return; }
             var p = row.GetType().GetProperty(col.FieldName ?? "");
             if (p != null && p.CanWrite) try { p.SetValue(row, value == null ? null : Convert.ChangeType(value, Nullable.GetUnderlyingType(p.PropertyType) ?? p.PropertyType), null); } catch (Exception) { }
+            var f = p == null ? row.GetType().GetField(col.FieldName ?? "") : null;
+            if (f != null) try { f.SetValue(row, value == null ? null : Convert.ChangeType(value, Nullable.GetUnderlyingType(f.FieldType) ?? f.FieldType)); } catch (Exception) { }
         }
 
         internal static object ReadValue(object row, string field)
@@ -432,8 +434,9 @@ namespace DevExpress.XtraGrid.Views.Base
             {
                 if (o == null) return null;
                 var p = o.GetType().GetProperty(part);
-                if (p == null) return null;
-                o = p.GetValue(o, null);
+                var f = p == null ? o.GetType().GetField(part) : null;
+                if (p == null && f == null) return null;
+                o = p != null ? p.GetValue(o, null) : f.GetValue(o);
             }
             return o;
         }

@@ -1,0 +1,31 @@
+Imports DevExpress.ExpressApp.Win.Editors
+Imports AlroNix.Module
+Imports R = AlroNix.Tests.RegistryChainTests
+
+''' <summary>
+''' The framework stand-in's rules the program's views rest on: the columns of a class over a
+''' database view (its members are public fields) read their values.
+''' </summary>
+Public Class StandInChainTests
+    Private ReadOnly dialogs As DialogCloser = TestDatabase.Dialogs
+
+    Public Sub New()
+        dialogs.Messages.Clear()
+    End Sub
+
+    <Fact>
+    Public Sub BookingList_ColumnsOfTheViewClassesFieldsShowTheRowsValues()
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim registry = R.TypedInvoice(app, window, New R.Books(TestDatabase.NewObjectSpace(app)))
+            R.ToBookingStep(app, window, registry)
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim list = app.CreateListView("GLAccountRowsforBookEntry_ListView", app.CreateCollectionSource(os, GetType(GLAccountRowsforBookEntry), "GLAccountRowsforBookEntry_ListView"), True)
+            window.SetView(list)
+            DevExpress.ExpressApp.Win.WinViews.CreateViewControl(list, Nothing)
+            Dim grid = CType(list.Editor, GridListEditor).GridView
+            Dim ours = Enumerable.Range(0, grid.RowCount).Where(Function(i) CType(grid.GetRow(i), GLAccountRowsforBookEntry).RegistryHeader.Oid = registry.Oid).ToList()
+            Assert.Equal({4000.0, 6000.0, 6350.0, 6350.0}, ours.Select(Function(i) CDbl(grid.GetRowCellValue(i, "AmountHUF"))).OrderBy(Function(a) a).ToArray())
+            Assert.Equal("Amount HUF", grid.Columns("AmountHUF").Caption)
+        End Using
+    End Sub
+End Class
