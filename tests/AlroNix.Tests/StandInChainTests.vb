@@ -4,7 +4,8 @@ Imports R = AlroNix.Tests.RegistryChainTests
 
 ''' <summary>
 ''' The framework stand-in's rules the program's views rest on: the columns of a class over a
-''' database view (its members are public fields) read their values.
+''' database view (its members are public fields) read their values; a document's row actions
+''' show on the forms that hold their action container only.
 ''' </summary>
 Public Class StandInChainTests
     Private ReadOnly dialogs As DialogCloser = TestDatabase.Dialogs
@@ -26,6 +27,21 @@ Public Class StandInChainTests
             Dim ours = Enumerable.Range(0, grid.RowCount).Where(Function(i) CType(grid.GetRow(i), GLAccountRowsforBookEntry).RegistryHeader.Oid = registry.Oid).ToList()
             Assert.Equal({4000.0, 6000.0, 6350.0, 6350.0}, ours.Select(Function(i) CDbl(grid.GetRowCellValue(i, "AmountHUF"))).OrderBy(Function(a) a).ToArray())
             Assert.Equal("Amount HUF", grid.Columns("AmountHUF").Caption)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub RowActions_ShowOnTheFormOfTheirOwnDocumentOnly()
+        Using app = LoggedOnApplication()
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim window = Show(app, app.CreateDetailView(os, "OfferInHeader_DetailView", True, os.CreateObject(Of OfferInHeader)()))
+            Dim template As New DevExpress.ExpressApp.Win.FrameTemplate(CType(app.ShowViewStrategy, DevExpress.ExpressApp.Win.WinShowViewStrategy), window, False)
+            Dim shown = Function() template.VisibleActions().Select(Function(a) a.Id).ToList()
+            Assert.Contains("aTotable_OfferIn", shown())
+            Assert.DoesNotContain("aTotable_ConProd_Receivables", shown())
+            window.SetView(app.CreateDetailView(os, "ContractProductHeader_DetailView_Receivables", True, os.CreateObject(Of ContractProductHeader)()))
+            Assert.Contains("aTotable_ConProd_Receivables", shown())
+            Assert.DoesNotContain("aTotable_OfferIn", shown())
         End Using
     End Sub
 End Class

@@ -621,6 +621,8 @@ namespace DevExpress.ExpressApp.Model.Core
                 foreach (var item in v.Elements("Items").Elements())
                 {
                     ModelNode it = node.FindNode("Items")?.FindNode((string)item.Attribute("Id"));
+                    // an action container placed in the view: the actions of its category (ActionContainer) show there
+                    if (it == null && item.Name.LocalName == "ActionContainerViewItem") it = node.PropertyNode("Items", typeof(Model.IModelViewItems)).AddChild(typeof(Model.IModelViewItem), (string)item.Attribute("Id"));
                     if (it != null) foreach (var attr in item.Attributes().Where(x => x.Name != "Id")) it.SetValue(attr.Name.LocalName, attr.Value);
                 }
             }

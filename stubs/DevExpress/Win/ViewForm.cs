@@ -107,13 +107,27 @@ namespace DevExpress.ExpressApp.Win
             foreach (ActionBase a in Frame.Controllers.Where(c => c.Active).SelectMany(c => c.Actions))
             {
                 if (HiddenCategories.Contains(a.Category)) continue;
-                if (!a.Fits(view)) continue;
+                if (!a.Fits(view) || !PlacedOn(a, view)) continue;
                 if (view is ListView && (a.Category == "Save" || a.Category == "UndoRedo")) continue;
                 if (a is SingleChoiceAction sc && !sc.Items.Any(i => i.Active)) continue;
                 if (Frame.Context == TemplateContext.PopupWindow && view is DetailView && a.Controller?.GetType().Assembly == typeof(Frame).Assembly) continue;
                 if (nested && (a.Category == "Save" || a.Category == "UndoRedo" || a.Category == "RecordsNavigation")) continue;
                 yield return a;
             }
+        }
+
+        private static readonly System.Runtime.CompilerServices.ConditionalWeakTable<object, ILookup<string, string>> containers = new System.Runtime.CompilerServices.ConditionalWeakTable<object, ILookup<string, string>>();
+
+        /// <summary>An action whose category the model gives an action container in views (an ActionContainerViewItem's ActionContainer)
+        /// shows on those views only; the model holds no layouts, so an action of another category keeps its place on the toolbar.</summary>
+        private bool PlacedOn(ActionBase a, View view)
+        {
+            Model.IModelApplication model = Frame.Application?.Model;
+            if (model == null || string.IsNullOrEmpty(a.Category)) return true;
+            ILookup<string, string> places = containers.GetValue(model, m => model.Views.OfType<Model.IModelDetailView>()
+                .SelectMany(v => v.Items.Cast<Model.IModelNode>().Select(i => new { View = v.Id, Container = i.GetValue<string>("ActionContainer") }))
+                .Where(x => !string.IsNullOrEmpty(x.Container)).ToLookup(x => x.Container, x => x.View));
+            return !places.Contains(a.Category) || places[a.Category].Contains(view?.Id);
         }
 
         public void RebuildToolbar()
