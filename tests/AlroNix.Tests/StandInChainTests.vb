@@ -5,7 +5,8 @@ Imports R = AlroNix.Tests.RegistryChainTests
 ''' <summary>
 ''' The framework stand-in's rules the program's views rest on: the columns of a class over a
 ''' database view (its members are public fields) read their values; a document's row actions
-''' show on the forms that hold their action container only.
+''' show on the forms that hold their action container only; the product gantt's column popup
+''' starts from ungrouped columns the user can type into.
 ''' </summary>
 Public Class StandInChainTests
     Private ReadOnly dialogs As DialogCloser = TestDatabase.Dialogs
@@ -42,6 +43,20 @@ Public Class StandInChainTests
             window.SetView(app.CreateDetailView(os, "ContractProductHeader_DetailView_Receivables", True, os.CreateObject(Of ContractProductHeader)()))
             Assert.Contains("aTotable_ConProd_Receivables", shown())
             Assert.DoesNotContain("aTotable_OfferIn", shown())
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub GanttColumnPopup_OffersTheListsColumnsUngroupedForTyping()
+        Using app = LoggedOnApplication()
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim window = Show(app, app.CreateDetailView(os, "ProductsGant_DetailView", True, os.CreateObject(Of ProductsGant)()))
+            Dim popup = CType(window.GetController(Of AlroNix.Module.Win.ProductsGant_VC)().Actions("aProductsGant_SetGantItemColumn"), DevExpress.ExpressApp.Actions.PopupWindowShowAction).GetPopupWindowParams().View
+            Dim columns = CType(popup, DevExpress.ExpressApp.ListView).CollectionSource.List.Cast(Of ProductsGant_SetGantItemColumn_PopUp)().ToList()
+            Assert.True(columns.Count > 1)
+            ' a chart is grouped by the one column the user picks (other runs may have picked one)
+            Assert.True(columns.Where(Function(c) c.IsGroupColumn).Count() <= 1)
+            Assert.True(CType(popup, DevExpress.ExpressApp.ListView).Model.AllowEdit)
         End Using
     End Sub
 End Class

@@ -90,7 +90,7 @@ namespace DevExpress.ExpressApp.Model
     public partial interface IModelCommonMemberViewItem : IModelNode { string PropertyName { get; set; } IModelMember ModelMember { get; set; } string Caption { get; set; } string DisplayFormat { get; set; } string EditMask { get; set; } string PropertyEditorType { get; set; } }
     public partial interface IModelMemberViewItem : IModelCommonMemberViewItem, IModelViewItem { string Caption { get; set; } string View { get; set; } }
     public partial interface IModelPropertyEditor : IModelMemberViewItem { }
-    public partial interface IModelColumn : IModelMemberViewItem { int Width { get; set; } int SortIndex { get; set; } int GroupIndex { get; set; } DevExpress.Data.ColumnSortOrder SortOrder { get; set; } }
+    public partial interface IModelColumn : IModelMemberViewItem { int Width { get; set; } int SortIndex { get; set; } [DefaultValue(-1)] int GroupIndex { get; set; } DevExpress.Data.ColumnSortOrder SortOrder { get; set; } }
     public partial interface IModelClass : IModelNode
     {
         string Name { get; }
