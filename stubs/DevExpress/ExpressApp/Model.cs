@@ -90,7 +90,7 @@ namespace DevExpress.ExpressApp.Model
     public partial interface IModelCommonMemberViewItem : IModelNode { string PropertyName { get; set; } IModelMember ModelMember { get; set; } string Caption { get; set; } string DisplayFormat { get; set; } string EditMask { get; set; } string PropertyEditorType { get; set; } }
     public partial interface IModelMemberViewItem : IModelCommonMemberViewItem, IModelViewItem { string Caption { get; set; } string View { get; set; } }
     public partial interface IModelPropertyEditor : IModelMemberViewItem { }
-    public partial interface IModelColumn : IModelMemberViewItem { int Width { get; set; } int SortIndex { get; set; } int GroupIndex { get; set; } DevExpress.Data.ColumnSortOrder SortOrder { get; set; } }
+    public partial interface IModelColumn : IModelMemberViewItem { int Width { get; set; } int SortIndex { get; set; } [DefaultValue(-1)] int GroupIndex { get; set; } DevExpress.Data.ColumnSortOrder SortOrder { get; set; } }
     public partial interface IModelClass : IModelNode
     {
         string Name { get; }
@@ -621,6 +621,8 @@ namespace DevExpress.ExpressApp.Model.Core
                 foreach (var item in v.Elements("Items").Elements())
                 {
                     ModelNode it = node.FindNode("Items")?.FindNode((string)item.Attribute("Id"));
+                    // an action container placed in the view: the actions of its category (ActionContainer) show there
+                    if (it == null && item.Name.LocalName == "ActionContainerViewItem") it = node.PropertyNode("Items", typeof(Model.IModelViewItems)).AddChild(typeof(Model.IModelViewItem), (string)item.Attribute("Id"));
                     if (it != null) foreach (var attr in item.Attributes().Where(x => x.Name != "Id")) it.SetValue(attr.Name.LocalName, attr.Value);
                 }
             }
