@@ -504,7 +504,8 @@ namespace DevExpress.ExpressApp.Model.Core
             ModelNode items = dv.PropertyNode("Items", typeof(Model.IModelViewItems));
             ITypeInfo ti = XafTypesInfo.Instance.FindTypeInfo(t);
             int i = 0;
-            foreach (IMemberInfo mi in ti.Members.Where(m => Shown(m) && !Hidden(m, "VisibleInDetailView")))
+            // a collection whose element class is unknown (a plain IBindingList) gets no editor
+            foreach (IMemberInfo mi in ti.Members.Where(m => Shown(m) && !Hidden(m, "VisibleInDetailView") && !(m.IsList && ElementTypeOf(m) == null)))
             {
                 ModelNode it = items.AddChild(typeof(Model.IModelPropertyEditor), mi.Name);
                 it.SetValue("PropertyName", mi.Name);

@@ -458,6 +458,8 @@ namespace DevExpress.ExpressApp.TreeListEditors.Win
                 if (parent != null && nodes.TryGetValue(parent, out ObjectTreeListNode p)) p.Nodes.Add(nodes[o]); else TreeList.Nodes.Add(nodes[o]);
                 foreach (TreeListColumn c in TreeList.Columns) nodes[o].SetValue(c, XtraGrid.Views.Base.ColumnView.ReadValue(o, c.FieldName));
                 if (TreeList.Columns.Count == 0) nodes[o].SetValue(0, o.ToString());
+                // a tree node object is shown by its name, not by its first column (often the parent reference)
+                if (o is DevExpress.Persistent.Base.General.ITreeNode tn) nodes[o].View.Text = tn.Name;
             }
             TreeList.RefreshDataSource();
         }
