@@ -169,7 +169,9 @@ namespace DevExpress.XtraRichEdit.API.Native
         static string HtmlToText(string html)
         {
             if (string.IsNullOrEmpty(html)) return "";
-            var s = Regex.Replace(html, @"<\s*(br|/p|/div|/tr|/h[1-6])\s*/?>", "\n", RegexOptions.IgnoreCase);
+            // the cells of a table row are kept apart by tabs
+            var s = Regex.Replace(html, @"</t[dh]>\s*(?=<t[dh][\s>])", "\t", RegexOptions.IgnoreCase);
+            s = Regex.Replace(s, @"<\s*(br|/p|/div|/tr|/h[1-6])\s*/?>", "\n", RegexOptions.IgnoreCase);
             s = Regex.Replace(s, @"<(script|style)[^>]*>.*?</\1>", "", RegexOptions.IgnoreCase | RegexOptions.Singleline);
             s = Regex.Replace(s, "<[^>]+>", "");
             return System.Net.WebUtility.HtmlDecode(s).Trim('\n');
