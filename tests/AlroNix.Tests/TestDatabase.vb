@@ -141,10 +141,16 @@ Public Class DialogCloser
     Private ReadOnly timer As Threading.Timer
     Private ReadOnly closed As New HashSet(Of System.Windows.Forms.Form)
     Public ReadOnly Messages As New List(Of String)
+    ''' <summary>While set, an open-file dialog gets this file typed into its file name box and its Open pressed.</summary>
+    Public OpenFile As String
 
     Public Sub New()
         timer = New Threading.Timer(AddressOf CloseDialogs, Nothing, 300, 300)
     End Sub
+
+    Private Shared Function Controls(ByVal parent As System.Windows.Forms.Control) As IEnumerable(Of System.Windows.Forms.Control)
+        Return parent.Controls.Cast(Of System.Windows.Forms.Control)().SelectMany(Function(c) {c}.Concat(Controls(c)))
+    End Function
 
     Private Sub CloseDialogs(ByVal state As Object)
         SyncLock closed
@@ -153,6 +159,16 @@ Public Class DialogCloser
                 Dim text = form.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
                 Messages.Add(If(text?.GetValue(form)?.ToString(), form.Text))
                 closed.Add(form)
+                Dim open = Controls(form).OfType(Of System.Windows.Forms.Button)().FirstOrDefault(Function(c) c.Text = "Open")
+                Dim name = Controls(form).OfType(Of System.Windows.Forms.ComboBox)().FirstOrDefault(Function(c) c.GetType() Is GetType(System.Windows.Forms.ComboBox) AndAlso c.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDown)
+                If OpenFile IsNot Nothing AndAlso open IsNot Nothing AndAlso name IsNot Nothing Then
+                    Dim file = OpenFile
+                    form.BeginInvoke(New Action(Sub()
+                                                    name.Text = file
+                                                    open.PerformClick()
+                                                End Sub))
+                    Continue For
+                End If
                 form.BeginInvoke(New Action(AddressOf form.Close))
             Next
         End SyncLock

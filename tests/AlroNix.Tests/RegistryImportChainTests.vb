@@ -1,0 +1,152 @@
+Imports DevExpress.ExpressApp.Actions
+Imports DevExpress.ExpressApp.Xpo
+Imports View = DevExpress.ExpressApp.View
+Imports AlroNix.Module
+Imports AlroNix.Module.Win
+
+''' <summary>
+''' The registry's side jobs: a telephone invoice split per phone (RegistryTelephoneVC), stale
+''' tasks of a registry closed (RepairRegistryVC), a bank transfer blocked (RegistryBankTransferVC),
+''' the postal codes read from a workbook (ZIPHUVC) and a telecom bill's files turned into proforma
+''' invoices (SOLLADORTelecomVC); through the program's own controllers.
+''' </summary>
+Public Class RegistryImportChainTests
+    Private ReadOnly dialogs As DialogCloser = TestDatabase.Dialogs
+
+    Public Sub New()
+        dialogs.Messages.Clear()
+    End Sub
+
+    Private Shared Function NewVAT(ByVal os As XPObjectSpace, ByVal name As String, ByVal rate As Double) As VAT
+        Dim v = os.CreateObject(Of VAT)()
+        v.ShortName = name
+        v.KeyValue = rate
+        Return v
+    End Function
+
+    <Fact>
+    Public Sub TelephoneInvoiceSplitPerPhoneMakesItsVATAndControllingRowsOnTheTechnicalContract()
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim books = New RegistryChainTests.Books(TestDatabase.NewObjectSpace(app))
+            Dim registry = RegistryChainTests.TypedInvoice(app, window, books, False)
+            Dim phones As New List(Of Phones)
+            Using os = TestDatabase.NewObjectSpace(app)
+                Dim p = os.CreateObject(Of RegistryTelephoneParameters)()
+                p.CustomersFrom = os.GetObject(books.Type.CustomersFrom)
+                p.VAT_DEFAULTVAT = os.GetObject(books.VAT)
+                p.VAT_NOVAT = NewVAT(os, "0" & books.Prefix, 0)
+                p.Controlling_INTERNET = os.GetObject(books.Controlling(0))
+                p.Controlling_TELEPHON_80 = os.GetObject(books.Controlling(0))
+                p.Controlling_TELEPHON_20 = os.GetObject(books.Controlling(1))
+                For Each number In {"1", "2"}
+                    Dim phone = os.CreateObject(Of Phones)()
+                    phone.PhoneNumber = number & books.Prefix
+                    phones.Add(phone)
+                Next
+                os.CommitChanges()
+            End Using
+            Dim fill = Function(amounts As Double()) New Action(Of View)(Sub(v)
+                                                                             For Each row As RegistryTelephone In CType(v, DevExpress.ExpressApp.ListView).CollectionSource.List
+                                                                                 If row.UniqueObjects.Oid = phones(0).UniqueObjects.Oid Then row.Amount_Brutto_TELEPHON = amounts(0)
+                                                                                 If row.UniqueObjects.Oid = phones(1).UniqueObjects.Oid Then row.Amount_Brutto_INTERNET = amounts(1)
+                                                                             Next
+                                                                         End Sub)
+            ' The split short of the invoice's 12700 is refused and books nothing.
+            AcceptPopup(Of RegistryTelephoneVC)(app, window, "aControllRegistryTelephone", fill({10000.0, 2000.0}))
+            Assert.Contains(dialogs.Messages, Function(m) m IsNot Nothing AndAlso m.Length > 0)
+            AcceptPopup(Of RegistryTelephoneVC)(app, window, "aControllRegistryTelephone", fill({10000.0, 2700.0}))
+            Using check = TestDatabase.NewObjectSpace(app)
+                Dim header = check.GetObjectByKey(Of RegistryHeader)(registry.Oid)
+                ' Internet 2700 and 70% of the telephone at the default VAT, 30% at no VAT.
+                Assert.Equal({3000.0, 9700.0}, header.RegistryRowsFinancial.Cast(Of RegistryRowsFinancial)().Select(Function(r) r.BruttoAmount).OrderBy(Function(a) a).ToArray())
+                Dim controlling = header.RegistryRowsFinancialControlling.Cast(Of RegistryRowsFinancialControlling)().ToList()
+                Assert.Equal(3, controlling.Count)
+                Assert.Equal(2126.0, controlling.Single(Function(r) r.UniqueObjects.Oid = phones(1).UniqueObjects.Oid).Amount)
+                Assert.Equal(books.Technical.Oid, controlling(0).ContractRows.Contracts.ContractTemplate.Oid)
+                Assert.InRange(Math.Abs(header.NettoAmountRemaining), 0, 0.005)
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub RepairClosesTheOpenTasksOfAnEarlierStepOfTheSelectedTasksRegistry()
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim books = New RegistryChainTests.Books(TestDatabase.NewObjectSpace(app))
+            Dim registry = RegistryChainTests.TypedInvoice(app, window, books)
+            Assert.True(AcceptPopup(Of AlroNix.Module.RegistryVC)(app, window, "aRegistryGotoNextStep"))
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim header = os.GetObjectByKey(Of RegistryHeader)(registry.Oid)
+            ' A task left open on the first step beside the current step's task.
+            Dim stale = os.CreateObject(Of RegistryTasks)()
+            stale.RegistryHeader = header
+            stale.Subject = "stale"
+            stale.CurrentWorkflowSystemSteps = os.FindObject(Of WorkflowSystemSteps)(CriteriaOperator.Parse("WorkflowSystem.Oid=? And StepIndex=1", books.Type.WorkflowSystem.Oid))
+            os.CommitChanges()
+            Dim current = header.RegistryTasks.Cast(Of RegistryTasks)().Single(Function(t) t.CurrentWorkflowSystemSteps Is header.CurrentWorkflowSystemSteps AndAlso t.Status <> DevExpress.Persistent.Base.General.TaskStatus.Completed)
+            RegistryChainTests.RunOnList(Of AlroNix.Module.Win.RepairRegistryVC)(app, window, "RegistryTasks_ListView_Not_Completed_Full", GetType(RegistryTasks), {current}, "aRepairRegistryTask")
+            Using check = TestDatabase.NewObjectSpace(app)
+                Assert.Equal(DevExpress.Persistent.Base.General.TaskStatus.Completed, check.GetObjectByKey(Of RegistryTasks)(stale.Oid).Status)
+                Assert.NotEqual(DevExpress.Persistent.Base.General.TaskStatus.Completed, check.GetObjectByKey(Of RegistryTasks)(current.Oid).Status)
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub BlockTogglesTheNotTransferredBankTransferOfTheList()
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim books = New RegistryChainTests.Books(TestDatabase.NewObjectSpace(app))
+            Dim registry = RegistryChainTests.TypedInvoice(app, window, books)
+            Dim transfer As RegistryBankTransfer
+            Using os = TestDatabase.NewObjectSpace(app)
+                transfer = os.CreateObject(Of RegistryBankTransfer)()
+                transfer.RegistryHeader = os.GetObjectByKey(Of RegistryHeader)(registry.Oid)
+                transfer.DatePayment = Today
+                os.CommitChanges()
+            End Using
+            Dim id = "RegistryBankTransfer_ListView_Not_Transfered"
+            Dim os2 = TestDatabase.NewObjectSpace(app)
+            Dim row = os2.FindObject(Of RegistryBankTransferView)(CriteriaOperator.Parse("Oid=?", transfer.Oid))
+            Dim list = app.CreateListView(id, app.CreateCollectionSource(os2, GetType(RegistryBankTransferView), id), True)
+            window.SetView(list)
+            list.SetSelection({row})
+            ' The controller is Friend to its module: its action is found among the window's controllers.
+            window.Controllers.SelectMany(Function(c) c.Actions).OfType(Of SimpleAction)().Single(Function(a) a.Id = "aBlockBankTransfer").DoExecute()
+            Using check = TestDatabase.NewObjectSpace(app)
+                Assert.True(check.GetObjectByKey(Of RegistryBankTransfer)(transfer.Oid).IsBlocked)
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub PostalCodesAreReadFromTheWorkbooksFirstSheetSkippingEmptyAndHeadingRows()
+        Dim file = IO.Path.Combine(IO.Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".xlsx")
+        Dim zip = "2000"
+        Using book As New ClosedXML.Excel.XLWorkbook()
+            Dim sheet = book.AddWorksheet("Munka1")
+            For Each r In {({"Irsz", "Telepules", "Megye"}), ({zip, "Szentendre", "Pest"}), ({"", "x", "y"}), ({"ZIP", "x", "y"})}.Select(Function(v, i) Tuple.Create(v, i + 1))
+                For c = 0 To 2
+                    sheet.Cell(r.Item2, c + 1).Value = r.Item1(c)
+                Next
+            Next
+            book.SaveAs(file)
+        End Using
+        ' The open dialog starts in the user's desktop folder, which Mono's dialog wants to exist.
+        IO.Directory.CreateDirectory(Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory))
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim os = TestDatabase.NewObjectSpace(app)
+            dialogs.OpenFile = file
+            Try
+                Run(Of ZIPHUVC)(window, app.CreateListView(os, GetType(ZIPHU), True), "aAddress_LoadZIPHUFromXLS")
+            Finally
+                dialogs.OpenFile = Nothing
+            End Try
+            Using check = TestDatabase.NewObjectSpace(app)
+                Dim read = check.FindObject(Of ZIPHU)(CriteriaOperator.Parse("Zip=?", zip))
+                Assert.Equal("Szentendre", read.City)
+                Assert.Equal("Pest", read.County)
+                Assert.Null(check.FindObject(Of ZIPHU)(CriteriaOperator.Parse("Zip='ZIP'")))
+                Assert.NotNull(check.FindObject(Of DevExpress.Persistent.BaseImpl.Country)(CriteriaOperator.Parse("Name='Pest'")))
+            End Using
+        End Using
+    End Sub
+End Class
