@@ -149,4 +149,62 @@ Public Class RegistryImportChainTests
             End Using
         End Using
     End Sub
+
+    ''' <summary>A file of the lines, each of its fields at its place (the rest empty), as the telecom's export writes them.</summary>
+    Private Shared Function Fields(ByVal os As XPObjectSpace, ByVal name As String, ByVal count As Integer, ByVal lines As Dictionary(Of Integer, String)()) As DevExpress.Persistent.BaseImpl.FileData
+        Dim text = String.Join(vbCrLf, lines.Select(Function(l) String.Join(";", Enumerable.Range(0, count).Select(Function(i) If(l.ContainsKey(i), l(i), "")))))
+        Dim file = New DevExpress.Persistent.BaseImpl.FileData(os.Session)
+        file.LoadFromStream(name, New IO.MemoryStream(System.Text.Encoding.Default.GetBytes(text & vbCrLf)))
+        Return file
+    End Function
+
+    <Fact>
+    Public Sub TelecomBillFilesAreImportedAndMadeProformaInvoicesOfTheirCustomer()
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim name = Guid.NewGuid().ToString("N").Substring(0, 6)
+            If os.FindObject(Of VAT)(CriteriaOperator.Parse("ShortName='27 %'")) Is Nothing Then NewVAT(os, "27 %", 0.27)
+            Dim customer = os.CreateObject(Of Customers)()
+            customer.FullName = name
+            customer.CustomerNumber = "201234"
+            Dim kind = os.CreateObject(Of SOLLADORTelecomInvoiceType)()
+            kind.CurrencyName = os.FindObject(Of CurrencyName)(CriteriaOperator.Parse("ShortName='HUF'"))
+            kind.InvoiceType = os.CreateObject(Of InvoiceType)()
+            kind.InvoiceType.ShortName = name
+            kind.InvoiceType.NumberGeneratorProforma = TestDatabase.Generator(os, "P" & name)
+            kind.PaymentOption = os.CreateObject(Of PaymentOption)()
+            kind.PaymentOption.ShortName = name
+            Dim header = os.CreateObject(Of SOLLADORImportHeader)()
+            header.CustomersFrom = os.CreateObject(Of CustomersFrom)()
+            header.CustomersFrom.FullName = name
+            Dim item = Function(code As String, full As String, unit As String) New Dictionary(Of Integer, String) From {{0, code}, {4, full}, {8, unit}, {13, "W27"}, {59, "piece"}, {60, full & " EN"}}
+            header.FileItems = Fields(os, "items.csv", 61, {item("TEL", "Telefon", "db"), item("NET", "Internet", "ho")})
+            header.FileInvoices = Fields(os, "invoices.csv", 40, {
+                New Dictionary(Of Integer, String) From {{0, "0"}, {2, "1234"}, {3, "2026.11"}, {16, "HUF"}, {17, "1.00"}, {18, "15"}},
+                New Dictionary(Of Integer, String) From {{0, "1"}, {29, "TEL"}, {32, "2"}, {36, "1500"}},
+                New Dictionary(Of Integer, String) From {{0, "2"}, {39, "06301234567"}},
+                New Dictionary(Of Integer, String) From {{0, "3"}, {29, "NET"}, {32, "1"}, {36, "5000"}},
+                New Dictionary(Of Integer, String) From {{0, "4"}, {39, "november"}}})
+            os.CommitChanges()
+            Dim view = app.CreateDetailView(os, "SOLLADORImportHeader_DetailView", True, header)
+            window.SetView(view)
+            DevExpress.ExpressApp.Win.WinViews.CreateViewControl(view, CType(app.ShowViewStrategy, DevExpress.ExpressApp.Win.WinShowViewStrategy))
+            Run(Of SOLLADORTelecomVC)(window, view, "aSOLLADORTelecomImports")
+            Using check = TestDatabase.NewObjectSpace(app)
+                Dim rows = check.GetObjectByKey(Of SOLLADORImportHeader)(header.Oid).SOLLADORImportRows.Cast(Of SOLLADORImportRows)().OrderBy(Function(r) r.RowIndex).ToList()
+                Assert.Equal({"H", "R", "R"}, rows.Select(Function(r) r.Col08).ToArray())
+                Assert.Equal("201234", rows(0).Col01)
+                Assert.Equal({"27 %", "27 %"}, rows.Skip(1).Select(Function(r) r.Col06).ToArray())
+            End Using
+            Assert.True(AcceptPopup(Of SOLLADORTelecomVC)(app, window, "aSOLLADORCreateInvoice", Sub(v) CType(v.CurrentObject, SOLLADORInvoicePopup).Description = "november"))
+            Using check = TestDatabase.NewObjectSpace(app)
+                Dim invoice = check.GetObjectByKey(Of SOLLADORImportHeader)(header.Oid).SOLLADORGeneratedInvoice.Cast(Of SOLLADORGeneratedInvoice)().Single().InvoiceHeader
+                Assert.True(invoice.IsProforma)
+                Assert.Equal(customer.Oid, invoice.Customers.Oid)
+                Assert.StartsWith("0001", invoice.DocumentNumberProforma)
+                Assert.Equal({1500.0, 5000.0}, invoice.InvoiceRows.Cast(Of InvoiceRows)().Select(Function(r) r.ListPriceHUF).OrderBy(Function(a) a).ToArray())
+                Assert.Equal(8000.0, invoice.InvoiceRows.Cast(Of InvoiceRows)().Sum(Function(r) r.QTT * r.ListPriceHUF))
+            End Using
+        End Using
+    End Sub
 End Class
