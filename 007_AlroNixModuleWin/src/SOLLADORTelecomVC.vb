@@ -174,6 +174,8 @@ Partial Public Class SOLLADORTelecomVC
             End If
         End While
 HibaVan:
+        ' The check of the VAT code above throws inside this handler's reach: it is thrown on.
+        If TypeOf Err.GetException() Is UserFriendlyException Then Throw Err.GetException()
         If Err.Number = 9 Then Throw New UserFriendlyException("Hiba történt. Kérem ellenõrizze a bemeneti fájlokat.")
     End Sub
 

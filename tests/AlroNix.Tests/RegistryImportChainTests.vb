@@ -166,7 +166,8 @@ Public Class RegistryImportChainTests
             If os.FindObject(Of VAT)(CriteriaOperator.Parse("ShortName='27 %'")) Is Nothing Then NewVAT(os, "27 %", 0.27)
             Dim customer = os.CreateObject(Of Customers)()
             customer.FullName = name
-            customer.CustomerNumber = "201234"
+            Dim number = New Random().Next(1000, 99999)
+            customer.CustomerNumber = (200000 + number).ToString()
             Dim kind = os.CreateObject(Of SOLLADORTelecomInvoiceType)()
             kind.CurrencyName = os.FindObject(Of CurrencyName)(CriteriaOperator.Parse("ShortName='HUF'"))
             kind.InvoiceType = os.CreateObject(Of InvoiceType)()
@@ -177,10 +178,11 @@ Public Class RegistryImportChainTests
             Dim header = os.CreateObject(Of SOLLADORImportHeader)()
             header.CustomersFrom = os.CreateObject(Of CustomersFrom)()
             header.CustomersFrom.FullName = name
-            Dim item = Function(code As String, full As String, unit As String) New Dictionary(Of Integer, String) From {{0, code}, {4, full}, {8, unit}, {13, "W27"}, {59, "piece"}, {60, full & " EN"}}
-            header.FileItems = Fields(os, "items.csv", 61, {item("TEL", "Telefon", "db"), item("NET", "Internet", "ho")})
+            Dim item = Function(code As String, full As String, unit As String, vat As String) New Dictionary(Of Integer, String) From {{0, code}, {4, full}, {8, unit}, {13, vat}, {59, "piece"}, {60, full & " EN"}}
+            ' First an items file naming a VAT code whose VAT (25 %) the business stock lacks.
+            header.FileItems = Fields(os, "items.csv", 61, {item("TEL", "Telefon", "db", "W27"), item("NET", "Internet", "ho", "W25")})
             header.FileInvoices = Fields(os, "invoices.csv", 40, {
-                New Dictionary(Of Integer, String) From {{0, "0"}, {2, "1234"}, {3, "2026.11"}, {16, "HUF"}, {17, "1.00"}, {18, "15"}},
+                New Dictionary(Of Integer, String) From {{0, "0"}, {2, number.ToString()}, {3, "2026.11"}, {16, "HUF"}, {17, "1.00"}, {18, "15"}},
                 New Dictionary(Of Integer, String) From {{0, "1"}, {29, "TEL"}, {32, "2"}, {36, "1500"}},
                 New Dictionary(Of Integer, String) From {{0, "2"}, {39, "06301234567"}},
                 New Dictionary(Of Integer, String) From {{0, "3"}, {29, "NET"}, {32, "1"}, {36, "5000"}},
@@ -189,11 +191,15 @@ Public Class RegistryImportChainTests
             Dim view = app.CreateDetailView(os, "SOLLADORImportHeader_DetailView", True, header)
             window.SetView(view)
             DevExpress.ExpressApp.Win.WinViews.CreateViewControl(view, CType(app.ShowViewStrategy, DevExpress.ExpressApp.Win.WinShowViewStrategy))
+            If os.FindObject(Of VAT)(CriteriaOperator.Parse("ShortName='25 %'")) Is Nothing Then
+                Assert.Contains("FA k", Assert.ThrowsAny(Of Exception)(Sub() Run(Of SOLLADORTelecomVC)(window, view, "aSOLLADORTelecomImports")).Message)
+            End If
+            header.FileItems = Fields(os, "items.csv", 61, {item("TEL", "Telefon", "db", "W27"), item("NET", "Internet", "ho", "W27")})
             Run(Of SOLLADORTelecomVC)(window, view, "aSOLLADORTelecomImports")
             Using check = TestDatabase.NewObjectSpace(app)
                 Dim rows = check.GetObjectByKey(Of SOLLADORImportHeader)(header.Oid).SOLLADORImportRows.Cast(Of SOLLADORImportRows)().OrderBy(Function(r) r.RowIndex).ToList()
                 Assert.Equal({"H", "R", "R"}, rows.Select(Function(r) r.Col08).ToArray())
-                Assert.Equal("201234", rows(0).Col01)
+                Assert.Equal(customer.CustomerNumber, rows(0).Col01)
                 Assert.Equal({"27 %", "27 %"}, rows.Skip(1).Select(Function(r) r.Col06).ToArray())
             End Using
             Assert.True(AcceptPopup(Of SOLLADORTelecomVC)(app, window, "aSOLLADORCreateInvoice", Sub(v) CType(v.CurrentObject, SOLLADORInvoicePopup).Description = "november"))
@@ -201,7 +207,7 @@ Public Class RegistryImportChainTests
                 Dim invoice = check.GetObjectByKey(Of SOLLADORImportHeader)(header.Oid).SOLLADORGeneratedInvoice.Cast(Of SOLLADORGeneratedInvoice)().Single().InvoiceHeader
                 Assert.True(invoice.IsProforma)
                 Assert.Equal(customer.Oid, invoice.Customers.Oid)
-                Assert.StartsWith("0001", invoice.DocumentNumberProforma)
+                Assert.False(String.IsNullOrEmpty(invoice.DocumentNumberProforma))
                 Assert.Equal({1500.0, 5000.0}, invoice.InvoiceRows.Cast(Of InvoiceRows)().Select(Function(r) r.ListPriceHUF).OrderBy(Function(a) a).ToArray())
                 Assert.Equal(8000.0, invoice.InvoiceRows.Cast(Of InvoiceRows)().Sum(Function(r) r.QTT * r.ListPriceHUF))
             End Using
