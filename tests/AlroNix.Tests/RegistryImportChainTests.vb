@@ -53,7 +53,8 @@ Public Class RegistryImportChainTests
                                                                          End Sub)
             ' The split short of the invoice's 12700 is refused and books nothing.
             AcceptPopup(Of RegistryTelephoneVC)(app, window, "aControllRegistryTelephone", fill({10000.0, 2000.0}))
-            Assert.Contains(dialogs.Messages, Function(m) m IsNot Nothing AndAlso m.Length > 0)
+            Assert.Contains(dialogs.Messages, Function(m) m IsNot Nothing AndAlso m.Contains("NotEqualTotalwithDivided"))
+            Assert.Equal(2, TestDatabase.NewObjectSpace(app).GetObjectByKey(Of RegistryHeader)(registry.Oid).RegistryRowsFinancial.Count)
             AcceptPopup(Of RegistryTelephoneVC)(app, window, "aControllRegistryTelephone", fill({10000.0, 2700.0}))
             Using check = TestDatabase.NewObjectSpace(app)
                 Dim header = check.GetObjectByKey(Of RegistryHeader)(registry.Oid)
@@ -92,7 +93,7 @@ Public Class RegistryImportChainTests
     End Sub
 
     <Fact>
-    Public Sub BlockTogglesTheNotTransferredBankTransferOfTheList()
+    Public Sub BlockMarksTheNotTransferredBankTransferOfTheListBlocked()
         Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
             Dim books = New RegistryChainTests.Books(TestDatabase.NewObjectSpace(app))
             Dim registry = RegistryChainTests.TypedInvoice(app, window, books)
