@@ -179,38 +179,6 @@ Public Class EstateChainTests
         Return file
     End Function
 
-    ''' <summary>Runs the action while answering the file dialog it opens with the file, as the user picks it (the dialog closer waits meanwhile).</summary>
-    Private Sub RunPickingFile(ByVal action As SimpleAction, ByVal file As String)
-        ' Mono's file dialog opens on the user's desktop folder and stops with a warning where there is none
-        IO.Directory.CreateDirectory(Environment.GetFolderPath(Environment.SpecialFolder.Desktop))
-        Dim closed = GetType(DialogCloser).GetField("closed", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(dialogs)
-        Dim answer As New Threading.Timer(Sub(state)
-                                              For Each form In System.Windows.Forms.Application.OpenForms.Cast(Of System.Windows.Forms.Form)().Where(Function(f) f.Modal).ToList()
-                                                  form.BeginInvoke(New Action(Sub() PickFile(form, file)))
-                                              Next
-                                          End Sub, Nothing, 200, 200)
-        SyncLock closed
-            action.DoExecute()
-        End SyncLock
-        answer.Dispose()
-    End Sub
-
-    Private Shared Sub PickFile(ByVal form As System.Windows.Forms.Form, ByVal file As String)
-        Dim all As New List(Of System.Windows.Forms.Control)
-        Dim walk As Action(Of System.Windows.Forms.Control) = Sub(c)
-                                                                   all.Add(c)
-                                                                   For Each child As System.Windows.Forms.Control In c.Controls
-                                                                       walk(child)
-                                                                   Next
-                                                               End Sub
-        walk(form)
-        Dim name = all.OfType(Of System.Windows.Forms.ComboBox)().FirstOrDefault(Function(c) c.DropDownStyle <> System.Windows.Forms.ComboBoxStyle.DropDownList AndAlso c.Visible)
-        Dim open = all.OfType(Of System.Windows.Forms.Button)().FirstOrDefault(Function(b) b.Text.Replace("&", "") = "Open")
-        If name Is Nothing OrElse open Is Nothing Then Return
-        name.Text = file
-        open.PerformClick()
-    End Sub
-
     <Fact>
     Public Sub ALeadsImmovableIsDeletedFromTheLead()
         Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
@@ -290,7 +258,7 @@ Public Class EstateChainTests
             CType(controller.Actions("aInsertCostRecords"), SimpleAction).DoExecute()
             ' a reading whose serial number belongs to no meter is left out
             Dim file = ReadingsWorkbook(Tuple.Create(water.GroupName & "01", 1250.5), Tuple.Create("unknown", 99.0), Tuple.Create(water.GroupName & "02", 2310.0))
-            RunPickingFile(CType(controller.Actions("aImportCostRecords"), SimpleAction), file)
+            dialogs.PickingFile(file, Sub() CType(controller.Actions("aImportCostRecords"), SimpleAction).DoExecute())
             Assert.True(Accept(Of AlroNix.Module.Win.SetUnitPrice_PopUp)(app, CType(controller.Actions("aSetUnitPrice"), PopupWindowShowAction),
                                Sub(unit)
                                    unit.ImmovablesCostRecordGroup = unit.Session.GetObjectByKey(Of ImmovablesCostRecordGroup)(cold.Oid)

@@ -131,16 +131,9 @@ Public Class RegistryImportChainTests
             Next
             book.SaveAs(file)
         End Using
-        ' The open dialog starts in the user's desktop folder, which Mono's dialog wants to exist.
-        IO.Directory.CreateDirectory(Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory))
         Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
             Dim os = TestDatabase.NewObjectSpace(app)
-            dialogs.OpenFile = file
-            Try
-                Run(Of ZIPHUVC)(window, app.CreateListView(os, GetType(ZIPHU), True), "aAddress_LoadZIPHUFromXLS")
-            Finally
-                dialogs.OpenFile = Nothing
-            End Try
+            dialogs.PickingFile(file, Sub() Run(Of ZIPHUVC)(window, app.CreateListView(os, GetType(ZIPHU), True), "aAddress_LoadZIPHUFromXLS"))
             Using check = TestDatabase.NewObjectSpace(app)
                 Dim read = check.FindObject(Of ZIPHU)(CriteriaOperator.Parse("Zip=?", zip))
                 Assert.Equal("Szentendre", read.City)

@@ -144,6 +144,18 @@ Public Class DialogCloser
     ''' <summary>While set, an open-file dialog gets this file typed into its file name box and its Open pressed.</summary>
     Public OpenFile As String
 
+    ''' <summary>Runs a step that opens a file dialog, answering it with the file as the user picks it.</summary>
+    Public Sub PickingFile(ByVal file As String, ByVal run As Action)
+        ' The open dialog starts in the user's desktop folder, which Mono's dialog wants to exist.
+        IO.Directory.CreateDirectory(Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory))
+        OpenFile = file
+        Try
+            run()
+        Finally
+            OpenFile = Nothing
+        End Try
+    End Sub
+
     Public Sub New()
         timer = New Threading.Timer(AddressOf CloseDialogs, Nothing, 300, 300)
     End Sub
@@ -157,7 +169,6 @@ Public Class DialogCloser
             For Each form In System.Windows.Forms.Application.OpenForms.Cast(Of System.Windows.Forms.Form)().Where(Function(f) f.Modal AndAlso Not closed.Contains(f)).ToList()
                 ' Mono's message box keeps its text in a field of its form.
                 Dim text = form.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
-                Messages.Add(If(text?.GetValue(form)?.ToString(), form.Text))
                 closed.Add(form)
                 Dim open = Controls(form).OfType(Of System.Windows.Forms.Button)().FirstOrDefault(Function(c) c.Text = "Open")
                 Dim name = Controls(form).OfType(Of System.Windows.Forms.ComboBox)().FirstOrDefault(Function(c) c.GetType() Is GetType(System.Windows.Forms.ComboBox) AndAlso c.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDown)
@@ -169,6 +180,7 @@ Public Class DialogCloser
                                                 End Sub))
                     Continue For
                 End If
+                Messages.Add(If(text?.GetValue(form)?.ToString(), form.Text))
                 form.BeginInvoke(New Action(AddressOf form.Close))
             Next
         End SyncLock
