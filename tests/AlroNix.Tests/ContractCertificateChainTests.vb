@@ -1,0 +1,136 @@
+Imports DevExpress.ExpressApp.Xpo
+Imports AlroNix.Module
+
+''' <summary>
+''' The certificate of contract (completion certificate) of a signed payables contract and the
+''' query of reinvoiced registry rows, through the program's own controllers on the views of a
+''' window the application makes.
+''' </summary>
+Public Class ContractCertificateChainTests
+    Private ReadOnly dialogs As DialogCloser = TestDatabase.Dialogs
+
+    Public Sub New()
+        dialogs.Messages.Clear()
+    End Sub
+
+    ''' <summary>A signed payables contract of a new company whose template numbers and prints certificates, with rows of 2 x 1500 and 3 x 1000 HUF.</summary>
+    Private Shared Function SignedContract(ByVal os As XPObjectSpace, ByVal name As String) As Contracts
+        Dim template = os.CreateObject(Of ContractTemplate)()
+        template.PartnerType = ePartnerType.ePayabels
+        template.COC_NumberGenerator = Generator(os, name)
+        template.COC_ReportData = New DevExpress.Persistent.BaseImpl.ReportData(os.Session) With {.Name = name}
+        Dim contract = os.CreateObject(Of Contracts)()
+        contract.ContractTemplate = template
+        contract.ShortName = name
+        contract.CustomersFrom = os.CreateObject(Of CustomersFrom)()
+        contract.CustomersFrom.FullName = name
+        contract.Customers = os.CreateObject(Of Customers)()
+        contract.Customers.FullName = name
+        contract.State = State.Signed
+        Dim unit = os.CreateObject(Of Units)()
+        unit.ShortName = "db" & name
+        For Each typed In {Tuple.Create(2.0, 1500.0), Tuple.Create(3.0, 1000.0)}
+            Dim row = os.CreateObject(Of ContractRows)()
+            row.Contracts = contract
+            row.ShortName = name & typed.Item2
+            row.Units = unit
+            row.CurrencyName = contract.CurrencyName
+            row.DateExecution = Today
+            row.QTT = typed.Item1
+            row.NettoPriceHUF = typed.Item2
+        Next
+        os.CommitChanges()
+        Return contract
+    End Function
+
+    <Fact>
+    Public Sub CertificateChain_RowsOfASignedContractAreFinalizedRecalculatedPrintedAndCancelled()
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim previewed = Previews(window)
+            Dim name As String = "C" & Guid.NewGuid().ToString("N").Substring(0, 8)
+            Dim contract = SignedContract(TestDatabase.NewObjectSpace(app), name)
+            ' A new certificate typed in its detail view: the contract, the execution date and a row per contract row.
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim coc = os.CreateObject(Of CertificateofContractHeader)()
+            Dim view = app.CreateDetailView(os, "CertificateofContractHeader_DetailView", True, coc)
+            window.SetView(view)
+            coc.Contracts = os.GetObject(contract)
+            coc.DateExecution = Today
+            For Each r As ContractRows In coc.Contracts.ContractRows
+                Dim row = os.CreateObject(Of CertificateofContractRows)()
+                row.CertificateofContractHeader = coc
+                row.ContractRows = r
+            Next
+            Run(Of CertificateOfContractVC)(window, view, "aFinalCOC")
+            Dim number As String
+            Using check = TestDatabase.NewObjectSpace(app)
+                Dim saved = check.GetObjectByKey(Of CertificateofContractHeader)(coc.Oid)
+                Assert.False(saved.IsEditable)
+                number = saved.DocumentNumber
+                Assert.False(String.IsNullOrEmpty(number))
+                Assert.Equal(2, saved.CertificateofContractRows.Count)
+            End Using
+
+            ' The finalized certificates' list: recalculate, print, cancel; a cancelled one is not made editable again.
+            Dim los = TestDatabase.NewObjectSpace(app)
+            Dim list = app.CreateListView("CertificateofContractHeader_ListView_NotEditable", app.CreateCollectionSource(los, GetType(CertificateofContractHeader), "CertificateofContractHeader_ListView_NotEditable"), True)
+            window.SetView(list)
+            list.SetSelection({los.GetObject(coc)})
+            For Each id In {"aRecalculateCOC", "aPrintCertificateOfContract", "aStornoCOC", "aMakeEditableCOC"}
+                Run(Of CertificateOfContractVC)(window, list, id)
+            Next
+            Assert.Equal({"[CertificateofContractHeader.DocumentNumber] = '" & number & "'"}, previewed)
+            Using check = TestDatabase.NewObjectSpace(app)
+                Dim saved = check.GetObjectByKey(Of CertificateofContractHeader)(coc.Oid)
+                Assert.Equal(6000.0, saved.AmountHUF)
+                Assert.True(saved.IsStorno)
+                Assert.False(saved.IsEditable)
+                Assert.All(saved.CertificateofContractRows.Cast(Of CertificateofContractRows)(), Sub(r) Assert.Null(r.ContractRows))
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub RRFCQuery_ListsTheRegistryRowsReinvoicedOnAFinalizedInvoiceOfItsCompany()
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim name As String = "Q" & Guid.NewGuid().ToString("N").Substring(0, 8)
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim own = os.CreateObject(Of CustomersFrom)()
+            own.FullName = name
+            Dim registry = os.CreateObject(Of RegistryHeader)()
+            registry.CustomersFrom = own
+            registry.DocumentNumber = name
+            ' Three controlling rows reinvoiced: on a finalized invoice, on one still edited, and (the same) on the finalized one.
+            Dim rows As New List(Of RegistryRowsFinancialControlling)
+            For Each finalized In {True, False}
+                Dim invoice = os.CreateObject(Of InvoiceHeader)()
+                invoice.IsEditable = Not finalized
+                Dim reinvoiced = os.CreateObject(Of ContractRows)()
+                reinvoiced.ShortName = name
+                reinvoiced.InvoiceRows = os.CreateObject(Of InvoiceRows)()
+                reinvoiced.InvoiceRows.InvoiceHeader = invoice
+                For i = 1 To If(finalized, 2, 1)
+                    Dim row = os.CreateObject(Of RegistryRowsFinancialControlling)()
+                    row.RegistryHeader = registry
+                    row.ReInvoice_ContractRows = reinvoiced
+                    row.Amount = rows.Count + 1
+                    rows.Add(row)
+                Next
+            Next
+            Dim query = os.CreateObject(Of RRFCQueryHeader)()
+            query.CustomersFrom = own
+            query.ShortName = name
+            os.CommitChanges()
+            Dim view = app.CreateDetailView(os, "RRFCQueryHeader_DetailView", True, query)
+            ' Run twice: the second run replaces the first run's rows.
+            Run(Of RRFCQueryVC)(window, view, "aQueryRRFC")
+            Run(Of RRFCQueryVC)(window, view, "aQueryRRFC")
+            Using check = TestDatabase.NewObjectSpace(app)
+                Dim found = check.GetObjectByKey(Of RRFCQueryHeader)(query.Oid).RRFCQueryRows.Cast(Of RRFCQueryRows)().ToList()
+                Assert.Equal({1.0, 2.0}, found.Select(Function(r) r.RegistryRowsFinancialControlling.Amount).OrderBy(Function(a) a).ToArray())
+                Assert.All(found, Sub(r) Assert.Equal(registry.Oid, r.RegistryHeader.Oid))
+                Assert.All(found, Sub(r) Assert.Equal(rows(0).ReInvoice_ContractRows.InvoiceRows.Oid, r.InvoiceRows.Oid))
+            End Using
+        End Using
+    End Sub
+End Class
