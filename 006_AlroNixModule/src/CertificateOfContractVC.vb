@@ -289,7 +289,7 @@ Public Class CertificateOfContractVC
         For Each _cOfc As CertificateofContractHeader In Me.View.SelectedObjects
             RaiseEvent DoWork()
             ' If Recalculate throws, _uof is not committed and FinalWork is not raised.
-            _cOfc.Recalculate(_uof, _cOfc, False)
+            _cOfc.Recalculate(_uof, _uof.GetObjectByKey(Of CertificateofContractHeader)(_cOfc.Oid), False)
         Next
         _uof.CommitChanges()
         RaiseEvent FinalWork()

@@ -76,13 +76,16 @@ Public Class ContractCertificateChainTests
             Dim list = app.CreateListView("CertificateofContractHeader_ListView_NotEditable", app.CreateCollectionSource(los, GetType(CertificateofContractHeader), "CertificateofContractHeader_ListView_NotEditable"), True)
             window.SetView(list)
             list.SetSelection({los.GetObject(coc)})
-            For Each id In {"aRecalculateCOC", "aPrintCertificateOfContract", "aStornoCOC", "aMakeEditableCOC"}
+            Run(Of CertificateOfContractVC)(window, list, "aRecalculateCOC")
+            Using check = TestDatabase.NewObjectSpace(app)
+                Assert.Equal(6000.0, check.GetObjectByKey(Of CertificateofContractHeader)(coc.Oid).AmountHUF)
+            End Using
+            For Each id In {"aPrintCertificateOfContract", "aStornoCOC", "aMakeEditableCOC"}
                 Run(Of CertificateOfContractVC)(window, list, id)
             Next
             Assert.Equal({"[CertificateofContractHeader.DocumentNumber] = '" & number & "'"}, previewed)
             Using check = TestDatabase.NewObjectSpace(app)
                 Dim saved = check.GetObjectByKey(Of CertificateofContractHeader)(coc.Oid)
-                Assert.Equal(6000.0, saved.AmountHUF)
                 Assert.True(saved.IsStorno)
                 Assert.False(saved.IsEditable)
                 Assert.All(saved.CertificateofContractRows.Cast(Of CertificateofContractRows)(), Sub(r) Assert.Null(r.ContractRows))
