@@ -136,4 +136,64 @@ Public Class ContractCertificateChainTests
             End Using
         End Using
     End Sub
+
+    <Fact>
+    Public Sub PDACollectionChain_RowsInsertedAndOneDeletedAreLocatedIntoTheStorageLocationsOnceReady()
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim name As String = "P" & Guid.NewGuid().ToString("N").Substring(0, 8)
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim storage = os.CreateObject(Of Storage)()
+            storage.ShortName = name
+            Dim shelf = os.CreateObject(Of StorageLocation)()
+            shelf.Storage = storage
+            shelf.ShortName = name
+            Dim products As New List(Of Products)
+            For i = 1 To 2
+                products.Add(os.CreateObject(Of Products)())
+                products(i - 1).ShortName = name & i
+                Dim stock = os.CreateObject(Of StorageComputed)()
+                stock.Storage = storage
+                stock.Products = products(i - 1)
+                stock.QTTFree = 10
+            Next
+            Dim header = os.CreateObject(Of StoragePDACollectionHeader)()
+            header.StorageCollectionType = eStoragePDACollectionType.eIsLocationIn
+            header.StoragePDAParameters = os.CreateObject(Of StoragePDAParameters)()
+            header.StoragePDAParameters.NumberGenerator = Generator(os, name)
+            os.CommitChanges()
+            ' Rows typed in the insert popup: 4 of the first product, 3 of the second, 1 more of the first deleted again.
+            Dim view = app.CreateDetailView(os, "StoragePDACollectionHeader_DetailView", True, header)
+            window.SetView(view)
+            For Each typed In {Tuple.Create(0, 4.0), Tuple.Create(1, 3.0), Tuple.Create(0, 1.0)}
+                Assert.True(AcceptPopup(Of StoragePDACollectionHeaderVC)(app, window, "aInsertStoragePDARows", Sub(v)
+                                                                                                                 Dim row = CType(v.CurrentObject, StoragePDACollectionRows)
+                                                                                                                 row.Products = v.ObjectSpace.GetObject(products(typed.Item1))
+                                                                                                                 row.QTT = typed.Item2
+                                                                                                             End Sub))
+            Next
+            os.Refresh()
+            Dim rows = CType(view.FindItem("StoragePDACollectionRows"), DevExpress.ExpressApp.Editors.ListPropertyEditor).ListView
+            rows.SetSelection(header.StoragePDACollectionRows.Cast(Of StoragePDACollectionRows)().Where(Function(r) r.QTT = 1).ToList())
+            Run(Of StoragePDACollectionHeaderVC)(window, view, "aDeleteStoragePDARows")
+            Assert.Equal({3.0, 4.0}, header.StoragePDACollectionRows.Cast(Of StoragePDACollectionRows)().Select(Function(r) r.QTT).OrderBy(Function(q) q).ToArray())
+
+            ' Posting before the PDA has located the rows is refused; once ready, the rows go into the shelf.
+            Dim list = app.CreateListView("StoragePDACollectionHeader_ListView", app.CreateCollectionSource(os, GetType(StoragePDACollectionHeader), "StoragePDACollectionHeader_ListView"), True)
+            window.SetView(list)
+            list.SetSelection({header})
+            Assert.False(window.GetController(Of StoragePDACollectionHeaderVC)().Actions("aLocatePDACollectionIn").SelectionFits(list))
+            For Each r As StoragePDACollectionRows In header.StoragePDACollectionRows
+                r.StorageLocation = shelf
+            Next
+            header.StoragePDACollectionHeaderStatus = eStoragePDACollectionHeaderStatus.eReady
+            os.CommitChanges()
+            list.SetSelection({header})
+            Run(Of StoragePDACollectionHeaderVC)(window, list, "aLocatePDACollectionIn")
+            Using check = TestDatabase.NewObjectSpace(app)
+                Dim located = check.GetObjects(Of StorageComputedLocations)(CriteriaOperator.Parse("StorageLocation.Oid=?", shelf.Oid))
+                Assert.Equal({3.0, 4.0}, located.Select(Function(l) l.QTT).OrderBy(Function(q) q).ToArray())
+                Assert.Equal(eStoragePDACollectionHeaderStatus.eClosed, check.GetObjectByKey(Of StoragePDACollectionHeader)(header.Oid).StoragePDACollectionHeaderStatus)
+            End Using
+        End Using
+    End Sub
 End Class
