@@ -196,4 +196,47 @@ Public Class ContractCertificateChainTests
             End Using
         End Using
     End Sub
+
+    <Fact>
+    Public Sub ProductFinderChain_ProductsPickedInTheFinderBecomeRowsOfTheOrder()
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim name As String = "F" & Guid.NewGuid().ToString("N").Substring(0, 8)
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim products As New List(Of Products)
+            For i = 1 To 2
+                products.Add(os.CreateObject(Of Products)())
+                products(i - 1).ShortName = name & i
+            Next
+            Dim order = os.CreateObject(Of OrderInHeader)()
+            order.OrderInParameters = os.CreateObject(Of OrderInParameters)()
+            order.OrderInParameters.ShortName = name
+            order.OrderInParameters.NumberGenerator = Generator(os, name)
+            order.OrderInParameters.CurrencyName = os.FindObject(Of CurrencyName)(CriteriaOperator.Parse("ShortName='HUF'"))
+            order.OrderInParameters.CurrencyName_Invoice = order.OrderInParameters.CurrencyName
+            order.Customers = os.CreateObject(Of Customers)()
+            order.Customers.FullName = name
+            os.CommitChanges()
+            Dim orderView = app.CreateDetailView(os, "OrderInHeader_DetailView", True, order)
+            window.SetView(orderView)
+            orderView.FindItem("row_Products").CreateControl() ' the row entry editor that adding a row focuses
+            ' The finder popup: the first product picked twice, the second once, then OK.
+            Dim action = CType(window.GetController(Of OrderInVC)().Actions("aProductFinder"), DevExpress.ExpressApp.Actions.PopupWindowShowAction)
+            Dim dialog As New DevExpress.ExpressApp.SystemModule.DialogController()
+            Dim popup = app.CreateWindow(TemplateContext.PopupWindow, {dialog}, False)
+            popup.SetView(action.GetPopupWindowParams().View)
+            Dim finder = CType(popup.View, DetailView)
+            Dim choice = CType(finder.FindItem("ProductSelect"), DevExpress.ExpressApp.Editors.ListPropertyEditor).ListView
+            For Each picked In {0, 0, 1}
+                choice.SetSelection(choice.CollectionSource.List.Cast(Of ProductSelect)().Where(Function(p) p.Products.Oid = products(picked).Oid).ToList())
+                Run(Of ProductFinderVC)(popup, finder, "aToTableProductFinder")
+            Next
+            Assert.True(action.Accept(popup, dialog))
+            Using check = TestDatabase.NewObjectSpace(app)
+                Dim rows = check.GetObjectByKey(Of OrderInHeader)(order.Oid).OrderInRows.Cast(Of OrderInRows)().ToDictionary(Function(r) r.Products.ShortName, Function(r) r.QTT)
+                Assert.Equal(2.0, rows(name & "1"))
+                Assert.Equal(1.0, rows(name & "2"))
+                Assert.Equal(0, check.GetObjects(Of ProductSelected)(CriteriaOperator.Parse("MasterKey=?", order.Oid)).Count)
+            End Using
+        End Using
+    End Sub
 End Class
