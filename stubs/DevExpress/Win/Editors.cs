@@ -352,6 +352,7 @@ namespace DevExpress.ExpressApp.Win.Editors
             GridView = new XafGridView(this);
             Grid.MainView = GridView;
             GridView.OptionsBehavior.Editable = AllowEdit;
+            GridView.OptionsView.ShowAutoFilterRow = Model?.ShowAutoFilterRow == true;
             GridView.OptionsBehavior.AutoPopulateColumns = Model?.Columns == null;
             if (Model?.Columns != null)
                 foreach (IModelColumn mc in Model.Columns) AddColumn(mc);

@@ -28,6 +28,7 @@ namespace DevExpress.XtraGrid
         private object dataSource;
         private BaseView mainView;
         internal readonly DataGridView Table;
+        internal readonly DataGridView FilterRow;
 
         public GridControl()
         {
@@ -38,6 +39,9 @@ namespace DevExpress.XtraGrid
                 RowHeadersVisible = false, ReadOnly = false
             };
             Controls.Add(Table);
+            // the auto filter row (OptionsView.ShowAutoFilterRow): a cell per shown column over the rows
+            FilterRow = new DataGridView { Dock = DockStyle.Top, Height = 26, Visible = false, AllowUserToAddRows = false, ColumnHeadersVisible = false, RowHeadersVisible = false, ScrollBars = ScrollBars.None };
+            Controls.Add(FilterRow);
             Size = new Size(400, 200);
             Table.DataError += (s, e) => e.ThrowException = false;
         }
@@ -326,6 +330,22 @@ namespace DevExpress.XtraGrid.Views.Base
             t.DoubleClick += (s, e) => DoubleClick?.Invoke(this, e);
             t.Click += (s, e) => Click?.Invoke(this, e);
             t.CellMouseClick += (s, e) => OnCellClick(e);
+            GridControl.FilterRow.CellEndEdit += (s, e) => { if (!binding && GridControl.MainView == this) ApplyAutoFilter(); };
+        }
+
+        /// <summary>The typed filter cells become the view's filter (each column's auto filter condition, "begins with" by default) and the rows are shown again.</summary>
+        private void ApplyAutoFilter()
+        {
+            var parts = new List<string>();
+            foreach (DataGridViewColumn dc in GridControl.FilterRow.Columns)
+            {
+                string text = Convert.ToString(GridControl.FilterRow.Rows[0].Cells[dc.Index].Value);
+                if (string.IsNullOrEmpty(text) || !(dc.Tag is GridColumn c) || string.IsNullOrEmpty(c.FieldName)) continue;
+                string fn = c.OptionsFilter.AutoFilterCondition == AutoFilterCondition.Contains ? "Contains" : "StartsWith";
+                parts.Add(fn + "([" + c.FieldName + "], '" + text.Replace("'", "''") + "')");
+            }
+            if (parts.Count == 0) ClearColumnsFilter(); else ActiveFilterString = string.Join(" And ", parts);
+            Rebind();
         }
 
         protected virtual void OnCellClick(DataGridViewCellMouseEventArgs e) { }
@@ -398,8 +418,17 @@ namespace DevExpress.XtraGrid.Views.Base
                 }
                 // a class without shown members still lists its rows (a table holds no rows without a column)
                 if (t.Columns.Count == 0) t.Columns.Add(new DataGridViewTextBoxColumn { ReadOnly = true, Tag = new GridColumn() });
+                var filter = ActiveFilter.IsEmpty ? null : Data.Filtering.CriteriaOperator.Parse(ActiveFilter.ToString());
+                GridControl.FilterRow.Visible = (this as GridView)?.OptionsView.ShowAutoFilterRow == true;
+                if (GridControl.FilterRow.Visible && GridControl.FilterRow.Columns.Count != t.Columns.Count)
+                {
+                    GridControl.FilterRow.Columns.Clear();
+                    foreach (DataGridViewColumn dc in t.Columns) GridControl.FilterRow.Columns.Add(new DataGridViewTextBoxColumn { Name = dc.Name, Width = dc.Width, Tag = dc.Tag });
+                    GridControl.FilterRow.Rows.Add();
+                }
                 foreach (object row in rows)
                 {
+                    if (filter != null && !filter.Fit(row)) continue;
                     int i = t.Rows.Add();
                     foreach (DataGridViewColumn dc in t.Columns) t.Rows[i].Cells[dc.Index].Value = ReadValue(row, ((GridColumn)dc.Tag).FieldName);
                     t.Rows[i].Tag = row;
@@ -445,7 +474,7 @@ namespace DevExpress.XtraGrid.Views.Base
         public override object GetRow(int rowHandle)
         {
             DataGridView t = Table;
-            if (t != null && t.Rows.Count == rows.Count && rowHandle >= 0 && rowHandle < t.Rows.Count && t.Rows[rowHandle].Tag != null) return t.Rows[rowHandle].Tag;
+            if (t != null && (t.Rows.Count == rows.Count || !ActiveFilter.IsEmpty) && rowHandle >= 0 && rowHandle < t.Rows.Count && t.Rows[rowHandle].Tag != null) return t.Rows[rowHandle].Tag;
             return rowHandle >= 0 && rowHandle < rows.Count ? rows[rowHandle] : null;
         }
         public object GetFocusedRow() { return GetRow(FocusedRowHandle); }
