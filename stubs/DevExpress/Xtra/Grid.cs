@@ -40,8 +40,10 @@ namespace DevExpress.XtraGrid
             };
             Controls.Add(Table);
             // the auto filter row (OptionsView.ShowAutoFilterRow): a cell per shown column over the rows
-            FilterRow = new DataGridView { Dock = DockStyle.Top, Height = 26, Visible = false, AllowUserToAddRows = false, ColumnHeadersVisible = false, RowHeadersVisible = false, ScrollBars = ScrollBars.None };
-            Controls.Add(FilterRow);
+            FilterRow = new DataGridView { Dock = DockStyle.Fill, AllowUserToAddRows = false, ColumnHeadersVisible = false, RowHeadersVisible = false, ScrollBars = ScrollBars.None };
+            var filterPanel = new Panel { Dock = DockStyle.Top, Height = 26, Visible = false };
+            filterPanel.Controls.Add(FilterRow);
+            Controls.Add(filterPanel);
             Size = new Size(400, 200);
             Table.DataError += (s, e) => e.ThrowException = false;
         }
@@ -419,8 +421,9 @@ namespace DevExpress.XtraGrid.Views.Base
                 // a class without shown members still lists its rows (a table holds no rows without a column)
                 if (t.Columns.Count == 0) t.Columns.Add(new DataGridViewTextBoxColumn { ReadOnly = true, Tag = new GridColumn() });
                 var filter = ActiveFilter.IsEmpty ? null : Data.Filtering.CriteriaOperator.Parse(ActiveFilter.ToString());
-                GridControl.FilterRow.Visible = (this as GridView)?.OptionsView.ShowAutoFilterRow == true;
-                if (GridControl.FilterRow.Visible && GridControl.FilterRow.Columns.Count != t.Columns.Count)
+                bool filterRow = (this as GridView)?.OptionsView.ShowAutoFilterRow == true;
+                GridControl.FilterRow.Parent.Visible = filterRow;
+                if (filterRow && GridControl.FilterRow.Columns.Count != t.Columns.Count)
                 {
                     GridControl.FilterRow.Columns.Clear();
                     foreach (DataGridViewColumn dc in t.Columns) GridControl.FilterRow.Columns.Add(new DataGridViewTextBoxColumn { Name = dc.Name, Width = dc.Width, Tag = dc.Tag });
