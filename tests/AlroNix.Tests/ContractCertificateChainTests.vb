@@ -193,6 +193,8 @@ Public Class ContractCertificateChainTests
                 Dim located = check.GetObjects(Of StorageComputedLocations)(CriteriaOperator.Parse("StorageLocation.Oid=?", shelf.Oid))
                 Assert.Equal({3.0, 4.0}, located.Select(Function(l) l.QTT).OrderBy(Function(q) q).ToArray())
                 Assert.Equal(eStoragePDACollectionHeaderStatus.eClosed, check.GetObjectByKey(Of StoragePDACollectionHeader)(header.Oid).StoragePDACollectionHeaderStatus)
+                ' the popup's own row, only copied, is not saved
+                Assert.Equal(2, check.GetObjects(Of StoragePDACollectionRows)(CriteriaOperator.Parse("Products.ShortName Like ?", name & "%")).Count)
             End Using
         End Using
     End Sub

@@ -301,7 +301,7 @@ namespace DevExpress.ExpressApp.Actions
         {
             if (!DoExecute(popupWindow)) return false;
             View v = popupWindow.View;
-            if (dialog.SaveOnAccept && v is DetailView && v.ObjectSpace != null && v.ObjectSpace.IsModified && v.ObjectTypeInfo != null && v.ObjectTypeInfo.IsPersistent)
+            if (dialog.SaveOnAccept && v is DetailView && v.IsRoot && v.ObjectSpace != null && v.ObjectSpace.IsModified && v.ObjectTypeInfo != null && v.ObjectTypeInfo.IsPersistent)
                 v.ObjectSpace.CommitChanges();
             return true;
         }
