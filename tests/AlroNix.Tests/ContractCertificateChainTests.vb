@@ -241,4 +241,45 @@ Public Class ContractCertificateChainTests
             End Using
         End Using
     End Sub
+
+    <Fact>
+    Public Sub ResetStorageForTest_ReplacesTheStorageDocumentsWithFiveStorageInsOfTheDefaultCompanysStorage()
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim name As String = "R" & Guid.NewGuid().ToString("N").Substring(0, 8)
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim storage = os.CreateObject(Of Storage)()
+            storage.ShortName = name
+            storage.CustomersFrom = os.CreateObject(Of CustomersFrom)()
+            storage.CustomersFrom.FullName = name
+            storage.CustomersFrom.IsDefault = True
+            storage.NumberGeneratorIn = Generator(os, "I" & name)
+            storage.NumberGeneratorOut = Generator(os, "O" & name)
+            For Each type In {eMoveType.InventoryIN, eMoveType.InventoryOUT}
+                Dim move = os.CreateObject(Of StorageMoveType)()
+                move.Storage = storage
+                move.MoveType = type
+            Next
+            Dim parameters = os.CreateObject(Of OrderInParameters)()
+            parameters.CustomersFrom = storage.CustomersFrom
+            parameters.NumberGenerator = Generator(os, "K" & name)
+            os.CreateObject(Of Products)().ShortName = name
+            os.CreateObject(Of Customers)().FullName = name
+            os.CommitChanges()
+            Try
+                Run(Of AlroNix.Module.Win.StorageOperation_VC)(window, app.CreateDetailView(os, "ResetObjects_DetailView", True, os.CreateObject(Of AlroNix.Module.Win.ResetObjects)()), "aResetStorageForTest")
+                Using check = TestDatabase.NewObjectSpace(app)
+                    Dim ins = check.GetObjects(Of StorageInHeader)(Nothing).ToList()
+                    Assert.Equal(5, ins.Count)
+                    Assert.All(ins, Sub(i) Assert.Equal(storage.Oid, i.Storage.Oid))
+                    Assert.Equal(104, ins.Sum(Function(i) i.StorageInRows.Count))
+                    Assert.Equal(storage.Oid, check.GetObjects(Of StorageOutHeader)(Nothing).Single().Storage.Oid)
+                    Assert.Equal(storage.CustomersFrom.Oid, check.GetObjects(Of OrderInHeader)(Nothing).Single().CustomersFrom.Oid)
+                End Using
+            Finally
+                ' the other tests' documents take no default company
+                storage.CustomersFrom.IsDefault = False
+                os.CommitChanges()
+            End Try
+        End Using
+    End Sub
 End Class
