@@ -651,7 +651,7 @@ Partial Public Class DeliveryNoteInVC
             Dim _DeliveryNoteInHeader As DeliveryNoteInHeader = xos.GetObject(Of DeliveryNoteInHeader)(TryCast(Me.View.SelectedObjects(0), DeliveryNoteInHeader))
 
             For Each DeliveryNoteInRow As DeliveryNoteInRows In _DeliveryNoteInHeader.DeliveryNoteInrows
-                If DeliveryNoteInRow.Products.Units.ShortName = "zsák" And DeliveryNoteInRow.Products.ProductGroups.Parent.Name = "VETŐ" Then
+                If DeliveryNoteInRow.Products.Units.ShortName = "zsák" AndAlso DeliveryNoteInRow.Products.ProductGroups.Parent.Name = "VETŐ" Then
 
                     If DeliveryNoteInRow.Weight = 0 Or String.IsNullOrEmpty(DeliveryNoteInRow.PacketNumber) Then
                         NoCarbagePackets.Add(DeliveryNoteInRow.Products)

@@ -243,8 +243,10 @@ Partial Public Class OrderOutVC
         Rows.AddRows(Header, _OrderOutRows_Corr)
 
         ' The quantity check runs after AddRows. It refuses only when aax is Nothing and row_QTT
-        ' is zero or negative. Rows with aax set pass with any quantity.
+        ' is zero or negative. Rows with aax set pass with any quantity. A refused row is deleted
+        ' again, so it does not stay in the object space and fail the next add's commit.
         If Rows.OrderOutRows Is Nothing And Header.row_QTT <= 0 Then
+            osp.Delete(Rows)
             GeneralFunction.ThrowNewException("A mennyiség értéke nem lehet nulla!")
         Else
             Dim ViewItem As DevExpress.ExpressApp.Editors.ViewItem
@@ -615,6 +617,9 @@ Partial Public Class OrderOutVC
             Application.ShowViewStrategy.ShowView(sp2, svs2)
 
         Catch ex As Exception
+            ' The note and rows made before the refusal are dropped again, so the next run's commit
+            ' does not carry them half-filled.
+            activeWindowObjectSpace.Rollback()
             MsgBox(ex.Message, vbCritical, String.Format(CaptionHelper.GetLocalizedText("Exceptions\AlroNixExceptions", "MsgBoxCheckItAgain")))
         End Try
 
