@@ -1,0 +1,100 @@
+Imports DevExpress.ExpressApp.Xpo
+Imports AlroNix.Module
+Imports Sales = AlroNix.Tests.SalesChainTests
+
+''' <summary>
+''' The order out's refusals through the program's own controllers, as its buttons run them: a row
+''' refused for its zero quantity and a delivery note in refused for more than was ordered leave
+''' nothing behind that the next add or run would commit; the note's products, of a product group
+''' at the top of the tree, are then finalized into the storage.
+''' </summary>
+Public Class OrderChainTests
+    Private ReadOnly dialogs As DialogCloser = TestDatabase.Dialogs
+
+    Public Sub New()
+        dialogs.Messages.Clear()
+    End Sub
+
+    <Fact>
+    Public Sub OrderOut_RefusedRowAndRefusedNoteLeaveNothingBehindAndTheNoteIsStored()
+        Using app = LoggedOnApplication()
+            Dim name As String = Sales.NewName()
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim supplier = os.CreateObject(Of CustomersOrder)()
+            supplier.FullName = name
+            Dim order = os.CreateObject(Of OrderOutHeader)()
+            order.CustomersFrom = os.CreateObject(Of CustomersFrom)()
+            order.CustomersOrder = supplier
+            order.CustomersOrderDocuments = os.CreateObject(Of CustomersOrderDocuments)()
+            order.CustomersOrderDocuments.CustomersOrder = supplier
+            order.CustomersOrderDocuments.NumberGenerator = Generator(os, "OO" & name)
+            order.CurrencyName = os.FindObject(Of CurrencyName)(CriteriaOperator.Parse("ShortName='HUF'"))
+            order.Contacts = os.CreateObject(Of Contacts)()
+            order.Contacts.Customers = supplier
+            Dim noteType = os.CreateObject(Of DeliveryNoteInType)()
+            noteType.NumberGenerator = Generator(os, "DI" & name)
+            noteType.IsPrice = False
+            Dim storage = os.CreateObject(Of Storage)()
+            storage.NumberGeneratorIn = Generator(os, "SI" & name)
+            storage.ReportIn = New DevExpress.Persistent.BaseImpl.ReportData(os.Session) With {.Name = "In " & name}
+            Dim input = os.CreateObject(Of StorageMoveType)()
+            input.Storage = storage
+            input.MoveType = eMoveType.NormalInput
+            ' A group at the top of the product group tree, as the Products Groups list makes it.
+            Dim group = os.CreateObject(Of ProductsGroups)()
+            Dim products = {150.0, 45.0}.Select(
+                Function(price, i)
+                    Dim p = os.CreateObject(Of Products)()
+                    p.ShortName = name & i
+                    p.ProductGroups = group
+                    p.Units = os.CreateObject(Of Units)()
+                    p.VAT = os.CreateObject(Of VAT)()
+                    p.ListPriceInHUF = price
+                    Return p
+                End Function).ToArray()
+            os.CommitChanges()
+            Dim window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim orderView = app.CreateDetailView(os, "OrderOutHeader_DetailView", True, order)
+            window.SetView(orderView)
+            DevExpress.ExpressApp.Win.WinViews.CreateViewControl(orderView, CType(app.ShowViewStrategy, DevExpress.ExpressApp.Win.WinShowViewStrategy))
+            For Each typed In {Tuple.Create(products(0), 0.0), Tuple.Create(products(0), 10.0), Tuple.Create(products(1), 4.0)}
+                order.row_Products = typed.Item1
+                order.row_QTT = typed.Item2
+                order.row_ListPriceHUF = typed.Item1.ListPriceInHUF
+                Try
+                    Sales.Press(Of OrderOutVC)(window, "aToTable_OrderOut")
+                Catch ex As Exception
+                    dialogs.Messages.Add(ex.Message)
+                End Try
+            Next
+            Assert.Contains(dialogs.Messages, Function(m) m.Contains("nulla"))
+            Sales.Press(Of OrderOutVC)(window, "aFinalizeOrderOut")
+            Using check = TestDatabase.NewObjectSpace(app)
+                Dim finalized = check.GetObjectByKey(Of OrderOutHeader)(order.Oid)
+                Assert.Equal({4.0, 10.0}, finalized.OrderOutRows.Cast(Of OrderOutRows)().Select(Function(r) r.QTT).OrderBy(Function(q) q).ToArray())
+                Assert.Equal(1680.0, finalized.TotalNettoHUF)
+            End Using
+            ' The supplier's note: first 12 of the 10 ordered (refused), then 6 of them and all 4.
+            Dim list = Sales.Selected(app, "OrderOutHeader_ListView", order)
+            For Each received In {12.0, 6.0}
+                Sales.Press(Of OrderOutVC)(list, "aGenerateDeliveryNoteIn_From_OrderOut",
+                    Sub(v)
+                        CType(v.CurrentObject, DeliveryNoteInFromOrderOutRowsHeader).DeliveryNoteInType = v.ObjectSpace.GetObject(noteType)
+                        Dim rows = CType(CType(v, DetailView).FindItem("DeliveryNoteInFromOrderOutRowsRows"), DevExpress.ExpressApp.Editors.ListPropertyEditor).ListView
+                        Dim choices = rows.CollectionSource.List.Cast(Of DeliveryNoteInFromOrderOutRowsRows)().ToList()
+                        choices.Single(Function(r) r.QTT_Process = 10).QTT_Process = received
+                        rows.SetSelection(choices)
+                    End Sub)
+            Next
+            Assert.Contains(dialogs.Messages, Function(m) m.Contains("Nem volt ennyi megrendelve"))
+            Dim noteSpace = TestDatabase.NewObjectSpace(app)
+            Dim note = New XPCollection(Of DeliveryNoteInHeader)(noteSpace.Session, CriteriaOperator.Parse("DeliveryNoteInType.Oid=?", noteType.Oid)).Single()
+            Assert.Equal({4.0, 6.0}, note.DeliveryNoteInrows.Cast(Of DeliveryNoteInRows)().Select(Function(r) r.QTT).OrderBy(Function(q) q).ToArray())
+            note.DocumentNumberIn = "SUP-" & name
+            noteSpace.CommitChanges()
+            Dim noteWindow = app.CreateWindow(TemplateContext.View, Nothing, False)
+            noteWindow.SetView(app.CreateDetailView(noteSpace, "DeliveryNoteInHeader_DetailView", True, note))
+            Assert.Equal({4.0, 6.0}, Sales.FinalizedIntoStorage(app, noteWindow, storage, input))
+        End Using
+    End Sub
+End Class
