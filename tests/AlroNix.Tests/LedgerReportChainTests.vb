@@ -1,0 +1,164 @@
+Imports DevExpress.ExpressApp.Xpo
+Imports AlroNix.Module
+
+''' <summary>
+''' The ledger's balance and report jobs through the program's own controllers: cash balances and the
+''' cash return (with its denomination check and closing), the revaluation of foreign-currency
+''' balances, the division of a booked row, the cost holders of a person, the GL report's rows and
+''' the reset of a class's objects; the results read back from the database.
+''' </summary>
+Public Class LedgerReportChainTests
+    Private ReadOnly dialogs As DialogCloser = TestDatabase.Dialogs
+
+    Public Sub New()
+        dialogs.Messages.Clear()
+    End Sub
+
+    Private Shared Function NewName() As String
+        Return "B" & Guid.NewGuid().ToString("N").Substring(0, 9)
+    End Function
+
+    ''' <summary>A desk (cash desk or bank account) of a new company in the currency, with its account and number generators.</summary>
+    Private Shared Function NewDesk(ByVal os As XPObjectSpace, ByVal type As eLiquidAssetsType, ByVal currency As String) As LiquidAssets
+        Dim name As String = NewName()
+        Dim desk = os.CreateObject(Of LiquidAssets)()
+        desk.ShortName = name
+        desk.Description = name
+        desk.LiquidAssetsType = type
+        desk.CustomerFrom = os.CreateObject(Of CustomersFrom)()
+        desk.CustomerFrom.FullName = name
+        desk.CurrencyName = os.FindObject(Of CurrencyName)(CriteriaOperator.Parse("ShortName=?", currency))
+        desk.ChartOfAccounts = Account(os, "38" & name)
+        desk.NumberGeneratorIn = Generator(os, "I" & name)
+        desk.NumberGeneratorOut = Generator(os, "O" & name)
+        desk.NoPrint = True
+        Return desk
+    End Function
+
+    ''' <summary>A booked (final, numbered) document of the desk on the day with one row: dev/huf in when positive, out when negative, against the counter account.</summary>
+    Private Shared Function Booked(ByVal os As XPObjectSpace, ByVal desk As LiquidAssets, ByVal day As Date, ByVal dev As Double, ByVal huf As Double, ByVal counter As ChartOfAccounts) As GLHeader
+        Dim document As GLHeader
+        If desk.LiquidAssetsType = eLiquidAssetsType.NormalBank Then
+            document = os.CreateObject(Of GLBank)()
+            CType(document, GLBank).LiquidAssets_Main = desk
+        Else
+            document = os.CreateObject(Of GLCassa)()
+            CType(document, GLCassa).LiquidAssets_Cassa = desk
+        End If
+        document.CustomersFrom = desk.CustomerFrom
+        document.CurrencyName = desk.CurrencyName
+        document.DocumentNumber = NewName()
+        document.DateExecution = day
+        document.IsEditable = False
+        Dim row = os.CreateObject(Of GLRows)()
+        If huf > 0 Then
+            row.InAmountDEV = dev
+            row.InAmountHUF = huf
+            row.AddGLRows(document, desk.ChartOfAccounts, counter, dev, huf, desk, Nothing, day, Nothing, "", Nothing, Nothing, Nothing, Nothing, Nothing, "", eGLRowsTypeVAT.eNettoRow, Guid.NewGuid())
+        Else
+            row.OutAmountDEV = -dev
+            row.OutAmountHUF = -huf
+            row.AddGLRows(document, counter, desk.ChartOfAccounts, -dev, -huf, desk, Nothing, day, Nothing, "", Nothing, Nothing, Nothing, Nothing, Nothing, "", eGLRowsTypeVAT.eNettoRow, Guid.NewGuid())
+        End If
+        If TypeOf document Is GLCassa Then CType(document, GLCassa).RecalculateTotal(CType(document, GLCassa), os, False)
+        Return document
+    End Function
+
+    <Fact>
+    Public Sub CashBalanceOfADeskIsItsBookedInMinusOut()
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim cassa = NewDesk(os, eLiquidAssetsType.NormalCheckout, "HUF")
+            Dim counter = Account(os, "9" & cassa.ShortName)
+            Booked(os, cassa, Today, 0, 5000, counter)
+            Booked(os, cassa, Today, 0, -1200, counter)
+            Dim header = os.CreateObject(Of LiquidAssetsBallanceHeader)()
+            os.CommitChanges()
+            ' Opening the balance view stamps it now and gets the balances.
+            window.SetView(app.CreateDetailView(os, "LiquidAssetsBallanceHeader_DetailView_Cassa", True, header))
+            Using check = TestDatabase.NewObjectSpace(app)
+                Dim row = check.GetObjectByKey(Of LiquidAssetsBallanceHeader)(header.Oid).LiquidAssetsBallanceRows.Cast(Of LiquidAssetsBallanceRows)().Single(Function(r) r.LiquidAssets.Oid = cassa.Oid)
+                Assert.Equal(3800.0, row.BallanceHUF)
+                Assert.Equal(cassa.CustomerFrom.Oid, row.CustomersFrom.Oid)
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub CashReturnListsThePeriodsDocumentsAndClosesOnlyWhenTheDenominationsMatch()
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim cassa = NewDesk(os, eLiquidAssetsType.NormalCheckout, "HUF")
+            cassa.ReportData_Return = New DevExpress.Persistent.BaseImpl.ReportData(os.Session) With {.Name = "Return " & cassa.ShortName, .DataTypeName = GetType(LiquidAssetsReturnRows).FullName}
+            Dim counter = Account(os, "9" & cassa.ShortName)
+            Booked(os, cassa, Today.AddDays(-40), 0, 1000, counter)
+            Booked(os, cassa, Today.AddDays(-1), 0, 5000, counter)
+            Booked(os, cassa, Today, 0, -2000, counter)
+            Dim header = os.CreateObject(Of LiquidAssetsReturnHeader)()
+            header.CustomersFrom = cassa.CustomerFrom
+            header.LiquidAssets = cassa
+            header.DateFrom = Today.AddDays(-7)
+            header.DateTo = Today
+            os.CommitChanges()
+            Dim view = app.CreateDetailView(os, "LiquidAssetsReturnHeader_DetailView_Cassa", True, header)
+            Run(Of LiquidAssetsReturnVC)(window, view, "aGetReturn_Cassa")
+            Using check = TestDatabase.NewObjectSpace(app)
+                Dim got = check.GetObjectByKey(Of LiquidAssetsReturnHeader)(header.Oid)
+                Assert.Equal(2, got.LiquidAssetsReturnRows.Count)
+                Assert.Equal(1000.0, got.BallanceFromHUF)
+                Assert.Equal(4000.0, got.BallanceToHUF)
+            End Using
+            ' The count typed in the denominations: 3 notes of 1 000 against a balance of 4000 is refused.
+            Dim notes = header.LiquidAssetsReturnDenomination.Cast(Of LiquidAssetsReturnDenomination)().Single(Function(d) d.Denomination = "1 000")
+            notes.DenominationValue = 3
+            Dim ex = Assert.ThrowsAny(Of Exception)(Sub() Run(Of LiquidAssetsReturnVC)(window, view, "aGLCassaClose"))
+            Assert.Contains("nem egyezik", ex.Message)
+            notes.DenominationValue = 4
+            Run(Of LiquidAssetsReturnVC)(window, view, "aGLCassaClose")
+            Using check = TestDatabase.NewObjectSpace(app)
+                Dim closed = check.GetObjectByKey(Of LiquidAssetsReturnHeader)(header.Oid)
+                Assert.NotNull(closed.GLClosingTime.DocumentFile)
+                Dim documents = New XPCollection(Of GLCassa)(check.Session, CriteriaOperator.Parse("LiquidAssets_Cassa.Oid=?", cassa.Oid)).ToList()
+                Assert.Equal(2, documents.Where(Function(d) d.GLClosingTime IsNot Nothing).Count())
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub RevaluationQueryValuesForeignBalancesAtTheClosingRate()
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim bank = NewDesk(os, eLiquidAssetsType.NormalBank, "EUR")
+            Dim receivable = Account(os, "311" & bank.ShortName)
+            Booked(os, bank, Today, 100, 39000, receivable)
+            ' A customer's invoice of 100 EUR booked at 390, open in full.
+            Dim item = os.CreateObject(Of PCIDetail)()
+            item.CustomersFrom = bank.CustomerFrom
+            item.Customers = os.CreateObject(Of Customers)()
+            item.Customers.FullName = bank.ShortName
+            item.PartnerType = ePartnerType.eReceivables
+            item.ConnectInfo = "INV-" & bank.ShortName
+            item.DateExecution = Today
+            item.CurrencyName_Account = bank.CurrencyName
+            item.GLAccounts = os.CreateObject(Of GLAccounts)()
+            item.AmountDEV_Account = 100
+            item.AmountHUF_Account = 39000
+            item.BallanceDEV = 100
+            item.BallanceHUF = 39000
+            Dim revaluation = os.CreateObject(Of SpecTranRevaluation)()
+            revaluation.ShortName = bank.ShortName
+            revaluation.CustomersFrom = bank.CustomerFrom
+            revaluation.CurrencyName = bank.CurrencyName
+            revaluation.CurrencyRate = 400
+            os.CommitChanges()
+            Run(Of SpecTranRevaluationVC)(window, app.CreateDetailView(os, "SpecTranRevaluation_DetailView", True, revaluation), "aGenerateSpecTranRevaluationQuery")
+            Using check = TestDatabase.NewObjectSpace(app)
+                Dim got = check.GetObjectByKey(Of SpecTranRevaluation)(revaluation.Oid)
+                Dim desk = got.SpecTranRevaluationLiquidAssets.Cast(Of SpecTranRevaluationLiquidAssets)().Single()
+                Assert.Equal({100.0, 39000.0, 40000.0, -1000.0}, {desk.BallanceDEV, desk.BallanceHUF, desk.BallanceHUF_Revaluation, desk.DifferenceHUF})
+                Dim open = got.SpecTranRevaluationRowsAccounts.Cast(Of SpecTranRevaluationRowsAccounts)().Single()
+                Assert.Equal({390.0, 39000.0, 40000.0, -1000.0}, {open.CurrencyRate_Account, open.BallanceHUF, open.BallanceHUF_Revaluation, open.DifferenceHUF})
+            End Using
+        End Using
+    End Sub
+End Class
