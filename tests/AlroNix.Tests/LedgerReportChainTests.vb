@@ -64,6 +64,15 @@ Public Class LedgerReportChainTests
         Return document
     End Function
 
+    ''' <summary>Opens the popup of the frame's action in a popup window as the program does: its OK (the dialog's accept action) runs the action.</summary>
+    Private Shared Function OpenPopup(Of T As Controller)(ByVal app As XafApplication, ByVal frame As Frame, ByVal id As String, ByVal dialog As DevExpress.ExpressApp.SystemModule.DialogController) As Window
+        Dim action = CType(frame.GetController(Of T)().Actions(id), DevExpress.ExpressApp.Actions.PopupWindowShowAction)
+        Dim popup = app.CreateWindow(TemplateContext.PopupWindow, {dialog}, False)
+        popup.SetView(action.GetPopupWindowParams().View)
+        AddHandler dialog.AcceptAction.Execute, Sub(s, e) action.Accept(popup, dialog)
+        Return popup
+    End Function
+
     <Fact>
     Public Sub CashBalanceOfADeskIsItsBookedInMinusOut()
         Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
@@ -158,6 +167,79 @@ Public Class LedgerReportChainTests
                 Assert.Equal({100.0, 39000.0, 40000.0, -1000.0}, {desk.BallanceDEV, desk.BallanceHUF, desk.BallanceHUF_Revaluation, desk.DifferenceHUF})
                 Dim open = got.SpecTranRevaluationRowsAccounts.Cast(Of SpecTranRevaluationRowsAccounts)().Single()
                 Assert.Equal({390.0, 39000.0, 40000.0, -1000.0}, {open.CurrencyRate_Account, open.BallanceHUF, open.BallanceHUF_Revaluation, open.DifferenceHUF})
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub BookedBankRowIsDividedOnlyWhenTheNewRowsAddUpToIt()
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim bank = NewDesk(os, eLiquidAssetsType.NormalBank, "HUF")
+            Dim income = Account(os, "91" & bank.ShortName), other = Account(os, "96" & bank.ShortName)
+            Dim document = Booked(os, bank, Today, 0, 5000, income)
+            os.CommitChanges()
+            ' The bank document's rows (its nested list), the row selected.
+            Dim rows = TestDatabase.NewObjectSpace(app)
+            Dim opened = rows.GetObjectByKey(Of GLBank)(document.Oid)
+            Dim list = app.CreateListView("GLHeader_GLRows_ListView_Bank", New PropertyCollectionSource(rows, GetType(GLBank), opened, XafTypesInfo.Instance.FindTypeInfo(GetType(GLBank)).FindMember("GLRows")), True)
+            window.SetView(list)
+            list.SetSelection({opened.GLRows(0)})
+            ' Divide rows: the popup of the row, each part typed and added (Add row), then OK.
+            Dim dialog As New DevExpress.ExpressApp.SystemModule.DialogController()
+            Dim popup = OpenPopup(Of GLBankVC)(app, window, "aGLBankDivideRows", dialog)
+            Dim divide = CType(popup.View.CurrentObject, GLRowsDivideH)
+            For Each part In {Tuple.Create(income, 3000.0), Tuple.Create(other, 1000.0), Tuple.Create(other, 1000.0)}
+                ' OK with 1000 not yet divided is refused.
+                If part.Item2 = 1000.0 AndAlso divide.GLRowsDivideR.Count = 2 Then Assert.Throws(Of DevExpress.Persistent.Validation.ValidationException)(Sub() dialog.AcceptAction.DoExecute())
+                divide.row_CashType = eCashType.eNormal
+                divide.row_ChartOfAccounts = popup.View.ObjectSpace.GetObject(part.Item1)
+                divide.row_AmountHUF = part.Item2
+                Run(Of GLRowsDivideVC)(popup, popup.View, "aToTable_GLRowsDivide")
+            Next
+            dialog.AcceptAction.DoExecute()
+            Using check = TestDatabase.NewObjectSpace(app)
+                Dim divided = check.GetObjectByKey(Of GLBank)(document.Oid).GLRows.Cast(Of GLRows)().OrderBy(Function(r) r.InAmountHUF).ToList()
+                Assert.Equal({1000.0, 1000.0, 3000.0}, divided.Select(Function(r) r.InAmountHUF).ToArray())
+                Assert.Equal({other.Oid, other.Oid, income.Oid}, divided.Select(Function(r) r.CreditChartOfAccounts.Oid).ToArray())
+                Assert.All(divided, Sub(r) Assert.Equal(bank.ChartOfAccounts.Oid, r.DebitChartOfAccounts.Oid))
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub CostHoldersOfAPersonAreSetOnlyWhenTheirPercentsMakeAHundred()
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim person = os.CreateObject(Of HRPerson)()
+            person.ShortName = NewName()
+            Dim holders As New List(Of CostHolder)
+            For Each name In {"A", "B"}
+                holders.Add(os.CreateObject(Of CostHolder)())
+                holders.Last().Name = name & person.ShortName
+            Next
+            os.CommitChanges()
+            ' The person's cost holder list (nested in the person's form), its Set Cost Holder popup.
+            Dim form = app.CreateDetailView(os, "HRPerson_DetailView", True, person)
+            Dim nested = CType(form.FindItem("HRPersonCostHolder"), DevExpress.ExpressApp.Editors.ListPropertyEditor).ListView
+            For Each percents In {New Double() {60, 30}, New Double() {60, 40}}
+                Dim dialog As New DevExpress.ExpressApp.SystemModule.DialogController()
+                Dim popup = OpenPopup(Of CostHolderVC)(app, nested.Frame, "aSetCostHolderToHRPerson", dialog)
+                Dim lines = CType(CType(popup.View, DetailView).FindItem("SetHRPersonToCostHolderCostHolder"), DevExpress.ExpressApp.Editors.ListPropertyEditor).ListView
+                For Each line As SetHRPersonToCostHolderCostHolder In lines.CollectionSource.Collection
+                    Dim i = holders.FindIndex(Function(h) h.Oid = line.CostHolder.Oid)
+                    If i >= 0 Then line.WorkPercent = percents(i)
+                Next
+                If percents(1) = 30.0 Then
+                    Assert.Contains("100", Assert.ThrowsAny(Of Exception)(Sub() dialog.AcceptAction.DoExecute()).Message)
+                Else
+                    dialog.AcceptAction.DoExecute()
+                End If
+            Next
+            Using check = TestDatabase.NewObjectSpace(app)
+                Dim assigned = New XPCollection(Of HRPersonCostHolder)(check.Session, CriteriaOperator.Parse("HRPerson.Oid=?", person.Oid)).OrderBy(Function(c) c.CostHolder.Name).ToList()
+                Assert.Equal({60.0, 40.0}, assigned.Select(Function(c) c.WorkPercent).ToArray())
+                Assert.All(assigned, Sub(c) Assert.Equal(New Date(Today.Year, 12, 31), c.DateTo.Date))
             End Using
         End Using
     End Sub
