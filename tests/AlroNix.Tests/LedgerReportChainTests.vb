@@ -243,4 +243,23 @@ Public Class LedgerReportChainTests
             End Using
         End Using
     End Sub
+
+    <Fact>
+    Public Sub ResetObjectDeletesEveryObjectOfTheChosenClassOnly()
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim os = TestDatabase.NewObjectSpace(app)
+            For Each name In {"A", "B"}
+                os.CreateObject(Of QualityOption)().ShortName = name & NewName()
+            Next
+            Dim kept = os.CreateObject(Of UrgentOption)()
+            Dim reset = os.CreateObject(Of AlroNix.Module.Win.ResetObjects)()
+            reset.ObjectType = GetType(QualityOption)
+            os.CommitChanges()
+            Run(Of AlroNix.Module.Win.GLResetVC)(window, app.CreateDetailView(os, "ResetObjects_DetailView", True, reset), "aResetObject")
+            Using check = TestDatabase.NewObjectSpace(app)
+                Assert.Empty(check.GetObjects(GetType(QualityOption)))
+                Assert.NotNull(check.GetObjectByKey(Of UrgentOption)(kept.Oid))
+            End Using
+        End Using
+    End Sub
 End Class
