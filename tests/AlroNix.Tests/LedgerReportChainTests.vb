@@ -262,4 +262,54 @@ Public Class LedgerReportChainTests
             End Using
         End Using
     End Sub
+
+    <Fact>
+    Public Sub GLReportListsTheCompanysBookedRowsAndChangesTheirCostHolder()
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim bank = NewDesk(os, eLiquidAssetsType.NormalBank, "HUF")
+            Dim income = Account(os, "91" & bank.ShortName)
+            Booked(os, bank, Today, 0, 5000, income)
+            Booked(os, bank, Today, 0, -1200, income)
+            Dim holder = os.CreateObject(Of CostHolder)()
+            holder.Name = bank.ShortName
+            Dim report = os.CreateObject(Of GLReport)()
+            report.ShortName = bank.ShortName
+            report.ReportType = eGLReportType.GeneralLedger
+            report.CustomersFrom = bank.CustomerFrom
+            report.FromDate = New Date(Today.Year, 1, 1)
+            report.ToDate = Today
+            os.CommitChanges()
+            Dim form = app.CreateDetailView(os, "GLReport_DetailView", True, report)
+            Run(Of GLRowsVC)(window, form, "aGenerateGLReport")
+            Using check = TestDatabase.NewObjectSpace(app)
+                Dim lines = New XPCollection(Of GLReportRows)(check.Session, CriteriaOperator.Parse("GLReport.Oid=?", report.Oid)).ToList()
+                ' A line for each side of each row: the bank account's lines run to its balance.
+                Assert.Equal(4, lines.Count)
+                Assert.Equal(3800.0, lines.Where(Function(r) r.ChartOfAccounts.Oid = bank.ChartOfAccounts.Oid).Sum(Function(r) r.BallanceAmount))
+            End Using
+            ' Change parameters of both rows: debit and credit alike is refused, a cost holder is set.
+            form.ObjectSpace.Refresh()
+            Dim rows = CType(form.FindItem("GLReportRows"), DevExpress.ExpressApp.Editors.ListPropertyEditor).ListView
+            rows.SetSelection(rows.CollectionSource.List.Cast(Of Object)().ToArray())
+            For Each same In {True, False}
+                Dim dialog As New DevExpress.ExpressApp.SystemModule.DialogController()
+                Dim popup = OpenPopup(Of AlroNix.Module.Win.GLReportRowsVC)(app, rows.Frame, "aGLReportRows_ChangeParam", dialog)
+                Dim change = CType(popup.View.CurrentObject, GLRowsCheck)
+                If same Then
+                    change.DebitChartOfAccounts = popup.View.ObjectSpace.GetObject(income)
+                    change.CreditChartOfAccounts = change.DebitChartOfAccounts
+                    Assert.Contains("NEM lehet azonos", Assert.ThrowsAny(Of Exception)(Sub() dialog.AcceptAction.DoExecute()).Message)
+                Else
+                    change.CostHolder = popup.View.ObjectSpace.GetObject(holder)
+                    dialog.AcceptAction.DoExecute()
+                End If
+            Next
+            Using check = TestDatabase.NewObjectSpace(app)
+                Dim lines = New XPCollection(Of GLReportRows)(check.Session, CriteriaOperator.Parse("GLReport.Oid=?", report.Oid)).ToList()
+                Assert.All(lines, Sub(r) Assert.Equal({holder.Oid, holder.Oid}, {r.CostHolder.Oid, r.GLRows.CostHolder.Oid}))
+                Assert.Equal(income.Oid, lines.Single(Function(r) r.DebitAmount = 5000).GLRows.CreditChartOfAccounts.Oid)
+            End Using
+        End Using
+    End Sub
 End Class
