@@ -134,7 +134,7 @@ Public Class LedgerReportChainTests
     End Sub
 
     <Fact>
-    Public Sub RevaluationQueryValuesForeignBalancesAtTheClosingRate()
+    Public Sub RevaluationValuesForeignBalancesAtTheClosingRateAndBooksAndRemovesTheDifference()
         Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
             Dim os = TestDatabase.NewObjectSpace(app)
             Dim bank = NewDesk(os, eLiquidAssetsType.NormalBank, "EUR")
@@ -150,6 +150,21 @@ Public Class LedgerReportChainTests
             item.DateExecution = Today
             item.CurrencyName_Account = bank.CurrencyName
             item.GLAccounts = os.CreateObject(Of GLAccounts)()
+            Dim receivables = os.CreateObject(Of CustomersGLParametersYear)()
+            receivables.AccountYear = Today.Year
+            receivables.ChartOfAccountsOut = receivable
+            item.Customers.CustomersGLParameters = os.CreateObject(Of CustomersGLParameters)()
+            item.Customers.CustomersGLParameters.CustomersGLParametersYear.Add(receivables)
+            ' The revaluation accounts of the year, in the rate difference parameters the program reads (the first there is).
+            Dim parameter = If(os.FindObject(Of GLHeader_RateDiffParameter)(CriteriaOperator.Parse("1=1")), os.CreateObject(Of GLHeader_RateDiffParameter)())
+            Dim year = parameter.GLHeader_RateDiffParameterYear.Cast(Of GLHeader_RateDiffParameterYear)().FirstOrDefault(Function(y) y.AccountYear = Today.Year)
+            If year Is Nothing Then
+                year = os.CreateObject(Of GLHeader_RateDiffParameterYear)()
+                year.GLHeader_RateDiffParameter = parameter
+                year.AccountYear = Today.Year
+            End If
+            If year.ChartOfAccounts_Revaluation_Win Is Nothing Then year.ChartOfAccounts_Revaluation_Win = Account(os, "97" & bank.ShortName)
+            If year.ChartOfAccounts_Revaluation_Loss Is Nothing Then year.ChartOfAccounts_Revaluation_Loss = Account(os, "87" & bank.ShortName)
             item.AmountDEV_Account = 100
             item.AmountHUF_Account = 39000
             item.BallanceDEV = 100
@@ -160,13 +175,36 @@ Public Class LedgerReportChainTests
             revaluation.CurrencyName = bank.CurrencyName
             revaluation.CurrencyRate = 400
             os.CommitChanges()
-            Run(Of SpecTranRevaluationVC)(window, app.CreateDetailView(os, "SpecTranRevaluation_DetailView", True, revaluation), "aGenerateSpecTranRevaluationQuery")
+            Dim form = app.CreateDetailView(os, "SpecTranRevaluation_DetailView", True, revaluation)
+            Run(Of SpecTranRevaluationVC)(window, form, "aGenerateSpecTranRevaluationQuery")
             Using check = TestDatabase.NewObjectSpace(app)
                 Dim got = check.GetObjectByKey(Of SpecTranRevaluation)(revaluation.Oid)
                 Dim desk = got.SpecTranRevaluationLiquidAssets.Cast(Of SpecTranRevaluationLiquidAssets)().Single()
                 Assert.Equal({100.0, 39000.0, 40000.0, -1000.0}, {desk.BallanceDEV, desk.BallanceHUF, desk.BallanceHUF_Revaluation, desk.DifferenceHUF})
                 Dim open = got.SpecTranRevaluationRowsAccounts.Cast(Of SpecTranRevaluationRowsAccounts)().Single()
                 Assert.Equal({390.0, 39000.0, 40000.0, -1000.0}, {open.CurrencyRate_Account, open.BallanceHUF, open.BallanceHUF_Revaluation, open.DifferenceHUF})
+            End Using
+            ' The difference booked from the selected account rows (Create Revaluation): the receivable up by 1000 against the revaluation gain.
+            form.ObjectSpace.Refresh()
+            Dim rows = CType(form.FindItem("SpecTranRevaluationRowsAccounts"), DevExpress.ExpressApp.Editors.ListPropertyEditor).ListView
+            rows.SetSelection(rows.CollectionSource.List.Cast(Of Object)().ToArray())
+            CType(rows.Frame.GetController(Of SpecTranRevaluationVC)().Actions("aCreateRevaluation"), DevExpress.ExpressApp.Actions.SimpleAction).DoExecute()
+            Dim posted As GLAccountsRevaluations
+            Using check = TestDatabase.NewObjectSpace(app)
+                posted = check.FindObject(Of GLAccountsRevaluations)(CriteriaOperator.Parse("GLAccounts.Oid=?", item.GLAccounts.Oid))
+                Assert.Equal({400.0, 390.0}, {posted.CurrencyRate_Revaluation, posted.CurrencyRate})
+                Assert.Equal({receivable.Oid, year.ChartOfAccounts_Revaluation_Win.Oid}, {posted.GLRows.DebitChartOfAccounts.Oid, posted.GLRows.CreditChartOfAccounts.Oid})
+                Assert.Equal(1000.0, posted.GLRows.AmountHUF)
+            End Using
+            ' Remove Revaluation takes the booked row back.
+            Dim reverting = TestDatabase.NewObjectSpace(app)
+            Dim list = app.CreateListView(reverting, GetType(GLAccountsRevaluations), True)
+            window.SetView(list)
+            list.SetSelection({reverting.GetObject(posted)})
+            Run(Of SpecTranRevaluationVC)(window, list, "aRemoveRevaluation")
+            Using check = TestDatabase.NewObjectSpace(app)
+                Assert.Null(check.FindObject(Of GLAccountsRevaluations)(CriteriaOperator.Parse("Oid=?", posted.Oid)))
+                Assert.Null(check.FindObject(Of GLRows)(CriteriaOperator.Parse("Oid=?", posted.GLRows.Oid)))
             End Using
         End Using
     End Sub
