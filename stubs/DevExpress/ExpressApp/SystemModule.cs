@@ -61,7 +61,7 @@ namespace DevExpress.ExpressApp.SystemModule
             if (nested && View is ListView lv) lv.CollectionSource.Add(obj);
             ObjectCreated?.Invoke(this, new ObjectCreatedEventArgs(obj, creating.ObjectSpace));
             if (creating.ShowDetailView && parameters != null)
-                parameters.CreatedView = Application.CreateDetailView(creating.ObjectSpace, obj, !nested);
+                parameters.CreatedView = View is ListView list ? Application.CreateDetailView(creating.ObjectSpace, list.DetailViewId(obj), !nested, obj) : Application.CreateDetailView(creating.ObjectSpace, obj, !nested);
             return obj;
         }
     }
@@ -191,9 +191,9 @@ namespace DevExpress.ExpressApp.SystemModule
                 if (View.IsRoot)
                 {
                     IObjectSpace os = Application.CreateObjectSpace();
-                    e.ShowViewParameters.CreatedView = Application.CreateDetailView(os, os.GetObject(e.CurrentObject));
+                    e.ShowViewParameters.CreatedView = Application.CreateDetailView(os, ((ListView)View).DetailViewId(e.CurrentObject), true, os.GetObject(e.CurrentObject));
                 }
-                else e.ShowViewParameters.CreatedView = Application.CreateDetailView(View.ObjectSpace, e.CurrentObject, false);
+                else e.ShowViewParameters.CreatedView = Application.CreateDetailView(View.ObjectSpace, ((ListView)View).DetailViewId(e.CurrentObject), false, e.CurrentObject);
             };
         }
         public SimpleAction ProcessCurrentObjectAction { get; }

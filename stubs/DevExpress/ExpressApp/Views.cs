@@ -166,6 +166,8 @@ namespace DevExpress.ExpressApp
         public CollectionSourceBase CollectionSource { get; }
         public ListEditor Editor { get; set; }
         public object MasterObject { get { return (CollectionSource as PropertyCollectionSource)?.MasterObject; } }
+        /// <summary>The detail view the list's objects open in: the model's DetailViewID, else the class's own.</summary>
+        public string DetailViewId(object obj) { return Model?.GetValue<string>("DetailViewID") ?? XafApplication.GetDetailViewId(obj.GetType()); }
         public override IList SelectedObjects { get { return selected; } }
         public override object CurrentObject { get { return selected.Count > 0 ? selected[0] : null; } set { SetSelection(value == null ? new object[0] : new[] { value }); } }
 
