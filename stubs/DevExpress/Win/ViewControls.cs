@@ -297,6 +297,7 @@ namespace DevExpress.ExpressApp.Win
             if (u.IsInstanceOfType(v)) return v;
             if (u.IsEnum) return v is string s ? Enum.Parse(u, s) : Enum.ToObject(u, v);
             if (u == typeof(string)) return Convert.ToString(v);
+            if (u == typeof(Type) && v is string name) return XafTypesInfo.Instance.FindTypeInfo(name)?.Type;
             if (v is IConvertible && typeof(IConvertible).IsAssignableFrom(u)) return Convert.ChangeType(v, u);
             return v;
         }
