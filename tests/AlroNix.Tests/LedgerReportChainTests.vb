@@ -64,6 +64,15 @@ Public Class LedgerReportChainTests
         Return document
     End Function
 
+    ''' <summary>A desk in HUF of a new company with 5000 booked in and 1200 out today against a new counter account.</summary>
+    Private Shared Function DeskWithBookings(ByVal os As XPObjectSpace, ByVal type As eLiquidAssetsType, ByRef counter As ChartOfAccounts) As LiquidAssets
+        Dim desk = NewDesk(os, type, "HUF")
+        counter = Account(os, "9" & desk.ShortName)
+        Booked(os, desk, Today, 0, 5000, counter)
+        Booked(os, desk, Today, 0, -1200, counter)
+        Return desk
+    End Function
+
     ''' <summary>Opens the popup of the frame's action in a popup window as the program does: its OK (the dialog's accept action) runs the action.</summary>
     Private Shared Function OpenPopup(Of T As Controller)(ByVal app As XafApplication, ByVal frame As Frame, ByVal id As String, ByVal dialog As DevExpress.ExpressApp.SystemModule.DialogController) As Window
         Dim action = CType(frame.GetController(Of T)().Actions(id), DevExpress.ExpressApp.Actions.PopupWindowShowAction)
@@ -77,10 +86,8 @@ Public Class LedgerReportChainTests
     Public Sub CashBalanceOfADeskIsItsBookedInMinusOut()
         Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
             Dim os = TestDatabase.NewObjectSpace(app)
-            Dim cassa = NewDesk(os, eLiquidAssetsType.NormalCheckout, "HUF")
-            Dim counter = Account(os, "9" & cassa.ShortName)
-            Booked(os, cassa, Today, 0, 5000, counter)
-            Booked(os, cassa, Today, 0, -1200, counter)
+            Dim counter As ChartOfAccounts = Nothing
+            Dim cassa = DeskWithBookings(os, eLiquidAssetsType.NormalCheckout, counter)
             Dim header = os.CreateObject(Of LiquidAssetsBallanceHeader)()
             os.CommitChanges()
             ' Opening the balance view stamps it now and gets the balances.
@@ -163,6 +170,9 @@ Public Class LedgerReportChainTests
                 year.GLHeader_RateDiffParameter = parameter
                 year.AccountYear = Today.Year
             End If
+            ' the rate difference accounts too: the rate difference jobs read the same year
+            If year.ChartOfAccounts_RateDiff_Win Is Nothing Then year.ChartOfAccounts_RateDiff_Win = Account(os, "976" & bank.ShortName)
+            If year.ChartOfAccounts_RateDiff_Loss Is Nothing Then year.ChartOfAccounts_RateDiff_Loss = Account(os, "876" & bank.ShortName)
             If year.ChartOfAccounts_Revaluation_Win Is Nothing Then year.ChartOfAccounts_Revaluation_Win = Account(os, "97" & bank.ShortName)
             If year.ChartOfAccounts_Revaluation_Loss Is Nothing Then year.ChartOfAccounts_Revaluation_Loss = Account(os, "87" & bank.ShortName)
             item.AmountDEV_Account = 100
@@ -305,10 +315,8 @@ Public Class LedgerReportChainTests
     Public Sub GLReportListsTheCompanysBookedRowsAndChangesTheirCostHolder()
         Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
             Dim os = TestDatabase.NewObjectSpace(app)
-            Dim bank = NewDesk(os, eLiquidAssetsType.NormalBank, "HUF")
-            Dim income = Account(os, "91" & bank.ShortName)
-            Booked(os, bank, Today, 0, 5000, income)
-            Booked(os, bank, Today, 0, -1200, income)
+            Dim income As ChartOfAccounts = Nothing
+            Dim bank = DeskWithBookings(os, eLiquidAssetsType.NormalBank, income)
             Dim holder = os.CreateObject(Of CostHolder)()
             holder.Name = bank.ShortName
             Dim report = os.CreateObject(Of GLReport)()
