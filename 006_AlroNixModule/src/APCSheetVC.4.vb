@@ -366,8 +366,8 @@ ErrFin:
             With APCSheetHeader
                 ' Both header totals are raised by the same amount, so
                 ' ManagementTerritorialArea and TerritorialArea move together.
-                .ManagementTerritorialArea = .ManagementTerritorialArea + APCSheetByProducts.ContractQuantity
-                .TerritorialArea = .TerritorialArea + APCSheetByProducts.ContractQuantity
+                .ManagementTerritorialArea = .ManagementTerritorialArea + APCSheetByTerritorial_New.Area
+                .TerritorialArea = .TerritorialArea + APCSheetByTerritorial_New.Area
             End With
             ' The parcel, the product row and the header totals are saved in one commit. An
             ' exception before this point leaves all of them unsaved.
