@@ -1,0 +1,143 @@
+Imports DevExpress.ExpressApp.Xpo
+Imports AlroNix.Module
+
+''' <summary>
+''' Job chains of CRM and contracts run through the program's own controllers on views of a
+''' window: operations rated for customers, an APC sheet's parcels made into its product row and
+''' a review sheet that is printed, a status the sheet is not ready for refused.
+''' </summary>
+Public Class CrmSheetChainTests
+    Private Shared Function NewName() As String
+        Return "S" & Guid.NewGuid().ToString("N").Substring(0, 10)
+    End Function
+
+    Private Shared Function Qualifications(ByVal app As DevExpress.ExpressApp.XafApplication, ByVal customer As Customers) As List(Of CustomersQualification)
+        Using check = TestDatabase.NewObjectSpace(app)
+            Return check.GetObjects(Of CustomersQualification)(CriteriaOperator.Parse("Customers.Oid=?", customer.Oid)).OrderBy(Function(q) q.Operations.ShortName).ToList()
+        End Using
+    End Function
+
+    ''' <summary>The texts of the message boxes the step shows.</summary>
+    Private Shared Function MessagesOf(ByVal stepTaken As Action) As String
+        Dim before = TestDatabase.Dialogs.Messages.Count
+        stepTaken()
+        Threading.Thread.Sleep(1000)
+        Return String.Join("|", TestDatabase.Dialogs.Messages.Skip(before))
+    End Function
+
+    <Fact>
+    Public Sub OperationsAreRatedForACustomerAndAnOperationAgainForTheSelectedCustomer()
+        Dim name As String = NewName()
+        Using app = TestDatabase.UpdatedApplication()
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim customer = os.CreateObject(Of Customers)()
+            customer.Name = name
+            Dim ops = {"A", "B"}.Select(Function(n) New Operations(os.Session) With {.ShortName = n & name}).ToList()
+            os.CommitChanges()
+            Dim list = app.CreateListView(os, "Operations_ListView", True)
+            Dim window = Show(app, list)
+            list.SetSelection(ops)
+            ' no customer chosen: refused, nothing rated
+            Assert.Contains("Nincs kiválasztva minősítendő ügyfél", MessagesOf(Sub() TestDatabase.AcceptPopup(Of Operation_VC)(app, window, "aCustomersQualitificationFromOperation", Sub(v) CType(v.CurrentObject, CustomersQualificationPopUp).Change_Price = True)))
+            Assert.Empty(Qualifications(app, customer))
+            TestDatabase.AcceptPopup(Of Operation_VC)(app, window, "aCustomersQualitificationFromOperation",
+                Sub(v)
+                    Dim p = CType(v.CurrentObject, CustomersQualificationPopUp)
+                    p.Customers = v.ObjectSpace.GetObject(customer)
+                    p.Change_Price = True
+                    p.Price = 5
+                    p.Quality = 4
+                End Sub)
+            Assert.Equal({5L, 5L}, Qualifications(app, customer).Select(Function(q) q.Price))
+            ' from the customers list one operation's speed is set on the same record
+            Dim customerList = app.CreateListView(os, "Customers_ListView_Qualification", True)
+            customerList.SetSelection({customer}.ToList())
+            window.SetView(customerList)
+            TestDatabase.AcceptPopup(Of Operation_VC)(app, window, "aCustomersQualitificationFromCustomers",
+                Sub(v)
+                    Dim p = CType(v.CurrentObject, CustomersQualificationPopUp)
+                    p.Operations = v.ObjectSpace.GetObject(ops(0))
+                    p.Change_Speed = True
+                    p.Speed = 3
+                End Sub)
+            Dim rated = Qualifications(app, customer)
+            Assert.Equal({3L, 0L}, rated.Select(Function(q) q.Speed))
+            Assert.Equal({5L, 5L}, rated.Select(Function(q) q.Price))
+            Assert.All(rated, Sub(q) Assert.Equal(0L, q.Quality))
+        End Using
+    End Sub
+
+    ''' <summary>A sheet of its own parameters (number generator, review sheet report) and a funded product.</summary>
+    Private Shared Function NewSheet(ByVal os As XPObjectSpace, ByVal name As String) As APCSheetHeader
+        Dim sheet = os.CreateObject(Of APCSheetHeader)()
+        sheet.ShortName = name
+        sheet.APCParameters = os.CreateObject(Of APCParameters)()
+        sheet.APCParameters.NumberGenerator = TestDatabase.Generator(os, name)
+        sheet.APCParameters.ReportDataReviewSheet = New DevExpress.Persistent.BaseImpl.ReportData(os.Session) With {.Name = name, .DataTypeName = GetType(APCSheetByTerritorial).FullName}
+        Dim funding = os.CreateObject(Of ProductsFunding)()
+        funding.Products = os.CreateObject(Of Products)()
+        funding.Products.ProductNumber = name
+        funding.Products.ShortName = name
+        funding.MaxContractQuantity = 100
+        funding.FundingHatoHUF = 25000
+        funding.ProductExpirationDate = eMonths.eJuly
+        os.CommitChanges()
+        Return sheet
+    End Function
+
+    Private Shared Function Nested(ByVal app As DevExpress.ExpressApp.XafApplication, ByVal os As XPObjectSpace, ByVal sheet As APCSheetHeader, ByVal member As String) As DevExpress.ExpressApp.ListView
+        Dim info = DevExpress.ExpressApp.XafTypesInfo.Instance.FindTypeInfo(GetType(APCSheetHeader)).FindMember(member)
+        Return app.CreateListView("APCSheetHeader_" & member & "_ListView", New PropertyCollectionSource(os, GetType(APCSheetHeader), sheet, info), False)
+    End Function
+
+    <Fact>
+    Public Sub ParcelsOfASheetMakeItsProductRowAndAReviewSheetThatIsPrinted()
+        Dim name As String = NewName()
+        Using app = TestDatabase.UpdatedApplication()
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim sheet = NewSheet(os, name)
+            Dim window = Show(app, Nested(app, os, sheet, "APCSheetByTerritorial"))
+            For Each parcel In {Tuple.Create("0123/4", 12.5), Tuple.Create("0456/1", 7.5)}
+                TestDatabase.AcceptPopup(Of APCSheetVC)(app, window, "aAPCSheetByTerritorial_New",
+                    Sub(v)
+                        Dim p = CType(v.CurrentObject, APCSheetByTerritorial_New_PopUp)
+                        p.City = "Szeged"
+                        p.LotNumber = parcel.Item1
+                        p.Area = parcel.Item2
+                        p.Products = v.ObjectSpace.FindObject(Of ProductsFunding)(CriteriaOperator.Parse("Products.ProductNumber=?", name))
+                    End Sub)
+            Next
+            os.Refresh()
+            ' one product row holds both parcels' area, and so does the sheet
+            Dim product = sheet.APCSheetByProducts.Single()
+            Assert.Equal(20.0, product.ContractQuantity)
+            Assert.Equal(20.0, sheet.TerritorialArea)
+            Dim productList = Nested(app, os, sheet, "APCSheetByProducts")
+            productList.SetSelection({product}.ToList())
+            Run(Of APCSheetVC)(window, productList, "aAPCSheetHeader_CreateAPCSheetreviewHeader")
+            Dim review = os.FindObject(Of APCSheetReviewHeader)(CriteriaOperator.Parse("APCSheetByProducts.Oid=?", product.Oid))
+            Assert.Equal(sheet.DocumentNumber & " - " & name, review.Description)
+            Assert.Equal({"0123/4", "0456/1"}, review.APCSheetReviewRows.Select(Function(r) r.APCSheetByTerritorial.LotNumber).OrderBy(Function(l) l))
+            review.ReportData = sheet.APCParameters.ReportDataReviewSheet
+            os.CommitChanges()
+            window.SetView(app.CreateDetailView(os, "APCSheetReviewHeader_DetailView", True, review))
+            Dim previewed = Previews(window)
+            Run(Of APCSheetReview_VC)(window, window.View, "aAPCSheetReviewHeader_Print")
+            Assert.Contains(review.Oid.ToString(), previewed.Single())
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ASheetWithoutItsOriginalDocumentIsNotSigned()
+        Dim name As String = NewName()
+        Using app = TestDatabase.UpdatedApplication()
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim sheet = NewSheet(os, name)
+            Dim window = Show(app, app.CreateDetailView(os, "APCSheetHeader_DetailView", True, sheet))
+            Assert.Contains("Nincs becsatolva az eredeti dokumentum", MessagesOf(Sub() TestDatabase.AcceptPopup(Of APCSheetVC)(app, window, "aAPCSheetHeaderSetAPCStatus", Sub(v) CType(v.CurrentObject, APCSheetHeaderSetAPCStatus_PopUp).APCStatus = eAPCStatus.eSigned)))
+            Using check = TestDatabase.NewObjectSpace(app)
+                Assert.Equal(eAPCStatus.eRegistered, check.GetObjectByKey(Of APCSheetHeader)(sheet.Oid).APCStatus)
+            End Using
+        End Using
+    End Sub
+End Class
