@@ -127,6 +127,45 @@ Public Class CrmSheetChainTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' A file dragged from the file system onto a customer's row of the Outlook customer list (the
+    ''' drop as the grid's rows get it) becomes the customer's file attachment.
+    ''' </summary>
+    <Fact>
+    Public Sub AFileDroppedOnACustomerBecomesItsAttachment()
+        Dim name As String = NewName()
+        Dim file = IO.Path.Combine(IO.Path.GetTempPath(), name & ".txt")
+        IO.File.WriteAllText(file, "seed offer")
+        Using app = TestDatabase.UpdatedApplication()
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim customer = os.CreateObject(Of Customers)()
+            customer.Name = name
+            os.CommitChanges()
+            Dim list = app.CreateListView(os, "Customers_ListView_CRM_Outlook", True)
+            list.CollectionSource.Criteria("test") = CriteriaOperator.Parse("Oid=?", customer.Oid)
+            Show(app, list)
+            Using form As New System.Windows.Forms.Form With {.Width = 800, .Height = 400}
+                Dim control = CType(DevExpress.ExpressApp.Win.WinViews.CreateViewControl(list, CType(app.ShowViewStrategy, DevExpress.ExpressApp.Win.WinShowViewStrategy)), System.Windows.Forms.Control)
+                control.Dock = System.Windows.Forms.DockStyle.Fill
+                form.Controls.Add(control)
+                form.Show()
+                System.Windows.Forms.Application.DoEvents()
+                Dim grid = CType(CType(list.Editor, DevExpress.ExpressApp.Win.Editors.GridListEditor).Grid, System.Windows.Forms.Control)
+                Dim table = grid.Controls.OfType(Of System.Windows.Forms.DataGridView)().Single()
+                Dim cell = table.GetCellDisplayRectangle(0, 0, False)
+                Dim onRow = table.PointToScreen(New Drawing.Point(cell.X + 2, cell.Y + 2))
+                Dim data As New System.Windows.Forms.DataObject(System.Windows.Forms.DataFormats.FileDrop, {file})
+                Dim drop = GetType(System.Windows.Forms.Control).GetMethod("OnDragDrop", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+                drop.Invoke(table, {New System.Windows.Forms.DragEventArgs(data, 0, onRow.X, onRow.Y, System.Windows.Forms.DragDropEffects.Copy, System.Windows.Forms.DragDropEffects.Copy)})
+            End Using
+            Using check = TestDatabase.NewObjectSpace(app)
+                Dim attached = check.FindObject(Of CustomersFileAttachment)(CriteriaOperator.Parse("Customers.Oid=?", customer.Oid))
+                Assert.Equal(name & ".txt", attached.ShortName)
+                Assert.Equal(10, attached.File.Size)
+            End Using
+        End Using
+    End Sub
+
     <Fact>
     Public Sub ASheetWithoutItsOriginalDocumentIsNotSigned()
         Dim name As String = NewName()

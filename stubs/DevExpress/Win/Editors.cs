@@ -348,7 +348,7 @@ namespace DevExpress.ExpressApp.Win.Editors
 
         protected override object CreateControlsCore()
         {
-            Grid = new GridControl { Dock = DockStyle.Fill };
+            Grid = new GridControl { Dock = DockStyle.Fill, AllowDrop = true }; // files and rows dropped on a list reach its controllers' handlers
             GridView = new XafGridView(this);
             Grid.MainView = GridView;
             GridView.OptionsBehavior.Editable = AllowEdit;

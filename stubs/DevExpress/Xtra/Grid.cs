@@ -40,7 +40,14 @@ namespace DevExpress.XtraGrid
             Controls.Add(Table);
             Size = new Size(400, 200);
             Table.DataError += (s, e) => e.ThrowException = false;
+            // a drag over the rows is over the grid: its handlers get it
+            Table.DragEnter += (s, e) => OnDragEnter(e);
+            Table.DragOver += (s, e) => OnDragOver(e);
+            Table.DragLeave += (s, e) => OnDragLeave(e);
+            Table.DragDrop += (s, e) => OnDragDrop(e);
         }
+
+        public override bool AllowDrop { get { return base.AllowDrop; } set { base.AllowDrop = value; Table.AllowDrop = value; } }
 
         public object DataSource { get { return dataSource; } set { dataSource = value; RefreshDataSource(); } }
         public string DataMember { get; set; }
