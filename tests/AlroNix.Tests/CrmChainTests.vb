@@ -243,20 +243,12 @@ Public Class CrmChainTests
             Dim list = app.CreateListView(os, "CRM_Opportunities_ListView_CRM_Outlook", True)
             list.CollectionSource.Criteria("test") = CriteriaOperator.Parse("Oid=?", opportunity.Oid)
             Dim window = Show(app, list)
-            Using form As New System.Windows.Forms.Form With {.Width = 800, .Height = 400}
-                Dim control = CType(DevExpress.ExpressApp.Win.WinViews.CreateViewControl(list, CType(app.ShowViewStrategy, DevExpress.ExpressApp.Win.WinShowViewStrategy)), System.Windows.Forms.Control)
-                control.Dock = System.Windows.Forms.DockStyle.Fill
-                form.Controls.Add(control)
-                form.Show()
-                System.Windows.Forms.Application.DoEvents()
-                Dim grid = CType(CType(list.Editor, DevExpress.ExpressApp.Win.Editors.GridListEditor).Grid, System.Windows.Forms.Control)
-                Dim table = grid.Controls.OfType(Of System.Windows.Forms.DataGridView)().Single()
-                Dim cell = table.GetCellDisplayRectangle(0, 0, False)
-                Dim onRow = table.PointToScreen(New Drawing.Point(cell.X + 2, cell.Y + 2))
-                Dim data As New System.Windows.Forms.DataObject(New ArrayList From {mail})
-                Dim drop = GetType(AlroNix.Module.Win.DragAndDropCRMOutlookCRM_VC).GetMethod("_ToDragGridControlCRM_Opportunities_DragDrop", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
-                drop.Invoke(window.GetController(Of AlroNix.Module.Win.DragAndDropCRMOutlookCRM_VC)(), {grid, New System.Windows.Forms.DragEventArgs(data, 0, onRow.X, onRow.Y, System.Windows.Forms.DragDropEffects.Copy, System.Windows.Forms.DragDropEffects.Copy)})
-            End Using
+            TestDatabase.OnFirstRow(app, list,
+                Sub(table, onRow)
+                    Dim data As New System.Windows.Forms.DataObject(New ArrayList From {mail})
+                    Dim drop = GetType(AlroNix.Module.Win.DragAndDropCRMOutlookCRM_VC).GetMethod("_ToDragGridControlCRM_Opportunities_DragDrop", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+                    drop.Invoke(window.GetController(Of AlroNix.Module.Win.DragAndDropCRMOutlookCRM_VC)(), {table.Parent, New System.Windows.Forms.DragEventArgs(data, 0, onRow.X, onRow.Y, System.Windows.Forms.DragDropEffects.Copy, System.Windows.Forms.DragDropEffects.Copy)})
+                End Sub)
             Using check = TestDatabase.NewObjectSpace(app)
                 Dim activity = check.FindObject(Of CRM_Leads_Activity)(CriteriaOperator.Parse("Email_Oid=?", mail.Oid.ToString()))
                 Assert.Equal(opportunity.Oid, activity.CRM_Opportunities.Oid)

@@ -144,20 +144,12 @@ Public Class CrmSheetChainTests
             Dim list = app.CreateListView(os, "Customers_ListView_CRM_Outlook", True)
             list.CollectionSource.Criteria("test") = CriteriaOperator.Parse("Oid=?", customer.Oid)
             Show(app, list)
-            Using form As New System.Windows.Forms.Form With {.Width = 800, .Height = 400}
-                Dim control = CType(DevExpress.ExpressApp.Win.WinViews.CreateViewControl(list, CType(app.ShowViewStrategy, DevExpress.ExpressApp.Win.WinShowViewStrategy)), System.Windows.Forms.Control)
-                control.Dock = System.Windows.Forms.DockStyle.Fill
-                form.Controls.Add(control)
-                form.Show()
-                System.Windows.Forms.Application.DoEvents()
-                Dim grid = CType(CType(list.Editor, DevExpress.ExpressApp.Win.Editors.GridListEditor).Grid, System.Windows.Forms.Control)
-                Dim table = grid.Controls.OfType(Of System.Windows.Forms.DataGridView)().Single()
-                Dim cell = table.GetCellDisplayRectangle(0, 0, False)
-                Dim onRow = table.PointToScreen(New Drawing.Point(cell.X + 2, cell.Y + 2))
-                Dim data As New System.Windows.Forms.DataObject(System.Windows.Forms.DataFormats.FileDrop, {file})
-                Dim drop = GetType(System.Windows.Forms.Control).GetMethod("OnDragDrop", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
-                drop.Invoke(table, {New System.Windows.Forms.DragEventArgs(data, 0, onRow.X, onRow.Y, System.Windows.Forms.DragDropEffects.Copy, System.Windows.Forms.DragDropEffects.Copy)})
-            End Using
+            TestDatabase.OnFirstRow(app, list,
+                Sub(table, onRow)
+                    Dim data As New System.Windows.Forms.DataObject(System.Windows.Forms.DataFormats.FileDrop, {file})
+                    Dim drop = GetType(System.Windows.Forms.Control).GetMethod("OnDragDrop", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+                    drop.Invoke(table, {New System.Windows.Forms.DragEventArgs(data, 0, onRow.X, onRow.Y, System.Windows.Forms.DragDropEffects.Copy, System.Windows.Forms.DragDropEffects.Copy)})
+                End Sub)
             Using check = TestDatabase.NewObjectSpace(app)
                 Dim attached = check.FindObject(Of CustomersFileAttachment)(CriteriaOperator.Parse("Customers.Oid=?", customer.Oid))
                 Assert.Equal(name & ".txt", attached.ShortName)

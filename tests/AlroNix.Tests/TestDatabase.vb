@@ -115,6 +115,21 @@ Public Module TestDatabase
         Return asked
     End Function
 
+    ''' <summary>Shows the list view's grid in a form and hands its rows' table and the screen point on its first cell to the step.</summary>
+    Public Sub OnFirstRow(ByVal app As XafApplication, ByVal list As DevExpress.ExpressApp.ListView, ByVal stepTaken As Action(Of System.Windows.Forms.DataGridView, Drawing.Point))
+        Using form As New System.Windows.Forms.Form With {.Width = 800, .Height = 400}
+            Dim control = CType(DevExpress.ExpressApp.Win.WinViews.CreateViewControl(list, CType(app.ShowViewStrategy, DevExpress.ExpressApp.Win.WinShowViewStrategy)), System.Windows.Forms.Control)
+            control.Dock = System.Windows.Forms.DockStyle.Fill
+            form.Controls.Add(control)
+            form.Show()
+            System.Windows.Forms.Application.DoEvents()
+            Dim grid = CType(CType(list.Editor, DevExpress.ExpressApp.Win.Editors.GridListEditor).Grid, System.Windows.Forms.Control)
+            Dim table = grid.Controls.OfType(Of System.Windows.Forms.DataGridView)().Single()
+            Dim cell = table.GetCellDisplayRectangle(0, 0, False)
+            stepTaken(table, table.PointToScreen(New Drawing.Point(cell.X + 2, cell.Y + 2)))
+        End Using
+    End Sub
+
     Public Function Generator(ByVal os As XPObjectSpace, ByVal name As String) As NumberGenerator
         Dim g = os.CreateObject(Of NumberGenerator)()
         g.ShortName = name
