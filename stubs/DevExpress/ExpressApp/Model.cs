@@ -22,6 +22,8 @@
 //   </Items></Item></Items></NavigationItems></Application>
 // (a view with only its class gets the class's columns or items, as a generated one), and the values
 // of action nodes: <ActionDesign><Actions><Action Id="a" ValidationContexts="c1;c2"/></Actions></ActionDesign>.
+// A detail view's <Layout><LayoutGroup Id="g"><LayoutViewItem Id="i" ViewItem="i"/></LayoutGroup></Layout> names the
+// layout groups that hold its items (kept as the item's value LayoutGroups, "outer;inner").
 // An id found nowhere falls back to the default view of the class its id starts with.
 using System;
 using System.Collections;
@@ -626,6 +628,9 @@ namespace DevExpress.ExpressApp.Model.Core
                     if (it == null && item.Name.LocalName == "ActionContainerViewItem") it = node.PropertyNode("Items", typeof(Model.IModelViewItems)).AddChild(typeof(Model.IModelViewItem), (string)item.Attribute("Id"));
                     if (it != null) foreach (var attr in item.Attributes().Where(x => x.Name != "Id")) it.SetValue(attr.Name.LocalName, attr.Value);
                 }
+                // <Layout>: the layout groups each item (LayoutViewItem, ViewItem: its item) sits in, outermost first
+                foreach (var li in v.Elements("Layout").Descendants("LayoutViewItem"))
+                    node.FindNode("Items")?.FindNode((string)li.Attribute("ViewItem") ?? (string)li.Attribute("Id"))?.SetValue("LayoutGroups", string.Join(";", li.Ancestors().TakeWhile(x => x.Name != "Layout").Select(x => (string)x.Attribute("Id")).Reverse()));
             }
             // <ActionDesign><Actions><Action Id="a" ValidationContexts="c"/>: values of the action nodes
             ModelNode actions = root.PropertyNode("ActionDesign", typeof(Model.IModelActionDesign)).PropertyNode("Actions", typeof(Model.IModelActions));

@@ -177,7 +177,21 @@ namespace DevExpress.ExpressApp.Win
             table.ColumnStyles.Add(new ColumnStyle(SizeType.Absolute, 170));
             table.ColumnStyles.Add(new ColumnStyle(SizeType.Percent, 100));
             panel.Controls.Add(table);
+            var ac = view.Frame?.GetController<AppearanceController>();
             foreach (ViewItem item in view.Items)
+            {
+                // an item in a layout group the appearance hides gets its control when the group is first shown
+                if (ac != null && GroupHidden(ac, view.CurrentObject, item))
+                {
+                    var place = new Panel { Visible = false, Size = Size.Empty, Name = item.Id + "_Place" };
+                    table.Controls.Add(place);
+                    table.SetColumnSpan(place, 2);
+                    pending.Remove(item);
+                    pending.Add(item, () => AddItem(item, place));
+                }
+                else AddItem(item, null);
+            }
+            void AddItem(ViewItem item, Control place)
             {
                 Control editor = null;
                 string caption = item.Caption ?? item.Id;
@@ -186,7 +200,7 @@ namespace DevExpress.ExpressApp.Win
                     if (item is ListPropertyEditor lpe)
                     {
                         ListView nested = lpe.ListView;
-                        if (nested == null) continue;
+                        if (nested == null) return;
                         strategy.Attach(lpe.Frame);
                         var template = new FrameTemplate(strategy, lpe.Frame, true) { Height = 230, Dock = DockStyle.Fill, Name = item.Id };
                         var box = new GroupBox { Text = caption, Height = 250, Dock = DockStyle.Fill, Name = item.Id + "_Group" };
@@ -197,13 +211,13 @@ namespace DevExpress.ExpressApp.Win
                         box.Anchor = AnchorStyles.Left | AnchorStyles.Right;
                         box.Dock = DockStyle.None;
                         box.Width = 700;
-                        continue;
+                        return;
                     }
                     if (item is PropertyEditor pe)
                     {
                         pe.CreateControl();
                         editor = pe.Control as Control;
-                        if (editor == null) continue;
+                        if (editor == null) return;
                         if (pe.MemberInfo == null || pe.MemberInfo.IsReadOnly || !view.AllowEdit) pe.AllowEdit = false;
                         // a stored change refreshes the other editors and the appearance at once with ImmediatePostData, else when the editor is left
                         bool immediate = pe.MemberInfo?.FindAttribute<DevExpress.Persistent.Base.ImmediatePostDataAttribute>()?.Value == true, posted = true;
@@ -214,7 +228,7 @@ namespace DevExpress.ExpressApp.Win
                     }
                     else if (item is StaticViewItem st)
                     {
-                        if (string.IsNullOrEmpty(st.Text)) continue;
+                        if (string.IsNullOrEmpty(st.Text)) return;
                         editor = new Label { Text = st.Text, AutoSize = true };
                         caption = "";
                     }
@@ -222,7 +236,7 @@ namespace DevExpress.ExpressApp.Win
                     {
                         item.CreateControl();
                         editor = item.Control as Control;
-                        if (editor == null) continue;
+                        if (editor == null) return;
                     }
                 }
                 catch (Exception e)
@@ -236,8 +250,17 @@ namespace DevExpress.ExpressApp.Win
                 if (editor is MemoEdit || editor is ImageBox) editor.Height = 80;
                 if (editor.Width < 200) editor.Width = 400;
                 labels.Remove(editor); labels.Add(editor, label);
+                table.SuspendLayout();
                 table.Controls.Add(label);
                 table.Controls.Add(editor);
+                if (place != null)
+                {
+                    int at = table.Controls.GetChildIndex(place);
+                    table.Controls.Remove(place);
+                    table.Controls.SetChildIndex(label, at);
+                    table.Controls.SetChildIndex(editor, at + 1);
+                }
+                table.ResumeLayout();
             }
             view.CurrentObjectChanged += (s, e) => ApplyAppearance(view);
             return panel;
@@ -306,6 +329,16 @@ namespace DevExpress.ExpressApp.Win
         private class RuleState { public bool Disabled, PreviousAllowEdit, Hidden, Coloured; }
         private static readonly System.Runtime.CompilerServices.ConditionalWeakTable<ViewItem, RuleState> ruleStates = new System.Runtime.CompilerServices.ConditionalWeakTable<ViewItem, RuleState>();
 
+        /// <summary>The items held back until their layout group is shown: what makes and places each one's control.</summary>
+        private static readonly System.Runtime.CompilerServices.ConditionalWeakTable<ViewItem, Action> pending = new System.Runtime.CompilerServices.ConditionalWeakTable<ViewItem, Action>();
+
+        /// <summary>Whether a rule hides a layout group that holds the item (the groups its model's LayoutGroups names).</summary>
+        private static bool GroupHidden(AppearanceController ac, object obj, ViewItem item)
+        {
+            return ((item as PropertyEditor)?.Model?.GetValue<string>("LayoutGroups") ?? "").Split(new[] { ';' }, StringSplitOptions.RemoveEmptyEntries)
+                .Any(g => ac.GetAppearance(obj, "LayoutItem", g, "DetailView", item).Visibility is ViewItemVisibility v && v != ViewItemVisibility.Show);
+        }
+
         public static void ApplyAppearance(DetailView view)
         {
             var ac = view.Frame?.GetController<AppearanceController>();
@@ -314,10 +347,12 @@ namespace DevExpress.ExpressApp.Win
             foreach (ViewItem item in view.Items)
             {
                 var control = item.Control as Control;
+                if (control == null && pending.TryGetValue(item, out Action make) && !GroupHidden(ac, obj, item)) { pending.Remove(item); make(); control = item.Control as Control; }
                 if (control == null) continue;
                 RuleState state = ruleStates.GetOrCreateValue(item);
                 var a = ac.GetAppearance(obj, "ViewItem", item.Id, "DetailView", item);
                 var layout = ac.GetAppearance(obj, "LayoutItem", item.Id, "DetailView", item);
+                if (GroupHidden(ac, obj, item)) layout.Visibility = ViewItemVisibility.Hide;
                 var pe = item as PropertyEditor;
                 if (a.Enabled == false && !state.Disabled)
                 {

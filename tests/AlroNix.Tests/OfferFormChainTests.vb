@@ -1,0 +1,37 @@
+Imports DevExpress.ExpressApp.Editors
+Imports AlroNix.Module
+
+''' <summary>
+''' A new offer out in the program's window: its document body (on the layout group Item3, hidden
+''' while the header is incomplete) gets its editor, filled with the header's mail-merge data,
+''' only once the header is filled.
+''' </summary>
+Public Class OfferFormChainTests
+    <Fact>
+    Public Sub NewOfferOut_DocumentBodyIsMadeOnceTheHeaderIsFilled()
+        Using app = LoggedOnApplication()
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim offer = os.CreateObject(Of OfferOutHeader)()
+            Dim window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim view = app.CreateDetailView(os, "OfferOutHeader_DetailView", True, offer)
+            window.SetView(view)
+            DevExpress.ExpressApp.Win.WinViews.CreateViewControl(view, CType(app.ShowViewStrategy, DevExpress.ExpressApp.Win.WinShowViewStrategy))
+            Dim body = view.FindItem("DocumentBody")
+            Assert.Null(body.Control)
+            offer.CustomersFrom = os.CreateObject(Of CustomersFrom)()
+            Dim contact = os.CreateObject(Of Contacts)()
+            contact.Customers = os.CreateObject(Of Customers)()
+            contact.Customers.FullName = "Partner " & SalesChainTests.NewName()
+            offer.Contact = contact ' sets the customer too
+            offer.CurrencyName = os.FindObject(Of CurrencyName)(CriteriaOperator.Parse("ShortName='HUF'"))
+            offer.PaymentOption = os.CreateObject(Of PaymentOption)()
+            ' the last header field, chosen in its editor, shows the tab page
+            Dim parameters = os.CreateObject(Of OfferOutParameters)()
+            parameters.CustomersFrom = offer.CustomersFrom
+            CType(view.FindItem("OfferOutParameters"), PropertyEditor).PropertyValue = parameters
+            Dim editor = CType(body.Control, AlroNix.Module.Win.RichEditUserControl).Controls.OfType(Of DevExpress.XtraRichEdit.RichEditControl)().Single()
+            Dim merged = CType(editor.Options.MailMerge.DataSource, IList(Of OfferOutRTF)).Single()
+            Assert.Equal(offer.Customers.FullName, merged.Partner_Teljesnév)
+        End Using
+    End Sub
+End Class
