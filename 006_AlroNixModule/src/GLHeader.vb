@@ -684,9 +684,10 @@ Public Class GLHeader
         End Select
         If Not oGLMixed Is Nothing Then
             ' The rows are deleted before their header document, so a rerun never leaves
-            ' duplicate difference rows from an earlier run.
+            ' duplicate difference rows from an earlier run; the rows below go on a new document.
             _p_ocur.Delete(oGLMixed.GLRows)
             _p_ocur.Delete(oGLMixed)
+            oGLMixed = Nothing
         End If
         For Each _GLRows In _p_GLHeader.GLRows
             If _GLRows.CashType = eCashType.ePartner And Not _GLRows.Customer Is Nothing Then

@@ -274,26 +274,7 @@ Public Class LedgerChainTests
                 year.ChartOfAccounts_RateDiff_Loss = Account(os, "876" & bank.ShortName)
             End If
             ' The customer's invoice item: 100 EUR booked at 390; the bank receives the 100 EUR at 400.
-            Dim item = os.CreateObject(Of PCIDetail)()
-            item.CustomersFrom = bank.CustomerFrom
-            item.Customers = customer
-            item.PartnerType = ePartnerType.eReceivables
-            item.ConnectInfo = "INV-" & bank.ShortName
-            item.MainType = "01-Account"
-            item.CurrencyName = eur
-            item.AmountDEV_Account = 100
-            item.AmountHUF_Account = 39000
-            Dim document = os.CreateObject(Of GLBank)()
-            document.CustomersFrom = bank.CustomerFrom
-            document.LiquidAssets_Main = bank
-            document.CurrencyName = eur
-            document.DocumentNumber = "K-" & bank.ShortName
-            document.DateExecution = Today
-            document.IsEditable = False
-            Dim row = os.CreateObject(Of GLRows)()
-            row.InAmountDEV = 100
-            row.InAmountHUF = 40000
-            row.AddGLRows(document, bank.ChartOfAccounts, receivable, 100, 40000, bank, customer, Today, Nothing, "", Nothing, Nothing, Nothing, Nothing, Nothing, item.ConnectInfo, eGLRowsTypeVAT.eNettoRow, Guid.NewGuid(), eTransactionType.ePartnerCredit, eCashType.ePartner, ePartnerType.eReceivables)
+            Dim document = PaidAtAnotherRate(os, bank, customer, receivable)
             os.CommitChanges()
             Run(Of GLBankVC)(window, app.CreateDetailView(os, "GLBank_DetailView", True, document), "aGenerateGLBankRateDiff")
             Using check = TestDatabase.NewObjectSpace(app)

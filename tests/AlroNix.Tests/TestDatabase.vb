@@ -137,6 +137,31 @@ Public Module TestDatabase
         Return g
     End Function
 
+    ''' <summary>The customer's invoice item of 100 EUR booked at 390 and a finalized bank document of the EUR bank receiving the 100 EUR at 400 for it.</summary>
+    Public Function PaidAtAnotherRate(ByVal os As XPObjectSpace, ByVal bank As LiquidAssets, ByVal customer As Customers, ByVal receivable As ChartOfAccounts) As GLBank
+        Dim item = os.CreateObject(Of PCIDetail)()
+        item.CustomersFrom = bank.CustomerFrom
+        item.Customers = customer
+        item.PartnerType = ePartnerType.eReceivables
+        item.ConnectInfo = "INV-" & bank.ShortName
+        item.MainType = "01-Account"
+        item.CurrencyName = bank.CurrencyName
+        item.AmountDEV_Account = 100
+        item.AmountHUF_Account = 39000
+        Dim document = os.CreateObject(Of GLBank)()
+        document.CustomersFrom = bank.CustomerFrom
+        document.LiquidAssets_Main = bank
+        document.CurrencyName = bank.CurrencyName
+        document.DocumentNumber = "K-" & bank.ShortName
+        document.DateExecution = Today
+        document.IsEditable = False
+        Dim row = os.CreateObject(Of GLRows)()
+        row.InAmountDEV = 100
+        row.InAmountHUF = 40000
+        row.AddGLRows(document, bank.ChartOfAccounts, receivable, 100, 40000, bank, customer, Today, Nothing, "", Nothing, Nothing, Nothing, Nothing, Nothing, item.ConnectInfo, eGLRowsTypeVAT.eNettoRow, Guid.NewGuid(), eTransactionType.ePartnerCredit, eCashType.ePartner, ePartnerType.eReceivables)
+        Return document
+    End Function
+
     Public Function Account(ByVal os As XPObjectSpace, ByVal number As String) As ChartOfAccounts
         Dim a = os.CreateObject(Of ChartOfAccounts)()
         a.AccountYear = Today.Year
