@@ -74,7 +74,7 @@ SELECT p.`Oid`, p.`Oid` AS `Products`,
 FROM `Products` p WHERE p.`GCRecord` IS NULL;
 
 -- RateDiffView: partner rows of bank and cash documents in a foreign currency (under the row's Oid) not yet
--- settled by a rate difference, paid at another rate than their item was booked at on its GL account
+-- settled by a rate difference (the row's own, or its bank, cash or compensation document's), paid at another rate than their item was booked at on its GL account
 -- document (a GLAccounts header); the difference in HUF is the paid amount at the booked rate against the paid amount in HUF.
 DROP TABLE IF EXISTS `vv_WaitforRateDiff`;
 CREATE OR REPLACE VIEW `vv_WaitforRateDiff` AS
@@ -99,6 +99,8 @@ FROM (SELECT r.`Oid`, g.`CustomersFrom`, r.`PartnerType`, r.`Customer` AS `Custo
           WHERE ph.`GLDocumentType` IN (2, 3) AND pr.`GCRecord` IS NULL AND ph.`GCRecord` IS NULL
           GROUP BY pr.`Customer`, pr.`PartnerType`, pr.`ConnectInfo`) q
       ON q.`Customer` = r.`Customer` AND q.`PartnerType` = r.`PartnerType` AND q.`ConnectInfo` = r.`ConnectInfo`
+    LEFT JOIN `GLBank` gb ON gb.`Oid` = g.`Oid` LEFT JOIN `GLCassa` gc ON gc.`Oid` = g.`Oid` LEFT JOIN `GLCompensation` gm ON gm.`Oid` = g.`Oid`
   WHERE g.`GLDocumentType` IN (2, 3) AND r.`PartnerType` IN (0, 1) AND r.`CashType` = 0 AND r.`GLRowsRateDiff` IS NULL
+    AND COALESCE(gb.`GLHeader_RateDiff`, gc.`GLHeader_RateDiff`, gm.`GLHeader_RateDiff`) IS NULL
     AND (r.`InAmountDEV` <> 0 OR r.`OutAmountDEV` <> 0) AND a.`CurrencyRate` <> g.`CurrencyRate`
     AND r.`GCRecord` IS NULL AND g.`GCRecord` IS NULL) x;
