@@ -10,6 +10,7 @@ using System.IO;
 using System.Linq;
 using System.Runtime.InteropServices;
 using System.Text;
+using System.Text.RegularExpressions;
 
 namespace Microsoft.Office.Interop.Outlook
 {
@@ -114,7 +115,23 @@ namespace Microsoft.Office.Interop.Outlook
                     }
                 }
                 if (m.Body.TrimStart().StartsWith("<")) m.HTMLBody = m.Body;
+                LoadAttachments(m, head);
                 inbox.Items.Put(m);
+            }
+        }
+        /// <summary>Parts of a multipart mail that name a file (filename=) are the mail's attachments.</summary>
+        static void LoadAttachments(MailItem m, string head)
+        {
+            var b = Regex.Match(head, "boundary=\"?([^\"\\s;]+)", RegexOptions.IgnoreCase);
+            if (!b.Success) return;
+            foreach (var part in m.Body.Split(new[] { "--" + b.Groups[1].Value }, StringSplitOptions.None))
+            {
+                int split = part.IndexOf("\n\n");
+                var name = split < 0 ? null : Regex.Match(part.Substring(0, split), "filename=\"?([^\"\\n;]+)", RegexOptions.IgnoreCase);
+                if (name == null || !name.Success) continue;
+                var content = part.Substring(split + 2);
+                var data = Regex.IsMatch(part.Substring(0, split), "base64", RegexOptions.IgnoreCase) ? Convert.FromBase64String(content.Trim()) : Encoding.UTF8.GetBytes(content.TrimEnd('\n'));
+                m.Attachments.AddItem(new Attachment(Mime.Decode(name.Groups[1].Value.Trim()), data));
             }
         }
         public Folders Folders => Stores;
@@ -409,6 +426,7 @@ namespace Microsoft.Office.Interop.Outlook
     public class Attachment
     {
         internal Attachment(string path) { FileName = Path.GetFileName(path); Data = File.ReadAllBytes(path); }
+        internal Attachment(string fileName, byte[] data) { FileName = fileName; Data = data; }
         public string FileName { get; }
         internal byte[] Data { get; }
         public void SaveAsFile(string path) => File.WriteAllBytes(path, Data);
