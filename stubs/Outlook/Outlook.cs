@@ -114,25 +114,29 @@ namespace Microsoft.Office.Interop.Outlook
                         m.SenderName = lt > 0 ? value.Substring(0, lt).Trim().Trim('"') : m.SenderEmailAddress;
                     }
                 }
-                if (m.Body.TrimStart().StartsWith("<")) m.HTMLBody = m.Body;
                 LoadAttachments(m, head);
+                // As Outlook does, a mail that is not HTML still has an HTML body: its text, preformatted.
+                m.HTMLBody = m.Body.TrimStart().StartsWith("<") ? m.Body : "<html><body><pre>" + System.Net.WebUtility.HtmlEncode(m.Body) + "</pre></body></html>";
                 inbox.Items.Put(m);
             }
         }
-        /// <summary>Parts of a multipart mail that name a file (filename=) are the mail's attachments.</summary>
+        /// <summary>Parts of a multipart mail that name a file (filename=) are the mail's attachments; its first other part is its body.</summary>
         static void LoadAttachments(MailItem m, string head)
         {
             var b = Regex.Match(head, "boundary=\"?([^\"\\s;]+)", RegexOptions.IgnoreCase);
             if (!b.Success) return;
-            foreach (var part in m.Body.Split(new[] { "--" + b.Groups[1].Value }, StringSplitOptions.None))
+            string body = null;
+            foreach (var part in m.Body.Split(new[] { "--" + b.Groups[1].Value }, StringSplitOptions.None).Skip(1))
             {
                 int split = part.IndexOf("\n\n");
-                var name = split < 0 ? null : Regex.Match(part.Substring(0, split), "filename=\"?([^\"\\n;]+)", RegexOptions.IgnoreCase);
-                if (name == null || !name.Success) continue;
+                if (split < 0) continue;
+                var name = Regex.Match(part.Substring(0, split), "filename=\"?([^\"\\n;]+)", RegexOptions.IgnoreCase);
                 var content = part.Substring(split + 2);
+                if (!name.Success) { body = body ?? content.TrimEnd('\n'); continue; }
                 var data = Regex.IsMatch(part.Substring(0, split), "base64", RegexOptions.IgnoreCase) ? Convert.FromBase64String(content.Trim()) : Encoding.UTF8.GetBytes(content.TrimEnd('\n'));
                 m.Attachments.AddItem(new Attachment(Mime.Decode(name.Groups[1].Value.Trim()), data));
             }
+            m.Body = body ?? "";
         }
         public Folders Folders => Stores;
         public void Logon(object Profile = null, object Password = null, object ShowDialog = null, object NewSession = null) { }
