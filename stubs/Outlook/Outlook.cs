@@ -1,8 +1,8 @@
 // Stand-in for the Outlook interop (Microsoft.Office.Interop.Outlook). There is no Outlook here:
 // one in-memory store per process holds folders and items; sent mail and items saved with SaveAs
 // are written as .eml (MIME text) files to the folder named by ALRONIX_OUTLOOK_DIR
-// (default: <temp>/AlroNixOutlook); mail (.eml) in its Inbox subfolder and vCards (.vcf) in its Contacts subfolder
-// are the Inbox's and the Contacts folder's items at start.
+// (default: <temp>/AlroNixOutlook); mail (.eml, with its attachments) in its Inbox subfolder and vCards (.vcf) in its Contacts subfolder
+// are the Inbox's and the Contacts folder's items at start; mail put in the Inbox subfolder later arrives at the next Logon.
 using System;
 using System.Collections;
 using System.Collections.Generic;
@@ -95,6 +95,7 @@ namespace Microsoft.Office.Interop.Outlook
             var inbox = GetDefaultFolder(OlDefaultFolders.olFolderInbox);
             foreach (var file in Directory.GetFiles(dir, "*.eml").OrderBy(f => f))
             {
+                lock (arrived) if (!arrived.Add(file)) continue;
                 var text = File.ReadAllText(file).Replace("\r\n", "\n");
                 int split = text.IndexOf("\n\n");
                 var head = split < 0 ? text : text.Substring(0, split);
@@ -139,7 +140,9 @@ namespace Microsoft.Office.Interop.Outlook
             m.Body = body ?? "";
         }
         public Folders Folders => Stores;
-        public void Logon(object Profile = null, object Password = null, object ShowDialog = null, object NewSession = null) { }
+        readonly HashSet<string> arrived = new HashSet<string>();
+        /// <summary>Logging on brings the mail put in the Inbox folder since the last time, as Outlook's send/receive does.</summary>
+        public void Logon(object Profile = null, object Password = null, object ShowDialog = null, object NewSession = null) => LoadInbox();
         public MAPIFolder GetDefaultFolder(OlDefaultFolders folder)
         {
             string name;
