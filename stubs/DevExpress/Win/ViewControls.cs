@@ -348,12 +348,13 @@ namespace DevExpress.ExpressApp.Win
             foreach (ViewItem item in view.Items)
             {
                 var control = item.Control as Control;
-                if (control == null && pending.TryGetValue(item, out Action make) && !GroupHidden(ac, obj, item)) { pending.Remove(item); make(); control = item.Control as Control; }
+                bool groupHidden = GroupHidden(ac, obj, item);
+                if (control == null && pending.TryGetValue(item, out Action make) && !groupHidden) { pending.Remove(item); make(); control = item.Control as Control; }
                 if (control == null) continue;
                 RuleState state = ruleStates.GetOrCreateValue(item);
                 var a = ac.GetAppearance(obj, "ViewItem", item.Id, "DetailView", item);
                 var layout = ac.GetAppearance(obj, "LayoutItem", item.Id, "DetailView", item);
-                if (GroupHidden(ac, obj, item)) layout.Visibility = ViewItemVisibility.Hide;
+                if (groupHidden) layout.Visibility = ViewItemVisibility.Hide;
                 var pe = item as PropertyEditor;
                 if (a.Enabled == false && !state.Disabled)
                 {

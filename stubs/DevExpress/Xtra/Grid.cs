@@ -402,9 +402,13 @@ namespace DevExpress.XtraGrid.Views.Base
         internal Type FieldType(string field)
         {
             Type t = ItemType();
-            foreach (string part in (field ?? "").Split('.')) { var p = t?.GetProperty(part); var f = p == null ? t?.GetField(part) : null; if (p == null && f == null) return null; t = p?.PropertyType ?? f.FieldType; }
+            foreach (string part in (field ?? "").Split('.')) { t = TypeOf(MemberOf(t, part)); if (t == null) return null; }
             return t;
         }
+
+        /// <summary>The public property, else the public field (the classes over database views declare their columns as fields), of that name.</summary>
+        private static System.Reflection.MemberInfo MemberOf(Type t, string name) { return (System.Reflection.MemberInfo)t?.GetProperty(name) ?? t?.GetField(name); }
+        private static Type TypeOf(System.Reflection.MemberInfo m) { return (m as System.Reflection.PropertyInfo)?.PropertyType ?? (m as System.Reflection.FieldInfo)?.FieldType; }
 
         /// <summary>Puts the held columns and the rows into the shown grid.</summary>
         internal void Rebind()
@@ -457,10 +461,15 @@ namespace DevExpress.XtraGrid.Views.Base
             object row = GetRow(rowHandle);
             if (row == null || col == null) return;
             if (row is System.Data.DataRowView drv) { drv[col.FieldName] = value ?? DBNull.Value; return; }
-            var p = row.GetType().GetProperty(col.FieldName ?? "");
-            if (p != null && p.CanWrite) try { p.SetValue(row, value == null ? null : Convert.ChangeType(value, Nullable.GetUnderlyingType(p.PropertyType) ?? p.PropertyType), null); } catch (Exception) { }
-            var f = p == null ? row.GetType().GetField(col.FieldName ?? "") : null;
-            if (f != null) try { f.SetValue(row, value == null ? null : Convert.ChangeType(value, Nullable.GetUnderlyingType(f.FieldType) ?? f.FieldType)); } catch (Exception) { }
+            var m = MemberOf(row.GetType(), col.FieldName ?? "");
+            Type type = TypeOf(m);
+            if (type == null || m is System.Reflection.PropertyInfo rp && !rp.CanWrite) return;
+            try
+            {
+                object v = value == null ? null : Convert.ChangeType(value, Nullable.GetUnderlyingType(type) ?? type);
+                if (m is System.Reflection.PropertyInfo p) p.SetValue(row, v, null); else ((System.Reflection.FieldInfo)m).SetValue(row, v);
+            }
+            catch (Exception) { }
         }
 
         internal static object ReadValue(object row, string field)
@@ -472,10 +481,9 @@ namespace DevExpress.XtraGrid.Views.Base
             foreach (string part in field.Split('.'))
             {
                 if (o == null) return null;
-                var p = o.GetType().GetProperty(part);
-                var f = p == null ? o.GetType().GetField(part) : null;
-                if (p == null && f == null) return null;
-                o = p != null ? p.GetValue(o, null) : f.GetValue(o);
+                var m = MemberOf(o.GetType(), part);
+                if (m == null) return null;
+                o = m is System.Reflection.PropertyInfo p ? p.GetValue(o, null) : ((System.Reflection.FieldInfo)m).GetValue(o);
             }
             return o;
         }
