@@ -296,6 +296,16 @@ namespace DevExpress.XtraPivotGrid
                 CellClick?.Invoke(this, new PivotCellEventArgs(this, e.RowIndex, grand ? -1 : colGroup, PivotGridValueType.Value,
                     grand ? PivotGridValueType.GrandTotal : PivotGridValueType.Value, table.Rows[e.RowIndex].Cells[e.ColumnIndex].Value));
             };
+            // a row field's header double-clicked moves the field to the column area, as dragging the header there does
+            table.MouseDoubleClick += (s, e) =>
+            {
+                DataGridView.HitTestInfo hit = table.HitTest(e.X, e.Y);
+                PivotGridField[] rf = FieldsInArea(PivotArea.RowArea);
+                if (hit.Type != DataGridViewHitTestType.ColumnHeader || hit.ColumnIndex < 0 || hit.ColumnIndex >= rf.Length) return;
+                rf[hit.ColumnIndex].AreaIndex = FieldsInArea(PivotArea.ColumnArea).Length;
+                rf[hit.ColumnIndex].Area = PivotArea.ColumnArea;
+                RefreshData();
+            };
         }
 
         public object DataSource { get { return dataSource; } set { dataSource = value; RefreshData(); } }
