@@ -358,4 +358,30 @@ Public Class LedgerReportChainTests
             End Using
         End Using
     End Sub
+
+    <Fact>
+    Public Sub CashflowReportHoldsThePeriodsBankAndCashRowsAndADesksOpeningBalance()
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim counter As ChartOfAccounts = Nothing
+            Dim bank = DeskWithBookings(os, eLiquidAssetsType.NormalBank, counter)
+            Dim cassa = NewDesk(os, eLiquidAssetsType.NormalCheckout, "HUF")
+            cassa.CustomerFrom = bank.CustomerFrom
+            Booked(os, cassa, New Date(Today.Year, 1, 1).AddDays(-1), 0, 700, counter)
+            Booked(os, cassa, Today, 0, -300, counter)
+            Dim header = os.CreateObject(Of GLReportCashflowHeader)()
+            header.ShortName = bank.ShortName
+            header.CustomersFrom = bank.CustomerFrom
+            os.CommitChanges()
+            Run(Of GLReportCashflowVC)(window, app.CreateDetailView(os, "GLReportCashflowHeader_DetailView", True, header), "aGenerateCashflowReport")
+            Using check = TestDatabase.NewObjectSpace(app)
+                Dim rows = New XPCollection(Of GLReportCashflowRows)(check.Session, CriteriaOperator.Parse("GLReportCashflowHeader.Oid=?", header.Oid)).ToList()
+                ' The year's rows with their counter account, and last year's 700 as the cash desk's opening on the first day.
+                Dim shown = rows.Select(Function(r) String.Join(" ", r.LiquidAssets.ShortName, r.DateExecution.ToString("MMdd"), r.DateExecution_M, r.AmountHUF_Open, r.InAmountHUF, r.OutAmountHUF, r.ChartOfAccounts?.AccountNumber)).OrderBy(Function(r) r)
+                Dim d = Today.ToString("MMdd ") & Today.ToString("MM ")
+                Assert.Equal({bank.ShortName & " " & d & "0 0 1200 " & counter.AccountNumber, bank.ShortName & " " & d & "0 5000 0 " & counter.AccountNumber,
+                              cassa.ShortName & " 0101 01 700 0 0 ", cassa.ShortName & " " & d & "0 0 300 " & counter.AccountNumber}.OrderBy(Function(r) r), shown)
+            End Using
+        End Using
+    End Sub
 End Class
