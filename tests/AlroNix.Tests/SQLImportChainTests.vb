@@ -63,4 +63,73 @@ Public Class SQLImportChainTests
             End Using
         End Using
     End Sub
+    <Fact>
+    Public Sub ProductsComeFromSqlMainWithTheirGroupsUnitsTariffsAndSuppliers()
+        Source("sql_Auto",
+               "create table Auto_VSZ (ID int, Leírás varchar(40))",
+               "insert into Auto_VSZ values (7, 'Csavarok'), (8, 'Anyák')")
+        Source("sql_Main",
+               "create table ET (Cikkszám varchar(20), Megnevezés varchar(60), Megnevezés_Angol varchar(60), Csoport varchar(10), MEgys varchar(5), Description varchar(60), Description_Belső varchar(60), Ár decimal(18,2), DevizásÁr decimal(18,2), Ár_Deviza decimal(18,2), Vonalkód varchar(20), Áfahiv varchar(5), ITJ varchar(10), CsEgys int, BeszCsEgys int, Termékkód varchar(10), StratégiaiKód varchar(10), Súly decimal(18,3), Devizanem varchar(3), Származás varchar(3), Ügyfélszám_Beszállító1 int, Ügyfélszám_Beszállító2 int, Ügyfélszám_Beszállító3 int, ID_Auto_VSZ int)",
+               "insert into ET values ('P-91001', 'Csavar M6', 'Screw M6', 'CS91', 'db', null, null, 120, null, null, '599001', null, '7318', 100, 1000, null, null, 0.01, 'HUF', 'HU', 910020, null, null, 7), ('P-91002', 'Anya M6', null, null, 'db', null, null, 40, null, null, null, null, null, null, null, null, null, null, null, null, null, null, null, null)",
+               "create table Főcsoportok (Csoport varchar(10), Megnevezés varchar(40), FőCsoport varchar(10))",
+               "insert into Főcsoportok values ('CS91', 'Csavarok', 'F91'), ('AN91', 'Anyák', 'F91')",
+               "create table FőCsoportokM (FőCsoport varchar(10))",
+               "insert into FőCsoportokM values ('F91'), ('F92')",
+               "create table vv_Ügyféltörzs_Telephely2 (Ügyfélszám int, ÜgyfélszámX10 int)",
+               "insert into vv_Ügyféltörzs_Telephely2 values (91002, 910020), (91001, 910010)")
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim supplier As CustomersOrder
+            Using os = TestDatabase.NewObjectSpace(app)
+                supplier = If(os.FindObject(Of CustomersOrder)(CriteriaOperator.Parse("CustomerNumber='91002'")), os.CreateObject(Of CustomersOrder)())
+                supplier.CustomerNumber = "91002"
+                os.CommitChanges()
+            End Using
+            Import(app, window, "Import_Procucts")
+            Using check = TestDatabase.NewObjectSpace(app)
+                Dim product = check.FindObject(Of Products)(CriteriaOperator.Parse("ProductNumber='P-91001'"))
+                Assert.Equal({"Csavar M6", "CS91", "F91", "db", "Csavarok"}, {product.ShortName, product.ProductGroups.ShortName, CType(product.ProductGroups.Parent, ProductsGroups).ShortName, product.Units.ShortName, product.CustomsTariff.Description})
+                Assert.Equal(120.0, product.ListPriceOutHUF)
+                Dim priority = check.FindObject(Of CustomersOrderPriority)(CriteriaOperator.Parse("Products.Oid=?", product.Oid))
+                Assert.Equal(supplier.Oid, priority.CustomersOrder.Oid)
+                Assert.Equal(1, priority.RowIndex)
+                ' a product without a group falls under <Nincs>
+                Assert.Equal("<Nincs>", check.FindObject(Of Products)(CriteriaOperator.Parse("ProductNumber='P-91002'")).ProductGroups.ShortName)
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub LedgerVouchersOfTheDateRangeComeFromSqlCassaAsMixedDocuments()
+        Source("sql_Cassa",
+               "create table FKBizonylatok (ID int, ED datetime, Feladásból int)",
+               String.Format("insert into FKBizonylatok values (1, '{0:yyyy-MM-dd}', 0), (2, '{0:yyyy-MM-dd}', 0), (3, '{0:yyyy-MM-dd}', 1), (4, '2001-01-01', 0)", Today),
+               "create table FKTételek (BizonylatID int, KöltségIDTartozik int, KöltségIDKövetel int, Összeg decimal(18,2), DevizaÖsszeg decimal(18,2), Megjegyzés varchar(60))",
+               "insert into FKTételek values (1, 11, 12, 1500, null, 'posta'), (1, 12, 11, 300, null, null), (2, 11, 12, 700, null, null), (3, 11, 12, 5, null, null)",
+               "create table Költségek (ID int, Számlaszám varchar(10))",
+               "insert into Költségek values (11, '91711'), (12, '91712')")
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim company As CustomersFrom
+            Using os = TestDatabase.NewObjectSpace(app)
+                company = os.CreateObject(Of CustomersFrom)()
+                company.Name = "SQL import " & Guid.NewGuid().ToString("N").Substring(0, 6)
+                TestDatabase.Account(os, "91711")
+                TestDatabase.Account(os, "91712")
+                os.CommitChanges()
+            End Using
+            Import(app, window, "Import_GL", Sub(r)
+                                                  r.CustomersFrom = r.Session.GetObjectByKey(Of CustomersFrom)(company.Oid)
+                                                  r.DateFrom = Today.AddDays(-1)
+                                                  r.DateTo = Today
+                                              End Sub)
+            Using check = TestDatabase.NewObjectSpace(app)
+                ' the voucher posted from elsewhere (Feladásból) and the one out of the range stay out
+                Dim documents = New XPCollection(Of GLMixed)(check.Session, CriteriaOperator.Parse("CustomersFrom.Oid=?", company.Oid)).OrderBy(Function(d) d.DocumentNumber).ToList()
+                Assert.Equal({"1", "2"}, documents.Select(Function(d) d.DocumentNumber))
+                Dim rows = documents(0).GLRows.Cast(Of GLRows)().OrderByDescending(Function(r) r.AmountHUF).ToList()
+                Assert.Equal({1500.0, 300.0}, rows.Select(Function(r) r.AmountHUF))
+                Assert.Equal({"91711", "91712"}, {rows(0).DebitChartOfAccounts.AccountNumber, rows(0).CreditChartOfAccounts.AccountNumber})
+                Assert.Equal(Today, documents(1).DateExecution)
+            End Using
+        End Using
+    End Sub
 End Class
