@@ -235,7 +235,7 @@ Namespace Global.System.Data.SqlClient
 
     ''' <summary>SQL Server's statements as MariaDB reads them (only the constructs the callers' SQL holds).</summary>
     Friend Module SqlDialect
-        Private ReadOnly Tokens As New Regex("N?'(?:[^']|'')*'|[\w@#]+(?:\.(?:\*|[\w@#]*))*|<=|>=|<>|!=|\S", RegexOptions.Compiled)
+        Private ReadOnly Tokens As New Regex("'(?:[^']|'')*'|[\w@#]+(?:\.(?:\*|[\w@#]*))*|<=|>=|<>|!=|\S", RegexOptions.Compiled)
 
         ' Words that a group may follow without being a function's arguments.
         Private ReadOnly Keywords As New HashSet(Of String)({"select", "from", "join", "on", "in", "where", "and", "or", "not", "when", "then", "else", "exists", "as", "by", "having", "union", "all"}, StringComparer.OrdinalIgnoreCase)
@@ -290,8 +290,6 @@ Namespace Global.System.Data.SqlClient
                         units.Add(New KeyValuePair(Of String, Boolean)(If(token.Equals("isnull", StringComparison.OrdinalIgnoreCase), "ifnull", token) & "(" & Render(group) & ")", False))
                     End If
                     i += 1
-                ElseIf token.StartsWith("N'") Then
-                    units.Add(New KeyValuePair(Of String, Boolean)(token.Substring(1), True))
                 Else
                     units.Add(New KeyValuePair(Of String, Boolean)(Regex.Replace(token, "\.(dbo)?\.", ".", RegexOptions.IgnoreCase), token.StartsWith("'")))
                 End If
