@@ -1,0 +1,135 @@
+Imports DevExpress.ExpressApp.Xpo
+Imports AlroNix.Module.Win
+
+''' <summary>
+''' The imports from the predecessor's SQL Server databases (SQLImportsVC on an SQLImports record's
+''' detail view), reading source databases that each test makes in the test run's MariaDB.
+''' </summary>
+Public Class SQLImportChainTests
+    Private ReadOnly dialogs As DialogCloser = TestDatabase.Dialogs
+
+    Public Sub New()
+        dialogs.Messages.Clear()
+    End Sub
+
+    ''' <summary>Makes the source database anew with the statements' tables and rows.</summary>
+    Private Shared Sub Source(ByVal database As String, ByVal ParamArray statements() As String)
+        Using c As New MySqlConnector.MySqlConnection("Server=127.0.0.1;User ID=root;Password=")
+            c.Open()
+            For Each s In {"drop database if exists " & database, "create database " & database & " character set utf8mb4", "use " & database}.Concat(statements)
+                Using cmd As New MySqlConnector.MySqlCommand(s, c)
+                    cmd.ExecuteNonQuery()
+                End Using
+            Next
+        End Using
+    End Sub
+
+    ''' <summary>Runs the import action on a new SQLImports record of this machine's MariaDB.</summary>
+    Private Shared Sub Import(ByVal app As XafApplication, ByVal window As Window, ByVal id As String, Optional ByVal fill As Action(Of SQLImports) = Nothing)
+        Dim os = TestDatabase.NewObjectSpace(app)
+        Dim record = os.CreateObject(Of SQLImports)()
+        record.SQLServer = "127.0.0.1"
+        record.SQLUser = "root"
+        record.SQLPassword = ""
+        If fill IsNot Nothing Then fill(record)
+        os.CommitChanges()
+        Run(Of SQLImportsVC)(window, app.CreateDetailView(os, "SQLImports_DetailView", True, record), id)
+    End Sub
+
+    <Fact>
+    Public Sub CustomersComeFromSqlMainAsCustomersAndSuppliers()
+        Source("sql_Main",
+               "create table Ügyféltörzs (Ügyfélszám int, Név varchar(60), Országjel varchar(3), Irányítószám varchar(10), Város varchar(40), Utca varchar(60), Bankszámlaszám varchar(30), AdószámEU varchar(20), Adószám varchar(20), Tipus int, Mode int, Hitelkeret_Összeg decimal(18,2), Hitelkeret_Nap int, Telefon varchar(20), Fax varchar(20), EMail varchar(60), WEB varchar(60))",
+               "insert into Ügyféltörzs values (91001, 'Alfa Kft', 'HU', '1111', 'Budapest', 'Fő utca 1', null, null, '111', 0, 1, 500000, 30, null, null, 'alfa@example.com', null), (91002, 'Béta Zrt', 'HU', '6720', 'Szeged', null, null, null, '222', 0, 1, null, null, null, null, null, null)",
+               "create table Ügyféltörzs_Kapcsolat (Ügyfélszám int)",
+               "insert into Ügyféltörzs_Kapcsolat values (91001), (91003)",
+               "create table Ügyféltörzs_Mode (Mode int, Leírás varchar(20))",
+               "insert into Ügyféltörzs_Mode values (1, 'Belföld'), (2, 'EU')",
+               "create table Rendelés_Lezárt (Ügyfélszám int)",
+               "insert into Rendelés_Lezárt values (910020), (910020)",
+               "create table vv_Ügyféltörzs_Telephely2 (Ügyfélszám int, Ügyfélszámx10 int)",
+               "insert into vv_Ügyféltörzs_Telephely2 values (91002, 910020), (91001, 910010)")
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Import(app, window, "Import_Customers")
+            Using check = TestDatabase.NewObjectSpace(app)
+                Dim customer = check.FindObject(Of Customers)(CriteriaOperator.Parse("CustomerNumber='91001'"))
+                Assert.IsNotType(Of CustomersOrder)(customer)
+                Assert.Equal({"Alfa Kft", "Budapest", "Fő utca 1", "alfa@example.com"}, {customer.Name, customer.Address1.City, customer.Address1.Street, customer.Email})
+                Assert.Equal(500000.0, customer.CreditlineAmountHUF)
+                ' a customer ordered from (closed orders name it through its site) is a supplier
+                Dim supplier = check.FindObject(Of CustomersOrder)(CriteriaOperator.Parse("CustomerNumber='91002'"))
+                Assert.Equal({"Béta Zrt", "Szeged", ""}, {supplier.Name, supplier.Address1.City, supplier.Address1.Street})
+                Assert.Equal(0.0, supplier.CreditlineAmountHUF)
+            End Using
+        End Using
+    End Sub
+    <Fact>
+    Public Sub ProductsComeFromSqlMainWithTheirGroupsUnitsTariffsAndSuppliers()
+        Source("sql_Auto",
+               "create table Auto_VSZ (ID int, Leírás varchar(40))",
+               "insert into Auto_VSZ values (7, 'Csavarok'), (8, 'Anyák')")
+        Source("sql_Main",
+               "create table ET (Cikkszám varchar(20), Megnevezés varchar(60), Megnevezés_Angol varchar(60), Csoport varchar(10), MEgys varchar(5), Description varchar(60), Description_Belső varchar(60), Ár decimal(18,2), DevizásÁr decimal(18,2), Ár_Deviza decimal(18,2), Vonalkód varchar(20), Áfahiv varchar(5), ITJ varchar(10), CsEgys int, BeszCsEgys int, Termékkód varchar(10), StratégiaiKód varchar(10), Súly decimal(18,3), Devizanem varchar(3), Származás varchar(3), Ügyfélszám_Beszállító1 int, Ügyfélszám_Beszállító2 int, Ügyfélszám_Beszállító3 int, ID_Auto_VSZ int)",
+               "insert into ET values ('P-91001', 'Csavar M6', 'Screw M6', 'CS91', 'db', null, null, 120, null, null, '599001', null, '7318', 100, 1000, null, null, 0.01, 'HUF', 'HU', 910020, null, null, 7), ('P-91002', 'Anya M6', null, null, 'db', null, null, 40, null, null, null, null, null, null, null, null, null, null, null, null, null, null, null, null)",
+               "create table Főcsoportok (Csoport varchar(10), Megnevezés varchar(40), FőCsoport varchar(10))",
+               "insert into Főcsoportok values ('CS91', 'Csavarok', 'F91'), ('AN91', 'Anyák', 'F91')",
+               "create table FőCsoportokM (FőCsoport varchar(10))",
+               "insert into FőCsoportokM values ('F91'), ('F92')",
+               "create table vv_Ügyféltörzs_Telephely2 (Ügyfélszám int, ÜgyfélszámX10 int)",
+               "insert into vv_Ügyféltörzs_Telephely2 values (91002, 910020), (91001, 910010)")
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim supplier As CustomersOrder
+            Using os = TestDatabase.NewObjectSpace(app)
+                supplier = If(os.FindObject(Of CustomersOrder)(CriteriaOperator.Parse("CustomerNumber='91002'")), os.CreateObject(Of CustomersOrder)())
+                supplier.CustomerNumber = "91002"
+                os.CommitChanges()
+            End Using
+            Import(app, window, "Import_Procucts")
+            Using check = TestDatabase.NewObjectSpace(app)
+                Dim product = check.FindObject(Of Products)(CriteriaOperator.Parse("ProductNumber='P-91001'"))
+                Assert.Equal({"Csavar M6", "CS91", "F91", "db", "Csavarok"}, {product.ShortName, product.ProductGroups.ShortName, CType(product.ProductGroups.Parent, ProductsGroups).ShortName, product.Units.ShortName, product.CustomsTariff.Description})
+                Assert.Equal(120.0, product.ListPriceOutHUF)
+                Dim priority = check.FindObject(Of CustomersOrderPriority)(CriteriaOperator.Parse("Products.Oid=?", product.Oid))
+                Assert.Equal(supplier.Oid, priority.CustomersOrder.Oid)
+                Assert.Equal(1, priority.RowIndex)
+                ' a product without a group falls under <Nincs>
+                Assert.Equal("<Nincs>", check.FindObject(Of Products)(CriteriaOperator.Parse("ProductNumber='P-91002'")).ProductGroups.ShortName)
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub LedgerVouchersOfTheDateRangeComeFromSqlCassaAsMixedDocuments()
+        Source("sql_Cassa",
+               "create table FKBizonylatok (ID int, ED datetime, Feladásból int)",
+               String.Format("insert into FKBizonylatok values (1, '{0:yyyy-MM-dd}', 0), (2, '{0:yyyy-MM-dd}', 0), (3, '{0:yyyy-MM-dd}', 1), (4, '2001-01-01', 0)", Today),
+               "create table FKTételek (BizonylatID int, KöltségIDTartozik int, KöltségIDKövetel int, Összeg decimal(18,2), DevizaÖsszeg decimal(18,2), Megjegyzés varchar(60))",
+               "insert into FKTételek values (1, 11, 12, 1500, null, 'posta'), (1, 12, 11, 300, null, null), (2, 11, 12, 700, null, null), (3, 11, 12, 5, null, null)",
+               "create table Költségek (ID int, Számlaszám varchar(10))",
+               "insert into Költségek values (11, '91711'), (12, '91712')")
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim company As CustomersFrom
+            Using os = TestDatabase.NewObjectSpace(app)
+                company = os.CreateObject(Of CustomersFrom)()
+                company.Name = "SQL import " & Guid.NewGuid().ToString("N").Substring(0, 6)
+                TestDatabase.Account(os, "91711")
+                TestDatabase.Account(os, "91712")
+                os.CommitChanges()
+            End Using
+            Import(app, window, "Import_GL", Sub(r)
+                                                  r.CustomersFrom = r.Session.GetObjectByKey(Of CustomersFrom)(company.Oid)
+                                                  r.DateFrom = Today.AddDays(-1)
+                                                  r.DateTo = Today
+                                              End Sub)
+            Using check = TestDatabase.NewObjectSpace(app)
+                ' the voucher posted from elsewhere (Feladásból) and the one out of the range stay out
+                Dim documents = New XPCollection(Of GLMixed)(check.Session, CriteriaOperator.Parse("CustomersFrom.Oid=?", company.Oid)).OrderBy(Function(d) d.DocumentNumber).ToList()
+                Assert.Equal({"1", "2"}, documents.Select(Function(d) d.DocumentNumber))
+                Dim rows = documents(0).GLRows.Cast(Of GLRows)().OrderByDescending(Function(r) r.AmountHUF).ToList()
+                Assert.Equal({1500.0, 300.0}, rows.Select(Function(r) r.AmountHUF))
+                Assert.Equal({"91711", "91712"}, {rows(0).DebitChartOfAccounts.AccountNumber, rows(0).CreditChartOfAccounts.AccountNumber})
+                Assert.Equal(Today, documents(1).DateExecution)
+            End Using
+        End Using
+    End Sub
+End Class
