@@ -786,8 +786,8 @@ Public Class DragAndDropCRMOutlookCRM_VC
             End If
         Catch ex As Exception
         Finally
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(XPBar)
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(_OL)
+            If System.Runtime.InteropServices.Marshal.IsComObject(XPBar) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(XPBar)
+            If System.Runtime.InteropServices.Marshal.IsComObject(_OL) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(_OL)
         End Try
     End Sub
 End Class

@@ -285,9 +285,9 @@ Public Class OfferOutVC
                 Finally
                     ' The COM wrappers are released in reverse order of creation. Locals that
                     ' were never assigned are Nothing and are skipped.
-                    If Not IsNothing(_Recipient) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(_Recipient)
-                    If Not IsNothing(_Recipients) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(_Recipients)
-                    If Not IsNothing(_Mail) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(_Mail)
+                    If Not IsNothing(_Recipient) AndAlso System.Runtime.InteropServices.Marshal.IsComObject(_Recipient) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(_Recipient)
+                    If Not IsNothing(_Recipients) AndAlso System.Runtime.InteropServices.Marshal.IsComObject(_Recipients) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(_Recipients)
+                    If Not IsNothing(_Mail) AndAlso System.Runtime.InteropServices.Marshal.IsComObject(_Mail) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(_Mail)
                 End Try
             End If
         End If

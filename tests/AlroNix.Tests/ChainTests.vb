@@ -151,6 +151,29 @@ Public Class ChainTests
     End Sub
 
     <Fact>
+    Public Sub OfferOutIsMailedWithItsPDFAndNoError()
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim offer = NewOfferOut(os)
+            offer.IsEditable = False
+            offer.DocumentNumber = offer.Customers.FullName
+            offer.Contact = os.CreateObject(Of Contacts)()
+            offer.Contact.Customers = offer.Customers
+            offer.Contact.Email = offer.DocumentNumber & "@customer.example"
+            offer.OfferOutParameters.ReportData = New DevExpress.Persistent.BaseImpl.ReportData(os.Session) With {.Name = offer.DocumentNumber}
+            os.CommitChanges()
+            window.SetView(app.CreateDetailView(os, "OfferOutHeader_DetailView", True, offer))
+            Dim choice = window.GetController(Of OffersOutPrintVC)().aOfferOutPrintChoice
+            choice.SelectedItem = choice.Items(0)
+            Run(Of AlroNix.Module.Win.OfferOutVC)(window, window.View, "aGeneratePDFandSendDefaultMailClient")
+            Assert.Empty(dialogs.Messages)
+            Dim outlook = If(Environment.GetEnvironmentVariable("ALRONIX_OUTLOOK_DIR"), IO.Path.Combine(IO.Path.GetTempPath(), "AlroNixOutlook"))
+            Dim mail = IO.Directory.GetFiles(outlook, "*.eml").Select(Function(f) IO.File.ReadAllText(f)).Single(Function(t) t.Contains(offer.Contact.Email))
+            Assert.Contains(offer.DocumentNumber & ".pdf", mail)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub SalesChain_OfferOutWithTwoRowsIsOrderedThenIssuedDeliveredAndInvoiced()
         Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
             Dim stocked As New List(Of Products)
