@@ -16,6 +16,10 @@ Public Class GLAccounts
     Public Sub New(ByVal session As Session)
         MyBase.New(session)
     End Sub
+    Public Overrides Sub AfterConstruction()
+        MyBase.AfterConstruction()
+        If Session.IsNewObject(Me) Then GLDocumentType = eGLDocumentType.eGLAccount
+    End Sub
 
 
     Public Property AmountDEVBrutto() As Double

@@ -120,7 +120,10 @@ Public Class BalanceChainTests
     Public Sub VATReportOfABookedInvoiceIsPrintedWithTheVATReportForm()
         Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
             Dim books = New R.Books(TestDatabase.NewObjectSpace(app))
-            BookedInvoice(app, window, books, 8)
+            Dim registry = R.TypedInvoice(app, window, books)
+            R.ToBookingStep(app, window, registry)
+            R.MarkReady(app, registry)
+            R.RunOnList(Of BookEntryVC)(app, window, "RegistryHeader_ListView_GLAccounts", GetType(RegistryHeader), {registry}, "aBookEntryPayables")
             Dim os = TestDatabase.NewObjectSpace(app)
             If os.FindObject(Of ReportData)(CriteriaOperator.Parse("Name=?", "ÁFA Riport")) Is Nothing Then
                 Dim form = os.CreateObject(Of ReportData)()
@@ -136,6 +139,7 @@ Public Class BalanceChainTests
             os.CommitChanges()
             Dim view = app.CreateDetailView(os, "VATReport_DetailView", True, report)
             Run(Of VATReportVC)(window, view, "aGenerateVATReport")
+            Assert.Equal(2700.0, TestDatabase.NewObjectSpace(app).GetObjectByKey(Of VATReport)(report.Oid).TotalAmountIn)
             Dim printed As New IO.MemoryStream()
             AddHandler window.GetController(Of DevExpress.ExpressApp.Reports.ReportServiceController)().CustomShowPreview,
                 Sub(s, e)
@@ -145,7 +149,7 @@ Public Class BalanceChainTests
             Run(Of VATReportVC)(window, view, "aVATReportPrint")
             Dim pdf As String = Text.Encoding.GetEncoding(28591).GetString(printed.ToArray())
             Assert.Contains("1350", pdf)
-            Assert.Contains(books.Type.ShortName & ", " & books.Type.ShortName, pdf)
+            Assert.Contains("Document Number: " & books.Type.ShortName & " ", pdf)
         End Using
     End Sub
 

@@ -166,7 +166,7 @@ Public Class RegistryChainTests
     End Sub
 
     ''' <summary>Marks the registry's VAT and controlling rows ready for booking, as the book-entry list's Ready for Book Entry does.</summary>
-    Private Shared Sub MarkReady(ByVal app As XafApplication, ByVal registry As RegistryHeader)
+    Friend Shared Sub MarkReady(ByVal app As XafApplication, ByVal registry As RegistryHeader)
         Using os = TestDatabase.NewObjectSpace(app)
             Dim header = os.GetObjectByKey(Of RegistryHeader)(registry.Oid)
             For Each row As RegistryRowsFinancial In header.RegistryRowsFinancial
