@@ -13,7 +13,7 @@ Imports DevExpress.Xpo
 ''' message-broker connection settings.
 ''' </summary>
 <DefaultClassOptions(), NavigationItem("Customers"), _
-DefaultProperty("ShortName")> _
+DefaultProperty("Name")> _
 Public Class CustomersFrom
     Inherits Customers
     ''' <summary>

@@ -112,7 +112,7 @@ Partial Public Class XLSImportsVC
                     ' no blank row, the loop simply ends with no summary message.
                     If Not Reader2("Név").ToString.Trim = "" Then
 
-                        ' Rows with type 4 are stored as CustomersFrom and matched on ShortName.
+                        ' Rows with type 4 are stored as CustomersFrom and matched on Name.
                         ' All other types are stored as Customers and matched on FullName. A type
                         ' cell that is empty or not numeric throws here and ends the import.
                         If Reader2("Ügyfél tipus") = 4 Then
@@ -129,7 +129,7 @@ Partial Public Class XLSImportsVC
                             ' No second argument is passed here, unlike the other lookups in this
                             ' method, which pass True. This lookup therefore follows the default
                             ' deleted-object handling.
-                            _Customers = _UnitOfWork.FindObject(Of CustomersFrom)(CriteriaOperator.Parse("ShortName Like ?", CriteriaHelper))
+                            _Customers = _UnitOfWork.FindObject(Of CustomersFrom)(CriteriaOperator.Parse("Name Like ?", CriteriaHelper))
 
                             If _Customers Is Nothing Then
                                 _Customers = New CustomersFrom(_UnitOfWork)

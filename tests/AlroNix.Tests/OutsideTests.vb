@@ -19,7 +19,8 @@ Public Class OutsideTests
         Dim rows()() As String = {
             New String() {"Név", "Ügyfél tipus", "Ügyfélszám", "Ország", "Város", "Irányítószám", "Utca házszám", "Adószám", "EU adószám", "Email", "WEB", "Telefon1", "Telefon2", "Fax"},
             New String() {name & " Kft", "1", name & "-1", "HU", "Budapest", "1111", "Fő utca 1"},
-            New String() {name & " Bt", "2", name & "-2", "HU", "Szeged", "6720", "Kárász u. 2"}}
+            New String() {name & " Bt", "2", name & "-2", "HU", "Szeged", "6720", "Kárász u. 2"},
+            New String() {name & " Zrt", "4", name & "-4", "HU", "Pécs", "7621", "Király u. 4"}}
         For r As Integer = 0 To rows.Length - 1
             For c As Integer = 0 To rows(r).Length - 1
                 sheet.Cells(r, c).SetValue(If(c = 1 AndAlso r > 0, CObj(CDbl(rows(r)(c))), rows(r)(c)))
@@ -45,6 +46,7 @@ Public Class OutsideTests
             Assert.Equal(name & " Kft", first.FullName)
             Assert.Equal("Budapest", first.Address1.City)
             Assert.Equal("Szeged", os.FindObject(Of Customers)(CriteriaOperator.Parse("CustomerNumber = ?", name & "-2")).Address1.City)
+            Assert.Equal("Pécs", os.FindObject(Of CustomersFrom)(CriteriaOperator.Parse("Name = ?", name & " Zrt")).Address1.City)
         End Using
     End Sub
 
