@@ -1050,6 +1050,9 @@ Partial Public Class FixedassetsCardVC
 
                     End With
             End Select
+            _FixedAssetsCard.IsTerminal = True
+            _FixedAssetsCard.DateTerminal = _FixedAssetsTerminatePopup.DateExecution
+            _FixedAssetsCard.FixedAssetsTerminalReason = _FixedAssetsTerminatePopup.FixedAssetsTerminalReason
         End If
 
         ' Deletion comes last because the new rows read their starting values from the last kept
@@ -1070,6 +1073,8 @@ Partial Public Class FixedassetsCardVC
         Dim _ACollection_NEW As ArrayList
         ' The Count - 2 and Count - 1 lookups below depend on this ascending order.
         _FixedAssetsCard.FixedAssetsCardPlanRows.Sorting.Add(New DevExpress.Xpo.SortProperty("RowIndex", DevExpress.Xpo.DB.SortingDirection.Ascending))
+        ACollection.Add(_FixedAssetsCard.FixedAssetsCardPlanRows(_FixedAssetsCard.FixedAssetsCardPlanRows.Count - 1))
+        ACollection.Add(_FixedAssetsCard.FixedAssetsCardPlanRows(_FixedAssetsCard.FixedAssetsCardPlanRows.Count - 2))
         '' Ami utolsó előtti sort tartalmaz
         Select Case _FixedAssetsCard.DCPAccounting.FixedAssetsPeriod
             Case eFixedAssetsPeriod.eMonth
@@ -1383,12 +1388,11 @@ Partial Public Class FixedassetsCardVC
                 Next
 
         End Select
-        ' The two highest-indexed rows, the terminate row and the partial row, are removed only
-        ' after their values have been read above.
-        ACollection.Add(_FixedAssetsCard.FixedAssetsCardPlanRows(_FixedAssetsCard.FixedAssetsCardPlanRows.Count - 1))
-        ACollection.Add(_FixedAssetsCard.FixedAssetsCardPlanRows(_FixedAssetsCard.FixedAssetsCardPlanRows.Count - 2))
+        ' The terminate row and the partial row, taken before the new rows joined the card's rows,
+        ' are removed only after their values have been read above.
 
         _ocur.Delete(ACollection)
+        _FixedAssetsCard.IsTerminal = False
         _ocur.CommitChanges()
     End Sub
 

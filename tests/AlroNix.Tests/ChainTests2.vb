@@ -313,7 +313,7 @@ Public Class ChainTests2
         End Using
     End Sub
     <Fact>
-    Public Sub FixedAssetCardActivatedDepreciatesMonthlyIsTerminatedAndItsActivationReversed()
+    Public Sub FixedAssetCardActivatedDepreciatesMonthlyIsTerminatedAndTheTerminateAndActivationAreReversed()
         Dim name As String = NewName()
         Dim start As Date = New Date(Today.Year, Today.Month, 1).AddMonths(-3)
         Using app = TestDatabase.UpdatedApplication()
@@ -347,6 +347,10 @@ Public Class ChainTests2
             Dim last = os.GetObjects(Of FixedAssetsCardPlanRows)(CriteriaOperator.Parse("FixedAssetsCard=?", card)).OrderBy(Function(r) r.RowIndex).Last()
             Assert.Equal(eFixedAssetsCardPlanRowsType.eTerminate, last.FixedAssetsCardPlanRowsType)
             Assert.Equal(1200000.0, last.BruttoHUFTerminal)
+            Assert.Equal(start.AddMonths(2).AddDays(10), TestDatabase.NewObjectSpace(app).GetObjectByKey(Of FixedAssetsCard)(card.Oid).DateTerminal)
+            CType(vc.Actions("aFixedAssetsCard_Terminate_Storno"), SimpleAction).DoExecute()
+            Assert.False(card.IsTerminal)
+            Assert.DoesNotContain(os.GetObjects(Of FixedAssetsCardPlanRows)(CriteriaOperator.Parse("FixedAssetsCard=?", card)), Function(r) r.FixedAssetsCardPlanRowsType = eFixedAssetsCardPlanRowsType.eTerminate)
 
             CType(vc.Actions("aFixedAssetsCard_Activate_Storno"), SimpleAction).DoExecute()
             Using check = TestDatabase.NewObjectSpace(app)
