@@ -62,11 +62,7 @@ Public Class OfferInHeader
     Private _ObjectCreated As DateTime
     Private _UserCreated As User
     Private _IsEditable As Boolean = True
-    ''' <summary>
-    ''' For new objects, AfterConstruction sets this back to False. Loaded objects take the
-    ''' stored value instead.
-    ''' </summary>
-    Private _IsStorno As Boolean = True
+    Private _IsStorno As Boolean
     Private _DocumentBody As String
     Private _ExcelProperty As String
     Private _ExcelFile As FileData

@@ -80,4 +80,17 @@ Public Class PurchaseChainTests
             Assert.Equal({2.0, 3.0}, CType(grid.DataSource, IEnumerable).Cast(Of InvoiceRows)().Select(Function(r) r.QTT).OrderBy(Function(q) q).ToArray())
         End Using
     End Sub
+
+    <Fact>
+    Public Sub OfferIn_ANewOfferIsSavedAsNoStorno()
+        Using app = LoggedOnApplication()
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim offer = os.CreateObject(Of OfferInHeader)()
+            offer.DocumentNumber = Sales.NewName()
+            os.CommitChanges()
+            Using check = TestDatabase.NewObjectSpace(app)
+                Assert.False(check.GetObjectByKey(Of OfferInHeader)(offer.Oid).IsStorno)
+            End Using
+        End Using
+    End Sub
 End Class
