@@ -5,7 +5,7 @@ Imports AlroNix.Module
 
 ''' <summary>
 ''' The Windows editors as a user works them: a date typed into a date field is stored in the
-''' object (a cleared one leaves it blank); a list sorted by a column header selects and opens the
+''' object (a cleared one leaves it blank, an event's start keeps its time); a list sorted by a column header selects and opens the
 ''' object of the row shown.
 ''' </summary>
 Public Class EditorChainTests
@@ -13,11 +13,7 @@ Public Class EditorChainTests
     Public Sub TypedDateIsStoredInTheDateMember()
         Using app = TestDatabase.UpdatedApplication(), os = app.CreateObjectSpace()
             Dim offer = os.CreateObject(Of OfferOutHeader)()
-            Dim view = app.CreateDetailView(os, offer)
-            WinViews.UseWindowsEditors(view)
-            Dim dateDue = view.GetItems(Of PropertyEditor)().First(Function(pe) pe.PropertyName = "DateDue")
-            dateDue.CreateControl()
-            Dim edit = CType(dateDue.Control, Control)
+            Dim edit = Editor(app, os, offer, "DateDue")
             edit.Text = "2026.12.20"
             Assert.Equal(New DateTime(2026, 12, 20), offer.DateDue)
             Dim mistake = "2026.13.45"
@@ -29,6 +25,24 @@ Public Class EditorChainTests
             Assert.Equal(DateTime.MinValue, offer.DateDue)
         End Using
     End Sub
+
+    <Fact>
+    Public Sub TypedEventStartKeepsItsTime()
+        Using app = TestDatabase.UpdatedApplication(), os = app.CreateObjectSpace()
+            Dim meeting = os.CreateObject(Of HRPersonEvent)()
+            Editor(app, os, meeting, "StartOn").Text = New DateTime(2025, 3, 12, 9, 0, 0).ToString("g")
+            Assert.Equal(New DateTime(2025, 3, 12, 9, 0, 0), meeting.StartOn)
+        End Using
+    End Sub
+
+    ''' <summary>The Windows editor of the object's member on its detail view.</summary>
+    Private Shared Function Editor(ByVal app As XafApplication, ByVal os As IObjectSpace, ByVal obj As Object, ByVal member As String) As Control
+        Dim view = app.CreateDetailView(os, obj)
+        WinViews.UseWindowsEditors(view)
+        Dim pe = view.GetItems(Of PropertyEditor)().First(Function(p) p.PropertyName = member)
+        pe.CreateControl()
+        Return CType(pe.Control, Control)
+    End Function
 
     <Fact>
     Public Sub SortedListSelectsTheRowShown()

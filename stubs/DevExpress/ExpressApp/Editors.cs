@@ -107,6 +107,7 @@ namespace DevExpress.ExpressApp.Editors
             Model = model;
             PropertyName = model?.PropertyName;
             Caption = model?.Caption;
+            EditMask = model?.EditMask ?? model?.ModelMember?.EditMask;
             MemberInfo = PropertyName == null ? null : XafTypesInfo.Instance.FindTypeInfo(objectType)?.FindMember(PropertyName);
         }
         public IModelMemberViewItem Model { get; }

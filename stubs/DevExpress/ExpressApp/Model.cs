@@ -9,7 +9,8 @@
 // property's interface, else its [DefaultValue], else the type's default. A read-only property of a
 // node interface type is a child node named after the property. Setting a property stores it.
 //
-// The model is generated from the modules' exported types (BOModel classes and members, views
+// The model is generated from the modules' exported types (BOModel classes and members with their
+// ModelDefault value, e.g. EditMask, which a view item without its own takes), views
 // <Class>_ListView / <Class>_DetailView / <Class>_LookupListView and <Class>_<Collection>_ListView,
 // navigation items from NavigationItem/DefaultClassOptions, actions of the modules' controllers),
 // then the modules' generator updaters run. View ids that are not generated come from the model
@@ -433,6 +434,8 @@ namespace DevExpress.ExpressApp.Model.Core
                     ModelNode m = list.AddChild(typeof(Model.IModelMember), mi.Name);
                     m.SetValue("Name", mi.Name); m.SetValue("Type", mi.MemberType); m.SetValue("MemberInfo", mi);
                     m.SetValue("Caption", CaptionOf(mi.Name));
+                    var d = mi.FindAttribute<DevExpress.Persistent.Base.ModelDefaultAttribute>();
+                    if (d != null) m.SetValue(d.PropertyName, d.PropertyValue);
                 }
             }
             return c;

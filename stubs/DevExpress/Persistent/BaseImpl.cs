@@ -287,7 +287,9 @@ namespace DevExpress.Persistent.BaseImpl
         public string Subject { get { return subject; } set { SetPropertyValue("Subject", ref subject, value); } }
         [Size(SizeAttribute.Unlimited)]
         public string Description { get { return description; } set { SetPropertyValue("Description", ref description, value); } }
+        [Base.ModelDefault("EditMask", "G")]
         public DateTime StartOn { get { return startOn; } set { SetPropertyValue("StartOn", ref startOn, value); } }
+        [Base.ModelDefault("EditMask", "G")]
         public DateTime EndOn { get { return endOn; } set { SetPropertyValue("EndOn", ref endOn, value); } }
         public bool AllDay { get { return allDay; } set { SetPropertyValue("AllDay", ref allDay, value); } }
         public string Location { get { return location; } set { SetPropertyValue("Location", ref location, value); } }

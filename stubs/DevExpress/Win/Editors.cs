@@ -83,7 +83,7 @@ namespace DevExpress.ExpressApp.Win.Editors
         public new BaseEdit Control { get { return base.Control as BaseEdit; } }
         protected override object CreateControlCore() { return new TextEdit(); }
         protected virtual RepositoryItem CreateRepositoryItem() { return new RepositoryItemTextEdit(); }
-        protected virtual void SetupRepositoryItem(RepositoryItem item) { item.ReadOnly = !AllowEdit; }
+        protected virtual void SetupRepositoryItem(RepositoryItem item) { item.ReadOnly = !AllowEdit; if (!string.IsNullOrEmpty(EditMask)) item.Mask.EditMask = EditMask; }
         protected override void OnControlCreated()
         {
             if (Control != null)
@@ -142,7 +142,9 @@ namespace DevExpress.ExpressApp.Win.Editors
             var item = Control?.Properties as RepositoryItemDateTimeEdit ?? CreateRepositoryItem() as RepositoryItemDateTimeEdit;
             if (Control != null && item != Control.Properties) SetupRepositoryItem(item);
             base.OnControlCreated();
-            if (Control is DateEdit edit && item != null) edit.EditTime = item.VistaEditTime == DevExpress.Utils.DefaultBoolean.True || (item.EditMask ?? "").IndexOfAny(new[] { 'H', 'h', 't' }) >= 0;
+            // a mask that shows a time of day (custom "dd.MM.yyyy HH:mm" or standard "G") keeps it
+            string mask = item?.EditMask;
+            if (Control is DateEdit edit && item != null) edit.EditTime = item.VistaEditTime == DevExpress.Utils.DefaultBoolean.True || (!string.IsNullOrEmpty(mask) && new DateTime(1, 1, 1, 13, 30, 0).ToString(mask) != DateTime.MinValue.ToString(mask));
         }
         private class DateTimeEdit : DateEdit { protected override RepositoryItem CreateProperties() { return new RepositoryItemDateTimeEdit(); } }
     }
