@@ -6,7 +6,8 @@ Imports R = AlroNix.Tests.RegistryChainTests
 ''' The framework stand-in's rules the program's views rest on: the columns of a class over a
 ''' database view (its members are public fields) read their values; a document's row actions
 ''' show on the forms that hold their action container only; the product gantt's column popup
-''' starts from ungrouped columns the user can type into.
+''' starts from ungrouped columns the user can type into; a list the main window's navigation opens
+''' gets its own view controllers (what the last list's switched off stays with them).
 ''' </summary>
 Public Class StandInChainTests
     Private ReadOnly dialogs As DialogCloser = TestDatabase.Dialogs
@@ -57,6 +58,23 @@ Public Class StandInChainTests
             ' a chart is grouped by the one column the user picks (other runs may have picked one)
             Assert.True(columns.Where(Function(c) c.IsGroupColumn).Count() <= 1)
             Assert.True(CType(popup, DevExpress.ExpressApp.ListView).Model.AllowEdit)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub MainWindow_TheNextListDecidesNewAfterTheTransferedBankTransfers()
+        Using app = LoggedOnApplication()
+            ' the navigation and the view controllers only: the main window's alert controller starts timers that would outlive the test
+            Dim controllers = app.CreateControllers(GetType(ViewController))
+            controllers.Add(New AlroNix.Module.Win.SISShowNavigationItemController())
+            Using window As New Window(app, TemplateContext.ApplicationWindow, True, controllers.ToArray()), form As New DevExpress.ExpressApp.Win.MainForm(app, window)
+                Dim navigation = window.GetController(Of DevExpress.ExpressApp.SystemModule.ShowNavigationItemController)().ShowNavigationItemAction
+                For Each id In {"RegistryBankTransfer_ListView_Transfered", "FixedAssetsCard_ListView"}
+                    navigation.DoExecute(navigation.Items.SelectMany(Function(g) g.Items).First(Function(i) i.Id = id))
+                Next
+                Assert.Equal("FixedAssetsCard_ListView", window.View.Id)
+                Assert.True(window.GetController(Of DevExpress.ExpressApp.SystemModule.NewObjectViewController)().NewObjectAction.Active)
+            End Using
         End Using
     End Sub
 End Class

@@ -56,6 +56,15 @@ namespace DevExpress.ExpressApp
             if (!registering) (controller as WindowController)?.UpdateActivity();
         }
 
+        /// <summary>Puts new view controllers in place of the frame's own, which are deactivated (all, before any leaves) and disposed.</summary>
+        internal void RenewViewControllers(IEnumerable<Controller> fresh)
+        {
+            var old = controllers.OfType<ViewController>().ToList();
+            foreach (ViewController vc in old) vc.SetView(null);
+            foreach (ViewController vc in old) { controllers.Remove(vc); vc.Dispose(); }
+            RegisterControllers(fresh);
+        }
+
         public T GetController<T>() where T : Controller { return controllers.OfType<T>().FirstOrDefault(); }
         public Controller GetController(Type type) { return controllers.FirstOrDefault(type.IsInstanceOfType); }
 

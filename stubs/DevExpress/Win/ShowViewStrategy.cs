@@ -134,6 +134,9 @@ namespace DevExpress.ExpressApp.Win
                 View old = current.View;
                 ListView oldSource = SourceListOf(old);
                 if (oldSource != null && view is DetailView) sourceLists.Add(view, oldSource);
+                // a view the navigation opens gets view controllers of its own, as in a window (tab) of its own: what the
+                // last view's controllers switched off (New, Delete) stays with them
+                if (current.IsMain && source.SourceAction?.Controller is ShowNavigationItemController) current.RenewViewControllers(Application.CreateControllers(typeof(ViewController)));
                 foreach (Controller c in parameters.Controllers) current.RegisterController(c);
                 current.SetView(view);
                 Attach(current);
