@@ -43,13 +43,32 @@ Public Class NavigationTests
     <Fact>
     Public Sub NavigationItemOpensItsViewId()
         Using app = TestDatabase.UpdatedApplication(), window = MainWindow(app)
-            Dim action = window.GetController(Of ShowNavigationItemController)().ShowNavigationItemAction
-            Dim opened As DevExpress.ExpressApp.View = Nothing
-            AddHandler action.Executed, Sub(s, e) opened = e.ShowViewParameters.CreatedView
-            action.DoExecute(action.Items.Find("StorageInHeader_ListView_Editable"))
-            Assert.Equal("StorageInHeader_ListView_Editable", opened.Id)
+            Assert.Equal("StorageInHeader_ListView_Editable", Opened(window, "StorageInHeader_ListView_Editable").Id)
         End Using
     End Sub
+
+    <Fact>
+    Public Sub ListsOnlyTheirJobsNameOpenFromTheNavigationWithTheirJob()
+        Using app = TestDatabase.LoggedOnApplication(), window = MainWindow(app)
+            For Each job In {"PCIGroup_ListView aPCIGenerate", "PCIGroupAging_ListView aGeneratePCIGroupAging", "ABRQueryHeader_ListView aPrintABRReport",
+                             "BallanceHeader_ListView New", "StorageDate_ListView aGenerateStorageDate", "ImmovablesCostRecordEvents_ListView aCreateContractRows_Costs"}
+                Dim ids = job.Split(" "c)
+                Dim view = Opened(window, ids(0))
+                Using shown = TestDatabase.Show(app, view)
+                    Assert.True(shown.Controllers.SelectMany(Function(c) c.Actions).First(Function(a) a.Id = ids(1)).Fits(view), job)
+                End Using
+            Next
+        End Using
+    End Sub
+
+    ''' <summary>The view that the main window's navigation item opens.</summary>
+    Private Function Opened(ByVal window As Window, ByVal id As String) As DevExpress.ExpressApp.View
+        Dim action = window.GetController(Of ShowNavigationItemController)().ShowNavigationItemAction
+        Dim view As DevExpress.ExpressApp.View = Nothing
+        AddHandler action.Executed, Sub(s, e) view = e.ShowViewParameters.CreatedView
+        action.DoExecute(action.Items.Find(id))
+        Return view
+    End Function
 
     ''' <summary>A main window with the program's navigation controllers (the others need a display).</summary>
     Private Function MainWindow(ByVal app As XafApplication) As Window

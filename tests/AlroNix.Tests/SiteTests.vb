@@ -6,7 +6,7 @@ Imports DevExpress.Persistent.BaseImpl
 
 ''' <summary>
 ''' The subcontractor site (004) as its host serves it: a subcontractor's contact opens a work sheet
-''' and closes it with the signed PDF; the navigation items a subcontractor role is denied leave the
+''' and closes it with the signed PDF, which moves it from the open list to the closed one; the navigation items a subcontractor role is denied leave the
 ''' navigation of that role's users, and come back when enabled again.
 ''' </summary>
 Public Class SiteTests
@@ -95,12 +95,17 @@ Public Class SiteTests
                   Dim opened = Sheet("Description = ?", tag)
                   Assert.Equal(eWorkSheetState.eOpened, opened.WorkSheetState)
                   Assert.NotNull(opened.WorkSheetFile_Original)
-                  Page(url & "?do=nav&item=WorkSheet_Header_ListView_Subcontractor", cookies)
+                  ' each list holds the sheets of its state: the open sheet leaves for the closed list when closed
+                  Dim key As String = opened.Oid.ToString()
+                  Assert.DoesNotContain(key, Page(url & "?do=nav&item=WorkSheet_Header_ListView_Subcontractor_Closed", cookies))
+                  Assert.Contains(key, Page(url & "?do=nav&item=WorkSheet_Header_ListView_Subcontractor", cookies))
                   Assert.Contains("f_WorkSheetFile", Page(url, cookies, "do=action&id=aCloseWorkSheet_Subcontractor&sel=" & opened.Oid.ToString()))
                   PostFile(url, cookies, "f_WorkSheetFile", "signed.pdf", Text.Encoding.ASCII.GetBytes("%PDF-1.4 signed"))
                   Dim closed = Sheet("Oid = ?", opened.Oid)
                   Assert.Equal(eWorkSheetState.eClosed, closed.WorkSheetState)
                   Assert.Equal("signed.pdf", closed.WorkSheetFile.FileName)
+                  Assert.Contains(key, Page(url & "?do=nav&item=WorkSheet_Header_ListView_Subcontractor_Closed", cookies))
+                  Assert.DoesNotContain(key, Page(url & "?do=nav&item=WorkSheet_Header_ListView_Subcontractor", cookies))
               End Sub)
     End Sub
 

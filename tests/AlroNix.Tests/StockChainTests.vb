@@ -112,15 +112,8 @@ Public Class StockChainTests
                 Assert.Equal(2, bars.Where(Function(b) b.BarType = eBarType.eAccounted).Count())
                 Assert.All(bars, Sub(b) Assert.Equal(Today.AddDays(-2), b.FromDate))
             End Using
-            ' the chart, as the window shows it, grouped by customer as the user sets its columns
+            ' the chart, as the window shows it on the first Refresh, grouped by customer (the rows list's group column)
             DevExpress.ExpressApp.Win.WinViews.CreateViewControl(view, CType(app.ShowViewStrategy, DevExpress.ExpressApp.Win.WinShowViewStrategy))
-            Accept(Of AlroNix.Module.Win.ProductsGant_VC)(window, "aProductsGant_SetGantItemColumn",
-                Sub(v)
-                    For Each c As ProductsGant_SetGantItemColumn_PopUp In CType(v, DevExpress.ExpressApp.ListView).CollectionSource.List
-                        c.IsGroupColumn = c.ColumnCaption = CaptionOf(app, "Customers")
-                        c.GroupIndex = If(c.IsGroupColumn, 0, -1)
-                    Next
-                End Sub)
             Run(Of AlroNix.Module.Win.ProductsGant_VC)(window, "aProductsGant_Refresh")
             Dim gantt As Object = CType(CType(view.FindItem("G2antt"), DevExpress.ExpressApp.Editors.ViewItem).Control, System.Windows.Forms.Control).Controls.Cast(Of Object)().Single(Function(c) c.GetType().Name = "exg2antt")
             Dim customer = gantt.Items.FindItem(invoice.Customers.FullName, 1)
@@ -462,10 +455,4 @@ Public Class StockChainTests
             End Using
         End Using
     End Sub
-
-    ''' <summary>The caption of the column of the chart rows' list view, which the column popup shows.</summary>
-    Private Shared Function CaptionOf(ByVal app As XafApplication, ByVal id As String) As String
-        Dim rows = CType(CType(app.Model.Views, DevExpress.ExpressApp.Model.IModelNode).GetNode("ProductsGant_ProductsGantRows_ListView"), DevExpress.ExpressApp.Model.IModelListView)
-        Return rows.Columns.Cast(Of DevExpress.ExpressApp.Model.IModelColumn)().Single(Function(c) c.Id = id).Caption
-    End Function
 End Class

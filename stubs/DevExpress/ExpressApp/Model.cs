@@ -20,7 +20,8 @@
 //   <DashboardView Id="D"><Items><DashboardViewItem Id="i" View="X_ListView"/></Items></DashboardView></Views>
 //   <NavigationItems><Items><Item Id="Group"><Items><Item Id="X_ListView_Special" ViewId="X_ListView_Special"/>
 //   </Items></Item></Items></NavigationItems></Application>
-// (a view with only its class gets the class's columns or items, as a generated one), and the values
+// (a view with only its class gets the class's columns or items, as a generated one; <Columns><ColumnInfo
+// Id="c" GroupIndex="0"/></Columns> sets a column's values), and the values
 // of action nodes: <ActionDesign><Actions><Action Id="a" ValidationContexts="c1;c2"/></Actions></ActionDesign>.
 // A detail view's <Layout><LayoutGroup Id="g"><LayoutViewItem Id="i" ViewItem="i"/></LayoutGroup></Layout> names the
 // layout groups that hold its items (kept as the item's value LayoutGroups, "outer;inner").
@@ -620,10 +621,10 @@ namespace DevExpress.ExpressApp.Model.Core
                 }
                 if (node == null) continue;
                 foreach (var attr in v.Attributes().Where(x => x.Name != "Id" && x.Name != "ClassName")) node.SetValue(attr.Name.LocalName, attr.Value);
-                // an item's settings (the editor of a detail view's property: PropertyEditorType)
-                foreach (var item in v.Elements("Items").Elements())
+                // an item's settings (the editor of a detail view's property: PropertyEditorType), a list view column's (GroupIndex)
+                foreach (var item in v.Elements("Items").Concat(v.Elements("Columns")).Elements())
                 {
-                    ModelNode it = node.FindNode("Items")?.FindNode((string)item.Attribute("Id"));
+                    ModelNode it = node.FindNode(item.Parent.Name.LocalName)?.FindNode((string)item.Attribute("Id"));
                     // an action container placed in the view: the actions of its category (ActionContainer) show there
                     if (it == null && item.Name.LocalName == "ActionContainerViewItem") it = node.PropertyNode("Items", typeof(Model.IModelViewItems)).AddChild(typeof(Model.IModelViewItem), (string)item.Attribute("Id"));
                     if (it != null) foreach (var attr in item.Attributes().Where(x => x.Name != "Id")) it.SetValue(attr.Name.LocalName, attr.Value);
