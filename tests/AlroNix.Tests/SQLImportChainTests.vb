@@ -70,7 +70,7 @@ Public Class SQLImportChainTests
                "insert into Auto_VSZ values (7, 'Csavarok'), (8, 'Anyák')")
         Source("sql_Main",
                "create table ET (Cikkszám varchar(20), Megnevezés varchar(60), Megnevezés_Angol varchar(60), Csoport varchar(10), MEgys varchar(5), Description varchar(60), Description_Belső varchar(60), Ár decimal(18,2), DevizásÁr decimal(18,2), Ár_Deviza decimal(18,2), Vonalkód varchar(20), Áfahiv varchar(5), ITJ varchar(10), CsEgys int, BeszCsEgys int, Termékkód varchar(10), StratégiaiKód varchar(10), Súly decimal(18,3), Devizanem varchar(3), Származás varchar(3), Ügyfélszám_Beszállító1 int, Ügyfélszám_Beszállító2 int, Ügyfélszám_Beszállító3 int, ID_Auto_VSZ int)",
-               "insert into ET values ('P-91001', 'Csavar M6', 'Screw M6', 'CS91', 'db', null, null, 120, null, null, '599001', null, '7318', 100, 1000, null, null, 0.01, 'HUF', 'HU', 910020, null, null, 7), ('P-91002', 'Anya M6', null, null, 'db', null, null, 40, null, null, null, null, null, null, null, null, null, null, null, null, null, null, null, null)",
+               "insert into ET values ('P-91001', 'Csavar M6', 'Screw M6', 'CS91', 'k91', null, null, 120, null, null, '599001', null, '7318', 100, 1000, null, null, 0.01, 'HUF', 'HU', 910020, null, null, 7), ('P-91002', 'Anya M6', null, null, 'k91', null, null, 40, null, null, null, null, null, null, null, null, null, null, null, null, null, null, null, null)",
                "create table Főcsoportok (Csoport varchar(10), Megnevezés varchar(40), FőCsoport varchar(10))",
                "insert into Főcsoportok values ('CS91', 'Csavarok', 'F91'), ('AN91', 'Anyák', 'F91')",
                "create table FőCsoportokM (FőCsoport varchar(10))",
@@ -87,7 +87,7 @@ Public Class SQLImportChainTests
             Import(app, window, "Import_Procucts")
             Using check = TestDatabase.NewObjectSpace(app)
                 Dim product = check.FindObject(Of Products)(CriteriaOperator.Parse("ProductNumber='P-91001'"))
-                Assert.Equal({"Csavar M6", "CS91", "F91", "db", "Csavarok"}, {product.ShortName, product.ProductGroups.ShortName, CType(product.ProductGroups.Parent, ProductsGroups).ShortName, product.Units.ShortName, product.CustomsTariff.Description})
+                Assert.Equal({"Csavar M6", "CS91", "F91", "k91", "Csavarok"}, {product.ShortName, product.ProductGroups.ShortName, CType(product.ProductGroups.Parent, ProductsGroups).ShortName, product.Units.ShortName, product.CustomsTariff.Description})
                 Assert.Equal(120.0, product.ListPriceOutHUF)
                 Dim priority = check.FindObject(Of CustomersOrderPriority)(CriteriaOperator.Parse("Products.Oid=?", product.Oid))
                 Assert.Equal(supplier.Oid, priority.CustomersOrder.Oid)
