@@ -6,7 +6,8 @@ Imports AlroNix.Module
 ''' <summary>
 ''' The Windows editors as a user works them: a date typed into a date field is stored in the
 ''' object (a cleared one leaves it blank); a list sorted by a column header selects and opens the
-''' object of the row shown.
+''' object of the row shown; the controllers find the editors and controls they cast in the
+''' items the model gives them.
 ''' </summary>
 Public Class EditorChainTests
     <Fact>
@@ -58,6 +59,63 @@ Public Class EditorChainTests
                 Assert.Same(shown, list.CurrentObject)
                 Assert.Equal(New Object() {shown}, list.SelectedObjects.Cast(Of Object)().ToArray())
             End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ControllersWorkInTheEditorsOfTheirItems()
+        Using app = LoggedOnApplication()
+            Dim os = TestDatabase.NewObjectSpace(app), strategy = CType(app.ShowViewStrategy, WinShowViewStrategy)
+            ' an RTF document typed, a variable inserted at the caret, saved and reopened
+            Dim doc = os.CreateObject(Of RTFDocumentsHandler)()
+            doc.ShortName = "Letter " & Guid.NewGuid().ToString("N").Substring(0, 6)
+            Dim view = app.CreateDetailView(os, "RTFDocumentsHandler_DetailView", True, doc)
+            Dim window = TestDatabase.Show(app, view)
+            WinViews.CreateViewControl(view, strategy)
+            Dim editor = CType(view.FindItem("DocumentBody").Control, Control).Controls.OfType(Of DevExpress.XtraRichEdit.RichEditControl)().Single()
+            editor.Text = "Dear "
+            TestDatabase.AcceptPopup(Of AlroNix.Module.Win.RTFDocumentsHandlerVC)(app, window, "aRTFDocuments_InsertRTFDocVariable",
+                Sub(v) CType(v.CurrentObject, AlroNix.Module.Win.RTFDocumanetsHandler_DocVariable_PopUp).DocVariableString = "PartnerName")
+            window.GetController(Of DevExpress.ExpressApp.SystemModule.ModificationsController)().SaveAction.DoExecute()
+            Dim stored As New DevExpress.XtraRichEdit.RichEditControl With {.RtfText = TestDatabase.NewObjectSpace(app).GetObjectByKey(Of RTFDocumentsHandler)(doc.Oid).DocumentBody}
+            Assert.Contains("Dear", stored.Document.GetText(stored.Document.Range))
+            Assert.Equal("DOCVARIABLE PartnerName", stored.Document.GetText(stored.Document.Fields(0).CodeRange))
+            ' a project's chart drawn with its row; Edit Row opens the row picked in it
+            Dim project = os.CreateObject(Of ProjectHeader)()
+            project.ProjectType = os.CreateObject(Of ProjectType)()
+            project.ProjectType.NumberGenerator = os.FindObject(Of NumberGenerator)(CriteriaOperator.Parse("NumberGeneratorGroups is not null"))
+            Dim row = os.CreateObject(Of ProjectRows)()
+            row.ProjectHeader = project
+            row.TaskName = "Foundations"
+            row.DateStart = New Date(2026, 12, 16)
+            row.DateEnd = New Date(2026, 12, 30)
+            row.ProjectBarType = eProjectBarType.eTask
+            os.CommitChanges()
+            view = app.CreateDetailView(TestDatabase.NewObjectSpace(app), "ProjectHeader_DetailView", True, project)
+            window.SetView(view)
+            WinViews.CreateViewControl(view, strategy)
+            Dim gantt As Object = CType(view.FindItem("G2antt").Control, AlroNix.Module.Win.G2anttUserControl).Controls.Cast(Of Object)().Single(Function(c) c.GetType().Name = "exg2antt")
+            Dim item = gantt.Items.FindItem(row.Oid.ToString(), 0)
+            Assert.NotEqual(0, item)
+            gantt.Items.SelectItem(item) = True
+            Dim opened As DevExpress.ExpressApp.View = Nothing
+            AddHandler window.GetController(Of AlroNix.Module.Win.ProjectVC)().Actions("aProjectEditRow").Executed, Sub(s, e) opened = e.ShowViewParameters.CreatedView
+            TestDatabase.Run(Of AlroNix.Module.Win.ProjectVC)(window, view, "aProjectEditRow")
+            Assert.Equal(row.Oid, CType(opened.CurrentObject, ProjectRows).Oid)
+            ' an offer in's sheet filled becomes its Excel file as Save starts (the empty header then stops it)
+            Dim offer = os.CreateObject(Of OfferInHeader)()
+            view = app.CreateDetailView(os, "OfferInHeader_DetailView", True, offer)
+            window.SetView(view)
+            WinViews.CreateViewControl(view, strategy)
+            CType(view.FindItem("ExcelProperty").Control, AlroNix.Module.Win.ExcelUserControl).FpSpreadControl.ActiveSheet.Cells(0, 0).Value = "Steel"
+            Assert.Throws(Of DevExpress.Persistent.Validation.ValidationException)(Sub() window.GetController(Of DevExpress.ExpressApp.SystemModule.ModificationsController)().SaveAction.DoExecute())
+            Dim sheet As New FarPoint.Win.Spread.FpSpread()
+            Using file As New IO.MemoryStream()
+                offer.ExcelFile.SaveToStream(file)
+                file.Position = 0
+                sheet.OpenExcel(file)
+            End Using
+            Assert.Equal("Steel", sheet.ActiveSheet.Cells(0, 0).Value)
         End Using
     End Sub
 End Class
