@@ -637,10 +637,11 @@ End Enum
 Public Enum eVATMode
     eIn = 1
     eOut = 0
-    SupVat = 2 ' named by the Windows module
-    BirVat = 3 ' named by the Windows module
-    AFA = 4 ' named by the Windows module
-    Tartalmaz = 5 ' named by the Windows module
+    ' named by the Windows module for the partner account its caller books: eIn for payables, eOut for receivables
+    SupVat = eIn ' the bank import's supplier rows
+    BirVat = eOut ' the bank import's customer rows
+    AFA = eOut ' the corner's sales
+    Tartalmaz = eOut ' Daltenia's sales
 End Enum
 
 ''' <summary>
