@@ -100,6 +100,10 @@ Public Class SiteTests
                   Assert.DoesNotContain(key, Page(url & "?do=nav&item=WorkSheet_Header_ListView_Subcontractor_Closed", cookies))
                   Assert.Contains(key, Page(url & "?do=nav&item=WorkSheet_Header_ListView_Subcontractor", cookies))
                   Assert.Contains("f_WorkSheetFile", Page(url, cookies, "do=action&id=aCloseWorkSheet_Subcontractor&sel=" & opened.Oid.ToString()))
+                  ' without the signed file the close is refused, its message on the page that answers OK
+                  Assert.Contains("munkalapot csatolni!", Page(url, cookies, "do=popupok"))
+                  Assert.Equal(eWorkSheetState.eOpened, Sheet("Oid = ?", opened.Oid).WorkSheetState)
+                  Page(url, cookies, "do=action&id=aCloseWorkSheet_Subcontractor&sel=" & opened.Oid.ToString())
                   PostFile(url, cookies, "f_WorkSheetFile", "signed.pdf", Text.Encoding.ASCII.GetBytes("%PDF-1.4 signed"))
                   Dim closed = Sheet("Oid = ?", opened.Oid)
                   Assert.Equal(eWorkSheetState.eClosed, closed.WorkSheetState)

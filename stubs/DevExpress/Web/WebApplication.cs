@@ -97,15 +97,21 @@ namespace DevExpress.ExpressApp.Web
         {
             HttpContext context = HttpContext.Current;
             if (context == null) { Console.Error.WriteLine(text); return; }
-            HttpCookie previous = context.Response.Cookies.AllKeys.Contains(MessageCookie) ? context.Response.Cookies[MessageCookie] : null;
+            HttpCookie previous = MessageCookieOf(context);
             string all = previous != null && !string.IsNullOrEmpty(previous.Value) ? HttpUtility.UrlDecode(previous.Value) + "\n" + text : text;
             context.Response.Cookies.Set(new HttpCookie(MessageCookie, HttpUtility.UrlEncode(all)) { Path = "/" });
         }
 
-        /// <summary>The messages waiting for the current page; they are shown once.</summary>
+        /// <summary>The message cookie this request's answer sets, else the one the browser sent.</summary>
+        private static HttpCookie MessageCookieOf(HttpContext context)
+        {
+            return context.Response.Cookies.AllKeys.Contains(MessageCookie) ? context.Response.Cookies[MessageCookie] : context.Request.Cookies[MessageCookie];
+        }
+
+        /// <summary>The messages waiting for the current page, also those its own request raised; they are shown once.</summary>
         internal static string TakeMessages(HttpContext context)
         {
-            HttpCookie cookie = context.Request.Cookies[MessageCookie];
+            HttpCookie cookie = MessageCookieOf(context);
             if (cookie == null || string.IsNullOrEmpty(cookie.Value)) return null;
             context.Response.Cookies.Set(new HttpCookie(MessageCookie, "") { Path = "/", Expires = DateTime.Now.AddDays(-1) });
             return HttpUtility.UrlDecode(cookie.Value);
@@ -277,7 +283,6 @@ namespace DevExpress.ExpressApp.Web
         protected override void OnLoad(EventArgs e)
         {
             base.OnLoad(e);
-            messages = WebApplication.TakeMessages(Context);
             app = WebApplication.Instance;
             if (app == null) return;
             app.BeginRequest();
@@ -553,6 +558,8 @@ namespace DevExpress.ExpressApp.Web
         protected override void Render(HtmlTextWriter w)
         {
             if (Response.IsRequestBeingRedirected || Context.Items[WebApplication.FileSentKey] != null) return;
+            // Taken after the request's action ran, so its messages show on this page.
+            messages = WebApplication.TakeMessages(Context);
             w.Write("<!DOCTYPE html>\n<html><head><meta charset=\"utf-8\"/><title>");
             w.Write(H(app?.ApplicationName ?? "Application"));
             w.Write("</title></head><body>\n");
