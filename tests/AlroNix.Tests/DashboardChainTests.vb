@@ -13,7 +13,8 @@ Imports Xunit
 ''' <summary>
 ''' A Business Directory dashboard (its XML layout with an SQL data source on the program's own
 ''' database) opened in the viewer and the designer through the program's controllers; the
-''' designer's save stores the layout back in the entry's file.
+''' designer's save stores the layout back in the entry's file; an installation document's dashboard
+''' on the support site's viewer page.
 ''' </summary>
 Public Class DashboardChainTests
     Private ReadOnly dialogs As DialogCloser = TestDatabase.Dialogs
@@ -58,21 +59,25 @@ Public Class DashboardChainTests
         Return found
     End Function
 
+    ''' <summary>The two units the layout's query of the tag reads, and the database user the dashboard reads them as (its entry keeps the name and password).</summary>
+    Private Shared Sub NewUnits(ByVal os As XPObjectSpace, ByVal tag As String)
+        For Each host In {"localhost", "127.0.0.1"}
+            os.Session.ExecuteNonQuery("CREATE USER IF NOT EXISTS 'dashboard'@'" & host & "' IDENTIFIED BY 'dashboard'")
+            os.Session.ExecuteNonQuery("GRANT SELECT ON alronix_test.* TO 'dashboard'@'" & host & "'")
+        Next
+        For Each name In {"D" & tag & "a", "D" & tag & "b"}
+            Dim u = os.CreateObject(Of Units)()
+            u.ShortName = name
+            u.ShortName_Gb = name & " gb"
+        Next
+    End Sub
+
     <Fact>
     Public Sub DashboardOpensInViewerAndDesignerAndSavesItsLayout()
         Using app = TestDatabase.UpdatedApplication()
             Dim tag = Guid.NewGuid().ToString("N").Substring(0, 6)
             Dim os = TestDatabase.NewObjectSpace(app)
-            ' the dashboard reads the database as a user of its own (the entry keeps its name and password)
-            For Each host In {"localhost", "127.0.0.1"}
-                os.Session.ExecuteNonQuery("CREATE USER IF NOT EXISTS 'dashboard'@'" & host & "' IDENTIFIED BY 'dashboard'")
-                os.Session.ExecuteNonQuery("GRANT SELECT ON alronix_test.* TO 'dashboard'@'" & host & "'")
-            Next
-            For Each name In {"D" & tag & "a", "D" & tag & "b"}
-                Dim u = os.CreateObject(Of Units)()
-                u.ShortName = name
-                u.ShortName_Gb = name & " gb"
-            Next
+            NewUnits(os, tag)
             Dim entry = os.CreateObject(Of BusinessDirectory)()
             entry.IsDashBoard = True
             entry.SQLType = eSQLType.MySQL
@@ -100,5 +105,54 @@ Public Class DashboardChainTests
                 Assert.Contains("Orders " & tag, Encoding.UTF8.GetString(stored.ToArray()))
             End Using
         End Using
+    End Sub
+
+    ''' <summary>A customer's contact opens on the support site the dashboard of an installation document handed over to the customer: the viewer page shows its grid's rows.</summary>
+    <Fact>
+    Public Sub InstallationDocumentsDashboardShowsItsRowsOnTheSupportSite()
+        Dim tag = Guid.NewGuid().ToString("N").Substring(0, 6)
+        Dim doc As InstallationDocumentations
+        Using app = TestDatabase.UpdatedApplication(), os = TestDatabase.NewObjectSpace(app)
+            NewUnits(os, tag)
+            Dim user = os.CreateObject(Of User)()
+            user.UserName = "dash" & tag
+            user.SetPassword("pw")
+            Dim contact = os.CreateObject(Of Contacts)()
+            contact.User = user
+            contact.Customers = os.CreateObject(Of Customers)()
+            Dim header = os.CreateObject(Of TakeoverProtocolHeader)()
+            header.TakeoverProtocolType = os.CreateObject(Of TakeoverProtocolType)()
+            header.TakeoverProtocolType.NumberGenerator = StockChainTests.NewGenerator(os, "H" & tag)
+            header.CustomersFrom = os.CreateObject(Of CustomersFrom)()
+            header.Customers = contact.Customers
+            header.IsEditable = False
+            Dim row = os.CreateObject(Of TakeoverProtocolRows)()
+            row.TakeoverProtocolHeader = header
+            row.Installation = os.CreateObject(Of Installation)()
+            row.Installation.InstallationType = os.CreateObject(Of InstallationType)()
+            row.Installation.InstallationType.NumberGenerator = StockChainTests.NewGenerator(os, "I" & tag)
+            row.Installation.TakeoverProtocolRows = row
+            doc = os.CreateObject(Of InstallationDocumentations)()
+            doc.Installation = row.Installation
+            doc.IsDashboard = True
+            doc.XML_SqlType = eSQLType.MySQL
+            doc.XML_ServerName = "127.0.0.1"
+            doc.XML_DatabaseName = "alronix_test"
+            doc.XML_UserName = "dashboard"
+            doc.XML_Password = "dashboard"
+            doc.File = os.CreateObject(Of FileData)()
+            doc.File.LoadFromStream("Units" & tag & ".xml", New MemoryStream(Encoding.UTF8.GetBytes(String.Format(Layout, tag))))
+            os.CommitChanges()
+        End Using
+        WebTests.Serve("001_part", "AlroNix.Support.Web.dll", 8088,
+              Sub(url)
+                  Dim cookies As New Net.CookieContainer()
+                  WebTests.Request(url, cookies)
+                  WebTests.Request(url, cookies, "do=logon&p_UserName=dash" & tag & "&p_Password=pw")
+                  WebTests.Request(url & "?do=nav&item=Installation_InstallationDocumentations_ListView_Support", cookies)
+                  Assert.Contains("window.open('Controls/DashboardViewer.aspx')", WebTests.Request(url, cookies, "do=action&id=aInstallationDocumentations_OpenDashboardWithViewer&sel=" & doc.Oid.ToString()))
+                  Dim page = WebTests.Request(url.Replace("Default.aspx", "Controls/DashboardViewer.aspx"), cookies)
+                  Assert.Contains("<tr><td>D" & tag & "a</td><td>D" & tag & "a gb</td></tr><tr><td>D" & tag & "b</td><td>D" & tag & "b gb</td></tr>", page)
+              End Sub)
     End Sub
 End Class

@@ -256,7 +256,7 @@ Public Class StockChainTests
         End Using
     End Sub
 
-    Private Shared Function NewGenerator(ByVal os As XPObjectSpace, ByVal name As String) As NumberGenerator
+    Friend Shared Function NewGenerator(ByVal os As XPObjectSpace, ByVal name As String) As NumberGenerator
         Dim g = os.CreateObject(Of NumberGenerator)()
         g.ShortName = name
         g.SerialNumberDigit = 4

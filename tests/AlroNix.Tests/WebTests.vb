@@ -38,13 +38,14 @@ Public Class WebTests
         End Using
     End Function
 
-    ''' <summary>Serves a copy of a site folder, on the test database, with its host and hands its address to the check.</summary>
+    ''' <summary>Serves a copy of a site folder (its pages, the dashboard viewer's too), on the test database, with its host and hands its address to the check.</summary>
     Friend Shared Sub Serve(ByVal part As String, ByVal assembly As String, ByVal port As Integer, ByVal check As Action(Of String))
         TestDatabase.UpdatedApplication().Dispose()
         Dim root As String = RepositoryRoot()
         Dim site As String = Path.Combine(Path.GetTempPath(), "alronix-site-" & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(Path.Combine(site, "bin"))
-        For Each f In {"Default.aspx", "Global.asax", "Web.config", "Model.xafml"}
+        Directory.CreateDirectory(Path.Combine(site, "Controls"))
+        For Each f In {"Default.aspx", "Global.asax", "Web.config", "Model.xafml", Path.Combine("Controls", "DashboardViewer.aspx")}
             File.Copy(Path.Combine(root, part, "src", f), Path.Combine(site, f))
         Next
         For Each f In Directory.GetFiles(Path.Combine(root, part, "src", "bin"))

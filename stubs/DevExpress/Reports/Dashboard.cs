@@ -28,6 +28,15 @@ namespace DevExpress.DashboardCommon
         }
         /// <summary>The layout's items (grids, charts...): each names its data source and the columns (DataItems) it shows.</summary>
         internal IEnumerable<XElement> Items => layout.Element("Items")?.Elements() ?? Enumerable.Empty<XElement>();
+        /// <summary>An item's columns (its DataItems', else all of them) and its data source's rows, read by the custom SQL query.</summary>
+        internal (List<string> Columns, DataTable Rows) ItemData(XElement item)
+        {
+            var source = DataSources.FirstOrDefault(d => d.ComponentName == (string)item.Attribute("DataSource"));
+            var table = source?.Fill() ?? new DataTable();
+            var columns = item.Element("DataItems")?.Elements().Select(d => (string)d.Attribute("DataMember")).Where(table.Columns.Contains).ToList();
+            if (columns == null || columns.Count == 0) columns = table.Columns.Cast<DataColumn>().Select(c => c.ColumnName).ToList();
+            return (columns, table);
+        }
         public void SaveToXml(string fileName) { using (var f = File.Create(fileName)) SaveToXml(f); }
         public void SaveToXml(Stream stream) => new XDocument(layout).Save(stream);
         public void Dispose() { }
@@ -89,12 +98,9 @@ namespace DevExpress.DashboardWin
             foreach (var item in dashboard.Items)
             {
                 items.Controls.Add(new Label { Text = (string)item.Attribute("Name") ?? item.Name.LocalName, AutoSize = true });
-                var source = dashboard.DataSources.FirstOrDefault(d => d.ComponentName == (string)item.Attribute("DataSource"));
-                DataTable table;
-                try { table = source?.Fill() ?? new DataTable(); }
+                List<string> columns; DataTable table;
+                try { (columns, table) = dashboard.ItemData(item); }
                 catch (Exception ex) { items.Controls.Add(new Label { Text = ex.Message, AutoSize = true, ForeColor = System.Drawing.Color.Red }); continue; }
-                var columns = item.Element("DataItems")?.Elements().Select(d => (string)d.Attribute("DataMember")).Where(table.Columns.Contains).ToList();
-                if (columns == null || columns.Count == 0) columns = table.Columns.Cast<DataColumn>().Select(c => c.ColumnName).ToList();
                 var grid = new DataGridView { ReadOnly = true, AllowUserToAddRows = false, RowHeadersVisible = false, Width = 600, Height = 60 + 22 * Math.Min(table.Rows.Count, 15) };
                 foreach (var c in columns) grid.Columns.Add(c, c);
                 foreach (DataRow row in table.Rows) grid.Rows.Add(columns.Select(c => row[c]).ToArray());

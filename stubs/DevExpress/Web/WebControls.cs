@@ -136,7 +136,7 @@ namespace DevExpress.DashboardWeb
             return args;
         }
 
-        /// <summary>The dashboard file's name and title, and each data source with the connection the handlers give it.</summary>
+        /// <summary>The dashboard file's name and title, each data source with the connection the handlers give it, and each item as a table of its rows (or the error reading them).</summary>
         protected override void RenderContents(HtmlTextWriter writer)
         {
             writer.WriteEncodedText(System.IO.Path.GetFileName(DashboardXmlFile ?? ""));
@@ -148,12 +148,32 @@ namespace DevExpress.DashboardWeb
             writer.Write("</h2><ul>");
             foreach (var ds in dashboard.DataSources)
             {
-                var p = OnConfigureDataConnection(ds.ComponentName ?? ds.Name).ConnectionParameters as DevExpress.DataAccess.ConnectionParameters.ServerDataConnectionParametersBase;
+                ds.ConnectionParameters = OnConfigureDataConnection(ds.ComponentName ?? ds.Name).ConnectionParameters;
+                var p = ds.ConnectionParameters as DevExpress.DataAccess.ConnectionParameters.ServerDataConnectionParametersBase;
                 writer.Write("<li>");
                 writer.WriteEncodedText(ds.Name + ": " + (p == null ? "" : p.GetType().Name + " " + p.ServerName + "/" + p.DatabaseName));
                 writer.Write("</li>");
             }
             writer.Write("</ul>");
+            foreach (var item in dashboard.Items)
+            {
+                writer.Write("<h3>");
+                writer.WriteEncodedText((string)item.Attribute("Name") ?? item.Name.LocalName);
+                writer.Write("</h3>");
+                List<string> columns; System.Data.DataTable table;
+                try { (columns, table) = dashboard.ItemData(item); }
+                catch (Exception ex) { writer.Write("<p class=\"error\" style=\"color:red\">"); writer.WriteEncodedText(ex.Message); writer.Write("</p>"); continue; }
+                writer.Write("<table border=\"1\"><tr>");
+                foreach (var c in columns) { writer.Write("<th>"); writer.WriteEncodedText(c); writer.Write("</th>"); }
+                writer.Write("</tr>");
+                foreach (System.Data.DataRow row in table.Rows)
+                {
+                    writer.Write("<tr>");
+                    foreach (var c in columns) { writer.Write("<td>"); writer.WriteEncodedText(Convert.ToString(row[c])); writer.Write("</td>"); }
+                    writer.Write("</tr>");
+                }
+                writer.Write("</table>");
+            }
         }
     }
 }
