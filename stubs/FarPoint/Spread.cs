@@ -1,6 +1,7 @@
 // Stand-in for FarPoint Spread for Windows Forms (FarPoint.Win.Spread): a grid control holding
-// sheets of cells (text, value, formula, style). Save/Open use a plain XML file of the cells;
-// OpenExcel/SaveExcel read and write .xlsx through ClosedXML.
+// sheets of cells (text, value, formula, style). Save/Open use a plain XML file of the cells (with
+// their tags, the headers' cells and the hidden rows and columns); OpenExcel/SaveExcel read and write
+// .xlsx through ClosedXML.
 using System;
 using System.Collections.Generic;
 using System.Drawing;
@@ -138,6 +139,7 @@ namespace FarPoint.Win.Spread
         public int Count => count();
         public Column Default { get; } = new Column();
         public Column this[int index] => items.TryGetValue(index, out var c) ? c : items[index] = new Column();
+        internal IEnumerable<int> Hidden => items.Where(kv => !kv.Value.Visible).Select(kv => kv.Key);
     }
     public class Rows
     {
@@ -147,6 +149,7 @@ namespace FarPoint.Win.Spread
         public int Count => count();
         public Row Default { get; } = new Row();
         public Row this[int index] => items.TryGetValue(index, out var r) ? r : items[index] = new Row();
+        internal IEnumerable<int> Hidden => items.Where(kv => !kv.Value.Visible).Select(kv => kv.Key);
     }
     /// <summary>The column header: its own rows of cells over the sheet's columns.</summary>
     public class ColumnHeader : CellArea { internal ColumnHeader(SheetView s) : base(s, s.Area.Columns) { } }
@@ -303,23 +306,34 @@ namespace FarPoint.Win.Spread
 
         // ---- files ----
         public bool Save(string fileName, bool dataOnly) { using (var f = File.Create(fileName)) return Save(f, dataOnly); }
+        /// <summary>Writes the sheets: the cells (values, formulas, tags) of the data area and of both headers, the headers' sizes and the hidden rows and columns.</summary>
         public bool Save(Stream stream, bool dataOnly)
         {
             var root = new XElement("Spread");
             foreach (var s in Sheets)
             {
-                var sx = new XElement("Sheet", new XAttribute("Name", s.SheetName), new XAttribute("Rows", s.RowCount), new XAttribute("Columns", s.ColumnCount));
-                foreach (var kv in s.Area.cells.Where(k => k.Value.Value != null || k.Value.Formula != null))
-                {
-                    var cx = new XElement("Cell", new XAttribute("Row", kv.Key.Item1), new XAttribute("Column", kv.Key.Item2));
-                    if (kv.Value.Formula != null) cx.Add(new XAttribute("Formula", kv.Value.Formula));
-                    else cx.Add(new XAttribute("Type", kv.Value.Value.GetType().FullName), new XAttribute("Value", Convert.ToString(kv.Value.Value, System.Globalization.CultureInfo.InvariantCulture)));
-                    sx.Add(cx);
-                }
+                var sx = new XElement("Sheet", new XAttribute("Name", s.SheetName), new XAttribute("Rows", s.RowCount), new XAttribute("Columns", s.ColumnCount),
+                    new XAttribute("HeaderRows", s.ColumnHeader.RowCount), new XAttribute("HeaderColumns", s.RowHeader.ColumnCount),
+                    new XAttribute("HiddenRows", string.Join(" ", s.Rows.Hidden)), new XAttribute("HiddenColumns", string.Join(" ", s.Columns.Hidden)),
+                    new XAttribute("HiddenHeaderRows", string.Join(" ", s.ColumnHeader.Rows.Hidden)), new XAttribute("HiddenHeaderColumns", string.Join(" ", s.RowHeader.Columns.Hidden)));
+                SaveCells(sx, "Cell", s.Area);
+                SaveCells(sx, "ColumnHeaderCell", s.ColumnHeader);
+                SaveCells(sx, "RowHeaderCell", s.RowHeader);
                 root.Add(sx);
             }
             new XDocument(root).Save(stream);
             return true;
+        }
+        static void SaveCells(XElement sx, string name, CellArea area)
+        {
+            foreach (var kv in area.cells.Where(k => k.Value.Value != null || k.Value.Formula != null || k.Value.Tag != null))
+            {
+                var cx = new XElement(name, new XAttribute("Row", kv.Key.Item1), new XAttribute("Column", kv.Key.Item2));
+                if (kv.Value.Formula != null) cx.Add(new XAttribute("Formula", kv.Value.Formula));
+                else if (kv.Value.Value != null) cx.Add(new XAttribute("Type", kv.Value.Value.GetType().FullName), new XAttribute("Value", Convert.ToString(kv.Value.Value, System.Globalization.CultureInfo.InvariantCulture)));
+                if (kv.Value.Tag != null) cx.Add(new XAttribute("Tag", Convert.ToString(kv.Value.Tag, System.Globalization.CultureInfo.InvariantCulture)));
+                sx.Add(cx);
+            }
         }
         public bool Open(string fileName) { using (var f = File.OpenRead(fileName)) return Open(f); }
         public bool Open(Stream stream)
@@ -329,21 +343,35 @@ namespace FarPoint.Win.Spread
             foreach (var sx in doc.Root.Elements("Sheet"))
             {
                 var s = new SheetView((string)sx.Attribute("Name")) { RowCount = (int)sx.Attribute("Rows"), ColumnCount = (int)sx.Attribute("Columns") };
-                foreach (var cx in sx.Elements("Cell"))
-                {
-                    var cell = s.Cells[(int)cx.Attribute("Row"), (int)cx.Attribute("Column")];
-                    if (cx.Attribute("Formula") != null) cell.Formula = (string)cx.Attribute("Formula");
-                    else
-                    {
-                        var type = Type.GetType((string)cx.Attribute("Type")) ?? typeof(string);
-                        cell.Value = Convert.ChangeType((string)cx.Attribute("Value"), type, System.Globalization.CultureInfo.InvariantCulture);
-                    }
-                }
+                s.ColumnHeader.RowCount = (int?)sx.Attribute("HeaderRows") ?? 1;
+                s.RowHeader.ColumnCount = (int?)sx.Attribute("HeaderColumns") ?? 1;
+                foreach (var i in Indexes(sx, "HiddenRows")) s.Rows[i].Visible = false;
+                foreach (var i in Indexes(sx, "HiddenColumns")) s.Columns[i].Visible = false;
+                foreach (var i in Indexes(sx, "HiddenHeaderRows")) s.ColumnHeader.Rows[i].Visible = false;
+                foreach (var i in Indexes(sx, "HiddenHeaderColumns")) s.RowHeader.Columns[i].Visible = false;
+                OpenCells(sx, "Cell", s.Area);
+                OpenCells(sx, "ColumnHeaderCell", s.ColumnHeader);
+                OpenCells(sx, "RowHeaderCell", s.RowHeader);
                 Sheets.Add(s);
             }
             if (Sheets.Count == 0) Sheets.Add(new SheetView());
             ActiveSheetIndex = 0; Invalidate();
             return true;
+        }
+        static IEnumerable<int> Indexes(XElement sx, string name) => ((string)sx.Attribute(name) ?? "").Split(new[] { ' ' }, StringSplitOptions.RemoveEmptyEntries).Select(int.Parse);
+        static void OpenCells(XElement sx, string name, CellArea area)
+        {
+            foreach (var cx in sx.Elements(name))
+            {
+                var cell = area.Cells[(int)cx.Attribute("Row"), (int)cx.Attribute("Column")];
+                if (cx.Attribute("Formula") != null) cell.Formula = (string)cx.Attribute("Formula");
+                else if (cx.Attribute("Type") != null)
+                {
+                    var type = Type.GetType((string)cx.Attribute("Type")) ?? typeof(string);
+                    cell.Value = Convert.ChangeType((string)cx.Attribute("Value"), type, System.Globalization.CultureInfo.InvariantCulture);
+                }
+                if (cx.Attribute("Tag") != null) cell.Tag = (string)cx.Attribute("Tag");
+            }
         }
         public bool OpenExcel(string fileName) { using (var f = File.OpenRead(fileName)) return OpenExcel(f); }
         public bool OpenExcel(Stream stream)

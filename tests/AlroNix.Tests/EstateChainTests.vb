@@ -237,6 +237,7 @@ Public Class EstateChainTests
             Dim flats = os.GetObjects(Of Apartments)(CriteriaOperator.Parse("ImmovableGroups=?", group)).OrderBy(Function(a) a.UniqueTag).ToList()
             Dim sheet = os.CreateObject(Of ImmovablesCostRecordExcel)()
             sheet.ShortName = water.GroupName
+            Dim earlier As ImmovablesCostRecordEvents = Nothing
             For Each flat In flats
                 Dim meter = os.CreateObject(Of ImmovablesCostRecord)()
                 meter.Immovables = flat
@@ -246,6 +247,7 @@ Public Class EstateChainTests
                 Dim row = os.CreateObject(Of ImmovablesCostRecordExcelImmovables)()
                 row.ImmovablesCostRecordExcel = sheet
                 row.Immovables = flat
+                If earlier Is Nothing Then earlier = os.CreateObject(Of ImmovablesCostRecordEvents)() : earlier.ImmovablesCostRecord = meter : earlier.ReadedValue = 1000 : earlier.IsReader = True
             Next
             os.CommitChanges()
             Dim view = app.CreateDetailView(os, "ImmovablesCostRecordExcel_DetailView", True, os.GetObject(sheet))
@@ -254,8 +256,14 @@ Public Class EstateChainTests
             Next
             window.SetView(view)
             DevExpress.ExpressApp.Win.WinViews.CreateViewControl(view, CType(app.ShowViewStrategy, DevExpress.ExpressApp.Win.WinShowViewStrategy))
+            CType(window.GetController(Of AlroNix.Module.Win.ImmovablesCostRecordExcelVC)().Actions("aInsertCostRecords"), SimpleAction).DoExecute()
+            ' the sheet is saved, closed and opened again: its file brings back the headers' group and immovable keys and the cells' tags
+            window.GetController(Of DevExpress.ExpressApp.SystemModule.ModificationsController)().SaveAction.DoExecute()
+            Dim reopened = TestDatabase.NewObjectSpace(app)
+            view = app.CreateDetailView(reopened, "ImmovablesCostRecordExcel_DetailView", True, reopened.GetObject(sheet))
+            window.SetView(view)
+            DevExpress.ExpressApp.Win.WinViews.CreateViewControl(view, CType(app.ShowViewStrategy, DevExpress.ExpressApp.Win.WinShowViewStrategy))
             Dim controller = window.GetController(Of AlroNix.Module.Win.ImmovablesCostRecordExcelVC)()
-            CType(controller.Actions("aInsertCostRecords"), SimpleAction).DoExecute()
             ' a reading whose serial number belongs to no meter is left out
             Dim file = ReadingsWorkbook(Tuple.Create(water.GroupName & "01", 1250.5), Tuple.Create("unknown", 99.0), Tuple.Create(water.GroupName & "02", 2310.0))
             dialogs.PickingFile(file, Sub() CType(controller.Actions("aImportCostRecords"), SimpleAction).DoExecute())
@@ -271,6 +279,7 @@ Public Class EstateChainTests
             Assert.Equal({1250.5, 2310.0}, events.Select(Function(e) e.ReadedValueDiff)) ' no reading before: the whole reading is used
             Assert.Equal({437675.0, 808500.0}, events.Select(Function(e) e.ReadedValueSumPrice))
             Assert.Equal({flats(0).Oid, flats(1).Oid}, events.Select(Function(e) e.ImmovablesCostRecord.Immovables.Oid))
+            Assert.Null(TestDatabase.NewObjectSpace(app).FindObject(Of ImmovablesCostRecordEvents)(CriteriaOperator.Parse("Oid=?", earlier.Oid))) ' the reading the sheet was opened with is replaced
             Assert.Empty(dialogs.Messages)
         End Using
     End Sub
