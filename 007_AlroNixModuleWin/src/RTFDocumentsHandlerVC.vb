@@ -182,6 +182,7 @@ Public Class RTFDocumentsHandlerVC
                     ' into this one before it can be linked.
                     .BusinessDirectory_Parent = os.GetObject(hf.BusinessDirectory)
                     .IsFolder = False
+                    .ShortName = CombineS
                     .FileData = LoadOtherFile(PathS + CombineS, New DevExpress.Persistent.BaseImpl.FileData(os.Session))
                     .FileCreated = GetFileCreatedDate(PathS + CombineS)
                     .FileModified = GetFileModifiedDate((PathS + CombineS))

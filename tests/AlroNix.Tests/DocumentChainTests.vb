@@ -6,7 +6,8 @@ Imports View = DevExpress.ExpressApp.View
 
 ''' <summary>
 ''' The document jobs through the program's own controllers: a spreadsheet of the business directory
-''' opened, computed and saved, and the texts used before offered again on an invoice.
+''' opened, computed and saved, an RTF template's fields filled and the document filed in a folder, and
+''' the texts used before offered again on an invoice.
 ''' </summary>
 Public Class DocumentChainTests
     Private ReadOnly dialogs As DialogCloser = TestDatabase.Dialogs
@@ -72,6 +73,44 @@ Public Class DocumentChainTests
             back.LoadDocument(saved, DevExpress.Spreadsheet.DocumentFormat.OpenXml)
             Assert.Equal("=A1*A2", back.Worksheets(0).Cells("A3").Formula)
             Assert.Equal(15.0, back.Worksheets(0).Cells("A3").Value.NumericValue)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub RTFTemplateFilledWithTheTypedValuesIsFiledInTheChosenFolder()
+        Dim body As New DevExpress.XtraRichEdit.RichEditControl()
+        With body.Document
+            .InsertText(.CaretPosition, "Buyer: ")
+            .Fields.Add(.CaretPosition, "DOCVARIABLE Buyer")
+            .InsertText(.CaretPosition, ", price: ")
+            .Fields.Add(.CaretPosition, "DOCVARIABLE Price")
+        End With
+        Using app = TestDatabase.UpdatedApplication()
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim folder = os.CreateObject(Of BusinessDirectory)()
+            folder.ShortName = name
+            Dim template = os.CreateObject(Of RTFDocumentsHandler)()
+            template.ShortName = name
+            template.DocumentBody = body.RtfText
+            os.CommitChanges()
+            Dim list = app.CreateListView(os, GetType(RTFDocumentsHandler), True)
+            Dim window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            window.SetView(list)
+            list.SetSelection({template})
+            ' the popup lists a row per field, whose value the user types
+            TestDatabase.AcceptPopup(Of AlroNix.Module.Win.RTFDocumentsHandlerVC)(app, window, "aRFTDocuments_CreateBusinessDirectoryDocument",
+                Sub(v)
+                    CType(v.CurrentObject, RTFDocumentsCreatorHeader).RTFExportFileType = eRTFExportFileType.eRTF
+                    CType(v.CurrentObject, RTFDocumentsCreatorHeader).BusinessDirectory = v.ObjectSpace.GetObject(folder)
+                    Dim rows = CType(CType(v, DetailView).FindItem("RTFDocumentsCreatorRows"), DevExpress.ExpressApp.Editors.ListPropertyEditor).ListView.CollectionSource.List
+                    CType(rows(0), RTFDocumentsCreatorRows).ValueString = "Kovacs Ltd"
+                    CType(rows(1), RTFDocumentsCreatorRows).ValueString = "25000"
+                End Sub)
+            Assert.Empty(dialogs.Messages)
+            Dim saved As New MemoryStream()
+            TestDatabase.NewObjectSpace(app).FindObject(Of BusinessDirectory)(CriteriaOperator.Parse("BusinessDirectory_Parent.Oid = ?", folder.Oid)).FileData.SaveToStream(saved)
+            Dim filed As New DevExpress.XtraRichEdit.RichEditControl With {.RtfText = Text.Encoding.UTF8.GetString(saved.ToArray())}
+            Assert.Equal("Buyer: Kovacs Ltd, price: 25000", filed.Document.GetText(filed.Document.Range))
         End Using
     End Sub
 

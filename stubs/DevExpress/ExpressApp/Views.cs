@@ -398,7 +398,7 @@ namespace DevExpress.ExpressApp.DC
         public bool IsPublic { get { return true; } }
         public bool IsReadOnly { get { return property != null ? !property.CanWrite || property.GetSetMethod() == null : fieldInfo.IsInitOnly; } }
         public bool IsPersistent { get { return !IsReadOnly && Member.GetCustomAttributes(typeof(DevExpress.Xpo.NonPersistentAttribute), true).Length == 0; } }
-        public bool IsList { get { return MemberType != typeof(string) && !MemberType.IsArray && (typeof(IList).IsAssignableFrom(MemberType) || MemberType.Name.StartsWith("XPCollection")); } }
+        public bool IsList { get { return MemberType != typeof(string) && !MemberType.IsArray && (typeof(IList).IsAssignableFrom(MemberType) || MemberType.IsGenericType && MemberType.GetGenericTypeDefinition() == typeof(IList<>) || MemberType.Name.StartsWith("XPCollection")); } }
         internal bool DeclaredHere { get { return Member.DeclaringType == Owner.Type; } }
         public Type ListElementType { get { return IsList ? global::DevExpress.ExpressApp.Model.Core.ApplicationModelBuilder.ElementTypeOf(this) : null; } }
         public object GetValue(object obj) { return property != null ? property.GetValue(obj, null) : fieldInfo.GetValue(obj); }
