@@ -6,7 +6,6 @@ using System;
 using System.Collections;
 using System.Collections.Generic;
 using System.Drawing;
-using System.Drawing.Printing;
 using System.Linq;
 using System.Windows.Forms;
 
@@ -55,7 +54,8 @@ namespace exontrol.EXG2ANTTLib
         /// <summary>A column by index, or by caption or key.</summary>
         public Column this[object index] => index is string s ? list.FirstOrDefault(c => c.Key == s || c.Caption == s) : list[Convert.ToInt32(index)];
         public Column Add(object caption) { var c = new Column(list.Count, caption); list.Add(c); owner.Redraw(); return c; }
-        public void Clear() { list.Clear(); owner.Redraw(); }
+        /// <summary>Removes the columns and with them the items, whose cells they hold.</summary>
+        public void Clear() { list.Clear(); owner.Items.RemoveAllItems(); }
         public IEnumerator GetEnumerator() => list.GetEnumerator();
         internal IEnumerable<Column> All => list;
     }
@@ -436,22 +436,22 @@ namespace exontrol.EXG2ANTTLib
 
 namespace exontrol.EXPRINTLib
 {
-    /// <summary>Prints a gantt control: Preview opens the print preview of its drawing.</summary>
+    /// <summary>Prints a gantt control: Preview opens a window with its drawing, as the reports' preview does (Escape closes it; no printer needed).</summary>
     public class exprint
     {
         public string Options { get; set; }
         public object PrintExt { get; set; }
-        PrintDocument Document()
+        public void Preview()
         {
-            var pd = new PrintDocument();
-            pd.PrintPage += (s, e) =>
+            var gantt = (exontrol.EXG2ANTTLib.exg2antt)PrintExt;
+            var bmp = new Bitmap(Math.Max(1, gantt.Width), Math.Max(1, gantt.Height));
+            using (var g = Graphics.FromImage(bmp)) { g.Clear(Color.White); gantt.Render(g, new Rectangle(Point.Empty, bmp.Size)); }
+            using (var f = new Form { Text = "Print Preview", Width = 800, Height = 600, KeyPreview = true, AutoScroll = true })
             {
-                if (PrintExt is exontrol.EXG2ANTTLib.exg2antt g) g.Render(e.Graphics, e.MarginBounds);
-                else if (PrintExt is Control c) using (var bmp = new Bitmap(Math.Max(1, c.Width), Math.Max(1, c.Height))) { c.DrawToBitmap(bmp, new Rectangle(0, 0, bmp.Width, bmp.Height)); e.Graphics.DrawImage(bmp, e.MarginBounds.Location); }
-                e.HasMorePages = false;
-            };
-            return pd;
+                f.KeyDown += (s, e) => { if (e.KeyCode == Keys.Escape) f.Close(); };
+                f.Controls.Add(new PictureBox { Image = bmp, SizeMode = PictureBoxSizeMode.AutoSize });
+                f.ShowDialog();
+            }
         }
-        public void Preview() { using (var dlg = new PrintPreviewDialog { Document = Document() }) dlg.ShowDialog(); }
     }
 }

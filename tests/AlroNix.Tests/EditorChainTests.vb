@@ -116,6 +116,10 @@ Public Class EditorChainTests
             AddHandler window.GetController(Of AlroNix.Module.Win.ProjectVC)().Actions("aProjectEditRow").Executed, Sub(s, e) opened = e.ShowViewParameters.CreatedView
             TestDatabase.Run(Of AlroNix.Module.Win.ProjectVC)(window, view, "aProjectEditRow")
             Assert.Equal(row.Oid, CType(opened.CurrentObject, ProjectRows).Oid)
+            ' Print opens the chart's preview, with no printer needed
+            TestDatabase.Dialogs.Messages.Clear()
+            TestDatabase.Run(Of AlroNix.Module.Win.ProjectVC)(window, view, "aProjectG2anttPrint")
+            Assert.Equal({"Print Preview"}, TestDatabase.Dialogs.Messages)
             ' an offer in's sheet filled becomes its Excel file as Save starts (the empty header then stops it)
             Dim offer = os.CreateObject(Of OfferInHeader)()
             view = app.CreateDetailView(os, "OfferInHeader_DetailView", True, offer)

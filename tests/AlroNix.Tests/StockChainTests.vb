@@ -121,6 +121,9 @@ Public Class StockChainTests
             For Each row As ProductsGantRows In chart.ProductsGantRows
                 Assert.NotEqual(0, gantt.Items.FindItem(row.Oid.ToString(), 0))
             Next
+            ' the next Refresh draws the same rows once: the customer's group row and its two rows
+            Run(Of AlroNix.Module.Win.ProductsGant_VC)(window, "aProductsGant_Refresh")
+            Assert.Equal(3, Enumerable.Range(0, 6).Count(Function(i) gantt.ItemFromPoint(0, gantt.HeaderHeight + i * gantt.DefaultItemHeight + 1) <> 0))
             Assert.Empty(dialogs.Messages)
         End Using
     End Sub
