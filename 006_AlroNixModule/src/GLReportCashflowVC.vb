@@ -78,7 +78,7 @@ Partial Public Class GLReportCashflowVC
                 _Row.GLReportRowsState = eGLReportRowsState.eGLFinal
                 _Row.LiquidAssets = Item.LiquidAssets
                 _Row.CustomersFrom = Item.GLHeader.CustomersFrom
-                _Row.DateExecution = If(_Open, _Header.FromDate.Date, Item.GLHeader.DateExecution)
+                _Row.DateExecution = If(_Open, _Header.FromDate.Date, Item.GLHeader.DateExecution.Date)
                 _Row.DateExecution_Y = GeneralFunction.AlignStr(DatePart(DateInterval.Year, _Row.DateExecution).ToString, GeneralFunction.eDirection.Left, "0", 4)
                 _Row.DateExecution_Q = GeneralFunction.AlignStr(DatePart(DateInterval.Quarter, _Row.DateExecution).ToString, GeneralFunction.eDirection.Left, "0", 2)
                 _Row.DateExecution_M = GeneralFunction.AlignStr(DatePart(DateInterval.Month, _Row.DateExecution).ToString, GeneralFunction.eDirection.Left, "0", 2)

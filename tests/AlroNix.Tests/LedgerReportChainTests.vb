@@ -4,8 +4,9 @@ Imports AlroNix.Module
 ''' <summary>
 ''' The ledger's balance and report jobs through the program's own controllers: cash balances and the
 ''' cash return (with its denomination check and closing), the revaluation of foreign-currency
-''' balances, the division of a booked row, the cost holders of a person, the GL report's rows and
-''' the reset of a class's objects; the results read back from the database.
+''' balances, the division of a booked row, the cost holders of a person, the GL report's rows, the
+''' cash flow report's rows and its drill-down, and the reset of a class's objects; the results read
+''' back from the database.
 ''' </summary>
 Public Class LedgerReportChainTests
     Private ReadOnly dialogs As DialogCloser = TestDatabase.Dialogs
@@ -382,6 +383,38 @@ Public Class LedgerReportChainTests
                 Assert.Equal({bank.ShortName & " " & d & "0 0 1200 " & counter.AccountNumber, bank.ShortName & " " & d & "0 5000 0 " & counter.AccountNumber,
                               cassa.ShortName & " 0101 01 700 0 0 ", cassa.ShortName & " " & d & "0 0 300 " & counter.AccountNumber}.OrderBy(Function(r) r), shown)
             End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub CashflowPivotCellOfTheDaysCashDocumentsDrillsIntoTheirRows()
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim cassa = NewDesk(os, eLiquidAssetsType.NormalCheckout, "HUF")
+            Dim counter = Account(os, "9" & cassa.ShortName)
+            ' Cash documents are stamped with the time they are made: 5000 in at 9:30:00.120, 1200 out at 14:15:00.480.
+            Booked(os, cassa, Today.AddHours(9.5).AddMilliseconds(120), 0, 5000, counter)
+            Booked(os, cassa, Today.AddHours(14.25).AddMilliseconds(480), 0, -1200, counter)
+            Dim header = os.CreateObject(Of GLReportCashflowHeader)()
+            header.ShortName = cassa.ShortName
+            header.CustomersFrom = cassa.CustomerFrom
+            os.CommitChanges()
+            Dim form = app.CreateDetailView(os, "GLReportCashflowHeader_DetailView", True, header)
+            Run(Of GLReportCashflowVC)(window, form, "aGenerateCashflowReport")
+            DevExpress.ExpressApp.Win.WinViews.CreateViewControl(form, CType(app.ShowViewStrategy, DevExpress.ExpressApp.Win.WinShowViewStrategy))
+            Dim rows = CType(form.FindItem("GLReportCashflowRows"), DevExpress.ExpressApp.Editors.ListPropertyEditor).ListView
+            Dim pivot = CType(rows.Editor, DevExpress.ExpressApp.PivotGrid.Win.PivotGridListEditor).PivotGridControl
+            ' The year moved to the column area (its header dragged there) and the first row's cell of the year clicked.
+            pivot.Fields("DateExecution_Y").Area = DevExpress.XtraPivotGrid.PivotArea.ColumnArea
+            pivot.RefreshData()
+            Dim table = pivot.Controls.OfType(Of System.Windows.Forms.DataGridView)().Single()
+            Dim cell As New System.Windows.Forms.DataGridViewCellEventArgs(table.Columns.Cast(Of System.Windows.Forms.DataGridViewColumn)().First(Function(c) c.Name = "").Index, 0)
+            GetType(System.Windows.Forms.DataGridView).GetMethod("OnCellClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(table, {cell})
+            Dim shown As DevExpress.ExpressApp.View = Nothing
+            Dim drill = rows.Frame.GetController(Of AlroNix.Module.Win.GLReportCashflowVC)().Actions("aViewPivotDetailCashflow")
+            AddHandler drill.Executed, Sub(s, e) shown = e.ShowViewParameters.CreatedView
+            CType(drill, DevExpress.ExpressApp.Actions.SimpleAction).DoExecute()
+            Assert.Equal({1200.0, 5000.0}, CType(shown, DevExpress.ExpressApp.ListView).CollectionSource.List.Cast(Of GLReportCashflowRows)().Select(Function(r) r.InAmountHUF + r.OutAmountHUF).OrderBy(Function(a) a))
         End Using
     End Sub
 End Class
