@@ -282,13 +282,13 @@ Public Class BankImportVC
                 ' The date is assembled from fixed columns as year.month.day and parsed with the
                 ' current culture's rules. A blank or malformed field throws and stops the import.
                 _NewBankImportHeaderSum.DateOpen = Convert.ToDateTime(strTest.Substring(85, 4) + "." + strTest.Substring(89, 2) + "." + strTest.Substring(91, 2))
-                _NewBankImportHeaderSum.DateClose = Convert.ToDateTime(strTest.Substring(93, 4) + "." + strTest.Substring(97, 2) + "." + strTest.Substring(100, 2))
+                _NewBankImportHeaderSum.DateClose = Convert.ToDateTime(strTest.Substring(93, 4) + "." + strTest.Substring(97, 2) + "." + strTest.Substring(99, 2))
                 _NewBankImportHeaderSum.AccountNumber = strTest.Substring(10, 24)
                 _NewBankImportHeaderSum.CurrencyName = _Session.FindObject(Of CurrencyName)(CriteriaOperator.Parse("ShortName=?", strTest.Substring(34, 3)))
                 ' An amount is an integer field plus a two-digit fraction. For example,
                 ' "00000000000012345" and "67" give 12345 + 67/100 = 12345.67.
                 _NewBankImportHeaderSum.AmountOpen = Convert.ToDouble(strTest.Substring(101, 17)) + Convert.ToDouble(strTest.Substring(118, 2)) / 100
-                _NewBankImportHeaderSum.AmountClose = Convert.ToDouble(strTest.Substring(120, 17)) + Convert.ToDouble(strTest.Substring(136, 2)) / 100
+                _NewBankImportHeaderSum.AmountClose = Convert.ToDouble(strTest.Substring(120, 17)) + Convert.ToDouble(strTest.Substring(137, 2)) / 100
                 _NewBankImportHeaderSum.DocumentNumber = strTest.Substring(2, 8).Trim
 
                 ' BankInformation stores account numbers as three groups of eight characters. So
@@ -498,9 +498,8 @@ Public Class BankImportVC
             _GLRows.GLHeader = _BankImportHeaderSum.GLBank
 
             If _BankImportHeaderSumDetail.AccountNumber IsNot Nothing Then
-                ' A partner is matched only when both the account number and the year of the
-                ' GLBank execution date match.
-                _CustomerBankAccounts = _nSession.FindObject(Of CustomerBankAccounts)(PersistentCriteriaEvaluationBehavior.InTransaction, CriteriaOperator.Parse("AccountNumber=? and AccountYear=?", _BankImportHeaderSumDetail.AccountNumber, _GLRows.GLHeader.DateExecution.Year))
+                ' A partner is matched by the account number, as the GLBank rows popup does.
+                _CustomerBankAccounts = _nSession.FindObject(Of CustomerBankAccounts)(PersistentCriteriaEvaluationBehavior.InTransaction, CriteriaOperator.Parse("AccountNumber=?", _BankImportHeaderSumDetail.AccountNumber))
                 If _CustomerBankAccounts IsNot Nothing Then
                     _GLRows.Customer = _CustomerBankAccounts.Customers
                 End If

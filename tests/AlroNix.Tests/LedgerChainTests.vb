@@ -186,7 +186,7 @@ Public Class LedgerChainTests
     End Function
 
     <Fact>
-    Public Sub LedgerChain_BankStatementFileIsImportedIntoABankDocument()
+    Public Sub LedgerChain_BankStatementFileIsImportedIntoABankDocumentWhosePartnerRowsGetThePartnersAccountsOfTheYear()
         Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
             Dim os = TestDatabase.NewObjectSpace(app)
             Dim bank = NewDesk(os, eLiquidAssetsType.NormalBank)
@@ -194,11 +194,25 @@ Public Class LedgerChainTests
             Dim info = os.CreateObject(Of BankInformation)()
             info.LiquidAssests = bank
             info.AccountNumber = account & "-01234567-00000000"
-            ' The statement (11) opening 0 and closing 3800 on 2026.12.10, a credit of 5000 from a
-            ' partner's account and a debit of 1200 (12).
+            ' The partner's bank account and its receivable (out) and payable (in) accounts of the statement's year.
+            Dim partner = os.CreateObject(Of Customers)()
+            partner.FullName = NewName()
+            Dim partnerAccount As String = New Random().Next(10000000, 100000000).ToString()
+            Dim bankAccount = os.CreateObject(Of CustomerBankAccounts)()
+            bankAccount.Customers = partner
+            bankAccount.AccountNumber = partnerAccount & "-12345678-00000000"
+            partner.CustomersGLParameters = os.CreateObject(Of CustomersGLParameters)()
+            Dim year = os.CreateObject(Of CustomersGLParametersYear)()
+            year.CustomersGLParameters = partner.CustomersGLParameters
+            year.AccountYear = 2026
+            year.ChartOfAccountsOut = TestDatabase.Account(os, "311" & partner.FullName)
+            year.ChartOfAccountsIn = TestDatabase.Account(os, "454" & partner.FullName)
+            ' The statement (11) opening 1121209.50 on 2026.12.10 and closing 1125009.50 on 2026.12.11,
+            ' a credit of 5000 from the partner's account, a debit of 2000 to it and a debit of 1200 (12).
             Dim file = String.Join(vbCrLf, {
-                StatementLine(140, 0, "11K-" & account.Substring(0, 4), 10, account & "0123456700000000", 34, "HUF", 85, "20261210", 93, "2026121", 100, "10", 102, "000000000000000000", 120, "000000000000038000"),
-                StatementLine(920, 0, "12", 182, "Vevo Kft", 322, "1040000512345678", 356, "Invoice 2026/17", 851, "0000000000500000"),
+                StatementLine(140, 0, "11K-" & account.Substring(0, 4), 10, account & "0123456700000000", 34, "HUF", 85, "20261210", 93, "20261211", 101, "0000000000112120950", 120, "0000000000112500950"),
+                StatementLine(920, 0, "12", 182, "Vevo Kft", 322, partnerAccount & "12345678", 356, "Invoice 2026/17", 851, "0000000000500000"),
+                StatementLine(920, 0, "12", 636, "Vevo Kft", 776, partnerAccount & "12345678", 356, "Refund 2026/17", 902, "0000000000200000"),
                 StatementLine(920, 0, "12", 356, "Account fee", 902, "0000000000120000")})
             Dim header = os.CreateObject(Of BankImportHeader)()
             header.ShortName = "K-" & account
@@ -208,14 +222,25 @@ Public Class LedgerChainTests
             Run(Of AlroNix.Module.Win.BankImportVC)(window, app.CreateDetailView(os, "BankImportHeader_DetailView", True, header), "aBankImport")
             Using check = TestDatabase.NewObjectSpace(app)
                 Dim statement = check.GetObjectByKey(Of BankImportHeader)(header.Oid).BankImportHeaderSum.Cast(Of BankImportHeaderSum)().Single()
-                Assert.Equal(3800.0, statement.AmountClose)
+                Assert.Equal({New Date(2026, 12, 10), New Date(2026, 12, 11)}, {statement.DateOpen, statement.DateClose})
+                Assert.Equal({1121209.5, 1125009.5}, {statement.AmountOpen, statement.AmountClose})
                 Assert.Equal(bank.Oid, statement.LiquidAssets.Oid)
-                Assert.Equal({"Account fee", "Invoice 2026/17"}, statement.BankImportHeaderSumDetail.Cast(Of BankImportHeaderSumDetail)().Select(Function(d) d.NoteRow.Trim()).OrderBy(Function(n) n).ToArray())
-                Assert.Equal({1200.0, 5000.0}, statement.BankImportHeaderSumDetail.Cast(Of BankImportHeaderSumDetail)().Select(Function(d) d.CreditAmount + d.DebitAmount).OrderBy(Function(a) a).ToArray())
-                Assert.Equal("10400005-12345678-00000000", statement.BankImportHeaderSumDetail.Cast(Of BankImportHeaderSumDetail)().Single(Function(d) d.CreditAmount = 5000).AccountNumber)
+                Assert.Equal({"Account fee", "Invoice 2026/17", "Refund 2026/17"}, statement.BankImportHeaderSumDetail.Cast(Of BankImportHeaderSumDetail)().Select(Function(d) d.NoteRow.Trim()).OrderBy(Function(n) n).ToArray())
+                Assert.Equal({1200.0, 2000.0, 5000.0}, statement.BankImportHeaderSumDetail.Cast(Of BankImportHeaderSumDetail)().Select(Function(d) d.CreditAmount + d.DebitAmount).OrderBy(Function(a) a).ToArray())
+                Assert.Equal(bankAccount.AccountNumber, statement.BankImportHeaderSumDetail.Cast(Of BankImportHeaderSumDetail)().Single(Function(d) d.CreditAmount = 5000).AccountNumber)
                 Assert.Equal("K-" & account.Substring(0, 4), statement.GLBank.DocumentNumber)
                 Assert.Equal(bank.Oid, statement.GLBank.LiquidAssets_Main.Oid)
                 Assert.Equal(New Date(2026, 12, 10), statement.GLBank.DateExecution)
+            End Using
+            ' Create GLRows on the statement: the partner's receipt credits its receivable, its refund debits its payable.
+            Using sums = TestDatabase.NewObjectSpace(app)
+                Dim statement = sums.GetObjectByKey(Of BankImportHeader)(header.Oid).BankImportHeaderSum.Cast(Of BankImportHeaderSum)().Single()
+                Run(Of AlroNix.Module.Win.BankImportVC)(window, app.CreateDetailView(sums, "BankImportHeaderSum_DetailView", True, statement), "aCreateGLRows")
+                Using check = TestDatabase.NewObjectSpace(app)
+                    Dim rows = New XPCollection(Of GLRows)(check.Session, CriteriaOperator.Parse("GLHeader.Oid=? and Customer.Oid=?", statement.GLBank.Oid, partner.Oid)).ToList()
+                    Assert.Equal({bank.ChartOfAccounts.Oid, year.ChartOfAccountsOut.Oid}, rows.Where(Function(r) r.InAmountHUF = 5000).Select(Function(r) {r.DebitChartOfAccounts.Oid, r.CreditChartOfAccounts.Oid}).Single())
+                    Assert.Equal({year.ChartOfAccountsIn.Oid, bank.ChartOfAccounts.Oid}, rows.Where(Function(r) r.OutAmountHUF = 2000).Select(Function(r) {r.DebitChartOfAccounts.Oid, r.CreditChartOfAccounts.Oid}).Single())
+                End Using
             End Using
         End Using
     End Sub
