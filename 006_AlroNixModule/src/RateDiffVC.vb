@@ -166,7 +166,8 @@ Public Class RateDiffVC
             tmpGLMixed.CurrencyName = tmpXPOS.FindObject(Of CurrencyName)(CriteriaOperator.Parse("ShortName='HUF'"))
 
             For Each tmpRateDiffView In selection
-
+                SumInAmountHUF = 0
+                SumOutAmountHUF = 0
 
                 ' Payables take their amount from OutAmountHUF_Diff and the partner's eIn account.
                 ' Receivables take it from InAmountHUF_Diff and the eOut account. A state of 1
