@@ -92,7 +92,7 @@ Partial Public Class OrderOutStockVC
                 aRow.Products = baseObject.Products
                 aRow.StorageComputed = baseObject
                 aRow.StorageOutCirculation_CurrentYear = session.FindObject(Of StorageOutCirculation)(XpoObjectInCriteriaProcessingHelper.ParseCriteria(session, "Products=? and YearExecution=?", baseObject.Products, Year(GeneralFunction.GetSQLTime(session))))
-                aRow.StorageOutCirculation_CurrentYear = session.FindObject(Of StorageOutCirculation)(XpoObjectInCriteriaProcessingHelper.ParseCriteria(session, "Products=? and YearExecution=?", baseObject.Products, Year(GeneralFunction.GetSQLTime(session)) - 1))
+                aRow.StorageOutCirculation_PrevYear = session.FindObject(Of StorageOutCirculation)(XpoObjectInCriteriaProcessingHelper.ParseCriteria(session, "Products=? and YearExecution=?", baseObject.Products, Year(GeneralFunction.GetSQLTime(session)) - 1))
 
                 For Each aCustomersOrderPriority As AlroNix.Module.CustomersOrderPriority In aRow.Products.CustomersOrderPriority
                     If aCustomersOrderPriority.RowIndex = 0 Then

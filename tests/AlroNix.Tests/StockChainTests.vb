@@ -256,6 +256,38 @@ Public Class StockChainTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub OrderOutStockChain_AStockRowShowsItsProductsCirculationOfThisYearAndOfTheYearBefore()
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim storage = os.CreateObject(Of Storage)()
+            storage.ShortName = NewName("O")
+            Dim product = NewProducts(os, 1)(0)
+            Dim stock = os.CreateObject(Of StorageComputed)()
+            stock.Storage = storage
+            stock.Products = product
+            ' The product's circulation: 12 in January of this year, 30 in January of the year before.
+            For Each year As Integer In {Today.Year, Today.Year - 1}
+                Dim circulation = os.CreateObject(Of StorageOutCirculation)()
+                circulation.Storage = storage
+                circulation.Products = product
+                circulation.YearExecution = year
+                circulation.Month01 = If(year = Today.Year, 12, 30)
+            Next
+            Dim header = os.CreateObject(Of OrderOutStockHeader)()
+            header.ShortName = storage.ShortName
+            header.OrderOutStockQueryType = eOrderOutStockQueryType.eStorageComputed
+            header.Criterion = "Storage.ShortName = '" & storage.ShortName & "'"
+            os.CommitChanges()
+            window.SetView(app.CreateDetailView(os, "OrderOutStockHeader_DetailView", True, header))
+            Run(Of OrderOutStockVC)(window, "aGenerateOrderOutStock")
+            Using check = TestDatabase.NewObjectSpace(app)
+                Dim row = check.GetObjectByKey(Of OrderOutStockHeader)(header.Oid).OrderOutStockRows.Single()
+                Assert.Equal({12.0, 30.0}, {row.StorageOutCirculation_CurrentYear.Month01, row.StorageOutCirculation_PrevYear.Month01})
+            End Using
+        End Using
+    End Sub
+
     Private Shared Function NewGenerator(ByVal os As XPObjectSpace, ByVal name As String) As NumberGenerator
         Dim g = os.CreateObject(Of NumberGenerator)()
         g.ShortName = name
