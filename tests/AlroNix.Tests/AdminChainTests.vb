@@ -177,6 +177,37 @@ Public Class AdminChainTests
     End Sub
 
     <Fact>
+    Public Sub ListViewModelManagerStoresAListsColumnsInTheChosenModelFileShownAtTheNextLogon()
+        Dim name As String = NewName()
+        Dim file As String = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Model.xafml") ' the program's model file
+        Dim kept As String = IO.File.ReadAllText(file)
+        Using app = LoggedOnApplication(), os = TestDatabase.NewObjectSpace(app)
+            Dim user = os.CreateObject(Of User)()
+            user.UserName = name
+            user.SetPassword("pw")
+            user.Roles.Add(os.FindObject(Of Role)(CriteriaOperator.Parse("Name = 'ListViewModelManager'")))
+            os.CommitChanges()
+        End Using
+        Dim column = Function(app As XafApplication, window As Window) As DevExpress.XtraGrid.Columns.GridColumn
+                        Dim list = app.CreateListView(TestDatabase.NewObjectSpace(app), GetType(CurrencyName), True)
+                        window.SetView(list)
+                        DevExpress.ExpressApp.Win.WinViews.CreateViewControl(list, Nothing)
+                        Return CType(list.Editor, DevExpress.ExpressApp.Win.Editors.GridListEditor).GridView.Columns("ShortName")
+                    End Function
+        Try
+            Using app = LoggedOnApplication(name), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+                column(app, window).Width = 321 ' the manager widens a column of the list and stores it in the model file
+                Assert.True(AcceptPopup(Of AlroNix.Module.Win.ListViewModelManagerVC)(app, window, "aManageListViewModel", Sub(v) CType(v.CurrentObject, AlroNix.Module.Win.ListViewCustomization).XMLFileName = file))
+            End Using
+            Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+                Assert.Equal(321, column(app, window).Width)
+            End Using
+        Finally
+            IO.File.WriteAllText(file, kept)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub CustomRoleEditorLoadsARolesObjectPermissionsIntoTheMatrix()
         Dim name As String = NewName()
         Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)

@@ -72,13 +72,17 @@ Public Module TestDatabase
     Public Function NewObjectSpace(ByVal app As DevExpress.ExpressApp.XafApplication) As XPObjectSpace
         Return CType(app.CreateObjectSpace(), XPObjectSpace)
     End Function
-    ''' <summary>The program's application on the test database, logged on as SysAdmin of company ALRONIX_TEST through the sign-in stand-in.</summary>
-    Public Function LoggedOnApplication() As AlroNixWindowsFormsApplication
+    ''' <summary>
+    ''' The program's application on the test database, logged on as SysAdmin of company ALRONIX_TEST through the sign-in stand-in,
+    ''' or as the named user (password "pw") with the user's own model in the database, the store Program.Main gives the program.
+    ''' </summary>
+    Public Function LoggedOnApplication(Optional ByVal userName As String = Nothing) As AlroNixWindowsFormsApplication
         UpdatedApplication().Dispose()
         UseSignInService()
         Dim app = AlroNixWindowsFormsApplication.CreateApplication()
+        If userName IsNot Nothing Then AddHandler app.CreateCustomUserModelDifferenceStore, Sub(s, e) e.Store = New AlroNix.Module.Win.UserStore(app)
         app.Setup()
-        app.Logon(New ChangeLogon With {.UserName = "SysAdmin", .Password = "SysAdmin", .Company = "ALRONIX_TEST"})
+        app.Logon(New ChangeLogon With {.UserName = If(userName, "SysAdmin"), .Password = If(userName Is Nothing, "SysAdmin", "pw"), .Company = "ALRONIX_TEST"})
         Return app
     End Function
 

@@ -185,7 +185,7 @@ namespace DevExpress.ExpressApp
                 }
                 IsLoggedOn = true;
                 // the signed-in user's model differences (a custom store's, when one is given)
-                if (Model != null) CreateUserModelDifferenceStore()?.Load(model);
+                if (Model != null) CreateUserModelDifferenceStore()?.Load(model.Root);
                 WriteLastLogonParameters(logonParameters);
                 OnLoggedOn(new LogonEventArgs(logonParameters));
                 return true;
@@ -221,6 +221,8 @@ namespace DevExpress.ExpressApp
         protected virtual List<Controller> CreateLogonWindowControllers() { return new List<Controller>(); }
         protected virtual string GetTraceLogDirectory() { return AppDomain.CurrentDomain.BaseDirectory; }
         protected virtual string GetModelAssemblyFilePath() { return null; }
+        /// <summary>The application's own model file, read over the modules' model files when the model is built (none here).</summary>
+        internal virtual string ModelFile { get { return null; } }
 
         public virtual void HandleException(Exception e)
         {

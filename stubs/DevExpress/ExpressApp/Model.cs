@@ -140,8 +140,9 @@ namespace DevExpress.ExpressApp.Model
 namespace DevExpress.ExpressApp.Model.Core
 {
     /// <summary>The model of a running application: its root node and what the modules added to it.</summary>
-    public abstract partial class ModelApplicationBase
+    public abstract partial class ModelApplicationBase : ModelNode
     {
+        internal ModelApplicationBase(Type nodeType, string id) : base(null, null, nodeType, id) { }
         /// <summary>Applies differences written by WriteToXml.</summary>
         public abstract void ReadFromXml(string xml);
         /// <summary>The differences of this model layer as XML.</summary>
@@ -332,16 +333,18 @@ namespace DevExpress.ExpressApp.Model.Core
     }
 
     /// <summary>The root node and the model's registries.</summary>
-    public partial class ModelApplication : ModelNode
+    public partial class ModelApplication : ModelApplicationBase
     {
         private readonly Dictionary<string, MethodInfo> logic = new Dictionary<string, MethodInfo>();
         private List<Type> domainLogicTypes = new List<Type>();
         private readonly HashSet<Type> allExtenders = new HashSet<Type>();
 
-        public ModelApplication(ModelInterfaceExtenders extenders) : base(null, null, typeof(Model.IModelApplication), "Application")
+        public ModelApplication(ModelInterfaceExtenders extenders) : base(typeof(Model.IModelApplication), "Application")
         {
             Extenders = extenders;
         }
+
+        public override void ReadFromXml(string xml) { ModelXml.Apply(this, xml); }
 
         public ModelInterfaceExtenders Extenders { get; }
 
@@ -372,14 +375,12 @@ namespace DevExpress.ExpressApp.Model.Core
     }
 
     /// <summary>The model of the application, built from its modules.</summary>
-    public class ApplicationModelBuilder : ModelApplicationBase
+    public class ApplicationModelBuilder
     {
         public ApplicationModelBuilder(ModelApplication root) { Root = root; }
         public ModelApplication Root { get; }
-        public override void ReadFromXml(string xml) { ModelXml.Apply(Root, xml); }
-        public override string WriteToXml() { return "<Application />"; }
 
-        /// <summary>Builds the model of the modules' exported types, runs the updaters and reads the modules' model files.</summary>
+        /// <summary>Builds the model of the modules' exported types, runs the updaters and reads the modules' model files, then the application's own.</summary>
         public static ApplicationModelBuilder Build(XafApplication application)
         {
             var extenders = new ModelInterfaceExtenders();
@@ -412,6 +413,7 @@ namespace DevExpress.ExpressApp.Model.Core
                         g.UpdateNode(v.PropertyNode("Columns", typeof(Model.IModelColumns)));
 
             foreach (Assembly a in assemblies) ModelXml.ApplyResource(root, a);
+            if (System.IO.File.Exists(application.ModelFile)) root.ReadFromXml(System.IO.File.ReadAllText(application.ModelFile));
             root.TakeBaseline();
             return new ApplicationModelBuilder(root);
         }

@@ -73,7 +73,7 @@ namespace DevExpress.ExpressApp
         /// <summary>Reads the view's objects again from its object space.</summary>
         public virtual void Refresh() { RefreshDataSource(); }
         protected virtual void RefreshDataSource() { }
-        /// <summary>Keeps the user's view settings; the stand-in keeps no user model.</summary>
+        /// <summary>Keeps the user's view settings in the view's model (a list view: its grid's layout).</summary>
         public virtual void SaveModel() { }
 
         public virtual void Dispose()
@@ -182,6 +182,17 @@ namespace DevExpress.ExpressApp
         {
             CollectionSource.Reload();
             Editor?.Refresh();
+        }
+
+        /// <summary>Keeps the grid's layout in the view's model: the widths its columns were dragged to.</summary>
+        public override void SaveModel()
+        {
+            if (Editor is ColumnsListEditor editor && Model?.Columns != null)
+                foreach (ColumnWrapper c in editor.Columns)
+                {
+                    global::DevExpress.ExpressApp.Model.IModelColumn column = Model.Columns.FirstOrDefault(m => m.PropertyName == c.PropertyName);
+                    if (column != null) column.Width = c.Width;
+                }
         }
     }
 

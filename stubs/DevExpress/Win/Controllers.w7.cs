@@ -16,8 +16,11 @@ namespace DevExpress.ExpressApp
         /// <summary>Writes the user's model changes to the user's model difference store.</summary>
         public void SaveModelChanges()
         {
-            if (model != null) CreateUserModelDifferenceStore()?.SaveDifference(model);
+            if (model != null) CreateUserModelDifferenceStore()?.SaveDifference(model.Root);
         }
+
+        /// <summary>Forgets the model; the next use builds it again from the modules and the model files.</summary>
+        internal void DropModel() { model = null; }
     }
 
     public partial class ListView

@@ -21,6 +21,9 @@ namespace DevExpress.ExpressApp.Win
     {
         public ISplash SplashScreen { get; set; }
 
+        /// <summary>The program's model file beside it (Model.xafml): the administrator's settings for every user, under each user's own.</summary>
+        internal override string ModelFile { get { return System.IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Model.xafml"); } }
+
         /// <summary>
         /// Shows the logon window until a logon succeeds or the user cancels, then the main window
         /// until it is closed.
@@ -88,7 +91,8 @@ namespace DevExpress.ExpressApp.Win
             MainWindow = window;
             using (var form = new MainForm(this, window))
             {
-                form.FormClosed += (s, e) => LogOff();
+                // the user's model changes are kept as the window closes; the next logon builds the model anew
+                form.FormClosed += (s, e) => { SaveModelChanges(); LogOff(); DropModel(); };
                 Application.Run(form);
             }
             window.Dispose();
