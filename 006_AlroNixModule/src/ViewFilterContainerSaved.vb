@@ -3,7 +3,7 @@ Imports DevExpress.Persistent.BaseImpl
 
 ''' <summary>
 ''' Written for the build from its callers (ViewFilterContainerVC): a filter saved under a short
-''' name for one list view (ViewID), optionally public.
+''' name for one list view (ViewID), optionally public, by its user (UserCreated).
 ''' </summary>
 <DefaultProperty("ShortName")> _
 Public Class ViewFilterContainerSaved
@@ -53,4 +53,20 @@ Public Class ViewFilterContainerSaved
             SetPropertyValue("Criteria", _Criteria, value)
         End Set
     End Property
+
+    Private _UserCreated As User
+    ''' <summary>The user who saved the filter: the Windows ViewFilterContainerVC lists the public filters and the user's own.</summary>
+    Public Property UserCreated() As User
+        Get
+            Return _UserCreated
+        End Get
+        Set(ByVal value As User)
+            SetPropertyValue("UserCreated", _UserCreated, value)
+        End Set
+    End Property
+
+    Protected Overrides Sub OnSaving()
+        MyBase.OnSaving()
+        If Session.IsNewObject(Me) Then UserCreated = Session.GetObjectByKey(Of User)(Session.GetKeyValue(DevExpress.ExpressApp.SecuritySystem.CurrentUser))
+    End Sub
 End Class

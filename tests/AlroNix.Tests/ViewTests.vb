@@ -3,7 +3,8 @@ Imports AlroNix.Module
 ''' <summary>
 ''' The program's controllers on its views: a window made by the application holds the modules'
 ''' controllers, the one targeting a view's class activates on its list view with its action, and the
-''' action stays off where the view is of another class.
+''' action stays off where the view is of another class; a list whose model asks for a criteria opens
+''' its filter view first.
 ''' </summary>
 Public Class ViewTests
     <Fact>
@@ -17,6 +18,43 @@ Public Class ViewTests
                 Assert.True(action.Fits(window.View))
                 window.SetView(app.CreateListView(os, GetType(CurrencyName), True))
                 Assert.False(action.Fits(window.View))
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ListWhoseUsersModelAsksForACriteriaOpensItsFilterFirstAndTheUsersSavedFilterLimitsIt()
+        Dim name As String = "V" & Guid.NewGuid().ToString("N").Substring(0, 9)
+        Using app = LoggedOnApplication(), os = TestDatabase.NewObjectSpace(app)
+            ' the user's own model, in the database, asks for a criteria before the currency list
+            Dim store = os.CreateObject(Of XmlStore)()
+            store.User = os.CreateObject(Of XmlUser)()
+            store.User.User = os.CreateObject(Of DevExpress.Persistent.BaseImpl.User)()
+            store.User.User.UserName = name
+            store.User.User.SetPassword("pw")
+            store.XmlData = "<Application><Views><ListView Id=""CurrencyName_ListView"" RequireCriteriaBeforeView=""True"" /></Views></Application>"
+            os.CommitChanges()
+        End Using
+        Using app = LoggedOnApplication(name)
+            Dim controllers = app.CreateControllers(GetType(ViewController))
+            controllers.AddRange({New AlroNix.Module.Win.SISShowNavigationItemController(), New AlroNix.Module.Win.ShowFilterDialogController()})
+            Using window As New Window(app, TemplateContext.ApplicationWindow, True, controllers.ToArray()), form As New DevExpress.ExpressApp.Win.MainForm(app, window)
+                Dim navigation = window.GetController(Of DevExpress.ExpressApp.SystemModule.ShowNavigationItemController)().ShowNavigationItemAction
+                Dim open = Function() As ViewFilterContainer
+                               navigation.DoExecute(navigation.Items.SelectMany(Function(g) g.Items).First(Function(i) i.Id = "CurrencyName_ListView"))
+                               Return CType(window.View.CurrentObject, ViewFilterContainer)
+                           End Function
+                open().Criteria = "ShortName = 'EUR'"
+                Assert.True(AcceptPopup(Of ViewFilterContainerVC)(app, window, "aSaveCriteria", Sub(v) CType(v.CurrentObject, ViewFilterContainerSaved).ShortName = name))
+                ' the next time the list is opened, the user's own filter is listed and loads
+                open()
+                Dim saved = CType(CType(window.View, DetailView).FindItem("ViewFilterContainerSaved"), DevExpress.ExpressApp.Editors.ListPropertyEditor).ListView
+                saved.SetSelection(saved.CollectionSource.List.Cast(Of ViewFilterContainerSaved)().Where(Function(f) f.ShortName = name).ToList())
+                Run(Of ViewFilterContainerVC)(window, window.View, "aLoadCriteria")
+                Dim shown As DevExpress.ExpressApp.ListView = Nothing
+                AddHandler window.GetController(Of DevExpress.ExpressApp.SystemModule.DialogController)().AcceptAction.Executed, Sub(s, e) shown = CType(e.ShowViewParameters.CreatedView, DevExpress.ExpressApp.ListView)
+                Run(Of ViewFilterContainerVC)(window, window.View, "aFindRecords")
+                Assert.Equal({"EUR"}, shown.CollectionSource.List.Cast(Of CurrencyName)().Select(Function(c) c.ShortName).ToArray())
             End Using
         End Using
     End Sub
