@@ -1,10 +1,10 @@
 ' Stand-in for System.Data.OleDb with the Excel provider (Provider=Microsoft.ACE.OLEDB.12.0), a
 ' Windows DLL; Mono's own OleDb types throw "not implemented". Built into the part that reads
 ' workbooks (007), where these source types are taken before System.Data's, so the callers'
-' connection strings and "SELECT * FROM [Sheet$]" queries stay as they are. The workbook (.xlsx)
-' named by Data Source is read through ClosedXML; HDR=YES (the default) makes the first used row the
-' column names, otherwise the columns are F1, F2, ... Cells give Double, Date, Boolean, String or
-' DBNull, as the provider does.
+' connection strings and "SELECT * FROM [Sheet$]" queries stay as they are. The workbook named by
+' Data Source is read through ClosedXML by its content (Excel 12.0 Xml: .xlsx, whatever the file is
+' called); HDR=YES (the default) makes the first used row the column names, otherwise the columns
+' are F1, F2, ... Cells give Double, Date, Boolean, String or DBNull, as the provider does.
 Imports System.IO
 Imports System.Text.RegularExpressions
 Imports ClosedXML.Excel
@@ -31,7 +31,7 @@ Namespace Global.System.Data.OleDb
             Dim file As String = CStr(b("Data Source"))
             If Path.DirectorySeparatorChar <> "\"c Then file = file.Replace("\"c, Path.DirectorySeparatorChar)
             If b.ContainsKey("Extended Properties") Then Header = Not Regex.IsMatch(CStr(b("Extended Properties")), "HDR\s*=\s*NO", RegexOptions.IgnoreCase)
-            Workbook = New XLWorkbook(file)
+            Workbook = New XLWorkbook(New MemoryStream(IO.File.ReadAllBytes(file)))
         End Sub
 
         Public Sub Close()

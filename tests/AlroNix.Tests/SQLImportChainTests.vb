@@ -3,7 +3,8 @@ Imports AlroNix.Module.Win
 
 ''' <summary>
 ''' The imports from the predecessor's SQL Server databases (SQLImportsVC on an SQLImports record's
-''' detail view), reading source databases that each test makes in the test run's MariaDB.
+''' detail view, XLSImportsVC's invoices named by a workbook), reading source databases that each
+''' test makes in the test run's MariaDB.
 ''' </summary>
 Public Class SQLImportChainTests
     Private ReadOnly dialogs As DialogCloser = TestDatabase.Dialogs
@@ -129,6 +130,45 @@ Public Class SQLImportChainTests
                 Assert.Equal({1500.0, 300.0}, rows.Select(Function(r) r.AmountHUF))
                 Assert.Equal({"91711", "91712"}, {rows(0).DebitChartOfAccounts.AccountNumber, rows(0).CreditChartOfAccounts.AccountNumber})
                 Assert.Equal(Today, documents(1).DateExecution)
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub InvoicesNamedInTheKSZWorkbookComeFromSqlCassaAsDocuments()
+        Dim name As String = "K" & Guid.NewGuid().ToString("N").Substring(0, 6)
+        Source("sql_Cassa",
+               "create table Számlaössz (ID int, Bizonylatszám varchar(20), TD datetime, Ügyfélszám varchar(10))",
+               "insert into Számlaössz values (9101, 'F" & name & "', '2024-03-01', null), (9102, 'P" & name & "', '2024-03-02', null)",
+               "create table Számla (Bizonylatszám varchar(20), KöltségID int, Összeg decimal(18,2))",
+               "insert into Számla values ('F" & name & "', 11, 1000), ('P" & name & "', 11, 2500)",
+               "create table Költségek (ID int, Számlaszám varchar(10))",
+               "insert into Költségek values (11, '91" & name & "')",
+               "create user if not exists 'sa'@'localhost' identified by '<password>'",
+               "grant select on sql_Cassa.* to 'sa'@'localhost'")
+        ' the server the import names is this machine's (as run-win.sh sets it)
+        Environment.SetEnvironmentVariable("ALRONIX_SQLCLIENT_SERVERS", "192.168.1.143,1777=127.0.0.1")
+        ' the workbook the import names, c:\data\fetools\R20110101.xls, in the folder it starts in: an F- row names an invoice by ID, a P- row by number
+        Dim folder = IO.Directory.CreateDirectory(IO.Path.Combine(IO.Path.GetTempPath(), name, "c:", "data", "fetools")).Parent.Parent.Parent.FullName
+        Dim book As New DevExpress.Spreadsheet.Workbook()
+        book.Worksheets(0).Name = "Munkafüzet"
+        For Each cell In {"A1 Sor", "B1 Jel", "C1 Név", "E1 Bizonylat", "B2 F-9101", "C2 x", "B3 P-1", "C3 y", "E3 P" & name}
+            book.Worksheets(0).Cells(cell.Split(" "c)(0)).SetValue(cell.Split(" "c)(1))
+        Next
+        book.SaveDocument(IO.Path.Combine(folder, "c:", "data", "fetools", "R20110101.xls"), DevExpress.Spreadsheet.DocumentFormat.Xlsx)
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim os = TestDatabase.NewObjectSpace(app)
+            os.CreateObject(Of CustomersFrom)().Name = name
+            TestDatabase.Account(os, "91" & name)
+            os.CommitChanges()
+            Dim current As String = Environment.CurrentDirectory
+            Environment.CurrentDirectory = folder
+            Run(Of XLSImportsVC)(window, app.CreateDetailView(os, "XLSImports_DetailView", True, os.CreateObject(Of XLSImports)()), "Import_XLS_KSZ")
+            Environment.CurrentDirectory = current
+            Assert.Empty(dialogs.Messages)
+            Using check = TestDatabase.NewObjectSpace(app)
+                Dim documents = New XPCollection(Of GLAccounts)(check.Session, CriteriaOperator.Parse("DocumentNumber in (?, ?)", "F" & name, "P" & name)).OrderBy(Function(d) d.DocumentNumber).ToList()
+                Assert.Equal({1000.0, 2500.0}, documents.Select(Function(d) d.GLRows.Cast(Of GLRows)().Single().AmountHUF))
             End Using
         End Using
     End Sub
