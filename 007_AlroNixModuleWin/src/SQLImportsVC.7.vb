@@ -239,7 +239,6 @@ Partial Public Class SQLImportsVC
                 _Count += 1
                 Dim aStr As String = ""
                 aStr = LTrim(RTrim(drd.Item("LinkNumber")))
-                aStr = "130000260"
                 BaseImport.Import_GLCompensation(drd.Item("Cassa"), _
                                                  UnitOfWork.GetObjectByKey(Of LiquidAssets)(LiquidAssets_Anal.Oid), _
                                                  aStr, _

@@ -172,4 +172,45 @@ Public Class SQLImportChainTests
             End Using
         End Using
     End Sub
+
+    <Fact>
+    Public Sub SpecTranVouchersOfTheDateRangeComeFromSqlCassaAsCompensationDocuments()
+        Dim name As String = "ST" & Guid.NewGuid().ToString("N").Substring(0, 6)
+        Source("sql_Cassa",
+               "create table Cassa (Cassa int, Comment varchar(20))",
+               "insert into Cassa values (5, '" & name & "'), (6, 'other')",
+               "create table Cassa_Sum (Cassa int, Date datetime, LinkNumber varchar(20), TömbSorszám varchar(20), Összeg decimal(18,2), KöltségID int)",
+               String.Format("insert into Cassa_Sum values (5, '{0:yyyy-MM-dd}', 'L1', null, 800, 11), (5, '{0:yyyy-MM-dd}', 'L2', null, -300, 11), (5, '2001-01-01', 'L3', null, 50, 11), (6, '{0:yyyy-MM-dd}', 'L4', null, 70, 11)", Today),
+               "create table Költségek (ID int, Számlaszám varchar(10))",
+               "insert into Költségek values (11, '" & name & "')")
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim desk = os.CreateObject(Of LiquidAssets)()
+            desk.ShortName = name
+            desk.LiquidAssetsType = eLiquidAssetsType.SpecialTransaction
+            desk.ChartOfAccounts = TestDatabase.Account(os, "38" & name)
+            TestDatabase.Account(os, name)
+            Dim record = os.CreateObject(Of SQLImports)()
+            record.SQLServer = "127.0.0.1"
+            record.SQLUser = "root"
+            record.SQLPassword = ""
+            record.CustomersFrom = os.CreateObject(Of CustomersFrom)()
+            record.CustomersFrom.Name = name
+            record.DateFrom = Today.AddDays(-1)
+            record.DateTo = Today
+            os.CommitChanges()
+            ' the spec tran desk picked in the record's list of them, then Import spec tran.
+            Dim view = app.CreateDetailView(os, "SQLImports_DetailView", True, record)
+            window.SetView(view)
+            Dim desks = CType(view.FindItem("LiquidAssets_SpecTran"), DevExpress.ExpressApp.Editors.ListPropertyEditor).ListView
+            desks.SetSelection({desks.CollectionSource.List.Cast(Of LiquidAssets)().Single(Function(d) d.ShortName = name)})
+            Run(Of SQLImportsVC)(window, view, "Import_SpecTran")
+            Using check = TestDatabase.NewObjectSpace(app)
+                Dim documents = New XPCollection(Of GLCompensation)(check.Session, CriteriaOperator.Parse("CustomersFrom.Oid=?", record.CustomersFrom.Oid)).OrderBy(Function(d) d.DocumentNumber).ToList()
+                Assert.Equal({"L1", "L2"}, documents.Select(Function(d) d.DocumentNumber))
+                Assert.Equal({800.0, 300.0}, documents.Select(Function(d) d.GLRows.Cast(Of GLRows)().Single().AmountHUF))
+                Assert.Equal(desk.ChartOfAccounts.Oid, documents(0).GLRows.Cast(Of GLRows)().Single().DebitChartOfAccounts.Oid)
+            End Using
+        End Using
+    End Sub
 End Class
