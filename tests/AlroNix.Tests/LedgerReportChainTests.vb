@@ -360,6 +360,50 @@ Public Class LedgerReportChainTests
     End Sub
 
     <Fact>
+    Public Sub BalanceSheetSavedOnceFollowsAChangedTrialBalance()
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim name As String = NewName()
+            Dim header = os.CreateObject(Of BallanceHeader)()
+            header.ShortName = name
+            header.CustomersFrom = os.CreateObject(Of CustomersFrom)()
+            header.CustomersFrom.Address1 = os.CreateObject(Of DevExpress.Persistent.BaseImpl.Address)()
+            header.TrialBalanceHeader = os.CreateObject(Of TrialBalanceHeader)()
+            header.TrialBalanceHeaderBefore = os.CreateObject(Of TrialBalanceHeader)()
+            Dim previous = os.CreateObject(Of TrialBalance)()
+            previous.TrialBalanceHeader = header.TrialBalanceHeaderBefore
+            previous.AccountNumber = "311" & name
+            previous.DebitRAmountHUF = 5000
+            ' the balance's sheets: the cover and "Eszközök A" with a figure of the previous trial balance
+            Using book As New ClosedXML.Excel.XLWorkbook(), bytes As New IO.MemoryStream()
+                book.AddWorksheet("Borító")
+                book.AddWorksheet("Eszközök A").Cell("C5").FormulaA1 = "GETGLBALLANCE(1,""+T311" & name & """)"
+                book.SaveAs(bytes)
+                bytes.Position = 0
+                header.SpreadFileData = os.CreateObject(Of DevExpress.Persistent.BaseImpl.FileData)()
+                header.SpreadFileData.LoadFromStream("BALANCE.XML", bytes)
+            End Using
+            os.CommitChanges()
+            ' the balance opened in its form, its sheet shown
+            Dim opened = Function()
+                             Dim view = app.CreateDetailView(TestDatabase.NewObjectSpace(app), "BallanceHeader_DetailView", True, header)
+                             window.SetView(view)
+                             view.FindItem("SpreadXML").CreateControl()
+                             Return CType(view.FindItem("SpreadXML").Control, Control).Controls.OfType(Of DevExpress.XtraSpreadsheet.SpreadsheetControl)().Single()
+                         End Function
+            Assert.Equal(5.0, opened().Document.Worksheets("Eszközök A").Cells("C5").Value.NumericValue)
+            window.GetController(Of DevExpress.ExpressApp.SystemModule.ModificationsController)().SaveAction.DoExecute()
+            previous.DebitRAmountHUF = 7000
+            os.CommitChanges()
+            ' reopened after the save, recalculated: the figure of the changed trial balance, its sheet one of the tabs
+            Dim control = opened()
+            Run(Of AlroNix.Module.Win.BallanceVC)(window, window.View, "aSpreadRecalculate")
+            Assert.Equal(7.0, control.Document.Worksheets("Eszközök A").Cells("C5").Value.NumericValue)
+            Assert.Contains("Eszközök A", control.Controls.OfType(Of TabControl)().Single().TabPages.Cast(Of TabPage)().Select(Function(t) t.Text))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub CashflowReportHoldsThePeriodsBankAndCashRowsAndADesksOpeningBalance()
         Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
             Dim os = TestDatabase.NewObjectSpace(app)

@@ -30,9 +30,9 @@ namespace DevExpress.Spreadsheet
         public Workbook() { Worksheets = new WorksheetCollection(this); Worksheets.Add("Sheet1"); }
         public WorksheetCollection Worksheets { get; }
         public CustomFunctionCollection CustomFunctions { get; } = new CustomFunctionCollection();
-        internal event EventHandler DocumentLoaded;
+        internal event EventHandler DocumentLoaded, Calculated;
         /// <summary>Recomputes every formula cell.</summary>
-        public void Calculate() { foreach (var ws in Worksheets) foreach (var c in ws.cells.Values.Where(c => c.Formula != null)) c.Cached = null; }
+        public void Calculate() { foreach (var ws in Worksheets) foreach (var c in ws.cells.Values.Where(c => c.Formula != null)) c.Cached = null; Calculated?.Invoke(this, EventArgs.Empty); }
         public bool LoadDocument(string fileName, DocumentFormat format) { using (var f = File.OpenRead(fileName)) return LoadDocument(f, format); }
         public bool LoadDocument(Stream stream, DocumentFormat format)
         {
@@ -65,8 +65,7 @@ namespace DevExpress.Spreadsheet
                     foreach (var kv in ws.cells)
                     {
                         var xc = xs.Cell(kv.Key.Item1 + 1, kv.Key.Item2 + 1);
-                        // Custom functions are unknown to other programs: their cells keep the computed value.
-                        if (kv.Value.Formula != null && !CustomFunctions.Any(f => kv.Value.Formula.IndexOf(f.Name, StringComparison.OrdinalIgnoreCase) >= 0))
+                        if (kv.Value.Formula != null)
                             xc.FormulaA1 = kv.Value.Formula.TrimStart('=');
                         else
                         {
@@ -100,7 +99,6 @@ namespace DevExpress.Spreadsheet
         public int Count => list.Count;
         public Worksheet this[int index] => list[index];
         public Worksheet this[string name] => list.FirstOrDefault(w => string.Equals(w.Name, name, StringComparison.OrdinalIgnoreCase)) ?? throw new ArgumentException("No worksheet named " + name);
-        internal Worksheet ActiveWorksheet => list.FirstOrDefault();
         internal Worksheet Add(string name) { var w = new Worksheet(book, name); list.Add(w); return w; }
         internal void Clear() => list.Clear();
         public IEnumerator<Worksheet> GetEnumerator() => list.GetEnumerator();

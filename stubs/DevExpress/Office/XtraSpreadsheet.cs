@@ -1,6 +1,6 @@
 // Stand-in for the spreadsheet control (DevExpress.XtraSpreadsheet): a Windows Forms control showing a
-// workbook (DevExpress.Spreadsheet.Workbook) as a plain grid; commands are made by a replaceable
-// command factory service.
+// workbook (DevExpress.Spreadsheet.Workbook) as a plain grid of the sheet whose tab (below it) is
+// chosen; commands are made by a replaceable command factory service.
 using System;
 using System.Collections.Generic;
 using System.Drawing;
@@ -33,19 +33,25 @@ namespace DevExpress.XtraSpreadsheet
         readonly Workbook book = new Workbook();
         readonly Dictionary<Type, object> services = new Dictionary<Type, object>();
         readonly TextBox editor = new TextBox { Visible = false };
+        readonly TabControl tabs = new TabControl { Dock = DockStyle.Bottom, Height = 24, Alignment = TabAlignment.Bottom };
         int activeRow, activeCol;
         const int W = 80, H = 20;
 
         public SpreadsheetControl()
         {
             services[typeof(ISpreadsheetCommandFactoryService)] = new SpreadsheetCommandFactoryService(this);
-            book.DocumentLoaded += (s, e) => Invalidate();
+            book.DocumentLoaded += (s, e) => { ShowTabs(); Invalidate(); };
+            book.Calculated += (s, e) => Invalidate();
             Controls.Add(editor);
+            Controls.Add(tabs);
+            ShowTabs();
+            tabs.Deselecting += (s, e) => CommitEdit();
+            tabs.SelectedIndexChanged += (s, e) => Invalidate();
             editor.KeyDown += (s, e) => { if (e.KeyCode == Keys.Enter) CommitEdit(); };
             DoubleBuffered = true;
         }
         public IWorkbook Document => book;
-        Worksheet ActiveWorksheet => book.Worksheets.ActiveWorksheet;
+        Worksheet ActiveWorksheet => tabs.SelectedIndex >= 0 && tabs.SelectedIndex < book.Worksheets.Count ? book.Worksheets[tabs.SelectedIndex] : null;
         Cell ActiveCell => ActiveWorksheet.Cells[activeRow, activeCol];
         public event SpreadsheetCellEventHandler CellValueChanged;
 
@@ -56,6 +62,9 @@ namespace DevExpress.XtraSpreadsheet
         public bool LoadDocument(Stream stream, DevExpress.Spreadsheet.DocumentFormat format) => book.LoadDocument(stream, format);
         public void SaveDocument(string fileName, DevExpress.Spreadsheet.DocumentFormat format) => book.SaveDocument(fileName, format);
         public void SaveDocument(Stream stream, DevExpress.Spreadsheet.DocumentFormat format) => book.SaveDocument(stream, format);
+
+        /// <summary>A tab per sheet of the workbook, the first one chosen.</summary>
+        void ShowTabs() { tabs.TabPages.Clear(); foreach (var ws in book.Worksheets) tabs.TabPages.Add(ws.Name); }
 
         void CommitEdit()
         {
