@@ -12,7 +12,7 @@ Imports ListView = DevExpress.ExpressApp.ListView
 ''' Administration chains through the program's own controllers: a role's navigation rule set in the
 ''' role editor hides an item from the role's user, queued e-mails of an HTML mail template are sent
 ''' to the mail server, a changed record shows its audit trail, a central list view layout is saved
-''' and reset.
+''' and reset, a Business Directory entry disabled for a role is hidden from the role's user.
 ''' </summary>
 Public Class AdminChainTests
     Private ReadOnly dialogs As DialogCloser = TestDatabase.Dialogs
@@ -41,11 +41,34 @@ Public Class AdminChainTests
         Return role
     End Function
 
-    ''' <summary>Logs the user on and tells whether the main window's navigation shows the item.</summary>
-    Private Shared Function ItemShown(ByVal app As XafApplication, ByVal userName As String, ByVal id As String) As Boolean
+    ''' <summary>A new role and a user of it of the same name (password pw).</summary>
+    Private Shared Function RoleOfNewUser(ByVal os As DevExpress.ExpressApp.Xpo.XPObjectSpace, ByVal name As String) As Role
+        Dim role = NewRole(os, name)
+        Dim user = os.CreateObject(Of User)()
+        user.UserName = name
+        user.SetPassword("pw")
+        user.Roles.Add(role)
+        Return role
+    End Function
+
+    Private Shared Sub LogOn(ByVal app As XafApplication, ByVal userName As String)
         Using os = app.CreateObjectSpace()
             app.Security.Logon(os, New AuthenticationStandardLogonParameters With {.UserName = userName, .Password = "pw"})
         End Using
+    End Sub
+
+    ''' <summary>Accepts the disable action's popup (pick) on the object selected in its list: the user does not see it; then the enable action's: seen again.</summary>
+    Private Shared Sub DisableThenEnable(Of T As Controller)(ByVal app As XafApplication, ByVal window As Window, ByVal selected As Object, ByVal disable As String, ByVal enable As String, ByVal pick As Action(Of View), ByVal shown As Func(Of Boolean))
+        For Each id In {disable, enable}
+            ShowSelected(app, window, selected.GetType(), {selected})
+            Assert.True(AcceptPopup(Of T)(app, window, id, pick))
+            Assert.Equal(id = enable, shown())
+        Next
+    End Sub
+
+    ''' <summary>Logs the user on and tells whether the main window's navigation shows the item.</summary>
+    Private Shared Function ItemShown(ByVal app As XafApplication, ByVal userName As String, ByVal id As String) As Boolean
+        LogOn(app, userName)
         Using window As New Window(app, TemplateContext.ApplicationWindow, True, New AlroNix.Module.Win.SISShowNavigationItemController(), New NavigationItemPermission())
             Return window.GetController(Of ShowNavigationItemController)().ShowNavigationItemAction.Items.Find(id).Active
         End Using
@@ -56,19 +79,35 @@ Public Class AdminChainTests
         Dim name As String = NewName()
         Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
             Dim os = TestDatabase.NewObjectSpace(app)
-            Dim role = NewRole(os, name)
-            Dim user = os.CreateObject(Of User)()
-            user.UserName = name
-            user.SetPassword("pw")
-            user.Roles.Add(role)
+            Dim role = RoleOfNewUser(os, name)
             os.CommitChanges()
             Dim pick As Action(Of View) = Sub(v) CType(v, ListView).SetSelection(CType(v, ListView).CollectionSource.List.Cast(Of ModelNavigation)().Where(Function(n) n.Name = "Support").ToList())
-            ShowSelected(app, window, GetType(Role), {role})
-            Assert.True(AcceptPopup(Of RolesModelSecurity)(app, window, "aRoleNavigationDisable", pick))
-            Assert.False(ItemShown(app, name, "Support"))
-            ShowSelected(app, window, GetType(Role), {role})
-            Assert.True(AcceptPopup(Of RolesModelSecurity)(app, window, "aRoleNavigationEnable", pick))
-            Assert.True(ItemShown(app, name, "Support"))
+            DisableThenEnable(Of RolesModelSecurity)(app, window, role, "aRoleNavigationDisable", "aRoleNavigationEnable", pick, Function() ItemShown(app, name, "Support"))
+        End Using
+    End Sub
+
+    ''' <summary>Logs the user on and tells whether the Business Directory's tree shows the entry after Refresh.</summary>
+    Private Shared Function EntryShown(ByVal app As XafApplication, ByVal userName As String, ByVal name As String) As Boolean
+        LogOn(app, userName)
+        Dim list = app.CreateListView(TestDatabase.NewObjectSpace(app), GetType(BusinessDirectory), True)
+        Show(app, list)
+        DevExpress.ExpressApp.Win.WinViews.CreateViewControl(list, CType(app.ShowViewStrategy, DevExpress.ExpressApp.Win.WinShowViewStrategy))
+        list.Refresh()
+        Dim tree = CType(list.Editor, DevExpress.ExpressApp.TreeListEditors.Win.TreeListEditor).TreeList.Controls.OfType(Of System.Windows.Forms.TreeView)().Single()
+        Return tree.Nodes.Cast(Of System.Windows.Forms.TreeNode)().Any(Function(n) n.Text = name)
+    End Function
+
+    <Fact>
+    Public Sub DirectoryEntryDisabledForARoleIsHiddenFromItsUserAndEnableShowsItAgain()
+        Dim name As String = NewName()
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim os = TestDatabase.NewObjectSpace(app)
+            RoleOfNewUser(os, name)
+            Dim entry = os.CreateObject(Of BusinessDirectory)()
+            entry.ShortName = name
+            os.CommitChanges()
+            Dim pick As Action(Of View) = Sub(v) CType(v, ListView).SetSelection(CType(v, ListView).CollectionSource.List.Cast(Of Role)().Where(Function(r) r.Name = name).ToList())
+            DisableThenEnable(Of BusinessDirectory_VC)(app, window, entry, "aBusinessDirectory_SetRoleDisabled", "aBusinessDirectory_SetRoleEnabled", pick, Function() EntryShown(app, name, name))
         End Using
     End Sub
 

@@ -164,7 +164,20 @@ namespace DevExpress.XtraTreeList.Nodes
         public int Level { get { return ParentNode == null ? 0 : ParentNode.Level + 1; } }
         public bool HasChildren { get { return Nodes.Count > 0; } }
         public bool Expanded { get { return View.IsExpanded; } set { if (value) View.Expand(); else View.Collapse(); } }
-        public bool Visible { get; set; } = true;
+        /// <summary>A hidden node leaves the shown tree; shown again, it returns to its place among its shown siblings.</summary>
+        public bool Visible
+        {
+            get { return visible; }
+            set
+            {
+                if (visible == value) return;
+                visible = value;
+                if (!value) { View.Remove(); return; }
+                TreeListNodes siblings = ParentNode == null ? TreeList.Nodes : ParentNode.Nodes;
+                (ParentNode == null ? TreeList.Tree.Nodes : ParentNode.View.Nodes).Insert(siblings.TakeWhile(n => n != this).Count(n => n.Visible), View);
+            }
+        }
+        private bool visible = true;
         public bool Selected { get { return TreeList.FocusedNode == this; } set { if (value) TreeList.FocusedNode = this; } }
 
         public object GetValue(object column)
