@@ -130,6 +130,9 @@ Public Class DocumentChainTests
                 flat.UniqueTag = tag
                 flat.Stairway = stair
                 flat.Floor = floor
+                ' a Yes/No and an amount column: the table prints Van/Nincs and the amount as #,##0.00
+                flat.IsTerrace = tag.StartsWith("A")
+                flat.AreaNettoForCostRecord = 1234.5
                 Dim chosen = os.CreateObject(Of CRMEstate_Leads_Immovables)()
                 chosen.CRMEstate_Leads = lead
                 chosen.Immovables = flat
@@ -146,6 +149,9 @@ Public Class DocumentChainTests
             Assert.Contains("\intbl", body)
             Assert.Contains("{\fs16\cf0 A" & name & "}\cell", body)
             Assert.Contains("{\fs16\cf0 B" & name & "}\cell", body)
+            Assert.Contains("{\fs16\cf0 Van}\cell", body)
+            Assert.Contains("{\fs16\cf0 Nincs}\cell", body)
+            Assert.Contains("\qr " & Format(1234.5, "#,##0.00") & "}\qr\cell", body)
         End Using
     End Sub
 

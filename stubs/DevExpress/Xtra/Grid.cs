@@ -392,7 +392,8 @@ namespace DevExpress.XtraGrid.Views.Base
 
         private Type ItemType()
         {
-            if (rows is ITypedList tl) return null;
+            // a data view's rows are DataRowViews, read by column name; a list view's typed list holds its objects
+            if (rows is System.Data.DataView) return null;
             Type lt = rows.GetType();
             if (lt.IsGenericType) return lt.GetGenericArguments()[0];
             if (lt.IsArray) return lt.GetElementType() == typeof(object) ? rows.Cast<object>().FirstOrDefault()?.GetType() : lt.GetElementType();
