@@ -3,7 +3,8 @@ Imports AlroNix.Module.Win
 
 ''' <summary>
 ''' The imports from the predecessor's SQL Server databases (SQLImportsVC on an SQLImports record's
-''' detail view), reading source databases that each test makes in the test run's MariaDB.
+''' detail view), reading source databases that each test makes in the test run's MariaDB; and the
+''' corner's day sheet of the same navigation group (CornerVC on a Corner's detail view).
 ''' </summary>
 Public Class SQLImportChainTests
     Private ReadOnly dialogs As DialogCloser = TestDatabase.Dialogs
@@ -129,6 +130,96 @@ Public Class SQLImportChainTests
                 Assert.Equal({1500.0, 300.0}, rows.Select(Function(r) r.AmountHUF))
                 Assert.Equal({"91711", "91712"}, {rows(0).DebitChartOfAccounts.AccountNumber, rows(0).CreditChartOfAccounts.AccountNumber})
                 Assert.Equal(Today, documents(1).DateExecution)
+            End Using
+        End Using
+    End Sub
+
+    ''' <summary>A customer with its receivable account of the year in its GL parameters.</summary>
+    Private Shared Function Customer(ByVal os As XPObjectSpace, ByVal name As String, ByVal account As String) As Customers
+        Dim c = os.CreateObject(Of Customers)()
+        c.Name = name
+        c.CustomersGLParameters = os.CreateObject(Of CustomersGLParameters)()
+        c.CustomersGLParameters.ShortName = name
+        Dim year = os.CreateObject(Of CustomersGLParametersYear)()
+        year.CustomersGLParameters = c.CustomersGLParameters
+        year.AccountYear = Today.Year
+        year.ChartOfAccountsOut = TestDatabase.Account(os, account)
+        Return c
+    End Function
+
+    ''' <summary>Picks the object in the drop-down of the reference cell (column) of the list's row whose key column holds the key.</summary>
+    Private Shared Sub PickInCell(ByVal view As DetailView, ByVal list As String, ByVal keyColumn As String, ByVal key As String, ByVal column As String, ByVal picked As DevExpress.Persistent.BaseImpl.BaseObject)
+        Dim grid = CType(CType(view.FindItem(list), DevExpress.ExpressApp.Editors.ListPropertyEditor).ListView.Editor, DevExpress.ExpressApp.Win.Editors.GridListEditor).GridView
+        grid.FocusedRowHandle = Enumerable.Range(0, grid.RowCount).Single(Function(i) key.Equals(grid.GetRowCellValue(i, keyColumn)))
+        grid.FocusedColumn = grid.Columns(column)
+        grid.ShowEditor()
+        Dim edit = CType(grid.ActiveEditor, DevExpress.ExpressApp.Win.Editors.LookupEdit)
+        edit.ShowPopup()
+        edit.EditValue = edit.PopupForm.ListView.CollectionSource.List.Cast(Of DevExpress.Persistent.BaseImpl.BaseObject)().Single(Function(o) o.Oid = picked.Oid)
+        edit.ClosePopup()
+    End Sub
+
+    <Fact>
+    Public Sub CornerSheetWithItsNamesPickedInTheirListsBecomesInvoicesDebitingTheCashAndATMAccounts()
+        Dim tag = Guid.NewGuid().ToString("N").Substring(0, 6)
+        Using app = LoggedOnApplication(), form As New Windows.Forms.Form With {.Width = 1000, .Height = 800}
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim buyer = Customer(os, "Buyer " & tag, "313" & tag)
+            Dim controlling = {"911", "912"}.Select(Function(n)
+                                                       Dim c = os.CreateObject(Of Controlling)()
+                                                       c.Name = n & tag
+                                                       c.ChartOfAccounts = TestDatabase.Account(os, n & tag)
+                                                       Return c
+                                                   End Function).ToArray()
+            Dim vat = os.CreateObject(Of VAT)()
+            vat.ShortName = "18%"
+            vat.ChartOfAccountsOut = TestDatabase.Account(os, "467" & tag)
+            Dim company = os.CreateObject(Of CustomersFrom)()
+            company.Name = "Corner " & tag
+            Dim cash = Customer(os, "Cash " & tag, "311" & tag), atm = Customer(os, "ATM " & tag, "312" & tag)
+            os.CommitChanges()
+            ' a new corner with the day's sheet typed into its spreadsheet: a cash (KP) and a card (BK) invoice of a line each
+            Dim corner = os.CreateObject(Of Corner)()
+            corner.CustomersFrom = company
+            corner.Customers_Cash = cash
+            corner.Customers_ATM = atm
+            Dim view = app.CreateDetailView(os, "Corner_DetailView", True, corner)
+            Dim window = TestDatabase.Show(app, view)
+            Dim control = CType(DevExpress.ExpressApp.Win.WinViews.CreateViewControl(view, CType(app.ShowViewStrategy, DevExpress.ExpressApp.Win.WinShowViewStrategy)), Windows.Forms.Control)
+            control.Dock = Windows.Forms.DockStyle.Fill
+            form.Controls.Add(control)
+            form.Show()
+            Dim sheet = CType(view.FindItem("ExcelCorner").Control, ExcelUserControl).FpSpreadControl.ActiveSheet
+            Dim rows = {New Object() {"Corner " & tag},
+                        New Object() {"T.", "Számlaszám", "Megrendelő neve", "R-Nr", "Kelte", "Teljesítés", "Esedékes", "Mennyiség", "FM", "Áfakulcs", "Nettó", "ÁFA", "Bruttó"},
+                        New Object() {Nothing, "KP-" & tag, "Anna " & tag, "R1" & tag, Today, Today, Today, 1, "KP", "HUF"},
+                        New Object() {Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, "KP", "18", 1000, 180, 1180},
+                        New Object() {Nothing, "BK-" & tag, "Béla " & tag, "R2" & tag, Today, Today, Today, 1, "BK", "HUF"},
+                        New Object() {Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, "BK", "18", 2000, 360, 2360}}
+            For r = 0 To rows.Length - 1
+                For c = 0 To rows(r).Length - 1
+                    sheet.Cells(r, c).Value = rows(r)(c)
+                Next
+            Next
+            Dim save = window.GetController(Of DevExpress.ExpressApp.SystemModule.ModificationsController)().SaveAction
+            save.DoExecute()
+            Run(Of CornerVC)(window, view, "aCheckName_Corner")
+            ' each name's controlling, and Anna's customer, picked in the name lists' cells and saved
+            PickInCell(view, "InvoiceNameParameters", "ShortName", "KP", "Controlling", controlling(0))
+            PickInCell(view, "InvoiceNameParameters", "ShortName", "BK", "Controlling", controlling(1))
+            PickInCell(view, "CustomerNameParameters", "CustomerNumber", "R1" & tag, "Customers", buyer)
+            save.DoExecute()
+            Run(Of CornerVC)(window, view, "aCreateGLAccounts_Corner")
+            Using check = TestDatabase.NewObjectSpace(app)
+                Dim documents = New XPCollection(Of GLAccounts)(check.Session, CriteriaOperator.Parse("ImportedOther=?", corner.Oid)).OrderBy(Function(d) d.DocumentNumber).ToList()
+                Assert.Equal({"BK-" & tag, "KP-" & tag}, documents.Select(Function(d) d.DocumentNumber))
+                Assert.Equal(buyer.Oid, documents(1).Customers.Oid)
+                ' each invoice's rows (net and VAT) debit the cash or ATM customer's account of the year; the net row credits its name's controlling
+                For Each d In documents
+                    Dim accounts = If(d Is documents(1), {"311", "911"}, {"312", "912"})
+                    Assert.Equal({accounts(0) & tag, accounts(0) & tag}, d.GLRows.Select(Function(r) r.DebitChartOfAccounts?.AccountNumber))
+                    Assert.Contains(accounts(1) & tag, d.GLRows.Select(Function(r) r.CreditChartOfAccounts.AccountNumber))
+                Next
             End Using
         End Using
     End Sub

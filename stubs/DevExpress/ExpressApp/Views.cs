@@ -132,6 +132,8 @@ namespace DevExpress.ExpressApp
             }
         }
         public override IList SelectedObjects { get { return currentObject == null ? new object[0] : new[] { currentObject }; } }
+        /// <summary>Each item shows its member again (a nested list reads its collection anew).</summary>
+        protected override void RefreshDataSource() { foreach (ViewItem item in Items) item.Refresh(); }
 
         /// <summary>One editor per item of the view's model: a list editor for collections, a property editor otherwise.</summary>
         protected override void CreateItems(List<ViewItem> list)

@@ -230,7 +230,12 @@ namespace DevExpress.ExpressApp.Win.Editors
         }
     }
 
-    public class RepositoryItemLookupEdit : RepositoryItemPopupBase { }
+    public class RepositoryItemLookupEdit : RepositoryItemPopupBase
+    {
+        /// <summary>In a list view's grid: the lookup editor of the column's reference member, whose control edits the focused row's cell.</summary>
+        internal LookupPropertyEditor CellEditor { get; set; }
+        public override BaseEdit CreateEditor() { CellEditor?.CreateControl(); return CellEditor?.Control; }
+    }
 
     /// <summary>Edits a criteria property as text in a filter editor.</summary>
     public class CriteriaPropertyEditor : WinPropertyEditor
@@ -369,6 +374,14 @@ namespace DevExpress.ExpressApp.Win.Editors
             var col = new GridColumn { FieldName = mc.PropertyName, Name = mc.Id, Caption = mc.Caption, Visible = true };
             if (mc.Width > 0) col.Width = mc.Width;
             GridView.Columns.Add(col);
+            // a reference's cell picks its object in the member's lookup, as a detail view's editor does
+            if (AllowEdit && ListView != null && typeof(DevExpress.Xpo.PersistentBase).IsAssignableFrom(ListView.ObjectTypeInfo.FindMember(mc.PropertyName ?? "")?.MemberType ?? typeof(object)))
+            {
+                var lookup = new WinLookupPropertyEditor(ListView.ObjectTypeInfo.Type, mc) { View = ListView };
+                col.ColumnEdit = new RepositoryItemLookupEdit { CellEditor = lookup };
+                GridView.ShowingEditor += (s, e) => lookup.CurrentObject = GridView.GetFocusedRow();
+                ListView.Disposing += (s, e) => lookup.Dispose();
+            }
             var wrapper = new XafGridColumnWrapper(col);
             columns.Add(wrapper);
             OnColumnCreated(col, mc);

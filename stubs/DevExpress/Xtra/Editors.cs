@@ -388,6 +388,8 @@ namespace DevExpress.XtraEditors.Repository
         public event EventHandler EditValueChanged;
         protected void OnChanged() { Changed?.Invoke(this, EventArgs.Empty); }
         internal void RaiseEditValueChanged(object sender) { EditValueChanged?.Invoke(sender, EventArgs.Empty); }
+        /// <summary>The editor a grid cell of the item's column is edited in; none: the grid's own text cell.</summary>
+        public virtual BaseEdit CreateEditor() { return null; }
         public void BeginInit() { }
         public void EndInit() { OnChanged(); }
     }

@@ -10,6 +10,7 @@ using System.Drawing;
 using System.Linq;
 using System.Windows.Forms;
 using DevExpress.Utils;
+using DevExpress.XtraEditors;
 using DevExpress.XtraEditors.Repository;
 using DevExpress.XtraGrid.Columns;
 using DevExpress.XtraGrid.Views.Base;
@@ -287,7 +288,9 @@ namespace DevExpress.XtraGrid.Views.Base
         public ColumnViewOptionsSelection OptionsSelection { get; } = new ColumnViewOptionsSelection();
         public ColumnViewOptionsCustomization OptionsCustomization { get; } = new ColumnViewOptionsCustomization();
         public object Images { get; set; }
-        public Control ActiveEditor { get { return Table?.EditingControl; } }
+        private BaseEdit columnEditor;
+        private Action hideColumnEditor;
+        public Control ActiveEditor { get { return (Control)columnEditor ?? Table?.EditingControl; } }
         public bool IsEditing { get { return Table?.IsCurrentCellInEditMode ?? false; } }
         private DataGridView Table { get { return GridControl?.Table; } }
 
@@ -328,7 +331,7 @@ namespace DevExpress.XtraGrid.Views.Base
                 focusedRowHandle = t.CurrentCell?.RowIndex ?? GridControl.InvalidRowHandle;
                 if (prev != focusedRowHandle) FocusedRowChanged?.Invoke(this, new FocusedRowChangedEventArgs(prev, focusedRowHandle));
             };
-            t.CellBeginEdit += (s, e) => { var c = new CancelEventArgs(); ShowingEditor?.Invoke(this, c); e.Cancel = c.Cancel; };
+            t.CellBeginEdit += (s, e) => { hideColumnEditor?.Invoke(); var c = new CancelEventArgs(); ShowingEditor?.Invoke(this, c); e.Cancel = c.Cancel || ShowColumnEditor(e.RowIndex, e.ColumnIndex); };
             t.EditingControlShowing += (s, e) => ShownEditor?.Invoke(this, EventArgs.Empty);
             t.CellEndEdit += (s, e) => HiddenEditor?.Invoke(this, EventArgs.Empty);
             t.CellFormatting += (s, e) => OnCellFormatting(e);
@@ -355,6 +358,26 @@ namespace DevExpress.XtraGrid.Views.Base
             }
             if (parts.Count == 0) ClearColumnsFilter(); else ActiveFilterString = string.Join(" And ", parts);
             Rebind();
+        }
+
+        /// <summary>A column whose repository item makes an editor (a lookup) is edited in it, laid over the cell: each value picked goes to the row; leaving it, editing another cell or showing the rows anew hides it.</summary>
+        private bool ShowColumnEditor(int rowHandle, int columnIndex)
+        {
+            DataGridView t = Table;
+            GridColumn col = t.Columns[columnIndex].Tag as GridColumn;
+            BaseEdit editor = col?.ColumnEdit?.CreateEditor();
+            if (editor == null) return false;
+            editor.EditValue = GetRowCellValue(rowHandle, col);
+            EventHandler changed = (s, e) => SetRowCellValue(rowHandle, col, editor.EditValue), left = (s, e) => hideColumnEditor?.Invoke();
+            hideColumnEditor = () => { editor.EditValueChanged -= changed; editor.Leave -= left; t.Controls.Remove(editor); columnEditor = null; hideColumnEditor = null; HiddenEditor?.Invoke(this, EventArgs.Empty); };
+            editor.EditValueChanged += changed;
+            editor.Leave += left;
+            editor.Bounds = t.GetCellDisplayRectangle(columnIndex, rowHandle, false);
+            t.Controls.Add(editor);
+            columnEditor = editor;
+            editor.Focus();
+            ShownEditor?.Invoke(this, EventArgs.Empty);
+            return true;
         }
 
         protected virtual void OnCellClick(DataGridViewCellMouseEventArgs e) { }
@@ -416,6 +439,7 @@ namespace DevExpress.XtraGrid.Views.Base
         {
             DataGridView t = Table;
             if (t == null || GridControl.MainView != this) return;
+            hideColumnEditor?.Invoke();
             var kept = t.SelectedRows.Cast<DataGridViewRow>().Select(r => r.Tag).Where(o => o != null).ToList();
             binding = true;
             try
