@@ -4,7 +4,8 @@ Imports AlroNix.Module
 ''' <summary>
 ''' Job chains of CRM and contracts run through the program's own controllers on views of a
 ''' window: operations rated for customers, an APC sheet's parcels made into its product row and
-''' a review sheet that is printed, a status the sheet is not ready for refused.
+''' a review sheet that is printed (a parcel taken out shows at once on the sheet's form), a status
+''' the sheet is not ready for refused.
 ''' </summary>
 Public Class CrmSheetChainTests
     Private Shared Function NewName() As String
@@ -124,6 +125,16 @@ Public Class CrmSheetChainTests
             Dim previewed = Previews(window)
             Run(Of APCSheetReview_VC)(window, window.View, "aAPCSheetReviewHeader_Print")
             Assert.Contains(review.Oid.ToString(), previewed.Single())
+            ' on the sheet's form a parcel taken out of use shows at once in the presentation rows, as one without a product
+            Dim form = app.CreateDetailView(os, "APCSheetHeader_DetailView", True, sheet)
+            window.SetView(form)
+            DevExpress.ExpressApp.Win.WinViews.CreateViewControl(form, CType(app.ShowViewStrategy, DevExpress.ExpressApp.Win.WinShowViewStrategy))
+            Dim parcels = CType(form.FindItem("APCSheetByTerritorial"), DevExpress.ExpressApp.Editors.ListPropertyEditor)
+            Dim presentation = CType(form.FindItem("APCSheetPresentation"), DevExpress.ExpressApp.Editors.ListPropertyEditor).ListView.CollectionSource
+            Assert.DoesNotContain(presentation.List.Cast(Of APCSheetPresentation)(), Function(p) p.Products Is Nothing)
+            parcels.ListView.SetSelection({sheet.APCSheetByTerritorial.Single(Function(p) p.LotNumber = "0456/1")}.ToList())
+            CType(parcels.Frame.GetController(Of APCSheetVC)().Actions("aAPCSheetByTerritorial_InvolvedOUT"), DevExpress.ExpressApp.Actions.SimpleAction).DoExecute()
+            Assert.Contains(presentation.List.Cast(Of APCSheetPresentation)(), Function(p) p.Products Is Nothing AndAlso p.Area = 7.5)
         End Using
     End Sub
 

@@ -7,7 +7,7 @@ Imports AlroNix.Module
 ''' The Windows editors as a user works them: a date typed into a date field is stored in the
 ''' object (a cleared one leaves it blank, an event's start keeps its time); a list sorted by a column header selects and opens the
 ''' object of the row shown; the controllers find the editors and controls they cast in the
-''' items the model gives them.
+''' items the model gives them (a project's row edited in its own window shows so in the chart).
 ''' </summary>
 Public Class EditorChainTests
     <Fact>
@@ -116,6 +116,11 @@ Public Class EditorChainTests
             AddHandler window.GetController(Of AlroNix.Module.Win.ProjectVC)().Actions("aProjectEditRow").Executed, Sub(s, e) opened = e.ShowViewParameters.CreatedView
             TestDatabase.Run(Of AlroNix.Module.Win.ProjectVC)(window, view, "aProjectEditRow")
             Assert.Equal(row.Oid, CType(opened.CurrentObject, ProjectRows).Oid)
+            ' renamed there and saved, the row shows its new name at the chart's next refresh
+            CType(opened.CurrentObject, ProjectRows).TaskName = "Walls"
+            opened.ObjectSpace.CommitChanges()
+            TestDatabase.Run(Of AlroNix.Module.Win.ProjectVC)(window, view, "aProjectRefreshG2antt")
+            Assert.Equal("<b>Walls</b>", gantt.Items.CellValue(gantt.Items.FindItem(row.Oid.ToString(), 0), 2))
             ' an offer in's sheet filled becomes its Excel file as Save starts (the empty header then stops it)
             Dim offer = os.CreateObject(Of OfferInHeader)()
             view = app.CreateDetailView(os, "OfferInHeader_DetailView", True, offer)

@@ -34,6 +34,7 @@ namespace DevExpress.ExpressApp
         CriteriaOperator ParseCriteria(string criteria);
         event EventHandler Committed;
         event EventHandler<ObjectChangedEventArgs> ObjectChanged;
+        event EventHandler Reloaded;
     }
 
     public class ObjectChangedEventArgs : EventArgs

@@ -216,6 +216,8 @@ namespace DevExpress.ExpressApp
             ObjectTypeInfo = XafTypesInfo.Instance.FindTypeInfo(objectType);
             Criteria = new CriteriaDictionary();
             Criteria.Changed += (s, e) => { if (updating == 0) Reload(); };
+            // a refreshed object space reads its objects again: the list shows them
+            if (objectSpace != null) objectSpace.Reloaded += (s, e) => Reload();
         }
 
         public IObjectSpace ObjectSpace { get; }

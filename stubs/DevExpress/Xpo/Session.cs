@@ -281,7 +281,7 @@ namespace DevExpress.Xpo
             return result;
         }
 
-        /// <summary>Loads rows of a class as objects (existing objects of the identity map are kept as they are).</summary>
+        /// <summary>Loads rows of a class as objects (existing objects of the identity map are kept, read again only where their row moved on).</summary>
         private List<PersistentBase> LoadRows(ClassMap map, string where, List<object> args, bool selectDeleted)
         {
             var root = map.Root;
@@ -297,7 +297,15 @@ namespace DevExpress.Xpo
                     var tm = ClassMap.Get(t);
                     object key = NormalizeKey(values[V(root.TableName, map.KeyColumn)], tm.Key.MemberType);
                     PersistentBase existing;
-                    if (identity.TryGetValue(IdentityKey(tm, key), out existing)) { result.Add(existing); continue; }
+                    if (identity.TryGetValue(IdentityKey(tm, key), out existing))
+                    {
+                        result.Add(existing);
+                        // an object whose row another session has stored since (its OptimisticLockField moved) is read again while this session holds no changes (XPO's Mixed reading)
+                        object lf;
+                        if (changed.Count == 0 && !explicitTransaction && values.TryGetValue(V(root.TableName, "OptimisticLockField"), out lf) && Convert.ToInt32(lf ?? 0) != existing.lockField)
+                        { existing.loading = true; raws.Add(new RawRow { Obj = existing, Map = tm, Values = values }); }
+                        continue;
+                    }
                     if (t.IsAbstract) continue;
                     var obj = (PersistentBase)Activator.CreateInstance(t, new object[] { this });
                     obj.loading = true;

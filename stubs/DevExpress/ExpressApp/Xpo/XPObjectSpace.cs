@@ -85,8 +85,10 @@ namespace DevExpress.ExpressApp.Xpo
             Committed?.Invoke(this, EventArgs.Empty);
         }
         public void Rollback() { Session.Rollback(); }
+        /// <summary>Raised after Refresh has read the objects again: the views of the object space show them.</summary>
+        public event EventHandler Reloaded;
         /// <summary>Drops the changes and reads the objects again.</summary>
-        public void Refresh() { Session.RefreshAll(); }
+        public void Refresh() { Session.RefreshAll(); Reloaded?.Invoke(this, EventArgs.Empty); }
         public bool IsModified => Session.HasChanges;
         public bool IsNewObject(object obj) { return Session.IsNewObject(obj); }
         public object GetKeyValue(object obj) { return Session.GetKeyValue(obj); }
