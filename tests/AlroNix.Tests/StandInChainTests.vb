@@ -7,7 +7,8 @@ Imports R = AlroNix.Tests.RegistryChainTests
 ''' database view (its members are public fields) read their values; a document's row actions
 ''' show on the forms that hold their action container only; the product gantt's column popup
 ''' starts from ungrouped columns the user can type into; a list the main window's navigation opens
-''' gets its own view controllers (what the last list's switched off stays with them).
+''' gets its own view controllers (what the last list's switched off stays with them), and the list it
+''' leaves tells its deactivated controllers of no selection.
 ''' </summary>
 Public Class StandInChainTests
     Private ReadOnly dialogs As DialogCloser = TestDatabase.Dialogs
@@ -74,6 +75,28 @@ Public Class StandInChainTests
                 Next
                 Assert.Equal("FixedAssetsCard_ListView", window.View.Id)
                 Assert.True(window.GetController(Of DevExpress.ExpressApp.SystemModule.NewObjectViewController)().NewObjectAction.Active)
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub MainWindow_LeavingAContractsListRaisesNoSelectionToItsDeactivatedController()
+        Using app = LoggedOnApplication()
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim contract = os.CreateObject(Of Contracts)()
+            contract.ShortName = "N" & Guid.NewGuid().ToString("N").Substring(0, 8)
+            contract.State = State.Signed
+            os.CommitChanges()
+            Dim controllers = app.CreateControllers(GetType(ViewController))
+            controllers.Add(New AlroNix.Module.Win.SISShowNavigationItemController())
+            Using window As New Window(app, TemplateContext.ApplicationWindow, True, controllers.ToArray()), form As New DevExpress.ExpressApp.Win.MainForm(app, window)
+                form.Show()
+                Dim navigation = window.GetController(Of DevExpress.ExpressApp.SystemModule.ShowNavigationItemController)().ShowNavigationItemAction
+                ' ContractsVC handles the selection of the Contracts_ListView_* lists (ContractsVC.4.vb) while it is active on them
+                For Each id In {"Contracts_ListView_Signed", "Contracts_ListView", "Contracts_ListView_Technical", "FixedAssetsCard_ListView"}
+                    navigation.DoExecute(navigation.Items.SelectMany(Function(g) g.Items).First(Function(i) i.Id = id))
+                    Assert.Equal(id, window.View.Id)
+                Next
             End Using
         End Using
     End Sub

@@ -131,8 +131,8 @@ namespace DevExpress.ExpressApp.Win
             };
             view.CollectionSource.CollectionChanged += changed;
             view.Disposing += (s, e) => view.CollectionSource.CollectionChanged -= changed;
-            // the rows a list taken down with its window clears are no selection the user made
-            EventHandler selection = (s, e) => { if (control.Disposing || control.IsDisposed) return; view.SetSelection(editor.GetSelectedObjects()); ApplyActionAppearance(view, view.CurrentObject, "ListView"); };
+            // the rows a list taken down with its window, or by its frame moving on to another view, clears are no selection the user made
+            EventHandler selection = (s, e) => { if (control.Disposing || control.IsDisposed || (view.Frame != null && view.Frame.View != view)) return; view.SetSelection(editor.GetSelectedObjects()); ApplyActionAppearance(view, view.CurrentObject, "ListView"); };
             editor.SelectionChanged += selection;
             editor.FocusedObjectChanged += selection;
             if (editor is GridListEditor grid)
