@@ -69,6 +69,17 @@ Public Class AssetsHandling
     Private _BalanceHUF As Double
 
 
+    Public Property CountLateCharges() As Boolean
+        Get
+            Return _CountLateCharges
+        End Get
+        Set(ByVal value As Boolean)
+            SetPropertyValue(Of Boolean)("CountLateCharges", _CountLateCharges, value)
+        End Set
+    End Property
+    Private _CountLateCharges As Boolean
+
+
     Public Property Customers() As Customers
         Get
             Return _Customers

@@ -3,9 +3,9 @@ Imports DevExpress.ExpressApp.Xpo
 Imports AlroNix.Module
 
 ''' <summary>
-''' Job chains of CRM and contracts, work sheets and support, fixed assets and the NAV invoice
-''' export, run through the program's own controllers on views of a window, as a user's form
-''' would: objects are filled in code, the controllers' actions run on the view, results are read
+''' Job chains of CRM and contracts, work sheets and support, fixed assets, assets handling's late
+''' charges and the NAV invoice export, run through the program's own controllers on views of a
+''' window, as a user's form would: objects are filled in code, the controllers' actions run on the view, results are read
 ''' back from the database.
 ''' </summary>
 Public Class ChainTests2
@@ -356,6 +356,45 @@ Public Class ChainTests2
             Using check = TestDatabase.NewObjectSpace(app)
                 Assert.False(check.GetObjectByKey(Of FixedAssetsCard)(card.Oid).IsActivated)
                 Assert.Empty(check.GetObjects(Of FixedAssetsCardPlanRows)(CriteriaOperator.Parse("FixedAssetsCard.Oid=?", card.Oid)))
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AssetsHandlingCountsLateChargesToggledAndCreatesTheInterestOnceWhenCreatedAgain()
+        Dim name As String = NewName()
+        Using app = LoggedOnApplication()
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim rate = os.CreateObject(Of MoneyRate)()
+            rate.ShortName = name
+            rate.DateFrom = New Date(2000, 1, 1)
+            rate.DateTo = New Date(2002, 12, 31)
+            Dim invoice = os.CreateObject(Of InvoiceHeader)()
+            invoice.DocumentNumber = name
+            invoice.Customers = os.CreateObject(Of Customers)()
+            invoice.Customers.Name = name
+            invoice.LateChargesCountMode = os.CreateObject(Of LateChargesCountMode)()
+            invoice.LateChargesCountMode.LCCountMode = eLCCountMode.eFix
+            invoice.LateChargesCountMode.LCValue = 20
+            invoice.TotalBruttoHUF = 100000
+            invoice.DatePayment = New Date(2001, 1, 1)
+            Dim handling = os.CreateObject(Of AssetsHandling)()
+            handling.InvoiceHeader = invoice
+            handling.IsActive = True
+            handling.DateClose = New Date(2001, 1, 31)
+            os.CommitChanges()
+            Dim list = app.CreateListView(os, "AssetsHandling_ListView_Active", True)
+            Dim window = Show(app, list)
+            list.SetSelection({handling}.ToList())
+            ' counting is toggled on the list's object; creating the late charges stores it with them
+            For Each id In {"aCountLateCharges", "aCreateLateCharges", "aCreateLateCharges"}
+                CType(window.GetController(Of AssetsPCIVC)().Actions(id), SimpleAction).DoExecute()
+            Next
+            ' 30 days of 20 % a year on 100000, the rows of the first run replaced by the second's
+            Using check = TestDatabase.NewObjectSpace(app)
+                Dim stored = check.GetObjectByKey(Of AssetsHandling)(handling.Oid)
+                Assert.True(stored.CountLateCharges)
+                Assert.Equal(1644.0, stored.LateChargesBalanceHUF)
             End Using
         End Using
     End Sub

@@ -111,12 +111,13 @@ namespace DevExpress.Xpo
             return items;
         }
 
-        /// <summary>The objects as shown: loaded objects with Filter and Sorting applied.</summary>
+        /// <summary>The objects as shown: loaded objects (not those the session has deleted since) with Filter and Sorting applied.</summary>
         protected List<object> View
         {
             get
             {
                 IEnumerable<object> v = Ensure();
+                if (!SelectDeleted) v = v.Where(o => !(o is PersistentBase pb && pb.isDeleted));
                 if (!ReferenceEquals(filter, null)) v = v.Where(o => filter.Fit(o));
                 return Session.Sort(v, sorting).ToList();
             }
