@@ -51,7 +51,9 @@ Public Class NavigationTests
     Public Sub ListsOnlyTheirJobsNameOpenFromTheNavigationWithTheirJob()
         Using app = TestDatabase.LoggedOnApplication(), window = MainWindow(app)
             For Each job In {"PCIGroup_ListView aPCIGenerate", "PCIGroupAging_ListView aGeneratePCIGroupAging", "ABRQueryHeader_ListView aPrintABRReport",
-                             "BallanceHeader_ListView New", "StorageDate_ListView aGenerateStorageDate", "ImmovablesCostRecordEvents_ListView aCreateContractRows_Costs"}
+                             "BallanceHeader_ListView New", "StorageDate_ListView aGenerateStorageDate", "ImmovablesCostRecordEvents_ListView aCreateContractRows_Costs",
+                             "OfferAskIn_ListView New", "OfferAskOut_ListView New", "OfferAnswerIn_ListView New", "OfferAnswerOut_ListView New", "IntrastatHeader_ListView New",
+                             "APCSheetByProductsSalesPolicyH_ListView New", "StorageLocation_ListView aStorageLocationsPrint", "Technologies_ListView New"}
                 Dim ids = job.Split(" "c)
                 Dim view = Opened(window, ids(0))
                 Using shown = TestDatabase.Show(app, view)
