@@ -18,6 +18,17 @@ Public Class APCParameters
     End Sub
 
 
+    Public Property CustomersFrom() As CustomersFrom
+        Get
+            Return _CustomersFrom
+        End Get
+        Set(ByVal value As CustomersFrom)
+            SetPropertyValue(Of CustomersFrom)("CustomersFrom", _CustomersFrom, value)
+        End Set
+    End Property
+    Private _CustomersFrom As CustomersFrom
+
+
     Public Property InterestValue() As Double
         Get
             Return _InterestValue

@@ -26,6 +26,17 @@ Public Class APCSheetByProductsSalesPolicyH
     End Property
 
 
+    Public Property APCSheetHeader() As APCSheetHeader
+        Get
+            Return _APCSheetHeader
+        End Get
+        Set(ByVal value As APCSheetHeader)
+            SetPropertyValue(Of APCSheetHeader)("APCSheetHeader", _APCSheetHeader, value)
+        End Set
+    End Property
+    Private _APCSheetHeader As APCSheetHeader
+
+
     Public Property CustomersFrom() As CustomersFrom
         Get
             Return _CustomersFrom

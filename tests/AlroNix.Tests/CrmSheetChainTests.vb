@@ -127,6 +127,69 @@ Public Class CrmSheetChainTests
         End Using
     End Sub
 
+    ''' <summary>The lot numbers a parcels list of the sheet's form shows.</summary>
+    Private Shared Function Lots(ByVal list As DevExpress.ExpressApp.Editors.ViewItem) As String
+        Return String.Join(",", CType(list, DevExpress.ExpressApp.Editors.ListPropertyEditor).ListView.CollectionSource.List.Cast(Of APCSheetByTerritorial)().Select(Function(p) p.LotNumber))
+    End Function
+
+    ''' <summary>
+    ''' In the sheet's form a parcel involved out leaves its parcels list for the not-involved one (the
+    ''' second list of the collection, where its actions are) and is involved in again from there; each
+    ''' action's refresh of the form's object space shows it in its list.
+    ''' </summary>
+    <Fact>
+    Public Sub AParcelInvolvedOutShowsInTheNotInvolvedListOnlyUntilInvolvedInAgain()
+        Dim name As String = NewName()
+        Using app = TestDatabase.UpdatedApplication()
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim sheet = NewSheet(os, name)
+            Dim form = app.CreateDetailView(os, "APCSheetHeader_DetailView", True, sheet)
+            Dim involved = CType(form.FindItem("APCSheetByTerritorial"), DevExpress.ExpressApp.Editors.ListPropertyEditor)
+            Dim notInvolved = CType(form.FindItem("APCSheetByTerritorial_No"), DevExpress.ExpressApp.Editors.ListPropertyEditor)
+            Assert.Equal({"", ""}, {Lots(involved), Lots(notInvolved)})
+            TestDatabase.AcceptPopup(Of APCSheetVC)(app, involved.Frame, "aAPCSheetByTerritorial_New",
+                Sub(v)
+                    Dim p = CType(v.CurrentObject, APCSheetByTerritorial_New_PopUp)
+                    p.LotNumber = "0123/4"
+                    p.Area = 12.5
+                    p.Products = v.ObjectSpace.FindObject(Of ProductsFunding)(CriteriaOperator.Parse("Products.ProductNumber=?", name))
+                End Sub)
+            involved.ListView.SetSelection(involved.ListView.CollectionSource.List.Cast(Of Object)().ToList())
+            CType(involved.Frame.GetController(Of APCSheetVC)().Actions("aAPCSheetByTerritorial_InvolvedOUT"), DevExpress.ExpressApp.Actions.SimpleAction).DoExecute()
+            Assert.Equal({"", "0123/4"}, {Lots(involved), Lots(notInvolved)})
+            notInvolved.ListView.SetSelection(notInvolved.ListView.CollectionSource.List.Cast(Of Object)().ToList())
+            TestDatabase.AcceptPopup(Of APCSheetVC)(app, notInvolved.Frame, "aAPCSheetByTerritorial_InvolvedIN",
+                Sub(v) CType(v.CurrentObject, APCSheetByTerritorial_InvolvedIN_PopUp).ProductsFunding = v.ObjectSpace.FindObject(Of ProductsFunding)(CriteriaOperator.Parse("Products.ProductNumber=?", name)))
+            Assert.Equal({"0123/4", ""}, {Lots(involved), Lots(notInvolved)})
+        End Using
+    End Sub
+
+    ''' <summary>A sales policy's print takes the sales policy report of its own company's APC parameters.</summary>
+    <Fact>
+    Public Sub ASalesPolicyIsPrintedWithItsCompanysParameters()
+        Dim name As String = NewName()
+        Using app = TestDatabase.UpdatedApplication()
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim policy = os.CreateObject(Of APCSheetByProductsSalesPolicyH)()
+            For Each company In {"A", "B"}
+                Dim parameters = os.CreateObject(Of APCParameters)()
+                parameters.CustomersFrom = os.CreateObject(Of CustomersFrom)()
+                parameters.ReportDataSalesPolicy = New DevExpress.Persistent.BaseImpl.ReportData(os.Session) With {.Name = name & company, .DataTypeName = GetType(APCSheetByProductsSalesPolicyR).FullName}
+                policy.CustomersFrom = parameters.CustomersFrom
+            Next
+            os.CommitChanges()
+            Dim window = Show(app, app.CreateDetailView(os, "APCSheetByProductsSalesPolicyH_DetailView", True, policy))
+            Dim printed As String = Nothing
+            AddHandler window.GetController(Of DevExpress.ExpressApp.Reports.ReportServiceController)().CustomShowPreview,
+                Sub(s, e)
+                    printed = CType(e.ReportData, DevExpress.Persistent.BaseImpl.ReportData).Name
+                    e.Handled = True
+                End Sub
+            Run(Of APCSheetVC)(window, window.View, "aAPCSheet_PSPH_Print")
+            Assert.Equal(name & "B", printed)
+        End Using
+    End Sub
+
     ''' <summary>
     ''' A file dragged from the file system onto a customer's row of the Outlook customer list (the
     ''' drop as the grid's rows get it) becomes the customer's file attachment.

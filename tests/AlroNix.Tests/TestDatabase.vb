@@ -83,7 +83,7 @@ Public Module TestDatabase
     End Function
 
     ''' <summary>Opens the popup of the action in a popup window with its dialog's OK and Cancel, as the program does, lets the user fill it, and presses OK.</summary>
-    Public Function AcceptPopup(Of T As Controller)(ByVal app As XafApplication, ByVal window As Window, ByVal id As String, Optional ByVal fill As Action(Of DevExpress.ExpressApp.View) = Nothing) As Boolean
+    Public Function AcceptPopup(Of T As Controller)(ByVal app As XafApplication, ByVal window As Frame, ByVal id As String, Optional ByVal fill As Action(Of DevExpress.ExpressApp.View) = Nothing) As Boolean
         Dim action = CType(window.GetController(Of T)().Actions(id), DevExpress.ExpressApp.Actions.PopupWindowShowAction)
         Dim dialog As New DevExpress.ExpressApp.SystemModule.DialogController()
         Dim popup = app.CreateWindow(TemplateContext.PopupWindow, {dialog}, False)

@@ -22,7 +22,8 @@
 //   <NavigationItems><Items><Item Id="Group"><Items><Item Id="X_ListView_Special" ViewId="X_ListView_Special"/>
 //   </Items></Item></Items></NavigationItems></Application>
 // (a view with only its class gets the class's columns or items, as a generated one; <Columns><ColumnInfo
-// Id="c" GroupIndex="0"/></Columns> sets a column's values), and the values
+// Id="c" GroupIndex="0"/></Columns> sets a column's values; <Items><PropertyEditor Id="i" PropertyName="p" View="v"/></Items>
+// adds an item the view lacks, e.g. a second list of a collection), and the values
 // of action nodes: <ActionDesign><Actions><Action Id="a" ValidationContexts="c1;c2"/></Actions></ActionDesign>.
 // A detail view's <Layout><LayoutGroup Id="g"><LayoutViewItem Id="i" ViewItem="i"/></LayoutGroup></Layout> names the
 // layout groups that hold its items (kept as the item's value LayoutGroups, "outer;inner").
@@ -628,8 +629,10 @@ namespace DevExpress.ExpressApp.Model.Core
                 foreach (var item in v.Elements("Items").Concat(v.Elements("Columns")).Elements())
                 {
                     ModelNode it = node.FindNode(item.Parent.Name.LocalName)?.FindNode((string)item.Attribute("Id"));
-                    // an action container placed in the view: the actions of its category (ActionContainer) show there
+                    // an action container placed in the view: the actions of its category (ActionContainer) show there;
+                    // a property editor of its own Id (PropertyName, View): a second list of a collection
                     if (it == null && item.Name.LocalName == "ActionContainerViewItem") it = node.PropertyNode("Items", typeof(Model.IModelViewItems)).AddChild(typeof(Model.IModelViewItem), (string)item.Attribute("Id"));
+                    if (it == null && item.Name.LocalName == "PropertyEditor" && item.Attribute("PropertyName") != null) it = node.PropertyNode("Items", typeof(Model.IModelViewItems)).AddChild(typeof(Model.IModelPropertyEditor), (string)item.Attribute("Id"));
                     if (it != null) foreach (var attr in item.Attributes().Where(x => x.Name != "Id")) it.SetValue(attr.Name.LocalName, attr.Value);
                 }
                 // <Layout>: the layout groups each item (LayoutViewItem, ViewItem: its item) sits in, outermost first

@@ -34,6 +34,8 @@ namespace DevExpress.ExpressApp
         CriteriaOperator ParseCriteria(string criteria);
         event EventHandler Committed;
         event EventHandler<ObjectChangedEventArgs> ObjectChanged;
+        /// <summary>Raised when Refresh has read the objects again (the views' collections reload).</summary>
+        event EventHandler Reloaded;
     }
 
     public class ObjectChangedEventArgs : EventArgs

@@ -216,6 +216,7 @@ namespace DevExpress.ExpressApp
             ObjectTypeInfo = XafTypesInfo.Instance.FindTypeInfo(objectType);
             Criteria = new CriteriaDictionary();
             Criteria.Changed += (s, e) => { if (updating == 0) Reload(); };
+            if (objectSpace != null) objectSpace.Reloaded += (s, e) => Reload();
         }
 
         public IObjectSpace ObjectSpace { get; }

@@ -28,6 +28,7 @@ namespace DevExpress.ExpressApp.Xpo
         /// <summary>Raised before the changes are stored; a handler may cancel or throw to stop the commit.</summary>
         public event EventHandler<System.ComponentModel.CancelEventArgs> Committing;
         public event EventHandler<ObjectChangedEventArgs> ObjectChanged;
+        public event EventHandler Reloaded;
 
         public T CreateObject<T>() { return (T)CreateObject(typeof(T)); }
         public object CreateObject(Type type) { return Activator.CreateInstance(type, new object[] { Session }); }
@@ -85,8 +86,8 @@ namespace DevExpress.ExpressApp.Xpo
             Committed?.Invoke(this, EventArgs.Empty);
         }
         public void Rollback() { Session.Rollback(); }
-        /// <summary>Drops the changes and reads the objects again.</summary>
-        public void Refresh() { Session.RefreshAll(); }
+        /// <summary>Drops the changes and reads the objects again; the views' collections reload (Reloaded).</summary>
+        public void Refresh() { Session.RefreshAll(); Reloaded?.Invoke(this, EventArgs.Empty); }
         public bool IsModified => Session.HasChanges;
         public bool IsNewObject(object obj) { return Session.IsNewObject(obj); }
         public object GetKeyValue(object obj) { return Session.GetKeyValue(obj); }
