@@ -215,11 +215,9 @@ Public Class AdminChainTests
         End Using
     End Sub
 
-    <Fact>
-    Public Sub ListViewModelManagerStoresAListsColumnsInTheChosenModelFileShownAtTheNextLogon()
+    ''' <summary>A new user of the ListViewModelManager role (password "pw").</summary>
+    Private Shared Function NewModelManager() As String
         Dim name As String = NewName()
-        Dim file As String = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Model.xafml") ' the program's model file
-        Dim kept As String = IO.File.ReadAllText(file)
         Using app = LoggedOnApplication(), os = TestDatabase.NewObjectSpace(app)
             Dim user = os.CreateObject(Of User)()
             user.UserName = name
@@ -227,23 +225,47 @@ Public Class AdminChainTests
             user.Roles.Add(os.FindObject(Of Role)(CriteriaOperator.Parse("Name = 'ListViewModelManager'")))
             os.CommitChanges()
         End Using
-        Dim column = Function(app As XafApplication, window As Window) As DevExpress.XtraGrid.Columns.GridColumn
-                        Dim list = app.CreateListView(TestDatabase.NewObjectSpace(app), GetType(CurrencyName), True)
-                        window.SetView(list)
-                        DevExpress.ExpressApp.Win.WinViews.CreateViewControl(list, Nothing)
-                        Return CType(list.Editor, DevExpress.ExpressApp.Win.Editors.GridListEditor).GridView.Columns("ShortName")
-                    End Function
+        Return name
+    End Function
+
+    ''' <summary>The ShortName column of the currencies list shown in the window.</summary>
+    Private Shared Function CurrencyColumn(ByVal app As XafApplication, ByVal window As Window) As DevExpress.XtraGrid.Columns.GridColumn
+        Dim list = app.CreateListView(TestDatabase.NewObjectSpace(app), GetType(CurrencyName), True)
+        window.SetView(list)
+        DevExpress.ExpressApp.Win.WinViews.CreateViewControl(list, Nothing)
+        Return CType(list.Editor, DevExpress.ExpressApp.Win.Editors.GridListEditor).GridView.Columns("ShortName")
+    End Function
+
+    <Fact>
+    Public Sub ListViewModelManagerStoresAListsColumnsInTheChosenModelFileShownAtTheNextLogon()
+        Dim name As String = NewModelManager()
+        Dim file As String = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Model.xafml") ' the program's model file
+        Dim kept As String = IO.File.ReadAllText(file)
         Try
             Using app = LoggedOnApplication(name), window = app.CreateWindow(TemplateContext.View, Nothing, False)
-                column(app, window).Width = 321 ' the manager widens a column of the list and stores it in the model file
+                CurrencyColumn(app, window).Width = 321 ' the manager widens a column of the list and stores it in the model file
                 Assert.True(AcceptPopup(Of AlroNix.Module.Win.ListViewModelManagerVC)(app, window, "aManageListViewModel", Sub(v) CType(v.CurrentObject, AlroNix.Module.Win.ListViewCustomization).XMLFileName = file))
             End Using
             Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
-                Assert.Equal(321, column(app, window).Width)
+                Assert.Equal(321, CurrencyColumn(app, window).Width)
             End Using
         Finally
             IO.File.WriteAllText(file, kept)
         End Try
+    End Sub
+
+    <Fact>
+    Public Sub AColumnTheUserWidensInAListOfTheMainWindowComesBackAtTheUsersNextLogon()
+        Dim name As String = NewModelManager()
+        Using app = LoggedOnApplication(name), window As New Window(app, TemplateContext.ApplicationWindow, True), form As New DevExpress.ExpressApp.Win.MainForm(app, window)
+            form.Show()
+            CurrencyColumn(app, window).Width = 234
+            form.Close() ' the list closes with the main window, whose closing stores the user's model (UserStore)
+            app.SaveModelChanges()
+        End Using
+        Using app = LoggedOnApplication(name), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Assert.Equal(234, CurrencyColumn(app, window).Width)
+        End Using
     End Sub
 
     <Fact>

@@ -196,6 +196,7 @@ namespace DevExpress.ExpressApp.Win
         internal static void DisposeView(View view)
         {
             if (view == null || view.IsDisposed) return;
+            view.SaveModel(); // the view's layout (a list's column widths) goes to the model as its window closes
             bool ownsSpace = view.IsRoot;
             if (view.Control is Control c && !c.IsDisposed)
             {
