@@ -163,6 +163,7 @@ Public Class DocumentChainTests
             stair.ImmovablesGroups = group
             Dim floor = os.CreateObject(Of Floors)()
             floor.ImmovablesGroups = group
+            floor.ShortName = "Floor" & name
             For Each tag As String In {"A" & name, "B" & name}
                 Dim flat = os.CreateObject(Of Apartments)()
                 flat.ImmovableGroups = group
@@ -191,6 +192,8 @@ Public Class DocumentChainTests
             Assert.Contains("{\fs16\cf0 Van}\cell", body)
             Assert.Contains("{\fs16\cf0 Nincs}\cell", body)
             Assert.Contains("\qr " & Format(1234.5, "#,##0.00") & "}\qr\cell", body)
+            ' a reference column prints the text its cell shows, the floor's name
+            Assert.Contains("{\fs16\cf0 Floor" & name & "}\cell", body)
         End Using
     End Sub
 

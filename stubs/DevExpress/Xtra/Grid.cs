@@ -386,14 +386,18 @@ namespace DevExpress.XtraGrid.Views.Base
             if (e.RowIndex < 0 || e.ColumnIndex < 0) return;
             GridColumn col = Table.Columns[e.ColumnIndex].Tag as GridColumn;
             if (col == null) return;
-            string text = col.DisplayFormat.GetDisplayText(e.Value);
-            if (CustomColumnDisplayText != null)
-            {
-                var a = new CustomColumnDisplayTextEventArgs(col, e.Value, text, e.RowIndex);
-                CustomColumnDisplayText(this, a);
-                text = a.DisplayText;
-            }
+            string text = DisplayText(col, e.Value, e.RowIndex);
             if (text != Convert.ToString(e.Value)) { e.Value = text; e.FormattingApplied = true; }
+        }
+
+        /// <summary>A cell's text as the grid shows it: its column's format, then CustomColumnDisplayText.</summary>
+        private string DisplayText(GridColumn col, object value, int rowHandle)
+        {
+            string text = col.DisplayFormat.GetDisplayText(value);
+            if (CustomColumnDisplayText == null) return text;
+            var a = new CustomColumnDisplayTextEventArgs(col, value, text, rowHandle);
+            CustomColumnDisplayText(this, a);
+            return a.DisplayText;
         }
 
         /// <summary>Shows the given list: the columns the view holds, or one per property.</summary>
@@ -544,7 +548,7 @@ namespace DevExpress.XtraGrid.Views.Base
         public object GetRowCellValue(int rowHandle, string fieldName) { return ReadValue(GetRow(rowHandle), fieldName); }
         public object GetFocusedRowCellValue(GridColumn column) { return GetRowCellValue(FocusedRowHandle, column); }
         public object GetFocusedRowCellValue(string fieldName) { return GetRowCellValue(FocusedRowHandle, fieldName); }
-        public string GetRowCellDisplayText(int rowHandle, GridColumn column) { return column == null ? "" : column.DisplayFormat.GetDisplayText(GetRowCellValue(rowHandle, column)); }
+        public string GetRowCellDisplayText(int rowHandle, GridColumn column) { return column == null ? "" : DisplayText(column, GetRowCellValue(rowHandle, column), rowHandle); }
         public string GetRowCellDisplayText(int rowHandle, string fieldName) { return GetRowCellDisplayText(rowHandle, Columns[fieldName] ?? new GridColumn { FieldName = fieldName }); }
 
         public void SetRowCellValue(int rowHandle, GridColumn column, object value)
