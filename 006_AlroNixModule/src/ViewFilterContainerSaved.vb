@@ -67,6 +67,6 @@ Public Class ViewFilterContainerSaved
 
     Protected Overrides Sub OnSaving()
         MyBase.OnSaving()
-        If Session.IsNewObject(Me) Then UserCreated = Session.GetObjectByKey(Of User)(Session.GetKeyValue(DevExpress.ExpressApp.SecuritySystem.CurrentUser))
+        If Session.IsNewObject(Me) Then UserCreated = Session.GetObjectByKey(Of User)(DevExpress.ExpressApp.SecuritySystem.CurrentUserId)
     End Sub
 End Class
