@@ -257,4 +257,24 @@ Public Class CrmChainTests
             End Using
         End Using
     End Sub
+
+    <Fact>
+    Public Sub AServiceRowClosedWithoutOKIsNotStoredWithTheOpportunity()
+        Using app = TestDatabase.UpdatedApplication()
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim opportunity = os.CreateObject(Of CRM_Opportunities)()
+            opportunity.ShortName = NewName()
+            os.CommitChanges()
+            Dim window = Show(app, app.CreateDetailView(os, "CRM_Opportunities_DetailView", True, opportunity))
+            DevExpress.ExpressApp.Win.WinViews.CreateViewControl(window.View, CType(app.ShowViewStrategy, DevExpress.ExpressApp.Win.WinShowViewStrategy))
+            Dim services = CType(CType(window.View, DetailView).FindItem("CRM_Opportunities_Services"), DevExpress.ExpressApp.Editors.ListPropertyEditor)
+            Dim newRow = services.Frame.GetController(Of DevExpress.ExpressApp.SystemModule.NewObjectViewController)().NewObjectAction
+            TestDatabase.Dialogs.Messages.Clear() ' the row's window that New opens is closed without OK
+            newRow.DoExecute(newRow.Items(0))
+            window.GetController(Of DevExpress.ExpressApp.SystemModule.ModificationsController)().SaveAction.DoExecute()
+
+            Assert.Empty(services.ListView.CollectionSource.List)
+            Assert.Empty(TestDatabase.NewObjectSpace(app).GetObjects(Of CRM_Opportunities_Services)(CriteriaOperator.Parse("CRM_Opportunities.Oid=?", opportunity.Oid)))
+        End Using
+    End Sub
 End Class

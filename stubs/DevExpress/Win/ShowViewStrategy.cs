@@ -168,6 +168,8 @@ namespace DevExpress.ExpressApp.Win
             if (modal)
             {
                 form.ShowDialog(owner);
+                // the new object of a nested list whose window closes without OK leaves nothing: out of the list, dropped from the object space
+                if (form.DialogResult != DialogResult.OK && source?.SourceAction?.Controller is NewObjectViewController && from?.View is ListView nested && nested.CollectionSource is PropertyCollectionSource pcs) { pcs.Remove(view.CurrentObject); view.ObjectSpace.Delete(view.CurrentObject); }
                 window.Dispose(); DisposeView(view); form.Dispose();
                 WinWindow.ClosePending();
                 if (from?.View is ListView lv && !lv.IsDisposed) lv.Refresh();
