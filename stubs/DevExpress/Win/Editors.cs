@@ -525,6 +525,7 @@ namespace DevExpress.ExpressApp.Scheduler.Win
         protected override object CreateControlsCore()
         {
             SchedulerControl = new SchedulerControl { Dock = DockStyle.Fill };
+            SchedulerControl.SelectionChanged += (s, e) => OnSelectionChanged();
             // the resources: the objects the events' Resources collection holds, all of them until a criteria narrows them
             Type resourceType = ListView?.ObjectTypeInfo?.FindMember("Resources")?.ListElementType;
             if (ResourcesDataSource == null && resourceType != null && ListView.ObjectSpace is DevExpress.ExpressApp.Xpo.XPObjectSpace os)
@@ -535,6 +536,8 @@ namespace DevExpress.ExpressApp.Scheduler.Win
             }
             return SchedulerControl;
         }
+        /// <summary>The events of the appointments picked in the calendar.</summary>
+        public override IList GetSelectedObjects() { return SchedulerControl == null ? new object[0] : SchedulerControl.SelectedAppointments.Select(a => a.Tag).ToList(); }
         protected override void AssignDataSourceToControl(object dataSource)
         {
             SchedulerControl.Storage.ResourcesDataSource = ResourcesDataSource;

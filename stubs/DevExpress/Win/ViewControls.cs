@@ -153,6 +153,8 @@ namespace DevExpress.ExpressApp.Win
             }
             if (editor is DevExpress.ExpressApp.TreeListEditors.Win.TreeListEditor tree)
                 tree.TreeList.Tree.DoubleClick += (s, e) => OpenCurrentObject(view, control);
+            if (editor is DevExpress.ExpressApp.Scheduler.Win.SchedulerListEditor calendar)
+                calendar.SchedulerControl.DoubleClick += (s, e) => OpenCurrentObject(view, control);
             view.SetSelection(editor.GetSelectedObjects());
             return control;
         }

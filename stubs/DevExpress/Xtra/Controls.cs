@@ -483,7 +483,12 @@ namespace DevExpress.XtraScheduler
         {
             list.Columns.Add("Start", 130); list.Columns.Add("End", 130); list.Columns.Add("Subject", 300);
             Controls.Add(list);
+            list.SelectedIndexChanged += (s, e) => SelectionChanged?.Invoke(this, e);
+            list.DoubleClick += (s, e) => OnDoubleClick(e);
         }
+        /// <summary>The appointments picked in the calendar.</summary>
+        public List<Appointment> SelectedAppointments { get { return list.SelectedItems.Cast<ListViewItem>().Select(i => (Appointment)i.Tag).ToList(); } }
+        public event EventHandler SelectionChanged;
         public SchedulerViews Views { get; } = new SchedulerViews();
         public SchedulerOptionsCustomization OptionsCustomization { get; } = new SchedulerOptionsCustomization();
         public SchedulerStorageBase Storage { get; set; } = new SchedulerStorage();
