@@ -291,4 +291,36 @@ Public Class RegistryChainTests
             End Using
         End Using
     End Sub
+
+    <Fact>
+    Public Sub BankAccountMadeThroughTheHeadersLookupTakesItsCustomerAndIsHeldAfterSave()
+        Using app = LoggedOnApplication(), form As New Windows.Forms.Form With {.Width = 1000, .Height = 800}
+            Dim books = New Books(TestDatabase.NewObjectSpace(app))
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim registry = os.CreateObject(Of RegistryHeader)()
+            registry.Customers = os.GetObject(books.Supplier)
+            registry.RegistryType = os.GetObject(books.Type)
+            registry.F_PayMode = ePayMode.InTransfer
+            Dim view = app.CreateDetailView(os, "RegistryHeader_DetailView", True, registry)
+            Dim window = TestDatabase.Show(app, view)
+            form.Controls.Add(CType(DevExpress.ExpressApp.Win.WinViews.CreateViewControl(view, CType(app.ShowViewStrategy, DevExpress.ExpressApp.Win.WinShowViewStrategy)), Windows.Forms.Control))
+            form.Show()
+            ' New, picked below the bank account lookup's open list, shows the new account in a window of its own
+            Dim edit = CType(view.FindItem("F_CustomerBankAccounts"), DevExpress.ExpressApp.Win.Editors.LookupPropertyEditor).Control
+            Dim list = CType(edit, Windows.Forms.Control).Controls.OfType(Of Windows.Forms.ComboBox)().Single()
+            edit.ShowPopup()
+            list.SelectedItem = list.Items.OfType(Of SingleChoiceAction)().Single()
+            Dim accountWindow = Windows.Forms.Application.OpenForms.OfType(Of DevExpress.ExpressApp.Win.ViewForm)().Single(Function(f) TypeOf f.Frame.View.CurrentObject Is CustomerBankAccounts).Frame
+            Dim account = CType(accountWindow.View.CurrentObject, CustomerBankAccounts)
+            Assert.Equal(books.Supplier.Oid, account.Customers.Oid)
+            account.ShortName = "Account " & books.Prefix
+            accountWindow.GetController(Of DevExpress.ExpressApp.SystemModule.ModificationsController)().SaveAndCloseAction.DoExecute()
+            window.GetController(Of DevExpress.ExpressApp.SystemModule.ModificationsController)().SaveAction.DoExecute()
+            Using check = TestDatabase.NewObjectSpace(app)
+                Dim held = check.GetObjectByKey(Of RegistryHeader)(registry.Oid).F_CustomerBankAccounts
+                Assert.Equal("Account " & books.Prefix, held.ShortName)
+                Assert.Equal(books.Supplier.Oid, held.Customers.Oid)
+            End Using
+        End Using
+    End Sub
 End Class

@@ -53,7 +53,7 @@ namespace DevExpress.ExpressApp.SystemModule
         public object New(Type type, ShowViewParameters parameters)
         {
             if (type == null) return null;
-            bool nested = View != null && !View.IsRoot;
+            bool nested = View != null && !View.IsRoot && Frame?.Context != TemplateContext.LookupWindow;
             var creating = new ObjectCreatingEventArgs(type, nested ? View.ObjectSpace : Application.CreateObjectSpace());
             ObjectCreating?.Invoke(this, creating);
             if (creating.Cancel) return null;

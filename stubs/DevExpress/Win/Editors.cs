@@ -6,6 +6,7 @@ using System.Collections;
 using System.Collections.Generic;
 using System.Linq;
 using System.Windows.Forms;
+using DevExpress.ExpressApp.Actions;
 using DevExpress.ExpressApp.Editors;
 using DevExpress.ExpressApp.Model;
 using DevExpress.XtraEditors;
@@ -209,6 +210,7 @@ namespace DevExpress.ExpressApp.Win.Editors
             IList list = ListSource?.Invoke() ?? PopupForm.ListView?.CollectionSource?.List;
             if (list != null) items.AddRange(list.Cast<object>());
             if (current != null && !items.Contains(current)) items.Add(current);
+            if (NewAction != null) items.Add(NewAction);
             showing = true;
             try
             {
@@ -222,11 +224,28 @@ namespace DevExpress.ExpressApp.Win.Editors
         {
             Combo.DropDownStyle = ComboBoxStyle.DropDownList;
             Combo.FormattingEnabled = true;
-            Combo.Format += (s, e) => e.Value = DevExpress.ExpressApp.Win.WinViews.DisplayText(e.ListItem);
+            Combo.Format += (s, e) => e.Value = e.ListItem is ActionBase a ? a.Caption : DevExpress.ExpressApp.Win.WinViews.DisplayText(e.ListItem);
             Popup += (s, e) => FillList();
             Combo.Enter += (s, e) => FillList(); // the arrow keys pick from the list without opening it
             // a choice by mouse or keyboard; the blank entry stands for no object
-            Combo.SelectedIndexChanged += (s, e) => { if (!showing && Combo.SelectedIndex >= 0) EditValue = Combo.SelectedItem is DBNull ? null : Combo.SelectedItem; };
+            Combo.SelectedIndexChanged += (s, e) => { if (!showing && Combo.SelectedItem is SingleChoiceAction a) New(a); else if (!showing && Combo.SelectedIndex >= 0) EditValue = Combo.SelectedItem is DBNull ? null : Combo.SelectedItem; };
+        }
+
+        /// <summary>The lookup frame's New where it is active, offered below the list.</summary>
+        private SingleChoiceAction NewAction { get { var a = Frame?.GetController<ExpressApp.SystemModule.NewObjectViewController>()?.NewObjectAction; return a != null && a.Fits(Frame.View) && a.Enabled ? a : null; } }
+
+        /// <summary>New: the object made in an object space of its own is shown in its detail view; once that is saved, the object is the value.</summary>
+        private void New(SingleChoiceAction action)
+        {
+            bool chosen = IsPopupOpen; // picked in the open list, not reached by the wheel or the arrow keys
+            FillList(); // the value is shown again
+            if (!chosen) return;
+            var controller = (ExpressApp.SystemModule.NewObjectViewController)action.Controller;
+            EventHandler<ExpressApp.SystemModule.ObjectCreatedEventArgs> created = (s, e) => e.ObjectSpace.Committed += (s2, e2) => EditValue = PopupForm.ListView.ObjectSpace.GetObject(e.CreatedObject);
+            EventHandler<ActionBaseEventArgs> show = (s, e) => Frame.Application.ShowViewStrategy.ShowView(e.ShowViewParameters, new ShowViewSource(null, action));
+            controller.ObjectCreated += created; action.Executed += show;
+            try { WinActions.Run(action, this); }
+            finally { controller.ObjectCreated -= created; action.Executed -= show; }
         }
     }
 
