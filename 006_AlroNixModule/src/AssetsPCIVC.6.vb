@@ -90,8 +90,6 @@ Partial Public Class AssetsPCIVC
     End Sub
 
     Private Sub aNoAssetsHandling_Execute(ByVal sender As System.Object, ByVal e As DevExpress.ExpressApp.Actions.SimpleActionExecuteEventArgs) Handles aNoAssetsHandling.Execute
-        Dim UW_AssetsHandling As New UnitOfWork(TryCast(View.ObjectSpace, XPObjectSpace).Session.DataLayer)
-
         If View.SelectedObjects.Count > 0 Then
             RaiseEvent InitWork(1, 1, View.SelectedObjects.Count)
             For Each os As AssetsHandling In View.SelectedObjects
@@ -105,15 +103,13 @@ Partial Public Class AssetsPCIVC
                 End If
             Next
             RaiseEvent FinalWork()
-            UW_AssetsHandling.CommitChanges()
+            View.ObjectSpace.CommitChanges()
         Else
             Throw New UserFriendlyException("Nincs kiválasztott elem.")
         End If
     End Sub
 
     Private Sub aCountLateCharges_Execute(ByVal sender As System.Object, ByVal e As DevExpress.ExpressApp.Actions.SimpleActionExecuteEventArgs) Handles aCountLateCharges.Execute
-        Dim UW_AssetsHandling As New UnitOfWork(TryCast(View.ObjectSpace, XPObjectSpace).Session.DataLayer)
-
         If View.SelectedObjects.Count > 0 Then
             RaiseEvent InitWork(1, 1, View.SelectedObjects.Count)
             For Each os As Object In View.SelectedObjects
@@ -123,7 +119,7 @@ Partial Public Class AssetsPCIVC
                 os.CountLateCharges = Not (os.CountLateCharges)
             Next
             RaiseEvent FinalWork()
-            UW_AssetsHandling.CommitChanges()
+            View.ObjectSpace.CommitChanges()
         Else
             Throw New UserFriendlyException("Nincs kiválasztott elem.")
         End If

@@ -398,4 +398,24 @@ Public Class ChainTests2
             End Using
         End Using
     End Sub
+
+    <Fact>
+    Public Sub AssetsHandlingFlagsOfTheSelectedRowsAreStoredAndToggledBackOnASecondRun()
+        Using app = LoggedOnApplication()
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim rows = {os.CreateObject(Of AssetsHandling)(), os.CreateObject(Of AssetsHandling)()}
+            os.CommitChanges()
+            Dim list = app.CreateListView(os, "AssetsHandling_ListView_All", True)
+            Dim window = Show(app, list)
+            list.SetSelection(rows.ToList())
+            For Each stored In {True, False}
+                For Each id In {"aCountLateCharges", "aNoAssetsHandling"}
+                    CType(window.GetController(Of AssetsPCIVC)().Actions(id), SimpleAction).DoExecute()
+                Next
+                Using check = TestDatabase.NewObjectSpace(app)
+                    Assert.All(rows.Select(Function(r) check.GetObjectByKey(Of AssetsHandling)(r.Oid)), Sub(r) Assert.Equal({stored, stored}, {r.CountLateCharges, r.NoAssetsHandling}))
+                End Using
+            Next
+        End Using
+    End Sub
 End Class
