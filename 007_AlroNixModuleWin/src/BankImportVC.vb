@@ -446,10 +446,12 @@ Public Class BankImportVC
         _ChartOfAccounts = _ObjectSpace.GetObject(Of ChartOfAccounts)(_BankImportPopup.ChartOfAccounts)
 
         _GLRowsR = New GLRows(_ObjectSpace.Session)
+        _GLRowsR.GLHeader = _GLRows.BankImportHeaderSum.GLBank
+        _GLRowsR.Customer = _ObjectSpace.GetObject(_BankImportPopup.Customers)
 
         ' IC VAT CUST
 
-        If _BankImportPopup.TransactionType = eTransactionType.ICSE_E Or _BankImportPopup.TransactionType = eTransactionType.ICSE_C Then
+        If _BankImportPopup.TransactionType = eTransactionType.ICSE Or _BankImportPopup.TransactionType = eTransactionType.ICSE_EO Then
             _GLRowsR.CreditChartOfAccounts = _ChartOfAccounts
             _GLRowsR.DebitChartOfAccounts = _BankImportPopup.Customers.CustomersGLParameters.GetChartOfAccounts(_GLRows.BankImportHeaderSum.GLBank.DateExecution.Year, eVATMode.SupVat)
         End If

@@ -244,6 +244,43 @@ Public Class LedgerChainTests
             End Using
         End Using
     End Sub
+    ''' <summary>Rows booked through Create GLBank Rows on a statement's line: a receipt and a supplier payment of the partner picked in the popup.</summary>
+    <Fact>
+    Public Sub BankRowsOfThePopupJoinTheStatementsBankDocumentWithThePartnersAccountsOfTheYear()
+        Using app = LoggedOnApplication()
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim bank = NewDesk(os, eLiquidAssetsType.NormalBank)
+            Dim partner = os.CreateObject(Of Customers)()
+            partner.FullName = NewName()
+            partner.CustomersGLParameters = os.CreateObject(Of CustomersGLParameters)()
+            Dim year = os.CreateObject(Of CustomersGLParametersYear)()
+            year.CustomersGLParameters = partner.CustomersGLParameters
+            year.AccountYear = Today.Year
+            year.ChartOfAccountsOut = Account(os, "311" & partner.FullName)
+            year.ChartOfAccountsIn = Account(os, "454" & partner.FullName)
+            ' a statement's line of 2000 and the statement's bank document
+            Dim statement = New BankImportHeaderSum(os.Session) With {.CurrencyName = bank.CurrencyName}
+            Dim document = New GLBank(os.Session) With {.BankImportHeaderSum = statement, .LiquidAssets_Main = bank, .DateExecution = Today}
+            Dim line = New BankImportHeaderSumDetail(os.Session) With {.BankImportHeaderSum = statement, .DebitAmount = 2000}
+            os.CommitChanges()
+            Dim lines = CType(app.CreateDetailView(os, "BankImportHeaderSum_DetailView", True, statement).FindItem("BankImportHeaderSumDetail"), DevExpress.ExpressApp.Editors.ListPropertyEditor)
+            lines.ListView.SetSelection({line}.ToList())
+            For Each type In {eTransactionType.ICSE_C, eTransactionType.ICSE}
+                TestDatabase.AcceptPopup(Of AlroNix.Module.Win.BankImportVC)(app, lines.Frame, "aCreateGLBankRows",
+                    Sub(v)
+                        CType(v.CurrentObject, BankImportPopup).TransactionType = type
+                        CType(v.CurrentObject, BankImportPopup).Customers = v.ObjectSpace.GetObject(partner)
+                        CType(v.CurrentObject, BankImportPopup).ChartOfAccounts = v.ObjectSpace.GetObject(bank.ChartOfAccounts)
+                    End Sub)
+            Next
+            ' the receipt credits the partner's receivable, the payment debits its payable, each against the bank's account
+            Using check = TestDatabase.NewObjectSpace(app)
+                Dim rows = check.GetObjectByKey(Of BankImportHeaderSum)(statement.Oid).GLRows.Where(Function(r) r.Customer.Oid = partner.Oid)
+                Assert.Equal({"384" & bank.ShortName & ">311" & partner.FullName, "454" & partner.FullName & ">384" & bank.ShortName}, rows.Select(Function(r) r.DebitChartOfAccounts.AccountNumber & ">" & r.CreditChartOfAccounts.AccountNumber).OrderBy(Function(p) p))
+            End Using
+        End Using
+    End Sub
+
     <Fact>
     Public Sub YearIsClosedToTheBalanceAccountAndReopened()
         Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
