@@ -138,15 +138,15 @@ Public Class CrmSheetChainTests
         End Using
     End Sub
 
-    ''' <summary>The lot numbers a parcels list of the sheet's form shows.</summary>
+    ''' <summary>The lot numbers a parcels list of the sheet's form shows, in lot number order.</summary>
     Private Shared Function Lots(ByVal list As DevExpress.ExpressApp.Editors.ViewItem) As String
-        Return String.Join(",", CType(list, DevExpress.ExpressApp.Editors.ListPropertyEditor).ListView.CollectionSource.List.Cast(Of APCSheetByTerritorial)().Select(Function(p) p.LotNumber))
+        Return String.Join(",", CType(list, DevExpress.ExpressApp.Editors.ListPropertyEditor).ListView.CollectionSource.List.Cast(Of APCSheetByTerritorial)().Select(Function(p) p.LotNumber).OrderBy(Function(l) l))
     End Function
 
     ''' <summary>
     ''' In the sheet's form a parcel involved out leaves its parcels list for the not-involved one (the
     ''' second list of the collection, where its actions are) and is involved in again from there; each
-    ''' action's refresh of the form's object space shows it in its list.
+    ''' action's refresh of the form's object space shows it in its list, numbered after the involved ones.
     ''' </summary>
     <Fact>
     Public Sub AParcelInvolvedOutShowsInTheNotInvolvedListOnlyUntilInvolvedInAgain()
@@ -158,20 +158,24 @@ Public Class CrmSheetChainTests
             Dim involved = CType(form.FindItem("APCSheetByTerritorial"), DevExpress.ExpressApp.Editors.ListPropertyEditor)
             Dim notInvolved = CType(form.FindItem("APCSheetByTerritorial_No"), DevExpress.ExpressApp.Editors.ListPropertyEditor)
             Assert.Equal({"", ""}, {Lots(involved), Lots(notInvolved)})
-            TestDatabase.AcceptPopup(Of APCSheetVC)(app, involved.Frame, "aAPCSheetByTerritorial_New",
-                Sub(v)
-                    Dim p = CType(v.CurrentObject, APCSheetByTerritorial_New_PopUp)
-                    p.LotNumber = "0123/4"
-                    p.Area = 12.5
-                    p.Products = v.ObjectSpace.FindObject(Of ProductsFunding)(CriteriaOperator.Parse("Products.ProductNumber=?", name))
-                End Sub)
-            involved.ListView.SetSelection(involved.ListView.CollectionSource.List.Cast(Of Object)().ToList())
+            For Each lot In {"0123/4", "0456/1"}
+                TestDatabase.AcceptPopup(Of APCSheetVC)(app, involved.Frame, "aAPCSheetByTerritorial_New",
+                    Sub(v)
+                        Dim p = CType(v.CurrentObject, APCSheetByTerritorial_New_PopUp)
+                        p.LotNumber = lot
+                        p.Area = 12.5
+                        p.Products = v.ObjectSpace.FindObject(Of ProductsFunding)(CriteriaOperator.Parse("Products.ProductNumber=?", name))
+                    End Sub)
+            Next
+            involved.ListView.SetSelection(involved.ListView.CollectionSource.List.Cast(Of APCSheetByTerritorial)().Where(Function(p) p.LotNumber = "0456/1").Cast(Of Object)().ToList())
             CType(involved.Frame.GetController(Of APCSheetVC)().Actions("aAPCSheetByTerritorial_InvolvedOUT"), DevExpress.ExpressApp.Actions.SimpleAction).DoExecute()
-            Assert.Equal({"", "0123/4"}, {Lots(involved), Lots(notInvolved)})
+            Assert.Equal({"0123/4", "0456/1"}, {Lots(involved), Lots(notInvolved)})
             notInvolved.ListView.SetSelection(notInvolved.ListView.CollectionSource.List.Cast(Of Object)().ToList())
             TestDatabase.AcceptPopup(Of APCSheetVC)(app, notInvolved.Frame, "aAPCSheetByTerritorial_InvolvedIN",
                 Sub(v) CType(v.CurrentObject, APCSheetByTerritorial_InvolvedIN_PopUp).ProductsFunding = v.ObjectSpace.FindObject(Of ProductsFunding)(CriteriaOperator.Parse("Products.ProductNumber=?", name)))
-            Assert.Equal({"0123/4", ""}, {Lots(involved), Lots(notInvolved)})
+            Assert.Equal({"0123/4,0456/1", ""}, {Lots(involved), Lots(notInvolved)})
+            ' the parcel involved in again follows the one involved parcel: the count is taken of the stored rows
+            Assert.Equal(2, sheet.APCSheetByTerritorial.Single(Function(p) p.LotNumber = "0456/1").RowIndex)
         End Using
     End Sub
 

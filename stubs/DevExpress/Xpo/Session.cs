@@ -441,7 +441,9 @@ namespace DevExpress.Xpo
                 result.AddRange(changed.Where(o => o.isNew && !o.isDeleted && type.IsInstanceOfType(o) && !result.Contains(o)));
                 if (!selectDeleted) result.RemoveAll(o => o.isDeleted);
             }
-            IEnumerable<object> filtered = result.Where(o => ReferenceEquals(criteria, null) || criteria.Fit(o)).Cast<object>();
+            // outside InTransaction an object this session has changed is judged by its stored image (XPO's BeforeTransaction)
+            var stored = !inTransaction && !ReferenceEquals(criteria, null) && result.Any(o => changedSet.Contains(o)) ? new Session(DataLayer) : null;
+            IEnumerable<object> filtered = result.Where(o => ReferenceEquals(criteria, null) || criteria.Fit(stored == null || !changedSet.Contains(o) ? o : stored.GetObjectByKey(o.GetType(), KeyValueOf(o)))).Cast<object>().ToList();
             filtered = Sort(filtered, sorting);
             if (top > 0) filtered = filtered.Take(top);
             return filtered.ToList();
@@ -799,7 +801,7 @@ namespace DevExpress.Xpo
             if (cm.BackReference != null)
             {
                 if (!owner.isNew)
-                    result.AddRange(GetObjectsInternal(cm.ElementType, new BinaryOperator(cm.BackReference.Name, owner), null, 0, false, false)
+                    result.AddRange(GetObjectsInternal(cm.ElementType, new BinaryOperator(cm.BackReference.Name, owner), null, 0, false, true)
                         .Where(o => ReferenceEquals(cm.BackReference.Get(o), owner)));
                 result.AddRange(changed.Where(o => o.isNew && !o.isDeleted && cm.ElementType.IsInstanceOfType(o) && ReferenceEquals(cm.BackReference.Get(o), owner) && !result.Contains(o)));
                 result.RemoveAll(o => ((PersistentBase)o).isDeleted);
