@@ -22,7 +22,7 @@ for try in 1 2; do
   dotnet test tests/AlroNix.Tests/AlroNix.Tests.vbproj --no-build --blame 2>&1 | tee "$log"
   rc=${PIPESTATUS[0]}
   grep -q "Test host process crashed" "$log" || break
-  pkill -f "stubs/WebHost/bin" || true
+  pkill -f "$(pwd -P)/stubs/WebHost/bin" || true
   [ $try = 1 ] && echo "The test host crashed (see above); running the tests once more."
 done
 passed=$(grep -oE 'Passed: +[0-9]+' "$log" | awk '{s+=$2} END {print s+0}')
