@@ -228,15 +228,15 @@ Public Class LedgerReportChainTests
             Dim income = Account(os, "91" & bank.ShortName), other = Account(os, "96" & bank.ShortName)
             Dim document = Booked(os, bank, Today, 0, 5000, income)
             os.CommitChanges()
-            ' The bank document's rows (its nested list), the row selected.
+            ' The bank document's form, its rows list, the row selected.
             Dim rows = TestDatabase.NewObjectSpace(app)
-            Dim opened = rows.GetObjectByKey(Of GLBank)(document.Oid)
-            Dim list = app.CreateListView("GLHeader_GLRows_ListView_Bank", New PropertyCollectionSource(rows, GetType(GLBank), opened, XafTypesInfo.Instance.FindTypeInfo(GetType(GLBank)).FindMember("GLRows")), True)
-            window.SetView(list)
-            list.SetSelection({opened.GLRows(0)})
+            Dim form = app.CreateDetailView(rows, "GLBank_DetailView", True, rows.GetObjectByKey(Of GLBank)(document.Oid))
+            window.SetView(form)
+            Dim list = CType(form.FindItem("GLRows"), DevExpress.ExpressApp.Editors.ListPropertyEditor).ListView
+            list.SetSelection({list.CollectionSource.List(0)})
             ' Divide rows: the popup of the row, each part typed and added (Add row), then OK.
             Dim dialog As New DevExpress.ExpressApp.SystemModule.DialogController()
-            Dim popup = OpenPopup(Of GLBankVC)(app, window, "aGLBankDivideRows", dialog)
+            Dim popup = OpenPopup(Of GLBankVC)(app, list.Frame, "aGLBankDivideRows", dialog)
             Dim divide = CType(popup.View.CurrentObject, GLRowsDivideH)
             For Each part In {Tuple.Create(income, 3000.0), Tuple.Create(other, 1000.0), Tuple.Create(other, 1000.0)}
                 ' OK with 1000 not yet divided is refused.
@@ -252,6 +252,40 @@ Public Class LedgerReportChainTests
                 Assert.Equal({1000.0, 1000.0, 3000.0}, divided.Select(Function(r) r.InAmountHUF).ToArray())
                 Assert.Equal({other.Oid, other.Oid, income.Oid}, divided.Select(Function(r) r.CreditChartOfAccounts.Oid).ToArray())
                 Assert.All(divided, Sub(r) Assert.Equal(bank.ChartOfAccounts.Oid, r.DebitChartOfAccounts.Oid))
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub CheckRowsOnTheBankRowsListSetsTheirCostHolderButRefusesAParentAccount()
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim cassa = NewDesk(os, eLiquidAssetsType.NormalCheckout, "HUF")
+            Dim income As ChartOfAccounts = Nothing
+            Dim bank = DeskWithBookings(os, eLiquidAssetsType.NormalBank, income)
+            Booked(os, cassa, Today, 0, 700, income)
+            income.Parent = Account(os, "9P" & bank.ShortName)
+            Dim holder = os.CreateObject(Of CostHolder)()
+            holder.Name = bank.ShortName
+            os.CommitChanges()
+            ' The bank rows list of the navigation: the bank's rows, none of the cash desk's; the bank's rows selected.
+            Dim list = app.CreateListView(TestDatabase.NewObjectSpace(app), "GLRows_ListView_Bank", True)
+            window.SetView(list)
+            Dim shown = list.CollectionSource.List.Cast(Of GLRows)().ToList()
+            Assert.Empty(shown.Where(Function(r) r.GLHeader.CustomersFrom.Oid = cassa.CustomerFrom.Oid))
+            list.SetSelection(shown.Where(Function(r) r.GLHeader.CustomersFrom.Oid = bank.CustomerFrom.Oid).ToArray())
+            ' Check rows: a parent account as debit is refused, a cost holder is set on both rows.
+            Dim dialog As New DevExpress.ExpressApp.SystemModule.DialogController()
+            Dim popup = OpenPopup(Of BookEntryVC)(app, window, "aGLRowsCheck", dialog)
+            Dim change = CType(popup.View.CurrentObject, GLRowsCheck)
+            change.CostHolder = popup.View.ObjectSpace.GetObject(holder)
+            change.DebitChartOfAccounts = popup.View.ObjectSpace.GetObject(income.Parent)
+            Assert.Contains("Csak gyermek", Assert.ThrowsAny(Of Exception)(Sub() dialog.AcceptAction.DoExecute()).Message)
+            change.DebitChartOfAccounts = Nothing
+            dialog.AcceptAction.DoExecute()
+            Using check = TestDatabase.NewObjectSpace(app)
+                Dim rows = New XPCollection(Of GLRows)(check.Session, CriteriaOperator.Parse("GLHeader.CustomersFrom.Oid=?", bank.CustomerFrom.Oid)).ToList()
+                Assert.Equal({holder.Oid, holder.Oid}, rows.Select(Function(r) r.CostHolder?.Oid))
             End Using
         End Using
     End Sub
@@ -357,6 +391,45 @@ Public Class LedgerReportChainTests
                 Assert.All(lines, Sub(r) Assert.Equal({holder.Oid, holder.Oid}, {r.CostHolder.Oid, r.GLRows.CostHolder.Oid}))
                 Assert.Equal(income.Oid, lines.Single(Function(r) r.DebitAmount = 5000).GLRows.CreditChartOfAccounts.Oid)
             End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub GLReportPivotCellDrillsIntoItsOwnReportsRowsOnly()
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim form As DetailView = Nothing
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim income As ChartOfAccounts = Nothing
+            Dim bank = DeskWithBookings(os, eLiquidAssetsType.NormalBank, income)
+            ' Two reports of the same bookings: their rows hold the same values.
+            For i = 1 To 2
+                Dim report = os.CreateObject(Of GLReport)()
+                report.ShortName = bank.ShortName & i
+                report.ReportType = eGLReportType.GeneralLedger
+                report.CustomersFrom = bank.CustomerFrom
+                report.FromDate = New Date(Today.Year, 1, 1)
+                report.ToDate = Today
+                os.CommitChanges()
+                form = app.CreateDetailView(os, "GLReport_DetailView", True, report)
+                Run(Of GLRowsVC)(window, form, "aGenerateGLReport")
+            Next
+            ' The second report's pivot on its form, the cell of its balance lines clicked, aViewPivotDetail.
+            form.ObjectSpace.Refresh()
+            DevExpress.ExpressApp.Win.WinViews.CreateViewControl(form, CType(app.ShowViewStrategy, DevExpress.ExpressApp.Win.WinShowViewStrategy))
+            Dim rows = CType(form.FindItem("GLReportRows_Pivot"), DevExpress.ExpressApp.Editors.ListPropertyEditor).ListView
+            Dim pivot = CType(rows.Editor, DevExpress.ExpressApp.PivotGrid.Win.PivotGridListEditor).PivotGridControl
+            Dim table = pivot.Controls.OfType(Of System.Windows.Forms.DataGridView)().Single()
+            Dim balance = table.Rows.Cast(Of System.Windows.Forms.DataGridViewRow)().First(Function(r) r.Cells(0).Value.Equals("eBallance")).Index
+            Dim cell As New System.Windows.Forms.DataGridViewCellEventArgs(table.Columns.Cast(Of System.Windows.Forms.DataGridViewColumn)().First(Function(c) c.Name = "").Index, balance)
+            GetType(System.Windows.Forms.DataGridView).GetMethod("OnCellClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(table, {cell})
+            Dim shown As DevExpress.ExpressApp.View = Nothing
+            Dim drill = rows.Frame.GetController(Of AlroNix.Module.Win.GLReportRowsVC)().Actions("aViewPivotDetail")
+            AddHandler drill.Executed, Sub(s, e) shown = e.ShowViewParameters.CreatedView
+            CType(drill, DevExpress.ExpressApp.Actions.SimpleAction).DoExecute()
+            ' The bank account's balance lines: those of the second report only.
+            Dim got = CType(shown, DevExpress.ExpressApp.ListView).CollectionSource.List.Cast(Of GLReportRows)().ToList()
+            Assert.Equal({-1200.0, 5000.0}, got.Select(Function(r) r.BallanceAmount).OrderBy(Function(a) a))
+            Assert.All(got, Sub(r) Assert.Equal(bank.ShortName & 2, r.GLReport.ShortName))
         End Using
     End Sub
 
