@@ -452,8 +452,8 @@ namespace DevExpress.XtraGrid.Views.Base
                 t.Columns.Clear();
                 foreach (GridColumn c in Columns.Where(c => c.Visible).OrderBy(c => c.VisibleIndex < 0 ? int.MaxValue : c.VisibleIndex))
                 {
-                    bool isBool = FieldType(c.FieldName) == typeof(bool);
-                    DataGridViewColumn dc = isBool ? (DataGridViewColumn)new DataGridViewCheckBoxColumn() : new DataGridViewTextBoxColumn();
+                    Type type = FieldType(c.FieldName);
+                    DataGridViewColumn dc = type == typeof(bool) ? new DataGridViewCheckBoxColumn() : typeof(Image).IsAssignableFrom(type) ? new DataGridViewImageColumn() : (DataGridViewColumn)new DataGridViewTextBoxColumn();
                     dc.Name = c.Name ?? c.FieldName; dc.HeaderText = c.Caption; dc.Width = Math.Max(5, c.Width); dc.Tag = c;
                     dc.ReadOnly = !OptionsBehavior.Editable || OptionsBehavior.ReadOnly || !c.OptionsColumn.AllowEdit || c.OptionsColumn.ReadOnly;
                     t.Columns.Add(dc);
