@@ -7,6 +7,7 @@ Imports Sales = AlroNix.Tests.SalesChainTests
 ''' refused for its zero quantity and a delivery note in refused for more than was ordered leave
 ''' nothing behind that the next add or run would commit; the note's products, of a product group
 ''' at the top of the tree, are then finalized into the storage.
+''' An order in's products picked with their quantities in its product finder become its rows.
 ''' </summary>
 Public Class OrderChainTests
     Private ReadOnly dialogs As DialogCloser = TestDatabase.Dialogs
@@ -97,4 +98,58 @@ Public Class OrderChainTests
             Assert.Equal({4.0, 6.0}, Sales.FinalizedIntoStorage(app, noteWindow, storage, input))
         End Using
     End Sub
+
+    <Fact>
+    Public Sub OrderIn_TwoProductsPickedInTheFinderWithTheirQuantitiesBecomeTheOrdersRows()
+        Using app = LoggedOnApplication()
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim name As String = Sales.NewName()
+            Dim order = os.CreateObject(Of OrderInHeader)()
+            order.OrderInParameters = os.CreateObject(Of OrderInParameters)()
+            order.OrderInParameters.NumberGenerator = Generator(os, "OI" & name)
+            order.OrderInParameters.CurrencyName = os.FindObject(Of CurrencyName)(CriteriaOperator.Parse("ShortName='HUF'"))
+            order.OrderInParameters.CurrencyName_Invoice = order.OrderInParameters.CurrencyName
+            order.CustomersFrom = os.CreateObject(Of CustomersFrom)()
+            order.Customers = os.CreateObject(Of Customers)()
+            order.Contacts = os.CreateObject(Of Contacts)()
+            Dim vat = os.CreateObject(Of VAT)()
+            vat.KeyValue = 0.27
+            For Each price In {100.0, 250.0}
+                Dim p = os.CreateObject(Of Products)()
+                p.ProductNumber = name & price
+                p.ShortName = "Part" & price
+                p.VAT = vat
+                p.ListPriceOutHUF = price
+            Next
+            os.CommitChanges()
+            Dim orderView = app.CreateDetailView(os, "OrderInHeader_DetailView", True, order)
+            Dim window = Show(app, orderView)
+            DevExpress.ExpressApp.Win.WinViews.CreateViewControl(orderView, CType(app.ShowViewStrategy, DevExpress.ExpressApp.Win.WinShowViewStrategy))
+            ' The list starts empty (007 ProductFinderVC) until the filter row narrows it, here to the two products' numbers; both picked, their quantities typed.
+            Sales.Press(Of OrderInVC)(window, "aProductFinder",
+                Sub(v)
+                    DevExpress.ExpressApp.Win.WinViews.CreateViewControl(v, CType(app.ShowViewStrategy, DevExpress.ExpressApp.Win.WinShowViewStrategy))
+                    Dim choices = FinderRows(v, "ProductSelect", "StartsWith([DisplayName], '" & name & "')")
+                    Assert.Equal({"Part100", "Part250"}, choices.Select(Function(r) CType(r.Tag, ProductSelect).Products.ShortName).OrderBy(Function(n) n).ToArray())
+                    choices.ForEach(Sub(r) r.Selected = True)
+                    Sales.Press(Of ProductFinderVC)(v.Frame, "aToTableProductFinder")
+                    For Each typed In {Tuple.Create("Part100", 3.0), Tuple.Create("Part250", 5.0)}
+                        FinderRows(v, "ProductSelected").Single(Function(r) CType(r.Tag, ProductSelected).Products.ShortName = typed.Item1).Cells("QTT").Value = typed.Item2
+                    Next
+                End Sub)
+            Using check = TestDatabase.NewObjectSpace(app)
+                Assert.Equal({"Part100 3", "Part250 5"}, check.GetObjectByKey(Of OrderInHeader)(order.Oid).OrderInRows.Cast(Of OrderInRows)().Select(Function(r) r.Products.ShortName & " " & r.QTT).OrderBy(Function(t) t).ToArray())
+            End Using
+            Dim left As Integer = -1
+            Sales.Press(Of OrderInVC)(window, "aProductFinder", Sub(v) left = CType(CType(v, DetailView).FindItem("ProductSelected"), DevExpress.ExpressApp.Editors.ListPropertyEditor).ListView.CollectionSource.List.Count)
+            Assert.Equal(0, left)
+        End Using
+    End Sub
+
+    ''' <summary>The rows the grid of the finder's nested list of the member shows, after its filter (if given) is set.</summary>
+    Private Shared Function FinderRows(ByVal finder As DevExpress.ExpressApp.View, ByVal member As String, Optional ByVal filter As String = Nothing) As List(Of System.Windows.Forms.DataGridViewRow)
+        Dim grid = CType(CType(CType(finder, DetailView).FindItem(member), DevExpress.ExpressApp.Editors.ListPropertyEditor).ListView.Editor, DevExpress.ExpressApp.Win.Editors.GridListEditor).GridView
+        If filter IsNot Nothing Then grid.ActiveFilterString = filter
+        Return grid.GridControl.Controls.OfType(Of System.Windows.Forms.DataGridView)().Single().Rows.Cast(Of System.Windows.Forms.DataGridViewRow)().ToList()
+    End Function
 End Class

@@ -32,8 +32,8 @@ namespace DevExpress.ExpressApp
 
     public partial class CollectionSourceBase
     {
-        /// <summary>Drops the loaded objects; the next read loads them again.</summary>
-        public void ResetCollection() { Reload(); }
+        /// <summary>Drops the loaded objects and those added by hand; the next read loads them again.</summary>
+        public void ResetCollection() { added.Clear(); Reload(); }
     }
 }
 
