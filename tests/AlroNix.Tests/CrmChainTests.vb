@@ -257,4 +257,49 @@ Public Class CrmChainTests
             End Using
         End Using
     End Sub
+
+    ''' <summary>
+    ''' On an opportunity's form the user's open CRM registry task of its company (not another person's) is
+    ''' linked to it from the tasks to link (Set Registry) and shows in its linked tasks, whence Unset
+    ''' Registry takes it off again (CRM_OpportunitiesVC).
+    ''' </summary>
+    <Fact>
+    Public Sub AnOpportunitysFormLinksTheUsersRegistryTaskOfItsCompanyAndUnlinksIt()
+        Using app = TestDatabase.LoggedOnApplication()
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim own = os.CreateObject(Of CustomersFrom)()
+            own.Name = NewName()
+            Dim type = os.CreateObject(Of RegistryType)()
+            type.RegistryMainType = eRegistryMainType.eCRM
+            Dim tasks As New List(Of RegistryTasks)
+            For Each user In {os.FindObject(Of DevExpress.Persistent.BaseImpl.User)(CriteriaOperator.Parse("UserName='SysAdmin'")), Nothing}
+                Dim task = os.CreateObject(Of RegistryTasks)()
+                task.RegistryHeader = os.CreateObject(Of RegistryHeader)()
+                task.RegistryHeader.RegistryNumber = NewName()
+                task.RegistryHeader.RegistryType = type
+                task.RegistryHeader.CustomersFrom = own
+                task.HRPerson = os.CreateObject(Of HRPerson)()
+                task.HRPerson.User = user
+                tasks.Add(task)
+            Next
+            Dim opportunity = os.CreateObject(Of CRM_Opportunities)()
+            opportunity.CustomersFrom = own
+            os.CommitChanges()
+            Dim form = app.CreateDetailView(os, "CRM_Opportunities_DetailView", True, opportunity)
+            Show(app, form)
+            Dim toLink = CType(form.FindItem("RegistryTask"), DevExpress.ExpressApp.Editors.ListPropertyEditor)
+            Dim linked = CType(form.FindItem("RegistryTask_Set"), DevExpress.ExpressApp.Editors.ListPropertyEditor)
+            Assert.Equal({tasks(0)}, toLink.ListView.CollectionSource.List.Cast(Of RegistryTasks)())
+            Assert.Empty(linked.ListView.CollectionSource.List)
+            toLink.ListView.SetSelection({tasks(0)}.ToList())
+            CType(toLink.Frame.GetController(Of CRM_OpportunitiesVC)().Actions("aCRM_O_Set_Registry"), SimpleAction).DoExecute()
+            linked.ListView.CollectionSource.Reload()
+            Assert.Equal({tasks(0)}, linked.ListView.CollectionSource.List.Cast(Of RegistryTasks)())
+            linked.ListView.SetSelection({tasks(0)}.ToList())
+            CType(linked.Frame.GetController(Of CRM_OpportunitiesVC)().Actions("aCRM_O_UnSet_Registry"), SimpleAction).DoExecute()
+            Using check = TestDatabase.NewObjectSpace(app)
+                Assert.Null(check.GetObjectByKey(Of RegistryHeader)(tasks(0).RegistryHeader.Oid).CRM_Opportunities)
+            End Using
+        End Using
+    End Sub
 End Class
