@@ -91,8 +91,8 @@ Public Class AdminChainTests
         LogOn(app, userName)
         Dim list = app.CreateListView(TestDatabase.NewObjectSpace(app), GetType(BusinessDirectory), True)
         Show(app, list)
-        DevExpress.ExpressApp.Win.WinViews.CreateViewControl(list, CType(app.ShowViewStrategy, DevExpress.ExpressApp.Win.WinShowViewStrategy))
-        list.Refresh()
+        ' the list as it first shows, no Refresh
+        DevExpress.ExpressApp.Win.WinViews.CreateViewControl(list, CType(app.ShowViewStrategy, DevExpress.ExpressApp.Win.WinShowViewStrategy)).CreateControl()
         Dim tree = CType(list.Editor, DevExpress.ExpressApp.TreeListEditors.Win.TreeListEditor).TreeList.Controls.OfType(Of System.Windows.Forms.TreeView)().Single()
         Return tree.Nodes.Cast(Of System.Windows.Forms.TreeNode)().Any(Function(n) n.Text = name)
     End Function

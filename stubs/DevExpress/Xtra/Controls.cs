@@ -119,6 +119,8 @@ namespace DevExpress.XtraTreeList
                 if (style.Options.UseForeColor) n.View.ForeColor = style.ForeColor;
             }
         }
+        /// <summary>The tree first shown: its nodes filtered and styled by the handlers its owners hooked since it was filled.</summary>
+        protected override void OnLoad(EventArgs e) { base.OnLoad(e); RefreshDataSource(); }
         internal void RaiseCellValueChanged(TreeListNode node, TreeListColumn column, object value) { CellValueChanged?.Invoke(this, new CellValueChangedEventArgs(node, column, value)); }
         internal void RaiseShownEditor() { ShownEditor?.Invoke(this, EventArgs.Empty); }
     }
