@@ -276,6 +276,7 @@ Public Class StockChainTests
                 circulation.Products = product
                 circulation.YearExecution = year
                 circulation.Month01 = If(year = Today.Year, 12, 30)
+                circulation.Total = circulation.Month01
             Next
             Dim header = os.CreateObject(Of OrderOutStockHeader)()
             header.ShortName = storage.ShortName
@@ -288,6 +289,11 @@ Public Class StockChainTests
                 Dim row = check.GetObjectByKey(Of OrderOutStockHeader)(header.Oid).OrderOutStockRows.Single()
                 Assert.Equal({12.0, 30.0}, {row.StorageOutCirculation_CurrentYear.Month01, row.StorageOutCirculation_PrevYear.Month01})
             End Using
+            ' the header's rows list names each circulation by its total
+            DevExpress.ExpressApp.Win.WinViews.CreateViewControl(window.View, CType(app.ShowViewStrategy, DevExpress.ExpressApp.Win.WinShowViewStrategy))
+            Dim rows = CType(CType(window.View, DetailView).FindItem("OrderOutStockRows"), DevExpress.ExpressApp.Editors.ListPropertyEditor).ListView
+            Dim grid = CType(rows.Editor, DevExpress.ExpressApp.Win.Editors.GridListEditor).GridView
+            Assert.Equal({"12", "30"}, {grid.GetRowCellDisplayText(0, "StorageOutCirculation_CurrentYear"), grid.GetRowCellDisplayText(0, "StorageOutCirculation_PrevYear")})
         End Using
     End Sub
 

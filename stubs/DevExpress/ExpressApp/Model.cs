@@ -106,6 +106,7 @@ namespace DevExpress.ExpressApp.Model
         IModelBOModelClassMembers AllMembers { get; }
         string Caption { get; set; }
         string ImageName { get; set; }
+        string DefaultProperty { get; set; }
         IModelListView DefaultListView { get; set; }
         IModelDetailView DefaultDetailView { get; set; }
         IModelListView DefaultLookupListView { get; set; }
@@ -648,6 +649,9 @@ namespace DevExpress.ExpressApp.Model.Core
                 ModelNode node = actions.AddChild(typeof(Model.IModelAction), (string)a.Attribute("Id"));
                 foreach (var attr in a.Attributes().Where(x => x.Name != "Id")) node.SetValue(attr.Name.LocalName, attr.Value);
             }
+            // <BOModel><Class Name="full name" DefaultProperty="member"/>: values of the class nodes
+            foreach (var c in doc.Root.Elements("BOModel").Elements("Class"))
+                foreach (var attr in c.Attributes().Where(x => x.Name != "Name")) bo.FindNode((string)c.Attribute("Name"))?.SetValue(attr.Name.LocalName, attr.Value);
             ModelNode rootItems = root.PropertyNode("NavigationItems", typeof(Model.IModelRootNavigationItems)).PropertyNode("Items", typeof(Model.IModelNavigationItems));
             foreach (var g in doc.Root.Elements("NavigationItems").Elements("Items").Elements("Item"))
                 foreach (var i in g.Elements("Items").Elements("Item")) ApplyItem(root, rootItems, (string)g.Attribute("Id"), i);

@@ -416,7 +416,7 @@ namespace DevExpress.ExpressApp.Win
 
         private static bool IsObject(object value) { return value is DevExpress.Xpo.PersistentBase; }
 
-        /// <summary>How an object reads in lookups and grid cells: its own ToString, else its default property (read in turn when it is an object), else the member named, else the first text member whose name holds, Name, Title, Subject, Caption or Description (in that order).</summary>
+        /// <summary>How an object reads in lookups and grid cells: its own ToString, else its class's default property in the model or its attribute (a path through references, read in turn when it ends at an object), else the first text member whose name holds, Name, Title, Subject, Caption or Description (in that order).</summary>
         public static string DisplayText(object obj)
         {
             if (obj == null) return "";
@@ -424,16 +424,18 @@ namespace DevExpress.ExpressApp.Win
             MethodInfo ts = t.GetMethod("ToString", Type.EmptyTypes);
             if (ts != null && ts.DeclaringType != typeof(object) && !ts.DeclaringType.Assembly.Equals(typeof(DevExpress.Xpo.PersistentBase).Assembly))
                 return Convert.ToString(obj);
-            string name = null;
-            foreach (object a in t.GetCustomAttributes(true))
+            string name = ExpressApp.Utils.CaptionHelper.ApplicationModel?.BOModel?.GetClass(t)?.DefaultProperty;
+            foreach (object a in name == null ? t.GetCustomAttributes(true) : new object[0])
             {
                 if (a is System.ComponentModel.DefaultPropertyAttribute dp) name = dp.Name;
                 else if (a.GetType().Name == "XafDefaultPropertyAttribute") name = a.GetType().GetProperty("Name")?.GetValue(a, null) as string;
             }
-            PropertyInfo p = name == null ? null : t.GetProperty(name);
+            Func<object, string> text = v => IsObject(v) ? DisplayText(v) : Convert.ToString(v);
+            if (name != null && t.GetProperty(name.Split('.')[0]) != null) return text(DevExpress.Data.Filtering.CriteriaEvaluator.GetPath(obj, name));
+            PropertyInfo p = null;
             foreach (string key in new[] { "Name", "Title", "Subject", "Caption", "Description" })
                 p = p ?? t.GetProperty(key) ?? t.GetProperties().FirstOrDefault(x => x.PropertyType == typeof(string) && x.Name.Contains(key));
-            if (p != null && p.GetIndexParameters().Length == 0) { object v = p.GetValue(obj, null); return IsObject(v) ? DisplayText(v) : Convert.ToString(v); }
+            if (p != null && p.GetIndexParameters().Length == 0) return text(p.GetValue(obj, null));
             return Convert.ToString(obj);
         }
     }
