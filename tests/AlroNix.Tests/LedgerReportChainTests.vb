@@ -394,6 +394,12 @@ Public Class LedgerReportChainTests
                          End Function
             Assert.Equal(5.0, opened().Document.Worksheets("Eszközök A").Cells("C5").Value.NumericValue)
             window.GetController(Of DevExpress.ExpressApp.SystemModule.ModificationsController)().SaveAction.DoExecute()
+            ' the sheet the save stored, read outside the program, keeps the figure's formula and its value
+            Using bytes As New IO.MemoryStream()
+                CType(window.View.CurrentObject, BallanceHeader).SpreadFileData.SaveToStream(bytes)
+                Dim cell = New ClosedXML.Excel.XLWorkbook(bytes).Worksheet("Eszközök A").Cell("C5")
+                Assert.Equal({"GETGLBALLANCE(1,""+T311" & name & """)", "5"}, {cell.FormulaA1, cell.CachedValue.ToString()})
+            End Using
             previous.DebitRAmountHUF = 7000
             os.CommitChanges()
             ' reopened after the save, recalculated: the figure of the changed trial balance, its sheet one of the tabs

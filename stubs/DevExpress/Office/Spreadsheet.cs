@@ -9,6 +9,7 @@ using System.Globalization;
 using System.IO;
 using System.Linq;
 using DevExpress.Spreadsheet.Functions;
+using X = DocumentFormat.OpenXml;
 
 namespace DevExpress.Spreadsheet
 {
@@ -55,7 +56,27 @@ namespace DevExpress.Spreadsheet
             return true;
         }
         public void SaveDocument(string fileName, DocumentFormat format) { using (var f = File.Create(fileName)) SaveDocument(f, format); }
+        /// <summary>Writes the workbook as .xlsx: a formula cell keeps its formula and the value it shows (ClosedXML writes the formula only, so the value is put in after).</summary>
         public void SaveDocument(Stream stream, DocumentFormat format)
+        {
+            using (var package = new MemoryStream())
+            {
+                Save(package);
+                using (var doc = X.Packaging.SpreadsheetDocument.Open(package, true))
+                    foreach (var sheet in doc.WorkbookPart.Workbook.Descendants<X.Spreadsheet.Sheet>())
+                        foreach (var xc in ((X.Packaging.WorksheetPart)doc.WorkbookPart.GetPartById(sheet.Id)).Worksheet.Descendants<X.Spreadsheet.Cell>().Where(c => c.CellFormula != null))
+                        {
+                            var (r, c) = Ref.Parse(xc.CellReference);
+                            object v = Worksheets[sheet.Name].ValueOf(r, c).ToObject();
+                            if (v is DateTime t) v = t.ToOADate();
+                            if (!(v is double)) xc.DataType = v is bool ? X.Spreadsheet.CellValues.Boolean : X.Spreadsheet.CellValues.String;
+                            xc.CellValue = new X.Spreadsheet.CellValue(v is double d ? d.ToString(CultureInfo.InvariantCulture) : v is bool b ? (b ? "1" : "0") : Convert.ToString(v));
+                        }
+                package.Position = 0;
+                package.CopyTo(stream);
+            }
+        }
+        void Save(Stream stream)
         {
             using (var wb = new ClosedXML.Excel.XLWorkbook())
             {
