@@ -55,14 +55,14 @@ namespace FarPoint.Win.Spread
         public object Value
         {
             get => R?.Formula != null ? area.Sheet.Evaluate(R.Formula) : R?.Value;
-            set { D.Value = value; D.Formula = null; }
+            set { D.Value = value; D.Formula = null; area.Sheet.Owner?.Invalidate(); }
         }
         public string Text
         {
             get { var v = Value; return v == null ? "" : Convert.ToString(v); }
-            set { D.Value = value; D.Formula = null; }
+            set { D.Value = value; D.Formula = null; area.Sheet.Owner?.Invalidate(); }
         }
-        public string Formula { get => R?.Formula ?? ""; set => D.Formula = string.IsNullOrEmpty(value) ? null : value.TrimStart('='); }
+        public string Formula { get => R?.Formula ?? ""; set { D.Formula = string.IsNullOrEmpty(value) ? null : value.TrimStart('='); area.Sheet.Owner?.Invalidate(); } }
         public void ResetText() { D.Value = null; D.Formula = null; }
         public Font Font { get => R?.Font ?? area.Sheet.DefaultFont; set => D.Font = value; }
         public Color ForeColor { get => R?.ForeColor ?? Color.Black; set => D.ForeColor = value; }
@@ -109,6 +109,7 @@ namespace FarPoint.Win.Spread
     {
         internal readonly SheetView Sheet;
         internal readonly Dictionary<(int, int), CellData> cells = new Dictionary<(int, int), CellData>();
+        internal readonly List<CellRange> Spans = new List<CellRange>();
         internal CellArea(SheetView sheet, Columns columns = null, Rows rows = null)
         { Sheet = sheet; Cells = new Cells(this); Columns = columns ?? new Columns(() => ColumnCount); Rows = rows ?? new Rows(() => RowCount); }
         internal CellData Data(int r, int c, bool create)
@@ -160,14 +161,14 @@ namespace FarPoint.Win.Spread
     public class SheetView : System.ComponentModel.ISupportInitialize
     {
         internal CellArea Area;
-        internal readonly List<CellRange> Spans = new List<CellRange>();
+        /// <summary>The spread that shows the sheet, repainted when a cell changes.</summary>
+        internal Control Owner;
         public SheetView() { Reset(); }
         public SheetView(string name) : this() { SheetName = name; }
         public void Reset()
         {
             Area = new CellArea(this) { RowCount = 500, ColumnCount = 26 };
             ColumnHeader = new ColumnHeader(this); RowHeader = new RowHeader(this);
-            Spans.Clear();
         }
         internal Font DefaultFont => SystemFonts.DefaultFont;
         public string SheetName { get; set; } = "Sheet1";
@@ -184,9 +185,9 @@ namespace FarPoint.Win.Spread
         public PrintInfo PrintInfo { get; set; } = new PrintInfo();
         public int ActiveRowIndex { get; set; }
         public int ActiveColumnIndex { get; set; }
-        public void AddSpanCell(int row, int column, int rowCount, int columnCount) => Spans.Add(new CellRange(row, column, rowCount, columnCount));
-        public void AddColumnHeaderSpanCell(int row, int column, int rowCount, int columnCount) { }
-        public void AddRowHeaderSpanCell(int row, int column, int rowCount, int columnCount) { }
+        public void AddSpanCell(int row, int column, int rowCount, int columnCount) => Area.Spans.Add(new CellRange(row, column, rowCount, columnCount));
+        public void AddColumnHeaderSpanCell(int row, int column, int rowCount, int columnCount) => ColumnHeader.Spans.Add(new CellRange(row, column, rowCount, columnCount));
+        public void AddRowHeaderSpanCell(int row, int column, int rowCount, int columnCount) => RowHeader.Spans.Add(new CellRange(row, column, rowCount, columnCount));
         /// <summary>The selected ranges: the active cell.</summary>
         public CellRange[] GetSelections() => new[] { new CellRange(ActiveRowIndex, ActiveColumnIndex, 1, 1) };
         public int GetLastNonEmptyRow(NonEmptyItemFlag flags) => Area.cells.Where(kv => kv.Value.Value != null || kv.Value.Formula != null).Select(kv => kv.Key.Item1).DefaultIfEmpty(-1).Max();
@@ -260,13 +261,13 @@ namespace FarPoint.Win.Spread
     /// <summary>The spreadsheet control: sheets of cells drawn as a plain grid.</summary>
     public class FpSpread : Control, System.ComponentModel.ISupportInitialize
     {
-        public FpSpread() { DoubleBuffered = true; }
+        public FpSpread() { DoubleBuffered = true; ResizeRedraw = true; }
         public SheetViewCollection Sheets { get; } = new SheetViewCollection();
         public int ActiveSheetIndex { get; set; }
         /// <summary>The sheet being shown; a spread without sheets gets one.</summary>
         public SheetView ActiveSheet
         {
-            get { if (Sheets.Count == 0) Sheets.Add(new SheetView()); return Sheets[Math.Max(0, Math.Min(ActiveSheetIndex, Sheets.Count - 1))]; }
+            get { if (Sheets.Count == 0) Sheets.Add(new SheetView()); var s = Sheets[Math.Max(0, Math.Min(ActiveSheetIndex, Sheets.Count - 1))]; s.Owner = this; return s; }
             set { if (!Sheets.Contains(value)) Sheets.Add(value); ActiveSheetIndex = Sheets.IndexOf(value); }
         }
         public bool AllowColumnMove { get; set; }
@@ -278,29 +279,66 @@ namespace FarPoint.Win.Spread
         public void EndInit() { }
         public void Reset() { Sheets.Clear(); Sheets.Add(new SheetView()); ActiveSheetIndex = 0; Invalidate(); }
 
-        const int W = 80, H = 20;
+        /// <summary>The shown rows or columns of a header or the data: index, start and size, from the given start on, the hidden ones left out.</summary>
+        static List<(int i, int at, int size)> Lay(int count, int start, Func<int, float> size, Func<int, bool> shown, int limit)
+        {
+            var list = new List<(int, int, int)>();
+            for (int i = 0; i < count && start < limit; i++)
+                if (shown(i)) { int n = (int)size(i); list.Add((i, start, n)); start += n; }
+            return list;
+        }
+        /// <summary>The sheet's layout: the row header's columns and the data columns across, the column header's rows and the data rows down.</summary>
+        (List<(int i, int at, int size)> hc, List<(int i, int at, int size)> dc, List<(int i, int at, int size)> hr, List<(int i, int at, int size)> dr) Layout(SheetView s)
+        {
+            var hc = Lay(s.RowHeader.Visible ? s.RowHeader.ColumnCount : 0, 0, i => s.RowHeader.Columns[i].Width, i => s.RowHeader.Columns[i].Visible, Width);
+            var hr = Lay(s.ColumnHeader.Visible ? s.ColumnHeader.RowCount : 0, 0, i => s.ColumnHeader.Rows[i].Height, i => s.ColumnHeader.Rows[i].Visible, Height);
+            int left = hc.Sum(x => x.size), top = hr.Sum(x => x.size);
+            return (hc, Lay(s.ColumnCount, left, i => s.Columns[i].Width, i => s.Columns[i].Visible, Width), hr, Lay(s.RowCount, top, i => s.Rows[i].Height, i => s.Rows[i].Visible, Height));
+        }
+        /// <summary>Draws the column header above the cells, the row header beside them, and the cells; a span is drawn as one cell over the shown rows and columns it covers.</summary>
         protected override void OnPaint(PaintEventArgs e)
         {
             base.OnPaint(e);
             if (Sheets.Count == 0) return;
             var s = ActiveSheet;
-            var g = e.Graphics;
-            for (int r = 0; r * H < Height && r < s.RowCount; r++)
-                for (int c = 0; c * W < Width && c < s.ColumnCount; c++)
+            var (hc, dc, hr, dr) = Layout(s);
+            Draw(e.Graphics, s, s.ColumnHeader, hr, dc, SystemColors.Control);
+            Draw(e.Graphics, s, s.RowHeader, dr, hc, SystemColors.Control);
+            Draw(e.Graphics, s, s.Area, dr, dc, Color.Empty);
+        }
+        static void Draw(Graphics g, SheetView s, CellArea area, List<(int i, int at, int size)> rows, List<(int i, int at, int size)> cols, Color back)
+        {
+            foreach (var r in rows)
+                foreach (var c in cols)
                 {
-                    var rect = new Rectangle(c * W, r * H, W, H);
-                    var cell = s.Cells[r, c];
-                    if (cell.BackColor != Color.Empty) using (var b = new SolidBrush(cell.BackColor)) g.FillRectangle(b, rect);
-                    if (s.HorizontalGridLine.Type != GridLineType.None) g.DrawRectangle(Pens.LightGray, rect);
+                    var span = area.Spans.FirstOrDefault(x => r.i >= x.Row && r.i < x.Row + x.RowCount && c.i >= x.Column && c.i < x.Column + x.ColumnCount);
+                    var rect = new Rectangle(c.at, r.at, c.size, r.size);
+                    var cell = area.Cells[r.i, c.i];
+                    if (span != null)
+                    {
+                        // drawn from its first shown cell, with the text of its first cell
+                        var sc = cols.Where(x => x.i >= span.Column && x.i < span.Column + span.ColumnCount).ToList();
+                        var sr = rows.Where(x => x.i >= span.Row && x.i < span.Row + span.RowCount).ToList();
+                        if (sc[0].i != c.i || sr[0].i != r.i) continue;
+                        rect.Size = new Size(sc.Sum(x => x.size), sr.Sum(x => x.size));
+                        cell = area.Cells[span.Row, span.Column];
+                    }
+                    var fill = cell.BackColor != Color.Empty ? cell.BackColor : back;
+                    if (fill != Color.Empty) using (var b = new SolidBrush(fill)) g.FillRectangle(b, rect);
+                    if (s.HorizontalGridLine.Type != GridLineType.None || back != Color.Empty) g.DrawRectangle(Pens.LightGray, rect);
                     var text = cell.Text;
                     if (text != "") using (var b = new SolidBrush(cell.ForeColor)) g.DrawString(text, cell.Font, b, rect);
                 }
         }
+        /// <summary>A click on a cell makes it the active cell; a click on the headers selects none.</summary>
         protected override void OnMouseDown(MouseEventArgs e)
         {
             base.OnMouseDown(e);
             var s = ActiveSheet; if (s == null) return;
-            s.ActiveRowIndex = e.Y / H; s.ActiveColumnIndex = e.X / W;
+            var (hc, dc, hr, dr) = Layout(s);
+            var row = dr.FirstOrDefault(x => e.Y >= x.at && e.Y < x.at + x.size); var col = dc.FirstOrDefault(x => e.X >= x.at && e.X < x.at + x.size);
+            if (row.size == 0 || col.size == 0) return;
+            s.ActiveRowIndex = row.i; s.ActiveColumnIndex = col.i;
             CellClick?.Invoke(this, new CellClickEventArgs(s, s.ActiveRowIndex, s.ActiveColumnIndex, e.Button));
         }
 
