@@ -120,17 +120,20 @@ Public Class OrderChainTests
                 p.ShortName = "Part" & price
                 p.VAT = vat
                 p.ListPriceOutHUF = price
+                Dim stock = os.CreateObject(Of StorageComputed)()
+                stock.Products = p
+                stock.QTTFree = price / 10
             Next
             os.CommitChanges()
             Dim orderView = app.CreateDetailView(os, "OrderInHeader_DetailView", True, order)
             Dim window = Show(app, orderView)
             DevExpress.ExpressApp.Win.WinViews.CreateViewControl(orderView, CType(app.ShowViewStrategy, DevExpress.ExpressApp.Win.WinShowViewStrategy))
-            ' The list starts empty (007 ProductFinderVC) until the filter row narrows it, here to the two products' numbers; both picked, their quantities typed.
+            ' The list starts empty (007 ProductFinderVC) until the filter row narrows it, here to the two products' numbers; their names and stock shown, both picked, their quantities typed.
             Sales.Press(Of OrderInVC)(window, "aProductFinder",
                 Sub(v)
                     DevExpress.ExpressApp.Win.WinViews.CreateViewControl(v, CType(app.ShowViewStrategy, DevExpress.ExpressApp.Win.WinShowViewStrategy))
-                    Dim choices = FinderRows(v, "ProductSelect", "StartsWith([DisplayName], '" & name & "')")
-                    Assert.Equal({"Part100", "Part250"}, choices.Select(Function(r) CType(r.Tag, ProductSelect).Products.ShortName).OrderBy(Function(n) n).ToArray())
+                    Dim choices = FinderRows(v, "ProductSelect", "StartsWith([Products.ProductNumber], '" & name & "')")
+                    Assert.Equal({"Part100 10", "Part250 25"}, choices.Select(Function(r) r.Cells("Products.ShortName").Value & " " & r.Cells("StorageComputed.QTTFree").Value).OrderBy(Function(n) n).ToArray())
                     choices.ForEach(Sub(r) r.Selected = True)
                     Sales.Press(Of ProductFinderVC)(v.Frame, "aToTableProductFinder")
                     For Each typed In {Tuple.Create("Part100", 3.0), Tuple.Create("Part250", 5.0)}

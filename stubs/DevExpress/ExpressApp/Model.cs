@@ -22,7 +22,7 @@
 //   <NavigationItems><Items><Item Id="Group"><Items><Item Id="X_ListView_Special" ViewId="X_ListView_Special"/>
 //   </Items></Item></Items></NavigationItems></Application>
 // (a view with only its class gets the class's columns or items, as a generated one; <Columns><ColumnInfo
-// Id="c" GroupIndex="0"/></Columns> sets a column's values; <Items><PropertyEditor Id="i" PropertyName="p" View="v"/></Items>
+// Id="c" GroupIndex="0"/></Columns> sets a column's values, with a PropertyName (a path, "Products.ShortName") adds one; <Items><PropertyEditor Id="i" PropertyName="p" View="v"/></Items>
 // adds an item the view lacks, e.g. a second list of a collection), and the values
 // of action nodes: <ActionDesign><Actions><Action Id="a" ValidationContexts="c1;c2"/></Actions></ActionDesign>.
 // A detail view's <Layout><LayoutGroup Id="g"><LayoutViewItem Id="i" ViewItem="i"/></LayoutGroup></Layout> names the
@@ -635,6 +635,7 @@ namespace DevExpress.ExpressApp.Model.Core
                     // a property editor of its own Id (PropertyName, View): a second list of a collection
                     if (it == null && item.Name.LocalName == "ActionContainerViewItem") it = node.PropertyNode("Items", typeof(Model.IModelViewItems)).AddChild(typeof(Model.IModelViewItem), (string)item.Attribute("Id"));
                     if (it == null && item.Name.LocalName == "PropertyEditor" && item.Attribute("PropertyName") != null) it = node.PropertyNode("Items", typeof(Model.IModelViewItems)).AddChild(typeof(Model.IModelPropertyEditor), (string)item.Attribute("Id"));
+                    if (it == null && item.Name.LocalName == "ColumnInfo" && item.Attribute("PropertyName") != null) it = node.PropertyNode("Columns", typeof(Model.IModelColumns)).AddChild(typeof(Model.IModelColumn), (string)item.Attribute("Id"));
                     if (it != null) foreach (var attr in item.Attributes().Where(x => x.Name != "Id")) it.SetValue(attr.Name.LocalName, attr.Value);
                 }
                 // <Layout>: the layout groups each item (LayoutViewItem, ViewItem: its item) sits in, outermost first
