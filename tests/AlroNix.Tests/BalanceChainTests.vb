@@ -205,4 +205,21 @@ Public Class BalanceChainTests
             End Using
         End Using
     End Sub
+
+    <Fact>
+    Public Sub ClosedYearsFormShowsItsTrialBalanceBeforeCloseReadOnly()
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim bank As LiquidAssets = Nothing
+            LedgerChainTests.ClosedYear(app, window, bank)
+            Dim list = StorageChainTests.Navigated(app, "GLOpenCloseHeader_ListView")
+            Dim year = list.CollectionSource.List.Cast(Of GLOpenCloseHeader)().Single(Function(h) h.ShortName = bank.ShortName)
+            Using shown = TestDatabase.Show(app, app.CreateDetailView(list.ObjectSpace, year))
+                Dim before = CType(CType(shown.View, DetailView).FindItem("TrialBalanceHeaderBeforeClose"), DevExpress.ExpressApp.Editors.DetailPropertyEditor)
+                Dim snapshot = CType(before.DetailView.CurrentObject, TrialBalanceHeader)
+                Assert.Equal(year.TrialBalanceHeaderBeforeClose.Oid, snapshot.Oid)
+                Assert.Equal(5000.0, snapshot.TrialBalance.Cast(Of TrialBalance)().Single(Function(r) r.AccountNumber = bank.ChartOfAccounts.AccountNumber).DebitAmountHUF)
+                Assert.False(before.Frame.GetController(Of DevExpress.ExpressApp.SystemModule.ModificationsController)().Active)
+            End Using
+        End Using
+    End Sub
 End Class

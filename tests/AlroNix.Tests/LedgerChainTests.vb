@@ -244,27 +244,36 @@ Public Class LedgerChainTests
             End Using
         End Using
     End Sub
+    ''' <summary>A new bank's year of 5000 booked in on its account, closed to the balance account from its close header's form (the trial balances before close and after the dividend generated first); the form.</summary>
+    Friend Shared Function ClosedYear(ByVal app As XafApplication, ByVal window As Window, ByRef bank As LiquidAssets) As DetailView
+        Dim os = TestDatabase.NewObjectSpace(app)
+        bank = NewDesk(os, eLiquidAssetsType.NormalBank)
+        If os.FindObject(Of ChartOfAccounts)(CriteriaOperator.Parse("AccountNumber='492' and AccountYear=?", Today.Year)) Is Nothing Then Account(os, "492")
+        ' The year's booking: 5000 in on the bank account.
+        Dim booked = os.CreateObject(Of GLMixed)()
+        booked.CustomersFrom = bank.CustomerFrom
+        booked.DateExecution = Today
+        booked.IsEditable = False
+        os.CreateObject(Of GLRows)().AddGLRows(booked, bank.ChartOfAccounts, Account(os, "91" & bank.ShortName), 0, 5000, Nothing, Nothing, Today, Nothing, "", Nothing, Nothing, Nothing, Nothing, Nothing, "", eGLRowsTypeVAT.eNettoRow, Guid.NewGuid())
+        Dim year = os.CreateObject(Of GLOpenCloseHeader)()
+        year.ShortName = bank.ShortName
+        year.CustomersFrom = bank.CustomerFrom
+        year.AccountYearClose = Today.Year
+        year.AccountYearOpen = Today.Year + 1
+        os.CommitChanges()
+        Dim view = app.CreateDetailView(os, "GLOpenCloseHeader_DetailView", True, year)
+        Run(Of GLOpenCloseVC)(window, view, "aGenerateOpenCloseRows")
+        Run(Of GLOpenCloseVC)(window, view, "aGenerateTrialBalanceDividend")
+        Run(Of GLOpenCloseVC)(window, view, "aCloseAccountYearBallance")
+        Return view
+    End Function
+
     <Fact>
     Public Sub YearIsClosedToTheBalanceAccountAndReopened()
         Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
-            Dim os = TestDatabase.NewObjectSpace(app)
-            Dim bank = NewDesk(os, eLiquidAssetsType.NormalBank)
-            If os.FindObject(Of ChartOfAccounts)(CriteriaOperator.Parse("AccountNumber='492' and AccountYear=?", Today.Year)) Is Nothing Then Account(os, "492")
-            ' The year's booking: 5000 in on the bank account.
-            Dim booked = os.CreateObject(Of GLMixed)()
-            booked.CustomersFrom = bank.CustomerFrom
-            booked.DateExecution = Today
-            booked.IsEditable = False
-            os.CreateObject(Of GLRows)().AddGLRows(booked, bank.ChartOfAccounts, Account(os, "91" & bank.ShortName), 0, 5000, Nothing, Nothing, Today, Nothing, "", Nothing, Nothing, Nothing, Nothing, Nothing, "", eGLRowsTypeVAT.eNettoRow, Guid.NewGuid())
-            Dim year = os.CreateObject(Of GLOpenCloseHeader)()
-            year.ShortName = bank.ShortName
-            year.CustomersFrom = bank.CustomerFrom
-            year.AccountYearClose = Today.Year
-            year.AccountYearOpen = Today.Year + 1
-            os.CommitChanges()
-            Dim view = app.CreateDetailView(os, "GLOpenCloseHeader_DetailView", True, year)
-            Run(Of GLOpenCloseVC)(window, view, "aGenerateTrialBalanceDividend")
-            Run(Of GLOpenCloseVC)(window, view, "aCloseAccountYearBallance")
+            Dim bank As LiquidAssets = Nothing
+            Dim view = ClosedYear(app, window, bank)
+            Dim year = CType(view.CurrentObject, GLOpenCloseHeader)
             Using check = TestDatabase.NewObjectSpace(app)
                 Dim closed = check.GetObjectByKey(Of GLOpenCloseHeader)(year.Oid)
                 Assert.True(closed.IsClosedBallance)

@@ -314,4 +314,33 @@ Public Class SalesChainTests
             End Using
         End Using
     End Sub
+
+    <Fact>
+    Public Sub DeliveredOrderRowInvoicedFromTheDeliveredRowsListBecomesAProformaOfTheQuantityTyped()
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            TestDatabase.Previews(window)
+            Dim row = StorageChainTests.DeliveredOrderRow(app, window)
+            Dim os = TestDatabase.NewObjectSpace(app)
+            ' the order company's one invoice type of normal invoices is the one the popup offers
+            Dim invoiceType = os.CreateObject(Of InvoiceType)()
+            invoiceType.CustomersFrom = os.GetObject(row.OrderInHeader.CustomersFrom)
+            invoiceType.InvoiceTypeBase = eInvoiceTypeBase.eNormalInvoice
+            os.GetObject(row.OrderInHeader.Customers).PaymentOption = os.CreateObject(Of PaymentOption)()
+            os.GetObject(row.Products).VAT = os.CreateObject(Of VAT)()
+            Dim bank = os.CreateObject(Of BankInformation)()
+            os.CommitChanges()
+            Dim rows = StorageChainTests.Navigated(app, "DeliveryNoteOutRows_ListView_Invoice")
+            window.SetView(rows)
+            Dim delivered = rows.CollectionSource.List.Cast(Of DeliveryNoteOutRows)().Single(Function(r) r.StorageOutRowsInRows.StorageOutRows.OrderInRows.Oid = row.Oid)
+            delivered.QTT_Will = 2
+            rows.SetSelection({delivered})
+            Press(Of DeliveryNoteOutVC)(window, "aCreate_InvoiceFromStorageORIR", Sub(v) CType(v.CurrentObject, ORI_Invoice_Popup).BankInformation = v.ObjectSpace.GetObject(bank))
+            Using check = TestDatabase.NewObjectSpace(app)
+                Dim invoiced = check.FindObject(Of InvoiceRows)(CriteriaOperator.Parse("OrderInRows.Oid=?", row.Oid))
+                Assert.Equal(2.0, invoiced.QTT)
+                Assert.True(invoiced.InvoiceHeader.IsProforma)
+                Assert.Equal(invoiceType.Oid, invoiced.InvoiceHeader.InvoiceType.Oid)
+            End Using
+        End Using
+    End Sub
 End Class

@@ -196,4 +196,79 @@ Public Class StorageChainTests
             Assert.Equal(5.0, FreeStock(app, storage, products(2)))
         End Using
     End Sub
+
+    ''' <summary>The list the main window's navigation item opens.</summary>
+    Friend Shared Function Navigated(ByVal app As XafApplication, ByVal id As String) As DevExpress.ExpressApp.ListView
+        Dim list As DevExpress.ExpressApp.ListView = Nothing
+        Using main = New Window(app, TemplateContext.ApplicationWindow, True, New AlroNix.Module.Win.SISShowNavigationItemController())
+            Dim action = main.GetController(Of DevExpress.ExpressApp.SystemModule.ShowNavigationItemController)().ShowNavigationItemAction
+            AddHandler action.Executed, Sub(s, e) list = CType(e.ShowViewParameters.CreatedView, DevExpress.ExpressApp.ListView)
+            action.DoExecute(action.Items.Find(id))
+        End Using
+        Return list
+    End Function
+
+    ''' <summary>
+    ''' 5 of the stocked storage's first product ordered, issued from the storage on the order's form
+    ''' (aGenerateStorageOutFromOrderIn) and finalized in the order's storage out rows; in the list of
+    ''' stored order rows 3 are typed to deliver and the delivery note made (aCreate_DeliveryNoteOutFromStorageORIR).
+    ''' </summary>
+    Friend Shared Function DeliveredOrderRow(ByVal app As XafApplication, ByVal window As Window) As OrderInRows
+        Dim products As New List(Of Products)
+        Dim storage = StockedStorage(app, window, products)
+        Dim os = TestDatabase.NewObjectSpace(app)
+        Dim order = os.CreateObject(Of OrderInHeader)()
+        order.OrderInParameters = os.CreateObject(Of OrderInParameters)()
+        order.OrderInParameters.NumberGenerator = Generator(os, "OI" & storage.ShortName)
+        order.OrderInParameters.StorageMoveType = MoveType(os, os.GetObject(storage), eMoveType.Sales)
+        order.OrderInParameters.CurrencyName_Invoice = os.FindObject(Of CurrencyName)(CriteriaOperator.Parse("ShortName='HUF'"))
+        order.CustomersFrom = os.GetObject(storage.CustomersFrom)
+        order.Customers = os.CreateObject(Of Customers)()
+        order.Customers.FullName = storage.ShortName
+        order.Customers.ShipmentOption = os.CreateObject(Of ShipmentOption)()
+        order.Customers.QualityOption = os.CreateObject(Of QualityOption)()
+        order.Customers.Address2 = os.CreateObject(Of DevExpress.Persistent.BaseImpl.Address)()
+        Dim row = os.CreateObject(Of OrderInRows)()
+        row.OrderInHeader = order
+        row.Products = os.GetObject(products(0))
+        row.QTT = 5
+        row.QTT_Process = 5
+        Dim noteType = os.CreateObject(Of DeliveryNoteOutType)()
+        noteType.NumberGenerator = Generator(os, "DN" & storage.ShortName)
+        os.CommitChanges()
+        Dim view = app.CreateDetailView(os, order)
+        window.SetView(view)
+        CType(view.FindItem("OrderInRows"), DevExpress.ExpressApp.Editors.ListPropertyEditor).ListView.SetSelection({row})
+        SalesChainTests.Press(Of OrderInVC)(window, "aGenerateStorageOutFromOrderIn", Sub(v) v.CurrentObject = v.ObjectSpace.GetObject(storage))
+        Dim outRows = Navigated(app, "StorageOutRows_ListView_Order")
+        window.SetView(outRows)
+        outRows.SetSelection(outRows.CollectionSource.List.Cast(Of StorageOutRows)().Where(Function(r) r.OrderInRows.Oid = row.Oid).ToList())
+        Run(Of StorageTransactionsOutVC)(window, outRows, "aSOFinList_Order")
+        Dim stored = Navigated(app, "StorageOutRowsInRows_ListView_DeliveryNote_OrderIn")
+        window.SetView(stored)
+        Dim line = stored.CollectionSource.List.Cast(Of StorageOutRowsInRows)().Single(Function(r) r.StorageOutRows.OrderInRows.Oid = row.Oid)
+        line.QTT_Will = 3
+        stored.SetSelection({line})
+        SalesChainTests.Press(Of DeliveryNoteOutVC)(window, "aCreate_DeliveryNoteOutFromStorageORIR", Sub(v)
+                                                                                                      Dim popup = CType(v.CurrentObject, DeliveryNoteOutfromStorageOutrowsInRowsPopup)
+                                                                                                      popup.DeliveryNoteOutType = v.ObjectSpace.GetObject(noteType)
+                                                                                                      popup.CurrencyName = v.ObjectSpace.FindObject(Of CurrencyName)(CriteriaOperator.Parse("ShortName='HUF'"))
+                                                                                                  End Sub)
+        Return row
+    End Function
+
+    <Fact>
+    Public Sub DeliveryNoteChain_StoredOrderRowsTypedToDeliverBecomeAFinalNoteDeliveredOnTheOrder()
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Previews(window)
+            Dim row = DeliveredOrderRow(app, window)
+            Assert.Empty(dialogs.Messages)
+            Using check = TestDatabase.NewObjectSpace(app)
+                Dim delivered = check.FindObject(Of DeliveryNoteOutRows)(CriteriaOperator.Parse("StorageOutRowsInRows.StorageOutRows.OrderInRows.Oid=?", row.Oid))
+                Assert.Equal({3.0, 3.0, 0.0}, {delivered.QTT, delivered.StorageOutRowsInRows.QTT_To_DeliveryOut, delivered.StorageOutRowsInRows.QTT_Will})
+                Assert.False(delivered.DeliveryNoteOutHeader.IsEditable)
+                Assert.Equal(3.0, check.GetObjectByKey(Of OrderInRows)(row.Oid).QTT_DeliveryNoted)
+            End Using
+        End Using
+    End Sub
 End Class

@@ -151,6 +151,12 @@ namespace DevExpress.ExpressApp
             return Prepare(new DetailView(detailViewId, objectSpace, obj, isRoot), detailViewId, obj?.GetType());
         }
 
+        /// <summary>The nested detail view of a reference (DetailPropertyEditor): its object, none made where the reference is empty.</summary>
+        internal virtual DetailView CreateNestedDetailView(IObjectSpace objectSpace, string detailViewId, Type objectType, object obj)
+        {
+            return Prepare(new DetailView(detailViewId, objectSpace, objectType, obj), detailViewId, objectType);
+        }
+
         public ListView CreateListView(IObjectSpace objectSpace, Type objectType, bool isRoot)
         {
             string id = GetListViewId(objectType);

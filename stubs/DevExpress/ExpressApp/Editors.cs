@@ -187,10 +187,29 @@ namespace DevExpress.ExpressApp.Editors
         public override void Dispose() { Frame?.Dispose(); listView?.Dispose(); base.Dispose(); }
     }
 
-    /// <summary>Shows a reference member of the current object as a nested detail view.</summary>
+    /// <summary>Shows a reference member of the current object as a nested detail view (the model's View, else its class's) in the master's object space.</summary>
     public partial class DetailPropertyEditor : PropertyEditor
     {
+        private DetailView detailView;
         public DetailPropertyEditor(Type objectType, IModelMemberViewItem model) : base(objectType, model) { }
+        public NestedFrame Frame { get; private set; }
+
+        /// <summary>The nested detail view of the referenced object (none yet: an empty one of the member's class), made on first use.</summary>
+        public DetailView DetailView
+        {
+            get
+            {
+                if (detailView == null && View?.Application != null && MemberInfo != null)
+                {
+                    XafApplication app = View.Application;
+                    detailView = app.CreateNestedDetailView(View.ObjectSpace, Model?.View ?? XafApplication.GetDetailViewId(MemberInfo.MemberType), MemberInfo.MemberType, PropertyValue);
+                    Frame = app.CreateNestedFrame(this, TemplateContext.NestedFrame);
+                    Frame.SetView(detailView);
+                }
+                return detailView;
+            }
+        }
+        public override void Dispose() { Frame?.Dispose(); detailView?.Dispose(); base.Dispose(); }
     }
 
     /// <summary>Shows a list view's objects; the Windows and web sides derive their grids from it.</summary>

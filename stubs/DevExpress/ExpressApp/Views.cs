@@ -117,6 +117,8 @@ namespace DevExpress.ExpressApp
         private object currentObject;
         public DetailView(string id, IObjectSpace os, object obj, bool isRoot)
             : base(id, os, XafTypesInfo.Instance.FindTypeInfo(obj?.GetType()), isRoot) { currentObject = obj; }
+        internal DetailView(string id, IObjectSpace os, Type objectType, object obj)
+            : base(id, os, XafTypesInfo.Instance.FindTypeInfo(objectType), false) { currentObject = obj; }
 
         public new global::DevExpress.ExpressApp.Model.IModelDetailView Model { get { return base.Model as global::DevExpress.ExpressApp.Model.IModelDetailView; } set { base.Model = value; } }
         public Editors.ViewEditMode ViewEditMode { get; set; } = Editors.ViewEditMode.Edit;

@@ -40,6 +40,13 @@ namespace DevExpress.ExpressApp.Win
             return view;
         }
 
+        internal override DetailView CreateNestedDetailView(IObjectSpace objectSpace, string detailViewId, Type objectType, object obj)
+        {
+            DetailView view = base.CreateNestedDetailView(objectSpace, detailViewId, objectType, obj);
+            WinViews.UseWindowsEditors(view);
+            return view;
+        }
+
         /// <summary>A list view shown in the grid list editor.</summary>
         public override ListView CreateListView(string listViewId, CollectionSourceBase collectionSource, bool isRoot)
         {

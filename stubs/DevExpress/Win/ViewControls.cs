@@ -197,15 +197,19 @@ namespace DevExpress.ExpressApp.Win
                 string caption = item.Caption ?? item.Id;
                 try
                 {
-                    if (item is ListPropertyEditor lpe)
+                    // a nested list of a collection, a nested detail view of a reference (DetailPropertyEditor)
+                    if (item is ListPropertyEditor || item is DetailPropertyEditor)
                     {
-                        ListView nested = lpe.ListView;
+                        var lpe = item as ListPropertyEditor;
+                        var dpe = item as DetailPropertyEditor;
+                        View nested = lpe != null ? (View)lpe.ListView : dpe.DetailView;
                         if (nested == null) return;
-                        strategy.Attach(lpe.Frame);
-                        var template = new FrameTemplate(strategy, lpe.Frame, true) { Height = 230, Dock = DockStyle.Fill, Name = item.Id };
+                        Frame frame = lpe != null ? lpe.Frame : dpe.Frame;
+                        strategy.Attach(frame);
+                        var template = new FrameTemplate(strategy, frame, true) { Height = 230, Dock = DockStyle.Fill, Name = item.Id };
                         var box = new GroupBox { Text = caption, Height = 250, Dock = DockStyle.Fill, Name = item.Id + "_Group" };
                         box.Controls.Add(template);
-                        if (lpe.Control == null) lpe.SetControl(template);
+                        if (item.Control == null) ((PropertyEditor)item).SetControl(template);
                         table.Controls.Add(box);
                         table.SetColumnSpan(box, 2);
                         box.Anchor = AnchorStyles.Left | AnchorStyles.Right;
