@@ -209,6 +209,8 @@ namespace DevExpress.ExpressApp.Editors
                 return detailView;
             }
         }
+        /// <summary>The nested view follows the reference the member holds now (filled by a save, say).</summary>
+        protected override void ReadValueCore() { if (detailView != null && !ReferenceEquals(detailView.CurrentObject, PropertyValue)) detailView.CurrentObject = PropertyValue; }
         public override void Dispose() { Frame?.Dispose(); detailView?.Dispose(); base.Dispose(); }
     }
 
