@@ -340,7 +340,7 @@ namespace DevExpress.ExpressApp
 
         /// <summary>Adds to the master's collection and keeps the object shown (a property that builds its collection anew at each read, as 006 ProductFinder's, would lose it).</summary>
         public override void Add(object obj) { (MemberInfo.GetValue(MasterObject) as IList)?.Add(obj); base.Add(obj); }
-        public override void Remove(object obj) { (MemberInfo.GetValue(MasterObject) as IList)?.Remove(obj); Reload(); }
+        public override void Remove(object obj) { (MemberInfo.GetValue(MasterObject) as IList)?.Remove(obj); base.Remove(obj); Reload(); }
     }
 }
 
