@@ -207,7 +207,7 @@ Public Class BalanceChainTests
     End Sub
 
     <Fact>
-    Public Sub ClosedYearsFormShowsItsTrialBalanceBeforeCloseReadOnly()
+    Public Sub ClosedYearsFormShowsItsTrialBalanceBeforeCloseReadOnlyAndItsDividendDocument()
         Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
             Dim bank As LiquidAssets = Nothing
             LedgerChainTests.ClosedYear(app, window, bank)
@@ -219,6 +219,10 @@ Public Class BalanceChainTests
                 Assert.Equal(year.TrialBalanceHeaderBeforeClose.Oid, snapshot.Oid)
                 Assert.Equal(5000.0, snapshot.TrialBalance.Cast(Of TrialBalance)().Single(Function(r) r.AccountNumber = bank.ChartOfAccounts.AccountNumber).DebitAmountHUF)
                 Assert.False(before.Frame.GetController(Of DevExpress.ExpressApp.SystemModule.ModificationsController)().Active)
+                ' the dividend document the header made at its first save, shown without New (GLMixedVC)
+                Dim dividend = CType(CType(shown.View, DetailView).FindItem("GLMixed_AfterDividend"), DevExpress.ExpressApp.Editors.DetailPropertyEditor)
+                Assert.Equal(year.GLMixed_AfterDividend.Oid, CType(dividend.DetailView.CurrentObject, GLMixed).Oid)
+                Assert.False(dividend.Frame.GetController(Of DevExpress.ExpressApp.SystemModule.NewObjectViewController)().Active)
             End Using
         End Using
     End Sub
