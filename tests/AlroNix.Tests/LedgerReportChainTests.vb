@@ -272,8 +272,8 @@ Public Class LedgerReportChainTests
             Dim list = app.CreateListView(TestDatabase.NewObjectSpace(app), "GLRows_ListView_Bank", True)
             window.SetView(list)
             Dim shown = list.CollectionSource.List.Cast(Of GLRows)().ToList()
-            Assert.Empty(shown.Where(Function(r) r.GLHeader.CustomersFrom.Oid = cassa.CustomerFrom.Oid))
-            list.SetSelection(shown.Where(Function(r) r.GLHeader.CustomersFrom.Oid = bank.CustomerFrom.Oid).ToArray())
+            Assert.Empty(shown.Where(Function(r) Equals(r.GLHeader.CustomersFrom?.Oid, cassa.CustomerFrom.Oid)))
+            list.SetSelection(shown.Where(Function(r) Equals(r.GLHeader.CustomersFrom?.Oid, bank.CustomerFrom.Oid)).ToArray())
             ' Check rows: a parent account as debit is refused, a cost holder is set on both rows.
             Dim dialog As New DevExpress.ExpressApp.SystemModule.DialogController()
             Dim popup = OpenPopup(Of BookEntryVC)(app, window, "aGLRowsCheck", dialog)

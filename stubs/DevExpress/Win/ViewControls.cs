@@ -208,8 +208,8 @@ namespace DevExpress.ExpressApp.Win
                         if (nested == null) return;
                         Frame frame = lpe != null ? lpe.Frame : dpe.Frame;
                         strategy.Attach(frame);
-                        // a nested detail view, and a list nested in one, get room for their toolbars and rows
-                        int height = dpe != null ? 600 : view.IsRoot ? 230 : 460;
+                        // room for the nested view's wrapped toolbar and its rows (a nested detail view's own nested lists)
+                        int height = dpe != null ? 600 : 460;
                         var template = new FrameTemplate(strategy, frame, true) { Height = height, Dock = DockStyle.Fill, Name = item.Id };
                         var box = new GroupBox { Text = caption, Height = height + 20, Dock = DockStyle.Fill, Name = item.Id + "_Group" };
                         box.Controls.Add(template);
