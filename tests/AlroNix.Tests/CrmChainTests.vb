@@ -278,6 +278,22 @@ Public Class CrmChainTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub AServiceRowOfACancelledOpportunityIsNoLongerListed()
+        Using app = TestDatabase.UpdatedApplication(), os = TestDatabase.NewObjectSpace(app)
+            Dim opportunity = os.CreateObject(Of CRM_Opportunities)()
+            os.CommitChanges()
+            Dim form = app.CreateDetailView(os, "CRM_Opportunities_DetailView", True, opportunity)
+            Dim window = Show(app, form)
+            Dim services = CType(form.FindItem("CRM_Opportunities_Services"), DevExpress.ExpressApp.Editors.ListPropertyEditor)
+            Dim rows = services.ListView.CollectionSource
+            services.Frame.GetController(Of DevExpress.ExpressApp.SystemModule.NewObjectViewController)().[New](GetType(CRM_Opportunities_Services), Nothing) ' the row New adds, kept as by OK
+            window.GetController(Of DevExpress.ExpressApp.SystemModule.ModificationsController)().CancelAction.DoExecute()
+
+            Assert.Empty(rows.List)
+        End Using
+    End Sub
+
     ''' <summary>
     ''' On an opportunity's form the user's open CRM registry task of its company (not another person's) is
     ''' linked to it from the tasks to link (Set Registry) and shows in its linked tasks, whence Unset

@@ -259,7 +259,8 @@ namespace DevExpress.ExpressApp
 
         public virtual void Add(object obj) { if (!added.Contains(obj)) added.Add(obj); collection?.Reset(); CollectionChanged?.Invoke(this, EventArgs.Empty); }
         public virtual void Remove(object obj) { added.Remove(obj); (collection?.OriginalCollection as IList)?.Remove(obj); collection?.Reset(); CollectionChanged?.Invoke(this, EventArgs.Empty); }
-        public virtual void Reload() { collection = null; CollectionChanged?.Invoke(this, EventArgs.Empty); }
+        // a new persistent object its session no longer saves (rolled back) is gone: no reload shows it again
+        public virtual void Reload() { added.RemoveAll(o => o is DevExpress.Xpo.PersistentBase p && XafTypesInfo.Instance.FindTypeInfo(o.GetType()).IsPersistent && p.Session.IsNewObject(p) && !p.Session.IsObjectToSave(p)); collection = null; CollectionChanged?.Invoke(this, EventArgs.Empty); }
         public int GetCount() { return List.Count; }
     }
 
