@@ -442,8 +442,9 @@ namespace DevExpress.Xpo
                 if (!selectDeleted) result.RemoveAll(o => o.isDeleted);
             }
             // outside InTransaction an object this session has changed is judged by its stored image (XPO's BeforeTransaction)
-            var stored = !inTransaction && !ReferenceEquals(criteria, null) && result.Any(o => changedSet.Contains(o)) ? new Session(DataLayer) : null;
-            IEnumerable<object> filtered = result.Where(o => ReferenceEquals(criteria, null) || criteria.Fit(stored == null || !changedSet.Contains(o) ? o : stored.GetObjectByKey(o.GetType(), KeyValueOf(o)))).Cast<object>().ToList();
+            IEnumerable<object> filtered;
+            using (var stored = !inTransaction && !ReferenceEquals(criteria, null) && result.Any(o => changedSet.Contains(o)) ? new Session(DataLayer) : null)
+                filtered = result.Where(o => ReferenceEquals(criteria, null) || criteria.Fit(stored == null || !changedSet.Contains(o) ? o : stored.GetObjectByKey(o.GetType(), KeyValueOf(o)))).Cast<object>().ToList();
             filtered = Sort(filtered, sorting);
             if (top > 0) filtered = filtered.Take(top);
             return filtered.ToList();
