@@ -258,16 +258,24 @@ Public Class CrmChainTests
         End Using
     End Sub
 
+    ''' <summary>A stored opportunity's form shown in its window; the form's Services list.</summary>
+    Private Shared Function ShowOpportunity(ByVal app As XafApplication, ByVal os As IObjectSpace, ByRef services As DevExpress.ExpressApp.Editors.ListPropertyEditor) As Window
+        Dim opportunity = os.CreateObject(Of CRM_Opportunities)()
+        opportunity.ShortName = NewName()
+        os.CommitChanges()
+        Dim window = Show(app, app.CreateDetailView(os, "CRM_Opportunities_DetailView", True, opportunity))
+        services = CType(CType(window.View, DetailView).FindItem("CRM_Opportunities_Services"), DevExpress.ExpressApp.Editors.ListPropertyEditor)
+        Return window
+    End Function
+
     <Fact>
     Public Sub AServiceRowClosedWithoutOKIsNotStoredWithTheOpportunity()
         Using app = TestDatabase.UpdatedApplication()
             Dim os = TestDatabase.NewObjectSpace(app)
-            Dim opportunity = os.CreateObject(Of CRM_Opportunities)()
-            opportunity.ShortName = NewName()
-            os.CommitChanges()
-            Dim window = Show(app, app.CreateDetailView(os, "CRM_Opportunities_DetailView", True, opportunity))
+            Dim services As DevExpress.ExpressApp.Editors.ListPropertyEditor = Nothing
+            Dim window = ShowOpportunity(app, os, services)
+            Dim opportunity = CType(window.View.CurrentObject, CRM_Opportunities)
             DevExpress.ExpressApp.Win.WinViews.CreateViewControl(window.View, CType(app.ShowViewStrategy, DevExpress.ExpressApp.Win.WinShowViewStrategy))
-            Dim services = CType(CType(window.View, DetailView).FindItem("CRM_Opportunities_Services"), DevExpress.ExpressApp.Editors.ListPropertyEditor)
             Dim newRow = services.Frame.GetController(Of DevExpress.ExpressApp.SystemModule.NewObjectViewController)().NewObjectAction
             TestDatabase.Dialogs.Messages.Clear() ' the row's window that New opens is closed without OK
             newRow.DoExecute(newRow.Items(0))
@@ -281,11 +289,8 @@ Public Class CrmChainTests
     <Fact>
     Public Sub AServiceRowOfACancelledOpportunityIsNoLongerListed()
         Using app = TestDatabase.UpdatedApplication(), os = TestDatabase.NewObjectSpace(app)
-            Dim opportunity = os.CreateObject(Of CRM_Opportunities)()
-            os.CommitChanges()
-            Dim form = app.CreateDetailView(os, "CRM_Opportunities_DetailView", True, opportunity)
-            Dim window = Show(app, form)
-            Dim services = CType(form.FindItem("CRM_Opportunities_Services"), DevExpress.ExpressApp.Editors.ListPropertyEditor)
+            Dim services As DevExpress.ExpressApp.Editors.ListPropertyEditor = Nothing
+            Dim window = ShowOpportunity(app, os, services)
             Dim rows = services.ListView.CollectionSource
             services.Frame.GetController(Of DevExpress.ExpressApp.SystemModule.NewObjectViewController)().[New](GetType(CRM_Opportunities_Services), Nothing) ' the row New adds, kept as by OK
             window.GetController(Of DevExpress.ExpressApp.SystemModule.ModificationsController)().CancelAction.DoExecute()
