@@ -107,6 +107,26 @@ Public Class DashboardChainTests
         End Using
     End Sub
 
+    ''' <summary>A new dashboard: the designer's file-open item loads a layout file; its save makes a new dashboard entry holding the layout, its file named after the data source.</summary>
+    <Fact>
+    Public Sub NewDashboardFromALayoutFileIsSavedInANewEntry()
+        Using app = TestDatabase.UpdatedApplication()
+            Dim tag = Guid.NewGuid().ToString("N").Substring(0, 6)
+            Dim file = Path.Combine(Path.GetTempPath(), "layout" & tag & ".xml")
+            IO.File.WriteAllText(file, String.Format(Layout, tag))
+            Dim designer = Open(app, app.CreateListView(TestDatabase.NewObjectSpace(app), GetType(BusinessDirectory), True), "aBusinessDirectory_NewDashboard")
+            Dim control = CType(CType(designer.View, DetailView).FindItem("DashboardDesigner").Control, Control)
+            Dim fileOpen = control.Controls.OfType(Of DevExpress.XtraBars.BarDockControl)().SelectMany(Function(d) d.Controls.OfType(Of ToolStrip)()).SelectMany(Function(t) t.Items.Cast(Of ToolStripItem)()).First(Function(i) TypeOf i.Tag Is DevExpress.DashboardWin.Bars.FileOpenBarItem)
+            dialogs.PickingFile(file, AddressOf fileOpen.PerformClick)
+            Dim entry = CType(Open(app, designer, "aDashboard_SaveDashDesForBusinessDirectory").View.CurrentObject, BusinessDirectory)
+            Assert.True(entry.IsDashBoard)
+            Assert.Equal("Units.xml", entry.FileData.FileName)
+            Dim stored As New MemoryStream()
+            entry.FileData.SaveToStream(stored)
+            Assert.Contains("like 'D" & tag & "%'", Encoding.UTF8.GetString(stored.ToArray()))
+        End Using
+    End Sub
+
     ''' <summary>A customer's contact opens on the support site the dashboard of an installation document handed over to the customer: the viewer page shows its grid's rows.</summary>
     <Fact>
     Public Sub InstallationDocumentsDashboardShowsItsRowsOnTheSupportSite()

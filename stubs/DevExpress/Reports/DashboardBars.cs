@@ -1,6 +1,6 @@
 // Stand-in for the dashboard designer's bar items (DevExpress.DashboardWin.Bars): each command item
 // is a plain bar item of its kind (a menu where the designer lists other items under it, a gallery
-// for the skins); the designer they are tied to does the work it can (see Dashboard.cs).
+// for the skins); the controller ties the file-open item to the designer (see Dashboard.cs).
 namespace DevExpress.DashboardWin.Bars
 {
     public class AddCalculatedFieldBarItem : DevExpress.XtraBars.BarButtonItem { }
@@ -235,12 +235,17 @@ namespace DevExpress.DashboardWin.Bars
     public class WeightedLegendNoneBarItem : DevExpress.XtraBars.BarButtonItem { }
     /// <summary>A tool bar of the dashboard designer (its Control is the designer).</summary>
     public class DashboardBar : DevExpress.XtraBars.Bar { }
-    /// <summary>Ties bar items to a dashboard designer.</summary>
+    /// <summary>Ties bar items to a dashboard designer: its file-open item loads the dashboard layout file the user picks.</summary>
     public class DashboardBarController : System.ComponentModel.Component, System.ComponentModel.ISupportInitialize
     {
         public System.Collections.Generic.List<DevExpress.XtraBars.BarItem> BarItems { get; } = new System.Collections.Generic.List<DevExpress.XtraBars.BarItem>();
         public DashboardDesigner Control { get; set; }
         public void BeginInit() { }
-        public void EndInit() { }
+        public void EndInit()
+        {
+            foreach (var item in BarItems)
+                if (item is FileOpenBarItem)
+                    item.ItemClick += (s, e) => { using (var dialog = new System.Windows.Forms.OpenFileDialog()) if (dialog.ShowDialog(Control) == System.Windows.Forms.DialogResult.OK) using (var file = System.IO.File.OpenRead(dialog.FileName)) Control.LoadDashboard(file); };
+        }
     }
 }
