@@ -313,6 +313,25 @@ Public Class ChainTests2
         End Using
     End Sub
     <Fact>
+    Public Sub SupportQuestionSelectedInTheQuestionListGetsItsAnswerFromCreateAnswer()
+        Using app = LoggedOnApplication()
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim question = os.CreateObject(Of Question)()
+            question.Subject = NewName()
+            os.CommitChanges()
+            Dim list = app.CreateListView(os, "Question_ListView", True)
+            Dim toolbar As New DevExpress.ExpressApp.Win.FrameTemplate(CType(app.ShowViewStrategy, DevExpress.ExpressApp.Win.WinShowViewStrategy), Show(app, list), False)
+            list.SetSelection({question})
+            Dim createAnswer = CType(toolbar.VisibleActions().Single(Function(a) a.Id = "aCreateAnswer"), SimpleAction)
+            Dim answerView = ViewOf(createAnswer, Sub() createAnswer.DoExecute())
+            CType(answerView.CurrentObject, Answer).Description = "Restart the spooler."
+            Show(app, answerView).GetController(Of DevExpress.ExpressApp.SystemModule.ModificationsController)().SaveAction.DoExecute()
+            Using check = TestDatabase.NewObjectSpace(app)
+                Assert.Equal("Restart the spooler.", check.FindObject(Of Answer)(CriteriaOperator.Parse("Question.Oid=?", question.Oid)).Description)
+            End Using
+        End Using
+    End Sub
+    <Fact>
     Public Sub FixedAssetCardActivatedDepreciatesMonthlyIsTerminatedAndTheTerminateAndActivationAreReversed()
         Dim name As String = NewName()
         Dim start As Date = New Date(Today.Year, Today.Month, 1).AddMonths(-3)

@@ -343,4 +343,33 @@ Public Class SalesChainTests
             End Using
         End Using
     End Sub
+
+    <Fact>
+    Public Sub QuantityTypedInTheInvoiceListAndSavedIsInvoicedByTheOrdersCreateInvoice()
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            TestDatabase.Previews(window)
+            Dim row = StorageChainTests.DeliveredOrderRow(app, window)
+            Dim rows = StorageChainTests.Navigated(app, "DeliveryNoteOutRows_ListView_Invoice")
+            window.SetView(rows)
+            rows.CollectionSource.List.Cast(Of DeliveryNoteOutRows)().Single(Function(r) r.StorageOutRowsInRows.StorageOutRows.OrderInRows.Oid = row.Oid).QTT_Will = 2
+            Dim toolbar As New DevExpress.ExpressApp.Win.FrameTemplate(CType(app.ShowViewStrategy, DevExpress.ExpressApp.Win.WinShowViewStrategy), window, False)
+            CType(toolbar.VisibleActions().Single(Function(a) a.Id = "Save"), SimpleAction).DoExecute()
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim invoiceType = os.CreateObject(Of InvoiceType)()
+            Dim cash = os.CreateObject(Of PaymentOption)()
+            cash.PayMode = ePayMode.InCash
+            os.GetObject(row.OrderInHeader).ShipmentOption = os.CreateObject(Of ShipmentOption)()
+            os.GetObject(row.Products).VAT = os.CreateObject(Of VAT)()
+            os.CommitChanges()
+            window.SetView(app.CreateDetailView(os, os.GetObject(row.OrderInHeader)))
+            Press(Of OrderInVC)(window, "aORI_Create_Invoice", Sub(v)
+                                                                   CType(v.CurrentObject, ORI_Invoice_Popup).InvoiceType = v.ObjectSpace.GetObject(invoiceType)
+                                                                   CType(v.CurrentObject, ORI_Invoice_Popup).PaymentOption = v.ObjectSpace.GetObject(cash)
+                                                               End Sub)
+            Assert.Empty(dialogs.Messages)
+            Using check = TestDatabase.NewObjectSpace(app)
+                Assert.Equal(2.0, check.FindObject(Of InvoiceRows)(CriteriaOperator.Parse("OrderInRows.Oid=?", row.Oid)).QTT)
+            End Using
+        End Using
+    End Sub
 End Class

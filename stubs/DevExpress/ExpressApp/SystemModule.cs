@@ -87,7 +87,6 @@ namespace DevExpress.ExpressApp.SystemModule
         }
     }
 
-    /// <summary>Save, Save and Close, Save and New, Cancel of a detail view.</summary>
     /// <summary>Lets the list's columns be sorted; the web controllers override UpdateAllowSort.</summary>
     public partial class AllowSortListViewController : ViewController<ListView>
     {
@@ -96,12 +95,14 @@ namespace DevExpress.ExpressApp.SystemModule
 
     public enum ModificationsHandlingMode { AutoCommit, AutoRollback, Confirmation, Disabled }
 
+    /// <summary>Save, Save and Close, Save and New, Cancel of a root detail view; Save and Cancel of a root list whose cells are typed into.</summary>
     public partial class ModificationsController : ViewController
     {
         public ModificationsHandlingMode ModificationsHandlingMode { get; set; } = ModificationsHandlingMode.Confirmation;
 
         public ModificationsController()
         {
+            TargetViewNesting = Nesting.Root;
             SaveAction = new SimpleAction(this, "Save", "Save") { Caption = "Save", ImageName = "MenuBar_Save" };
             SaveAndCloseAction = new SimpleAction(this, "SaveAndClose", "Save") { Caption = "Save and Close", ImageName = "MenuBar_SaveAndClose" };
             SaveAndNewAction = new SingleChoiceAction(this, "SaveAndNew", "Save") { Caption = "Save and New", ImageName = "MenuBar_SaveAndNew" };
@@ -123,6 +124,14 @@ namespace DevExpress.ExpressApp.SystemModule
                 View.ObjectSpace.Rollback();
                 if (isNew) View.Close(); else View.Refresh();
             };
+        }
+        /// <summary>A list view offers Save and Cancel only where its model lets its cells be typed into (AllowEdit), outside dialogs.</summary>
+        protected override void OnActivated()
+        {
+            base.OnActivated();
+            bool list = View is ListView, editable = !list || (View.Model?.GetValue<bool>("AllowEdit") == true && Frame.Context != TemplateContext.PopupWindow);
+            SaveAction.Active.SetItemValue("ViewAllowEdit", editable); CancelAction.Active.SetItemValue("ViewAllowEdit", editable);
+            SaveAndCloseAction.Active.SetItemValue("ViewAllowEdit", !list); SaveAndNewAction.Active.SetItemValue("ViewAllowEdit", !list);
         }
         public SimpleAction SaveAction { get; }
         public SimpleAction SaveAndCloseAction { get; }

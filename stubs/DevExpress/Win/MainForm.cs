@@ -43,10 +43,12 @@ namespace DevExpress.ExpressApp.Win
             {
                 if (filling || !(tree.FocusedNode?.Data is ChoiceActionItem item) || NavigationAction == null) return;
                 if (item.Items.Count > 0 || !item.Enabled) return;
+                if (!ViewForm.SaveAsked(Frame, this, Frame.View?.Caption)) return;
                 WinActions.Run(NavigationAction, this, item);
             };
             Shown += (s, e) => OpenStartupItem();
             window.ViewChanged += (s, e) => { if (window.View != null && window is WinWindow w) window.View.Closed += (vs, ve) => w.ViewClosing = true; };
+            FormClosing += (s, e) => { if (e.CloseReason == CloseReason.UserClosing) e.Cancel = !ViewForm.SaveAsked(window, this, window.View?.Caption); };
             FormClosed += (s, e) => { View v = window.View; window.SetView(null); WinShowViewStrategy.DisposeView(v); };
         }
 

@@ -108,10 +108,9 @@ namespace DevExpress.ExpressApp.Win
             {
                 if (HiddenCategories.Contains(a.Category)) continue;
                 if (!a.Fits(view) || !PlacedOn(a, view)) continue;
-                if (view is ListView && (a.Category == "Save" || a.Category == "UndoRedo")) continue;
                 if (a is SingleChoiceAction sc && !sc.Items.Any(i => i.Active)) continue;
                 if (Frame.Context == TemplateContext.PopupWindow && view is DetailView && a.Controller?.GetType().Assembly == typeof(Frame).Assembly) continue;
-                if (nested && (a.Category == "Save" || a.Category == "UndoRedo" || a.Category == "RecordsNavigation")) continue;
+                if (nested && a.Category == "RecordsNavigation") continue;
                 yield return a;
             }
         }
@@ -212,7 +211,7 @@ namespace DevExpress.ExpressApp.Win
 
     /// <summary>
     /// The window of a view (a frame template filling the form); as a dialog it has the OK and
-    /// Cancel buttons of its dialog controller. Closing a changed root detail view asks whether to save.
+    /// Cancel buttons of its dialog controller. Closing a changed root detail view or editable list asks whether to save.
     /// </summary>
     public class ViewForm : Form, IWinFrameTemplate
     {
@@ -258,15 +257,21 @@ namespace DevExpress.ExpressApp.Win
 
         private void OnClosing(object sender, FormClosingEventArgs e)
         {
-            View v = Frame.View;
-            if (dialog != null || !(v is DetailView) || !v.IsRoot || v.ObjectSpace == null || !v.ObjectSpace.IsModified || e.CloseReason != CloseReason.UserClosing) return;
-            var answer = MessageBox.Show(this, "Do you want to save changes?", Text, MessageBoxButtons.YesNoCancel, MessageBoxIcon.Question);
-            if (answer == DialogResult.Cancel) { e.Cancel = true; return; }
-            if (answer == DialogResult.No) { v.ObjectSpace.Rollback(); return; }
-            var save = Frame.GetController<ModificationsController>()?.SaveAction;
-            if (save == null) { v.ObjectSpace.CommitChanges(); return; }
-            try { save.DoExecute(); }
-            catch (Exception ex) { WinActions.ShowError(ex, this); e.Cancel = true; }
+            if (dialog == null && e.CloseReason == CloseReason.UserClosing) e.Cancel = !SaveAsked(Frame, this, Text);
+        }
+
+        /// <summary>Leaving a changed root detail view or editable list (model AllowEdit) asks whether to save: false where the user stays.</summary>
+        internal static bool SaveAsked(Frame frame, Form owner, string caption)
+        {
+            View v = frame.View;
+            if (!(v is DetailView || (v is ListView && v.Model?.GetValue<bool>("AllowEdit") == true)) || !v.IsRoot || v.ObjectSpace == null || !v.ObjectSpace.IsModified) return true;
+            var answer = MessageBox.Show(owner, "Do you want to save changes?", caption, MessageBoxButtons.YesNoCancel, MessageBoxIcon.Question);
+            if (answer == DialogResult.Cancel) return false;
+            if (answer == DialogResult.No) { v.ObjectSpace.Rollback(); return true; }
+            var save = frame.GetController<ModificationsController>()?.SaveAction;
+            if (save == null) { v.ObjectSpace.CommitChanges(); return true; }
+            try { save.DoExecute(); return true; }
+            catch (Exception ex) { WinActions.ShowError(ex, owner); return false; }
         }
     }
 }
