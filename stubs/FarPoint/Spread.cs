@@ -1,6 +1,6 @@
 // Stand-in for FarPoint Spread for Windows Forms (FarPoint.Win.Spread): a grid control holding
 // sheets of cells (text, value, formula, style). Save/Open use a plain XML file of the cells (with
-// their tags, the headers' cells and the hidden rows and columns); OpenExcel/SaveExcel read and write
+// their tags, the headers' cells, the spans, the hidden rows and columns and their sizes); OpenExcel/SaveExcel read and write
 // .xlsx through ClosedXML.
 using System;
 using System.Collections.Generic;
@@ -141,6 +141,7 @@ namespace FarPoint.Win.Spread
         public Column Default { get; } = new Column();
         public Column this[int index] => items.TryGetValue(index, out var c) ? c : items[index] = new Column();
         internal IEnumerable<int> Hidden => items.Where(kv => !kv.Value.Visible).Select(kv => kv.Key);
+        internal string Sizes => string.Join(" ", items.Select(kv => kv.Key + ":" + kv.Value.Width.ToString(System.Globalization.CultureInfo.InvariantCulture)));
     }
     public class Rows
     {
@@ -151,6 +152,7 @@ namespace FarPoint.Win.Spread
         public Row Default { get; } = new Row();
         public Row this[int index] => items.TryGetValue(index, out var r) ? r : items[index] = new Row();
         internal IEnumerable<int> Hidden => items.Where(kv => !kv.Value.Visible).Select(kv => kv.Key);
+        internal string Sizes => string.Join(" ", items.Select(kv => kv.Key + ":" + kv.Value.Height.ToString(System.Globalization.CultureInfo.InvariantCulture)));
     }
     /// <summary>The column header: its own rows of cells over the sheet's columns.</summary>
     public class ColumnHeader : CellArea { internal ColumnHeader(SheetView s) : base(s, s.Area.Columns) { } }
@@ -344,7 +346,7 @@ namespace FarPoint.Win.Spread
 
         // ---- files ----
         public bool Save(string fileName, bool dataOnly) { using (var f = File.Create(fileName)) return Save(f, dataOnly); }
-        /// <summary>Writes the sheets: the cells (values, formulas, tags) of the data area and of both headers, the headers' sizes and the hidden rows and columns.</summary>
+        /// <summary>Writes the sheets: the cells (values, formulas, tags) and spans of the data area and of both headers, the headers' sizes, the hidden rows and columns and the rows' heights and columns' widths.</summary>
         public bool Save(Stream stream, bool dataOnly)
         {
             var root = new XElement("Spread");
@@ -353,7 +355,9 @@ namespace FarPoint.Win.Spread
                 var sx = new XElement("Sheet", new XAttribute("Name", s.SheetName), new XAttribute("Rows", s.RowCount), new XAttribute("Columns", s.ColumnCount),
                     new XAttribute("HeaderRows", s.ColumnHeader.RowCount), new XAttribute("HeaderColumns", s.RowHeader.ColumnCount),
                     new XAttribute("HiddenRows", string.Join(" ", s.Rows.Hidden)), new XAttribute("HiddenColumns", string.Join(" ", s.Columns.Hidden)),
-                    new XAttribute("HiddenHeaderRows", string.Join(" ", s.ColumnHeader.Rows.Hidden)), new XAttribute("HiddenHeaderColumns", string.Join(" ", s.RowHeader.Columns.Hidden)));
+                    new XAttribute("HiddenHeaderRows", string.Join(" ", s.ColumnHeader.Rows.Hidden)), new XAttribute("HiddenHeaderColumns", string.Join(" ", s.RowHeader.Columns.Hidden)),
+                    new XAttribute("ColumnWidths", s.Columns.Sizes), new XAttribute("RowHeights", s.Rows.Sizes),
+                    new XAttribute("HeaderRowHeights", s.ColumnHeader.Rows.Sizes), new XAttribute("HeaderColumnWidths", s.RowHeader.Columns.Sizes));
                 SaveCells(sx, "Cell", s.Area);
                 SaveCells(sx, "ColumnHeaderCell", s.ColumnHeader);
                 SaveCells(sx, "RowHeaderCell", s.RowHeader);
@@ -364,6 +368,7 @@ namespace FarPoint.Win.Spread
         }
         static void SaveCells(XElement sx, string name, CellArea area)
         {
+            foreach (var r in area.Spans) sx.Add(new XElement(name + "Span", new XAttribute("Row", r.Row), new XAttribute("Column", r.Column), new XAttribute("RowCount", r.RowCount), new XAttribute("ColumnCount", r.ColumnCount)));
             foreach (var kv in area.cells.Where(k => k.Value.Value != null || k.Value.Formula != null || k.Value.Tag != null))
             {
                 var cx = new XElement(name, new XAttribute("Row", kv.Key.Item1), new XAttribute("Column", kv.Key.Item2));
@@ -387,6 +392,10 @@ namespace FarPoint.Win.Spread
                 foreach (var i in Indexes(sx, "HiddenColumns")) s.Columns[i].Visible = false;
                 foreach (var i in Indexes(sx, "HiddenHeaderRows")) s.ColumnHeader.Rows[i].Visible = false;
                 foreach (var i in Indexes(sx, "HiddenHeaderColumns")) s.RowHeader.Columns[i].Visible = false;
+                foreach (var (i, n) in Sizes(sx, "ColumnWidths")) s.Columns[i].Width = n;
+                foreach (var (i, n) in Sizes(sx, "RowHeights")) s.Rows[i].Height = n;
+                foreach (var (i, n) in Sizes(sx, "HeaderRowHeights")) s.ColumnHeader.Rows[i].Height = n;
+                foreach (var (i, n) in Sizes(sx, "HeaderColumnWidths")) s.RowHeader.Columns[i].Width = n;
                 OpenCells(sx, "Cell", s.Area);
                 OpenCells(sx, "ColumnHeaderCell", s.ColumnHeader);
                 OpenCells(sx, "RowHeaderCell", s.RowHeader);
@@ -397,8 +406,10 @@ namespace FarPoint.Win.Spread
             return true;
         }
         static IEnumerable<int> Indexes(XElement sx, string name) => ((string)sx.Attribute(name) ?? "").Split(new[] { ' ' }, StringSplitOptions.RemoveEmptyEntries).Select(int.Parse);
+        static IEnumerable<(int, float)> Sizes(XElement sx, string name) => ((string)sx.Attribute(name) ?? "").Split(new[] { ' ' }, StringSplitOptions.RemoveEmptyEntries).Select(x => x.Split(':')).Select(x => (int.Parse(x[0]), float.Parse(x[1], System.Globalization.CultureInfo.InvariantCulture)));
         static void OpenCells(XElement sx, string name, CellArea area)
         {
+            foreach (var rx in sx.Elements(name + "Span")) area.Spans.Add(new CellRange((int)rx.Attribute("Row"), (int)rx.Attribute("Column"), (int)rx.Attribute("RowCount"), (int)rx.Attribute("ColumnCount")));
             foreach (var cx in sx.Elements(name))
             {
                 var cell = area.Cells[(int)cx.Attribute("Row"), (int)cx.Attribute("Column")];
