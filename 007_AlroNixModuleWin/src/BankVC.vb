@@ -142,7 +142,7 @@ Public Class BankVC
             ' The default name is the first 10 characters of the payer's FullName with dots and
             ' spaces turned into "_", then "_", sDate, the current hour and minute without the
             ' colon, and ".HUF". For example "Ab Cd." becomes "Ab_Cd__" + sDate + "0930.HUF".
-            FileName = Microsoft.VisualBasic.Replace(Microsoft.VisualBasic.Replace(Microsoft.VisualBasic.Mid(o.RegistryHeader.CustomersFrom.FullName, 1, 10), ".", "_"), " ", "_") & "_" & sDate & Microsoft.VisualBasic.Replace(Format(Now, "hh:mm"), ":", "") & ".HUF"
+            FileName = Microsoft.VisualBasic.Replace(Microsoft.VisualBasic.Replace(Microsoft.VisualBasic.Mid(o.RegistryHeader.CustomersFrom.FullName, 1, 10), ".", "_"), " ", "_") & "_" & sDate & Microsoft.VisualBasic.Replace(Format(Now, "HH:mm"), ":", "") & ".HUF"
         Else
             FileName = o_dev.CustomFileName
         End If
@@ -267,7 +267,7 @@ Public Class BankVC
         Dim NameFrom, NameTo, FileName, strAccountNumberCustomersFrom, Amount_DEV As String
         Dim DocNumber, Note As String
 
-        FileName = Microsoft.VisualBasic.Replace(Microsoft.VisualBasic.Replace(Microsoft.VisualBasic.Mid(o.RegistryHeader.CustomersFrom.FullName, 1, 10), ".", "_"), " ", "_") & "_" & sDate & Microsoft.VisualBasic.Replace(Format(Now, "hh:mm"), ":", "") & ".DEV"
+        FileName = Microsoft.VisualBasic.Replace(Microsoft.VisualBasic.Replace(Microsoft.VisualBasic.Mid(o.RegistryHeader.CustomersFrom.FullName, 1, 10), ".", "_"), " ", "_") & "_" & sDate & Microsoft.VisualBasic.Replace(Format(Now, "HH:mm"), ":", "") & ".DEV"
         NameTo = o.RegistryHeader.CustomersFrom.FullName
         AccountNumber = Replace(o_dev.BankInformation.AccountNumber, "-", "")
 

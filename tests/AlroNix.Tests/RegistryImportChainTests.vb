@@ -6,9 +6,9 @@ Imports AlroNix.Module.Win
 
 ''' <summary>
 ''' The registry's side jobs: a telephone invoice split per phone (RegistryTelephoneVC), stale
-''' tasks of a registry closed (RepairRegistryVC), a bank transfer blocked (RegistryBankTransferVC),
-''' the postal codes read from a workbook (ZIPHUVC) and a telecom bill's files turned into proforma
-''' invoices (SOLLADORTelecomVC); through the program's own controllers.
+''' tasks of a registry closed (RepairRegistryVC), a bank transfer blocked (RegistryBankTransferVC)
+''' or exported (BankVC), the postal codes read from a workbook (ZIPHUVC) and a telecom bill's files
+''' turned into proforma invoices (SOLLADORTelecomVC); through the program's own controllers.
 ''' </summary>
 Public Class RegistryImportChainTests
     Private ReadOnly dialogs As DialogCloser = TestDatabase.Dialogs
@@ -92,29 +92,56 @@ Public Class RegistryImportChainTests
         End Using
     End Sub
 
+    ''' <summary>A bank transfer of a typed invoice (to the partner's bank account), selected in the list of the not transferred ones shown in the window.</summary>
+    Private Shared Function SelectedNotTransferred(ByVal app As XafApplication, ByVal window As Window) As RegistryBankTransfer
+        Dim books = New RegistryChainTests.Books(TestDatabase.NewObjectSpace(app))
+        Dim registry = RegistryChainTests.TypedInvoice(app, window, books)
+        Dim transfer As RegistryBankTransfer
+        Using os = TestDatabase.NewObjectSpace(app)
+            transfer = os.CreateObject(Of RegistryBankTransfer)()
+            transfer.RegistryHeader = os.GetObjectByKey(Of RegistryHeader)(registry.Oid)
+            transfer.RegistryHeader.F_CustomerBankAccounts = os.CreateObject(Of CustomerBankAccounts)()
+            transfer.RegistryHeader.F_CustomerBankAccounts.AccountNumber = "11773016-12345678-00000000"
+            transfer.DatePayment = Today
+            os.CommitChanges()
+        End Using
+        Dim id = "RegistryBankTransfer_ListView_Not_Transfered"
+        Dim os2 = TestDatabase.NewObjectSpace(app)
+        Dim row = os2.FindObject(Of RegistryBankTransferView)(CriteriaOperator.Parse("Oid=?", transfer.Oid))
+        Dim list = app.CreateListView(id, app.CreateCollectionSource(os2, GetType(RegistryBankTransferView), id), True)
+        window.SetView(list)
+        list.SetSelection({row})
+        Return transfer
+    End Function
+
     <Fact>
     Public Sub BlockMarksTheNotTransferredBankTransferOfTheListBlocked()
         Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
-            Dim books = New RegistryChainTests.Books(TestDatabase.NewObjectSpace(app))
-            Dim registry = RegistryChainTests.TypedInvoice(app, window, books)
-            Dim transfer As RegistryBankTransfer
-            Using os = TestDatabase.NewObjectSpace(app)
-                transfer = os.CreateObject(Of RegistryBankTransfer)()
-                transfer.RegistryHeader = os.GetObjectByKey(Of RegistryHeader)(registry.Oid)
-                transfer.DatePayment = Today
-                os.CommitChanges()
-            End Using
-            Dim id = "RegistryBankTransfer_ListView_Not_Transfered"
-            Dim os2 = TestDatabase.NewObjectSpace(app)
-            Dim row = os2.FindObject(Of RegistryBankTransferView)(CriteriaOperator.Parse("Oid=?", transfer.Oid))
-            Dim list = app.CreateListView(id, app.CreateCollectionSource(os2, GetType(RegistryBankTransferView), id), True)
-            window.SetView(list)
-            list.SetSelection({row})
+            Dim transfer = SelectedNotTransferred(app, window)
             ' The controller is Friend to its module: its action is found among the window's controllers.
             window.Controllers.SelectMany(Function(c) c.Actions).OfType(Of SimpleAction)().Single(Function(a) a.Id = "aBlockBankTransfer").DoExecute()
             Using check = TestDatabase.NewObjectSpace(app)
                 Assert.True(check.GetObjectByKey(Of RegistryBankTransfer)(transfer.Oid).IsBlocked)
             End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub TransferOrderFileOfTheExportIsNamedByTheHourOfTheDay()
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim transfer = SelectedNotTransferred(app, window)
+            Dim hours = {Now.ToString("HHmm")}
+            Assert.True(AcceptPopup(Of BankVC)(app, window, "aSaveElectraHUF", Sub(v)
+                                                                                 Dim p = CType(v.CurrentObject, BankParameterDEV)
+                                                                                 p.CurrencyName = p.Session.FindObject(Of CurrencyName)(CriteriaOperator.Parse("ShortName='HUF'"))
+                                                                                 p.BankInformation = New BankInformation(p.Session) With {.AccountNumber = "10918001-00000012-34567890"}
+                                                                                 p.FolderName = IO.Path.GetTempPath()
+                                                                             End Sub))
+            hours = {hours(0), Now.ToString("HHmm")}
+            ' the hour of the day (00-23) before the minute, as in ..._202612152111.HUF
+            Dim name = TestDatabase.NewObjectSpace(app).GetObjectByKey(Of RegistryBankTransfer)(transfer.Oid).BankSavedFileName
+            IO.File.Delete(IO.Path.Combine(IO.Path.GetTempPath(), name))
+            Assert.Contains(name.Substring(name.Length - 8, 4), hours)
         End Using
     End Sub
 
