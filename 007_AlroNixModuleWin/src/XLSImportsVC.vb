@@ -746,9 +746,9 @@ Partial Public Class XLSImportsVC
                 Reader = Command.ExecuteReader(System.Data.CommandBehavior.SingleResult)
 
                 While Reader.Read
-                    ' Accounts are matched on the account number as written in the sheet, before
-                    ' any padding.
-                    _CustomerBankAccounts = _UnitOfWork.FindObject(Of CustomerBankAccounts)(CriteriaOperator.Parse("AccountNumber=?", Reader("Bankszámlaszám")), True)
+                    ' Accounts are matched on the account number as it is stored, after the padding
+                    ' below.
+                    _CustomerBankAccounts = _UnitOfWork.FindObject(Of CustomerBankAccounts)(CriteriaOperator.Parse("AccountNumber=?", Reader("Bankszámlaszám").ToString.Trim + If(Reader("Bankszámlaszám").ToString.Trim.Length = 16, "00000000", "")), True)
                     _Customers = _UnitOfWork.FindObject(Of Customers)(CriteriaOperator.Parse("CustomerNumber=?", Reader("Ügyfélszám")), True)
 
                     If _CustomerBankAccounts Is Nothing Then _CustomerBankAccounts = New CustomerBankAccounts(_UnitOfWork)

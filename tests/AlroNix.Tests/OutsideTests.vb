@@ -11,19 +11,14 @@ Public Class OutsideTests
     Private ReadOnly name As String = "T" & Guid.NewGuid().ToString("N").Substring(0, 10)
     Private ReadOnly folder As String = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), name, "Excels")).Parent.FullName
 
-    <Fact>
-    Public Sub XLSImportMakesTheCustomersOfTheWorkbook()
+    ''' <summary>Writes the rows as the sheet of the program's workbook, Excels\XLSImports.xlsx in the test's folder, and runs the import on a new XLSImports there.</summary>
+    Private Sub ImportSheet(ByVal action As String, ByVal sheetName As String, ByVal rows()() As Object)
         Dim book As New DevExpress.Spreadsheet.Workbook()
         Dim sheet = book.Worksheets(0)
-        sheet.Name = "Ügyfelek"
-        Dim rows()() As String = {
-            New String() {"Név", "Ügyfél tipus", "Ügyfélszám", "Ország", "Város", "Irányítószám", "Utca házszám", "Adószám", "EU adószám", "Email", "WEB", "Telefon1", "Telefon2", "Fax"},
-            New String() {name & " Kft", "1", name & "-1", "HU", "Budapest", "1111", "Fő utca 1"},
-            New String() {name & " Bt", "2", name & "-2", "HU", "Szeged", "6720", "Kárász u. 2"},
-            New String() {name & " Zrt", "4", name & "-4", "HU", "Pécs", "7621", "Király u. 4"}}
+        sheet.Name = sheetName
         For r As Integer = 0 To rows.Length - 1
             For c As Integer = 0 To rows(r).Length - 1
-                sheet.Cells(r, c).SetValue(If(c = 1 AndAlso r > 0, CObj(CDbl(rows(r)(c))), rows(r)(c)))
+                sheet.Cells(r, c).SetValue(rows(r)(c))
             Next
         Next
         book.SaveDocument(Path.Combine(folder, "Excels", "XLSImports.xlsx"), DevExpress.Spreadsheet.DocumentFormat.Xlsx)
@@ -32,7 +27,7 @@ Public Class OutsideTests
             Using window = app.CreateWindow(TemplateContext.View, Nothing, False)
                 window.SetView(app.CreateDetailView(os, "XLSImports_DetailView", True, os.CreateObject(Of XLSImports)()))
                 ' The import ends with a message box on an error: it runs beside the test, which waits a minute.
-                Dim import As New Threading.Thread(Sub() CType(window.GetController(Of XLSImportsVC)().Actions("Import_XLS_Customers"), SimpleAction).DoExecute())
+                Dim import As New Threading.Thread(Sub() CType(window.GetController(Of XLSImportsVC)().Actions(action), SimpleAction).DoExecute())
                 import.IsBackground = True
                 Environment.CurrentDirectory = folder
                 import.Start()
@@ -41,12 +36,36 @@ Public Class OutsideTests
                 Assert.True(finished, "The import stopped at a message.")
             End Using
         End Using
+    End Sub
+
+    <Fact>
+    Public Sub XLSImportMakesTheCustomersOfTheWorkbook()
+        ImportSheet("Import_XLS_Customers", "Ügyfelek", {
+            New Object() {"Név", "Ügyfél tipus", "Ügyfélszám", "Ország", "Város", "Irányítószám", "Utca házszám", "Adószám", "EU adószám", "Email", "WEB", "Telefon1", "Telefon2", "Fax"},
+            New Object() {name & " Kft", 1.0, name & "-1", "HU", "Budapest", "1111", "Fő utca 1"},
+            New Object() {name & " Bt", 2.0, name & "-2", "HU", "Szeged", "6720", "Kárász u. 2"},
+            New Object() {name & " Zrt", 4.0, name & "-4", "HU", "Pécs", "7621", "Király u. 4"}})
         Using app = TestDatabase.UpdatedApplication(), os = TestDatabase.NewObjectSpace(app)
             Dim first = os.FindObject(Of Customers)(CriteriaOperator.Parse("CustomerNumber = ?", name & "-1"))
             Assert.Equal(name & " Kft", first.FullName)
             Assert.Equal("Budapest", first.Address1.City)
             Assert.Equal("Szeged", os.FindObject(Of Customers)(CriteriaOperator.Parse("CustomerNumber = ?", name & "-2")).Address1.City)
             Assert.Equal("Pécs", os.FindObject(Of CustomersFrom)(CriteriaOperator.Parse("Name = ?", name & " Zrt")).Address1.City)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub XLSImportOfTheSameBankAccountsTwiceLeavesOneAccountPerStoredNumber()
+        ' a 16-character number is stored padded to 24 characters, a 24-character one as it is
+        Dim sheet()() As Object = {
+            New Object() {"Bankszámlaszám", "Ügyfélszám", "Bank megnevezése", "IBAN", "SWIFT"},
+            New Object() {name & "00000", "", "OTP Bank", "", ""},
+            New Object() {name & "1234567890123", "", "K&H Bank", "", ""}}
+        ImportSheet("Import_XLS_CustomersBankAccounts", "Bankszámlák", sheet)
+        ImportSheet("Import_XLS_CustomersBankAccounts", "Bankszámlák", sheet)
+        Using app = TestDatabase.UpdatedApplication(), os = TestDatabase.NewObjectSpace(app)
+            Dim numbers = os.GetObjects(Of CustomerBankAccounts)(CriteriaOperator.Parse("StartsWith(AccountNumber, ?)", name)).Select(Function(a) a.AccountNumber).OrderBy(Function(n) n)
+            Assert.Equal({name & "0000000000000", name & "1234567890123"}, numbers)
         End Using
     End Sub
 
