@@ -193,7 +193,7 @@ Partial Public Class BusinessDirectory_VC
         _BusinessDir.FileData = LoadOtherFile(_TempFile,
                                                   New DevExpress.Persistent.BaseImpl.FileData(_CurrObjectSpace.Session))
         _BusinessDir.FileCreated = GetFileCreatedDate(_TempFile)
-        _BusinessDir.FileCreated = GetFileModifiedDate(_TempFile)
+        _BusinessDir.FileModified = GetFileModifiedDate(_TempFile)
 
         ' Safe to delete here, because LoadOtherFile has already read the content and closed its
         ' stream.

@@ -228,9 +228,13 @@ Public Class DocumentChainTests
         End Using
         Using app = TestDatabase.UpdatedApplication()
             Dim saved As New MemoryStream()
-            TestDatabase.NewObjectSpace(app).FindObject(Of BusinessDirectory)(CriteriaOperator.Parse("ShortName = ?", name)).FileData.SaveToStream(saved)
+            Dim stored = TestDatabase.NewObjectSpace(app).FindObject(Of BusinessDirectory)(CriteriaOperator.Parse("ShortName = ?", name))
+            stored.FileData.SaveToStream(saved)
             Dim rtf = Text.Encoding.UTF8.GetString(saved.ToArray())
             Assert.True(rtf.IndexOf("Offer") >= 0 AndAlso rtf.IndexOf("first " & name) > 0 AndAlso rtf.IndexOf("second " & name) > 0, rtf)
+            ' the saved file's dates, each in its own field
+            Assert.NotEqual(Date.MinValue, stored.FileCreated)
+            Assert.NotEqual(Date.MinValue, stored.FileModified)
         End Using
     End Sub
 End Class
