@@ -185,6 +185,7 @@ namespace DevExpress.Persistent.BaseImpl
     }
 
     /// <summary>A postal address.</summary>
+    [System.ComponentModel.DefaultProperty("FullAddress")]
     public class Address : BaseObject
     {
         private string street, city, stateProvince, zipPostal; private Country country;
@@ -209,7 +210,7 @@ namespace DevExpress.Persistent.BaseImpl
         {
             get
             {
-                var parts = new[] { Country?.Name, StateProvince, City, Street, ZipPostal };
+                var parts = new[] { Street, City, StateProvince, ZipPostal, Country?.Name };
                 return string.Join(", ", System.Linq.Enumerable.Where(parts, x => !string.IsNullOrWhiteSpace(x)));
             }
         }
