@@ -101,8 +101,8 @@ Partial Public Class RolesModelSecurity
             SuperHeroCollectionSource.Criteria.Add("Filter1", CriteriaOperator.Parse("1=2"))
             SuperHeroCollectionSource.EndUpdateCriteria()
             For Each m_Action_Memeber As IModelAction In Application.Model.ActionDesign.Actions
-                ' Only actions whose controller name starts with "SIS" are offered.
-                If m_Action_Memeber.Controller.Name Like "SIS*" Then
+                ' Only actions whose controller name starts with "AlroNix" are offered.
+                If m_Action_Memeber.Controller.Name Like "AlroNix*" Then
                     ModelActions = os.CreateObject(Of ModelActions)()
                     ModelActions.Action_ID = m_Action_Memeber.Id
                     ModelActions.Action_Caption = m_Action_Memeber.Caption
@@ -147,7 +147,7 @@ Partial Public Class RolesModelSecurity
 #End Region
 #Region "aRoleActionView"
     ''' <summary>
-    ''' Read-only list of every "SIS" action with its group values. It is not filtered by the
+    ''' Read-only list of every "AlroNix" action with its group values. It is not filtered by the
     ''' selected role.
     ''' </summary>
     Private Sub aRoleActionView_Execute(ByVal sender As Object, ByVal e As SimpleActionExecuteEventArgs) Handles aRoleActionView.Execute
@@ -159,7 +159,7 @@ Partial Public Class RolesModelSecurity
         SuperHeroCollectionSource.Criteria.Add("Filter1", CriteriaOperator.Parse("1=2"))
         SuperHeroCollectionSource.EndUpdateCriteria()
         For Each m_Action_Memeber As IModelAction In Application.Model.ActionDesign.Actions
-            If m_Action_Memeber.Controller.Name Like "SIS*" Then
+            If m_Action_Memeber.Controller.Name Like "AlroNix*" Then
                 ModelActions = os.CreateObject(Of ModelActions)()
                 ModelActions.Action_ID = m_Action_Memeber.Id
                 ModelActions.Action_Caption = m_Action_Memeber.Caption
@@ -391,7 +391,7 @@ Partial Public Class RolesModelSecurity
         SuperHeroCollectionSource.Criteria.Add("Filter1", CriteriaOperator.Parse("1=2"))
         SuperHeroCollectionSource.EndUpdateCriteria()
         For Each m_BOModel_Memeber As IModelClass In Application.Model.BOModel
-            If m_BOModel_Memeber.Name Like "SIS*" Then
+            If m_BOModel_Memeber.Name Like "AlroNix*" Then
                 ModelBOModel = os.CreateObject(Of ModelBOModel)()
                 ModelBOModel.BOModel_ID = m_BOModel_Memeber.Name
                 ModelBOModel.BOModel_Caption = m_BOModel_Memeber.Caption
@@ -412,7 +412,7 @@ Partial Public Class RolesModelSecurity
 #End Region
 #Region "aRoleBOModelView"
     ''' <summary>
-    ''' Lists the "SIS" classes, then clears a permission flag for each Deny entry the role holds.
+    ''' Lists the "AlroNix" classes, then clears a permission flag for each Deny entry the role holds.
     ''' Any other modifier leaves the flag as the object was created.
     ''' </summary>
     Private Sub aRoleBOModelView_Execute(ByVal sender As Object, ByVal e As SimpleActionExecuteEventArgs) Handles aRoleBOModelView.Execute
@@ -432,7 +432,7 @@ Partial Public Class RolesModelSecurity
         SuperHeroCollectionSource.Criteria.Add("Filter1", CriteriaOperator.Parse("1=2"))
         SuperHeroCollectionSource.EndUpdateCriteria()
         For Each m_BOModel_Memeber As IModelClass In Application.Model.BOModel
-            If m_BOModel_Memeber.Name Like "SIS*" Then
+            If m_BOModel_Memeber.Name Like "AlroNix*" Then
                 ModelBOModel = os.CreateObject(Of ModelBOModel)()
                 ModelBOModel.BOModel_ID = m_BOModel_Memeber.Name
                 ModelBOModel.BOModel_Caption = m_BOModel_Memeber.Caption
@@ -502,7 +502,7 @@ Partial Public Class RolesModelSecurity
         SuperHeroCollectionSource.Criteria.Add("Filter1", CriteriaOperator.Parse("1=2"))
         SuperHeroCollectionSource.EndUpdateCriteria()
         For Each m_Action_Memeber As IModelAction In Application.Model.ActionDesign.Actions
-            If m_Action_Memeber.Controller.Name Like "SIS*" Then
+            If m_Action_Memeber.Controller.Name Like "AlroNix*" Then
                 ModelActions = os.CreateObject(Of ModelActions)()
                 ModelActions.Action_ID = m_Action_Memeber.Id
                 ModelActions.Action_Caption = m_Action_Memeber.Caption

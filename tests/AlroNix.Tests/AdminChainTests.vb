@@ -12,7 +12,8 @@ Imports ListView = DevExpress.ExpressApp.ListView
 ''' Administration chains through the program's own controllers: a role's navigation rule set in the
 ''' role editor hides an item from the role's user, queued e-mails of an HTML mail template are sent
 ''' to the mail server, a changed record shows its audit trail, a central list view layout is saved
-''' and reset, a Business Directory entry disabled for a role is hidden from the role's user.
+''' and reset, a Business Directory entry disabled for a role is hidden from the role's user, an action disabled
+''' for a role is gone for the role's user and enabled comes back.
 ''' </summary>
 Public Class AdminChainTests
     Private ReadOnly dialogs As DialogCloser = TestDatabase.Dialogs
@@ -74,16 +75,36 @@ Public Class AdminChainTests
         End Using
     End Function
 
-    <Fact>
-    Public Sub RoleNavigationDisableHidesTheGroupFromTheRolesUserAndEnableShowsItAgain()
+    ''' <summary>The role editor's disable and enable actions (pick: their popup's choice) on the role of a new user; shown: whether the user sees it.</summary>
+    Private Shared Sub RoleDisableThenEnable(ByVal disable As String, ByVal enable As String, ByVal pick As Action(Of View), ByVal shown As Func(Of XafApplication, String, Boolean))
         Dim name As String = NewName()
         Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
             Dim os = TestDatabase.NewObjectSpace(app)
             Dim role = RoleOfNewUser(os, name)
             os.CommitChanges()
-            Dim pick As Action(Of View) = Sub(v) CType(v, ListView).SetSelection(CType(v, ListView).CollectionSource.List.Cast(Of ModelNavigation)().Where(Function(n) n.Name = "Support").ToList())
-            DisableThenEnable(Of RolesModelSecurity)(app, window, role, "aRoleNavigationDisable", "aRoleNavigationEnable", pick, Function() ItemShown(app, name, "Support"))
+            DisableThenEnable(Of RolesModelSecurity)(app, window, role, disable, enable, pick, Function() shown(app, name))
         End Using
+    End Sub
+
+    <Fact>
+    Public Sub RoleNavigationDisableHidesTheGroupFromTheRolesUserAndEnableShowsItAgain()
+        RoleDisableThenEnable("aRoleNavigationDisable", "aRoleNavigationEnable", Sub(v) CType(v, ListView).SetSelection(CType(v, ListView).CollectionSource.List.Cast(Of ModelNavigation)().Where(Function(n) n.Name = "Support").ToList()),
+                              Function(app, name) ItemShown(app, name, "Support"))
+    End Sub
+
+    ''' <summary>Logs the user on and tells whether the Contacts list offers the e-mail queue action.</summary>
+    Private Shared Function ActionShown(ByVal app As XafApplication, ByVal userName As String) As Boolean
+        LogOn(app, userName)
+        Using window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            window.SetView(app.CreateListView(TestDatabase.NewObjectSpace(app), GetType(Contacts), True))
+            Return window.GetController(Of ContactsVC)().Actions("aCreateEmailSendQueue").Active
+        End Using
+    End Function
+
+    <Fact>
+    Public Sub RoleActionDisableHidesTheActionFromTheRolesUserAndEnableShowsItAgain()
+        RoleDisableThenEnable("aRoleActionDisable", "aRoleActionEnable", Sub(v) CType(v, ListView).SetSelection(CType(v, ListView).CollectionSource.List.Cast(Of ModelActions)().Where(Function(a) a.Action_ID = "aCreateEmailSendQueue").ToList()),
+                              AddressOf ActionShown)
     End Sub
 
     ''' <summary>Logs the user on and tells whether the Business Directory's tree shows the entry after Refresh.</summary>

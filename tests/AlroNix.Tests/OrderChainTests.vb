@@ -7,7 +7,8 @@ Imports Sales = AlroNix.Tests.SalesChainTests
 ''' refused for its zero quantity and a delivery note in refused for more than was ordered leave
 ''' nothing behind that the next add or run would commit; the note's products, of a product group
 ''' at the top of the tree, are then finalized into the storage.
-''' An order in's products picked with their quantities in its product finder become its rows.
+''' An order in's products picked with their quantities in its product finder become its rows; a row to
+''' issue beyond its ordered quantity is refused with its row number and quantities.
 ''' </summary>
 Public Class OrderChainTests
     Private ReadOnly dialogs As DialogCloser = TestDatabase.Dialogs
@@ -104,14 +105,7 @@ Public Class OrderChainTests
         Using app = LoggedOnApplication()
             Dim os = TestDatabase.NewObjectSpace(app)
             Dim name As String = Sales.NewName()
-            Dim order = os.CreateObject(Of OrderInHeader)()
-            order.OrderInParameters = os.CreateObject(Of OrderInParameters)()
-            order.OrderInParameters.NumberGenerator = Generator(os, "OI" & name)
-            order.OrderInParameters.CurrencyName = os.FindObject(Of CurrencyName)(CriteriaOperator.Parse("ShortName='HUF'"))
-            order.OrderInParameters.CurrencyName_Invoice = order.OrderInParameters.CurrencyName
-            order.CustomersFrom = os.CreateObject(Of CustomersFrom)()
-            order.Customers = os.CreateObject(Of Customers)()
-            order.Contacts = os.CreateObject(Of Contacts)()
+            Dim order = NewOrderIn(os, name)
             Dim vat = os.CreateObject(Of VAT)()
             vat.KeyValue = 0.27
             For Each price In {100.0, 250.0}
@@ -146,6 +140,36 @@ Public Class OrderChainTests
             Dim left As Integer = -1
             Sales.Press(Of OrderInVC)(window, "aProductFinder", Sub(v) left = CType(CType(v, DetailView).FindItem("ProductSelected"), DevExpress.ExpressApp.Editors.ListPropertyEditor).ListView.CollectionSource.List.Count)
             Assert.Equal(0, left)
+        End Using
+    End Sub
+
+    ''' <summary>A new order in of a new customer, numbered by its own generator, in HUF.</summary>
+    Private Shared Function NewOrderIn(ByVal os As XPObjectSpace, ByVal name As String) As OrderInHeader
+        Dim order = os.CreateObject(Of OrderInHeader)()
+        order.OrderInParameters = os.CreateObject(Of OrderInParameters)()
+        order.OrderInParameters.NumberGenerator = Generator(os, "OI" & name)
+        order.OrderInParameters.CurrencyName = os.FindObject(Of CurrencyName)(CriteriaOperator.Parse("ShortName='HUF'"))
+        order.OrderInParameters.CurrencyName_Invoice = order.OrderInParameters.CurrencyName
+        order.CustomersFrom = os.CreateObject(Of CustomersFrom)()
+        order.Customers = os.CreateObject(Of Customers)()
+        order.Contacts = os.CreateObject(Of Contacts)()
+        Return order
+    End Function
+
+    <Fact>
+    Public Sub OrderIn_ARowToIssueBeyondItsOrderedQuantityIsRefusedNamingTheRowAndItsQuantities()
+        Using app = LoggedOnApplication()
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim row = os.CreateObject(Of OrderInRows)()
+            row.OrderInHeader = NewOrderIn(os, Sales.NewName())
+            row.Products = os.CreateObject(Of Products)()
+            row.Products.VAT = os.CreateObject(Of VAT)()
+            row.QTT = 3
+            row.QTT_Process = 5
+            os.CommitChanges()
+            Dim window = Show(app, app.CreateDetailView(os, "OrderInHeader_DetailView", True, row.OrderInHeader))
+            AcceptPopup(Of OrderInVC)(app, window, "aOrderInStorageOutDeliveryNoteOutInvoice")
+            Assert.Contains(String.Format("A(z) {0}. sorban túl sok a mennyiség: 5, a sor mennyisége 3!", row.RowIndex), dialogs.Messages)
         End Using
     End Sub
 

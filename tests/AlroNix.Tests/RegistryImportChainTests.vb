@@ -53,7 +53,7 @@ Public Class RegistryImportChainTests
                                                                          End Sub)
             ' The split short of the invoice's 12700 is refused and books nothing.
             AcceptPopup(Of RegistryTelephoneVC)(app, window, "aControllRegistryTelephone", fill({10000.0, 2000.0}))
-            Assert.Contains(dialogs.Messages, Function(m) m IsNot Nothing AndAlso m.Contains("NotEqualTotalwithDivided"))
+            Assert.Contains(dialogs.Messages, Function(m) m IsNot Nothing AndAlso m.Contains("A felosztott összegek nem egyeznek"))
             Assert.Equal(2, TestDatabase.NewObjectSpace(app).GetObjectByKey(Of RegistryHeader)(registry.Oid).RegistryRowsFinancial.Count)
             AcceptPopup(Of RegistryTelephoneVC)(app, window, "aControllRegistryTelephone", fill({10000.0, 2700.0}))
             Using check = TestDatabase.NewObjectSpace(app)

@@ -656,6 +656,18 @@ namespace DevExpress.ExpressApp.Model.Core
             ModelNode rootItems = root.PropertyNode("NavigationItems", typeof(Model.IModelRootNavigationItems)).PropertyNode("Items", typeof(Model.IModelNavigationItems));
             foreach (var g in doc.Root.Elements("NavigationItems").Elements("Items").Elements("Item"))
                 foreach (var i in g.Elements("Items").Elements("Item")) ApplyItem(root, rootItems, (string)g.Attribute("Id"), i);
+            // <Localization><LocalizationGroup Name="g"><LocalizationItem Name="i" Value="text"/>: the texts CaptionHelper reads by group path
+            ApplyLocalization(root.PropertyNode("Localization", typeof(Model.IModelNode)), doc.Root.Element("Localization"));
+        }
+
+        private static void ApplyLocalization(ModelNode node, XElement e)
+        {
+            foreach (var c in e?.Elements() ?? Enumerable.Empty<XElement>())
+            {
+                ModelNode n = node.AddChild(typeof(Model.IModelNode), (string)c.Attribute("Name"));
+                foreach (var attr in c.Attributes().Where(x => x.Name != "Name")) n.SetValue(attr.Name.LocalName, attr.Value);
+                ApplyLocalization(n, c);
+            }
         }
 
         /// <summary>A dashboard view: its items (Id, View: the view each shows), other attributes as values.</summary>
