@@ -45,11 +45,11 @@ Partial Public Class OrderInVC
                     ' explicit zeros are what stop totals carrying over from one order row to
                     ' the next.
                     If row.QTT_Process + row.QTT_Storaged + row.QTT_Storaged_Will > row.QTT Then
-                        Throw New Exception(String.Format(CaptionHelper.GetLocalizedText("Exceptions\AlroNixExceptions\OrderInRows", "TooMutchQuantityInOrderIn"), row.RowIndex.ToString & String.Format(CaptionHelper.GetLocalizedText("Exceptions\AlroNixExceptions", "MsgBoxCheckItAgain"))))
+                        Throw New Exception(String.Format(CaptionHelper.GetLocalizedText("Exceptions\AlroNixExceptions\OrderInRows", "TooMutchQuantityInOrderIn"), row.RowIndex, row.QTT_Process + row.QTT_Storaged + row.QTT_Storaged_Will, row.QTT) & String.Format(CaptionHelper.GetLocalizedText("Exceptions\AlroNixExceptions", "MsgBoxCheckItAgain")))
                     End If
                     ' Same cap against quantity already on delivery notes.
                     If row.QTT_Process + row.QTT_DeliveryNoted > row.QTT Then
-                        Throw New Exception(String.Format(CaptionHelper.GetLocalizedText("Exceptions\AlroNixExceptions\OrderInRows", "TooMutchQuantityInOrderIn"), row.RowIndex.ToString & String.Format(CaptionHelper.GetLocalizedText("Exceptions\AlroNixExceptions", "MsgBoxCheckItAgain"))))
+                        Throw New Exception(String.Format(CaptionHelper.GetLocalizedText("Exceptions\AlroNixExceptions\OrderInRows", "TooMutchQuantityInOrderIn"), row.RowIndex, row.QTT_Process + row.QTT_DeliveryNoted, row.QTT) & String.Format(CaptionHelper.GetLocalizedText("Exceptions\AlroNixExceptions", "MsgBoxCheckItAgain")))
                     End If
 
                     pStorageComputed = objectSpace.FindObject(Of StorageComputed)(CriteriaOperator.Parse("Storage.Oid=? AND Products.Oid=?", pDeliveryNoteView.Storage.Oid, row.Products.Oid))
