@@ -7,7 +7,8 @@ Imports Sales = AlroNix.Tests.SalesChainTests
 ''' refused for its zero quantity and a delivery note in refused for more than was ordered leave
 ''' nothing behind that the next add or run would commit; the note's products, of a product group
 ''' at the top of the tree, are then finalized into the storage.
-''' An order in's products picked with their quantities in its product finder become its rows.
+''' An order in's products picked with their quantities in its product finder become its rows; a
+''' new order in's rows tab is made once its Save numbers it.
 ''' </summary>
 Public Class OrderChainTests
     Private ReadOnly dialogs As DialogCloser = TestDatabase.Dialogs
@@ -146,6 +147,33 @@ Public Class OrderChainTests
             Dim left As Integer = -1
             Sales.Press(Of OrderInVC)(window, "aProductFinder", Sub(v) left = CType(CType(v, DetailView).FindItem("ProductSelected"), DevExpress.ExpressApp.Editors.ListPropertyEditor).ListView.CollectionSource.List.Count)
             Assert.Equal(0, left)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub OrderIn_RowsTabOfANewOrderIsMadeOnceTheSaveNumbersIt()
+        Using app = LoggedOnApplication()
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim parameters = os.CreateObject(Of OrderInParameters)()
+            parameters.NumberGenerator = Generator(os, "OI" & Sales.NewName())
+            parameters.CurrencyName = os.FindObject(Of CurrencyName)(CriteriaOperator.Parse("ShortName='HUF'"))
+            Dim contact = os.CreateObject(Of Contacts)()
+            contact.Customers = os.CreateObject(Of Customers)()
+            Dim company = os.CreateObject(Of CustomersFrom)()
+            os.CommitChanges()
+            Dim order = os.CreateObject(Of OrderInHeader)()
+            Dim window = Show(app, app.CreateDetailView(os, "OrderInHeader_DetailView", True, order))
+            Using form As New DevExpress.ExpressApp.Win.FrameTemplate(CType(app.ShowViewStrategy, DevExpress.ExpressApp.Win.WinShowViewStrategy), window, False)
+                Dim others = CType(window.View, DetailView).FindItem("OrderInRowsOther")
+                Assert.Null(others.Control)
+                order.OrderInParameters = parameters
+                order.CustomersFrom = company
+                order.Customers = contact.Customers
+                order.Contacts = contact
+                window.GetController(Of DevExpress.ExpressApp.SystemModule.ModificationsController)().SaveAction.DoExecute()
+                Assert.False(String.IsNullOrEmpty(order.DocumentNumber))
+                Assert.IsType(Of DevExpress.ExpressApp.Win.FrameTemplate)(others.Control)
+            End Using
         End Using
     End Sub
 
