@@ -147,6 +147,32 @@ Public Class ChainTests2
             End Using
         End Using
     End Sub
+
+    <Fact>
+    Public Sub NewTechnicalContractsRowsShowAfterTheSaveThatNumbersItAndStayReadOnly()
+        Using app = LoggedOnApplication()
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim template = os.CreateObject(Of ContractTemplate)()
+            template.NumberGenerator = Generator(os, NewName())
+            template.IsTechnical = True
+            Dim company = os.CreateObject(Of CustomersFrom)()
+            Dim customer = os.CreateObject(Of Customers)()
+            os.CommitChanges()
+            Dim contract = os.CreateObject(Of Contracts)()
+            Dim window = Show(app, app.CreateDetailView(os, "Contracts_DetailView", True, contract))
+            Using form As New DevExpress.ExpressApp.Win.FrameTemplate(CType(app.ShowViewStrategy, DevExpress.ExpressApp.Win.WinShowViewStrategy), window, False)
+                contract.ContractTemplate = template
+                contract.CustomersFrom = company
+                contract.Customers = customer
+                contract.ShortName = NewName()
+                window.GetController(Of DevExpress.ExpressApp.SystemModule.ModificationsController)().SaveAction.DoExecute()
+                Dim rows = CType(CType(window.View, DetailView).FindItem("ContractRows"), DevExpress.ExpressApp.Editors.ListPropertyEditor)
+                Assert.True(CType(rows.Control, System.Windows.Forms.Control).Parent.Visible)
+                Assert.False(rows.Frame.GetController(Of DevExpress.ExpressApp.SystemModule.ListViewProcessCurrentObjectController)().Active)
+            End Using
+        End Using
+    End Sub
+
     ''' <summary>An invoice of the NAV export's test period, final unless told otherwise.</summary>
     Private Shared Sub NewInvoice(ByVal os As XPObjectSpace, ByVal number As String, ByVal created As Date, ByVal editable As Boolean, ByVal proforma As Boolean)
         Dim inv = os.CreateObject(Of InvoiceHeader)()

@@ -182,8 +182,8 @@ namespace DevExpress.ExpressApp.Win
             var ac = view.Frame?.GetController<AppearanceController>();
             foreach (ViewItem item in view.Items)
             {
-                // an item in a layout group the appearance hides gets its control when the group is first shown
-                if (ac != null && GroupHidden(ac, view.CurrentObject, item))
+                // an item the appearance hides (a rule of its own or of a layout group holding it) gets its control when it is first shown
+                if (ac != null && (GroupHidden(ac, view.CurrentObject, item) || OwnHidden(ac, view.CurrentObject, item)))
                 {
                     var place = new Panel { Visible = false, Size = Size.Empty, Name = item.Id + "_Place" };
                     table.Controls.Add(place);
@@ -338,7 +338,7 @@ namespace DevExpress.ExpressApp.Win
         private class RuleState { public bool Disabled, PreviousAllowEdit, Hidden, Coloured; }
         private static readonly System.Runtime.CompilerServices.ConditionalWeakTable<ViewItem, RuleState> ruleStates = new System.Runtime.CompilerServices.ConditionalWeakTable<ViewItem, RuleState>();
 
-        /// <summary>The items held back until their layout group is shown: what makes and places each one's control.</summary>
+        /// <summary>The items held back until they are shown: what makes and places each one's control.</summary>
         private static readonly System.Runtime.CompilerServices.ConditionalWeakTable<ViewItem, Action> pending = new System.Runtime.CompilerServices.ConditionalWeakTable<ViewItem, Action>();
 
         /// <summary>Whether a rule hides a layout group that holds the item (the groups its model's LayoutGroups names).</summary>
@@ -346,6 +346,12 @@ namespace DevExpress.ExpressApp.Win
         {
             return ((item as PropertyEditor)?.Model?.GetValue<string>("LayoutGroups") ?? "").Split(new[] { ';' }, StringSplitOptions.RemoveEmptyEntries)
                 .Any(g => ac.GetAppearance(obj, "LayoutItem", g, "DetailView", item).Visibility is ViewItemVisibility v && v != ViewItemVisibility.Show);
+        }
+
+        /// <summary>Whether a rule of the item's own (ViewItem, else LayoutItem) hides it.</summary>
+        private static bool OwnHidden(AppearanceController ac, object obj, ViewItem item)
+        {
+            return (ac.GetAppearance(obj, "ViewItem", item.Id, "DetailView", item).Visibility ?? ac.GetAppearance(obj, "LayoutItem", item.Id, "DetailView", item).Visibility) is ViewItemVisibility v && v != ViewItemVisibility.Show;
         }
 
         public static void ApplyAppearance(DetailView view)
@@ -357,7 +363,7 @@ namespace DevExpress.ExpressApp.Win
             {
                 var control = item.Control as Control;
                 bool groupHidden = GroupHidden(ac, obj, item);
-                if (control == null && pending.TryGetValue(item, out Action make) && !groupHidden) { pending.Remove(item); make(); control = item.Control as Control; }
+                if (control == null && pending.TryGetValue(item, out Action make) && !groupHidden && !OwnHidden(ac, obj, item)) { pending.Remove(item); make(); control = item.Control as Control; }
                 if (control == null) continue;
                 RuleState state = ruleStates.GetOrCreateValue(item);
                 var a = ac.GetAppearance(obj, "ViewItem", item.Id, "DetailView", item);
