@@ -281,9 +281,8 @@ Public Class LedgerChainTests
         End Using
     End Sub
 
-    ''' <summary>A new bank's year of 5000 booked in on its account, closed to the balance account from its close header's form (the trial balances before close and after the dividend generated first); the form.</summary>
-    Friend Shared Function ClosedYear(ByVal app As XafApplication, ByVal window As Window, ByRef bank As LiquidAssets) As DetailView
-        Dim os = TestDatabase.NewObjectSpace(app)
+    ''' <summary>A new bank's year of 5000 booked in on its account, stored, and the year's new close header, not yet saved.</summary>
+    Private Shared Function YearToClose(ByVal os As XPObjectSpace, ByRef bank As LiquidAssets) As GLOpenCloseHeader
         bank = NewDesk(os, eLiquidAssetsType.NormalBank)
         If os.FindObject(Of ChartOfAccounts)(CriteriaOperator.Parse("AccountNumber='492' and AccountYear=?", Today.Year)) Is Nothing Then Account(os, "492")
         ' The year's booking: 5000 in on the bank account.
@@ -292,11 +291,19 @@ Public Class LedgerChainTests
         booked.DateExecution = Today
         booked.IsEditable = False
         os.CreateObject(Of GLRows)().AddGLRows(booked, bank.ChartOfAccounts, Account(os, "91" & bank.ShortName), 0, 5000, Nothing, Nothing, Today, Nothing, "", Nothing, Nothing, Nothing, Nothing, Nothing, "", eGLRowsTypeVAT.eNettoRow, Guid.NewGuid())
+        os.CommitChanges()
         Dim year = os.CreateObject(Of GLOpenCloseHeader)()
         year.ShortName = bank.ShortName
         year.CustomersFrom = bank.CustomerFrom
         year.AccountYearClose = Today.Year
         year.AccountYearOpen = Today.Year + 1
+        Return year
+    End Function
+
+    ''' <summary>A new bank's year of 5000 booked in on its account, closed to the balance account from its close header's form (the trial balances before close and after the dividend generated first); the form.</summary>
+    Friend Shared Function ClosedYear(ByVal app As XafApplication, ByVal window As Window, ByRef bank As LiquidAssets) As DetailView
+        Dim os = TestDatabase.NewObjectSpace(app)
+        Dim year = YearToClose(os, bank)
         os.CommitChanges()
         Dim view = app.CreateDetailView(os, "GLOpenCloseHeader_DetailView", True, year)
         Run(Of GLOpenCloseVC)(window, view, "aGenerateOpenCloseRows")
@@ -304,6 +311,24 @@ Public Class LedgerChainTests
         Run(Of GLOpenCloseVC)(window, view, "aCloseAccountYearBallance")
         Return view
     End Function
+
+    <Fact>
+    Public Sub BeforeClosePaneOfANewYearCloseShowsTheRowsGenerateOpenCloseRowsMade()
+        Using app = LoggedOnApplication(), form As New Windows.Forms.Form With {.Width = 1000, .Height = 800}
+            Dim bank As LiquidAssets = Nothing
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim view = app.CreateDetailView(os, "GLOpenCloseHeader_DetailView", True, YearToClose(os, bank))
+            Dim window = TestDatabase.Show(app, view)
+            form.Controls.Add(CType(DevExpress.ExpressApp.Win.WinViews.CreateViewControl(view, CType(app.ShowViewStrategy, DevExpress.ExpressApp.Win.WinShowViewStrategy)), Windows.Forms.Control))
+            form.Show()
+            ' the header's first save makes the trial balance the pane shows, the action fills it
+            window.GetController(Of DevExpress.ExpressApp.SystemModule.ModificationsController)().SaveAction.DoExecute()
+            Run(Of GLOpenCloseVC)(window, view, "aGenerateOpenCloseRows")
+            Dim before = CType(view.FindItem("TrialBalanceHeaderBeforeClose"), DevExpress.ExpressApp.Editors.DetailPropertyEditor)
+            Dim rows = CType(before.DetailView.FindItem("TrialBalance"), DevExpress.ExpressApp.Editors.ListPropertyEditor).ListView.CollectionSource.List
+            Assert.Equal(5000.0, rows.Cast(Of TrialBalance)().Single(Function(r) r.AccountNumber = bank.ChartOfAccounts.AccountNumber).DebitAmountHUF)
+        End Using
+    End Sub
 
     <Fact>
     Public Sub YearIsClosedToTheBalanceAccountAndReopened()

@@ -183,6 +183,8 @@ namespace DevExpress.ExpressApp.Editors
                 return listView;
             }
         }
+        /// <summary>The nested list follows the master object the item shows now (a nested detail view's reference filled by a save, say).</summary>
+        protected override void ReadValueCore() { if (CurrentObject != null && listView?.CollectionSource is PropertyCollectionSource s && !ReferenceEquals(s.MasterObject, CurrentObject)) s.SetMasterObject(CurrentObject); }
         public override void Refresh() { listView?.Refresh(); }
         public override void Dispose() { Frame?.Dispose(); listView?.Dispose(); base.Dispose(); }
     }

@@ -274,15 +274,18 @@ namespace DevExpress.ExpressApp.Win
                 return;
             }
             ViewClosing = false;
-            if (System.Windows.Forms.Application.OpenForms.Cast<Form>().Any(f => f.Modal && f != Template)) { if (!pending.Contains(this)) pending.Add(this); return; }
+            if (UnderDialog) { if (!pending.Contains(this)) pending.Add(this); return; }
             base.Close();
         }
+
+        /// <summary>Whether a dialog opened after the window's form is open (one the window was opened over does not keep it).</summary>
+        private bool UnderDialog { get { var open = System.Windows.Forms.Application.OpenForms.Cast<Form>().ToList(); return open.Skip(open.IndexOf(Template as Form) + 1).Any(f => f.Modal && f != Template); } }
 
         internal static void ClosePending()
         {
             foreach (WinWindow w in pending.ToList())
             {
-                if (System.Windows.Forms.Application.OpenForms.Cast<Form>().Any(f => f.Modal && f != w.Template)) continue;
+                if (w.UnderDialog) continue;
                 pending.Remove(w);
                 w.Close();
             }
