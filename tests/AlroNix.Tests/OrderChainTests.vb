@@ -9,7 +9,8 @@ Imports Sales = AlroNix.Tests.SalesChainTests
 ''' at the top of the tree, are then finalized into the storage.
 ''' An order in's products picked with their quantities in its product finder become its rows; a row to
 ''' issue beyond its ordered quantity is refused with its row number and quantities; a new order in's
-''' rows tab is made once its Save numbers it.
+''' rows tab is made once its Save numbers it; a quantity to process typed in an editable order in's rows grid
+''' is stored at once.
 ''' </summary>
 Public Class OrderChainTests
     Private ReadOnly dialogs As DialogCloser = TestDatabase.Dialogs
@@ -157,17 +158,23 @@ Public Class OrderChainTests
         Return order
     End Function
 
+    ''' <summary>A stored row of a new product in a new order in, with its quantity and quantity to process.</summary>
+    Private Shared Function StoredRow(ByVal os As XPObjectSpace, ByVal qtt As Double, ByVal process As Double) As OrderInRows
+        Dim row = os.CreateObject(Of OrderInRows)()
+        row.OrderInHeader = NewOrderIn(os, Sales.NewName())
+        row.Products = os.CreateObject(Of Products)()
+        row.Products.VAT = os.CreateObject(Of VAT)()
+        row.QTT = qtt
+        row.QTT_Process = process
+        os.CommitChanges()
+        Return row
+    End Function
+
     <Fact>
     Public Sub OrderIn_ARowToIssueBeyondItsOrderedQuantityIsRefusedNamingTheRowAndItsQuantities()
         Using app = LoggedOnApplication()
             Dim os = TestDatabase.NewObjectSpace(app)
-            Dim row = os.CreateObject(Of OrderInRows)()
-            row.OrderInHeader = NewOrderIn(os, Sales.NewName())
-            row.Products = os.CreateObject(Of Products)()
-            row.Products.VAT = os.CreateObject(Of VAT)()
-            row.QTT = 3
-            row.QTT_Process = 5
-            os.CommitChanges()
+            Dim row = StoredRow(os, 3, 5)
             Dim window = Show(app, app.CreateDetailView(os, "OrderInHeader_DetailView", True, row.OrderInHeader))
             AcceptPopup(Of OrderInVC)(app, window, "aOrderInStorageOutDeliveryNoteOutInvoice")
             Assert.Contains(String.Format("A(z) {0}. sorban túl sok a mennyiség: 5, a sor mennyisége 3!", row.RowIndex), dialogs.Messages)
@@ -197,6 +204,24 @@ Public Class OrderChainTests
                 window.GetController(Of DevExpress.ExpressApp.SystemModule.ModificationsController)().SaveAction.DoExecute()
                 Assert.False(String.IsNullOrEmpty(order.DocumentNumber))
                 Assert.IsType(Of DevExpress.ExpressApp.Win.FrameTemplate)(others.Control)
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub OrderIn_ProcessQuantityTypedInTheRowsGridOfAnEditableOrderIsStoredAtOnce()
+        Using app = LoggedOnApplication()
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim row = StoredRow(os, 3, 0)
+            Dim orderView = app.CreateDetailView(os, "OrderInHeader_DetailView", True, row.OrderInHeader)
+            Show(app, orderView)
+            DevExpress.ExpressApp.Win.WinViews.CreateViewControl(orderView, CType(app.ShowViewStrategy, DevExpress.ExpressApp.Win.WinShowViewStrategy))
+            ' 007 OrderInRowsOtherVC commits the typed QTT_Process while the order is editable.
+            Dim cell = FinderRows(orderView, "OrderInRows").Single().Cells("QTT_Process")
+            Assert.False(cell.ReadOnly)
+            cell.Value = 2.0
+            Using check = TestDatabase.NewObjectSpace(app)
+                Assert.Equal(2.0, check.GetObjectByKey(Of OrderInRows)(row.Oid).QTT_Process)
             End Using
         End Using
     End Sub
