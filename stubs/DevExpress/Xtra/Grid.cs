@@ -277,7 +277,7 @@ namespace DevExpress.XtraGrid.Views.Base
     public class ColumnView : BaseView
     {
         private IList rows = new object[0];
-        private bool binding;
+        private bool binding, changing, deferred; // changing: the table tells of a typed cell, a refill waits till it is done
         private int focusedRowHandle = GridControl.InvalidRowHandle;
 
         public ColumnView() { Columns = new GridColumnCollection(this); }
@@ -319,7 +319,9 @@ namespace DevExpress.XtraGrid.Views.Base
                 if (binding || e.RowIndex < 0 || e.ColumnIndex < 0) return;
                 GridColumn col = t.Columns[e.ColumnIndex].Tag as GridColumn;
                 WriteBack(e.RowIndex, col, t.Rows[e.RowIndex].Cells[e.ColumnIndex].Value);
-                CellValueChanged?.Invoke(this, new CellValueChangedEventArgs(e.RowIndex, col, t.Rows[e.RowIndex].Cells[e.ColumnIndex].Value));
+                changing = true;
+                try { CellValueChanged?.Invoke(this, new CellValueChangedEventArgs(e.RowIndex, col, t.Rows[e.RowIndex].Cells[e.ColumnIndex].Value)); }
+                finally { changing = false; }
             };
             t.SelectionChanged += (s, e) => { if (!binding) SelectionChanged?.Invoke(this, new Data.SelectionChangedEventArgs(Data.CollectionChangeAction.Refresh, -1)); };
             // a column the user widens keeps its width (the column's layout is read and saved from it)
@@ -443,6 +445,8 @@ namespace DevExpress.XtraGrid.Views.Base
         {
             DataGridView t = Table;
             if (t == null || GridControl.MainView != this) return;
+            // rows shown anew while the table ends a cell's edit (a handler that saves and refreshes) would pull them from under it
+            if (changing && t.IsHandleCreated) { if (!deferred) { deferred = true; t.BeginInvoke((Action)(() => { deferred = false; if (!t.IsDisposed) Rebind(); })); } return; }
             hideColumnEditor?.Invoke();
             var kept = t.SelectedRows.Cast<DataGridViewRow>().Select(r => r.Tag).Where(o => o != null).ToList();
             binding = true;
