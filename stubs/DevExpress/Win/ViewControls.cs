@@ -315,7 +315,7 @@ namespace DevExpress.ExpressApp.Win
             catch (Exception) { return false; }
             if (Equals(value, pe.PropertyValue)) return false;
             try { pe.PropertyValue = value; }
-            catch (Exception e) { Console.Error.WriteLine(e.Message); return false; }
+            catch (Exception e) { WinActions.ShowError(e, pe.Control as Control); return false; }
             return true;
         }
 
