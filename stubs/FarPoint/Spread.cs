@@ -1,6 +1,6 @@
 // Stand-in for FarPoint Spread for Windows Forms (FarPoint.Win.Spread): a grid control holding
 // sheets of cells (text, value, formula, style). Save/Open use a plain XML file of the cells (with
-// their tags, the headers' cells, the spans, the hidden rows and columns and their sizes); OpenExcel/SaveExcel read and write
+// their tags, back colours and locks, the headers' cells, the spans, the hidden rows and columns and their sizes); OpenExcel/SaveExcel read and write
 // .xlsx through ClosedXML.
 using System;
 using System.Collections.Generic;
@@ -346,7 +346,7 @@ namespace FarPoint.Win.Spread
 
         // ---- files ----
         public bool Save(string fileName, bool dataOnly) { using (var f = File.Create(fileName)) return Save(f, dataOnly); }
-        /// <summary>Writes the sheets: the cells (values, formulas, tags) and spans of the data area and of both headers, the headers' sizes, the hidden rows and columns and the rows' heights and columns' widths.</summary>
+        /// <summary>Writes the sheets: the cells (values, formulas, tags, back colours, locks) and spans of the data area and of both headers, the headers' sizes, the hidden rows and columns and the rows' heights and columns' widths.</summary>
         public bool Save(Stream stream, bool dataOnly)
         {
             var root = new XElement("Spread");
@@ -369,12 +369,14 @@ namespace FarPoint.Win.Spread
         static void SaveCells(XElement sx, string name, CellArea area)
         {
             foreach (var r in area.Spans) sx.Add(new XElement(name + "Span", new XAttribute("Row", r.Row), new XAttribute("Column", r.Column), new XAttribute("RowCount", r.RowCount), new XAttribute("ColumnCount", r.ColumnCount)));
-            foreach (var kv in area.cells.Where(k => k.Value.Value != null || k.Value.Formula != null || k.Value.Tag != null))
+            foreach (var kv in area.cells.Where(k => k.Value.Value != null || k.Value.Formula != null || k.Value.Tag != null || k.Value.BackColor != null || k.Value.Locked != null))
             {
                 var cx = new XElement(name, new XAttribute("Row", kv.Key.Item1), new XAttribute("Column", kv.Key.Item2));
                 if (kv.Value.Formula != null) cx.Add(new XAttribute("Formula", kv.Value.Formula));
                 else if (kv.Value.Value != null) cx.Add(new XAttribute("Type", kv.Value.Value.GetType().FullName), new XAttribute("Value", Convert.ToString(kv.Value.Value, System.Globalization.CultureInfo.InvariantCulture)));
                 if (kv.Value.Tag != null) cx.Add(new XAttribute("Tag", Convert.ToString(kv.Value.Tag, System.Globalization.CultureInfo.InvariantCulture)));
+                if (kv.Value.BackColor != null) cx.Add(new XAttribute("BackColor", kv.Value.BackColor.Value.ToArgb()));
+                if (kv.Value.Locked != null) cx.Add(new XAttribute("Locked", kv.Value.Locked.Value));
                 sx.Add(cx);
             }
         }
@@ -420,6 +422,8 @@ namespace FarPoint.Win.Spread
                     cell.Value = Convert.ChangeType((string)cx.Attribute("Value"), type, System.Globalization.CultureInfo.InvariantCulture);
                 }
                 if (cx.Attribute("Tag") != null) cell.Tag = (string)cx.Attribute("Tag");
+                if (cx.Attribute("BackColor") != null) cell.BackColor = Color.FromArgb((int)cx.Attribute("BackColor"));
+                if (cx.Attribute("Locked") != null) cell.Locked = (bool)cx.Attribute("Locked");
             }
         }
         public bool OpenExcel(string fileName) { using (var f = File.OpenRead(fileName)) return OpenExcel(f); }
@@ -486,7 +490,7 @@ namespace FarPoint.Win.Spread
         }
     }
 
-    /// <summary>Formula entry box tied to a spread: shows and edits the active cell's formula or text.</summary>
+    /// <summary>Formula entry box tied to a spread: shows and edits the active cell's formula or text; a locked cell keeps its content (the sheet is protected, as by default).</summary>
     public class FormulaTextBox : TextBox
     {
         FpSpread spread;
@@ -497,6 +501,7 @@ namespace FarPoint.Win.Spread
             if (e.KeyCode == Keys.Enter && spread?.ActiveSheet != null)
             {
                 var s = spread.ActiveSheet; var c = s.Cells[s.ActiveRowIndex, s.ActiveColumnIndex];
+                if (c.Locked) return;
                 if (Text.StartsWith("=")) c.Formula = Text; else c.Text = Text;
                 spread.Invalidate();
             }
