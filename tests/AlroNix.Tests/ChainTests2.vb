@@ -173,6 +173,25 @@ Public Class ChainTests2
         End Using
     End Sub
 
+    <Fact>
+    Public Sub ContractsTechnicalListsOnlyTheContractsOfATechnicalTemplate()
+        Using app = LoggedOnApplication()
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim made As New List(Of Contracts)
+            For Each technical In {True, False}
+                Dim contract = os.CreateObject(Of Contracts)()
+                contract.ContractTemplate = os.CreateObject(Of ContractTemplate)()
+                contract.ContractTemplate.IsTechnical = technical
+                contract.ShortName = NewName()
+                made.Add(contract)
+            Next
+            os.CommitChanges()
+            Dim listed = StorageChainTests.Navigated(app, "Contracts_ListView_Technical").CollectionSource.List.Cast(Of Contracts)().Select(Function(c) c.Oid).ToList()
+            Assert.Contains(made(0).Oid, listed)
+            Assert.DoesNotContain(made(1).Oid, listed)
+        End Using
+    End Sub
+
     ''' <summary>An invoice of the NAV export's test period, final unless told otherwise.</summary>
     Private Shared Sub NewInvoice(ByVal os As XPObjectSpace, ByVal number As String, ByVal created As Date, ByVal editable As Boolean, ByVal proforma As Boolean)
         Dim inv = os.CreateObject(Of InvoiceHeader)()
