@@ -169,7 +169,7 @@ namespace DevExpress.ExpressApp
 
         /// <summary>
         /// Runs the logon: the LoggingOn hook, then the security strategy's authentication against a
-        /// new object space, the database check, the user's model differences and the LoggedOn hook. Returns false when it failed;
+        /// new object space (and the new password of a user who changes it at the first logon), the database check, the user's model differences and the LoggedOn hook. Returns false when it failed;
         /// the failure is passed to OnLogonFailed and, unless handled, thrown.
         /// </summary>
         public virtual bool Logon(object logonParameters)
@@ -181,7 +181,10 @@ namespace DevExpress.ExpressApp
                 if (Security != null)
                 {
                     using (IObjectSpace os = CreateObjectSpace())
+                    {
                         Security.Logon(os, logonParameters);
+                        ChangePasswordOnFirstLogon(os);
+                    }
                 }
                 IsLoggedOn = true;
                 // the signed-in user's model differences (a custom store's, when one is given)
@@ -219,6 +222,8 @@ namespace DevExpress.ExpressApp
         }
 
         protected virtual List<Controller> CreateLogonWindowControllers() { return new List<Controller>(); }
+        /// <summary>Asks the user just authenticated whose ChangePasswordOnFirstLogon is set for a new password (the Windows application does).</summary>
+        internal virtual void ChangePasswordOnFirstLogon(IObjectSpace objectSpace) { }
         protected virtual string GetTraceLogDirectory() { return AppDomain.CurrentDomain.BaseDirectory; }
         protected virtual string GetModelAssemblyFilePath() { return null; }
         /// <summary>The application's own model file, read over the modules' model files when the model is built (none here).</summary>

@@ -97,6 +97,38 @@ namespace DevExpress.ExpressApp.Win
             }
             window.Dispose();
         }
+
+        /// <summary>
+        /// A user whose ChangePasswordOnFirstLogon is set types a new password twice before the main
+        /// window opens; it is stored and the flag cleared. Cancelling abandons the logon.
+        /// </summary>
+        internal override void ChangePasswordOnFirstLogon(IObjectSpace objectSpace)
+        {
+            var user = Security.User as DevExpress.Persistent.Base.Security.IAuthenticationStandardUser;
+            if (user == null || !user.ChangePasswordOnFirstLogon) return;
+            var parameters = new ChangePasswordParameters();
+            using (var form = new LogonForm(parameters, ApplicationName) { Text = "Change Password - " + ApplicationName })
+            {
+                form.AcceptButton.Click += (s, e) => { form.ApplyEditors(); form.DialogResult = DialogResult.OK; };
+                form.CancelButtonControl.DialogResult = DialogResult.Cancel;
+                while (true)
+                {
+                    if (form.ShowDialog() != DialogResult.OK) { Security.Logoff(); throw new Security.AuthenticationException(user.UserName, "The logon of '" + user.UserName + "' was cancelled: a new password is needed."); }
+                    if (parameters.NewPassword == parameters.ConfirmPassword) break;
+                    MessageBox.Show("The passwords do not match.", ApplicationName, MessageBoxButtons.OK, MessageBoxIcon.Error);
+                }
+            }
+            user.SetPassword(parameters.NewPassword);
+            user.ChangePasswordOnFirstLogon = false;
+            objectSpace.CommitChanges();
+        }
+    }
+
+    /// <summary>The new password, typed twice, of a user who changes it at the first logon.</summary>
+    internal class ChangePasswordParameters
+    {
+        public string NewPassword { get; set; }
+        public string ConfirmPassword { get; set; }
     }
 
     /// <summary>A form with an editor for each writable property of the logon parameters.</summary>
@@ -124,7 +156,7 @@ namespace DevExpress.ExpressApp.Win
                     combo.Items.AddRange(Enum.GetNames(p.PropertyType));
                     editor = combo;
                 }
-                else editor = new TextBox { UseSystemPasswordChar = p.Name == "Password" };
+                else editor = new TextBox { UseSystemPasswordChar = p.Name.EndsWith("Password") };
                 editor.Name = p.Name;
                 editor.SetBounds(120, y, 240, 22);
                 editors[p] = editor;
