@@ -43,7 +43,8 @@ namespace DevExpress.ExpressApp.Win
             {
                 if (filling || !(tree.FocusedNode?.Data is ChoiceActionItem item) || NavigationAction == null) return;
                 if (item.Items.Count > 0 || !item.Enabled) return;
-                if (!ViewForm.SaveAsked(Frame, this, Frame.View?.Caption)) return;
+                // the user stays: the tree shows the current view's item again, so a later click on the other item asks again
+                if (!ViewForm.SaveAsked(Frame, this, Frame.View?.Caption)) { filling = true; tree.FocusedNode = tree.FindNodeByActionItem(NavigationAction.SelectedItem); filling = false; return; }
                 WinActions.Run(NavigationAction, this, item);
             };
             Shown += (s, e) => OpenStartupItem();
