@@ -423,14 +423,19 @@ namespace exontrol.EXG2ANTTLib
                     int bx = chartLeft + (int)((b.Start.Date - first).TotalDays * unit), bw = Math.Max(3, (int)((b.End - b.Start).TotalDays * unit));
                     var color = b.Props.TryGetValue(ItemBarPropertyEnum.exBarColor, out var bc) && bc != null ? ToColor(bc) : (kind.StartColor.IsEmpty ? kind.Color : kind.StartColor);
                     using (var br = new SolidBrush(color)) g.FillRectangle(br, bx, y + 3, bw, rh - 6);
-                    if (!string.IsNullOrEmpty(b.Caption)) g.DrawString(b.Caption, font, Brushes.Black, bx + bw + 2, y + 2);
+                    // exBarPercent (a fraction): a bar named "A%B" draws that share of it as a strip in kind B's colour
+                    var pct = b.Props.TryGetValue(ItemBarPropertyEnum.exBarPercent, out var pv) ? Convert.ToDouble(pv) : 0;
+                    if (pct > 0 && b.Name.Contains("%")) using (var pb = new SolidBrush(Chart.Bars.Get(b.Name.Split('%')[1]).Color)) g.FillRectangle(pb, bx, y + rh / 2 - 2, (int)(bw * Math.Min(1, pct)), 4);
+                    var text = (b.Caption + (b.Props.TryGetValue(ItemBarPropertyEnum.exBarShowPercentCaption, out var sp) && Convert.ToBoolean(sp) ? " " + Math.Round(pct * 100) + "%" : "")).Trim();
+                    if (text != "") g.DrawString(text, font, Brushes.Black, bx + bw + 2, y + 2);
                 }
                 y += rh;
             }
             var now = chartLeft + (int)((DateTime.Now - first).TotalDays * unit);
             if (now >= chartLeft) using (var p = new Pen(Chart.MarkNowColor, Chart.MarkNowWidth)) g.DrawLine(p, now, area.Top, now, y);
         }
-        static Color ToColor(object v) => v is Color c ? c : v is int i ? Color.FromArgb(i & 0xFF, (i >> 8) & 0xFF, (i >> 16) & 0xFF) : v is uint u ? Color.FromArgb((int)(u & 0xFF), (int)((u >> 8) & 0xFF), (int)((u >> 16) & 0xFF)) : Color.SteelBlue;
+        // Colours are OLE colours, which have no alpha: a Color's alpha is ignored (a stored 0 is black).
+        static Color ToColor(object v) => v is Color c ? Color.FromArgb(255, c) : v is int i ? Color.FromArgb(i & 0xFF, (i >> 8) & 0xFF, (i >> 16) & 0xFF) : v is uint u ? Color.FromArgb((int)(u & 0xFF), (int)((u >> 8) & 0xFF), (int)((u >> 16) & 0xFF)) : Color.SteelBlue;
     }
 }
 
