@@ -69,7 +69,7 @@ namespace DevExpress.ExpressApp.Win.Editors
             var p = BindingProperty;
             if (p == null || !p.CanWrite) return;
             object value = PropertyValue;
-            if (value != null && !p.PropertyType.IsInstanceOfType(value) && p.PropertyType == typeof(string)) value = Convert.ToString(value);
+            if (value != null && !p.PropertyType.IsInstanceOfType(value) && p.PropertyType == typeof(string)) value = System.ComponentModel.TypeDescriptor.GetConverter(value).ConvertToString(value);
             if (value != null && !p.PropertyType.IsInstanceOfType(value)) return;
             reading = true;
             try { p.SetValue(Control, value, null); } finally { reading = false; }

@@ -330,6 +330,8 @@ namespace DevExpress.ExpressApp.Win
             if (u == typeof(string)) return Convert.ToString(v);
             if (u == typeof(Type) && v is string name) return XafTypesInfo.Instance.FindTypeInfo(name)?.Type;
             if (v is IConvertible && typeof(IConvertible).IsAssignableFrom(u)) return Convert.ChangeType(v, u);
+            // typed text by the type's converter (a Color by its name or R, G, B); text that does not read yet throws
+            if (v is string text && System.ComponentModel.TypeDescriptor.GetConverter(u) is var tc && tc.CanConvertFrom(typeof(string))) return tc.ConvertFromString(text);
             return v;
         }
 
