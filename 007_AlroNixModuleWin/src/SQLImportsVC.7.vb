@@ -476,7 +476,6 @@ Err01:
                             ChildObject.FirstName = FirstName
                             ChildObject.LastName = LastName
                         End If
-                        ChildObject.Email = drd.Item("EMail")
 
                         UnitOfWork.Delete(ChildObject.HRGroups)
 
@@ -521,6 +520,7 @@ Err01:
                             End If
                             ChildObject.User = User
                         End If
+                        ChildObject.Email = drd.Item("EMail")
 
                         UnitOfWork.CommitChanges()
                     End If

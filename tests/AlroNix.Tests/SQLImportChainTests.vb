@@ -101,6 +101,31 @@ Public Class SQLImportChainTests
     End Sub
 
     <Fact>
+    Public Sub PersonsComeFromSqlPermissionWithTheirEmailsAlsoWhenLinkedToANewOrAnExistingUser()
+        Dim tag = Guid.NewGuid().ToString("N").Substring(0, 6)
+        Source("sql_Permission",
+               "create table Személyzet (Név varchar(60), Cím varchar(60), Telefon varchar(20), Mobil varchar(20), Fax varchar(20), EMail varchar(60), Munkacsoport varchar(20), Munkakör varchar(20), Vonalkód varchar(20), UserName varchar(30), Törölve int)",
+               "insert into Személyzet values ('Kovacs" & tag & " Anna', null, null, null, null, 'anna" & tag & "@example.com', 'HR', null, null, 'anna" & tag & "', 0), ('Szabo" & tag & " Bela', null, null, null, null, 'bela" & tag & "@example.com', 'HR', null, null, 'bela" & tag & "', null)")
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            ' Bela's user stands already, without an e-mail; Anna's is made by the import
+            Using os = TestDatabase.NewObjectSpace(app)
+                Dim user = os.CreateObject(Of DevExpress.Persistent.BaseImpl.User)()
+                user.UserName = "bela" & tag
+                user.FirstName = "Bela"
+                user.LastName = "Szabo" & tag
+                os.CommitChanges()
+            End Using
+            Import(app, window, "Import_HRPerson")
+            Assert.Empty(dialogs.Messages)
+            Using check = TestDatabase.NewObjectSpace(app)
+                Dim persons = {"Kovacs", "Szabo"}.Select(Function(n) check.FindObject(Of HRPerson)(CriteriaOperator.Parse("LastName=?", n & tag))).ToList()
+                Assert.Equal({"anna" & tag, "bela" & tag}, persons.Select(Function(p) p.User.UserName))
+                Assert.Equal({"anna" & tag & "@example.com", "bela" & tag & "@example.com"}, persons.Select(Function(p) p.Email))
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub LedgerVouchersOfTheDateRangeComeFromSqlCassaAsMixedDocuments()
         Source("sql_Cassa",
                "create table FKBizonylatok (ID int, ED datetime, Feladásból int)",
