@@ -36,6 +36,7 @@ namespace DevExpress.Persistent.BaseImpl
         public virtual string DisplayName { get { return ToString(); } }
     }
 
+    [System.ComponentModel.DefaultProperty("FullName")]
     public class Person : Party
     {
         private static string fullNameFormat = "{FirstName} {MiddleName} {LastName}";
