@@ -477,7 +477,7 @@ Err01:
                             ChildObject.LastName = LastName
                         End If
 
-                        UnitOfWork.Delete(ChildObject.HRGroups)
+                        ChildObject.HRGroups.Clear()
 
                         ChildObject_Groups = UnitOfWork.FindObject(Of HRGroups) _
                         (CriteriaOperator.Parse("ShortName=?", drd.Item("Munkacsoport")))

@@ -105,7 +105,7 @@ Public Class SQLImportChainTests
         Dim tag = Guid.NewGuid().ToString("N").Substring(0, 6)
         Source("sql_Permission",
                "create table Személyzet (Név varchar(60), Cím varchar(60), Telefon varchar(20), Mobil varchar(20), Fax varchar(20), EMail varchar(60), Munkacsoport varchar(20), Munkakör varchar(20), Vonalkód varchar(20), UserName varchar(30), Törölve int)",
-               "insert into Személyzet values ('Kovacs" & tag & " Anna', null, null, null, null, 'anna" & tag & "@example.com', 'HR', null, null, 'anna" & tag & "', 0), ('Szabo" & tag & " Bela', null, null, null, null, 'bela" & tag & "@example.com', 'HR', null, null, 'bela" & tag & "', null)")
+               "insert into Személyzet values ('Kovacs" & tag & " Anna', null, null, null, null, 'anna" & tag & "@example.com', 'HR" & tag & "', null, null, 'anna" & tag & "', 0), ('Szabo" & tag & " Bela', null, null, null, null, 'bela" & tag & "@example.com', 'HR" & tag & "', null, null, 'bela" & tag & "', null)")
         Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
             ' Bela's user stands already, without an e-mail; Anna's is made by the import
             Using os = TestDatabase.NewObjectSpace(app)
@@ -115,12 +115,16 @@ Public Class SQLImportChainTests
                 user.LastName = "Szabo" & tag
                 os.CommitChanges()
             End Using
+            ' run twice: the second run links the persons again to the group they share, which stays
+            Import(app, window, "Import_HRPerson")
             Import(app, window, "Import_HRPerson")
             Assert.Empty(dialogs.Messages)
             Using check = TestDatabase.NewObjectSpace(app)
                 Dim persons = {"Kovacs", "Szabo"}.Select(Function(n) check.FindObject(Of HRPerson)(CriteriaOperator.Parse("LastName=?", n & tag))).ToList()
                 Assert.Equal({"anna" & tag, "bela" & tag}, persons.Select(Function(p) p.User.UserName))
                 Assert.Equal({"anna" & tag & "@example.com", "bela" & tag & "@example.com"}, persons.Select(Function(p) p.Email))
+                Dim group = Assert.Single(check.GetObjects(Of HRGroups)(CriteriaOperator.Parse("ShortName=?", "HR" & tag)))
+                Assert.All(persons, Sub(p) Assert.Equal({group.Oid}, p.HRGroups.Select(Function(g) g.Oid)))
             End Using
         End Using
     End Sub
