@@ -432,7 +432,7 @@ namespace DevExpress.ExpressApp.Win
 
         private static bool IsObject(object value) { return value is DevExpress.Xpo.PersistentBase; }
 
-        /// <summary>How an object reads in lookups and grid cells: its own ToString, else its class's default property in the model or its attribute (a path through references, read in turn when it ends at an object), else the first text member whose name holds, Name, Title, Subject, Caption or Description (in that order).</summary>
+        /// <summary>How an object reads in lookups and grid cells: its own ToString, else its class's default property in the model or its attribute (a path through references, read in turn when it ends at an object) where that reads other than empty (a user without names goes on to its UserName), else the first text member whose name holds, Name, Title, Subject, Caption or Description (in that order).</summary>
         public static string DisplayText(object obj)
         {
             if (obj == null) return "";
@@ -447,7 +447,8 @@ namespace DevExpress.ExpressApp.Win
                 else if (a.GetType().Name == "XafDefaultPropertyAttribute") name = a.GetType().GetProperty("Name")?.GetValue(a, null) as string;
             }
             Func<object, string> text = v => IsObject(v) ? DisplayText(v) : Convert.ToString(v);
-            if (name != null && t.GetProperty(name.Split('.')[0]) != null) return text(DevExpress.Data.Filtering.CriteriaEvaluator.GetPath(obj, name));
+            string s = name != null && t.GetProperty(name.Split('.')[0]) != null ? text(DevExpress.Data.Filtering.CriteriaEvaluator.GetPath(obj, name)) : null;
+            if (!string.IsNullOrEmpty(s)) return s;
             PropertyInfo p = null;
             foreach (string key in new[] { "Name", "Title", "Subject", "Caption", "Description" })
                 p = p ?? t.GetProperty(key) ?? t.GetProperties().FirstOrDefault(x => x.PropertyType == typeof(string) && x.Name.Contains(key));
