@@ -320,8 +320,8 @@ namespace exontrol.EXG2ANTTLib
         public Color SelForeColor { get; set; } = SystemColors.HighlightText;
         public Color TooltipCellsColor { get; set; }
 
-        int ListWidth => Columns.All.Where(c => c.Visible).Sum(c => c.Width);
-        int RowHeight => Math.Max(12, DefaultItemHeight);
+        internal int ListWidth => Columns.All.Where(c => c.Visible).Sum(c => c.Width);
+        internal int RowHeight => Math.Max(12, DefaultItemHeight);
 
         /// <summary>The item at a point of the control; 0 if none.</summary>
         public int ItemFromPoint(int x, int y)
@@ -387,14 +387,14 @@ namespace exontrol.EXG2ANTTLib
             base.OnPaint(e);
             Render(e.Graphics, ClientRectangle);
         }
-        /// <summary>Draws the columns, the items and their bars into a rectangle.</summary>
-        internal void Render(Graphics g, Rectangle area)
+        /// <summary>Draws the columns, the items and their bars into a rectangle, the chart from a date (else its first visible one).</summary>
+        internal void Render(Graphics g, Rectangle area, DateTime? from = null)
         {
             var font = Font; int x = area.Left, rh = RowHeight, hh = HeaderHeight;
             var cols = Columns.All.Where(c => c.Visible).ToList();
             foreach (var c in cols) { g.DrawRectangle(Pens.Gray, x, area.Top, c.Width, hh); g.DrawString(c.Caption, font, Brushes.Black, new RectangleF(x + 2, area.Top + 2, c.Width - 4, hh - 4)); x += c.Width; }
             int chartLeft = x, unit = Math.Max(4, Chart.UnitWidth);
-            var first = Chart.FirstDate;
+            var first = from ?? Chart.FirstDate;
             for (int d = 0; chartLeft + d * unit < area.Right; d++)
             {
                 var day = first.AddDays(d);
@@ -441,7 +441,8 @@ namespace exontrol.EXG2ANTTLib
 
 namespace exontrol.EXPRINTLib
 {
-    /// <summary>Prints a gantt control: Preview opens a window with its drawing, as the reports' preview does (Escape closes it; no printer needed).</summary>
+    /// <summary>Prints a gantt control: Preview opens a window with its drawing, as the reports' preview does (Escape closes it; no printer needed),
+    /// the chart from StartPrintDate to EndPrintDate (where not set, as wide as the control) and every visible row.</summary>
     public class exprint
     {
         public string Options { get; set; }
@@ -449,8 +450,9 @@ namespace exontrol.EXPRINTLib
         public void Preview()
         {
             var gantt = (exontrol.EXG2ANTTLib.exg2antt)PrintExt;
-            var bmp = new Bitmap(Math.Max(1, gantt.Width), Math.Max(1, gantt.Height));
-            using (var g = Graphics.FromImage(bmp)) { g.Clear(Color.White); gantt.Render(g, new Rectangle(Point.Empty, bmp.Size)); }
+            var c = gantt.Chart; bool range = DateTime.TryParse(Convert.ToString(c.StartPrintDate), out var start) & DateTime.TryParse(Convert.ToString(c.EndPrintDate), out var end);
+            var bmp = new Bitmap(Math.Max(1, range ? gantt.ListWidth + ((end.Date - start.Date).Days + 1) * Math.Max(4, c.UnitWidth) : gantt.Width), Math.Max(gantt.Height, gantt.HeaderHeight + gantt.Items.Visible().Count() * gantt.RowHeight + 1));
+            using (var g = Graphics.FromImage(bmp)) { g.Clear(Color.White); gantt.Render(g, new Rectangle(Point.Empty, bmp.Size), range ? start.Date : (DateTime?)null); }
             using (var f = new Form { Text = "Print Preview", Width = 800, Height = 600, KeyPreview = true, AutoScroll = true })
             {
                 f.KeyDown += (s, e) => { if (e.KeyCode == Keys.Escape) f.Close(); };
