@@ -614,7 +614,7 @@ namespace DevExpress.Xpo
                 var coll = pb.GetCollection(cm.Name, null);
                 var items = coll.Cast<object>().ToList();
                 if (cm.Aggregated) foreach (var child in items) Delete(child);
-                else if (cm.BackReference != null) foreach (PersistentBase child in items) if (ReferenceEquals(cm.BackReference.Get(child), pb)) cm.BackReference.Set(child, null);
+                else if (cm.BackReference != null) { foreach (PersistentBase child in items) if (ReferenceEquals(cm.BackReference.Get(child), pb)) cm.BackReference.Set(child, null); }
                 else if (cm.OtherEnd != null) coll.ClearInternal();
             }
             foreach (var mm in map.Members.Where(x => x.IsReference && x.Aggregated))
