@@ -137,7 +137,7 @@ namespace exontrol.EXG2ANTTLib
         public IndexedProperty<bool, int> PaneWidth { get; }
         public int PaneWidthRight { get => paneWidth[true]; set => PaneWidth[true] = value; }
         object firstVisibleDate = DateTime.Today;
-        public object FirstVisibleDate { get => firstVisibleDate; set { firstVisibleDate = value; owner.Redraw(); } }
+        public object FirstVisibleDate { get => firstVisibleDate; set { firstVisibleDate = value; owner.hScroll.Value = 0; owner.Redraw(); } }
         internal DateTime FirstDate => DateTime.TryParse(Convert.ToString(firstVisibleDate), out var d) ? d.Date : DateTime.Today;
         public object StartPrintDate { get; set; }
         public object EndPrintDate { get; set; }
@@ -277,7 +277,15 @@ namespace exontrol.EXG2ANTTLib
         public event NotifyEventHandler EditCloseEvent;
 
         int updating;
-        public exg2antt() { Columns = new Columns(this); Items = new Items(this); Chart = new Chart(this); DoubleBuffered = true; }
+        readonly VScrollBar vScroll = new VScrollBar { Dock = DockStyle.Right, Visible = false };
+        internal readonly HScrollBar hScroll = new HScrollBar { Dock = DockStyle.Bottom, Visible = false };
+        public exg2antt()
+        {
+            Columns = new Columns(this); Items = new Items(this); Chart = new Chart(this); DoubleBuffered = true;
+            Controls.Add(vScroll); Controls.Add(hScroll);
+            vScroll.ValueChanged += (s, e) => { editor.Visible = false; Invalidate(); };
+            hScroll.ValueChanged += (s, e) => Invalidate();
+        }
         public Columns Columns { get; }
         public Items Items { get; }
         public Chart Chart { get; }
@@ -326,7 +334,7 @@ namespace exontrol.EXG2ANTTLib
         /// <summary>The item at a point of the control; 0 if none.</summary>
         public int ItemFromPoint(int x, int y)
         {
-            int row = (y - HeaderHeight) / RowHeight;
+            int row = (y - HeaderHeight) / RowHeight + vScroll.Value;
             var vis = Items.Visible().ToList();
             return y >= HeaderHeight && row >= 0 && row < vis.Count ? vis[row].Handle : 0;
         }
@@ -353,7 +361,7 @@ namespace exontrol.EXG2ANTTLib
             editItem = h; editColumn = col.Index;
             if (!Controls.Contains(editor)) { Controls.Add(editor); editor.KeyDown += (s, k) => { if (k.KeyCode == Keys.Enter) { editor.Visible = false; EditCell(editItem, editColumn, editor.Text); } else if (k.KeyCode == Keys.Escape) editor.Visible = false; }; }
             int row = Items.Visible().ToList().FindIndex(i => i.Handle == h);
-            editor.SetBounds(x, HeaderHeight + row * RowHeight, col.Width, RowHeight);
+            editor.SetBounds(x, HeaderHeight + (row - vScroll.Value) * RowHeight, col.Width, RowHeight);
             editor.Text = Convert.ToString(Items.CellValue[h, col.Index]);
             editor.Visible = true; editor.Focus();
         }
@@ -385,10 +393,29 @@ namespace exontrol.EXG2ANTTLib
         protected override void OnPaint(PaintEventArgs e)
         {
             base.OnPaint(e);
-            Render(e.Graphics, ClientRectangle);
+            UpdateScrollBars(e.Graphics);
+            Render(e.Graphics, ClientRectangle, Chart.FirstDate.AddDays(hScroll.Value), vScroll.Value);
         }
-        /// <summary>Draws the columns, the items and their bars into a rectangle, the chart from a date (else its first visible one).</summary>
-        internal void Render(Graphics g, Rectangle area, DateTime? from = null)
+        /// <summary>A scrollbar over the rows where they don't fit the box, and one over the chart's days from the first visible date to the end of the last bar's caption.</summary>
+        void UpdateScrollBars(Graphics g)
+        {
+            var vis = Items.Visible().ToList();
+            SetScroll(vScroll, vis.Count, (ClientSize.Height - HeaderHeight - (hScroll.Visible ? hScroll.Height : 0)) / RowHeight);
+            int unit = Math.Max(4, Chart.UnitWidth), right = 0;
+            foreach (var b in vis.SelectMany(it => it.Bars)) right = Math.Max(right, (int)((b.Start.Date - Chart.FirstDate).TotalDays * unit) + BarWidth(b, unit) + 4 + (int)g.MeasureString(BarText(b), Font).Width);
+            SetScroll(hScroll, (right + unit - 1) / unit, (ClientSize.Width - ListWidth - (vScroll.Visible ? vScroll.Width : 0)) / unit);
+        }
+        static void SetScroll(ScrollBar s, int count, int fit)
+        {
+            fit = Math.Max(1, fit); s.Visible = count > fit;
+            s.Maximum = Math.Max(0, count - 1); s.LargeChange = fit;
+            s.Value = s.Visible ? Math.Min(s.Value, Math.Max(0, count - fit)) : 0;
+        }
+        static int BarWidth(ItemBar b, int unit) => Math.Max(3, (int)((b.End - b.Start).TotalDays * unit));
+        static double Percent(ItemBar b) => b.Props.TryGetValue(ItemBarPropertyEnum.exBarPercent, out var pv) ? Convert.ToDouble(pv) : 0;
+        static string BarText(ItemBar b) => (b.Caption + (b.Props.TryGetValue(ItemBarPropertyEnum.exBarShowPercentCaption, out var sp) && Convert.ToBoolean(sp) ? " " + Math.Round(Percent(b) * 100) + "%" : "")).Trim();
+        /// <summary>Draws the columns, the items from a row on (else the first) and their bars into a rectangle, the chart from a date (else its first visible one).</summary>
+        internal void Render(Graphics g, Rectangle area, DateTime? from = null, int top = 0)
         {
             var font = Font; int x = area.Left, rh = RowHeight, hh = HeaderHeight;
             var cols = Columns.All.Where(c => c.Visible).ToList();
@@ -402,7 +429,7 @@ namespace exontrol.EXG2ANTTLib
                 if (day.Day == 1 || d == 0 || day.DayOfWeek == (DayOfWeek)(int)Chart.FirstWeekDay) g.DrawString(day.ToString("MM.dd"), font, Brushes.Black, chartLeft + d * unit + 1, area.Top + 2);
             }
             int y = area.Top + hh;
-            foreach (var it in Items.Visible())
+            foreach (var it in Items.Visible().Skip(top))
             {
                 if (y > area.Bottom) break;
                 bool sel = Items.selected.Contains(it.Handle);
@@ -420,13 +447,13 @@ namespace exontrol.EXG2ANTTLib
                 foreach (var b in it.Bars)
                 {
                     var kind = Chart.Bars.Get(b.Name);
-                    int bx = chartLeft + (int)((b.Start.Date - first).TotalDays * unit), bw = Math.Max(3, (int)((b.End - b.Start).TotalDays * unit));
+                    int bx = chartLeft + (int)((b.Start.Date - first).TotalDays * unit), bw = BarWidth(b, unit);
                     var color = b.Props.TryGetValue(ItemBarPropertyEnum.exBarColor, out var bc) && bc != null ? ToColor(bc) : (kind.StartColor.IsEmpty ? kind.Color : kind.StartColor);
                     using (var br = new SolidBrush(color)) g.FillRectangle(br, bx, y + 3, bw, rh - 6);
                     // exBarPercent (a fraction): a bar named "A%B" draws that share of it as a strip in kind B's colour
-                    var pct = b.Props.TryGetValue(ItemBarPropertyEnum.exBarPercent, out var pv) ? Convert.ToDouble(pv) : 0;
+                    var pct = Percent(b);
                     if (pct > 0 && b.Name.Contains("%")) using (var pb = new SolidBrush(Chart.Bars.Get(b.Name.Split('%')[1]).Color)) g.FillRectangle(pb, bx, y + rh / 2 - 2, (int)(bw * Math.Min(1, pct)), 4);
-                    var text = (b.Caption + (b.Props.TryGetValue(ItemBarPropertyEnum.exBarShowPercentCaption, out var sp) && Convert.ToBoolean(sp) ? " " + Math.Round(pct * 100) + "%" : "")).Trim();
+                    var text = BarText(b);
                     if (text != "") g.DrawString(text, font, Brushes.Black, bx + bw + 2, y + 2);
                 }
                 y += rh;
