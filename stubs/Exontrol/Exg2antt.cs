@@ -444,6 +444,7 @@ namespace exontrol.EXG2ANTTLib
                     if (DrawGridLines != GridLinesEnum.exNoLines) using (var p = new Pen(GridLineColor)) g.DrawLine(p, x, y + rh, x + c.Width, y + rh);
                     x += c.Width;
                 }
+                var state = g.Save(); g.IntersectClip(Rectangle.FromLTRB(chartLeft, area.Top, area.Right, area.Bottom)); // a bar begun before the first day shown stays off the columns
                 foreach (var b in it.Bars)
                 {
                     var kind = Chart.Bars.Get(b.Name);
@@ -456,6 +457,7 @@ namespace exontrol.EXG2ANTTLib
                     var text = BarText(b);
                     if (text != "") g.DrawString(text, font, Brushes.Black, bx + bw + 2, y + 2);
                 }
+                g.Restore(state);
                 y += rh;
             }
             var now = chartLeft + (int)((DateTime.Now - first).TotalDays * unit);
