@@ -330,6 +330,7 @@ namespace exontrol.EXG2ANTTLib
 
         internal int ListWidth => Columns.All.Where(c => c.Visible).Sum(c => c.Width);
         internal int RowHeight => Math.Max(12, DefaultItemHeight);
+        internal int DayWidth => Math.Max(4, Chart.UnitWidth);
 
         /// <summary>The item at a point of the control; 0 if none.</summary>
         public int ItemFromPoint(int x, int y)
@@ -401,7 +402,7 @@ namespace exontrol.EXG2ANTTLib
         {
             var vis = Items.Visible().ToList();
             SetScroll(vScroll, vis.Count, (ClientSize.Height - HeaderHeight - (hScroll.Visible ? hScroll.Height : 0)) / RowHeight);
-            int unit = Math.Max(4, Chart.UnitWidth), right = 0;
+            int unit = DayWidth, right = 0;
             foreach (var b in vis.SelectMany(it => it.Bars)) right = Math.Max(right, (int)((b.Start.Date - Chart.FirstDate).TotalDays * unit) + BarWidth(b, unit) + 4 + (int)g.MeasureString(BarText(b), Font).Width);
             SetScroll(hScroll, (right + unit - 1) / unit, (ClientSize.Width - ListWidth - (vScroll.Visible ? vScroll.Width : 0)) / unit);
         }
@@ -420,7 +421,7 @@ namespace exontrol.EXG2ANTTLib
             var font = Font; int x = area.Left, rh = RowHeight, hh = HeaderHeight;
             var cols = Columns.All.Where(c => c.Visible).ToList();
             foreach (var c in cols) { g.DrawRectangle(Pens.Gray, x, area.Top, c.Width, hh); g.DrawString(c.Caption, font, Brushes.Black, new RectangleF(x + 2, area.Top + 2, c.Width - 4, hh - 4)); x += c.Width; }
-            int chartLeft = x, unit = Math.Max(4, Chart.UnitWidth);
+            int chartLeft = x, unit = DayWidth;
             var first = from ?? Chart.FirstDate;
             for (int d = 0; chartLeft + d * unit < area.Right; d++)
             {
@@ -480,7 +481,7 @@ namespace exontrol.EXPRINTLib
         {
             var gantt = (exontrol.EXG2ANTTLib.exg2antt)PrintExt;
             var c = gantt.Chart; bool range = DateTime.TryParse(Convert.ToString(c.StartPrintDate), out var start) & DateTime.TryParse(Convert.ToString(c.EndPrintDate), out var end);
-            var bmp = new Bitmap(Math.Max(1, range ? gantt.ListWidth + ((end.Date - start.Date).Days + 1) * Math.Max(4, c.UnitWidth) : gantt.Width), Math.Max(gantt.Height, gantt.HeaderHeight + gantt.Items.Visible().Count() * gantt.RowHeight + 1));
+            var bmp = new Bitmap(Math.Max(1, range ? gantt.ListWidth + ((end.Date - start.Date).Days + 1) * gantt.DayWidth : gantt.Width), Math.Max(gantt.Height, gantt.HeaderHeight + gantt.Items.Visible().Count() * gantt.RowHeight + 1));
             using (var g = Graphics.FromImage(bmp)) { g.Clear(Color.White); gantt.Render(g, new Rectangle(Point.Empty, bmp.Size), range ? start.Date : (DateTime?)null); }
             using (var f = new Form { Text = "Print Preview", Width = 800, Height = 600, KeyPreview = true, AutoScroll = true })
             {
