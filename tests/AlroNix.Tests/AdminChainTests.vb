@@ -12,7 +12,8 @@ Imports ListView = DevExpress.ExpressApp.ListView
 ''' Administration chains through the program's own controllers: a role's navigation rule set in the
 ''' role editor hides an item from the role's user, queued e-mails of an HTML mail template are sent
 ''' to the mail server, a changed record shows its audit trail, a central list view layout is saved
-''' and reset, a Business Directory entry disabled for a role is hidden from the role's user, an action disabled
+''' and reset, a Business Directory entry disabled for a role is hidden from the role's user, the directory's zoom
+''' shows its entries in a window of their own, an action disabled
 ''' for a role is gone for the role's user and enabled comes back.
 ''' </summary>
 Public Class AdminChainTests
@@ -129,6 +130,27 @@ Public Class AdminChainTests
             os.CommitChanges()
             Dim pick As Action(Of View) = Sub(v) CType(v, ListView).SetSelection(CType(v, ListView).CollectionSource.List.Cast(Of Role)().Where(Function(r) r.Name = name).ToList())
             DisableThenEnable(Of BusinessDirectory_VC)(app, window, entry, "aBusinessDirectory_SetRoleDisabled", "aBusinessDirectory_SetRoleEnabled", pick, Function() EntryShown(app, name, name))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ZoomShowsTheDirectorysEntriesInAWindowOfTheirOwnAndFromAnEntrysFormAnEmptyOne()
+        Dim name As String = NewName()
+        Using app = LoggedOnApplication()
+            Dim shown As ListView = Nothing
+            app.ShowViewStrategy = New ShowViewStrategyBase(app)
+            AddHandler app.ShowViewStrategy.ViewShowing, Sub(s, e) shown = CType(e.ShowViewParameters.CreatedView, ListView)
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim entry = os.CreateObject(Of BusinessDirectory)()
+            entry.ShortName = name
+            os.CommitChanges()
+            Dim zoom As Func(Of View, SimpleAction) = Function(v) CType(Show(app, v).GetController(Of AlroNix.Module.Controllers.ZoomListViewVC)().Actions("aZoomListView"), SimpleAction)
+            zoom(app.CreateListView(os, GetType(BusinessDirectory), True)).DoExecute()
+            Assert.Equal("BusinessDirectory_ListView_Zoom", shown.Id)
+            Assert.Contains(name, shown.CollectionSource.List.Cast(Of BusinessDirectory)().Select(Function(b) b.ShortName))
+            ' an entry's own form has no list to copy: the zoom opens empty
+            zoom(app.CreateDetailView(os, entry)).DoExecute()
+            Assert.Empty(shown.CollectionSource.List)
         End Using
     End Sub
 

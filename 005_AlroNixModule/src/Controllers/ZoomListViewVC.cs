@@ -108,7 +108,7 @@ namespace AlroNix.Module.Controllers
             cs.Criteria.Add("Clear", CriteriaOperator.Parse("1=2"));
             cs.EndUpdateCriteria();
             CollectionSourceBase listPropertyCollection = null;
-            if (View.Id.Contains("BusinessDirectory"))            
+            if (View.Id.Contains("BusinessDirectory") && View is ListView)
             {
                 listPropertyCollection = ((ListView)View).CollectionSource;
                 if (listPropertyCollection.List != null)
