@@ -92,7 +92,8 @@ namespace AlroNix.Module
         /// Read by name by the class-level save rule. It is false for a null or empty path and for
         /// a path that names a file rather than a folder.
         /// </summary>
-        private bool CheckFilePath
+        [System.ComponentModel.Browsable(false)]
+        public bool CheckFilePath
         {
             get
             {

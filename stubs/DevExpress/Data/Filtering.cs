@@ -331,8 +331,6 @@ namespace DevExpress.Data.Filtering
             PropertyInfo p = null;
             try { p = t.GetProperty(name, BindingFlags.Public | BindingFlags.Instance | BindingFlags.IgnoreCase); }
             catch (AmbiguousMatchException) { p = t.GetProperties(BindingFlags.Public | BindingFlags.Instance).FirstOrDefault(x => x.Name == name && x.GetIndexParameters().Length == 0); }
-            // a rule may name a member the class keeps to itself (NAVInvoiceReport.CheckFilePath)
-            if (p == null) p = t.GetProperty(name, BindingFlags.NonPublic | BindingFlags.Instance | BindingFlags.IgnoreCase);
             if (p != null && p.GetIndexParameters().Length == 0) return p.GetValue(obj, null);
             FieldInfo f = t.GetField(name, BindingFlags.Public | BindingFlags.Instance | BindingFlags.IgnoreCase);
             if (f != null) return f.GetValue(obj);
