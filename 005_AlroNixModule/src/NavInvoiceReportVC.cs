@@ -307,6 +307,7 @@ namespace AlroNix.Module
             aCreateNAVInvoiceReportXML.ConfirmationMessage = "aCreateNAVInvoiceReportXML";
             aCreateNAVInvoiceReportXML.Id = "aCreateNAVInvoiceReportXML";
             aCreateNAVInvoiceReportXML.TargetObjectType = typeof(NAVInvoiceReport);
+            aCreateNAVInvoiceReportXML.SelectionDependencyType = SelectionDependencyType.RequireMultipleObjects;
             aCreateNAVInvoiceReportXML.ToolTip = null;
             aCreateNAVInvoiceReportXML.Execute += new SimpleActionExecuteEventHandler(aCreateNAVInvoiceReportXML_Execute);
             Actions.Add(aCreateNAVInvoiceReportXML);
