@@ -92,7 +92,7 @@ Public Class StandInChainTests
             Using window As New Window(app, TemplateContext.ApplicationWindow, True, controllers.ToArray()), form As New DevExpress.ExpressApp.Win.MainForm(app, window)
                 form.Show()
                 Dim navigation = window.GetController(Of DevExpress.ExpressApp.SystemModule.ShowNavigationItemController)().ShowNavigationItemAction
-                ' ContractsVC handles the selection of the Contracts_ListView_* lists (ContractsVC.4.vb) while it is active on them
+                ' ContractsVC handles the selection of the Contracts_ListView_* lists (ContractsVC.SelectionCloneAndInvoice.vb) while it is active on them
                 For Each id In {"Contracts_ListView_Signed", "Contracts_ListView", "Contracts_ListView_Technical", "FixedAssetsCard_ListView"}
                     navigation.DoExecute(navigation.Items.SelectMany(Function(g) g.Items).First(Function(i) i.Id = id))
                     Assert.Equal(id, window.View.Id)
