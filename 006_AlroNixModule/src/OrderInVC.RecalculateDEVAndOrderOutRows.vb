@@ -108,7 +108,7 @@ Partial Public Class OrderInVC
     ''' <summary>
     ''' Values 0 and 1 are fixed and should not be renumbered.
     ''' </summary>
-#If REPEATED_IN_ORDERINVC_14 Then
+#If REPEATED_IN_ORDERINVC_GENERATEFINALINVOICE Then
     Private Enum eInvoiceRows_Mode_DeliveryNoteOutRows_Or_OrderInRows
         eDeliveryNoteOutRows = 0
         eOrderInRows = 1
