@@ -30,7 +30,7 @@ Partial Public Class BusinessDirectory_VC
 
     Private Sub aOpenDashboardforView_Execute(sender As Object, e As DevExpress.ExpressApp.Actions.SimpleActionExecuteEventArgs) Handles aOpenDashboardforView.Execute
         Dim OS As XPObjectSpace = TryCast(View.ObjectSpace, XPObjectSpace)
-        Dim BD As BusinessDirectory = TryCast(View.SelectedObjects.Item(0), BusinessDirectory)
+        Dim BD As BusinessDirectory = TryCast(If(View.SelectedObjects.Count > 0, View.SelectedObjects.Item(0), Nothing), BusinessDirectory)
 
 
         If BD Is Nothing = False Then
