@@ -26,6 +26,7 @@ Imports DevExpress.DataAccess.ConnectionParameters
 Imports DevExpress.DataAccess.Sql
 Partial Public Class DashboardViewerVC
     Inherits ViewController
+    Private _strTempDashboardPath As String
     Public Sub New()
         InitializeComponent()
         Me.RegisterActions(components)
@@ -48,7 +49,9 @@ Partial Public Class DashboardViewerVC
         If _DashboardViewerPropertyEditor IsNot Nothing Then
             AddHandler _DashboardViewerPropertyEditor.ASPxDashboardViewer.ConfigureDataConnection, AddressOf _DashboardViewerPropertyEditor_ASPxDashboardViewer_ConfigureDataConnection
             Dim objDashboard As Dashboard = TryCast(View.SelectedObjects(0), Dashboard)
-            Dim strPath As String = Path.Combine(System.IO.Path.GetTempPath(), System.IO.Path.GetTempPath(), Path.GetFileName(objDashboard.XMLFileData.FileName))
+            DeleteTempDashboardFile()
+            Dim strPath As String = Path.Combine(System.IO.Path.GetTempPath(), Guid.NewGuid().ToString("N") & "_" & Path.GetFileName(objDashboard.XMLFileData.FileName))
+            _strTempDashboardPath = strPath
             Dim file As Stream = New FileStream(strPath, FileMode.Create, FileAccess.Write)
             objDashboard.XMLFileData.SaveToStream(file)
             file.Close()
@@ -85,6 +88,19 @@ Partial Public Class DashboardViewerVC
                     _SQLConnectionParameters.ServerName = objDashboad.SQLServer
                     e.ConnectionParameters = _SQLConnectionParameters
             End Select
+        End If
+    End Sub
+    Protected Overrides Sub OnDeactivated()
+        DeleteTempDashboardFile()
+        MyBase.OnDeactivated()
+    End Sub
+    Private Sub DeleteTempDashboardFile()
+        If Not String.IsNullOrEmpty(_strTempDashboardPath) Then
+            Try
+                System.IO.File.Delete(_strTempDashboardPath)
+            Catch ex As IOException
+            End Try
+            _strTempDashboardPath = Nothing
         End If
     End Sub
     Private Sub _DashboardViewerPropertyEditor_ASPxDashboardViewer_PreRender(ByVal sender As Object, ByVal e As System.EventArgs)
