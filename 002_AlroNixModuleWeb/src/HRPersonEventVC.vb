@@ -66,6 +66,19 @@ Public Class HRPersonEventVC
 
   End Sub
   ''' <summary>
+  ''' The frame's controllers outlive this view, so the actions switched off above are switched
+  ''' back on under the same "" key for the next view.
+  ''' </summary>
+  Protected Overrides Sub OnDeactivated()
+    If View.Id = "HRPersonEvent_ListView_Subcontractor" Then
+      Me.Frame.GetController(Of DevExpress.ExpressApp.Scheduler.Web.SchedulerActionsController)().EditSeriesAction.Active.SetItemValue("", True)
+      Me.Frame.GetController(Of DevExpress.ExpressApp.Scheduler.Web.SchedulerActionsController)().OpenSeriesAction.Active.SetItemValue("", True)
+      Me.Frame.GetController(Of DevExpress.ExpressApp.Scheduler.Web.SchedulerActionsController)().RestoreOccurrenceAction.Active.SetItemValue("", True)
+      Me.Frame.GetController(Of ListViewController)().EditAction.Active.SetItemValue("", True)
+    End If
+    MyBase.OnDeactivated()
+  End Sub
+  ''' <summary>
   ''' Limits resources to HRPerson records linked to users of any contact of the logged-in user's
   ''' Customers record.
   ''' </summary>
@@ -83,6 +96,13 @@ Public Class HRPersonEventVC
     UserCurrent = os.GetObjectByKey(Of DevExpress.Persistent.BaseImpl.User)(os.GetKeyValue(DevExpress.ExpressApp.SecuritySystem.CurrentUser))
 
     ContactItem = os.FindObject(Of Contacts)(CriteriaOperator.Parse("User=?", UserCurrent))
+    If ContactItem Is Nothing Then
+      ' A user without a contact record sees no people.
+      If col IsNot Nothing Then
+        col.CriteriaString = "1=2"
+      End If
+      Exit Sub
+    End If
 
     ' ContactItem is reused as the loop variable; the user's own contact is not needed after this
     ' line.
@@ -91,6 +111,7 @@ Public Class HRPersonEventVC
     Dim Criteria As String = ""
 
     For Each ContactItem In ContactCustomers.Contacts
+      If ContactItem.User Is Nothing Then Continue For
 
       FoundPerson = os.FindObject(Of HRPerson)(CriteriaOperator.Parse("User.Oid=?", ContactItem.User.Oid.ToString))
       If FoundPerson IsNot Nothing Then
