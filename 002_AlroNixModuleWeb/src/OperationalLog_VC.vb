@@ -60,7 +60,7 @@ Partial Public Class OperationalLog_VC
             Dim OperationalLogP As OperationalLog = TryCast(View.SelectedObjects.Item(0), OperationalLog)
             Dim AppUser As User = IOS.GetObjectByKey(Of User)(IOS.GetKeyValue(SecuritySystem.CurrentUser))
             Dim C As Contacts = IOS.FindObject(Of Contacts)(CriteriaOperator.Parse("User=?", AppUser))
-            Dim WP As WorkPlace = IOS.FindObject(Of WorkPlace)(CriteriaOperator.Parse("Customers=?", C.Customers))
+            Dim WP As WorkPlace = If(C Is Nothing, Nothing, IOS.FindObject(Of WorkPlace)(CriteriaOperator.Parse("Customers=?", C.Customers)))
             Dim WS As WorkState = IOS.FindObject(Of WorkState)(CriteriaOperator.Parse("IsOperationalLog = True"))
             ' Nothing is filled unless a workplace, a work state flagged IsOperationalLog and
             ' matching parameters are all found.
@@ -87,6 +87,7 @@ Partial Public Class OperationalLog_VC
             Frame.GetController(Of ModificationsController).SaveAndNewAction.Active.SetItemValue("", True)
         End If
         If View.Id = "OperationalLog_ListView_Support" Then
+            Frame.GetController(Of DevExpress.ExpressApp.Web.SystemModule.ListViewController).EditAction.Active.SetItemValue("", True)
         End If
 
         If View.Id = "ReportViewer_DetailView" Then
@@ -100,7 +101,7 @@ Partial Public Class OperationalLog_VC
     Private Sub aOperationLog_PrintLog_Execute_Execute(sender As Object, e As DevExpress.ExpressApp.Actions.SimpleActionExecuteEventArgs) Handles aOperationLog_PrintLog_Execute.Execute
         Dim OS As XPObjectSpace = TryCast(View.ObjectSpace, XPObjectSpace)
         Dim ol_VL_PU As OperationLog_ViewLogs_PopUp = TryCast(View.SelectedObjects.Item(0), OperationLog_ViewLogs_PopUp)
-        Dim OL As OperationalLog = OS.FindObject(Of OperationalLog)(CriteriaOperator.Parse("WorkPlace.Oid=?", ol_VL_PU.WorkPlace.Oid))
+        Dim OL As OperationalLog = If(ol_VL_PU.WorkPlace Is Nothing, Nothing, OS.FindObject(Of OperationalLog)(CriteriaOperator.Parse("WorkPlace.Oid=?", ol_VL_PU.WorkPlace.Oid)))
         If OL Is Nothing = False Then
             Dim R As ReportData = OL.OperationalLogParameters.ReportData
             ' Seconds are fixed at zero. FromDateHour 8 and FromDateMin 30 give 08:30:00 on the
@@ -138,28 +139,27 @@ Partial Public Class OperationalLog_VC
     ''' </summary>
     Private Sub aOperationLog_PrintLogs_Execute(sender As Object, e As DevExpress.ExpressApp.Actions.SimpleActionExecuteEventArgs) Handles aOperationLog_PrintLogs.Execute
         Dim OS_NEW As XPObjectSpace = Application.CreateObjectSpace
-        Dim OL As OperationalLog = OS_NEW.GetObject(View.SelectedObjects.Item(0))
+        Dim OL As OperationalLog = If(View.SelectedObjects.Count > 0, OS_NEW.GetObject(View.SelectedObjects.Item(0)), Nothing)
         Dim O_VL_PU As OperationLog_ViewLogs_PopUp = OS_NEW.CreateObject(Of OperationLog_ViewLogs_PopUp)()
         ' The view id picks the workplace type, General or HFR. Any other view leaves WorkPlace
         ' unset.
         If View.Id = "OperationalLog_ListView_Support" Then
             Dim AppUser As User = OS_NEW.GetObjectByKey(Of User)(OS_NEW.GetKeyValue(SecuritySystem.CurrentUser))
             Dim C As Contacts = OS_NEW.FindObject(Of Contacts)(CriteriaOperator.Parse("User=?", AppUser))
-            Dim WP As WorkPlace = OS_NEW.FindObject(Of WorkPlace)(CriteriaOperator.Parse("Customers=? and OperationalLogType='General'", C.Customers))
+            Dim WP As WorkPlace = If(C Is Nothing, Nothing, OS_NEW.FindObject(Of WorkPlace)(CriteriaOperator.Parse("Customers=? and OperationalLogType='General'", C.Customers)))
 
             O_VL_PU.WorkPlace = WP
         End If
         If View.Id = "OperationalLog_ListView_Support_HFR" Then
             Dim AppUser As User = OS_NEW.GetObjectByKey(Of User)(OS_NEW.GetKeyValue(SecuritySystem.CurrentUser))
             Dim C As Contacts = OS_NEW.FindObject(Of Contacts)(CriteriaOperator.Parse("User=?", AppUser))
-            Dim WP As WorkPlace = OS_NEW.FindObject(Of WorkPlace)(CriteriaOperator.Parse("Customers=? and OperationalLogType='HFR'", C.Customers))
+            Dim WP As WorkPlace = If(C Is Nothing, Nothing, OS_NEW.FindObject(Of WorkPlace)(CriteriaOperator.Parse("Customers=? and OperationalLogType='HFR'", C.Customers)))
 
             O_VL_PU.WorkPlace = WP
         End If
 
-        ' CustomersFrom is taken from the first selected log, so at least one row must be
-        ' selected.
-        O_VL_PU.CustomersFrom = OL.CustomersFrom
+        ' CustomersFrom is taken from the first selected log; with no row selected it stays empty.
+        If OL IsNot Nothing Then O_VL_PU.CustomersFrom = OL.CustomersFrom
         e.ShowViewParameters.CreatedView = Application.CreateDetailView(OS_NEW, "OperationLog_ViewLogs_PopUp_DetailView", True, O_VL_PU)
         e.ShowViewParameters.TargetWindow = TargetWindow.Current
         e.ShowViewParameters.NewWindowTarget = NewWindowTarget.Default
@@ -177,7 +177,7 @@ Partial Public Class OperationalLog_VC
 
         Dim AppUser As User = xOS.GetObjectByKey(Of User)(xOS.GetKeyValue(SecuritySystem.CurrentUser))
         Dim C As Contacts = xOS.FindObject(Of Contacts)(CriteriaOperator.Parse("User=?", AppUser))
-        Dim WP As WorkPlace = xOS.FindObject(Of WorkPlace)(CriteriaOperator.Parse("Customers=?", C.Customers))
+        Dim WP As WorkPlace = If(C Is Nothing, Nothing, xOS.FindObject(Of WorkPlace)(CriteriaOperator.Parse("Customers=?", C.Customers)))
         Dim WS As WorkState = xOS.FindObject(Of WorkState)(CriteriaOperator.Parse("IsOperationalLog = True"))
         If (WP Is Nothing = False) And (WS Is Nothing = False) Then
             Dim OperationalLogParameters As OperationalLogParameters = xOS.FindObject(Of OperationalLogParameters)(CriteriaOperator.Parse("CustomersFrom=? AND WorkPlace=?", WP.CustomersFrom, WP))
@@ -195,6 +195,7 @@ Partial Public Class OperationalLog_VC
                 e.ShowViewParameters.NewWindowTarget = NewWindowTarget.Default
             End If
         End If
+        If e.ShowViewParameters.CreatedView Is Nothing Then OS.Dispose()
 
     End Sub
 
