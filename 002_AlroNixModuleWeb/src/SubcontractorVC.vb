@@ -153,6 +153,11 @@ Partial Public Class SubcontractorVC
             _EditAction.Active.SetItemValue("", True)
         End If
 
+        If View.Id = "RegistryHeader_ListView_Subcontractor" Then
+            Dim _EditAction As ActionBase = Frame.GetController(Of ListViewController)().EditAction
+            _EditAction.Active.SetItemValue("", True)
+        End If
+
         If View.Id = "SubcontractorDocuments_ListView" Then
             Dim _EditAction As ActionBase = Frame.GetController(Of ListViewController)().EditAction
             _EditAction.Active.SetItemValue("", True)
@@ -166,7 +171,7 @@ Partial Public Class SubcontractorVC
     ''' </summary>
     Private Sub aSubcontractorNavigationDisable_CustomizePopupWindowParams(ByVal sender As Object, ByVal e As DevExpress.ExpressApp.Actions.CustomizePopupWindowParamsEventArgs) Handles aSubcontractorNavigationDisable.CustomizePopupWindowParams
         Dim _Appliction As XPObjectSpace = CType(Application.CreateObjectSpace(), XPObjectSpace)
-        Dim _uow As UnitOfWork = New UnitOfWork(_Appliction.Session.DataLayer)
+        Using _uow As UnitOfWork = New UnitOfWork(_Appliction.Session.DataLayer)
         ' The cast throws InvalidCastException unless the security user key is a Guid.
         Dim _MasterKey As Guid = CType(SecuritySystem.CurrentUserId, Guid)
         Dim _xpCollection As XPCollection(Of ModelNavigation) = New XPCollection(Of ModelNavigation)(_uow, CriteriaOperator.Parse("MasterKey=?", _MasterKey))
@@ -210,6 +215,7 @@ Partial Public Class SubcontractorVC
                 e.View.Caption &= " (" & _SubcontractorRoles.ShortName & ")"
             End If
         End If
+        End Using
     End Sub
     ''' <summary>
     ''' Denies each chosen entry for the selected roles. A row is created only if none exists for
@@ -231,7 +237,7 @@ Partial Public Class SubcontractorVC
     End Sub
     Private Sub aSubcontractorNavigationEnable_CustomizePopupWindowParams(ByVal sender As Object, ByVal e As DevExpress.ExpressApp.Actions.CustomizePopupWindowParamsEventArgs) Handles aSubcontractorNavigationEnable.CustomizePopupWindowParams
         Dim _Appliction As XPObjectSpace = CType(Application.CreateObjectSpace(), XPObjectSpace)
-        Dim _uow As UnitOfWork = New UnitOfWork(_Appliction.Session.DataLayer)
+        Using _uow As UnitOfWork = New UnitOfWork(_Appliction.Session.DataLayer)
         Dim _MasterKey As Guid = CType(SecuritySystem.CurrentUserId, Guid)
         Dim _xpCollection As XPCollection(Of ModelNavigation) = New XPCollection(Of ModelNavigation)(_uow, CriteriaOperator.Parse("MasterKey=?", _MasterKey))
         _uow.Delete(_xpCollection)
@@ -264,6 +270,7 @@ Partial Public Class SubcontractorVC
                 e.View.Caption &= " (" & _SubcontractorRoles.ShortName & ")"
             End If
         End If
+        End Using
     End Sub
     ''' <summary>
     ''' Re-enables entries by deleting their deny rows. Choosing an entry that is already enabled
