@@ -182,7 +182,7 @@ Partial Public Class WorkSheet_VC
     Protected Overrides Sub aCloseWorkSheet_Subcontractor_Execute(ByVal sender As Object, ByVal e As DevExpress.ExpressApp.Actions.PopupWindowShowActionExecuteEventArgs)
         MyBase.aCloseWorkSheet_Subcontractor_Execute(sender, e)
         ' Any failure, including a missing work sheet file, skips CommitChanges. Changes made so
-        ' far stay pending instead of being saved.
+        ' far are rolled back instead of being saved.
         Try
             Dim os As XPObjectSpace = TryCast(View.ObjectSpace, XPObjectSpace)
             Dim _CloseWorksheet_Subcontractor As CloseWorkSheet_SubcontractorpopUp = os.GetObject(Of CloseWorkSheet_SubcontractorpopUp)(TryCast(e.PopupWindow.View.SelectedObjects(0), CloseWorkSheet_SubcontractorpopUp))
@@ -228,6 +228,7 @@ Partial Public Class WorkSheet_VC
 
 
         Catch ex As Exception
+            View.ObjectSpace.Rollback()
             MsgBox(ex.Message)
         End Try
 
