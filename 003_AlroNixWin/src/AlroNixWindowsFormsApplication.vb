@@ -56,8 +56,6 @@ Public Class AlroNixWindowsFormsApplication
   End Sub
 
   Protected Overrides Sub OnLoggingOn(ByVal args As DevExpress.ExpressApp.LogonEventArgs)
-    Dim sconn As String = ""
-
     MyBase.OnLoggingOn(args)
 
     Dim ChangeLogonParam As ChangeLogon = TryCast(args.LogonParameters, ChangeLogon)
@@ -71,7 +69,7 @@ Public Class AlroNixWindowsFormsApplication
     Dim an As AssemblyName = AssemblyName.GetAssemblyName(System.Windows.Forms.Application.StartupPath & "\AlroNix.Module.dll")
     GeneralFunction.GLOBAL_MainModuleVersion = an.Version.ToString()
 
-    GeneralFunction.GLOBAL_ConnectionString = sconn
+    GeneralFunction.GLOBAL_ConnectionString = MyBase.ConnectionString
     GeneralFunction.GLOBAL_WINFormCaption = String.Format("AlroNix Framework version: {0} [{1}]", System.Windows.Forms.Application.ProductVersion, an.Version.ToString())
     GeneralFunction.GLOBAL_WINFormCaption &= String.Format(", ({0})", GeneralFunction.GLOBAL_Company_Info)
 
@@ -103,15 +101,17 @@ Public Class AlroNixWindowsFormsApplication
     Try
       Dim v As String = "http://service.example/Chat/SecuritySSL.ashx?id=" & UCase(GeneralFunction.GLOBAL_Company)
       Dim request As HttpWebRequest = TryCast(WebRequest.Create(v), HttpWebRequest)
-      Dim response As HttpWebResponse = TryCast(request.GetResponse(), HttpWebResponse)
-      Dim reader As StreamReader = New StreamReader(response.GetResponseStream())
-      sconn = reader.ReadToEnd()
+      Using response As HttpWebResponse = TryCast(request.GetResponse(), HttpWebResponse)
+        Using reader As StreamReader = New StreamReader(response.GetResponseStream())
+          sconn = reader.ReadToEnd()
+        End Using
+      End Using
       sconn = Encoding.UTF8.GetString(Convert.FromBase64String(sconn))
       Dim encrypkey As String = "<ENCRYPTION_KEY>"
       Dim encriv As String = "<ENCRYPTION_IV>"
       sconn = EncryptDecrypt.AESDecrypt(sconn, encrypkey, encriv)
     Catch ex As Exception
-
+      Throw
     End Try
 
     Return sconn
@@ -124,9 +124,11 @@ Public Class AlroNixWindowsFormsApplication
     Try
       Dim v As String = "http://service.example/Chat/GetInfoSSL.ashx?id=" & UCase(GeneralFunction.GLOBAL_Company)
       Dim request As HttpWebRequest = TryCast(WebRequest.Create(v), HttpWebRequest)
-      Dim response As HttpWebResponse = TryCast(request.GetResponse(), HttpWebResponse)
-      Dim reader As StreamReader = New StreamReader(response.GetResponseStream())
-      sconn = reader.ReadToEnd()
+      Using response As HttpWebResponse = TryCast(request.GetResponse(), HttpWebResponse)
+        Using reader As StreamReader = New StreamReader(response.GetResponseStream())
+          sconn = reader.ReadToEnd()
+        End Using
+      End Using
       sconn = Encoding.UTF8.GetString(Convert.FromBase64String(sconn))
       Dim encrypkey As String = "<ENCRYPTION_KEY>"
       Dim encriv As String = "<ENCRYPTION_IV>"
@@ -355,6 +357,8 @@ Public Class AlroNixWindowsFormsApplication
     Dim CurrentUser As DevExpress.Persistent.BaseImpl.User = objSpace.FindObject(Of User)(DevExpress.Data.Filtering.CriteriaOperator.Parse("Oid=?", SecuritySystem.CurrentUserId))
 
     LockingModule.ReleaseAllLocking(UOW, CurrentUser)
+    UOW.Dispose()
+    objSpace.Dispose()
 
     SISPushInfoSSL()
   End Sub
@@ -368,6 +372,8 @@ Public Class AlroNixWindowsFormsApplication
     Dim CurrentUser As DevExpress.Persistent.BaseImpl.User = objSpace.FindObject(Of User)(DevExpress.Data.Filtering.CriteriaOperator.Parse("Oid=?", SecuritySystem.CurrentUserId))
 
     LockingModule.ReleaseAllLocking(UOW, CurrentUser)
+    UOW.Dispose()
+    objSpace.Dispose()
   End Sub
 
   Private Sub SISPushInfoSSL()
@@ -382,6 +388,8 @@ Public Class AlroNixWindowsFormsApplication
 
       psi.UserName = CurrentUser.UserName
       psi.FullName = CurrentUser.FullName
+      UOW.Dispose()
+      objSpace.Dispose()
       sconn = JsonConvert.SerializeObject(psi)
 
       Dim encrypkey As String = "<ENCRYPTION_KEY>"
@@ -392,9 +400,11 @@ Public Class AlroNixWindowsFormsApplication
 
       Dim vstring As String = "http://service.example/Chat/PushInfoSSL.ashx?id=" & sconn
       Dim request As HttpWebRequest = TryCast(WebRequest.Create(vstring), HttpWebRequest)
-      Dim response As HttpWebResponse = TryCast(request.GetResponse(), HttpWebResponse)
-      Dim reader As StreamReader = New StreamReader(response.GetResponseStream())
-      sconn = reader.ReadToEnd()
+      Using response As HttpWebResponse = TryCast(request.GetResponse(), HttpWebResponse)
+        Using reader As StreamReader = New StreamReader(response.GetResponseStream())
+          sconn = reader.ReadToEnd()
+        End Using
+      End Using
 
       GeneralFunction.GLOBAL_ActivityID = sconn
     Catch ex As Exception
