@@ -41,7 +41,7 @@ Partial Public Class ABRQueryVC
         Dim detailobjectspace As XPObjectSpace = DirectCast(Application.CreateObjectSpace, XPObjectSpace)
 
         Dim CollectionSource As New CollectionSource(detailobjectspace, GetType(CustomersFrom))
-        e.View = Application.CreateListView("CustomersFrom_ListView_Select", CollectionSource, False)
+        e.View = Application.CreateListView("CustomersFrom_ListView_Select", CollectionSource, True)
 
     End Sub
 
@@ -49,7 +49,7 @@ Partial Public Class ABRQueryVC
         Dim os As XPObjectSpace = TryCast(View.ObjectSpace, XPObjectSpace)
         ' New rows go through their own unit of work on the same data layer, so they are saved
         ' apart from the view's object space.
-        Dim unitofwork As New UnitOfWork(os.Session.DataLayer)
+        Using unitofwork As New UnitOfWork(os.Session.DataLayer)
 
         Dim CustomerFrom As CustomersFrom
         ' The header is the master object of this nested list's property collection source.
@@ -73,6 +73,7 @@ Partial Public Class ABRQueryVC
             'Commit the transaction.
             unitofwork.CommitChanges()
         End If
+        End Using
 
 
         ' The rows were committed outside the view's object space, so the nested list shows them
@@ -125,6 +126,7 @@ Partial Public Class ABRQueryVC
     Private Sub aPrintABRReport_Execute(ByVal sender As Object, ByVal e As DevExpress.ExpressApp.Actions.SimpleActionExecuteEventArgs) Handles aPrintABRReport.Execute
         Dim os As XPObjectSpace = TryCast(View.ObjectSpace, XPObjectSpace)
 
+        If View.SelectedObjects.Count = 0 Then Return
         Dim _ABR As ABRQueryHeader = TryCast(View.SelectedObjects(0), ABRQueryHeader)
         If _ABR Is Nothing Then Return
         ' The report is found by its exact Name, so renaming the ReportData breaks this lookup.
@@ -142,7 +144,7 @@ Partial Public Class ABRQueryVC
     Private Sub aPCICheck_ABRReport_Execute(ByVal sender As Object, ByVal e As DevExpress.ExpressApp.Actions.SimpleActionExecuteEventArgs) Handles aPCICheck_ABRReport.Execute
         Dim os As XPObjectSpace = TryCast(View.ObjectSpace, XPObjectSpace)
         ' One unit of work is shared by every ReconfigurePCI call in the loop.
-        Dim unitOfWork As New UnitOfWork(os.Session.DataLayer)
+        Using unitOfWork As New UnitOfWork(os.Session.DataLayer)
 
         ' Progress runs from 1 in steps of 1 up to the selection count; with 5 rows this is
         ' InitWork(1, 1, 5), then five DoWork, then one FinalWork.
@@ -154,6 +156,7 @@ Partial Public Class ABRQueryVC
             Call GLFunctions.ReconfigurePCI(unitOfWork, _obj.CustomersFrom, _obj.Customers, _obj.PartnerType, _obj.ConnectInfo)
         Next
         RaiseEvent FinalWork()
+        End Using
     End Sub
 
 #Region "ABRQueryGLDetails_ListView_Popup"
