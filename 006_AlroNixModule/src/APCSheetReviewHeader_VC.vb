@@ -119,8 +119,11 @@ Partial Public Class APCSheetReviewHeader_VC
             End If
             ' FileMode.Create overwrites an earlier copy with the same name.
             Dim _PhotoStream As Stream = New FileStream(fileName, FileMode.Create)
-            _APCSheetReviewHeaderPhotos.PhotoFile.SaveToStream(_PhotoStream)
-            _PhotoStream.Close()
+            Try
+                _APCSheetReviewHeaderPhotos.PhotoFile.SaveToStream(_PhotoStream)
+            Finally
+                _PhotoStream.Close()
+            End Try
             ' Opens the file with the program the shell associates with its extension.
             System.Diagnostics.Process.Start(fileName)
         End If
@@ -133,11 +136,14 @@ Partial Public Class APCSheetReviewHeader_VC
     Private Function LoadOtherFile(ByVal _ActFile As String, ByVal _FileData As FileData) As FileData
         Dim _FileStream As New FileStream(_ActFile, FileMode.Open, FileAccess.Read)
         Dim _StreamReader As New StreamReader(_FileStream)
-        _FileStream.Seek(0, SeekOrigin.Begin)
-        _FileData.LoadFromStream(_ActFile, _FileStream)
-        _FileData.FileName = Path.GetFileName(_ActFile)
-        _StreamReader.Close()
-        _FileStream.Close()
+        Try
+            _FileStream.Seek(0, SeekOrigin.Begin)
+            _FileData.LoadFromStream(_ActFile, _FileStream)
+            _FileData.FileName = Path.GetFileName(_ActFile)
+        Finally
+            _StreamReader.Close()
+            _FileStream.Close()
+        End Try
         Return _FileData
     End Function
 
