@@ -49,10 +49,10 @@ Public Class APCSheetReviewRows
         Set(ByVal value As Double)
             SetPropertyValue("EstimatedHato", _EstimatedHato, value)
             ' Recomputed only on edits, not while XPO loads or saves, so stored totals read back
-            ' unchanged. APCSheetByTerritorial must be assigned before this property, since its
+            ' unchanged. The total is taken only once APCSheetByTerritorial is assigned, since its
             ' Area is read here. Example: 2.5 per area with Area 40 gives 100. Changing
             ' APCSheetByTerritorial later does not recompute the total.
-            If Not Session.IsObjectsLoading And Not Session.IsObjectsSaving Then
+            If Not Session.IsObjectsLoading And Not Session.IsObjectsSaving AndAlso APCSheetByTerritorial IsNot Nothing Then
                 Estimatedto = value * APCSheetByTerritorial.Area
             End If
         End Set
