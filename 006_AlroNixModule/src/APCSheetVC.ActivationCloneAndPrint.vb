@@ -130,6 +130,7 @@ Partial Public Class APCSheetVC
             Frame.GetController(Of LinkUnlinkController)().Active.SetItemValue("", True)
             Frame.GetController(Of CloneObjectViewController)().Active.SetItemValue("", True)
             Frame.GetController(Of NewObjectViewController)().Active.SetItemValue("", True)
+            RemoveHandler Frame.GetController(Of DeleteObjectsViewController)().DeleteAction.Executed, AddressOf APCSheetHeader_APCSheetPresentation_ListView_DeleteAction_Executed
         End If
         If View.Id = "APCSheetHeader_APCSheetCreditClassificationFinancialRows_ListView" Then
             Frame.GetController(Of LinkUnlinkController)().Active.SetItemValue("", True)
@@ -255,24 +256,26 @@ Partial Public Class APCSheetVC
             ' valid path. The file name comes from DocumentNumber, so characters that are not
             ' allowed in file names make FileStream throw.
             Dim fileName As String = Path.GetTempPath() & header.DocumentNumber & " szerződés.pdf"
-            Dim exportStream As New FileStream(fileName, FileMode.Create)
-            report.ExportToPdf(exportStream)
-            ' The write stream must be closed before the file is opened again. A FileStream
-            ' opened for writing only shares read access, so the second open below would fail.
-            exportStream.Close()
+            Try
+                Using exportStream As New FileStream(fileName, FileMode.Create)
+                    report.ExportToPdf(exportStream)
+                    ' The write stream must be closed before the file is opened again. A FileStream
+                    ' opened for writing only shares read access, so the second open below would fail.
+                End Using
 
-            Dim loadStream As New FileStream(fileName, FileMode.Open)
-            header.PDFOriginal = New FileData(osMain.Session)
-            ' The stored file name matches the temporary file's name.
-            header.PDFOriginal.LoadFromStream(header.DocumentNumber & " szerződés.pdf", loadStream)
-            loadStream.Close()
+                Using loadStream As New FileStream(fileName, FileMode.Open)
+                    header.PDFOriginal = New FileData(osMain.Session)
+                    ' The stored file name matches the temporary file's name.
+                    header.PDFOriginal.LoadFromStream(header.DocumentNumber & " szerződés.pdf", loadStream)
+                End Using
 
-            ' The commit runs before the temporary file is removed.
-            osMain.CommitChanges()
-
-            If File.Exists(fileName) Then
-                File.Delete(fileName)
-            End If
+                ' The commit runs before the temporary file is removed.
+                osMain.CommitChanges()
+            Finally
+                If File.Exists(fileName) Then
+                    File.Delete(fileName)
+                End If
+            End Try
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.Critical, String.Format(CaptionHelper.GetLocalizedText("Exceptions\AlroNixExceptions", "MsgBoxCheckItAgain")))
         End Try
@@ -315,6 +318,7 @@ Partial Public Class APCSheetVC
                 Throw New Exception("*Váratlan hiba történt, a folyamat megszakadt!")
             End If
 
+            Dim rowIndex As Integer = mainObject.APCSheetByProducts.Count
             For Each row As ProductsFunding In e.PopupWindow.View.SelectedObjects
                 ' New rows are created and committed in osSub, separately from the header's
                 ' own object space. The header's view only sees them after the refresh further
@@ -327,7 +331,8 @@ Partial Public Class APCSheetVC
                     .Products = osSub.GetObject(row.Products)
                     .MaxContractQuantity = row.MaxContractQuantity
                     .FundingHatoHUF = row.FundingHatoHUF
-                    .RowIndex = mainObject.APCSheetByProducts.Count
+                    .RowIndex = rowIndex
+                    rowIndex += 1
                     .ColleteralHatoHUF = row.CollateralhatoHUF
 
                     Dim expirationYear As Integer = GetSQLTime(osSub.Session).Year
