@@ -18,7 +18,7 @@ Partial Public Class APCSheetVC
         ' only shown to the user.
         Try
             'Parent & popup window
-            Dim tObjectSpace As XPObjectSpace = Application.CreateObjectSpace
+            Using tObjectSpace As XPObjectSpace = Application.CreateObjectSpace
             ' Edits are made in a separate object space, so the header is fetched into it from the
             ' master object of this nested list. Changes become visible to the view only after the
             ' commit and the refresh below.
@@ -42,6 +42,7 @@ Partial Public Class APCSheetVC
             'Refresh
             tObjectSpace.CommitChanges()    'This will automatically call the objectspace_objectschanged event
             OriginalObjectSpaceRefresh()
+            End Using
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.Critical, String.Format(CaptionHelper.GetLocalizedText("Exceptions\AlroNixExceptions", "MsgBoxCheckItAgain")))
         End Try
@@ -62,7 +63,7 @@ Partial Public Class APCSheetVC
     Private Sub aAPCSheetByTerritorialNo_New_Execute(ByVal sender As Object, ByVal e As PopupWindowShowActionExecuteEventArgs) Handles aAPCSheetByTerritorialNo_New.Execute
         Try
             'Parent & popup window
-            Dim tObjectSpace As XPObjectSpace = Application.CreateObjectSpace
+            Using tObjectSpace As XPObjectSpace = Application.CreateObjectSpace
             Dim tAPCSheetHeader As APCSheetHeader = tObjectSpace.GetObject(TryCast(TryCast(TryCast(View, ListView).CollectionSource, PropertyCollectionSource).MasterObject, APCSheetHeader))
             If tAPCSheetHeader Is Nothing Then Throw New Exception("*Váratlan hiba történt, a folyamat megszakadt!")
             Dim tAPCSheetByTerritorial_New_PopUp As APCSheetByTerritorial_New_PopUp = tObjectSpace.GetObject(TryCast(e.PopupWindow.View.SelectedObjects(0), APCSheetByTerritorial_New_PopUp))
@@ -90,6 +91,7 @@ Partial Public Class APCSheetVC
             'Refresh
             tObjectSpace.CommitChanges()    'This will automatically call the objectspace_objectschanged event
             OriginalObjectSpaceRefresh()
+            End Using
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.Critical, String.Format(CaptionHelper.GetLocalizedText("Exceptions\AlroNixExceptions", "MsgBoxCheckItAgain")))
         End Try
@@ -97,7 +99,7 @@ Partial Public Class APCSheetVC
     Private Sub aAPCSheetByTerritorialNo_Delete_Execute(ByVal sender As Object, ByVal e As SimpleActionExecuteEventArgs) Handles aAPCSheetByTerritorialNo_Delete.Execute
         Try
             'Parents & selected objects
-            Dim tObjectSpace As XPObjectSpace = Application.CreateObjectSpace
+            Using tObjectSpace As XPObjectSpace = Application.CreateObjectSpace
             Dim tAPCSheetHeader As APCSheetHeader = tObjectSpace.GetObject(TryCast(TryCast(TryCast(View, ListView).CollectionSource, PropertyCollectionSource).MasterObject, APCSheetHeader))
             If tAPCSheetHeader Is Nothing Then Throw New Exception("*Váratlan hiba történt, a folyamat megszakadt!")
             Dim tArrayList As New ArrayList()
@@ -115,7 +117,7 @@ Partial Public Class APCSheetVC
             Dim tRowIndex As Long = 1
             ' The remaining not-in-use parcels get consecutive numbers from 1, so deleting one of
             ' four leaves numbers 1 to 3.
-            Dim tXPCollection As New XPCollection(Of APCSheetByTerritorial)(tObjectSpace.Session, CriteriaOperator.Parse("APCSheetHeader=? AND Involved=False", tAPCSheetHeader))
+            Dim tXPCollection As New XPCollection(Of APCSheetByTerritorial)(tObjectSpace.Session, CriteriaOperator.Parse("APCSheetHeader=? AND Involved=False", tAPCSheetHeader), New SortProperty("RowIndex", DevExpress.Xpo.DB.SortingDirection.Ascending))
             ' When no not-in-use parcel remains, nothing is renumbered and no second commit is
             ' made.
             If tXPCollection.Count > 0 Then
@@ -126,6 +128,7 @@ Partial Public Class APCSheetVC
                 tObjectSpace.CommitChanges()
             End If
             OriginalObjectSpaceRefresh()
+            End Using
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.Critical, String.Format(CaptionHelper.GetLocalizedText("Exceptions\AlroNixExceptions", "MsgBoxCheckItAgain")))
         End Try
@@ -148,6 +151,9 @@ Partial Public Class APCSheetVC
             ' Only rows selected in the nested APCSheetByProducts list are used. Rows that already
             ' have a contract are skipped, so running the action again does not create a second
             ' contract for a row.
+            For Each tObj As APCSheetByProducts In tListPropertyEditor.ListView.SelectedObjects
+                If tObj.Contracts Is Nothing AndAlso tObjectSpace.FindObject(Of ProductsFunding)(CriteriaOperator.Parse("Products=?", tObj.Products)) Is Nothing Then Throw New Exception("*Váratlan hiba történt, a folyamat megszakadt!")
+            Next
             For Each tObj As APCSheetByProducts In tListPropertyEditor.ListView.SelectedObjects
                 'If there is no contract yet
                 If tObj.Contracts Is Nothing Then
@@ -219,7 +225,7 @@ Partial Public Class APCSheetVC
     Private Sub aAPCSheetByTerritorial_Change_Execute(ByVal sender As Object, ByVal e As PopupWindowShowActionExecuteEventArgs) Handles aAPCSheetByTerritorial_Change.Execute
         Try
             'Parent & popup window & selected objects
-            Dim tObjectSpace As XPObjectSpace = Application.CreateObjectSpace
+            Using tObjectSpace As XPObjectSpace = Application.CreateObjectSpace
             Dim tAPCSheetHeader As APCSheetHeader = tObjectSpace.GetObject(TryCast(TryCast(TryCast(View, ListView).CollectionSource, PropertyCollectionSource).MasterObject, APCSheetHeader))
             If tAPCSheetHeader Is Nothing Then Throw New Exception("*Váratlan hiba történt, a folyamat megszakadt!")
             ' The selected parcel is fetched into the new object space, so the edit is saved by
@@ -239,6 +245,7 @@ Partial Public Class APCSheetVC
             'Refresh
             tObjectSpace.CommitChanges()    'This will automatically call the objectspace_objectschanged event
             OriginalObjectSpaceRefresh()
+            End Using
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.Critical, String.Format(CaptionHelper.GetLocalizedText("Exceptions\AlroNixExceptions", "MsgBoxCheckItAgain")))
         End Try
@@ -276,7 +283,7 @@ Partial Public Class APCSheetVC
     Private Sub aAPCSheetByTerritorial_ChangeNo_Execute(ByVal sender As Object, ByVal e As PopupWindowShowActionExecuteEventArgs) Handles aAPCSheetByTerritorial_ChangeNo.Execute
         Try
             'Parent & popup window & selected objects
-            Dim tObjectSpace As XPObjectSpace = Application.CreateObjectSpace
+            Using tObjectSpace As XPObjectSpace = Application.CreateObjectSpace
             Dim tAPCSheetHeader As APCSheetHeader = tObjectSpace.GetObject(TryCast(TryCast(TryCast(View, ListView).CollectionSource, PropertyCollectionSource).MasterObject, APCSheetHeader))
             If tAPCSheetHeader Is Nothing Then Throw New Exception("*Váratlan hiba történt, a folyamat megszakadt!")
             Dim tAPCSheetByTerritorial As APCSheetByTerritorial = tObjectSpace.GetObject(TryCast(View.SelectedObjects(0), APCSheetByTerritorial))
@@ -294,6 +301,7 @@ Partial Public Class APCSheetVC
             'Refresh
             tObjectSpace.CommitChanges()    'This will automatically call the objectspace_objectschanged event
             OriginalObjectSpaceRefresh()
+            End Using
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.Critical, String.Format(CaptionHelper.GetLocalizedText("Exceptions\AlroNixExceptions", "MsgBoxCheckItAgain")))
         End Try
@@ -306,7 +314,7 @@ Partial Public Class APCSheetVC
     Private Sub aAPCSheetByTerritorial_InvolvedOUT_Execute(ByVal sender As Object, ByVal e As SimpleActionExecuteEventArgs) Handles aAPCSheetByTerritorial_InvolvedOUT.Execute
         Try
             'Parents & selected objects
-            Dim tObjectSpace As XPObjectSpace = Application.CreateObjectSpace
+            Using tObjectSpace As XPObjectSpace = Application.CreateObjectSpace
             Dim tAPCSheetHeader As APCSheetHeader = tObjectSpace.GetObject(TryCast(TryCast(TryCast(View, ListView).CollectionSource, PropertyCollectionSource).MasterObject, APCSheetHeader))
             If tAPCSheetHeader Is Nothing Then Throw New Exception("*Váratlan hiba történt, a folyamat megszakadt!")
             Dim tAPCSheetByTerritorial As APCSheetByTerritorial = tObjectSpace.GetObject(TryCast(View.SelectedObjects(0), APCSheetByTerritorial))
@@ -425,6 +433,7 @@ Partial Public Class APCSheetVC
             'commit & refresh - commit will automatically call the objectspace_objectschanged event
             tObjectSpace.CommitChanges()
             OriginalObjectSpaceRefresh()
+            End Using
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.Critical, String.Format(CaptionHelper.GetLocalizedText("Exceptions\AlroNixExceptions", "MsgBoxCheckItAgain")))
         End Try
