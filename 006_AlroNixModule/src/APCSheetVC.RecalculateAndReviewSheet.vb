@@ -31,17 +31,17 @@ Partial Public Class APCSheetVC
 
     Private Sub aAPCSheetByTerritorial_InvolvedIN_Execute(sender As Object, e As PopupWindowShowActionExecuteEventArgs) Handles aAPCSheetByTerritorial_InvolvedIN.Execute
         Try
-            Dim _objectSpace As XPObjectSpace = CType(Application.CreateObjectSpace, XPObjectSpace)
-            ' All edits go through a separate object space. Objects taken from the view and the
-            ' popup are re-fetched into it with GetObject, and nothing reaches the view until
-            ' commit and refresh.
+            Using _objectSpace As XPObjectSpace = CType(Application.CreateObjectSpace, XPObjectSpace)
+            ' All edits go through a separate object space. Objects taken from the view, and the
+            ' popup's product, are re-fetched into it with GetObject, and nothing reaches the view
+            ' until commit and refresh.
             Dim _APCSheetHeaderMaster As APCSheetHeader = _objectSpace.GetObject(TryCast(CType(TryCast(View, ListView).CollectionSource, PropertyCollectionSource).MasterObject, APCSheetHeader))
             If _APCSheetHeaderMaster Is Nothing Then Throw New Exception("*Váratlan hiba történt, a folyamat megszakadt!")
 
             Dim _APCSheetByTerritorial As APCSheetByTerritorial = _objectSpace.GetObject(TryCast(View.SelectedObjects(0), APCSheetByTerritorial))
             If _APCSheetByTerritorial Is Nothing Then Throw New Exception("*Nincs kijelölve egyetlen sor sem!")
 
-            Dim _APCSheetByTerritorialPopUpPopUp As APCSheetByTerritorial_InvolvedIN_PopUp = _objectSpace.GetObject(TryCast(CType(e.PopupWindow, Frame).View.SelectedObjects(0), APCSheetByTerritorial_InvolvedIN_PopUp))
+            Dim _APCSheetByTerritorialPopUpPopUp As APCSheetByTerritorial_InvolvedIN_PopUp = TryCast(CType(e.PopupWindow, Frame).View.SelectedObjects(0), APCSheetByTerritorial_InvolvedIN_PopUp)
             If _APCSheetByTerritorialPopUpPopUp Is Nothing Then Throw New Exception("*Váratlan hiba történt, a folyamat megszakadt!")
 
             ' A product must be chosen in the popup, because every summary below is keyed by it.
@@ -168,6 +168,7 @@ Partial Public Class APCSheetVC
             ' The changes were committed in a separate object space, so the nested list's object
             ' space is reloaded to show them.
             OriginalObjectSpaceRefresh()
+            End Using
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.Critical, String.Format(CaptionHelper.GetLocalizedText("Exceptions\AlroNixExceptions", "MsgBoxCheckItAgain")))
         End Try
@@ -268,10 +269,13 @@ Partial Public Class APCSheetVC
                 _APCSheetHeader.DeferredPaymentDay = 0
             End If
             _APCSheetHeader.ManagementDeferredPaymentDay = _APCSheetHeader.DeferredPaymentDay
-            ' The descending sort is only added when DateSigned is set. Otherwise index 0 is the
-            ' first item in the collection's existing order.
+            ' The latest expiry is searched across all product rows, whatever the collection's
+            ' order.
             If _APCSheetHeader.APCSheetByProducts.Count > 0 Then
                 _APCSheetHeader.MaxExpirationDate = _APCSheetHeader.APCSheetByProducts(0).ProductExpirationDate
+                For Each _APCSheetByProducts As APCSheetByProducts In _APCSheetHeader.APCSheetByProducts
+                    If _APCSheetByProducts.ProductExpirationDate > _APCSheetHeader.MaxExpirationDate Then _APCSheetHeader.MaxExpirationDate = _APCSheetByProducts.ProductExpirationDate
+                Next _APCSheetByProducts
             End If
             _objectSpace.CommitChanges()
             'frissítés
