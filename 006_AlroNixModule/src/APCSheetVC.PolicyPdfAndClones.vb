@@ -90,9 +90,9 @@ Partial Public Class APCSheetVC
 
         Dim actualYear As String = Now.Year.ToString
 
-        ' The popup object comes from another object space, so it is fetched into this one before
-        ' its APCParameter is used.
-        Dim SelectParameter As APCSheetHeaderSetAPCParameters_PopUp = _os.GetObject(Of APCSheetHeaderSetAPCParameters_PopUp)(TryCast(e.PopupWindow.View.SelectedObjects(0), APCSheetHeaderSetAPCParameters_PopUp))
+        ' The popup object comes from another object space, so its APCParameter is fetched into
+        ' this one before it is used.
+        Dim SelectParameter As APCSheetHeaderSetAPCParameters_PopUp = TryCast(e.PopupWindow.View.SelectedObjects(0), APCSheetHeaderSetAPCParameters_PopUp)
 
         Try
             ' One DoWork is raised per copied plot, so the maximum is the source sheet's plot
@@ -225,10 +225,16 @@ Partial Public Class APCSheetVC
                         NewAPCSheet.DeferredPaymentDay = 0
                     End If
                     NewAPCSheet.ManagementDeferredPaymentDay = NewAPCSheet.DeferredPaymentDay
-                    ' This updates MaxExpirationDate on the source sheet from its first product
-                    ' row in the collection's current order. The commit below saves it as well.
+                    ' This updates MaxExpirationDate on the source sheet from the latest
+                    ' ProductExpirationDate among its product rows. The commit below saves it as well.
                     If APCSheetObject.APCSheetByProducts.Count > 0 Then
-                        APCSheetObject.MaxExpirationDate = APCSheetObject.APCSheetByProducts(0).ProductExpirationDate
+                        Dim SourceMaxExpirationDate As Date = APCSheetObject.APCSheetByProducts(0).ProductExpirationDate
+                        For Each SourceProduct As APCSheetByProducts In APCSheetObject.APCSheetByProducts
+                            If SourceProduct.ProductExpirationDate > SourceMaxExpirationDate Then
+                                SourceMaxExpirationDate = SourceProduct.ProductExpirationDate
+                            End If
+                        Next
+                        APCSheetObject.MaxExpirationDate = SourceMaxExpirationDate
                     End If
                     _os.CommitChanges()
                 End With
