@@ -22,7 +22,7 @@ Imports DevExpress.ExpressApp.ConditionalAppearance
     Appearance("AlertPeriod - Hide AlertPeriodWeekly;AlertPeriodMonthly;DateDayBefore;PeriodHour;PeriodMinute, when AlartType=1 ", AppearanceItemType:="ViewItem", Criteria:="AlertType=1", TargetItems:="AlertPeriodWeekly;AlertPeriodMonthly;DateDayBefore;PeriodHour;PeriodMinute", Visibility:=ViewItemVisibility.Hide), _
     Appearance("AlertPeriod - Hide AlertPeriodDaily;AlertPeriodMonthly;DateDayBefore;PeriodHour;PeriodMinute, when AlartType=2 ", AppearanceItemType:="ViewItem", Criteria:="AlertType=2", TargetItems:="AlertPeriodDaily;AlertPeriodMonthly;DateDayBefore;PeriodHour;PeriodMinute", Visibility:=ViewItemVisibility.Hide), _
     Appearance("AlertPeriod - Hide AlertPeriodDaily;AlertPeriodWeekly;DateDayBefore;PeriodHour;PeriodMinute, when AlartType=3 ", AppearanceItemType:="ViewItem", Criteria:="AlertType=3", TargetItems:="AlertPeriodDaily;AlertPeriodWeekly;DateDayBefore;PeriodHour;PeriodMinute", Visibility:=ViewItemVisibility.Hide), _
-    Appearance("AlertPeriod - Hide XPCollections and properties, when AlartType in(4,5)", AppearanceItemType:="ViewItem", Criteria:="AlertType in (4,5)", TargetItems:="AlertPeriodDaily;AlertPeriodWeekly;AlertPeriodMonthly,DateDayBefore;PeriodHour;PeriodMinute", Visibility:=ViewItemVisibility.Hide)> _
+    Appearance("AlertPeriod - Hide XPCollections and properties, when AlartType in(4,5)", AppearanceItemType:="ViewItem", Criteria:="AlertType in (4,5)", TargetItems:="AlertPeriodDaily;AlertPeriodWeekly;AlertPeriodMonthly;DateDayBefore;PeriodHour;PeriodMinute", Visibility:=ViewItemVisibility.Hide)> _
 Public Class AlertPeriod
     Inherits BaseObject
 
