@@ -132,6 +132,9 @@ Public Class Apartments
         End Get
         Set(ByVal value As Double)
             SetPropertyValue(Of Double)(NameOf(AreaPriceNettoDEV), _AreaPriceNettoDEV, value)
+            If Not Session.IsObjectsLoading And Not Session.IsObjectsSaving Then
+                RecalculatePrice()
+            End If
         End Set
     End Property
 
@@ -390,8 +393,8 @@ Public Class Apartments
             s.Name = ImmoGrpTag
             s.Parent = u0_B
             s.Save()
-            UniqueObjects = s
         End If
+        UniqueObjects = s
 
 
     End Sub
@@ -664,8 +667,8 @@ Public Class Container
             s.Name = ImmoGrpTag
             s.Parent = u0_C
             s.Save()
-            UniqueObjects = s
         End If
+        UniqueObjects = s
 
 
     End Sub
@@ -879,7 +882,7 @@ Public Class DocumentAttachments
             Return _DocumentAttachmentsType
         End Get
         Set(ByVal value As DocumentAttachmentsType)
-            SetPropertyValue(Of DocumentAttachmentsType)(NameOf(DocumentAttachmentsType), _DocumentAttachmentsType, value)
+            SetPropertyValue(Of DocumentAttachmentsType)(NameOf(DocumentAttachementType), _DocumentAttachmentsType, value)
         End Set
     End Property
 

@@ -229,9 +229,8 @@ Public Class Garages
             ThisSearchCodeObject.Name = ThisSearchCode
             ThisSearchCodeObject.Parent = ThisParentRealHeader
             ThisSearchCodeObject.Save()
-            ' Set only when the leaf is new. An existing name leaves this garage's link unchanged.
-            Me.UniqueObjects = ThisSearchCodeObject
         End If
+        Me.UniqueObjects = ThisSearchCodeObject
 
     End Sub
 

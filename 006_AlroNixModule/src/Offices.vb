@@ -393,15 +393,13 @@ Public Class Offices
         Dim GroupName_L5_Current As String = ImmovableGroups.UniqueTag & "-" & Stairway.UniqueTag & "-" & Floor.UniqueTag & _UniqueTag
         ' Unlike the levels above, no dash separates the floor tag from the office UniqueTag.
         Dim GroupName_L5_Parent As UniqueObjects = Session.FindObject(Of UniqueObjects)(CriteriaOperator.Parse("Name=?", GroupName_L5_Current))
-        ' The office is linked only when the leaf is newly created. If a node with this name
-        ' already exists, UniqueObjects is left unset.
         If GroupName_L5_Parent Is Nothing Then
             GroupName_L5_Parent = New UniqueObjects(Session)
             GroupName_L5_Parent.Name = GroupName_L5_Current
             GroupName_L5_Parent.Parent = GroupName_L4_Parent
             GroupName_L5_Parent.Save()
-            Me.UniqueObjects = GroupName_L5_Parent
         End If
+        Me.UniqueObjects = GroupName_L5_Parent
 
     End Sub
 

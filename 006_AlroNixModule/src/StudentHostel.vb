@@ -123,10 +123,8 @@ Public Class StudentHostel
             ThisParentRealHeader.Name = SearchCode
             ThisParentRealHeader.Parent = ThisParent
             ThisParentRealHeader.Save()
-            ' The link is set only when the leaf node is new. If "A1-07" already exists, this
-            ' hostel's UniqueObjects stays unchanged.
-            Me.UniqueObjects = ThisParentRealHeader
         End If
+        Me.UniqueObjects = ThisParentRealHeader
 
     End Sub
 
