@@ -118,9 +118,8 @@ Public Class AssetsHandlingCPB
             ' also be before DateLastConnected, or no contact exists yet. AmountHUF_Account must
             ' be strictly over 1000: for example, 1500 is listed and 1000 is not.
             Dim f As String = " IsNull(InvoiceHeader)=False And PartnerType = 0 And InvoiceHeader.PaymentOption.PayMode in ('InTransfer','InContinuous') And GetDate(InvoiceHeader.DatePayment) < GetDate(?) and (GetDate(InvoiceHeader.DatePayment) < GetDate(DateLastConnected) OR IsNull(DateLastConnected)=True) and AmountHUF_Account>1000  And InvoiceHeader.IsStorno=False and Customers=?"
-            ' Now comes from the local clock, not GetSQLTime, so "today" follows the client's
-            ' date.
-            Dim col As XPCollection(Of PCIGroup) = New XPCollection(Of PCIGroup)(Session, CriteriaOperator.Parse(f, Now, Customers))
+            ' "Today" comes from GetSQLTime, so it follows the database server's date.
+            Dim col As XPCollection(Of PCIGroup) = New XPCollection(Of PCIGroup)(Session, CriteriaOperator.Parse(f, GetSQLTime(Session), Customers))
             Return col
         End Get
     End Property
