@@ -21,7 +21,7 @@ Public Class AssetsHandlingCPBVC
     Private Sub aToTable_AHCPB_Execute(sender As Object, e As SimpleActionExecuteEventArgs) Handles aToTable_AHCPB.Execute
         ' A separate object space commits the new row without saving other unsaved edits in
         ' the view.
-        Dim _objectSpace As XPObjectSpace = DirectCast(Application.CreateObjectSpace(), XPObjectSpace)
+        Using _objectSpace As XPObjectSpace = DirectCast(Application.CreateObjectSpace(), XPObjectSpace)
         Dim objFrom As AssetsHandlingCPB
         objFrom = TryCast(View.SelectedObjects(0), AssetsHandlingCPB)
 
@@ -51,17 +51,18 @@ Public Class AssetsHandlingCPBVC
             If dv IsNot Nothing Then
                 Dim lp As ListPropertyEditor = DirectCast(dv.FindItem("AssetsHandlingCPBActivity"), ListPropertyEditor)
 
-                If lp IsNot Nothing Then
+                If lp IsNot Nothing AndAlso lp.ListView IsNot Nothing Then
                     lp.ListView.CollectionSource.Reload()
                 End If
             End If
         End If
+        End Using
     End Sub
 
     Private Sub aToTableD_AHCPB_Execute(sender As Object, e As SimpleActionExecuteEventArgs) Handles aToTableD_AHCPB.Execute
         ' Selected rows are fetched into a separate space and deleted there. With an empty
         ' selection, the commit changes nothing.
-        Dim _objectSpace As XPObjectSpace = DirectCast(Application.CreateObjectSpace(), XPObjectSpace)
+        Using _objectSpace As XPObjectSpace = DirectCast(Application.CreateObjectSpace(), XPObjectSpace)
         Dim _objectList As New List(Of AssetsHandlingCPBActivity)
 
         Dim dv As DetailView = TryCast(Me.View, DetailView)
@@ -82,12 +83,13 @@ Public Class AssetsHandlingCPBVC
                     _objectSpace.Delete(_objectList)
 
                     _objectSpace.CommitChanges()
-                End If
 
-                ' The list is reloaded so that deleted rows disappear from the view.
-                lp.ListView.CollectionSource.Reload()
+                    ' The list is reloaded so that deleted rows disappear from the view.
+                    lp.ListView.CollectionSource.Reload()
+                End If
             End If
         End If
+        End Using
     End Sub
 
     ''' <summary>
