@@ -51,7 +51,7 @@ Public Class AssetsHandlingPCI
             Return _DateExecution
         End Get
         Set(ByVal value As DateTime)
-            SetPropertyValue(Of DateTime)("DateExecution", _DateExecution, value)
+            SetPropertyValue(Of DateTime)("DateExectution", _DateExecution, value)
         End Set
     End Property
 
