@@ -13,7 +13,7 @@ Partial Public Class AssetsPCIVC
         Dim os As XPObjectSpace = TryCast(View.ObjectSpace, XPObjectSpace)
         ' A separate unit of work on the same data layer, so the report is written and committed
         ' apart from the view's object space; the view is refreshed at the end to show it.
-        Dim _unit As New UnitOfWork(os.Session.DataLayer)
+        Using _unit As New UnitOfWork(os.Session.DataLayer)
         ' Only the first selected header is used, reloaded by Oid so it belongs to this unit of
         ' work; at least one object must be selected.
         Dim hdr As AssetsPCIHeader = _unit.GetObjectByKey(Of AssetsPCIHeader)(DirectCast(View.SelectedObjects(0), AssetsPCIHeader).Oid)
@@ -154,6 +154,7 @@ Partial Public Class AssetsPCIVC
                 Frame.GetController(Of RefreshController).RefreshAction.DoExecute()
             End If
         End If
+        End Using
 
     End Sub
 
