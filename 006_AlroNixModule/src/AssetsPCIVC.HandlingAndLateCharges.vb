@@ -226,11 +226,11 @@ Partial Public Class AssetsPCIVC
 
     Dim _LateChargesColl As XPCollection(Of LateCharges)
 
-    ' Math.Abs makes the day count the same whether the close date is before or after the due
-    ' date. The rows below always run forward from DatePayment. Example: due on the 10th, close
-    ' on the 13th gives 3, so four rows (index 0 to 3) for the 10th to the 13th. A close date on
-    ' the 7th also gives 3, so the rows still cover the 10th to the 13th.
-    _DayCount = Math.Abs(DateDiff(DateInterval.Day, _pInvoiceHeader_Session1.DatePayment.Date, _pDateClose))
+    ' A close date before the due date gives a day count of 0. The rows below always run
+    ' forward from DatePayment. Example: due on the 10th, close on the 13th gives 3, so four
+    ' rows (index 0 to 3) for the 10th to the 13th. A close date on the 7th gives 0, so only
+    ' the row for the 10th is built.
+    _DayCount = Math.Max(0L, DateDiff(DateInterval.Day, _pInvoiceHeader_Session1.DatePayment.Date, _pDateClose))
     Dim _DayIndex As Int64
     _DayIndex = 0
 
@@ -417,6 +417,7 @@ Partial Public Class AssetsPCIVC
     If _WithTransaction Then
       _Session1.CommitChanges()
     End If
+    _Session1.Dispose()
   End Sub
 
   Sub CreateLateCharges_BAD(_Session As Session, _pInvoiceHeader As InvoiceHeader, _pDateClose As Date, Optional _WithTransaction As Boolean = False, Optional _StatusBar As Boolean = False)
