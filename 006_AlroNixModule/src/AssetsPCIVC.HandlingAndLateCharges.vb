@@ -164,6 +164,8 @@ Partial Public Class AssetsPCIVC
           _CollectionSource.Sorting.Add(New SortProperty("DateExecution", DevExpress.Xpo.DB.SortingDirection.Descending))
 
           e.View = Application.CreateListView("LateCharges_ListView_Info", _CollectionSource, False)
+        Else
+          Throw New UserFriendlyException("A kiválasztott elemhez nem tartozik számla.")
         End If
       End If
     Else
@@ -181,7 +183,6 @@ Partial Public Class AssetsPCIVC
 
         Dim _InvoiceHeader As InvoiceHeader
         _InvoiceHeader = _XPObjectSpace_PCI.FindObject(Of InvoiceHeader)(CriteriaOperator.Parse("CustomersFrom=? and Customers=? and DocumentNumber=?", _CustomersFrom, _Customers, _ConnectInfo))
-        ' If no invoice matches, e.View is left unset.
         If _InvoiceHeader IsNot Nothing Then
           CreateLateCharges(_XPObjectSpace_PCI.Session, _InvoiceHeader, _DateClose, True, True)
           _XPObjectSpace_PCI.CommitChanges()
@@ -194,6 +195,8 @@ Partial Public Class AssetsPCIVC
           _CollectionSource.Sorting.Add(New SortProperty("DateExecution", DevExpress.Xpo.DB.SortingDirection.Descending))
 
           e.View = Application.CreateListView("LateCharges_ListView_Info", _CollectionSource, False)
+        Else
+          Throw New UserFriendlyException("A kiválasztott elemhez nem tartozik számla.")
         End If
 
       Else

@@ -9,6 +9,7 @@ Imports DevExpress.Xpo.DB
 Imports DevExpress.Persistent.Base
 Imports DevExpress.Persistent.BaseImpl
 Imports DevExpress.ExpressApp.Reports
+Imports System.Collections.Generic
 
 
 Partial Public Class AssetsPCIVC
@@ -50,6 +51,8 @@ Partial Public Class AssetsPCIVC
                 cs.Sorting.Add(New SortProperty("DateExecution", SortingDirection.Descending))
 
                 e.View = Application.CreateListView("LateCharges_ListView_Info", cs, False)
+            Else
+                Throw New UserFriendlyException("A kiválasztott elemhez nem tartozik számla.")
             End If
         Else
             ' Opening the popup with nothing selected stops with a message instead of an empty
@@ -79,7 +82,7 @@ Partial Public Class AssetsPCIVC
 
         ' A separate unit of work on the same data layer. The new link rows are saved
         ' independently of the view's unsaved changes.
-        Dim ns2 As New UnitOfWork(os.Session.DataLayer)
+        Using ns2 As New UnitOfWork(os.Session.DataLayer)
 
         Dim headerid As AssetsPCIHeader
         Dim customers As CustomersFrom
@@ -109,6 +112,7 @@ Partial Public Class AssetsPCIVC
             ' show the new rows.
             nestedFrame.View.ObjectSpace.Refresh()
         End If
+        End Using
     End Sub
 
 #End Region
@@ -215,7 +219,7 @@ Partial Public Class AssetsPCIVC
 
             ' Rows are deleted before their header and the link is cleared, so the create
             ' action can make a new document for this invoice.
-            If assets.InvoiceHeader.AssetsHandling_GLMixed IsNot Nothing Then
+            If assets.InvoiceHeader IsNot Nothing AndAlso assets.InvoiceHeader.AssetsHandling_GLMixed IsNot Nothing Then
                 os.Delete(assets.InvoiceHeader.AssetsHandling_GLMixed.GLRows)
                 os.Delete(assets.InvoiceHeader.AssetsHandling_GLMixed)
                 assets.InvoiceHeader.AssetsHandling_GLMixed = Nothing
@@ -244,7 +248,11 @@ Partial Public Class AssetsPCIVC
         If apps IsNot Nothing Then
             reportData = apps.ReportData_LateChargesDocument
             If reportData IsNot Nothing Then
-                Frame.GetController(Of ReportServiceController).ShowPreview(reportData, CriteriaOperator.Parse("GLHeader.GLDocumentType='eLateCharge' and GLHeader.ImportedInvoice.IsLateCharge=True"), True)
+                Dim invoiceIds As New List(Of Object)
+                For Each selectedGroup As PCIGroup In View.SelectedObjects
+                    If selectedGroup.InvoiceHeader IsNot Nothing Then invoiceIds.Add(selectedGroup.InvoiceHeader.Oid)
+                Next
+                Frame.GetController(Of ReportServiceController).ShowPreview(reportData, CriteriaOperator.And(CriteriaOperator.Parse("GLHeader.GLDocumentType='eLateCharge' and GLHeader.ImportedInvoice.IsLateCharge=True"), New InOperator("GLHeader.ImportedInvoice.Oid", invoiceIds)), True)
             Else
                 Throw New UserFriendlyException("Nincs beállítva a késedelmi kamatlevél nyomtatvány !")
             End If
