@@ -279,6 +279,7 @@ Partial Public Class BookEntryVC
         End If
 
         If Me.View.Id = "GLRows_ListView_Account" Or _
+            Me.View.Id = "GLRows_ListView_All" Or _
             Me.View.Id = "GLRows_ListView_Bank" Or _
                     Me.View.Id = "GLRows_ListView_Cassa" Or _
                         Me.View.Id = "GLRows_ListView_Compensation" Then
@@ -434,10 +435,11 @@ Partial Public Class BookEntryVC
     End Sub
 
     Private Sub aGLRowsCheck_Execute(ByVal sender As Object, ByVal e As DevExpress.ExpressApp.Actions.PopupWindowShowActionExecuteEventArgs) Handles aGLRowsCheck.Execute
-        ' Persistence validation is off for this frame during the batch and back on after the
-        ' final commit.
+        ' Persistence validation is off for this frame during the batch and back on when the
+        ' batch ends, whether or not it completes.
         Frame.GetController(Of DevExpress.ExpressApp.Validation.PersistenceValidationController)().Active.SetItemValue("", False)
         Dim xpos As XPObjectSpace = CType(Application.CreateObjectSpace, XPObjectSpace)
+        Try
         Dim rowscheck As GLRowsCheck = TryCast(e.PopupWindow.View.SelectedObjects(0), GLRowsCheck)
         Dim rowsbook As GLRows
         Dim tr As Long = 0
@@ -606,8 +608,10 @@ Partial Public Class BookEntryVC
         Next
         xpos.CommitChanges()
         RaiseEvent FinalWork()
-
-        Frame.GetController(Of DevExpress.ExpressApp.Validation.PersistenceValidationController)().Active.SetItemValue("", True)
+        Finally
+            Frame.GetController(Of DevExpress.ExpressApp.Validation.PersistenceValidationController)().Active.SetItemValue("", True)
+            xpos.Dispose()
+        End Try
         If Frame.GetController(Of RefreshController).RefreshAction.Enabled Then
             Frame.GetController(Of RefreshController).RefreshAction.DoExecute()
         End If
@@ -649,10 +653,9 @@ Partial Public Class BookEntryVC
         ' headers only), then a foreign-currency amount.
         If rowsdivide.AmountPercent > 0 Then
             rowsbook2 = xpos.CreateObject(Of GLRows)()
-            ' Every amount pair is split by the same percentage. The new row gets p% and the
-            ' original keeps (100-p)%, each rounded to 2 decimals half away from zero. Example:
-            ' 100.00 at 30% gives 30.00 and 70.00. The two parts are rounded separately, so their
-            ' sum can be a cent off the old amount, e.g. 0.05 at 50% gives 0.03 and 0.03.
+            ' Every amount pair is split by the same percentage. The new row gets p%, rounded to
+            ' 2 decimals half away from zero, and the original keeps the rest. Example: 100.00 at
+            ' 30% gives 30.00 and 70.00, and 0.05 at 50% gives 0.03 and 0.02.
             rowsbook2.AmountDEV = Math.Round(rowsbook.AmountDEV * (rowsdivide.AmountPercent / 100), 2, MidpointRounding.AwayFromZero)
             rowsbook2.AmountHUF = Math.Round(rowsbook.AmountHUF * (rowsdivide.AmountPercent / 100), 2, MidpointRounding.AwayFromZero)
             rowsbook2.CashType = rowsbook.CashType
@@ -688,16 +691,16 @@ Partial Public Class BookEntryVC
 
             rowsbook2.Save()
 
-            rowsbook.AmountDEV = Math.Round(rowsbook.AmountDEV * (1 - (rowsdivide.AmountPercent / 100)), 2, MidpointRounding.AwayFromZero)
-            rowsbook.AmountHUF = Math.Round(rowsbook.AmountHUF * (1 - (rowsdivide.AmountPercent / 100)), 2, MidpointRounding.AwayFromZero)
-            rowsbook.CreditAmountDEV = Math.Round(rowsbook.CreditAmountDEV * (1 - (rowsdivide.AmountPercent / 100)), 2, MidpointRounding.AwayFromZero)
-            rowsbook.CreditAmountHUF = Math.Round(rowsbook.CreditAmountHUF * (1 - (rowsdivide.AmountPercent / 100)), 2, MidpointRounding.AwayFromZero)
-            rowsbook.DebitAmountDEV = Math.Round(rowsbook.DebitAmountDEV * (1 - (rowsdivide.AmountPercent / 100)), 2, MidpointRounding.AwayFromZero)
-            rowsbook.DebitAmountHUF = Math.Round(rowsbook.DebitAmountHUF * (1 - (rowsdivide.AmountPercent / 100)), 2, MidpointRounding.AwayFromZero)
-            rowsbook.InAmountDEV = Math.Round(rowsbook.InAmountDEV * (1 - (rowsdivide.AmountPercent / 100)), 2, MidpointRounding.AwayFromZero)
-            rowsbook.InAmountHUF = Math.Round(rowsbook.InAmountHUF * (1 - (rowsdivide.AmountPercent / 100)), 2, MidpointRounding.AwayFromZero)
-            rowsbook.OutAmountDEV = Math.Round(rowsbook.OutAmountDEV * (1 - (rowsdivide.AmountPercent / 100)), 2, MidpointRounding.AwayFromZero)
-            rowsbook.OutAmountHUF = Math.Round(rowsbook.OutAmountHUF * (1 - (rowsdivide.AmountPercent / 100)), 2, MidpointRounding.AwayFromZero)
+            rowsbook.AmountDEV = rowsbook.AmountDEV - rowsbook2.AmountDEV
+            rowsbook.AmountHUF = rowsbook.AmountHUF - rowsbook2.AmountHUF
+            rowsbook.CreditAmountDEV = rowsbook.CreditAmountDEV - rowsbook2.CreditAmountDEV
+            rowsbook.CreditAmountHUF = rowsbook.CreditAmountHUF - rowsbook2.CreditAmountHUF
+            rowsbook.DebitAmountDEV = rowsbook.DebitAmountDEV - rowsbook2.DebitAmountDEV
+            rowsbook.DebitAmountHUF = rowsbook.DebitAmountHUF - rowsbook2.DebitAmountHUF
+            rowsbook.InAmountDEV = rowsbook.InAmountDEV - rowsbook2.InAmountDEV
+            rowsbook.InAmountHUF = rowsbook.InAmountHUF - rowsbook2.InAmountHUF
+            rowsbook.OutAmountDEV = rowsbook.OutAmountDEV - rowsbook2.OutAmountDEV
+            rowsbook.OutAmountHUF = rowsbook.OutAmountHUF - rowsbook2.OutAmountHUF
 
             rowsbook.Save()
         ElseIf rowsdivide.AmountHUF > 0 And rowsbook.GLHeader.CurrencyName.ShortName = "HUF" Then
@@ -1430,7 +1433,7 @@ Partial Public Class BookEntryVC
                     ' foreign-currency report.
                     If currname.ShortName = "HUF" Then
                         Frame.GetController(Of DevExpress.ExpressApp.Reports.ReportServiceController)().ShowPreview(rptdata, CriteriaOperator.Parse("InvoiceHeader=?", invheader), True)
-                    Else
+                    ElseIf Not reportdatadev Is Nothing Then
                         Frame.GetController(Of DevExpress.ExpressApp.Reports.ReportServiceController)().ShowPreview(reportdatadev, CriteriaOperator.Parse("InvoiceHeader=?", invheader), True)
                     End If
                 End If
