@@ -283,9 +283,9 @@ Public Class BusinessDirectory
                 imageName = "Folder"
             End If
         Else
-            ' This relies on FileData being set for non-folders. OnSaving sets IsFolder to False
-            ' only when FileData is present.
-            Select Case IO.Path.GetExtension(FileData.FileName)
+            ' FileData can be missing for non-folders until OnSaving sets IsFolder again, so a
+            ' missing file falls back to the generic attachment icon.
+            Select Case IO.Path.GetExtension(If(FileData Is Nothing, "", FileData.FileName))
                 Case ".msg"
                     imageName = "mail2"
                 Case ".pdf"
