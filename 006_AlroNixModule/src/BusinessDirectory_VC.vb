@@ -111,6 +111,7 @@ Partial Public Class BusinessDirectory_VC
         ' give 6 links.
         For Each r As Role In e.PopupWindow.View.SelectedObjects
             For Each bd As BusinessDirectory In Me.View.SelectedObjects
+                If os.FindObject(Of BusinessDirectory_Roles)(CriteriaOperator.Parse("BusinessDirectory=? AND Role=?", bd, os.GetObjectByKey(Of Role)(r.Oid)), True) IsNot Nothing Then Continue For
                 Dim obd_Role As New BusinessDirectory_Roles(os.Session) With {
                     .BusinessDirectory = bd,
                     .Role = os.GetObjectByKey(Of Role)(r.Oid)
@@ -181,6 +182,7 @@ Partial Public Class BusinessDirectory_VC
             new_bd.SQLType = bd.SQLType
         Next
         os.CommitChanges()
+        os.Dispose()
 
     End Sub
 
