@@ -11,7 +11,7 @@ Imports DevExpress.Data.Filtering
 ''' </summary>
 <DefaultClassOptions()> _
 <NavigationItem("RealEstateStocks")> _
-<DefaultProperty("ShortName")> _
+<DefaultProperty("Shortname")> _
 Public Class CRMEstate_FirstMeet
     Inherits BaseObject
 
@@ -31,7 +31,7 @@ Public Class CRMEstate_FirstMeet
             Return _ShortName
         End Get
         Set(ByVal value As String)
-            SetPropertyValue(Of String)("ShortName", _ShortName, value)
+            SetPropertyValue(Of String)("Shortname", _ShortName, value)
         End Set
     End Property
 
