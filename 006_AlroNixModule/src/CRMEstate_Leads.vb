@@ -346,7 +346,7 @@ Public Class CRMEstate_Leads
                         row.OfferListPriceNettoHUF = _CRMEstate_Leads_Immovables.ListPriceNettoHUF
                         row.OfferListPriceNettoHUFRent = _CRMEstate_Leads_Immovables.ListPriceNettoHUFRent
                         row.OfferListPriceBruttoHUF = _CRMEstate_Leads_Immovables.ListPriceBruttoHUF
-                        row.OfferListPriceBruttoHUFRent = _CRMEstate_Leads_Immovables.ListPriceBruttoDEVRent
+                        row.OfferListPriceBruttoHUFRent = _CRMEstate_Leads_Immovables.ListPriceBruttoHUFRent
                     End If
                 Next
             Next
@@ -391,7 +391,7 @@ Public Class CRMEstate_Leads
                         row.OfferListPriceNettoHUF = _CRMEstate_Leads_Immovables.ListPriceNettoHUF
                         row.OfferListPriceNettoHUFRent = _CRMEstate_Leads_Immovables.ListPriceNettoHUFRent
                         row.OfferListPriceBruttoHUF = _CRMEstate_Leads_Immovables.ListPriceBruttoHUF
-                        row.OfferListPriceBruttoHUFRent = _CRMEstate_Leads_Immovables.ListPriceBruttoDEVRent
+                        row.OfferListPriceBruttoHUFRent = _CRMEstate_Leads_Immovables.ListPriceBruttoHUFRent
                     End If
                 Next
             Next
@@ -434,7 +434,7 @@ Public Class CRMEstate_Leads
                         row.OfferListPriceNettoHUF = _CRMEstate_Leads_Immovables.ListPriceNettoHUF
                         row.OfferListPriceNettoHUFRent = _CRMEstate_Leads_Immovables.ListPriceNettoHUFRent
                         row.OfferListPriceBruttoHUF = _CRMEstate_Leads_Immovables.ListPriceBruttoHUF
-                        row.OfferListPriceBruttoHUFRent = _CRMEstate_Leads_Immovables.ListPriceBruttoDEVRent
+                        row.OfferListPriceBruttoHUFRent = _CRMEstate_Leads_Immovables.ListPriceBruttoHUFRent
                     End If
                 Next
             Next
@@ -476,7 +476,7 @@ Public Class CRMEstate_Leads
                         row.OfferListPriceNettoHUF = _CRMEstate_Leads_Immovables.ListPriceNettoHUF
                         row.OfferListPriceNettoHUFRent = _CRMEstate_Leads_Immovables.ListPriceNettoHUFRent
                         row.OfferListPriceBruttoHUF = _CRMEstate_Leads_Immovables.ListPriceBruttoHUF
-                        row.OfferListPriceBruttoHUFRent = _CRMEstate_Leads_Immovables.ListPriceBruttoDEVRent
+                        row.OfferListPriceBruttoHUFRent = _CRMEstate_Leads_Immovables.ListPriceBruttoHUFRent
                     End If
                 Next
             Next
