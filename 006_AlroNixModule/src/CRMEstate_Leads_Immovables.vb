@@ -83,6 +83,8 @@ Public Class CRMEstate_Leads_Immovables
                 ' would round to even.
                 ListPriceBruttoHUF = Math.Round((1 + value.KeyValue) * ListPriceNettoHUF, 0, MidpointRounding.AwayFromZero)
                 ListPriceBruttoHUFRent = Math.Round((1 + value.KeyValue) * ListPriceNettoHUFRent, 0, MidpointRounding.AwayFromZero)
+                ' Reapplying the net price rebuilds the split and the per-area prices with this rate.
+                Me.ListPriceNettoHUF = Me.ListPriceNettoHUF
 
             End If
         End Set
@@ -194,8 +196,8 @@ Public Class CRMEstate_Leads_Immovables
         Set(value As Double)
             SetPropertyValue(Of Double)("ListPriceNettoHUF", _ListPriceNettoHUF, value)
             ' Without a VAT nothing below runs. Then the gross price, the land and building
-            ' split and the per-square-metre prices all stay stale, even though only the gross
-            ' needs VAT.
+            ' split and the per-square-metre prices stay stale until a VAT is chosen, whose
+            ' setter reapplies the net price.
             If Not Session.IsObjectsLoading And Not Session.IsObjectsSaving And Me.VAT IsNot Nothing Then
 
                 ListPriceBruttoHUF = Math.Round(value * (1 + Me.VAT.KeyValue), 0, MidpointRounding.AwayFromZero)
@@ -209,10 +211,10 @@ Public Class CRMEstate_Leads_Immovables
                 ' with no property, the per-area fields keep their previous values. Apartments
                 ' and Offices divide by the area for sale, and Container and Garages by the
                 ' net area.
-                If TypeOf (Immovables) Is Apartments Then
+                If TypeOf (Immovables) Is Apartments AndAlso DirectCast(Immovables, Apartments).AreaNettoForSale <> 0 Then
 
-                    ' This is Double division, so an area of 0 stores Infinity, or NaN when
-                    ' the price is also 0.
+                    ' This is Double division, so an area of 0 is skipped; it would store
+                    ' Infinity, or NaN when the price is also 0.
                     AreaListPriceNettoHUF = Math.Round(value / DirectCast(Immovables, Apartments).AreaNettoForSale, 0, MidpointRounding.AwayFromZero)
                     ' The gross per-area price is built from the rounded net per-area price,
                     ' not from the gross total. For example, a net of 10,000,000 on 73 m²
@@ -221,21 +223,21 @@ Public Class CRMEstate_Leads_Immovables
                     AreaListPriceBruttoHUF = Math.Round(AreaListPriceNettoHUF * (1 + Me.VAT.KeyValue), 0, MidpointRounding.AwayFromZero)
 
                 End If
-                If TypeOf (Immovables) Is Offices Then
+                If TypeOf (Immovables) Is Offices AndAlso DirectCast(Immovables, Offices).AreaNettoForSale <> 0 Then
 
                     AreaListPriceNettoHUF = Math.Round(value / DirectCast(Immovables, Offices).AreaNettoForSale, 0, MidpointRounding.AwayFromZero)
                     AreaListPriceBruttoHUF = Math.Round(AreaListPriceNettoHUF * (1 + Me.VAT.KeyValue), 0, MidpointRounding.AwayFromZero)
 
                 End If
 
-                If TypeOf (Immovables) Is Container Then
+                If TypeOf (Immovables) Is Container AndAlso DirectCast(Immovables, Container).AreaNetto <> 0 Then
 
                     AreaListPriceNettoHUF = Math.Round(value / DirectCast(Immovables, Container).AreaNetto, 0, MidpointRounding.AwayFromZero)
                     AreaListPriceBruttoHUF = Math.Round(AreaListPriceNettoHUF * (1 + Me.VAT.KeyValue), 0, MidpointRounding.AwayFromZero)
 
                 End If
 
-                If TypeOf (Immovables) Is Garages Then
+                If TypeOf (Immovables) Is Garages AndAlso DirectCast(Immovables, Garages).AreaNetto <> 0 Then
 
                     AreaListPriceNettoHUF = Math.Round(value / DirectCast(Immovables, Garages).AreaNetto, 0, MidpointRounding.AwayFromZero)
                     AreaListPriceBruttoHUF = Math.Round(AreaListPriceNettoHUF * (1 + Me.VAT.KeyValue), 0, MidpointRounding.AwayFromZero)
