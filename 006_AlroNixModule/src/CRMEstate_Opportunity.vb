@@ -125,8 +125,9 @@ Public Class CRMEstate_Opportunity
 
 	Public ReadOnly Property DisplayName()
 		Get
-			' Needs a lead. ObjectCreated is turned into text with the current culture's
+			' Without a lead the name part is left out. ObjectCreated is turned into text with the current culture's
 			' default date format, e.g. "DocNo, LastName FirstName, date".
+			If CRMEstate_Leads Is Nothing Then Return DocumentNumber & ", " & ObjectCreated
 			Return DocumentNumber & ", " & CRMEstate_Leads.LastName & " " & CRMEstate_Leads.FirstName & ", " & ObjectCreated
 		End Get
 	End Property
