@@ -69,7 +69,7 @@ Public Class CRMEstate_Opportunity_AdvanceMoney
             Return fCustomers
         End Get
         Set(ByVal value As Customers)
-            SetPropertyValue("CustomersFrom", fCustomers, value)
+            SetPropertyValue("Customers", fCustomers, value)
         End Set
     End Property
 
@@ -177,7 +177,7 @@ Public Class CRMEstate_Opportunity_AdvanceMoney
             Return fContractRows
         End Get
         Set(ByVal value As ContractRows)
-            SetPropertyValue("InvoiceHeader", fContractRows, value)
+            SetPropertyValue("ContractRows", fContractRows, value)
         End Set
     End Property
 
