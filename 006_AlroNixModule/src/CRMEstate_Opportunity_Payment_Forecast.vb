@@ -138,7 +138,7 @@ Public Class CRMEstate_Opportunity_Payment_Forecast
 				' makes net equal gross minus VAT, so the gross setter changes nothing. The
 				' VAT rate comes from the property's group parameters, so a property with
 				' group parameters must be linked first.
-				If SumPriceBruttoHUF <> value + SumPriceVATHUF Then
+				If ImmovablesGroupsParameters IsNot Nothing AndAlso SumPriceBruttoHUF <> value + SumPriceVATHUF Then
 					' VAT is rounded to whole units, with halves away from zero. Example at 27
 					' percent: net 1000 gives VAT 270 and gross 1270.
 					SumPriceVATHUF = Math.Round(value * (ImmovablesGroupsParameters.VAT.KeyValuePercent / 100), 0, MidpointRounding.AwayFromZero)
@@ -168,7 +168,7 @@ Public Class CRMEstate_Opportunity_Payment_Forecast
 		Set(value As Double)
 			SetPropertyValue("SumPriceBruttoHUF", _SumPriceBruttoHUF, value)
 			If Not Session.IsObjectsLoading And Not Session.IsObjectsSaving Then
-				If SumPriceNettoHUF <> value - SumPriceVATHUF Then
+				If ImmovablesGroupsParameters IsNot Nothing AndAlso SumPriceNettoHUF <> value - SumPriceVATHUF Then
 					' VAT is taken back out of the gross. Example at 27 percent: 1270 / 127 *
 					' 27 = 270, so net is 1000. Gross 1000 gives 212.6, rounded to 213, and
 					' net 787.
@@ -187,6 +187,12 @@ Public Class CRMEstate_Opportunity_Payment_Forecast
 		End Get
 		Set(value As Double)
 			SetPropertyValue("SumPriceNettoDEV", _SumPriceNettoDEV, value)
+			If Not Session.IsObjectsLoading And Not Session.IsObjectsSaving Then
+				If ImmovablesGroupsParameters IsNot Nothing Then
+					SumPriceVATDEV = Math.Round(value * (ImmovablesGroupsParameters.VAT.KeyValuePercent / 100), 2, MidpointRounding.AwayFromZero)
+					SumPriceBruttoDEV = value + SumPriceVATDEV
+				End If
+			End If
 		End Set
 	End Property
 
@@ -241,16 +247,17 @@ Public Class CRMEstate_Opportunity_Payment_Forecast
 	<Browsable(False)> _
 	Public ReadOnly Property ImmovablesGroupsParameters() As ImmovablesGroupsParameters
 		Get
-			If CRMEstate_Opportunity_Immovables IsNot Nothing Then
-				' Finds the parameters for the linked property's group. The path assumes the
-				' lead property and its property are set. With no criteria order, the first
+			If CRMEstate_Opportunity_Immovables IsNot Nothing AndAlso CRMEstate_Opportunity_Immovables.CRMEstate_Leads_Immovables IsNot Nothing AndAlso CRMEstate_Opportunity_Immovables.CRMEstate_Leads_Immovables.Immovables IsNot Nothing Then
+				' Finds the parameters for the linked property's group. The lead property and
+				' its property are set here. With no criteria order, the first
 				' match is used if several rows share a group.
 				Dim Result As ImmovablesGroupsParameters = _
 					Session.FindObject(Of ImmovablesGroupsParameters)(CriteriaOperator.Parse("ImmovablesGroups=?", _
 						CRMEstate_Opportunity_Immovables.CRMEstate_Leads_Immovables.Immovables.ImmovableGroups))
 				Return Result
 			Else
-				' With no linked opportunity property there is no VAT rate, so amounts cannot
+				' With no linked opportunity property, lead property or property there is no
+				' VAT rate, so amounts cannot
 				' be recalculated.
 				Return Nothing
 			End If
