@@ -554,11 +554,10 @@ Public Class CRM_Leads
                     City = Customers.Address1.City
                     Country = Customers.Address1.Country
                     State = Customers.Address1.StateProvince
-                    ' ZIP is assigned last and its setter runs the postal code lookup again.
-                    ' City, State and Country just copied from the customer are therefore
-                    ' replaced by the ZIPHU result, or by the fixed text when the code is not
-                    ' in that table.
-                    ZIP = Customers.Address1.ZipPostal
+                    ' ZIP is stored without running the postal code lookup of its setter.
+                    ' City, State and Country therefore keep the values just copied from the
+                    ' customer.
+                    SetPropertyValue("ZIP", _ZIP, Customers.Address1.ZipPostal)
                 End If
             End If
         End Set
