@@ -285,7 +285,7 @@ Public Class BusinessDirectory
         Else
             ' FileData can be missing for non-folders until OnSaving sets IsFolder again, so a
             ' missing file falls back to the generic attachment icon.
-            Select Case IO.Path.GetExtension(If(FileData Is Nothing, "", FileData.FileName))
+            Select Case LCase(IO.Path.GetExtension(If(FileData Is Nothing, "", FileData.FileName)))
                 Case ".msg"
                     imageName = "mail2"
                 Case ".pdf"

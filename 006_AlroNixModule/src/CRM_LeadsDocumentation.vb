@@ -181,7 +181,7 @@ Public Class CRM_LeadsDocumentation
         Get
             ' Path.GetExtension includes the leading dot. It returns an empty string when the
             ' name has no extension, and that falls through to Case Else.
-            Dim ext As String = Path.GetExtension(File.FileName)
+            Dim ext As String = If(File Is Nothing, String.Empty, LCase(Path.GetExtension(File.FileName)))
 
             ' Each case picks a named image through ImageLoader. Both ".txt" and any unlisted
             ' extension show the NoImage image.

@@ -168,7 +168,7 @@ Public Class CustomersFileAttachment
     Public ReadOnly Property ImageType() As Image
         Get
             Dim result As Image
-            Select Case Path.GetExtension(Me.File.FileName)
+            Select Case Path.GetExtension(If(Me.File Is Nothing, "", Me.File.FileName))
                 ' Each case lists only a lower-case and an upper-case spelling of the extension.
                 Case ".xlsx", ".xls", ".XLS", ".XLSX"
                     result = DevExpress.ExpressApp.Utils.ImageLoader.Instance.GetImageInfo("XLS").Image

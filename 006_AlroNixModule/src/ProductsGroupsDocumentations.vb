@@ -158,7 +158,7 @@ Public Class ProductsGroupsDocumentations
     <VisibleInDetailViewAttribute(False)> _
     Public ReadOnly Property ImageType As System.Drawing.Image
         Get
-            Select Case LCase(System.IO.Path.GetExtension(Me.File.FileName))
+            Select Case LCase(System.IO.Path.GetExtension(If(Me.File Is Nothing, "", Me.File.FileName)))
                 Case ".xls", ".xlsx"
                     Return DevExpress.ExpressApp.Utils.ImageLoader.Instance.GetImageInfo("XLS").Image
                 Case ".doc", ".docx"
