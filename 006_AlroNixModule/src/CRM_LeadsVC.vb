@@ -111,6 +111,7 @@ Partial Public Class CRM_LeadsVC
             Frame.GetController(Of DevExpress.ExpressApp.SystemModule.DeleteObjectsViewController).Active.SetItemValue("", True)
             Frame.GetController(Of DevExpress.ExpressApp.SystemModule.LinkUnlinkController).Active.SetItemValue("", True)
             Frame.GetController(Of DevExpress.ExpressApp.SystemModule.NewObjectViewController).Active.SetItemValue("", True)
+            Frame.GetController(Of DevExpress.ExpressApp.SystemModule.ObjectMethodActionsViewController).Actions("Task.MarkCompleted").Active.SetItemValue("", True)
             Frame.GetController(Of CRM_LeadsVC).aCRMTaskCompleted.Active.SetItemValue("", False)
         End If
         If View.Id = "CRM_Leads_Activity_Task_ListView" Then
@@ -249,11 +250,10 @@ Partial Public Class CRM_LeadsVC
         ' The commit has to come first. The new opportunity only exists in this object space until
         ' it is saved, and GetObject below has to load it into a second object space.
         ObjectSpace.CommitChanges()
-        If CRM_Leads_Qualification.CreateOpportunities Then
+        If CRM_Leads_Qualification.CreateOpportunities AndAlso Not CRM_Opportunity Is Nothing Then
             Dim xos = DirectCast(Application.CreateObjectSpace, XPObjectSpace)
             ' The opportunity opens in its own object space, so edits there are saved apart from
-            ' the lead view. Reaching this point with CreateOpportunities set assumes the
-            ' Customers branch has created CRM_Opportunity.
+            ' the lead view. It opens only when the Customers branch has created CRM_Opportunity.
             e.ShowViewParameters.CreatedView = Application.CreateDetailView(xos, "CRM_Opportunities_DetailView", True, xos.GetObject(Of CRM_Opportunities)(CRM_Opportunity))
         End If
         ' The lead view closes after a successful qualification, whether or not an opportunity
