@@ -12,7 +12,7 @@ Imports System.ComponentModel
 ''' task list picks it up through either link.
 ''' </summary>
 <DefaultClassOptions>
-<Appearance("Hide Results if Status<>General.TaskStatus.Completed", AppearanceItemType.ViewItem, "Status<>4", TargetItems:="Results", Visibility:=DevExpress.ExpressApp.Editors.ViewItemVisibility.Show)>
+<Appearance("Hide Results if Status<>General.TaskStatus.Completed", AppearanceItemType.ViewItem, "Status<>4", TargetItems:="Results", Visibility:=DevExpress.ExpressApp.Editors.ViewItemVisibility.Hide)>
 Public Class CRM_Leads_Activity_Task
     Inherits Task
 
