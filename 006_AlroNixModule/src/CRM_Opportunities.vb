@@ -215,7 +215,7 @@ Public Class CRM_Opportunities
             ' The template's percentage is copied only on edits made outside loading and saving.
             ' This keeps a stored value from being overwritten by the template's current one. For
             ' example, a record saved at 40 stays at 40 after its template changes to 60.
-            If Not Session.IsObjectsSaving And Not Session.IsObjectsLoading Then
+            If Not value Is Nothing And Not Session.IsObjectsSaving And Not Session.IsObjectsLoading Then
                 Probability = value.Probability
             End If
         End Set
