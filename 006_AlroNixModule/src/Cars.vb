@@ -176,12 +176,12 @@ Public Class Cars
 
     ''' <summary>
     ''' Every read builds a new collection, filtered by both the chosen report and this car's
-    ''' UniqueObjects. It returns Nothing while no report is chosen.
+    ''' UniqueObjects. It returns Nothing while no report is chosen or no UniqueObjects exists yet.
     ''' </summary>
     <VisibleInListView(False), VisibleInLookupListView(False)>
     Public ReadOnly Property GLReportRows As XPCollection(Of GLReportRows)
         Get
-            If (Not GLReport Is Nothing) Then
+            If (Not GLReport Is Nothing) AndAlso (Not UniqueObjects Is Nothing) Then
                 ' The parameters fill the "?" placeholders in order: the report Oid first,
                 ' then the UniqueObjects Oid.
                 Dim reportRows As New XPCollection(Of GLReportRows)(Session, CriteriaOperator.Parse("GLReport.Oid=? and UniqueObjects.Oid=?", GLReport.Oid, UniqueObjects.Oid))
