@@ -109,7 +109,7 @@ Public Class CertificateOfContractVC
         If View.Id = "CertificateofContractRows_DetailView" Then
             Dim X = TryCast(View.SelectedObjects(0), CertificateofContractRows)
             ' A row is editable only while its header is.
-            If Not X.CertificateofContractHeader.IsEditable Then
+            If X.CertificateofContractHeader IsNot Nothing AndAlso Not X.CertificateofContractHeader.IsEditable Then
                 Frame.GetController(Of NewItemRowListViewController).Active.SetItemValue("", False)
                 Frame.GetController(Of DeleteObjectsViewController).Active.SetItemValue("", False)
                 Frame.GetController(Of CloneObjectViewController).Active.SetItemValue("", False)
@@ -145,10 +145,16 @@ Public Class CertificateOfContractVC
     Protected Overrides Sub OnDeactivated()
         MyBase.OnDeactivated()
         ' These framework controllers are shared by the frame and were switched off under key ""
-        ' in OnActivated. Only these three are switched back on here.
+        ' in OnActivated. They are all switched back on here.
         Frame.GetController(Of CloneObjectViewController).Active.SetItemValue("", True)
         Frame.GetController(Of DeleteObjectsViewController).Active.SetItemValue("", True)
         Frame.GetController(Of ModificationsController).SaveAction.Active.SetItemValue("", True)
+        Frame.GetController(Of ModificationsController).SaveAndCloseAction.Active.SetItemValue("", True)
+        Frame.GetController(Of ModificationsController).SaveAndNewAction.Active.SetItemValue("", True)
+        Frame.GetController(Of ModificationsController).Active.SetItemValue("", True)
+        Frame.GetController(Of NewObjectViewController).Active.SetItemValue("", True)
+        Frame.GetController(Of LinkUnlinkController).Active.SetItemValue("", True)
+        Frame.GetController(Of NewItemRowListViewController).Active.SetItemValue("", True)
 
 
     End Sub
@@ -172,6 +178,9 @@ Public Class CertificateOfContractVC
 
         If e.SelectedObjects.Count > 0 Then
             Dim mCOC As CertificateofContractHeader = CType(e.SelectedObjects(0), CertificateofContractHeader)
+            If mCOC Is Nothing OrElse mCOC.Contracts.ContractTemplate.COC_ReportData Is Nothing Then
+                Exit Sub
+            End If
             ' The report layout is looked up by Oid in the view's object space. It comes from the
             ' contract template's COC_ReportData.
             Dim rptData As ReportData = objectspace.FindObject(Of ReportData)(CriteriaOperator.Parse("Oid=?", mCOC.Contracts.ContractTemplate.COC_ReportData.Oid), True)
@@ -282,7 +291,7 @@ Public Class CertificateOfContractVC
         Dim objectspace As XPObjectSpace = TryCast(Me.View.ObjectSpace, XPObjectSpace)
         ' A separate UnitOfWork on the same data layer commits the recalculation apart from the
         ' view's object space. View.Refresh afterwards reloads the result.
-        Dim _uof As UnitOfWork = New UnitOfWork(objectspace.Session.DataLayer)
+        Using _uof As UnitOfWork = New UnitOfWork(objectspace.Session.DataLayer)
         ' Progress runs from 1 in steps of 1 up to the selection count. For example, 3 selected
         ' certificates raise InitWork(1, 1, 3), three DoWork and one FinalWork.
         RaiseEvent InitWork(1, 1, Me.View.SelectedObjects.Count)
@@ -292,6 +301,7 @@ Public Class CertificateOfContractVC
             _cOfc.Recalculate(_uof, _uof.GetObjectByKey(Of CertificateofContractHeader)(_cOfc.Oid), False)
         Next
         _uof.CommitChanges()
+        End Using
         RaiseEvent FinalWork()
         Me.View.Refresh()
     End Sub

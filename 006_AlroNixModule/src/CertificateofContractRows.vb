@@ -48,9 +48,10 @@ Public Class CertificateofContractRows
     End Property
     Public Readonly Property DisplayName
         Get
-            ' Returns an empty string while loading or saving. Otherwise the header, its Contracts
-            ' and CustomersFrom must all be set, or this throws a NullReferenceException.
-            If (Not Session.IsObjectsLoading) And (Not Session.IsObjectsSaving) Then
+            ' Returns an empty string while loading or saving, or while the row has no header yet.
+            ' Otherwise the header's Contracts and CustomersFrom must be set, or this throws a
+            ' NullReferenceException.
+            If (Not Session.IsObjectsLoading) And (Not Session.IsObjectsSaving) And _CertificateofContractHeader IsNot Nothing Then
                 Return _CertificateofContractHeader.Contracts.CustomersFrom.FullName + ", " + CStr(_CertificateofContractHeader.DateExecution)
             Else
                 Return ""
