@@ -68,7 +68,7 @@ Public Class ChangeFileAttachment_PopUp
             Return _ChangeStatus
         End Get
         Set(value As Boolean)
-            SetPropertyValue(Of Boolean)("Status", _ChangeStatus, value)
+            SetPropertyValue(Of Boolean)("ChangeStatus", _ChangeStatus, value)
         End Set
     End Property
 
@@ -78,7 +78,7 @@ Public Class ChangeFileAttachment_PopUp
             Return _ChangeRowGroup1
         End Get
         Set(value As Boolean)
-            SetPropertyValue(Of Boolean)("RowGroup1", _ChangeRowGroup1, value)
+            SetPropertyValue(Of Boolean)("ChangeRowGroup1", _ChangeRowGroup1, value)
         End Set
     End Property
     Private _ChangeRowGroup2 As Boolean
@@ -87,7 +87,7 @@ Public Class ChangeFileAttachment_PopUp
             Return _ChangeRowGroup2
         End Get
         Set(value As Boolean)
-            SetPropertyValue(Of Boolean)("RowGroup2", _ChangeRowGroup2, value)
+            SetPropertyValue(Of Boolean)("ChangeRowGroup2", _ChangeRowGroup2, value)
         End Set
     End Property
 #End Region
