@@ -55,11 +55,17 @@ Partial Public Class ChartOfAccountsVC
     Protected Overrides Sub OnDeactivated()
         ' Unsubscribe from previously subscribed events and release other references and resources.
         MyBase.OnDeactivated()
-        ' This restores only what OnActivated switched off for the nested account list. The key
-        ' must stay the same empty string.
+        ' This restores what OnActivated switched off for the year views and the nested account
+        ' list. The key must stay the same empty string.
+        If View.Id = "ChartOfAccountsYear_ListView" OrElse View.Id = "ChartOfAccountsYear_DetailView" Then
+            Me.Frame.GetController(Of NewObjectViewController).Active.SetItemValue("", True)
+            Me.Frame.GetController(Of CloneObjectViewController).Active.SetItemValue("", True)
+            Me.Frame.GetController(Of DeleteObjectsViewController).Active.SetItemValue("", True)
+        End If
         If View.Id = "ChartOfAccountsYear_ChartOfAccounts_ListView" Then
             Me.Frame.GetController(Of LinkUnlinkController).Active.SetItemValue("", True)
             Me.Frame.GetController(Of CloneObjectViewController).Active.SetItemValue("", True)
+            RemoveHandler Me.Frame.GetController(Of DeleteObjectsViewController).DeleteAction.Executing, AddressOf ChartOfAccountsYear_ChartOfAccounts_ListView_DeleteAction_Executing
         End If
     End Sub
 
@@ -104,6 +110,7 @@ Partial Public Class ChartOfAccountsVC
         ' This commits the level links. The Parent links were already committed one at a time
         ' inside RecursiveSetParent.
         uow.CommitChanges()
+        uow.Dispose()
 
         RaiseEvent FinalWork()
 
@@ -413,9 +420,10 @@ Partial Public Class ChartOfAccountsVC
         Dim _GLRows As XPCollection(Of GLRows) = New XPCollection(Of GLRows)(os.Session, CriteriaOperator.Parse("DebitChartOfAccounts.AccountYear<>? and GetDate(GLHeader.DateExecution) between (?,?)", AccountYear_NEW, _FirstDayOfYear.Date, _LastDayOfYear.Date))
         RaiseEvent InitWork(1, 1, _GLRows.Count)
 
-        ' Persistence validation is off only around this commit and is switched back on right
-        ' after. Both calls use the same empty key.
+        ' Persistence validation is off only around these commits and is switched back on right
+        ' after, or in Finally when a step throws. All calls use the same empty key.
         Me.Frame.GetController(Of DevExpress.ExpressApp.Validation.PersistenceValidationController).Active.SetItemValue("", False)
+        Try
         Dim _ChartOfAccounts1, _ChartOfAccounts2 As ChartOfAccounts
         For Each _GLRows1 As GLRows In _GLRows
             RaiseEvent DoWork()
@@ -450,7 +458,9 @@ Partial Public Class ChartOfAccountsVC
             End If
         Next
         os.CommitChanges()
-        Me.Frame.GetController(Of DevExpress.ExpressApp.Validation.PersistenceValidationController).Active.SetItemValue("", True)
+        Finally
+            Me.Frame.GetController(Of DevExpress.ExpressApp.Validation.PersistenceValidationController).Active.SetItemValue("", True)
+        End Try
 
         '------------------------------------------GLRows
 
@@ -590,7 +600,7 @@ Partial Public Class ChartOfAccountsVC
         os = CType(Application.CreateObjectSpace(), XPObjectSpace)
         _ChartOfAccountsYearPopup = os.CreateObject(Of ChartOfAccountsYearPopup)()
 
-        e.View = Application.CreateDetailView(os, "ChartOfAccountsYearPopup_DetailView", False, _ChartOfAccountsYearPopup)
+        e.View = Application.CreateDetailView(os, "ChartOfAccountsYearPopup_DetailView", True, _ChartOfAccountsYearPopup)
     End Sub
 
     ''' <summary>
@@ -602,9 +612,10 @@ Partial Public Class ChartOfAccountsVC
     Private Sub aCreateCartOfAccountsYearAny_Execute(sender As Object, e As PopupWindowShowActionExecuteEventArgs) Handles aCreateCartOfAccountsYearAny.Execute
         Dim _ChartOfAccounts_NEW As ChartOfAccounts
         Dim _ChartOfAccountsYear As ChartOfAccountsYear
+        Dim os As XPObjectSpace = Nothing
         Try
             GeneralFunction.GLOBAL_HAS_Audit = False
-            Dim os As XPObjectSpace = CType(Application.CreateObjectSpace(), XPObjectSpace)
+            os = CType(Application.CreateObjectSpace(), XPObjectSpace)
             Dim _i As Long = 0
 
             Dim AccountYear_NEW As Long = TryCast(e.PopupWindow.View.SelectedObjects(0), ChartOfAccountsYearPopup).AccountYear
@@ -858,7 +869,7 @@ Partial Public Class ChartOfAccountsVC
             RaiseEvent InitWork(1, 1, _GLRows.Count)
 
             ' Validation stays off through all the batch commits of this pass and is switched back
-            ' on only after the final commit.
+            ' on after the final commit, or in Finally when a step throws.
             Me.Frame.GetController(Of DevExpress.ExpressApp.Validation.PersistenceValidationController).Active.SetItemValue("", False)
             Dim _ChartOfAccounts1, _ChartOfAccounts2 As ChartOfAccounts
             _i = 0
@@ -910,6 +921,7 @@ Partial Public Class ChartOfAccountsVC
 
             RaiseEvent FinalWork()
         Catch ex As Exception
+            Throw
         Finally
             ' Raised here too, so a failed run still ends the progress display. On success it
             ' follows the FinalWork raised above.
@@ -917,6 +929,10 @@ Partial Public Class ChartOfAccountsVC
             ' Audit is switched back on only here. Since Finally runs on success and on failure,
             ' no path through this method leaves it off.
             GeneralFunction.GLOBAL_HAS_Audit = True
+            Me.Frame.GetController(Of DevExpress.ExpressApp.Validation.PersistenceValidationController).Active.SetItemValue("", True)
+            If os IsNot Nothing Then
+                os.Dispose()
+            End If
         End Try
     End Sub
 
