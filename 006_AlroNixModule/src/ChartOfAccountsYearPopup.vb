@@ -15,9 +15,9 @@ Public Class ChartOfAccountsYearPopup
     Inherits BaseObject
     Dim _AccountYear As Long
     ''' <summary>
-    ''' Inclusive range 2001 to 2020, checked on save.
+    ''' Inclusive range 2001 to the current calendar year, checked on save.
     ''' </summary>
-    <RuleRange("ChartOfAccountYearPopup-AccountYear", DefaultContexts.Save, 2001, 2020)>
+    <RuleRange("ChartOfAccountYearPopup-AccountYear", DefaultContexts.Save, "2001", "GetYear(LocalDateTimeToday())", ParametersMode.Expression)>
     Public Property AccountYear As Long
         Get
             Return _AccountYear
@@ -32,7 +32,7 @@ Public Class ChartOfAccountsYearPopup
     ''' <summary>
     ''' Starts at 0, which fails the range rule until a year is entered.
     ''' </summary>
-    <RuleRange("ChartOfAccountYearPopup-AccountYearPrev", DefaultContexts.Save, 2001, 2020)>
+    <RuleRange("ChartOfAccountYearPopup-AccountYearPrev", DefaultContexts.Save, "2001", "GetYear(LocalDateTimeToday())", ParametersMode.Expression)>
     Public Property AccountYearPrev() As Long
         Get
             Return _AccountYearPrev
@@ -47,8 +47,8 @@ Public Class ChartOfAccountsYearPopup
         ' (is object being cloned, inherited or loaded from a database).
     End Sub
     ''' <summary>
-    ''' The default is the current calendar year, which must still fall within 2001 to 2020 to
-    ''' pass validation.
+    ''' The default is the current calendar year, which falls within 2001 to the current year and
+    ''' passes validation.
     ''' </summary>
     Public Overrides Sub AfterConstruction()
         MyBase.AfterConstruction()

@@ -21,6 +21,9 @@ namespace DevExpress.Persistent.Validation
 
     public enum ValidationState { Valid, Invalid, Skipped }
 
+    /// <summary>Whether a range rule's bounds are values or expressions evaluated on the object.</summary>
+    public enum ParametersMode { Value, Expression }
+
     /// <summary>The outcome of one rule on one object.</summary>
     public class ValidationResult
     {
@@ -169,11 +172,17 @@ namespace DevExpress.Persistent.Validation
     {
         public RuleRangeAttribute(string id, DefaultContexts contexts, object minimumValue, object maximumValue) : base(id, contexts) { MinimumValue = minimumValue; MaximumValue = maximumValue; }
         public RuleRangeAttribute(string id, string contexts, object minimumValue, object maximumValue) : base(id, contexts) { MinimumValue = minimumValue; MaximumValue = maximumValue; }
+        public RuleRangeAttribute(string id, DefaultContexts contexts, string minimumValue, string maximumValue, ParametersMode mode) : this(id, contexts, minimumValue, maximumValue) { Mode = mode; }
         public object MinimumValue { get; }
         public object MaximumValue { get; }
+        public ParametersMode Mode { get; }
         protected override bool IsValid(object target, string propertyName, object value)
         {
-            return Compare(value, MinimumValue) >= 0 && Compare(value, MaximumValue) <= 0;
+            return Compare(value, Bound(target, MinimumValue)) >= 0 && Compare(value, Bound(target, MaximumValue)) <= 0;
+        }
+        object Bound(object target, object bound)
+        {
+            return Mode == ParametersMode.Expression ? CriteriaOperator.Parse((string)bound).Evaluate(target) : bound;
         }
         protected override string DefaultMessage { get { return "\"{TargetPropertyName}\" must be between " + MinimumValue + " and " + MaximumValue + "."; } }
     }
