@@ -263,7 +263,7 @@ Public Class ORI_Invoice_Popup
     ''' Required only for the strategies that produce a delivery note. For the invoice-only
     ''' strategies the field is hidden.
     ''' </summary>
-    <RuleRequiredField("ORI_Invoice_Popup - ShipmentOption", DefaultContexts.Save, TargetCriteria:="InvoiceStrategy in ('eDeliveryNoteOutAndInvoice','eStorageOutAndDeliveryNoteOutAndInvoice','eDeliveryNoteOut')")>
+    <RuleRequiredField("ORI_Invoice_Popup - ShipmentOption", DefaultContexts.Save, TargetCriteria:="InvoiceStrategy in ('eDeliveryNoteOutAndInvoice','eStorageOutAndDeliveryNoteOut','eStorageOutAndDeliveryNoteOutAndInvoice','eDeliveryNoteOut')")>
     Public Property ShipmentOption As ShipmentOption
         Get
             Return _ShipmentOption
