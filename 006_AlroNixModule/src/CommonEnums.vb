@@ -128,15 +128,15 @@ Public Enum eStepFinancialType
 End Enum
 
 ''' <summary>
-''' The members carry no explicit values, so they get 0, 1, 2 and 3 in listing order; eOffers is
-''' 0.
+''' Each member has its own bit: eOrders is 1, eInvoices 2, eCOCs 4 and eOffers 8, so members
+''' can be combined and tested as flags.
 ''' </summary>
 <Flags>
 Public Enum eFinancialEventsType
-    eOffers
-    eOrders
-    eInvoices
-    eCOCs
+    eOffers = 8
+    eOrders = 1
+    eInvoices = 2
+    eCOCs = 4
 End Enum
 
 Public Enum eGLRowsType
