@@ -322,8 +322,10 @@ Public Class ImmovablesCostRecordExcel
         If Session.IsNewObject(Me) Then
             Me.ObjectCreated = GetSQLTime(Session)
             ' As above, the user is reloaded into this object's Session before it is assigned.
-            Dim _CurrentUser As User = Session.GetObjectByKey(Of User)(Session.GetKeyValue(SecuritySystem.CurrentUser))
-            Me.UserCreated = _CurrentUser
+            If SecuritySystem.CurrentUser IsNot Nothing Then
+                Dim _CurrentUser As User = Session.GetObjectByKey(Of User)(Session.GetKeyValue(SecuritySystem.CurrentUser))
+                Me.UserCreated = _CurrentUser
+            End If
         End If
 
     End Sub
