@@ -114,7 +114,7 @@ Public Class Contacts
             If _ContactNumber = "" Then
                 ' A number is generated only for objects not yet stored. An existing contact
                 ' with an empty number keeps it empty, and a number typed in by hand is kept.
-                If (Session.IsNewObject(Me)) Then
+                If (Session.IsNewObject(Me)) AndAlso _ContactsNG.NumberGenerator IsNot Nothing Then
                     ' The field is written directly rather than through SetPropertyValue, so
                     ' no property-change notification is raised for the generated number.
                     _ContactNumber = _ContactsNG.NumberGenerator.GetNewNumber(_ContactsNG.NumberGenerator, "", "")
