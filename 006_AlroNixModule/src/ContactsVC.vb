@@ -165,12 +165,13 @@ Partial Public Class ContactsVC
     Private Sub aCreateEmailSendQueue_Execute(ByVal sender As Object, ByVal e As DevExpress.ExpressApp.Actions.PopupWindowShowActionExecuteEventArgs) Handles aCreateEmailSendQueue.Execute
         Try
             Dim _Contact_EmailSendQueue_PopUpOs As XPObjectSpace = CType(Application.CreateObjectSpace(), XPObjectSpace)
-            Dim _Contact_EmailSendQueue_PopUp As Contact_EmailSendQueue_PopUp = _Contact_EmailSendQueue_PopUpOs.GetObject(TryCast(e.PopupWindow.View.SelectedObjects(0), Contact_EmailSendQueue_PopUp))
+            Dim _Contact_EmailSendQueue_PopUp As Contact_EmailSendQueue_PopUp = TryCast(e.PopupWindow.View.SelectedObjects(0), Contact_EmailSendQueue_PopUp)
 
             ' The template is the first row selected in the embedded HTMLMailTemplate list of the
             ' popup detail view.
             Dim _DetailPE As ListPropertyEditor = CType(TryCast(e.PopupWindow.View, DetailView).FindItem("HTMLMailTemplate"), ListPropertyEditor)
-            Dim _HTMLMailTemplate As HTMLMailTemplate = CType(_DetailPE.ListView.SelectedObjects(0), HTMLMailTemplate)
+            Dim _HTMLMailTemplate As HTMLMailTemplate = Nothing
+            If _DetailPE.ListView.SelectedObjects.Count > 0 Then _HTMLMailTemplate = CType(_DetailPE.ListView.SelectedObjects(0), HTMLMailTemplate)
 
             If _HTMLMailTemplate Is Nothing Then
                 Throw New Exception("*Nincs kiválasztva a sablon!")
