@@ -8,7 +8,7 @@ Imports DevExpress.ExpressApp.ConditionalAppearance
 Imports DevExpress.ExpressApp.Editors
 Imports DevExpress.Persistent.Validation
 
-<AppearanceAttribute("Hide ReportHeader in COC when IsEditable=False",  AppearanceItemType:="ViewItem", TargetItems:="ReportHeader;ReportFooter", Criteria:="IsEditable=False", Visibility:=DevExpress.ExpressApp.Editors.ViewItemVisibility.Show)>
+<AppearanceAttribute("Hide ReportHeader in COC when IsEditable=False",  AppearanceItemType:="ViewItem", TargetItems:="ReportHeader;ReportFooter", Criteria:="IsEditable=False", Visibility:=DevExpress.ExpressApp.Editors.ViewItemVisibility.Hide)>
 <DefaultClassOptions()>
 <NavigationItem("Contracts")>
 Public Class CertificateofContractHeader
@@ -284,8 +284,8 @@ Public Class DocumentFileData
 
 End Class
 
-<AppearanceAttribute("Hide DEV parameters if Currency is HUF", AppearanceItemType:="ViewItem", Criteria:="ContractRows.CurrencyName.ShortName = 'HUF'", TargetItems:="AmountDEV", Context:="Any", Visibility:=ViewItemVisibility.Show)>
-<AppearanceAttribute("Hide DEV parameters if Currency is not HUF", AppearanceItemType:="ViewItem", Criteria:="ContractRows.CurrencyName.ShortName != 'HUF'", TargetItems:="AmountHUF", Context:="Any", Visibility:=ViewItemVisibility.Show)>
+<AppearanceAttribute("Hide DEV parameters if Currency is HUF", AppearanceItemType:="ViewItem", Criteria:="ContractRows.CurrencyName.ShortName = 'HUF'", TargetItems:="AmountDEV", Context:="Any", Visibility:=ViewItemVisibility.Hide)>
+<AppearanceAttribute("Hide DEV parameters if Currency is not HUF", AppearanceItemType:="ViewItem", Criteria:="ContractRows.CurrencyName.ShortName != 'HUF'", TargetItems:="AmountHUF", Context:="Any", Visibility:=ViewItemVisibility.Hide)>
 <DefaultClassOptionsAttribute> _
 <NavigationItem(False)> _
 <CreatableItem(False)> _
@@ -350,9 +350,9 @@ Public Class ContractRowsDividePopup
 
 End Class
 
-<AppearanceAttribute("Show CurrencyRate when CurrencyName != HUF in FINAL", TargetItems:="CurrencyRate", Criteria:="ContractRows.CurrencyName.ShortName = 'HUF'", Visibility:=ViewItemVisibility.Show, Context:="DetailView")>
-<AppearanceAttribute("Hide DateExecution when ContractRowsType != 1 in FINAL", TargetItems:="DateExecution", Criteria:="ContractRows.ContractRowsType In(0,2)", Visibility:=ViewItemVisibility.Show, Context:="DetailView")>
-<AppearanceAttribute("Hide DateCreated when ContractRowsType = 3 in FINAL", TargetItems:="DateCreated", Criteria:="ContractRows.ContractRowsType = 3", Visibility:=ViewItemVisibility.Show, Context:="DetailView")>
+<AppearanceAttribute("Show CurrencyRate when CurrencyName != HUF in FINAL", TargetItems:="CurrencyRate", Criteria:="ContractRows.CurrencyName.ShortName = 'HUF'", Visibility:=ViewItemVisibility.Hide, Context:="DetailView")>
+<AppearanceAttribute("Hide DateExecution when ContractRowsType != 1 in FINAL", TargetItems:="DateExecution", Criteria:="ContractRows.ContractRowsType In(0,2)", Visibility:=ViewItemVisibility.Hide, Context:="DetailView")>
+<AppearanceAttribute("Hide DateCreated when ContractRowsType = 3 in FINAL", TargetItems:="DateCreated", Criteria:="ContractRows.ContractRowsType = 3", Visibility:=ViewItemVisibility.Hide, Context:="DetailView")>
 <NavigationItemAttribute(False)> _
 <CreatableItem(False)> _
 Public Class ContractRowsToFinalInvoice
@@ -430,7 +430,7 @@ Public Class ContractRowsToFinalInvoice
             Return _BankInformation
         End Get
         Set(ByVal value As BankInformation)
-            SetPropertyValue(Of BankInformation)("CustomerBankAccounts", _BankInformation, value)
+            SetPropertyValue(Of BankInformation)("BankInformation", _BankInformation, value)
         End Set
     End Property
 
@@ -448,7 +448,7 @@ Public Class ContractRowsToFinalInvoice
 
 End Class
 
-<AppearanceAttribute("Hide Customers when IsMultipleSelection = True", AppearanceItemType:="ViewItem", Criteria:="IsMultipleSelection = True", TargetItems:="Customers", Context:="DetailView", Visibility:=ViewItemVisibility.Show)>
+<AppearanceAttribute("Hide Customers when IsMultipleSelection = True", AppearanceItemType:="ViewItem", Criteria:="IsMultipleSelection = True", TargetItems:="Customers", Context:="DetailView", Visibility:=ViewItemVisibility.Hide)>
 <NavigationItem(False)> _
 <CreatableItem(False)> _
 Public Class ContractsCloneView
@@ -544,9 +544,9 @@ Public Class ContractMileStone
 
 End Class
 
-<AppearanceAttribute("Show CurrencyRate when CurrencyName != HUF", TargetItems:="CurrencyRate", Criteria:="ContractRows.CurrencyName.ShortName = 'HUF'", Visibility:=ViewItemVisibility.Show, Context:="DetailView")>
-<AppearanceAttribute("Hide DateExecution when ContractRowsType != 1", TargetItems:="DateExecution", Criteria:="ContractRows.ContractRowsType In(0,2)", Visibility:=ViewItemVisibility.Show, Context:="DetailView")>
-<AppearanceAttribute("Hide DateCreated when ContractRowsType = 3", TargetItems:="DateCreated", Criteria:="ContractRows.ContractRowsType = 3", Visibility:=ViewItemVisibility.Show, Context:="DetailView")>
+<AppearanceAttribute("Show CurrencyRate when CurrencyName != HUF", TargetItems:="CurrencyRate", Criteria:="ContractRows.CurrencyName.ShortName = 'HUF'", Visibility:=ViewItemVisibility.Hide, Context:="DetailView")>
+<AppearanceAttribute("Hide DateExecution when ContractRowsType != 1", TargetItems:="DateExecution", Criteria:="ContractRows.ContractRowsType In(0,2)", Visibility:=ViewItemVisibility.Hide, Context:="DetailView")>
+<AppearanceAttribute("Hide DateCreated when ContractRowsType = 3", TargetItems:="DateCreated", Criteria:="ContractRows.ContractRowsType = 3", Visibility:=ViewItemVisibility.Hide, Context:="DetailView")>
 <NavigationItemAttribute(False)> _
 <CreatableItemAttribute(False)> _
 Public Class ContractsRowsToInvoice
@@ -622,7 +622,7 @@ Public Class ContractsRowsToInvoice
             Return _BankInformation
         End Get
         Set(ByVal value As BankInformation)
-            SetPropertyValue(Of BankInformation)("CustomerBankAccounts", _BankInformation, value)
+            SetPropertyValue(Of BankInformation)("BankInformation", _BankInformation, value)
         End Set
     End Property
 
@@ -641,8 +641,8 @@ Public Class ContractsRowsToInvoice
 
 End Class
 
-<AppearanceAttribute("Hide DayOfExecutionInWeek", TargetItems:="DayOfExecutionInWeek", Criteria:="ActionFrequency In(0,2,3,4)", Visibility:=ViewItemVisibility.Show, Context:="Any")>
-<AppearanceAttribute("Hide DayOfExecution", TargetItems:="DayOfExecution", Criteria:="ActionFrequency In(0,1,3,4,5)", Visibility:=ViewItemVisibility.Show, Context:="Any")>
+<AppearanceAttribute("Hide DayOfExecutionInWeek", TargetItems:="DayOfExecutionInWeek", Criteria:="ActionFrequency In(0,2,3,4)", Visibility:=ViewItemVisibility.Hide, Context:="Any")>
+<AppearanceAttribute("Hide DayOfExecution", TargetItems:="DayOfExecution", Criteria:="ActionFrequency In(0,1,3,4,5)", Visibility:=ViewItemVisibility.Hide, Context:="Any")>
 <NavigationItemAttribute(False)> _
 <CreatableItemAttribute(False)> _
 Public Class ContractRowsCloneView
