@@ -73,7 +73,7 @@ Public Class ContractProductHeader
     ''' <summary>
     ''' Checked on save only when the template's partner type matches this criteria.
     ''' </summary>
-    <RuleRequiredField("ContractProductHeader.AddressStoreHouse", DefaultContexts.Save, TargetCriteria:="ContractTemplate.PartnerType='ePayabels'")>
+    <RuleRequiredField("ContractProductHeader.AddressStoreHouse", DefaultContexts.Save, TargetCriteria:="ContractTemplate.PartnerType = 1")>
     Public Property AddressStoreHouse() As DevExpress.Persistent.BaseImpl.Address
         Get
             Return _AddressStoreHouse
@@ -84,7 +84,7 @@ Public Class ContractProductHeader
     End Property
 
     Private _Customers2 As Customers
-    <RuleRequiredField("ContractProductHeader.Customers2", DefaultContexts.Save, TargetCriteria:="ContractTemplate.PartnerType='ePayabels'")>
+    <RuleRequiredField("ContractProductHeader.Customers2", DefaultContexts.Save, TargetCriteria:="ContractTemplate.PartnerType = 1")>
     Public Property Customers2() As Customers
         Get
             Return _Customers2
