@@ -125,6 +125,7 @@ Partial Public Class ContractProduct_VC
             Frame.GetController(Of CloneObject.CloneObjectViewController).Active.SetItemValue("", True)
             Frame.GetController(Of ContractProduct_VC).aNewContractProductHeader.Active.SetItemValue("", False)
             Frame.GetController(Of ContractProduct_VC).aSendBackToEditContractProduct.Active.SetItemValue("", False)
+            Frame.GetController(Of DeleteObjectsViewController).DeleteAction.TargetObjectsCriteria = Nothing
         End If
 
         If View.Id Like "ContractProductHeader_DetailView*" Then
@@ -213,6 +214,7 @@ Partial Public Class ContractProduct_VC
     ''' </summary>
     Private Sub aTotable_ConProd_Payabels_Execute(sender As Object, e As SimpleActionExecuteEventArgs) Handles aTotable_ConProd_Payabels.Execute
         Frame.GetController(Of PersistenceValidationController).Active.SetItemValue("", False)
+        Try
         Dim os As XPObjectSpace = View.ObjectSpace
         Dim obj_CurObj As ContractProductHeader = View.SelectedObjects(0)
 
@@ -256,7 +258,9 @@ Partial Public Class ContractProduct_VC
             Frame.GetController(Of RefreshController).RefreshAction.DoExecute()
         End If
 
+        Finally
         Frame.GetController(Of PersistenceValidationController).Active.SetItemValue("", True)
+        End Try
     End Sub
     ''' <summary>
     ''' Each deleted row gets an event with its quantity negated, for example QTT 5 gives QTT_In −5.
@@ -334,9 +338,15 @@ Partial Public Class ContractProduct_VC
             Next
 
             If lookProdHaveSameNetto Then
-                obj_SelectedRow = os.FindObject(Of ContractProductRows)( _
-                CriteriaOperator.Parse("ContractProductHeader=? AND Products=? AND NettoPriceHUF=? AND NettoPriceDEV=?", _
-                                 obj_CurObj, obj_CurObj.row_ContractProductRows.Products, obj_CurObj.row_NettoPriceHUF, obj_CurObj.row_NettoPriceDEV))
+                If obj_CurObj.CurrencyName.ShortName = "HUF" Then
+                    obj_SelectedRow = os.FindObject(Of ContractProductRows)( _
+                    CriteriaOperator.Parse("ContractProductHeader=? AND Products=? AND NettoPriceHUF=?", _
+                                     obj_CurObj, obj_CurObj.row_ContractProductRows.Products, obj_CurObj.row_NettoPriceHUF))
+                Else
+                    obj_SelectedRow = os.FindObject(Of ContractProductRows)( _
+                    CriteriaOperator.Parse("ContractProductHeader=? AND Products=? AND NettoPriceDEV=?", _
+                                     obj_CurObj, obj_CurObj.row_ContractProductRows.Products, obj_CurObj.row_NettoPriceDEV))
+                End If
                 ' On a match the quantity is merged into that row instead of adding a new row.
                 obj_SelectedRow.QTT += obj_CurObj.row_QTT
                 obj_Contracts.QTT_Out += obj_CurObj.row_QTT
@@ -497,7 +507,7 @@ Partial Public Class ContractProduct_VC
         objectSpaceForDialog.Criteria.Clear()
         objectSpaceForDialog.Criteria("First") = CriteriaOperator.Parse("IsProducts=True")
         objectSpaceForDialog.EndUpdateCriteria()
-        e.View = Application.CreateListView("ContractTemplate_ListView_PopUp", objectSpaceForDialog, False)
+        e.View = Application.CreateListView("ContractTemplate_ListView_PopUp", objectSpaceForDialog, True)
     End Sub
     ''' <summary>
     ''' Exactly one template must be chosen. The header is created in a fresh object space, and the
@@ -544,6 +554,7 @@ Partial Public Class ContractProduct_VC
         If selObject IsNot Nothing Then
             Dim newCustomFromCollectionOfTemplate As CustomersNGCollection = Nothing
             Frame.GetController(Of PersistenceValidationController).Active.SetItemValue("", False)
+            Try
             ' A receivables contract uses the customer's own number generator for this template
             ' when one exists. Otherwise, and always for payables, the template's generator is
             ' used.
@@ -560,7 +571,9 @@ Partial Public Class ContractProduct_VC
             End If
 
             os.CommitChanges()
+            Finally
             Frame.GetController(Of PersistenceValidationController).Active.SetItemValue("", True)
+            End Try
         End If
 
     End Sub
@@ -599,7 +612,7 @@ Partial Public Class ContractProduct_VC
                 'Formális elődkészítés magához a listához
                 objSourceChilds.Add(row)
             Next
-            e.View = Application.CreateListView("ContractProductRowsInOut_ListView", objSourceChilds, False)
+            e.View = Application.CreateListView("ContractProductRowsInOut_ListView", objSourceChilds, True)
         Else
             Throw New Exception("*Nincs kiválasztva egy sor sem!")
         End If
@@ -630,9 +643,8 @@ Partial Public Class ContractProduct_VC
                 obj_ConProdRowsEvent.ContractProductRowsIn = dbSelectedObj.ContractProductRowsIn
                 obj_ConProdRowsEvent.ContractProductRowsOut = obj_SelectedRow
                 obj_ConProdRowsEvent.QTT_In = 0.0
-                ' This records the sold row's quantity remaining after the subtraction, not the
-                ' deleted amount.
-                obj_ConProdRowsEvent.QTT_Out = obj_SelectedRow.QTT
+                ' This records the deleted amount, negated like the payables row delete.
+                obj_ConProdRowsEvent.QTT_Out = dbSelectedObj.QTT * -1.0
 
                 dbSelectedObj.RemoveRows()
                 If obj_SelectedRow.QTT = 0 Then obj_SelectedRow.RemoveRows()
