@@ -31,7 +31,7 @@ Public Class ContractProductsCredit
             Return _Contracts
         End Get
         Set(value As Contracts)
-            SetPropertyValue(Of Contracts)("Contracts", _Contracts, value)
+            SetPropertyValue(Of Contracts)("Contract", _Contracts, value)
         End Set
     End Property
 
