@@ -89,9 +89,10 @@ Partial Public Class ContractReceivablesVC
                 For Each _refitem As ContractRows In View.SelectedObjects
                     If _countCurrency = 0 Then
                         _selection.Add(_refitem)
+                        _countCurrency += 1
                         Me.Frame.GetController(Of ContractReceivablesVC).aCreateInvoicefromContractRowsReceivables.Enabled.SetItemValue("", True)
                     Else
-                        If _refitem.Contracts.CurrencyName_Invoice.Oid = (TryCast(_selection(0), ContractRows)).Contracts.CurrencyName_Invoice.Oid Then
+                        If _refitem.Contracts.CurrencyName_Invoice Is (TryCast(_selection(0), ContractRows)).Contracts.CurrencyName_Invoice Then
                             _selection.Add(_refitem)
                             _countCurrency += 1
                         Else
@@ -99,6 +100,7 @@ Partial Public Class ContractReceivablesVC
                             ' A row in another invoice currency clears the list and disables the
                             ' action, so one run never mixes invoice currencies.
                             Me.Frame.GetController(Of ContractReceivablesVC).aCreateInvoicefromContractRowsReceivables.Enabled.SetItemValue("", False)
+                            Exit For
                         End If
                     End If
                 Next
@@ -195,7 +197,7 @@ Partial Public Class ContractReceivablesVC
         ' One pass per header; _detailcount points at the first row of the current group.
         Dim _NoMore = True
         While _NoMore = True
-            _InvoiceRows = os.CreateObject(Of InvoiceRows)
+            _InvoiceRows = Nothing
             _InvoiceHeader = os.CreateObject(Of InvoiceHeader)
             _InvoiceHeader.PaymentOption = _collection.Item(_detailcount).PaymentOption
             _InvoiceHeader.ShipmentOption = _collection.Item(_detailcount).ShipmentOption
@@ -351,6 +353,8 @@ ErrHand:
         If (Err.Number()) = 13 Then
             Resume Next
         End If
+        CType(Frame.GetController(Of Validation.PersistenceValidationController), Controller).Active.SetItemValue("", True)
+        Err.Raise(Err.Number, Err.Source, Err.Description)
 
     End Sub
     ''' <summary>
