@@ -51,7 +51,7 @@ Partial Class ContractRowsVC
         '
         Me.aShortNameChanger_ContractRows.AcceptButtonCaption = Nothing
         Me.aShortNameChanger_ContractRows.CancelButtonCaption = Nothing
-        Me.aShortNameChanger_ContractRows.Caption = "Description Changer"
+        Me.aShortNameChanger_ContractRows.Caption = "Short Name Changer"
         Me.aShortNameChanger_ContractRows.Category = "aShortNameChanger_ContractRows"
         Me.aShortNameChanger_ContractRows.ConfirmationMessage = Nothing
         Me.aShortNameChanger_ContractRows.Id = "aShortNameChanger_ContractRows"
