@@ -134,7 +134,7 @@ Partial Public Class ContractRowsVC
         _Contractss = New XPQuery(Of ContractRows)(View.Session)
         ' Yields one entry per distinct ShortName. The value is carried in the popup class's
         ' Description field, so the description popup list view can be reused.
-        For Each _Contractss_ShortName In (From _ContractRowsShortName In _Contractss Where _ContractRowsShortName.Description IsNot Nothing Group By ShortName = _ContractRowsShortName.ShortName Into g = Group Select New With {ShortName})
+        For Each _Contractss_ShortName In (From _ContractRowsShortName In _Contractss Where _ContractRowsShortName.ShortName IsNot Nothing Group By ShortName = _ContractRowsShortName.ShortName Into g = Group Select New With {ShortName})
             _InvoiceHeader_Description = ObjectSpace.CreateObject(Of InvoiceHeader_DescriptionChanger_PopUp)()
             _InvoiceHeader_Description.Description = _Contractss_ShortName.ShortName
             _CollectionSource.Add(_InvoiceHeader_Description)
@@ -246,6 +246,7 @@ Partial Public Class ContractRowsVC
                 End If
 
             Catch ex As Exception
+                ObjectSpace.Rollback()
                 MsgBox(ex.Message, MsgBoxStyle.Critical + MsgBoxStyle.OkOnly, String.Format(CaptionHelper.GetLocalizedText("Exceptions\AlroNixExceptions", "MsgBoxCheckItAgain")))
             End Try 'Try 2
 
@@ -254,7 +255,7 @@ Partial Public Class ContractRowsVC
             If LockingObjectsMsg.Count > 0 Then
                 Dim LockingObjects As String = "Objektum(ok) zárolva van(nak) :" & vbNewLine & vbNewLine
                 For Each _ContractRowLockingObject As ContractRows In LockingObjectsMsg
-                    LockingObjects &= _ContractRowLockingObject.Contracts.DocumentNumber.ToString & " " & _ContractRowLockingObject.ShortName.ToString & vbNewLine
+                    LockingObjects &= _ContractRowLockingObject.Contracts.DocumentNumber.ToString & " " & _ContractRowLockingObject.ShortName & vbNewLine
                 Next
                 LockingObjects &= vbNewLine & "Ezért a csoportos módosítás nem lett végrehajtva!"
                 MsgBox(String.Format(LockingObjects), MsgBoxStyle.Information + MsgBoxStyle.OkOnly, CaptionHelper.GetLocalizedText("Exceptions\AlroNixExceptions", "MsgBoxCheckItAgain"))
@@ -297,10 +298,13 @@ Partial Public Class ContractRowsVC
             ' Persistence validation is switched off for the commit of this link and switched
             ' back on right after it.
             Frame.GetController(Of PersistenceValidationController).Active.SetItemValue("", False)
-            _InvoiceRows.ContractRows = _ContractRows
-            _ContractRows.InvoiceRows = _InvoiceRows
-            ObjectSpace.CommitChanges()
-            Frame.GetController(Of PersistenceValidationController).Active.SetItemValue("", True)
+            Try
+                _InvoiceRows.ContractRows = _ContractRows
+                _ContractRows.InvoiceRows = _InvoiceRows
+                ObjectSpace.CommitChanges()
+            Finally
+                Frame.GetController(Of PersistenceValidationController).Active.SetItemValue("", True)
+            End Try
         End If
     End Sub
     Private Sub aSyncImmovables_Execute(sender As Object, e As SimpleActionExecuteEventArgs)
