@@ -719,7 +719,7 @@ Public Class EmailSender
             Dim attachment As New System.Net.Mail.Attachment(ExportStream, "TestReport.pdf", "application/pdf")
 
             'Create the msg object to be sent
-            Dim msg As New System.Net.Mail.MailMessage()
+            Using msg As New System.Net.Mail.MailMessage()
 
             msg.Attachments.Add(attachment)
 
@@ -736,16 +736,19 @@ Public Class EmailSender
             msg.Body = "This is a test e-mail message sent by an application."
 
             'Outgoing email SMTP server
-            Dim smt As New System.Net.Mail.SmtpClient("smtp.gmail.com")
+            Using smt As New System.Net.Mail.SmtpClient("smtp.gmail.com")
 
             'send
             smt.Send(msg)
+            End Using
             ' Closed only after Send, because the attachment reads the stream while the message is
             ' being sent.
             ExportStream.Close()
             ExportStream.Flush()
+            End Using
 
         Catch exp As Exception
+            Throw
         End Try
     End Sub
 
