@@ -250,11 +250,18 @@ Partial Public Class ContractsVC
             Frame.GetController(Of LinkUnlinkController).Active("") = True
             Frame.GetController(Of NewObjectViewController).Active("") = True
         End If
-        ' Only modifications and clone are restored here. Delete keeps whatever state was last
-        ' set.
+        ' Modifications, delete and clone are restored here.
         If View.Id = "Contracts_DetailView" Then
             Frame.GetController(Of ModificationsController).Active("") = True
+            Frame.GetController(Of DeleteObjectsViewController).Active("") = True
             Frame.GetController(Of CloneObjectViewController).Active("") = True
+        End If
+        If View.Id = "ContractRows_ListView_Invoiced" Or View.Id = "ContractRows_ListView_Invoice_IsProforma" Or View.Id = "ContractRows_ListView_Invoice_Finalized" Or View.Id = "Contracts_ListView_Signed" Or View.Id = "ContractRows_DetailView" Then
+            Frame.GetController(Of DeleteObjectsViewController).Active("") = True
+            Frame.GetController(Of ModificationsController).Active("") = True
+        End If
+        If View.Id = "ContractRows_ListView_Invoice_Not_MileStone" Or View.Id = "ContractRows_ListView_Invoice_MileStone" Then
+            Frame.GetController(Of NewObjectViewController).Active("") = True
         End If
         ' The net effect of leaving this view is that custom-rate invoicing is hidden and normal
         ' invoicing, final invoice, divide and merge are shown again.
@@ -266,6 +273,7 @@ Partial Public Class ContractsVC
             Frame.GetController(Of ContractsVC).aCreateFinalInvoiceFromContract.Active("") = True
             Frame.GetController(Of ContractsVC).aDivideContractRows.Active("") = True
             Frame.GetController(Of ContractsVC).aMergeContractRows.Active("") = True
+            Frame.GetController(Of NewObjectViewController).Active("") = True
 
             Frame.GetController(Of CloneObjectViewController).Active("") = True
             Frame.GetController(Of ContractsVC).aGenerateInvoicefromContractsRows.Active("") = True
@@ -287,6 +295,15 @@ Partial Public Class ContractsVC
         If View.Id = "ContractRows_ListView_Invoice_Advance" Then
             RemoveHandler Frame.GetController(Of DeleteObjectsViewController).DeleteAction.Executing, AddressOf ContractRows_ListView_Invoice_Advance_DeleteAction_Executing
         End If
+        If View.Id Like "*ContractRows_ListView*" Then
+            RemoveHandler Frame.GetController(Of DeleteObjectsViewController).DeleteAction.Executing, AddressOf DeleteAction_Executing
+        End If
+        If View.Id = "Contracts_ListView_Subcontractor" Or View.Id = "Contracts_ListView_Support" Then
+            Frame.GetController(Of ContractsVC).aModifyContractData.Active("") = True
+        End If
+        If View.Id = "Contracts_ContractRows_ListView" Then
+            Frame.GetController(Of DeleteObjectsViewController).Active("InvoiceRowsSelected") = True
+        End If
     End Sub
 
     Public Sub ContractRowsToFinalInvoice_AcceptAction_Executing(sender As Object, e As CancelEventArgs)
@@ -295,13 +312,15 @@ Partial Public Class ContractsVC
         _noselect = True
     End Sub
     Public Sub ContractRowsListView_selection_changed(sender As Object, e As System.EventArgs)
-        ' Delete is only ever switched off here: one selected row with invoice rows is enough.
-        ' This handler never turns it back on.
+        ' Delete is switched off while one selected row with invoice rows is enough, and back on
+        ' otherwise.
+        Dim hasInvoiceRows As Boolean = False
         For Each ch As ContractRows In View.SelectedObjects
             If ch.InvoiceRows IsNot Nothing Then
-                Frame.GetController(Of DeleteObjectsViewController).Active("") = False
+                hasInvoiceRows = True
             End If
         Next
+        Frame.GetController(Of DeleteObjectsViewController).Active("InvoiceRowsSelected") = Not hasInvoiceRows
 
     End Sub
     Private Sub cs_MasterObjectChanged(ByVal sender As Object, ByVal e As EventArgs)
