@@ -113,7 +113,7 @@ Partial Public Class ContractsVC
         Dim os As XPObjectSpace = TryCast(View.ObjectSpace, XPObjectSpace)
         ' Copies are built in a separate unit of work on the same data layer and committed once
         ' after all copies are made.
-        Dim uow As UnitOfWork = New UnitOfWork(os.Session.DataLayer)
+        Using uow As UnitOfWork = New UnitOfWork(os.Session.DataLayer)
 
         Dim ContractRows1, ContractRows2, ContractRows3 As ContractRows
         Dim Ido As DateTime
@@ -162,8 +162,9 @@ Partial Public Class ContractsVC
                         newIdo = DateAdd(DateInterval.Day, -1, CDate(Year(newIdo) & "/" & Month(newIdo) & "/" & "01"))
                     Else
                         newIdo = DateAdd(DateInterval.Month, i, Ido)
-                        ' Keeps the month reached and replaces the day with DayOfExecution.
-                        newIdo = CDate(Year(newIdo) & "/" & Month(newIdo) & "/" & aRow.DayOfExecution)
+                        ' Keeps the month reached and replaces the day with DayOfExecution, capped at
+                        ' the last day of that month.
+                        newIdo = ApplyDayOfMonth(newIdo, aRow.DayOfExecution)
                     End If
                 End If
                 If aRow.ActionFrequency = eActionFrequency.eWeekly Then
@@ -195,12 +196,12 @@ Partial Public Class ContractsVC
                 If aRow.ActionFrequency = eActionFrequency.eQuarter Then
 
                     newIdo = DateAdd(DateInterval.Quarter, i, Ido)
-                    newIdo = CDate(Year(newIdo) & "/" & Month(newIdo) & "/" & aRow.DayOfExecution)
+                    newIdo = ApplyDayOfMonth(newIdo, aRow.DayOfExecution)
                 End If
                 If aRow.ActionFrequency = eActionFrequency.eYear Then
 
                     newIdo = DateAdd(DateInterval.Year, i, Ido)
-                    newIdo = CDate(Year(newIdo) & "/" & Month(newIdo) & "/" & aRow.DayOfExecution)
+                    newIdo = ApplyDayOfMonth(newIdo, aRow.DayOfExecution)
 
                 End If
                 ' Overwrites the source date copied above. If no frequency branch matches, the
@@ -209,6 +210,7 @@ Partial Public Class ContractsVC
             Next
         Next
         uow.CommitChanges()
+        End Using
 
 
         ' The nested frame's object space is refreshed so rows committed through the separate unit
@@ -219,6 +221,13 @@ Partial Public Class ContractsVC
             view1.ObjectSpace.Refresh()
         End If
     End Sub
+
+
+    Private Shared Function ApplyDayOfMonth(d As DateTime, day As eDayOfMonth) As DateTime
+        Dim last As Integer = DateTime.DaysInMonth(d.Year, d.Month)
+        If day = eDayOfMonth.eLastDay Then Return New DateTime(d.Year, d.Month, last)
+        Return New DateTime(d.Year, d.Month, Math.Min(CInt(day), last))
+    End Function
 
 
     Private Sub aGenerateInvoicefromContractsRows_Cancel(sender As Object, e As System.EventArgs) Handles aGenerateInvoicefromContractsRows.Cancel
@@ -312,7 +321,7 @@ Partial Public Class ContractsVC
         Dim NG As NumberGenerator
 
         While vanmeg
-            Dim given As InvoiceRows = os.CreateObject(Of InvoiceRows)()
+            Dim given As InvoiceRows = Nothing
             Dim WholeLandanexInvoiceHeader As InvoiceHeader = DirectCast(os.CreateObject(GetType(InvoiceHeader)), InvoiceHeader)
 
             WholeLandanexInvoiceHeader.PaymentOption = SelectedObjectsAdvance(i).PaymentOption
@@ -471,6 +480,10 @@ Hiba:
         If Err.Number = 13 Then
             Resume Next
         End If
+        Dim hibaEx As Exception = Err.GetException()
+        _noselect = False
+        Frame.GetController(Of PersistenceValidationController)().Active.SetItemValue("", True)
+        Throw hibaEx
 
     End Sub
 
