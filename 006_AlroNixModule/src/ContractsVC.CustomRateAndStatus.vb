@@ -22,6 +22,7 @@ Partial Public Class ContractsVC
         Frame.GetController(Of PersistenceValidationController).Active.SetItemValue("", False)
         Dim os As XPObjectSpace = CType(View.ObjectSpace, XPObjectSpace)
         Dim os2 As XPObjectSpace = CType(Application.CreateObjectSpace, XPObjectSpace)
+        Try
 
         Dim cloneCriteria As ContractsCloneView = CType(e.PopupWindow.View.SelectedObjects(0), ContractsCloneView)
 
@@ -56,7 +57,7 @@ Partial Public Class ContractsVC
                 ' A clone always starts in Preparation and gets a fresh document number,
                 ' whatever the source contract's state was.
                 newContract.State = State.Preparation
-                newContract.DocumentNumber = newContract.ContractTemplate.NumberGenerator.GetNewNumber(contractClone.ContractTemplate.NumberGenerator, "", "")
+                newContract.DocumentNumber = newContract.ContractTemplate.NumberGenerator.GetNewNumber(newContract.ContractTemplate.NumberGenerator, "", "")
                 If cloneCriteria.AreContractRowsClone = True Then
                     Dim Crit As CriteriaOperator = CriteriaOperator.Parse("Contracts=?", contractClone)
                     Dim xpCollection1 As XPCollection = os.CreateCollection(GetType(ContractRows), Crit)
@@ -96,7 +97,10 @@ Partial Public Class ContractsVC
             Throw New System.Exception("*Nincs megadva szerződés sablon!")
         End If
 
-        Frame.GetController(Of PersistenceValidationController).Active.SetItemValue("", True)
+        Finally
+            os2.Dispose()
+            Frame.GetController(Of PersistenceValidationController).Active.SetItemValue("", True)
+        End Try
     End Sub
     Private Sub aGenerateInvoicefromContractsRowsCustomRate_Execute(ByVal sender As Object, ByVal e As PopupWindowShowActionExecuteEventArgs) Handles aGenerateInvoicefromContractsRowsCustomRate.Execute
         Dim dataos As XPObjectSpace = TryCast(View.ObjectSpace, XPObjectSpace)
@@ -126,7 +130,7 @@ Partial Public Class ContractsVC
         Dim SortCrit As New SortingCollection
         SortCrit.Add(New SortProperty("Contracts.CustomersFrom.Name", DevExpress.Xpo.DB.SortingDirection.Ascending))
         SortCrit.Add(New SortProperty("Contracts.Customers.Name", DevExpress.Xpo.DB.SortingDirection.Ascending))
-        SortCrit.Add(New SortProperty("DateExecution", DevExpress.Xpo.DB.SortingDirection.Ascending))
+        SortCrit.Add(New SortProperty(CriteriaOperator.Parse("GetDate(DateExecution)"), DevExpress.Xpo.DB.SortingDirection.Ascending))
         SortCrit.Add(New SortProperty("CurrencyName.ShortName", DevExpress.Xpo.DB.SortingDirection.Ascending))
         SortCrit.Add(New SortProperty("PaymentOption.ShortName", DevExpress.Xpo.DB.SortingDirection.Ascending))
         _selectionXP.Sorting = SortCrit
@@ -272,6 +276,8 @@ Partial Public Class ContractsVC
         If Err.Number = 13 Then
             Resume Next
         End If
+        Frame.GetController(Of PersistenceValidationController).Active.SetItemValue("", True)
+        Throw Err.GetException()
     End Sub
 
     Private Sub aGenerateInvoicefromContractsRowsCustomRate_CustomizePopupWindowParams(ByVal sender As Object, ByVal e As CustomizePopupWindowParamsEventArgs) Handles aGenerateInvoicefromContractsRowsCustomRate.CustomizePopupWindowParams

@@ -308,7 +308,7 @@ Partial Public Class ContractsVC
 
         sgs.Add(New SortProperty("Contracts.Customers.Name", DevExpress.Xpo.DB.SortingDirection.Ascending))
 
-        sgs.Add(New SortProperty("DateExecution", DevExpress.Xpo.DB.SortingDirection.Ascending))
+        sgs.Add(New SortProperty(CriteriaOperator.Parse("GetDate(DateExecution)"), DevExpress.Xpo.DB.SortingDirection.Ascending))
         sgs.Add(New SortProperty("CurrencyName.ShortName", DevExpress.Xpo.DB.SortingDirection.Ascending))
         sgs.Add(New SortProperty("PaymentOption.ShortName", DevExpress.Xpo.DB.SortingDirection.Ascending))
 
