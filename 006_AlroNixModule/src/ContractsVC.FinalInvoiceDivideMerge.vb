@@ -92,7 +92,7 @@ Partial Public Class ContractsVC
 
 
         If aContractRows.ContractRowsType = eContractRowsType.eMileStone Then
-            inr.DateExecution = TryCast(e.PopupWindow.View.SelectedObjects(0), ContractsRowsToInvoice).DateExecution
+            inr.DateExecution = aContractRowsToFinalInvoice.DateExecution
         Else
             inr.DateExecution = aContractRows.DateExecution
         End If
