@@ -119,8 +119,8 @@ Public Partial Class ControllingVC
             ' Committing here makes this entry findable by name for later accounts in the loop.
             _objectSpace.CommitChanges()
 
-            Dim _ControllingYearTest As XPCollection(Of ControllingYear) = New XPCollection(Of ControllingYear)(_objectSpace.Session, CriteriaOperator.Parse("Controlling=?", _ControllingToReturn))
-            ' A year record is created only when the entry has none for any year.
+            Dim _ControllingYearTest As XPCollection(Of ControllingYear) = New XPCollection(Of ControllingYear)(_objectSpace.Session, CriteriaOperator.Parse("Controlling=? And AccountYear=?", _ControllingToReturn, Now.Date.Year))
+            ' A year record is created only when the entry has none for the current year.
             If _ControllingYearTest.Count <= 0 Then
                 _ControllingYear = _objectSpace.CreateObject(Of ControllingYear)
                 _ControllingYear.Controlling = _ControllingToReturn
@@ -143,6 +143,7 @@ Public Partial Class ControllingVC
         Next
 
         _objectSpace.CommitChanges()
+        _objectSpace.Dispose()
         RaiseEvent FinalWork()
     End Sub
 
