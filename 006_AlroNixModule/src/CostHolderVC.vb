@@ -3,6 +3,8 @@ Imports DevExpress.ExpressApp.Xpo
 Imports DevExpress.ExpressApp.SystemModule
 Imports DevExpress.ExpressApp.Editors
 Imports DevExpress.Xpo
+Imports System.Collections.Generic
+Imports System.Linq
 Partial Public Class CostHolderVC
     Inherits DevExpress.ExpressApp.ViewController
     Public Sub New()
@@ -73,10 +75,23 @@ Partial Public Class CostHolderVC
         Dim Valid As Boolean = False
         Dim LastDateTo As Date
         Dim NewEndDate As Date
+        Dim CheckedHRPersons As New List(Of HRPerson)
+
+        ' In Mode 0 every employee given a percentage in the popup has their own periods checked.
+        If Object_CurrentSetHRPersonToCostHolder.Mode = 0 Then
+            For Each ListedHRPersonCostHolder In DirectCast(DirectCast(e.PopupWindow.View, DevExpress.ExpressApp.DetailView).FindItem("SetHRPersonToCostHolderHRPerson"), ListPropertyEditor).ListView.CollectionSource.Collection
+                If ListedHRPersonCostHolder.WorkPercent > 0 Then CheckedHRPersons.Add(ListedHRPersonCostHolder.HRPerson)
+            Next
+        Else
+            CheckedHRPersons.Add(Object_CurrentSetHRPersonToCostHolder.HRPerson)
+        End If
+        For Each CheckedHRPerson As HRPerson In CheckedHRPersons
+        Valid = False
+        LastDateTo = Nothing
 
         ' Distinct periods of the person that have a positive workload, ordered by start and then
         ' end. Rows with zero percent do not count as an existing period.
-        Dim DatumIntervallumok = From s In New XPQuery(Of HRPersonCostHolder)(Object_CurrentObjectSpace.Session) Where s.HRPerson.Oid = Object_CurrentSetHRPersonToCostHolder.HRPerson.Oid And s.WorkPercent > 0 Group By s.DateFrom, s.DateTo Into g = Group Order By DateFrom, DateTo Select DateFrom, DateTo
+        Dim DatumIntervallumok = From s In New XPQuery(Of HRPersonCostHolder)(Object_CurrentObjectSpace.Session) Where s.HRPerson.Oid = CheckedHRPerson.Oid And s.WorkPercent > 0 Group By s.DateFrom, s.DateTo Into g = Group Order By DateFrom, DateTo Select DateFrom, DateTo
 
         ' If a period matches exactly, the entered period is accepted. If none matches, LastDateTo
         ' ends up as the end of the last period in the order.
@@ -102,6 +117,8 @@ Partial Public Class CostHolderVC
                 Throw New UserFriendlyException("A beállított dátumoknak meg kell egyezniük egy már létező időszak dátumaival, vagy folytonosan kell követniük az utolsó időszakot!")
             End If
         End If
+
+        Next CheckedHRPerson
 
         REM #######KÖLTSÉGHELY BEÁLLÍTÁS############################################################
         If Object_CurrentSetHRPersonToCostHolder.Mode = 1 Then
@@ -162,6 +179,9 @@ Partial Public Class CostHolderVC
                         WorkPercentSum = WorkPercentSum + ComparedHRPersonCostHolder.WorkPercent
                     End If
                 Next ComparedHRPersonCostHolder
+                If Not Object_HRPersonCostHolders.Any(Function(c) c.CostHolder.Oid = Object_CurrentSetHRPersonToCostHolder.CostHolder.Oid) Then
+                    WorkPercentSum = WorkPercentSum + NewHRPersonCostHolder.WorkPercent
+                End If
                 ' An employee's total must be 100, or 0 when they have no workload in the period.
                 If Not WorkPercentSum = 100 And Not WorkPercentSum = 0 Then
                     Dim HRPerson As String = NewHRPersonCostHolder.HRPerson.displayname
