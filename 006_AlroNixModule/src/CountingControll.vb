@@ -17,25 +17,25 @@ Public Class StorageDate
         MyBase.AfterConstruction()
     End Sub
     ''' <summary>
-    ''' Each part is filled only while it is empty, so changing DateExecution after the first save
-    ''' leaves the stored parts unchanged. If DateExecution was never set, it is DateTime.MinValue,
+    ''' Each part is refilled whenever it differs from DateExecution, so changing DateExecution after
+    ''' the first save updates the stored parts. If DateExecution was never set, it is DateTime.MinValue,
     ''' and every part is saved as "1".
     ''' </summary>
     Protected Overrides Sub OnSaving()
         MyBase.OnSaving()
-        If String.IsNullOrEmpty(Me.DateExecutionYear) Then
+        If Me.DateExecutionYear <> Me.DateExecution.Year.ToString Then
             Me.DateExecutionYear = Me.DateExecution.Year.ToString
         End If
-        If String.IsNullOrEmpty(Me.DateExecutionMonth) Then
+        If Me.DateExecutionMonth <> Me.DateExecution.Month.ToString Then
             ' This is stored without padding, so month 8 is "8". Sorted as text, "10" comes before
             ' "2".
             Me.DateExecutionMonth = Me.DateExecution.Month.ToString
         End If
-        If String.IsNullOrEmpty(Me.DateExecutionQuarter) Then
+        If Me.DateExecutionQuarter <> DatePart(DateInterval.Quarter, Me.DateExecution).ToString Then
             ' Quarter runs from 1 to 4; months 7 to 9 give "3".
             Me.DateExecutionQuarter = DatePart(DateInterval.Quarter, Me.DateExecution).ToString
         End If
-        If String.IsNullOrEmpty(Me.DateExecutionWeek) Then
+        If Me.DateExecutionWeek <> DatePart(DateInterval.WeekOfYear, Me.DateExecution).ToString Then
             ' With the DatePart defaults, weeks start on Sunday and week 1 is the week holding 1
             ' January. The result runs from 1 to 54 and is not the ISO week number.
             Me.DateExecutionWeek = DatePart(DateInterval.WeekOfYear, Me.DateExecution).ToString

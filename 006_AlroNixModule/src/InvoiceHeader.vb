@@ -79,19 +79,19 @@ Public Class InvoiceHeader
 		If UserCreated Is Nothing Then
 			UserCreated = Session.GetObjectByKey(Of User)(Session.GetKeyValue(SecuritySystem.CurrentUser))
 		End If
-		' The period fields are filled only while empty, so they keep the values from the
-		' first save even if DateExecution changes later. They are stored without leading
+		' The period fields are refilled whenever they differ from DateExecution, so a later
+		' change of DateExecution updates them. They are stored without leading
 		' zeros: a date in August gives month "8" and quarter "3".
-		If String.IsNullOrEmpty(DateExecutionYear) Then
+		If DateExecutionYear <> DateExecution.Year.ToString() Then
 			DateExecutionYear = DateExecution.Year.ToString()
 		End If
-		If String.IsNullOrEmpty(DateExecutionMonth) Then
+		If DateExecutionMonth <> DateExecution.Month.ToString() Then
 			DateExecutionMonth = DateExecution.Month.ToString()
 		End If
-		If String.IsNullOrEmpty(DateExecutionQuarter) Then
+		If DateExecutionQuarter <> DatePart(DateInterval.Quarter, DateExecution).ToString() Then
 			DateExecutionQuarter = DatePart(DateInterval.Quarter, DateExecution).ToString()
 		End If
-		If String.IsNullOrEmpty(DateExecutionWeek) Then
+		If DateExecutionWeek <> DatePart(DateInterval.WeekOfYear, DateExecution).ToString() Then
 			' DatePart with its defaults starts weeks on Sunday, and week 1 is the week
 			' containing January 1.
 			DateExecutionWeek = DatePart(DateInterval.WeekOfYear, DateExecution).ToString()
