@@ -121,8 +121,11 @@ Public Class StorageInRowsFromPDACollectionPopup
     <VisibleInListView(False)> _
     Public ReadOnly Property StoragePDACollectionRows As XPCollection(Of StoragePDACollectionRows)
         Get
-            ' A new query runs on every read, so it follows the header chosen last. A header must
-            ' be set before this is read.
+            ' A new query runs on every read, so it follows the header chosen last. With no header
+            ' set, the collection is empty.
+            If StoragePDACollectionHeader Is Nothing Then
+                Return New XPCollection(Of StoragePDACollectionRows)(Session, False)
+            End If
             Return New XPCollection(Of StoragePDACollectionRows)(Session, CriteriaOperator.Parse("StoragePDACollectionHeader.Oid=?", StoragePDACollectionHeader.Oid))
         End Get
     End Property
