@@ -15,8 +15,8 @@ Imports DevExpress.ExpressApp.ConditionalAppearance
 ''' WorkSheet_Header and PaymentOption, so WorkSheet_Header must be set before the form is shown.
 ''' </summary>
 <DefaultClassOptionsAttribute, NonPersistent, NavigationItem(False), CreatableItem(False)>
-<Appearance("Disable CreateInvoiceFromWorksheetCost_PopUp-CurrencyRate, when WorkSheet_Header.CurrencyName.ShortName=HUF ", AppearanceItemType.ViewItem, " WorkSheet_Header.CurrencyName.ShortName='HUF'", TargetItems:="CurrencyRate", Visibility:=ViewItemVisibility.Show),
-     Appearance("Disable CreateInvoiceFromWorksheetCost_PopUp-BankInformation, when PaymentOption.PayMode=0 ", AppearanceItemType.ViewItem, "PaymentOption.PayMode=0", TargetItems:="BankInformation", Visibility:=ViewItemVisibility.Show)>
+<Appearance("Disable CreateInvoiceFromWorksheetCost_PopUp-CurrencyRate, when WorkSheet_Header.CurrencyName.ShortName=HUF ", AppearanceItemType.ViewItem, " WorkSheet_Header.CurrencyName.ShortName='HUF'", TargetItems:="CurrencyRate", Enabled:=False),
+     Appearance("Disable CreateInvoiceFromWorksheetCost_PopUp-BankInformation, when PaymentOption.PayMode=0 ", AppearanceItemType.ViewItem, "PaymentOption.PayMode=0", TargetItems:="BankInformation", Enabled:=False)>
 Public Class CreateInvoiceFromWorksheetCost_PopUp
     Inherits BaseObject
     Public Sub New(ByVal session As Session)
@@ -150,7 +150,7 @@ Public Class CreateInvoiceFromWorksheetCost_PopUp
             Return _BankInformation
         End Get
         Set(ByVal value As BankInformation)
-            SetPropertyValue("CustomerBankAccounts", _BankInformation, value)
+            SetPropertyValue("BankInformation", _BankInformation, value)
         End Set
     End Property
     Dim _WorkSheet_Header As WorkSheet_Header
