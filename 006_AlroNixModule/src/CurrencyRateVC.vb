@@ -77,14 +77,17 @@ Public Class CurrencyRateVC
         ' The object space is used only to reach its data layer. All reads and writes go through a
         ' separate UnitOfWork, so the changes are committed there and not through this view's
         ' object space.
-        Dim OS As DevExpress.ExpressApp.Xpo.XPObjectSpace = DirectCast(Me.Application.CreateObjectSpace, DevExpress.ExpressApp.Xpo.XPObjectSpace)
-        Dim _UoW As New DevExpress.Xpo.UnitOfWork(OS.Session.DataLayer)
-        SyncroniseMNBCurrencyRate(_UoW)
+        Using OS As DevExpress.ExpressApp.Xpo.XPObjectSpace = DirectCast(Me.Application.CreateObjectSpace, DevExpress.ExpressApp.Xpo.XPObjectSpace)
+            Using _UoW As New DevExpress.Xpo.UnitOfWork(OS.Session.DataLayer)
+                SyncroniseMNBCurrencyRate(_UoW)
+            End Using
+        End Using
     End Sub
     Sub SyncroniseMNBCurrencyRate(ByVal _uow As DevExpress.Xpo.UnitOfWork)
         Dim wsMNBArfolyamService As MNBArfolyamService.MNBArfolyamServiceSoapClient
 
         wsMNBArfolyamService = New MNBArfolyamService.MNBArfolyamServiceSoapClient
+        Try
 
         ' The criteria "1=1" matches every row, so every stored CurrencyName is loaded.
         Dim xpcCurrencyNames As XPCollection(Of CurrencyName) = New XPCollection(Of CurrencyName)(_uow, CriteriaOperator.Parse("1=1"))
@@ -178,7 +181,7 @@ Public Class CurrencyRateVC
                     End While
 
                     ' The collection is queried again so the rates added by the loop are included.
-                    xpcCurrencyRate = New XPCollection(Of CurrencyRate)(_uow, CriteriaOperator.Parse("CurrencyName.ShortName=?", _CurrencyName.ShortName))
+                    xpcCurrencyRate = New XPCollection(Of CurrencyRate)(PersistentCriteriaEvaluationBehavior.InTransaction, _uow, CriteriaOperator.Parse("CurrencyName.ShortName=?", _CurrencyName.ShortName))
 
                     If xpcCurrencyRate.Count > 0 Then
                         xpcCurrencyRate.Sorting.Add(New DevExpress.Xpo.SortProperty("DateValid", DevExpress.Xpo.DB.SortingDirection.Descending))
@@ -193,5 +196,16 @@ Public Class CurrencyRateVC
         ' Rates added by the loop and the new active flags are committed together here and not
         ' before.
         _uow.CommitChanges()
+        Finally
+            If wsMNBArfolyamService.State = CommunicationState.Faulted Then
+                wsMNBArfolyamService.Abort()
+            Else
+                Try
+                    wsMNBArfolyamService.Close()
+                Catch ex As Exception
+                    wsMNBArfolyamService.Abort()
+                End Try
+            End If
+        End Try
     End Sub
 End Class
