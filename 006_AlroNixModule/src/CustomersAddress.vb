@@ -24,7 +24,7 @@ Public Class CustomersAddress
 	''' ExpandObjectMembers.Never keeps the customer's own fields from being expanded into this
 	''' row's views.
 	''' </summary>
-	<Association("Customers-CustomersAddress", GetType(Customers)), Aggregated(), ExpandObjectMembers(ExpandObjectMembers.Never)> _
+	<Association("Customers-CustomersAddress", GetType(Customers)), ExpandObjectMembers(ExpandObjectMembers.Never)> _
 	Public Property Customers() As Customers
 		Get
 			Return fCustomers
