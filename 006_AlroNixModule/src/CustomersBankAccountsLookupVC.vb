@@ -63,6 +63,12 @@ Public Class CustomersBankAccountsLookupVC
         AddHandler controller.ObjectCreated, AddressOf c_ObjectCreated
     End Sub
 
+    Protected Overrides Sub OnDeactivated()
+        Dim controller As NewObjectViewController = Frame.GetController(Of NewObjectViewController)()
+        RemoveHandler controller.ObjectCreated, AddressOf c_ObjectCreated
+        MyBase.OnDeactivated()
+    End Sub
+
     ''' <summary>
     ''' There are two possible parents: the nested frame's view item and the editor stored on
     ''' LinkToLookupViewController. When both apply, the second assignment overwrites the first.
