@@ -45,6 +45,9 @@ Public Class CustomersFileAttachment_VC
             Else
                 NewFolderName = Customer.FullName.Remove(12, (Customer.FullName.Length - 12)) & " " & Customer.Address1.City & " " & Customer.CustomerNumber
             End If
+            For Each c As Char In System.IO.Path.GetInvalidFileNameChars()
+                NewFolderName = NewFolderName.Replace(c, "_"c)
+            Next
             ' DefaultFolder is joined with no separator, so the setting must end in one.
             If System.IO.Directory.Exists(DefaultFolder & NewFolderName) Then
                 Process.Start("explorer.exe", DefaultFolder & NewFolderName)
