@@ -75,8 +75,7 @@ Public Class CustomersMeeting
                     If wp.SMTPUserName = "" Then Throw New Exception("*Nincs felhasználói név beállítva!")
                     If wp.SMTPPort = Nothing Then Throw New Exception("*Nincs SMTP port beállítva!")
 
-                    Dim mailMsg As MailMessage = New MailMessage()
-                    Dim SMTPserver As SmtpClient = New SmtpClient(wp.SMTPHost)
+                    Using mailMsg As MailMessage = New MailMessage(), SMTPserver As SmtpClient = New SmtpClient(wp.SMTPHost)
 
                     mailMsg.From = New MailAddress(wp.Email_SupportAdmin)
 
@@ -108,6 +107,7 @@ Public Class CustomersMeeting
                     ' This is set only after Send returns, so a failed send leaves the flag
                     ' False.
                     EmailHasBeenSent = True
+                    End Using
                 Catch ex As System.Exception
                     Dim stackFrame As System.Diagnostics.StackFrame = New System.Diagnostics.StackFrame()
                     ' The log entry goes through its own UnitOfWork on the same data layer and
@@ -148,7 +148,7 @@ Public Class CustomersMeeting
             Return _CustomersMeetingType
         End Get
         Set(value As CustomersMeetingType)
-            SetPropertyValue("CustomersMeetingType", _CustomersMeetingType, value)
+            SetPropertyValue("CustomersMeetingState", _CustomersMeetingType, value)
             If Not Session.IsObjectsLoading And Not Session.IsObjectsSaving Then
                 If String.IsNullOrEmpty(ShortName) AndAlso value IsNot Nothing Then
                     ShortName = value.ShortName
@@ -300,9 +300,11 @@ Public Class CustomersMeeting
     <Browsable(False)>
     Public ReadOnly Property NumberGenerator As NumberGenerator
         Get
-            ' Each read looks up the SupportNG record with SupportType=2. The getter expects
-            ' that record to exist.
-            Return Session.FindObject(Of SupportNG)(CriteriaOperator.Parse("SupportType=2")).NumberGenerator
+            ' Each read looks up the SupportNG record with SupportType=2. The getter returns
+            ' Nothing when that record does not exist.
+            Dim sng As SupportNG = Session.FindObject(Of SupportNG)(CriteriaOperator.Parse("SupportType=2"))
+            If sng Is Nothing Then Return Nothing
+            Return sng.NumberGenerator
         End Get
     End Property
 
