@@ -405,7 +405,7 @@ Public Class CustomersVC
         If View.Id = "CustomersNG_ListView" Or View.Id = "CustomersNG_LookupListView" Then
             Dim _Customers As CustomersNG = TryCast(View.ObjectSpace, XPObjectSpace).Session.FindObject(Of CustomersNG)(PersistentCriteriaEvaluationBehavior.InTransaction, CriteriaOperator.Parse("Oid=Oid"))
             If _Customers Is Nothing Then
-                Frame.GetController(Of NewObjectViewController).Active.SetItemValue("", False)
+                Frame.GetController(Of NewObjectViewController).Active.SetItemValue("", True)
             Else
                 Frame.GetController(Of NewObjectViewController).Active.SetItemValue("", True)
             End If
@@ -437,7 +437,10 @@ Public Class CustomersVC
 
         If View.Id = "Customers_DetailView" Then
             Frame.GetController(Of CloneObjectViewController).Active.SetItemValue("", True)
-
+            RemoveHandler Frame.GetController(Of DeleteObjectsViewController).DeleteAction.Executing, AddressOf Customers_DetailView_DeleteAction_Executing
+            RemoveHandler Frame.GetController(Of ModificationsController).SaveAction.Executing, AddressOf Customers_DetailView_Save_Executing
+            RemoveHandler Frame.GetController(Of ModificationsController).SaveAndCloseAction.Executing, AddressOf Customers_DetailView_Save_Executing
+            RemoveHandler Frame.GetController(Of ModificationsController).SaveAndNewAction.Executing, AddressOf Customers_DetailView_Save_Executing
         End If
 
         If View.Id = "Customers_LookupListView" Then
@@ -723,11 +726,11 @@ Public Class CustomersVC
 
                     Try
                         For Each _Property As Reflection.PropertyInfo In _ObjRef.GetType.GetProperties
-                            ' The match is on the property type's exact name. Every property typed
-                            ' Customers on a referencing object is set to the main customer, not
-                            ' only the one that pointed at the merged customer. Properties typed
-                            ' as a subclass or base class are left untouched.
-                            If _Property.PropertyType.Name = "Customers" Then
+                            ' The match is on the property type's exact name. Only a property typed
+                            ' Customers that points at the merged customer is set to the main
+                            ' customer. Properties typed as a subclass or base class are left
+                            ' untouched.
+                            If _Property.PropertyType.Name = "Customers" AndAlso _Property.GetValue(_ObjRef, Nothing) Is _ObjectSpace.GetObjectByKey(Of Customers)(_Obj.Oid) Then
                                 _Property.SetValue(_ObjRef, _ObjectSpace.GetObjectByKey(Of Customers)(_CustomersMergePopup.CustomersMain.Oid), Nothing)
                             End If
 
@@ -890,6 +893,7 @@ Public Class CustomersVC
 
             Next
         Next
+        _UnitOfWork.Dispose()
 
     End Sub
 
@@ -1220,8 +1224,8 @@ Public Class CustomersVC
             Dim _BusinessDirectory As New BusinessDirectory(_ObjectSpace.Session)
             With _BusinessDirectory
                 ' Example: FullName "Name", city "Town", number "123" gives "Name  Town 123", with
-                ' two spaces after the name. Address1 must be set.
-                .ShortName = String.Format("{0}  {1} {2}", _Customers.FullName, _Customers.Address1.City, _Customers.CustomerNumber)
+                ' two spaces after the name. Without Address1 the city part is empty.
+                .ShortName = String.Format("{0}  {1} {2}", _Customers.FullName, If(_Customers.Address1 IsNot Nothing, _Customers.Address1.City, Nothing), _Customers.CustomerNumber)
                 .BusinessDirectory_Parent = _BusinessDirectory_Root
 
             End With
@@ -1269,7 +1273,8 @@ Public Class CustomersVC
                 ' value with spaces stays one argument.
                 .Arguments = " url """ & _Obj.Url_DH & """"
             End With
-            _Process.Start()
+            If _BrowserPath IsNot Nothing Then _Process.Start()
+            _Process.Dispose()
 
 
         End If
