@@ -15,8 +15,8 @@ Imports DevExpress.ExpressApp.ConditionalAppearance
 ''' connection parts and the target object. Both Appearance rules are keyed on DashboardViewMode.
 ''' </summary>
 <DefaultClassOptions(), NavigationItem(False), CreatableItem(False), NonPersistent()> _
-<Appearance("Hide DashboardDesigner, when DashboardViewMode = 0", AppearanceItemType.ViewItem, "DashboardViewMode = 0", TargetItems:="DashboardDesigner", Visibility:=ViewItemVisibility.Show)>
-<Appearance("Hide DashboardViewer, when DashboardViewMode = 1", AppearanceItemType.ViewItem, "DashboardViewMode = 1", TargetItems:="DashboardViewer", Visibility:=ViewItemVisibility.Show)>
+<Appearance("Hide DashboardDesigner, when DashboardViewMode = 0", AppearanceItemType.ViewItem, "DashboardViewMode = 0", TargetItems:="DashboardDesigner", Visibility:=ViewItemVisibility.Hide)>
+<Appearance("Hide DashboardViewer, when DashboardViewMode = 1", AppearanceItemType.ViewItem, "DashboardViewMode = 1", TargetItems:="DashboardViewer", Visibility:=ViewItemVisibility.Hide)>
 Public Class Dashboard
     Inherits DevExpress.Persistent.BaseImpl.BaseObject
     Public Sub New(ByVal session As Session)
