@@ -76,7 +76,7 @@ Public Class DeliveryNoteInFromOffersInRowsRows
             Return _DeliveryNoteInFromOffersInRowsHeader
         End Get
         Set(ByVal value As DeliveryNoteInFromOffersInRowsHeader)
-            SetPropertyValue("DeliveryNoteInFromOffersInRowsHeader", _DeliveryNoteInFromOffersInRowsHeader, value)
+            SetPropertyValue("DeliveryNoteInFromOrderOutRowsHeader", _DeliveryNoteInFromOffersInRowsHeader, value)
         End Set
     End Property
 
