@@ -227,7 +227,7 @@ Public Class DeliveryNoteInHeader
                 ' execution date exists.
                 If Not DateExecution = Nothing And Not value Is Nothing Then
                     DatePayment = Nothing
-                    DatePayment = DateExecution.AddDays(value.PayDay)
+                    If value.DatePaymentMode <> eDatePaymentMode.eDateCreated Then DatePayment = DateExecution.AddDays(value.PayDay)
                 End If
             End If
         End Set
