@@ -82,7 +82,7 @@ Public Class DeliveryNoteInRRFC
       End If
     Next
     Me.DeliveryNoteInRows.DeliveryNoteInHeader.Save()
-    Session.CommitTransaction()
+    If Not Session.IsObjectsSaving Then Session.CommitTransaction()
   End Sub
 
 End Class
