@@ -132,7 +132,7 @@ Public Class DeliveryNoteInType
     <Browsable(False)>
     Public ReadOnly Property RegistryTypeCollection() As XPCollection(Of RegistryType)
         Get
-            Dim _returnRegistryTypeCollection As XPCollection(Of RegistryType) = Nothing
+            Dim _returnRegistryTypeCollection As XPCollection(Of RegistryType) = New XPCollection(Of RegistryType)(Session, False)
             ' Candidates are main types (RegistryMainType=0) with the same customer source as this
             ' record.
             Dim _RegistryTypeCollection As XPCollection(Of RegistryType) =
@@ -157,8 +157,8 @@ Public Class DeliveryNoteInType
                 ' Drops the trailing comma, so two matches give "Oid in('a','b')".
                 _criteriaStr = _criteriaStr.Remove(_criteriaStr.Length - 1, 1)
                 _criteriaStr &= ")"
-                ' With no candidates or no match, the property returns Nothing rather than an
-                ' empty collection.
+                ' With no candidates or no match, the property returns an empty collection rather
+                ' than Nothing.
                 If flag Then
                     _returnRegistryTypeCollection =
                                    New XPCollection(Of RegistryType)(Session, CriteriaOperator.Parse(_criteriaStr))
