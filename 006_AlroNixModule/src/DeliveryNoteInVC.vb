@@ -386,12 +386,9 @@ Partial Public Class DeliveryNoteInVC
                         QTT_Sum = g.Sum(Function(inv) inv.QTT)
 
 
-        ' Order quantities are released and the order links cleared in memory before the
-        ' check. They are persisted only by the commit in the branch that cancels the header.
+        ' Order quantities are released and the order links cleared only after the check, in
+        ' the branch that cancels the header, and are persisted by the commit there.
         For Each OneDeliveryNoteInRows As DeliveryNoteInRows In Header.DeliveryNoteInrows
-            OneDeliveryNoteInRows.OrderOutRows.QTT_DeliveryNoteIn -= OneDeliveryNoteInRows.QTT
-            OneDeliveryNoteInRows.OrderOutRows = Nothing
-
             For Each OneSumStorageInRows In SumStorageInRows
                 If OneSumStorageInRows.DeliveryNoteInRows.Oid = OneDeliveryNoteInRows.Oid And (OneSumStorageInRows.QTT_Sum <> 0) Then
                     IsStorno = True
@@ -402,6 +399,12 @@ Partial Public Class DeliveryNoteInVC
         Next
 
         If IsStorno = False Then
+            For Each OneDeliveryNoteInRows As DeliveryNoteInRows In Header.DeliveryNoteInrows
+                If OneDeliveryNoteInRows.OrderOutRows IsNot Nothing Then
+                    OneDeliveryNoteInRows.OrderOutRows.QTT_DeliveryNoteIn -= OneDeliveryNoteInRows.QTT
+                    OneDeliveryNoteInRows.OrderOutRows = Nothing
+                End If
+            Next
             Header.IsStorno = True
             Header.Save()
             xOS.CommitChanges()
@@ -464,7 +467,7 @@ Partial Public Class DeliveryNoteInVC
                     ' Rows in this unit under this parent product group must carry both a
                     ' weight and a packet number. Products that lack either are collected and
                     ' reported after the helper is built.
-                    If newStorageInfromDeliveryNoteInRowsRows.DeliveryNoteInRows.Products.Units.ShortName = "zsák" And newStorageInfromDeliveryNoteInRowsRows.DeliveryNoteInRows.Products.ProductGroups.Parent.Name = "VETŐ" Then
+                    If newStorageInfromDeliveryNoteInRowsRows.DeliveryNoteInRows.Products.Units.ShortName = "zsák" AndAlso newStorageInfromDeliveryNoteInRowsRows.DeliveryNoteInRows.Products.ProductGroups.Parent IsNot Nothing AndAlso newStorageInfromDeliveryNoteInRowsRows.DeliveryNoteInRows.Products.ProductGroups.Parent.Name = "VETŐ" Then
 
                         If DeliveryNoteInRow.Weight = 0 Or String.IsNullOrEmpty(DeliveryNoteInRow.PacketNumber) Then
                             NoCarbagePackets.Add(DeliveryNoteInRow.Products)
@@ -559,7 +562,7 @@ Partial Public Class DeliveryNoteInVC
 
             ' StorageInRows are numbered from 1 here, unlike note rows, which start at 0.
             For OneCountInt As Integer = 0 To LPE.ListView.SelectedObjects.Count - 1
-                Dim _StorageComputed As StorageComputed = xos.Session.FindObject(Of StorageComputed)(CriteriaOperator.Parse("Products=? and Storage=?", xos.GetObject(LPE.ListView.SelectedObjects(OneCountInt).DeliveryNoteInRows.Products), xos.GetObject(Of Storage)(_StorageInFromDeliveryNoteHeader.Storage)))
+                Dim _StorageComputed As StorageComputed = xos.Session.FindObject(Of StorageComputed)(PersistentCriteriaEvaluationBehavior.InTransaction, CriteriaOperator.Parse("Products=? and Storage=?", xos.GetObject(LPE.ListView.SelectedObjects(OneCountInt).DeliveryNoteInRows.Products), xos.GetObject(Of Storage)(_StorageInFromDeliveryNoteHeader.Storage)))
                 Dim QTTReservedInSet As Double = 0
 
                 QTTReservedInSet = TryCast(LPE.ListView.SelectedObjects(OneCountInt), StorageInfromDeliveryNoteInRowsRows).QTT_Process
@@ -591,7 +594,7 @@ Partial Public Class DeliveryNoteInVC
             ' After this loop, free is 25 and reserved 0, and the event records Before 20 and
             ' After 25.
             For Each _StorageInRows As StorageInRows In newStorageInHeader.StorageInRows
-                Dim _StorageComputed As StorageComputed = xos.FindObject(Of StorageComputed)(CriteriaOperator.Parse("Products=? and Storage=?", _StorageInRows.Products, newStorageInHeader.Storage))
+                Dim _StorageComputed As StorageComputed = xos.FindObject(Of StorageComputed)(CriteriaOperator.Parse("Products=? and Storage=?", _StorageInRows.Products, newStorageInHeader.Storage), True)
                 Dim newStorageMoveEvents As StorageMoveEvents = New StorageMoveEvents(xos.Session)
 
                 If _StorageInRows.QTT_Will > 0 Then
@@ -628,6 +631,8 @@ Partial Public Class DeliveryNoteInVC
 
         Finally
             LockingModule.UnLockObject(uw, GetType(StorageComputed), "-", uu)
+            uw.Dispose()
+            xos.Dispose()
         End Try
     End Sub
 
@@ -651,7 +656,7 @@ Partial Public Class DeliveryNoteInVC
             Dim _DeliveryNoteInHeader As DeliveryNoteInHeader = xos.GetObject(Of DeliveryNoteInHeader)(TryCast(Me.View.SelectedObjects(0), DeliveryNoteInHeader))
 
             For Each DeliveryNoteInRow As DeliveryNoteInRows In _DeliveryNoteInHeader.DeliveryNoteInrows
-                If DeliveryNoteInRow.Products.Units.ShortName = "zsák" AndAlso DeliveryNoteInRow.Products.ProductGroups.Parent.Name = "VETŐ" Then
+                If DeliveryNoteInRow.Products.Units.ShortName = "zsák" AndAlso DeliveryNoteInRow.Products.ProductGroups.Parent IsNot Nothing AndAlso DeliveryNoteInRow.Products.ProductGroups.Parent.Name = "VETŐ" Then
 
                     If DeliveryNoteInRow.Weight = 0 Or String.IsNullOrEmpty(DeliveryNoteInRow.PacketNumber) Then
                         NoCarbagePackets.Add(DeliveryNoteInRow.Products)
@@ -762,7 +767,7 @@ Partial Public Class DeliveryNoteInVC
 
                 End With
 
-                _ActualStorageComputed = xos_DeliveryNoteIn.FindObject(Of StorageComputed)(CriteriaOperator.Parse("Products=? and Storage=?", _StorageInRows.Products, _StorageInHeader.Storage))
+                _ActualStorageComputed = xos_DeliveryNoteIn.FindObject(Of StorageComputed)(CriteriaOperator.Parse("Products=? and Storage=?", _StorageInRows.Products, _StorageInHeader.Storage), True)
 
                 ' A new counter starts with the row quantity as its reservation; an existing
                 ' counter adds the quantity to its reservation. The next loop turns the
@@ -782,7 +787,7 @@ Partial Public Class DeliveryNoteInVC
 
 
             For Each strIn As StorageInRows In _StorageInHeader.StorageInRows
-                Dim strC As StorageComputed = xos_DeliveryNoteIn.FindObject(Of StorageComputed)(CriteriaOperator.Parse("Products=? and Storage=?", strIn.Products, _StorageInHeader.Storage))
+                Dim strC As StorageComputed = xos_DeliveryNoteIn.FindObject(Of StorageComputed)(CriteriaOperator.Parse("Products=? and Storage=?", strIn.Products, _StorageInHeader.Storage), True)
                 Dim newStorageMoveEvents = New StorageMoveEvents(xos_DeliveryNoteIn.Session)
 
                 If strIn.QTT_Will > 0 Then
@@ -815,22 +820,13 @@ Partial Public Class DeliveryNoteInVC
             ' When requested, a registry header prefilled with the note's customers and
             ' registry type opens in a separate window.
             If _DeliveryNoteInToStorageInHeader.IsRegistry = True Then
-                Dim newRegistryHeader As RegistryHeader = New RegistryHeader(xos_DeliveryNoteIn.Session)
-                With newRegistryHeader
-                    .CustomersFrom = _DeliveryNoteInHeader.CustomersFrom
-                    .Customers = _DeliveryNoteInHeader.Customers
-                    .RegistryType = _DeliveryNoteInHeader.DeliveryNoteInType.RegistryType
-                End With
-
                 Dim objectSpace As XPObjectSpace = CType(Application.CreateObjectSpace(), XPObjectSpace)
-
-                Dim svpar As New ShowViewParameters
-                Dim svsource As New ShowViewSource(Me.Frame, Nothing)
-
-                svpar.CreatedView = Application.CreateDetailView(objectSpace, "RegistryHeader_DetailView", True, objectSpace.GetObject(Of RegistryHeader)(newRegistryHeader))
-                svpar.NewWindowTarget = NewWindowTarget.Separate
-                svpar.TargetWindow = TargetWindow.NewWindow
-                Application.ShowViewStrategy.ShowView(svpar, svsource)
+                Dim newRegistryHeader As RegistryHeader = New RegistryHeader(objectSpace.Session)
+                With newRegistryHeader
+                    .CustomersFrom = objectSpace.GetObject(_DeliveryNoteInHeader.CustomersFrom)
+                    .Customers = objectSpace.GetObject(_DeliveryNoteInHeader.Customers)
+                    .RegistryType = objectSpace.GetObject(_DeliveryNoteInHeader.DeliveryNoteInType.RegistryType)
+                End With
 
                 e.ShowViewParameters.CreatedView = Application.CreateDetailView(objectSpace, newRegistryHeader)
 
@@ -838,7 +834,10 @@ Partial Public Class DeliveryNoteInVC
 
             ' The intake report is the storage's ReportIn, filtered to this document number.
             ' Without a report, the preview is skipped.
-            Dim rd As DevExpress.Persistent.BaseImpl.ReportData = xos_DeliveryNoteIn.FindObject(Of DevExpress.Persistent.BaseImpl.ReportData)(CriteriaOperator.Parse("Oid=?", CType(_StorageInHeader.Storage.ReportIn, XPObject).Oid), True)
+            Dim rd As DevExpress.Persistent.BaseImpl.ReportData = Nothing
+            If _StorageInHeader.Storage.ReportIn IsNot Nothing Then
+                rd = xos_DeliveryNoteIn.FindObject(Of DevExpress.Persistent.BaseImpl.ReportData)(CriteriaOperator.Parse("Oid=?", CType(_StorageInHeader.Storage.ReportIn, XPObject).Oid), True)
+            End If
             If rd Is Nothing Or _StorageInHeader Is Nothing Then
             Else
                 Me.Frame.GetController(Of DevExpress.ExpressApp.Reports.ReportServiceController).ShowPreview(rd, CriteriaOperator.Parse("StorageInHeader.DocumentNumber =?", _StorageInHeader.DocumentNumber), True)
@@ -850,6 +849,8 @@ Partial Public Class DeliveryNoteInVC
         Finally
             ' Releases every lock this user holds, not only the StorageComputed one.
             LockingModule.ReleaseAllLocking(uw, uu)
+            uw.Dispose()
+            xos.Dispose()
         End Try
     End Sub
 #End Region
