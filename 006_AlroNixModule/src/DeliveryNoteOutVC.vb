@@ -160,6 +160,12 @@ Public Class DeliveryNoteOutVC
             Frame.GetController(Of DeliveryNoteOutVC).aFinalize_DeliveryNoteOut.Active.SetItemValue("", False)
             Frame.GetController(Of DeliveryNoteOutVC).aFinalizeAndNew_DeliveryNoteOut.Active.SetItemValue("", False)
         End If
+        If View.Id = "DeliveryNoteOutRows_ListView_Invoice" Then
+            Frame.GetController(Of NewObjectViewController).Active.SetItemValue("", True)
+            Frame.GetController(Of DeleteObjectsViewController).Active.SetItemValue("", True)
+            Frame.GetController(Of CloneObjectViewController).Active.SetItemValue("", True)
+            RemoveHandler View.SelectionChanged, AddressOf DeliveryNoteOutRows_ListView_Invoice_ViewSelectionChanged
+        End If
         If View.Id = "StorageOutRowsInRows_ListView_DeliveryNote_OrderIn" Then
             Frame.GetController(Of ListViewProcessCurrentObjectController).Active.SetItemValue("", True)
             Frame.GetController(Of NewObjectViewController).Active.SetItemValue("", True)
@@ -348,10 +354,10 @@ Public Class DeliveryNoteOutVC
             Dim selected_qtt As Double = TryCast(View.SelectedObjects(0), DeliveryNoteOutHeader).row_QTT
             Dim selected_note As String = TryCast(View.SelectedObjects(0), DeliveryNoteOutHeader).row_NoteRows
 
-            ' The entered quantity may not exceed the storage line's QTT minus what its
-            ' StorageOutRows already has on delivery notes. Example: QTT 10 with 7 already
+            ' The entered quantity may not exceed the storage line's QTT minus what the line
+            ' already has on delivery notes. Example: QTT 10 with 7 already
             ' delivered accepts at most 3.
-            If selected_qtt <= (outRowInRows.QTT - outRowInRows.StorageOutRows.QTT_To_DeliveryOut) Then
+            If selected_qtt <= (outRowInRows.QTT - outRowInRows.QTT_To_DeliveryOut) Then
                 'output rows
                 For Each dRowI As DeliveryNoteOutRows In delivNoteHeader.DeliveryNoteOutRows
                     If dRowI.StorageOutRowsInRows.Oid = outRowInRows.Oid Then
@@ -453,8 +459,8 @@ Public Class DeliveryNoteOutVC
     End Sub
 
     ''' <summary>
-    ''' Cancels a note: each row's quantity is subtracted from its
-    ''' StorageOutRows.QTT_To_DeliveryOut. The note becomes read-only and IsStorno. A note already
+    ''' Cancels a note: each row's quantity is subtracted from the QTT_To_DeliveryOut of its storage
+    ''' line and of that line's StorageOutRows. The note becomes read-only and IsStorno. A note already
     ''' cancelled is refused. Errors are shown in a message box, not rethrown. Any exception before
     ''' CommitChanges leaves the changes uncommitted.
     ''' </summary>
@@ -467,6 +473,7 @@ Public Class DeliveryNoteOutVC
 
             For Each delOutRow As DeliveryNoteOutRows In deliveryNOHdr.DeliveryNoteOutRows
                 delOutRow.StorageOutRowsInRows.StorageOutRows.QTT_To_DeliveryOut -= delOutRow.QTT
+                delOutRow.StorageOutRowsInRows.QTT_To_DeliveryOut -= delOutRow.QTT
             Next
             deliveryNOHdr.IsEditable = False
             deliveryNOHdr.IsStorno = True
@@ -589,6 +596,7 @@ Public Class DeliveryNoteOutVC
                     wrk_DeliveryNORow.QTT = STOrwiRows.QTT_Will
                     wrk_DeliveryNORow.RowIndex = wrk_DeliveryNOHEAD.DeliveryNoteOutRows.Count
                     wrk_ATD_HIV.QTT_To_DeliveryOut += STOrwiRows.QTT_Will
+                    wrk_ATD_HIV.StorageOutRows.QTT_To_DeliveryOut += STOrwiRows.QTT_Will
                     ' QTT_Will is reset only on lines that got a row, so skipped lines keep their
                     ' entered quantity.
                     STOrwiRows.QTT_Will = 0
@@ -597,6 +605,7 @@ Public Class DeliveryNoteOutVC
             ' When no line qualified, the exception is raised before CommitChanges, so nothing is
             ' saved.
             If wrk_DeliveryNOHEAD.DeliveryNoteOutRows.Count = 0 Then
+                os.Delete(wrk_DeliveryNOHEAD)
                 Throw New Exception("*Nincs egy olyan sor sem, amin lenne legalább 1db kiszállítandó mennyiség!" &
                                     vbCrLf & vbCrLf & "Üres szállítólevél nem hozható létre!")
             End If
@@ -606,7 +615,7 @@ Public Class DeliveryNoteOutVC
             If Not wrk_DeliveryNoteOutType.ReportData Is Nothing Then
                 Dim obrDeliv As ReportData = os.FindObject(Of ReportData)(CriteriaOperator.Parse("Oid=?", wrk_DeliveryNoteOutType.ReportData.Oid), True)
                 If Not obrDeliv Is Nothing Then
-                    Frame.GetController(Of ReportServiceController).ShowPreview(obrDeliv, CriteriaOperator.Parse("_DeliveryNoteOutHeader.DocumentNumber =?", wrk_DeliveryNOHEAD.DocumentNumber), True)
+                    Frame.GetController(Of ReportServiceController).ShowPreview(obrDeliv, CriteriaOperator.Parse("DeliveryNoteOutHeader.DocumentNumber =?", wrk_DeliveryNOHEAD.DocumentNumber), True)
                 End If
                 If Frame.GetController(Of RefreshController).RefreshAction.Enabled Then
                     Frame.GetController(Of RefreshController).RefreshAction.DoExecute()
