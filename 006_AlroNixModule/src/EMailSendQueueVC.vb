@@ -90,7 +90,7 @@ Public Class EMailSendQueueVC
                         ' Per-row Try: a failing row records its error and the loop moves on to
                         ' the next row.
                         Try
-                            Dim theMail As MailMessage = New MailMessage()
+                            Using theMail As MailMessage = New MailMessage()
                             With theMail
                                 ' MailAddress throws on an empty or malformed address, and that
                                 ' error ends up in the row's ExceptionMessage.
@@ -139,6 +139,7 @@ Public Class EMailSendQueueVC
                             End With
 
                             client.Send(theMail)
+                            End Using
 
                             ' Clears an error left by an earlier failed attempt.
                             qItem.ExceptionMessage = ""
@@ -147,6 +148,7 @@ Public Class EMailSendQueueVC
                             qItem.ExceptionMessage = ex.Message
                         End Try
                     Next
+                    client.Dispose()
                 End If
                 ' Set even when rows failed; the per-row outcome is kept only in ExceptionMessage.
                 currentObject.IsExecuted = True
