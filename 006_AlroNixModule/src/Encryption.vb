@@ -39,7 +39,7 @@ Public Module EncryptDecrypt
     End Function
 
     Public Function AESDecrypt(ByVal CipherText As String, ByVal password As String, ByVal salt As String) As String
-        On Error Resume Next
+        On Error GoTo 0
         If String.IsNullOrEmpty(CipherText) Then Return ""
         Dim IV As Byte() = System.Text.Encoding.ASCII.GetBytes("IV-PLACEHOLDER16")
         Dim saltBuffer As Byte() = System.Text.Encoding.ASCII.GetBytes(salt)
