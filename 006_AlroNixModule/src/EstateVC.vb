@@ -136,10 +136,10 @@ Public Class EstateVC
                 If obj_Immovables_ChangeGroup_PopUp.IsChange_CustomersLessor Then
                     ' The customer is reloaded by key in the list's object space. Assigning the
                     ' popup's own instance would mix objects from two object spaces.
-                    item.CustomersLessor = xos.GetObjectByKey(Of Customers)(obj_Immovables_ChangeGroup_PopUp.CustomersLessor.Oid)
+                    item.CustomersLessor = If(obj_Immovables_ChangeGroup_PopUp.CustomersLessor Is Nothing, Nothing, xos.GetObjectByKey(Of Customers)(obj_Immovables_ChangeGroup_PopUp.CustomersLessor.Oid))
                 End If
                 If obj_Immovables_ChangeGroup_PopUp.IsChange_CustomersOwner Then
-                    item.CustomersOwner = xos.GetObjectByKey(Of Customers)(obj_Immovables_ChangeGroup_PopUp.CustomersOwner.Oid)
+                    item.CustomersOwner = If(obj_Immovables_ChangeGroup_PopUp.CustomersOwner Is Nothing, Nothing, xos.GetObjectByKey(Of Customers)(obj_Immovables_ChangeGroup_PopUp.CustomersOwner.Oid))
                 End If
                 If obj_Immovables_ChangeGroup_PopUp.IsChange_ImmovableSoldState Then
                     item.ImmovableSoldState = obj_Immovables_ChangeGroup_PopUp.ImmovableSoldState
