@@ -17,7 +17,7 @@ Imports DevExpress.ExpressApp.Editors
 ''' </summary>
 <DefaultClassOptions(), _
 NavigationItem(False), CreatableItem(False)> _
-<Appearance("Hide info when IsNew=False", TargetItems:="AmountHUFOpen;DateOpen", Visibility:=ViewItemVisibility.Show, AppearanceItemType:="ViewItem", Criteria:="IsNew=True")> _
+<Appearance("Hide info when IsNew=True", TargetItems:="AmountHUFOpen;DateOpen", Visibility:=ViewItemVisibility.Hide, AppearanceItemType:="ViewItem", Criteria:="IsNew=True")> _
 <Appearance("Disable UniqueObjects if exists", TargetItems:="UniqueObjects", Enabled:=False, AppearanceItemType:="ViewItem", Criteria:="isnull(UniqueObjects)=False")> _
 <Appearance("Disable FixedAssetsGroup1 if exists", TargetItems:="FixedAssetsGroup1", Enabled:=False, AppearanceItemType:="ViewItem", Criteria:="isnull(FixedAssetsGroup1)=False")> _
 <Appearance("Disable CustomersFrom if exists", TargetItems:="CustomersFrom", Enabled:=False, AppearanceItemType:="ViewItem", Criteria:="isnull(CustomersFrom)=False")> _
