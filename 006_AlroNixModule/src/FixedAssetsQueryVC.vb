@@ -64,9 +64,10 @@ Partial Public Class FixedAssetsQueryVC
             End If
         Next
 
-        ' Deletes and new rows are saved together. The view is refreshed because the changes were
+        ' Deletes and new rows are saved together. The view's object space is reloaded because the changes were
         ' made outside its own object space.
         _ObjectSpace.CommitChanges()
-        View.Refresh()
+        View.ObjectSpace.Refresh()
+        _ObjectSpace.Dispose()
     End Sub
 End Class
