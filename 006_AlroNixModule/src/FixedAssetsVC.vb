@@ -210,7 +210,7 @@ Partial Public Class FixedAssetsVC
                 aFixedAssets.HRPerson_Using = Nothing
                 aFixedAssets.Customers_Using = Nothing
             Else
-                If aFixedAssets.CostHolder_Using Is aFixedAssetsFirst.CostHolder_Using And
+                If aFixedAssets.CostHolder_Using Is aFixedAssetsUsingHeader.CostHolder And
                     aFixedAssets.CostHolder_Using IsNot Nothing Then
 
                     aFixedAssetsUsingRows = os.CreateObject(Of FixedAssetsUsingRows)()
@@ -219,7 +219,7 @@ Partial Public Class FixedAssetsVC
                     aFixedAssets.CostHolder_Using = Nothing
                     aFixedAssets.HRPerson_Using = Nothing
                     aFixedAssets.Customers_Using = Nothing
-                ElseIf aFixedAssets.Customers_Using Is aFixedAssetsFirst.Customers_Using And
+                ElseIf aFixedAssets.Customers_Using Is aFixedAssetsUsingHeader.Customers And
                     aFixedAssets.Customers_Using IsNot Nothing Then
 
                     aFixedAssetsUsingRows = os.CreateObject(Of FixedAssetsUsingRows)()
@@ -228,7 +228,7 @@ Partial Public Class FixedAssetsVC
                     aFixedAssets.CostHolder_Using = Nothing
                     aFixedAssets.HRPerson_Using = Nothing
                     aFixedAssets.Customers_Using = Nothing
-                ElseIf aFixedAssets.HRPerson_Using Is aFixedAssetsFirst.HRPerson_Using And
+                ElseIf aFixedAssets.HRPerson_Using Is aFixedAssetsUsingHeader.HRperson And
                     aFixedAssets.HRPerson_Using IsNot Nothing Then
 
                     aFixedAssetsUsingRows = os.CreateObject(Of FixedAssetsUsingRows)()
@@ -265,7 +265,6 @@ Partial Public Class FixedAssetsVC
     ''' </summary>
     Private Sub aPrintFixedAssets_Execute(sender As Object, e As SimpleActionExecuteEventArgs) Handles aPrintFixedAssets.Execute
         Try
-            Dim os As XPObjectSpace = CType(Application.CreateObjectSpace, XPObjectSpace)
             ' The action requires a single selected object, so index 0 is the header being
             ' printed.
             Dim aFixedAssetsUsingHeader As FixedAssetsUsingHeader = TryCast(View.SelectedObjects(0),
