@@ -849,7 +849,6 @@ Public Class GLAccountsVC
 
         If Not _GLRows Is Nothing Then
             Dim _GLRowsGUID As Guid = _GLRows.GLRowsGUID
-            _GLRows.GLRowsTypeVAT = eGLRowsTypeVAT.eNettoRow
             ' The entry fields are refilled from the net row of the group (GLRowsTypeVAT 0);
             ' amounts come from summing every row of the group.
             _GLRows = _objectspace.FindObject(Of GLRows)(CriteriaOperator.Parse("GLRowsGUID=? and GLRowsTypeVAT=0", _GLRowsGUID))
@@ -920,10 +919,10 @@ Public Class GLAccountsVC
                         _GLAccount.ImportedRegistryHeader = _RegistryHeader
                         _RegistryHeader.F_GLAccounts = _GLAccount
                     End If
+                Else
+                    Throw New Exception("*0 összeggel nem lehet iktatni !")
                 End If
                 _objectspace.CommitChanges()
-            Else
-                Throw New Exception("*0 összeggel nem lehet iktatni !")
             End If
         End If
 
@@ -952,15 +951,15 @@ Public Class GLAccountsVC
 
                 End If
 
-                Dim _FileData As DevExpress.Persistent.BaseImpl.FileData = _objectspace.CreateObject(Of DevExpress.Persistent.BaseImpl.FileData)()
+                Dim _FileData As DevExpress.Persistent.BaseImpl.FileData = Nothing
                 _FileData = _GLAccount.DocumentFile
 
                 Dim _p = System.IO.Path.Combine(Path.GetTempPath, Path.GetTempPath, _FileData.FileName)
                 ' The file is written to the temp folder under its own name, replacing any earlier
                 ' file with that name, then opened with the shell's default program.
-                Dim _stream As System.IO.Stream = New FileStream(_p, FileMode.Create)
-                _FileData.SaveToStream(_stream)
-                _stream.Close()
+                Using _stream As System.IO.Stream = New FileStream(_p, FileMode.Create)
+                    _FileData.SaveToStream(_stream)
+                End Using
                 Process.Start(_p)
 
             Catch ex As Exception
@@ -1108,7 +1107,7 @@ Public Class GLAccountsVC
             _GLAccounts = _objectspace.GetObjectByKey(Of GLAccounts)(_GLAccounts.Oid)
             ' Only receivables paid in cash are handled, and only when the chosen account has no
             ' child accounts.
-            If _GLAccounts.PartnerType = ePartnerType.eReceivables And _GLAccounts.PaymentOption.PayMode = ePayMode.InCash And _Selected.ChartOfAccounts.Children.Count = 0 Then
+            If _GLAccounts.PartnerType = ePartnerType.eReceivables AndAlso _GLAccounts.PaymentOption IsNot Nothing AndAlso _GLAccounts.PaymentOption.PayMode = ePayMode.InCash AndAlso _Selected.ChartOfAccounts.Children.Count = 0 Then
                 _PCIGROUP = _objectspace.FindObject(Of PCIGroup)(CriteriaOperator.Parse("PartnerType=? and CustomersFrom=? and Customers=? and ConnectInfo=?", _GLAccounts.PartnerType, _GLAccounts.CustomersFrom, _GLAccounts.Customers, _GLAccounts.ConnectInfo))
                 ' Nothing is posted when the partner group is missing or its forint balance is
                 ' already zero.
@@ -1205,6 +1204,7 @@ Public Class GLAccountsVC
         Dim _TransactionGUID As Guid
         Dim _UniqueObjects As UniqueObjects
         Dim _Controlling As Controlling
+        Try
         If Not _listview Is Nothing Then
             ' Persistence validation is switched off while the rows are posted and switched back
             ' on after the commit.
@@ -1322,7 +1322,9 @@ Public Class GLAccountsVC
             Next
         End If
         _objectspace.CommitChanges()
+        Finally
         Me.Frame.GetController(Of PersistenceValidationController).Active.SetItemValue("", True)
+        End Try
         Me.View.Refresh()
     End Sub
 
@@ -1378,13 +1380,13 @@ Public Class GLAccountsVC
             _CloseCreditChartOfAccounts = _uow.FindObject(Of ChartOfAccounts)(CriteriaOperator.Parse("AccountNumber='492' and AccountYear=?", _YearClose))
             _CloseDebitChartOfAccounts = _Customers.CustomersGLParameters.GetChartOfAccounts(_YearClose, eVATMode.eIn)
             _OpenDebitChartOfAccounts = _uow.FindObject(Of ChartOfAccounts)(CriteriaOperator.Parse("AccountNumber='491' and AccountYear=?", _YearClose + 1))
-            _OpenCreditChartOfAccounts = _Customers.CustomersGLParameters.GetChartOfAccounts(_YearClose, eVATMode.eIn)
+            _OpenCreditChartOfAccounts = _Customers.CustomersGLParameters.GetChartOfAccounts(_YearClose + 1, eVATMode.eIn)
         Else
             _ChartOfAccountsName = _Customers.CustomersGLParameters.GetChartOfAccounts(_YearClose, eVATMode.eOut).AccountNumber
             _CloseDebitChartOfAccounts = _uow.FindObject(Of ChartOfAccounts)(CriteriaOperator.Parse("AccountNumber='492' and AccountYear=?", _YearClose))
             _CloseCreditChartOfAccounts = _Customers.CustomersGLParameters.GetChartOfAccounts(_YearClose, eVATMode.eOut)
             _OpenCreditChartOfAccounts = _uow.FindObject(Of ChartOfAccounts)(CriteriaOperator.Parse("AccountNumber='491' and AccountYear=?", _YearClose + 1))
-            _OpenDebitChartOfAccounts = _Customers.CustomersGLParameters.GetChartOfAccounts(_YearClose, eVATMode.eOut)
+            _OpenDebitChartOfAccounts = _Customers.CustomersGLParameters.GetChartOfAccounts(_YearClose + 1, eVATMode.eOut)
         End If
         ' The balance counts only finalized documents of the closing year on the partner's ledger
         ' account, and leaves out earlier closing rows so they do not cancel the balance they
