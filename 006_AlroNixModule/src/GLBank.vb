@@ -216,7 +216,7 @@ Partial Public Class GLBank
         End Get
         Set(value As Double)
             SetPropertyValue("row_CurrencyRate", _row_CurrencyRate, value)
-            If Not Session.IsObjectsLoading And Not Session.IsObjectsSaving Then
+            If Not Session.IsObjectsLoading And Not Session.IsObjectsSaving AndAlso Me.LiquidAssets_Main IsNot Nothing Then
                 If Me.row_CurrencyName2 Is Nothing Then
                     Me.row_CurrencyName2 = Me.LiquidAssets_Main.CurrencyName
                 End If
@@ -250,7 +250,7 @@ Partial Public Class GLBank
         End Get
         Set(value As Double)
             SetPropertyValue("row_AmountDEV2", _row_AmountDEV2, value)
-            If Not Session.IsObjectsLoading And Not Session.IsObjectsSaving Then
+            If Not Session.IsObjectsLoading And Not Session.IsObjectsSaving AndAlso Me.LiquidAssets_Main IsNot Nothing Then
                 If Me.row_CurrencyName2 Is Nothing Then
                     Me.row_CurrencyName2 = Me.LiquidAssets_Main.CurrencyName
                 End If
@@ -402,10 +402,10 @@ Partial Public Class GLBank
     End Sub
 
     Public Function GetBallanceHUF(_LiquidAssets As LiquidAssets, _ToDate As Date) As Double
-        ' Counts only finalized documents (IsEditable=False) of this account dated up to 23:59 on
-        ' _ToDate; adding 1439 minutes to midnight gives that cutoff. With no matching documents
+        ' Counts only finalized documents (IsEditable=False) of this account dated on or before
+        ' _ToDate, whatever the time of day. With no matching documents
         ' the result is 0.
-        Dim GLHeaderColl As New XPCollection(Of GLBank)(Session, CriteriaOperator.Parse("LiquidAssets_Main=? and DateExecution<=? and IsEditable=False", _LiquidAssets, DateAdd(DateInterval.Minute, 1439, _ToDate.Date)))
+        Dim GLHeaderColl As New XPCollection(Of GLBank)(Session, CriteriaOperator.Parse("LiquidAssets_Main=? and GetDate(DateExecution)<=? and IsEditable=False", _LiquidAssets, _ToDate.Date))
         Dim ConnInfoHeader As GLBank
         Dim row As GLRows
         Dim InAmount As Double = 0
@@ -420,8 +420,7 @@ Partial Public Class GLBank
         Return InAmount - OutAmount
     End Function
     Public Function GetBallanceDEV(_LiquidAssets As LiquidAssets, _ToDate As Date) As Double
-        ' Same sum in the account currency, but the cutoff compares the date part only, so every
-        ' document of _ToDate counts whatever its time.
+        ' Same sum and cutoff in the account currency.
         Dim GLHeaderColl As New XPCollection(Of GLBank)(Session, CriteriaOperator.Parse("LiquidAssets_Main=? and GetDate(DateExecution)<=? and IsEditable=False", _LiquidAssets, _ToDate.Date))
         Dim ConnInfoHeader As GLBank
         Dim row As GLRows
@@ -466,20 +465,22 @@ Partial Public Class GLBank
         End Get
         Set(value As Double)
             MyBase.row_AmountDEV = value
-            If Not Session.IsObjectsLoading And Not Session.IsObjectsSaving Then
+            If Not Session.IsObjectsLoading And Not Session.IsObjectsSaving AndAlso Me.LiquidAssets_Main IsNot Nothing Then
                 If Me.row_CurrencyName2 Is Nothing Then
                     ' Falls back to the account currency; this requires LiquidAssets_Main to be
                     ' set.
                     Me.row_CurrencyName2 = Me.LiquidAssets_Main.CurrencyName
                 End If
                 If Me.row_CurrencyRate > 0 Then
-                    ' Unlike the row_CurrencyRate setter, the rate is not rounded here: 100 at
-                    ' 385.456 gives 38545.6.
-                    Me.row_AmountHUF = value * Me.row_CurrencyRate
+                    ' As in the row_CurrencyRate setter, the rate is rounded to 2 places: 100 at
+                    ' 385.456 gives 38546.
+                    Me.row_AmountHUF = value * Math.Round(Me.row_CurrencyRate, 2, MidpointRounding.AwayFromZero)
                 End If
                 If Me.LiquidAssets_Main.CurrencyName.ShortName <> "HUF" Then
                     ' Nothing is derived when the second currency equals the account currency.
                     If Me.LiquidAssets_Main.CurrencyName.ShortName = Me.row_CurrencyName2.ShortName Then
+                    ElseIf Me.row_CurrencyName2.ShortName = "HUF" Then
+                        Me.row_AmountDEV2 = Me.row_AmountHUF
                     Else
                         ' Uses the cross rate rounded to 2 places. When both currencies are
                         ' non-forint and differ, this assignment reruns the row_AmountDEV2 setter,
