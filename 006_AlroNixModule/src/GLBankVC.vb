@@ -163,6 +163,14 @@ Partial Public Class GLBankVC
         MyBase.OnDeactivated()
         If Me.View.Id = "GLBank_ListView" Then
             Frame.GetController(Of DeleteObjectsViewController).Active.SetItemValue("", True)
+            Frame.GetController(Of CloneObjectViewController).Active.SetItemValue("", True)
+        End If
+
+        'GLBank_ListView_Editable
+        If Me.View.Id = "GLBank_ListView_Editable" Then
+            RemoveHandler Frame.GetController(Of DeleteObjectsViewController).DeleteAction.Executed, _
+                                                             AddressOf GLBank_DeleteAction_Executed
+            Frame.GetController(Of CloneObjectViewController).Active.SetItemValue("", True)
         End If
 
         'GLHeader_GLRows_ListView_Bank
@@ -214,6 +222,7 @@ Partial Public Class GLBankVC
     Private Sub cs_MasterObjectChanged(sender As Object, e As EventArgs)
 
         Dim xGLBank As GLBank = TryCast(CType(sender, PropertyCollectionSource).MasterObject, GLBank)
+        If xGLBank Is Nothing Then Exit Sub
         If xGLBank.IsEditable = False Then
             Frame.GetController(Of GLBankVC).aToTable_GLBank.Active.SetItemValue("", False)
         End If
@@ -424,8 +433,7 @@ Partial Public Class GLBankVC
         os = TryCast(Me.View.ObjectSpace, XPObjectSpace)
         xGLBank = TryCast(e.SelectedObjects(0), GLBank)
 
-        ' The loop variable replaces the value set above. After the loop, xGLBank is the last
-        ' selected entry.
+        ' The loop variable replaces the value set above.
         For Each xGLBank In e.SelectedObjects
             If xGLBank.GLRows.Count() <= 0 Then
                 Throw New Exception("*Nincs rögzített sor !")
@@ -445,18 +453,19 @@ Partial Public Class GLBankVC
             ' committed data from the data layer.
             os.CommitChanges()
             For Each xGLRows In xGLBank.GLRows
-                Dim pUOW As New UnitOfWork(os.Session.DataLayer)
-                ReconfigurePCI(pUOW, xGLRows.GLHeader.CustomersFrom, _
-                               xGLRows.Customer, xGLRows.PartnerType, xGLRows.ConnectInfo)
+                Using pUOW As New UnitOfWork(os.Session.DataLayer)
+                    ReconfigurePCI(pUOW, xGLRows.GLHeader.CustomersFrom, _
+                                   xGLRows.Customer, xGLRows.PartnerType, xGLRows.ConnectInfo)
+                End Using
             Next
-        Next
 
-        ' Only foreign-currency entries need average-rate revaluation. HUF amounts are already the
-        ' home value.
-        If xGLBank.CurrencyName.ShortName <> "HUF" Then
-            Dim uow As New UnitOfWork(os.Session.DataLayer)
-            GenerateCurrencyRateAverageStart(uow, xGLBank.DateExecution.Year, xGLBank)
-        End If
+            ' Only foreign-currency entries need average-rate revaluation. HUF amounts are already the
+            ' home value.
+            If xGLBank.CurrencyName.ShortName <> "HUF" Then
+                Dim uow As New UnitOfWork(os.Session.DataLayer)
+                GenerateCurrencyRateAverageStart(uow, xGLBank.DateExecution.Year, xGLBank)
+            End If
+        Next
 
     End Sub
 
