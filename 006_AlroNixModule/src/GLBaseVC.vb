@@ -449,6 +449,7 @@ Partial Public Class GLBaseVC
         ' Persistence validation is switched off around the commit so that rows failing validation
         ' can still be saved. It is switched back on after FinalWork.
         Frame.GetController(Of PersistenceValidationController)().Active.SetItemValue("", False)
+        Try
         For Each row As GLRows In View.SelectedObjects
             RaiseEvent DoWork()
 
@@ -476,7 +477,9 @@ Partial Public Class GLBaseVC
 
         newOs.CommitChanges()
         RaiseEvent FinalWork()
+        Finally
         Frame.GetController(Of PersistenceValidationController)().Active.SetItemValue("", True)
+        End Try
     End Sub
 
     ''' <summary>
