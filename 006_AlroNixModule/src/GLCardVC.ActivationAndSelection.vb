@@ -24,6 +24,9 @@ Partial Public Class GLCardVC
 
     Protected noselect As Boolean = False
 
+    Private savedDeleteCriteria As String
+    Private savedDeleteCriteriaMode As TargetObjectsCriteriaMode
+
 
 #Region "Init Progress Bar"
 
@@ -83,12 +86,19 @@ Partial Public Class GLCardVC
             ' Delete stays available only when every selected card was created by the current
             ' user, or the current user name is 'SysAdmin'. TrueForAll means one foreign card in
             ' the selection disables it.
+            savedDeleteCriteria = Me.Frame.GetController(Of DeleteObjectsViewController).DeleteAction.TargetObjectsCriteria
+            savedDeleteCriteriaMode = Me.Frame.GetController(Of DeleteObjectsViewController).DeleteAction.TargetObjectsCriteriaMode
             Me.Frame.GetController(Of DeleteObjectsViewController).DeleteAction.TargetObjectsCriteria = CriteriaOperator.Parse("UserCreated.Oid = ? or 'SysAdmin' = ?", CurrentUser.Oid.ToString, SecuritySystem.CurrentUserName).ToString()
             Me.Frame.GetController(Of DeleteObjectsViewController).DeleteAction.TargetObjectsCriteriaMode = TargetObjectsCriteriaMode.TrueForAll
         End If
     End Sub
     Protected Overrides Sub OnDeactivated()
         MyBase.OnDeactivated()
+        RemoveHandler Me.View.SelectionChanged, AddressOf view_SelectionChanged
+        If Me.View.Id = "GLCardsHeader_ListView" Then
+            Me.Frame.GetController(Of DeleteObjectsViewController).DeleteAction.TargetObjectsCriteria = savedDeleteCriteria
+            Me.Frame.GetController(Of DeleteObjectsViewController).DeleteAction.TargetObjectsCriteriaMode = savedDeleteCriteriaMode
+        End If
         ' Detaches the appearance handlers so they do not fire after deactivation.
         If Me.appearanceController IsNot Nothing Then
             RemoveHandler Me.appearanceController.CustomApplyAppearance, AddressOf appearanceController_CustomApplyAppearance
