@@ -7,7 +7,7 @@ Partial Public Class GLCardVC
 
     Private Sub aGLCardsQuery_Execute(sender As Object, e As Actions.SimpleActionExecuteEventArgs) Handles aGLCardsQuery.Execute
         Dim os As Xpo.XPObjectSpace = TryCast(Me.View.ObjectSpace, Xpo.XPObjectSpace)
-        Dim uow As New DevExpress.Xpo.UnitOfWork(os.Session.DataLayer)
+        Using uow As New DevExpress.Xpo.UnitOfWork(os.Session.DataLayer)
         ' The header is reloaded into the new unit of work so the deletion, the new rows and the
         ' header commit together. Only the first selected object is used.
         Dim hd = uow.GetObjectByKey(Of GLCardsHeader)(TryCast(Me.View.SelectedObjects(0), GLCardsHeader).Oid)
@@ -183,8 +183,6 @@ Partial Public Class GLCardVC
                 grc.Note_Rows = grRow.NoteRows
                 grc.GLRows = grRow
                 grc.Save()
-                ' The counter i counts every listed row, including rows that create no card row.
-                If i Mod 100 = 0 Then uow.CommitChanges()
             End If
 
 
@@ -198,6 +196,7 @@ Partial Public Class GLCardVC
 
         ' The view is refreshed only when refreshing is allowed, so the new card rows appear.
         If Me.Frame.GetController(Of SystemModule.RefreshController)().RefreshAction.Enabled Then Me.Frame.GetController(Of SystemModule.RefreshController)().RefreshAction.DoExecute()
+        End Using
 
 
     End Sub
