@@ -64,7 +64,7 @@ Partial Public Class GLCardVC
         Dim vobj As GLRowsCheck
         vobj = os.CreateObject(Of GLRowsCheck)()
         Dim xRow As GLCardsRows = TryCast(View.SelectedObjects(0), GLCardsRows)
-        If Not xRow Is Nothing Then
+        If Not xRow Is Nothing AndAlso Not xRow.GLRows Is Nothing Then
             ' The chart-of-accounts year comes from the execution date of the first selected row's
             ' ledger header. Without such a row it comes from the database server's current year.
             vobj.ChartOfAccountsYear = os.FindObject(Of ChartOfAccountsYear)(DevExpress.Data.Filtering.CriteriaOperator.Parse("AccountYear=?", xRow.GLRows.GLHeader.DateExecution.Year))
@@ -273,6 +273,7 @@ Partial Public Class GLCardVC
         For Each xRow In selection
             ' Only bank, cash, compensation and mixed documents get the new connection info. Rows
             ' of other document types are passed over without notice.
+            If Not xRow.GLRows Is Nothing Then
             Select Case xRow.GLRows.GLHeader.GLDocumentType
                 Case eGLDocumentType.eGLBank, eGLDocumentType.eGLCassa, eGLDocumentType.eGLCompensation, eGLDocumentType.eGLMixed
                     If Not xRow.GLRows Is Nothing Then
@@ -285,6 +286,7 @@ Partial Public Class GLCardVC
                         xRow.Save()
                     End If
             End Select
+            End If
 
         Next
         os.CommitChanges()
@@ -298,7 +300,7 @@ Partial Public Class GLCardVC
         Dim os As XPObjectSpace = TryCast(View.ObjectSpace, XPObjectSpace)
 
         Dim xGLcardsRows As GLCardsRows = TryCast(View.SelectedObjects(0), GLCardsRows)
-        If Not xGLcardsRows Is Nothing Then
+        If Not xGLcardsRows Is Nothing AndAlso Not xGLcardsRows.GLRows Is Nothing Then
             ' The source document opens in a fresh object space, so edits there do not mix with
             ' the card view's unsaved state.
             e.ShowViewParameters.CreatedView = Application.CreateDetailView(xOs, xOs.GetObject(Of GLHeader)(xGLcardsRows.GLRows.GLHeader))
@@ -330,6 +332,7 @@ Partial Public Class GLCardVC
         Dim os As XPObjectSpace = TryCast(View.ObjectSpace, XPObjectSpace)
 
         Dim xGLcardsRows As GLCardsRows = TryCast(View.SelectedObjects(0), GLCardsRows)
+        If xGLcardsRows Is Nothing OrElse xGLcardsRows.GLRows Is Nothing Then Exit Sub
 
         ViewPDCI.ViewPDCIDetail(xOs, Me.Application, e, xGLcardsRows.GLRows.GLHeader.CustomersFrom, xGLcardsRows.GLRows.Customer, xGLcardsRows.GLRows.PartnerType, xGLcardsRows.GLRows.ConnectInfo)
     End Sub
@@ -338,15 +341,18 @@ Partial Public Class GLCardVC
         Dim os As XPObjectSpace = TryCast(View.ObjectSpace, XPObjectSpace)
         ' Reconfiguration goes through a separate UnitOfWork on the same data layer, not through
         ' the view's object space.
-        Dim uow As UnitOfWork = New UnitOfWork(os.Session.DataLayer)
+        Using uow As UnitOfWork = New UnitOfWork(os.Session.DataLayer)
 
         RaiseEvent InitWork(1, 1, View.SelectedObjects.Count)
         Dim xcardrows As GLCardsRows
         For Each xcardrows In View.SelectedObjects
             RaiseEvent DoWork()
-            GLFunctions.ReconfigurePCI(uow, xcardrows.GLRows.GLHeader.CustomersFrom, xcardrows.GLRows.Customer, xcardrows.GLRows.PartnerType, xcardrows.GLRows.ConnectInfo)
+            If Not xcardrows.GLRows Is Nothing Then
+                GLFunctions.ReconfigurePCI(uow, xcardrows.GLRows.GLHeader.CustomersFrom, xcardrows.GLRows.Customer, xcardrows.GLRows.PartnerType, xcardrows.GLRows.ConnectInfo)
+            End If
         Next
         RaiseEvent FinalWork()
+        End Using
 
     End Sub
 
