@@ -30,7 +30,7 @@ Partial Public Class GLCardVC
         Dim xs As XPObjectSpace = TryCast(View.ObjectSpace, XPObjectSpace)
         ' The work runs in a separate UnitOfWork that shares only the data layer, so the view's
         ' object space does not hold the entries created here.
-        Dim om As UnitOfWork = New UnitOfWork(xs.Session.DataLayer)
+        Using om As UnitOfWork = New UnitOfWork(xs.Session.DataLayer)
 
         ' The progress range is 1 to the row count in steps of 1, and DoWork fires once per row
         ' before it is processed. For example, 3 rows give three DoWork calls reaching 3.
@@ -40,6 +40,7 @@ Partial Public Class GLCardVC
             RaiseEvent DoWork()
             Frame.GetController(Of GLAccountsVC).MakeOpenClosePCI(om, ri.GLCardsHeader.CustomersFrom, ri.Customers, ri.PartnerType, ri.ConnectInfo, dvp.YearClose, dvp.GLRowsTypeSelect)
         Next
+        End Using
         ' FinalWork is not raised if a row throws.
         RaiseEvent FinalWork()
     End Sub
@@ -56,7 +57,7 @@ Partial Public Class GLCardVC
         Dim dvp As GLAccountsOpenClosePCIPopup = TryCast(e.PopupWindow.View.SelectedObjects(0), GLAccountsOpenClosePCIPopup)
 
         Dim xs As XPObjectSpace = TryCast(View.ObjectSpace, XPObjectSpace)
-        Dim om As UnitOfWork = New UnitOfWork(xs.Session.DataLayer)
+        Using om As UnitOfWork = New UnitOfWork(xs.Session.DataLayer)
 
         RaiseEvent InitWork(1, 1, View.SelectedObjects.Count)
 
@@ -65,6 +66,7 @@ Partial Public Class GLCardVC
             ' Reversal takes only the year; the row-type choice is not passed.
             Frame.GetController(Of GLAccountsVC).RemoveOpenClosePCI(om, ri.GLCardsHeader.CustomersFrom, ri.Customers, ri.PartnerType, ri.ConnectInfo, dvp.YearClose)
         Next
+        End Using
         RaiseEvent FinalWork()
 
     End Sub
