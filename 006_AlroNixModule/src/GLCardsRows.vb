@@ -241,7 +241,7 @@ Public Class GLCardsRows
             Return _ShortNameTo
         End Get
         Set(ByVal Value As String)
-            SetPropertyValue(Of String)("ShortName", _ShortNameTo, Value)
+            SetPropertyValue(Of String)("ShortNameTo", _ShortNameTo, Value)
         End Set
     End Property
     Public Property UniqueObjects() As UniqueObjects
@@ -261,7 +261,7 @@ Public Class GLCardsRows
             Return _Controlling
         End Get
         Set(ByVal Value As Controlling)
-            SetPropertyValue(Of Controlling)("controlling", _Controlling, Value)
+            SetPropertyValue(Of Controlling)("Controlling", _Controlling, Value)
         End Set
     End Property
     Public Property JobNumberObjects() As JobNumberObjects
