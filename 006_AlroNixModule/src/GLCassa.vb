@@ -216,7 +216,7 @@ Public Class GLCassa
         Set(ByVal value As Double)
             SetPropertyValue(NameOf(row_CurrencyRate), _row_CurrencyRate, value)
             '_______________________HUfToDEV_____________________________________________________________________
-            If Not Session.IsObjectsLoading And Not Session.IsObjectsSaving Then
+            If Not Session.IsObjectsLoading And Not Session.IsObjectsSaving AndAlso LiquidAssets_Cassa IsNot Nothing Then
                 ' Until a counter currency is chosen, the cassa's own currency is assumed, so
                 ' the ShortName checks below do not meet a null.
                 If row_CurrencyName2 Is Nothing Then
@@ -260,7 +260,7 @@ Public Class GLCassa
         Set(ByVal value As Double)
             SetPropertyValue(NameOf(row_AmountDEV2), _row_AmountDEV2, value)
 
-            If Not Session.IsObjectsLoading And Not Session.IsObjectsSaving Then
+            If Not Session.IsObjectsLoading And Not Session.IsObjectsSaving AndAlso LiquidAssets_Cassa IsNot Nothing Then
                 If row_CurrencyName2 Is Nothing Then
                     row_CurrencyName2 = LiquidAssets_Cassa.CurrencyName
                 End If
@@ -612,7 +612,7 @@ Public Class GLCassa
 
         ' The document about to be reversed is left out by Oid. The remaining history is then
         ' replayed to see whether the balance would go negative without it.
-        Dim _XPCollectionGLCash As XPCollection(Of GLCassa) = New XPCollection(Of GLCassa)(PersistentCriteriaEvaluationBehavior.InTransaction, _ocur.Session, CriteriaOperator.Parse("LiquidAssets_Cassa=? and IsStorno=False and Oid<>?", _GLCassaifStorno.LiquidAssets_Cassa, _GLCassaifStorno.Oid))
+        Dim _XPCollectionGLCash As XPCollection(Of GLCassa) = New XPCollection(Of GLCassa)(PersistentCriteriaEvaluationBehavior.InTransaction, _ocur.Session, CriteriaOperator.Parse("LiquidAssets_Cassa=? and IsStorno=False and DocumentNumber<>'' and Oid<>?", _GLCassaifStorno.LiquidAssets_Cassa, _GLCassaifStorno.Oid))
         _XPCollectionGLCash.Sorting.Add(New SortProperty("DateExecution", SortingDirection.Ascending))
         ' Same "never negative" date as in CheckIsNegative.
         _DateExecution = #1/1/1980#
@@ -707,18 +707,20 @@ Public Class GLCassa
         Set(ByVal value As Double)
             MyBase.row_AmountDEV = value
 
-            If Not Session.IsObjectsLoading And Not Session.IsObjectsSaving Then
+            If Not Session.IsObjectsLoading And Not Session.IsObjectsSaving AndAlso LiquidAssets_Cassa IsNot Nothing Then
                 If row_CurrencyName2 Is Nothing Then
                     row_CurrencyName2 = LiquidAssets_Cassa.CurrencyName
                 End If
-                ' The HUF amount is only updated once a positive rate exists. Here the rate is
-                ' used as entered, without rounding.
+                ' The HUF amount is only updated once a positive rate exists. As in the
+                ' row_CurrencyRate setter, the rate is rounded to 2 decimals.
                 If row_CurrencyRate > 0 Then
-                    row_AmountHUF = (value * row_CurrencyRate)
+                    row_AmountHUF = value * Math.Round(row_CurrencyRate, 2, MidpointRounding.AwayFromZero)
                 End If
 
                 If LiquidAssets_Cassa.CurrencyName.ShortName <> "HUF" Then
-                    If LiquidAssets_Cassa.CurrencyName.ShortName <> row_CurrencyName2.ShortName Then
+                    If row_CurrencyName2.ShortName = "HUF" Then
+                        row_AmountDEV2 = row_AmountHUF
+                    ElseIf LiquidAssets_Cassa.CurrencyName.ShortName <> row_CurrencyName2.ShortName Then
                         ' The counter amount uses the cross rate rounded to 2 decimals.
                         ' Example: 100 at 1.0947 uses 1.09, giving 109.
                         row_AmountDEV2 = row_AmountDEV * (Math.Round(row_CurrencyRate2, 2, MidpointRounding.AwayFromZero))
@@ -737,7 +739,7 @@ Public Class GLCassa
         Set(ByVal value As Double)
             MyBase.row_AmountHUF = value
 
-            If Not Session.IsObjectsLoading And Not Session.IsObjectsSaving Then
+            If Not Session.IsObjectsLoading And Not Session.IsObjectsSaving AndAlso LiquidAssets_Cassa IsNot Nothing Then
                 If row_CurrencyName2 Is Nothing Then
                     row_CurrencyName2 = LiquidAssets_Cassa.CurrencyName
                 End If
@@ -745,7 +747,9 @@ Public Class GLCassa
                 ' from HUF here.
                 If LiquidAssets_Cassa.CurrencyName.ShortName = "HUF" Then
                     If LiquidAssets_Cassa.CurrencyName.ShortName <> row_CurrencyName2.ShortName Then
-                        row_AmountDEV2 = row_AmountHUF * (Math.Round(row_CurrencyRate2, 2, MidpointRounding.AwayFromZero))
+                        If row_CurrencyRate <> 0 Then
+                            row_AmountDEV2 = Math.Round(row_AmountHUF / row_CurrencyRate, 2, MidpointRounding.AwayFromZero)
+                        End If
                     End If
                 End If
             End If
