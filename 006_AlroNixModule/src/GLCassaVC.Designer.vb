@@ -119,9 +119,9 @@ Partial Class GLCassaVC
         Me.aGenerateGLCassRateDiff.Id = "aGenerateGLCassaRateDiff"
         Me.aGenerateGLCassRateDiff.ImageName = "money"
         Me.aGenerateGLCassRateDiff.TargetViewId = "GLCassa_ListView"
-        Me.aGenerateGLCassRateDiff.TargetViewType = DevExpress.ExpressApp.ViewType.DetailView
+        Me.aGenerateGLCassRateDiff.TargetViewType = DevExpress.ExpressApp.ViewType.ListView
         Me.aGenerateGLCassRateDiff.ToolTip = Nothing
-        Me.aGenerateGLCassRateDiff.TypeOfView = GetType(DevExpress.ExpressApp.DetailView)
+        Me.aGenerateGLCassRateDiff.TypeOfView = GetType(DevExpress.ExpressApp.ListView)
         '
         'aImportPCIGroupCassa
         '
