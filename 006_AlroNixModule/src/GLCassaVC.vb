@@ -122,6 +122,8 @@ Partial Public Class GLCassaVC
         End If
         If View.Id = "GLCassa_ListView_Editable" Then
             Me.Frame.GetController(Of CloneObjectViewController).Active.SetItemValue("", True)
+            RemoveHandler Frame.GetController(Of DeleteObjectsViewController).DeleteAction.Executed, AddressOf GLCassa_DeleteAction_Executed
+            Me.Frame.GetController(Of DeleteObjectsViewController).DeleteAction.TargetObjectsCriteria = Nothing
         End If
         If View.Id Like "GLHeader_GLRows_ListView_Cassa" Then
             Me.Frame.GetController(Of LinkUnlinkController).Active.SetItemValue("", True)
@@ -132,6 +134,7 @@ Partial Public Class GLCassaVC
         End If
         If View.Id = "GLCassa_DetailView" Then
             Me.Frame.GetController(Of CloneObjectViewController).Active.SetItemValue("", True)
+            Me.Frame.GetController(Of DeleteObjectsViewController).Active.SetItemValue("", True)
             Dim pgl As GLCassa = TryCast(Me.View.CurrentObject, GLCassa)
             If pgl Is Nothing Then Exit Sub
             If pgl.IsEditable = False Then
@@ -474,11 +477,13 @@ Partial Public Class GLCassaVC
                 ' Reversal is refused as soon as any row has a rate-difference booking, before
                 ' anything is changed.
                 If Row.GLRowsRateDiff IsNot Nothing Then Throw New Exception("*Nem lehet a sort törölni mert van árfolyam elszámolás !")
-                ' Rows are pointed back at the document's desk before the negative check. The
-                ' rollback below discards this if the check fails.
-                Row.LiquidAssets = _GLCassa.LiquidAssets_Cassa
             Next
             If _GLCassa.IsStorno = False And _GLCassa.IsEditable = False Then
+                For Each Row In _GLCassa.GLRows
+                    ' Rows are pointed back at the document's desk before the negative check. The
+                    ' rollback below discards this if the check fails.
+                    Row.LiquidAssets = _GLCassa.LiquidAssets_Cassa
+                Next
                 ' A returned date past the fixed cutoff is the day the desk would go negative
                 ' without this document.
                 Dim dovalue As Date = _GLCassa.CheckIsNegativeifStorno(_ObjectSpace, _GLCassa)
@@ -650,6 +655,7 @@ Partial Public Class GLCassaVC
                 _GLCassa.PrintCassaDocument(_GLCassa, TryCast(View.ObjectSpace, XPObjectSpace), Frame)
             End If
         Catch ex As Exception
+            Throw
 
         End Try
     End Sub
@@ -831,6 +837,7 @@ Partial Public Class GLCassaVC
         Dim _GLCassa As GLCassa = TryCast(e.SelectedObjects(0), GLCassa)
         Dim _count As Int32 = 0
         For Each obj As Object In e.SelectedObjects
+            _GLCassa = TryCast(obj, GLCassa)
 
             ' Desks kept in HUF have no rate difference. All changes are committed once after the
             ' loop.
