@@ -121,6 +121,16 @@ Public Class AdminChainTests
 
     <Fact>
     Public Sub DirectoryEntryDisabledForARoleIsHiddenFromItsUserAndEnableShowsItAgain()
+        DirectoryEntryDisabledThenEnabled(0)
+    End Sub
+
+    <Fact>
+    Public Sub DirectoryEntryDisabledTwiceForARoleIsShownAgainAfterOneEnable()
+        DirectoryEntryDisabledThenEnabled(1)
+    End Sub
+
+    ''' <summary>A new entry disabled for a new user's role (earlier: that many times before), then enabled once.</summary>
+    Private Shared Sub DirectoryEntryDisabledThenEnabled(ByVal earlier As Integer)
         Dim name As String = NewName()
         Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
             Dim os = TestDatabase.NewObjectSpace(app)
@@ -129,6 +139,10 @@ Public Class AdminChainTests
             entry.ShortName = name
             os.CommitChanges()
             Dim pick As Action(Of View) = Sub(v) CType(v, ListView).SetSelection(CType(v, ListView).CollectionSource.List.Cast(Of Role)().Where(Function(r) r.Name = name).ToList())
+            For i = 1 To earlier
+                ShowSelected(app, window, GetType(BusinessDirectory), {entry})
+                Assert.True(AcceptPopup(Of BusinessDirectory_VC)(app, window, "aBusinessDirectory_SetRoleDisabled", pick))
+            Next
             DisableThenEnable(Of BusinessDirectory_VC)(app, window, entry, "aBusinessDirectory_SetRoleDisabled", "aBusinessDirectory_SetRoleEnabled", pick, Function() EntryShown(app, name, name))
         End Using
     End Sub

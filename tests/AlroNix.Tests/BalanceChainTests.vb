@@ -113,6 +113,8 @@ Public Class BalanceChainTests
                 Dim row = New XPCollection(Of ABRQueryRows)(check.Session, CriteriaOperator.Parse("ABRQueryHeader.Oid=? and Customers.Oid=?", query.Oid, books.Supplier.Oid)).Single()
                 Assert.Equal(detail.D03_016_030HUF, row.D03_016_030HUF)
             End Using
+            ' the print on the queries list with no query selected does nothing
+            Run(Of ABRQueryVC)(window, app.CreateListView(os, "ABRQueryHeader_ListView", True), "aPrintABRReport")
         End Using
     End Sub
 

@@ -520,6 +520,26 @@ Public Class ChainTests
     End Sub
 
     <Fact>
+    Public Sub CashRowOfAForintDeskPaidInEuroKeepsItsEuroAmount()
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim income As ChartOfAccounts = Nothing
+            Dim view = EditableCashDocument(app, window, eCashMoveType.eIn, income)
+            Dim document = CType(view.CurrentObject, GLCassa)
+            document.row_CashType = eCashType.eNormal
+            document.row_ChartOfAccounts = view.ObjectSpace.GetObject(income)
+            document.row_CurrencyName2 = view.ObjectSpace.FindObject(Of CurrencyName)(CriteriaOperator.Parse("ShortName='EUR'"))
+            document.row_CurrencyRate = 400
+            ' 40,000 HUF at 400 is 100 EUR
+            document.row_AmountHUF = 40000
+            Run(Of GLCassaVC)(window, view, "aToTable_GLCassa")
+            Using check = TestDatabase.NewObjectSpace(app)
+                Dim row = check.FindObject(Of GLRows)(CriteriaOperator.Parse("GLHeader.Oid=?", document.Oid))
+                Assert.Equal({40000.0, 100.0}, {row.InAmountHUF, row.InAmountDEV2})
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub CashPaidOutBeyondTheDeskBalanceIsRefused()
         Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
             Dim cost As ChartOfAccounts = Nothing

@@ -36,20 +36,67 @@ Public Class ChainTests2
             End Sub)
     End Function
 
+    ''' <summary>The default GL category and the probability of 20 percent that a lead's qualification takes.</summary>
+    Private Shared Sub QualificationMasterData(ByVal os As XPObjectSpace, ByVal name As String)
+        If os.FindObject(Of CustomersGLParameters)(CriteriaOperator.Parse("DefaultforBusiness=True")) Is Nothing Then
+            Dim gl = os.CreateObject(Of CustomersGLParameters)()
+            gl.ShortName = name
+            gl.DefaultforBusiness = True
+        End If
+        Dim p = os.CreateObject(Of CRM_Opportunities_Probability)()
+        p.ShortName = name
+        p.Probability = 20
+    End Sub
+
+    ''' <summary>A window with the detail view of a new saved lead of the company name.</summary>
+    Private Shared Function LeadWindow(ByVal app As XafApplication, ByVal name As String) As Window
+        Dim os1 = TestDatabase.NewObjectSpace(app)
+        Dim lead = os1.CreateObject(Of CRM_Leads)()
+        lead.FirstName = "Anna"
+        lead.LastName = "Kiss"
+        lead.CompanyName = name
+        lead.City = "Pécs"
+        lead.ZIP = "7621"
+        lead.Street1 = name
+        lead.Country = os1.CreateObject(Of DevExpress.Persistent.BaseImpl.Country)()
+        lead.CRM_FirstMeet = os1.CreateObject(Of CRM_FirstMeet)()
+        lead.EMail = name & "@example.test"
+        os1.CommitChanges()
+        Return Show(app, app.CreateDetailView(os1, "CRM_Leads_DetailView", True, lead))
+    End Function
+
+    ''' <summary>Qualify lead on a new lead of the company name with Contact and Create Opportunities ticked and Customers as given; returns the view it opens.</summary>
+    Private Shared Function QualifiedForAnOpportunity(ByVal app As XafApplication, ByVal name As String, ByVal customers As Boolean) As DevExpress.ExpressApp.View
+        Return RunPopup(LeadWindow(app, name).GetController(Of CRM_LeadsVC)().Actions("aQualifiedLeads"),
+            Sub(q)
+                CType(q, CRM_Leads_Qualification).Customers = customers
+                CType(q, CRM_Leads_Qualification).Contact = True
+                CType(q, CRM_Leads_Qualification).CreateOpportunities = True
+            End Sub)
+    End Function
+
+    <Fact>
+    Public Sub LeadQualifiedForAnOpportunityWithoutACustomerOpensNone()
+        Dim name As String = NewName()
+        Using app = TestDatabase.UpdatedApplication()
+            Using os = TestDatabase.NewObjectSpace(app)
+                QualificationMasterData(os, name)
+                os.CommitChanges()
+            End Using
+            Assert.Null(QualifiedForAnOpportunity(app, name, False))
+            Using os = TestDatabase.NewObjectSpace(app)
+                Assert.Equal(eLeadStatus.Qualified, os.FindObject(Of CRM_Leads)(CriteriaOperator.Parse("CompanyName=?", name)).LeadStatus)
+            End Using
+        End Using
+    End Sub
+
     <Fact>
     Public Sub QualifiedLeadOpensItsOpportunityWhoseContractRowsAreInvoiced()
         Dim name As String = NewName()
         Dim template, controlling, offerOid, fromOid As Guid
         Using app = TestDatabase.UpdatedApplication()
             Using os = TestDatabase.NewObjectSpace(app)
-                If os.FindObject(Of CustomersGLParameters)(CriteriaOperator.Parse("DefaultforBusiness=True")) Is Nothing Then
-                    Dim gl = os.CreateObject(Of CustomersGLParameters)()
-                    gl.ShortName = name
-                    gl.DefaultforBusiness = True
-                End If
-                Dim p = os.CreateObject(Of CRM_Opportunities_Probability)()
-                p.ShortName = name
-                p.Probability = 20
+                QualificationMasterData(os, name)
                 template = os.CreateObject(Of ContractTemplate)().Oid
                 controlling = os.CreateObject(Of Controlling)().Oid
                 Dim parameters = os.CreateObject(Of OfferOutParameters)()
@@ -80,25 +127,7 @@ Public Class ChainTests2
                 offerOid = offer.Oid
                 os.CommitChanges()
             End Using
-            Dim os1 = TestDatabase.NewObjectSpace(app)
-            Dim lead = os1.CreateObject(Of CRM_Leads)()
-            lead.FirstName = "Anna"
-            lead.LastName = "Kiss"
-            lead.CompanyName = name
-            lead.City = "Pécs"
-            lead.ZIP = "7621"
-            lead.Street1 = name
-            lead.Country = os1.CreateObject(Of DevExpress.Persistent.BaseImpl.Country)()
-            lead.CRM_FirstMeet = os1.CreateObject(Of CRM_FirstMeet)()
-            lead.EMail = name & "@example.test"
-            os1.CommitChanges()
-            Dim leadWindow = Show(app, app.CreateDetailView(os1, "CRM_Leads_DetailView", True, lead))
-            Dim opportunityView = RunPopup(leadWindow.GetController(Of CRM_LeadsVC)().Actions("aQualifiedLeads"),
-                Sub(q)
-                    CType(q, CRM_Leads_Qualification).Customers = True
-                    CType(q, CRM_Leads_Qualification).Contact = True
-                    CType(q, CRM_Leads_Qualification).CreateOpportunities = True
-                End Sub)
+            Dim opportunityView = QualifiedForAnOpportunity(app, name, True)
             Dim opportunity = CType(opportunityView.CurrentObject, CRM_Opportunities)
             Assert.Equal(name, opportunity.Customers.Name)
             Assert.Equal("Kiss", opportunity.Contacts.LastName)
@@ -189,6 +218,103 @@ Public Class ChainTests2
             Dim listed = StorageChainTests.Navigated(app, "Contracts_ListView_Technical").CollectionSource.List.Cast(Of Contracts)().Select(Function(c) c.Oid).ToList()
             Assert.Contains(made(0).Oid, listed)
             Assert.DoesNotContain(made(1).Oid, listed)
+        End Using
+    End Sub
+
+    ''' <summary>Rows of a new contract (own company, customer, template with an invoice type, payment option), a row a date, in HUF unless told otherwise.</summary>
+    Private Shared Function ContractRowsOf(ByVal os As XPObjectSpace, ByVal dates As Date(), Optional ByVal currencies As CurrencyName() = Nothing) As List(Of ContractRows)
+        Dim contract = os.CreateObject(Of Contracts)()
+        contract.ShortName = NewName()
+        contract.ContractTemplate = os.CreateObject(Of ContractTemplate)()
+        contract.ContractTemplate.InvoiceType = os.CreateObject(Of InvoiceType)()
+        contract.ContractTemplate.InvoiceTypeCustomRate = contract.ContractTemplate.InvoiceType
+        contract.CustomersFrom = os.CreateObject(Of CustomersFrom)()
+        contract.Customers = os.CreateObject(Of Customers)()
+        contract.CurrencyName_Invoice = os.FindObject(Of CurrencyName)(CriteriaOperator.Parse("ShortName='HUF'"))
+        Dim payment = os.CreateObject(Of PaymentOption)()
+        payment.ShortName = contract.ShortName
+        Dim units = os.CreateObject(Of Units)()
+        units.ShortName = contract.ShortName
+        Dim vat = os.CreateObject(Of VAT)()
+        vat.ShortName = contract.ShortName
+        Dim rows As New List(Of ContractRows)
+        For i = 0 To dates.Length - 1
+            Dim r = os.CreateObject(Of ContractRows)()
+            r.Contracts = contract
+            r.PaymentOption = payment
+            r.CurrencyName = If(currencies Is Nothing, contract.CurrencyName_Invoice, currencies(i))
+            r.DateExecution = dates(i)
+            r.ShortName = "row" & i
+            r.Units = units
+            r.VAT = vat
+            r.NettoPriceHUF = 1000
+            r.NettoPriceDEV = 10
+            rows.Add(r)
+        Next
+        os.CommitChanges()
+        Return rows
+    End Function
+
+    <Fact>
+    Public Sub ContractRowsOfADayAndCurrencyGoOnOneInvoiceWhateverTheirTimeOfDay()
+        Using app = LoggedOnApplication()
+            For Each ids In {New String() {"ContractRows_ListView_Invoice_CustomRate", "aGenerateInvoicefromContractsRowsCustomRate"}, New String() {"ContractRows_ListView_Invoice_Not_MileStone", "aGenerateInvoicefromContractsRows"}}
+                Dim os = TestDatabase.NewObjectSpace(app)
+                Dim huf = os.FindObject(Of CurrencyName)(CriteriaOperator.Parse("ShortName='HUF'"))
+                Dim eur = os.CreateObject(Of CurrencyName)()
+                eur.ShortName = "E" & NewName()
+                Dim rows = ContractRowsOf(os, {New Date(2031, 5, 6, 10, 0, 0), New Date(2031, 5, 6, 11, 0, 0), New Date(2031, 5, 6, 12, 0, 0)}, {eur, huf, eur})
+                Dim list = app.CreateListView(os, ids(0), True)
+                Dim window = Show(app, list)
+                list.SetSelection(rows)
+                ' no bank account picked
+                AcceptPopup(Of ContractsVC)(app, window, ids(1), Sub(v) CType(v.CurrentObject, ContractsRowsToInvoice).CurrencyRate = 400)
+                Using check = TestDatabase.NewObjectSpace(app)
+                    Dim headers = rows.Select(Function(r) check.GetObjectByKey(Of ContractRows)(r.Oid).InvoiceRows.InvoiceHeader.Oid).ToList()
+                    Assert.Equal(headers(0), headers(2))
+                    Assert.NotEqual(headers(0), headers(1))
+                End Using
+            Next
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub FinalInvoiceOfAMilestoneRowTakesTheDateOfItsPopup()
+        Using app = LoggedOnApplication()
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim row = ContractRowsOf(os, {New Date(2031, 5, 6)}).Single()
+            row.ContractRowsType = eContractRowsType.eMileStone
+            row.MileStone = os.CreateObject(Of ContractMileStone)()
+            os.CommitChanges()
+            Dim list = app.CreateListView(os, "ContractRows_ListView_Invoice_MileStone", True)
+            Dim window = Show(app, list)
+            list.SetSelection({row})
+            AcceptPopup(Of ContractsVC)(app, window, "aCreateFinalInvoiceFromContract", Sub(v) CType(v.CurrentObject, ContractRowsToFinalInvoice).DateExecution = New Date(2031, 6, 20))
+            Using check = TestDatabase.NewObjectSpace(app)
+                Assert.Equal(New Date(2031, 6, 20), check.GetObjectByKey(Of ContractRows)(row.Oid).InvoiceRows.InvoiceHeader.DateExecution.Date)
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ContractRowsClonedMonthlyOnThe31stFallOnTheLastDayOfShorterMonths()
+        Using app = LoggedOnApplication()
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim made = ContractRowsOf(os, {New Date(2031, 1, 31)})
+            Dim window = Show(app, app.CreateDetailView(os, "Contracts_DetailView", True, made(0).Contracts))
+            Using form As New DevExpress.ExpressApp.Win.FrameTemplate(CType(app.ShowViewStrategy, DevExpress.ExpressApp.Win.WinShowViewStrategy), window, False)
+                Dim rows = CType(CType(window.View, DetailView).FindItem("ContractRows"), DevExpress.ExpressApp.Editors.ListPropertyEditor)
+                rows.ListView.SetSelection({rows.ListView.ObjectSpace.GetObject(made(0))})
+                RunPopup(rows.Frame.GetController(Of ContractsVC)().Actions("aCloneContractsRows"),
+                    Sub(c)
+                        CType(c, ContractRowsCloneView).DayOfExecution = eDayOfMonth.e31
+                        CType(c, ContractRowsCloneView).ActionCount = 2
+                    End Sub)
+            End Using
+            Using check = TestDatabase.NewObjectSpace(app)
+                Dim dates = check.GetObjects(Of ContractRows)(CriteriaOperator.Parse("Contracts.Oid=?", made(0).Contracts.Oid)).Select(Function(r) r.DateExecution.Date).OrderBy(Function(d) d)
+                Assert.Equal({New Date(2031, 1, 31), New Date(2031, 2, 28), New Date(2031, 3, 31)}, dates)
+            End Using
         End Using
     End Sub
 
@@ -459,6 +585,34 @@ Public Class ChainTests2
                 Dim stored = check.GetObjectByKey(Of AssetsHandling)(handling.Oid)
                 Assert.True(stored.CountLateCharges)
                 Assert.Equal(1644.0, stored.LateChargesBalanceHUF)
+            End Using
+            ' closed ten days before the due date: only the due date's row, no interest
+            handling.DateClose = New Date(2000, 12, 22)
+            os.CommitChanges()
+            CType(window.GetController(Of AssetsPCIVC)().Actions("aCreateLateCharges"), SimpleAction).DoExecute()
+            Using check = TestDatabase.NewObjectSpace(app)
+                Assert.Equal(0.0, check.GetObjectByKey(Of AssetsHandling)(handling.Oid).LateChargesBalanceHUF)
+                Assert.Equal(1, check.GetObjects(Of LateCharges)(CriteriaOperator.Parse("InvoiceHeader.Oid=?", invoice.Oid)).Count)
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub LateChargesDocumentsOfTheSelectedGroupsAreRemovedAlsoBesideAGroupWithoutInvoice()
+        Using app = LoggedOnApplication()
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim invoice As New InvoiceHeader(os.Session) With {.DocumentNumber = NewName()}
+            invoice.AssetsHandling_GLMixed = os.CreateObject(Of GLMixed)()
+            Dim withoutInvoice = os.CreateObject(Of PCIGroup)()
+            Dim withInvoice = os.CreateObject(Of PCIGroup)()
+            withInvoice.InvoiceHeader = invoice
+            os.CommitChanges()
+            ' the group without invoice first: the other group's document is removed all the same
+            Dim window = Show(app, app.CreateListView(os, "PCIGroup_ListView_DelayedPay", True))
+            CType(window.View, DevExpress.ExpressApp.ListView).SetSelection({withoutInvoice, withInvoice}.ToList())
+            CType(window.GetController(Of AssetsPCIVC)().Actions("aRemoveLateChargesDocument"), SimpleAction).DoExecute()
+            Using check = TestDatabase.NewObjectSpace(app)
+                Assert.Null(check.GetObjectByKey(Of InvoiceHeader)(invoice.Oid).AssetsHandling_GLMixed)
             End Using
         End Using
     End Sub

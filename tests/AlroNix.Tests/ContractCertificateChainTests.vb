@@ -94,6 +94,30 @@ Public Class ContractCertificateChainTests
     End Sub
 
     <Fact>
+    Public Sub CertificateOfATemplateWithoutReportIsNotPrintedAndANewRowsFormOpensBeforeItsHeader()
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim previewed = Previews(window)
+            Dim name As String = "C" & Guid.NewGuid().ToString("N").Substring(0, 8)
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim contract = SignedContract(os, name)
+            contract.ContractTemplate.COC_ReportData = Nothing
+            Dim coc = os.CreateObject(Of CertificateofContractHeader)()
+            coc.Contracts = contract
+            coc.DateExecution = Today
+            coc.IsEditable = False
+            os.CommitChanges()
+            Dim list = app.CreateListView("CertificateofContractHeader_ListView_NotEditable", app.CreateCollectionSource(os, GetType(CertificateofContractHeader), "CertificateofContractHeader_ListView_NotEditable"), True)
+            window.SetView(list)
+            list.SetSelection({coc})
+            Run(Of CertificateOfContractVC)(window, list, "aPrintCertificateOfContract")
+            Assert.Empty(previewed)
+            Dim ros = TestDatabase.NewObjectSpace(app)
+            Dim row = Show(app, app.CreateDetailView(ros, "CertificateofContractRows_DetailView", True, ros.CreateObject(Of CertificateofContractRows)()))
+            Assert.True(row.GetController(Of CertificateOfContractVC)().Actions("aViewRegistry_COC").Active)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub RRFCQuery_ListsTheRegistryRowsReinvoicedOnAFinalizedInvoiceOfItsCompany()
         Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
             Dim name As String = "Q" & Guid.NewGuid().ToString("N").Substring(0, 8)

@@ -177,13 +177,22 @@ Public Class CrmChainTests
                     rows.Add(r.ShortName, r)
                 Next
             Next
+            ' a row of a contract invoiced in another currency is not invoiced together with them
+            Dim otherRow = os.CreateObject(Of ContractRows)()
+            otherRow.Contracts = os.CreateObject(Of Contracts)()
+            otherRow.Contracts.CurrencyName_Invoice = os.CreateObject(Of CurrencyName)()
             os.CommitChanges()
+            Dim headless = Function() TestDatabase.NewObjectSpace(app).GetObjects(Of InvoiceRows)(CriteriaOperator.Parse("IsNull(InvoiceHeader)")).Count
+            Dim headlessBefore = headless()
             Dim list = app.CreateListView(os, "ContractRows_ListView_Invoice_Not_MileStone", True)
             Dim window = Show(app, list)
             Dim invoice = CType(window.GetController(Of ContractReceivablesVC)().Actions("aCreateInvoicefromContractRowsReceivables"), PopupWindowShowAction)
+            list.SetSelection({rows("Alfa1000"), otherRow, rows("Beta300")}.ToList())
+            Assert.False(invoice.Enabled)
             list.SetSelection({rows("Alfa1000"), rows("Beta300"), rows("Alfa500")}.ToList())
             Assert.True(invoice.Enabled)
             RunPopup(invoice, Sub(p) CType(p, ContractsRowsToInvoice).Description = name)
+            Assert.Equal(headlessBefore, headless())
             Using check = TestDatabase.NewObjectSpace(app)
                 Dim invoices = check.GetObjects(Of InvoiceHeader)(CriteriaOperator.Parse("Description=?", name)).OrderBy(Function(i) i.Customers.Name).ToList()
                 Assert.Equal({"Alfa" & name, "Beta" & name}, invoices.Select(Function(i) i.Customers.Name))
@@ -194,6 +203,58 @@ Public Class CrmChainTests
             End Using
         End Using
     End Sub
+    <Fact>
+    Public Sub ASaleTakenBackFromAProductContractLogsTheQuantityTakenBack()
+        Dim name As String = NewName()
+        Using app = TestDatabase.UpdatedApplication()
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim units = os.CreateObject(Of Units)()
+            Dim vat = os.CreateObject(Of VAT)()
+            Dim bought = os.CreateObject(Of ContractProductHeader)()
+            bought.ContractTemplate = os.CreateObject(Of ContractTemplate)()
+            bought.ContractTemplate.PartnerType = ePartnerType.ePayabels
+            bought.ContractTemplate.IsProducts = True
+            Dim purchase = os.CreateObject(Of ContractProductRows)()
+            purchase.ContractProductHeader = bought
+            purchase.Contracts = bought
+            purchase.Products = os.CreateObject(Of Products)()
+            purchase.ShortName = name
+            purchase.Units = units
+            purchase.VAT = vat
+            purchase.QTT = 10
+            Dim sale = os.CreateObject(Of ContractProductHeader)()
+            sale.ContractTemplate = os.CreateObject(Of ContractTemplate)()
+            sale.ContractTemplate.IsProducts = True
+            sale.CustomersFrom = os.CreateObject(Of CustomersFrom)()
+            sale.Customers = os.CreateObject(Of Customers)()
+            sale.ShortName = name
+            os.CommitChanges()
+            ' the user sells 4 of the purchased row, then deletes that link of the sold row
+            sale.row_ContractProductRows = purchase
+            sale.row_QTT = 4
+            sale.row_Units = units
+            sale.row_VAT = vat
+            sale.row_PaymentOption = os.CreateObject(Of PaymentOption)()
+            Dim window = Show(app, app.CreateDetailView(os, "ContractProductHeader_DetailView_Receivables", True, sale))
+            DevExpress.ExpressApp.Win.WinViews.CreateViewControl(window.View, CType(app.ShowViewStrategy, DevExpress.ExpressApp.Win.WinShowViewStrategy))
+            Run(Of ContractProduct_VC)(window, window.View, "aTotable_ConProd_Receivables")
+            Dim rows = CType(CType(window.View, DetailView).FindItem("ContractProductRows"), DevExpress.ExpressApp.Editors.ListPropertyEditor).ListView
+            rows.SetSelection({os.FindObject(Of ContractProductRows)(CriteriaOperator.Parse("ContractProductHeader.Oid=?", sale.Oid))}.ToList())
+            Dim delete = CType(window.GetController(Of ContractProduct_VC)().Actions("aTotableD_ConProd_Receivables"), PopupWindowShowAction)
+            Dim links = CType(delete.GetPopupWindowParams().View, DevExpress.ExpressApp.ListView)
+            links.SetSelection(links.CollectionSource.List.Cast(Of Object)().ToList())
+            Using popup = app.CreateWindow(TemplateContext.PopupWindow, Nothing, False)
+                popup.SetView(links)
+                delete.DoExecute(popup)
+            End Using
+            Using check = TestDatabase.NewObjectSpace(app)
+                Assert.Equal(0.0, check.GetObjectByKey(Of ContractProductRows)(purchase.Oid).QTT_Out)
+                Dim logged = check.GetObjects(Of ContractProductRowsEvent)(CriteriaOperator.Parse("ContractProductRowsIn.Oid=?", purchase.Oid))
+                Assert.Equal({-4.0, 4.0}, logged.Select(Function(ev) ev.QTT_Out).OrderBy(Function(q) q))
+            End Using
+        End Using
+    End Sub
+
     <Fact>
     Public Sub CreateContractsOffersTheCrmTemplatesOfTheOpportunitysOwnCompany()
         Dim name As String = NewName()

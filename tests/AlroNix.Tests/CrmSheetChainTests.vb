@@ -176,6 +176,30 @@ Public Class CrmSheetChainTests
             Assert.Equal({"0123/4,0456/1", ""}, {Lots(involved), Lots(notInvolved)})
             ' the parcel involved in again follows the one involved parcel: the count is taken of the stored rows
             Assert.Equal(2, sheet.APCSheetByTerritorial.Single(Function(p) p.LotNumber = "0456/1").RowIndex)
+            ' a not-in-use parcel deleted leaves the others numbered from 1 in their order, numbered here
+            ' against the order of their keys, the order the rows are read in
+            Dim byKey = {"3", "2", "1"}.Select(Function(l) New APCSheetByTerritorial(os.Session) With {.APCSheetHeader = sheet, .Area = 1, .Involved = False}).OrderBy(Function(p) p.Oid.ToString()).ToList()
+            For i = 0 To 2
+                byKey(i).LotNumber = (3 - i).ToString()
+                byKey(i).RowIndex = 3 - i
+            Next
+            os.CommitChanges()
+            notInvolved.ListView.SetSelection({byKey(1)}.ToList())
+            CType(notInvolved.Frame.GetController(Of APCSheetVC)().Actions("aAPCSheetByTerritorialNo_Delete"), DevExpress.ExpressApp.Actions.SimpleAction).DoExecute()
+            Using check = TestDatabase.NewObjectSpace(app)
+                Dim left = check.GetObjects(Of APCSheetByTerritorial)(CriteriaOperator.Parse("APCSheetHeader.Oid=? AND Involved=False", sheet.Oid))
+                Assert.Equal({"1:1", "3:2"}, left.Select(Function(p) p.LotNumber & ":" & p.RowIndex).OrderBy(Function(x) x))
+            End Using
+            ' the accepted sheet's contracts are made for all selected rows or, where one has no funding, for none
+            Dim funded = sheet.APCSheetByProducts.Single()
+            os.FindObject(Of ProductsFunding)(CriteriaOperator.Parse("Products.ProductNumber=?", name)).ContractTemplate = New ContractTemplate(os.Session) With {.DocumentBody = "body"}
+            Dim unfunded As New APCSheetByProducts(os.Session) With {.APCSheetHeader = sheet, .Products = New Products(os.Session) With {.ProductNumber = name & "U"}}
+            sheet.APCStatus = eAPCStatus.eAccepted
+            os.CommitChanges()
+            CType(form.FindItem("APCSheetByProducts"), DevExpress.ExpressApp.Editors.ListPropertyEditor).ListView.SetSelection({funded, unfunded}.ToList())
+            Assert.Contains("Váratlan hiba", MessagesOf(Sub() Run(Of APCSheetVC)(Show(app, form), form, "aAPCSheetHeaderCreate_Contracts")))
+            Assert.Null(funded.Contracts)
+            Assert.False(os.IsModified)
         End Using
     End Sub
 

@@ -109,6 +109,27 @@ Public Class EstateChainTests
     End Function
 
     <Fact>
+    Public Sub AnApartmentSavedUnderTheTagOfADeletedOneIsLinkedToItsNode()
+        Using app = LoggedOnApplication()
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim group = NewGroup(os, Tuple.Create(50.0, 1000.0, True))
+            Dim old = os.GetObjects(Of Apartments)(CriteriaOperator.Parse("ImmovableGroups=?", group)).Single()
+            Dim node = old.UniqueObjects
+            os.Delete(old)
+            os.CommitChanges()
+            Dim flat = os.CreateObject(Of Apartments)()
+            flat.ImmovableGroups = group
+            flat.Stairway = old.Stairway
+            flat.Floor = old.Floor
+            flat.UniqueTag = old.UniqueTag
+            os.CommitChanges()
+            Using check = TestDatabase.NewObjectSpace(app)
+                Assert.Equal(node.Oid, check.GetObjectByKey(Of Apartments)(flat.Oid).UniqueObjects?.Oid)
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub EstateChain_ApartmentsArePriceListedSelectedByALeadAndReserved()
         Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
             Dim group = NewGroup(TestDatabase.NewObjectSpace(app), Tuple.Create(50.0, 1000000.0, True), Tuple.Create(60.0, 800000.0, True))
@@ -191,6 +212,25 @@ Public Class EstateChainTests
 
             Assert.Empty(dialogs.Messages) ' the check of the lead's opportunities lets it through
             Assert.Equal(1, TestDatabase.NewObjectSpace(app).GetObjects(Of CRMEstate_Leads_Immovables)(CriteriaOperator.Parse("CRMEstate_Leads.Oid=?", lead.Oid)).Count)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ALeadsImmovablePricedBeforeItsVATGetsItsSplitAndAreaPricesFromTheVATChosen()
+        Using app = LoggedOnApplication()
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim group = NewGroup(os, Tuple.Create(50.0, 200000.0, True))
+            Dim taken = os.CreateObject(Of CRMEstate_Leads_Immovables)()
+            taken.Immovables = os.FindObject(Of Apartments)(CriteriaOperator.Parse("ImmovableGroups=?", group))
+            taken.ListPriceNettoHUF = 10000000.0
+            taken.VAT = os.FindObject(Of ImmovablesGroupsParameters)(CriteriaOperator.Parse("ImmovablesGroups=?", group)).VAT
+            Assert.Equal({3000000.0, 7000000.0}, {taken.ParcelPriceNettoHUF, taken.SuperstructurePriceNettoHUF})
+            Assert.Equal({200000.0, 254000.0}, {taken.AreaListPriceNettoHUF, taken.AreaListPriceBruttoHUF})
+            Dim lower = os.CreateObject(Of VAT)()
+            lower.ShortName = NewName()
+            lower.KeyValue = 0.05
+            taken.VAT = lower
+            Assert.Equal({10500000.0, 210000.0}, {taken.ListPriceBruttoHUF, taken.AreaListPriceBruttoHUF})
         End Using
     End Sub
 

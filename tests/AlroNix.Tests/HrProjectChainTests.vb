@@ -261,4 +261,41 @@ Public Class HrProjectChainTests
             End Using
         End Using
     End Sub
+
+    <Fact>
+    Public Sub TakingBackTwoAssetsOfOneCostHolderListsBothAndFreesBoth()
+        Dim name As String = NewName()
+        Using app = TestDatabase.UpdatedApplication()
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim holder = os.CreateObject(Of CostHolder)()
+            Dim group = os.CreateObject(Of FixedAssetsGroup1)()
+            Dim assets As New List(Of FixedAssets)
+            For i As Integer = 1 To 2
+                Dim asset = os.CreateObject(Of FixedAssets)()
+                asset.ShortName = name & i
+                asset.FixedAssetsGroup1 = group
+                asset.CostHolder_Using = holder
+                assets.Add(asset)
+            Next
+            Dim settings = os.CreateObject(Of FixedAssetsUsingParameters)()
+            settings.NumberGenerator = TestDatabase.Generator(os, name)
+            settings.ReportData = New DevExpress.Persistent.BaseImpl.ReportData(os.Session) With {.Name = name}
+            os.CommitChanges()
+            Dim list = app.CreateListView(os, GetType(FixedAssets), True)
+            Dim window = Show(app, list)
+            TestDatabase.Previews(window)
+            list.SetSelection(assets)
+            RunPopup(window.GetController(Of FixedAssetsVC)().Actions("aToDocumentsD_FixAssets"),
+                     Sub(v)
+                         CType(v.CurrentObject, FixedAssetsUsingPopup).FixedAssetsUsingParameters = v.ObjectSpace.GetObject(settings)
+                         CType(v.CurrentObject, FixedAssetsUsingPopup).DateExecution = Today
+                     End Sub)
+            Using check = TestDatabase.NewObjectSpace(app)
+                Dim header = check.FindObject(Of FixedAssetsUsingHeader)(CriteriaOperator.Parse("FixedAssetsUsingParameters.Oid=?", settings.Oid))
+                Assert.Equal(holder.Oid, header.CostHolder.Oid)
+                Assert.Equal(2, header.FixedAssetsUsingRows.Count)
+                Assert.All(assets, Sub(a) Assert.Null(check.GetObjectByKey(Of FixedAssets)(a.Oid).CostHolder_Using))
+            End Using
+        End Using
+    End Sub
 End Class

@@ -114,6 +114,91 @@ Public Class LedgerChainTests
                 Assert.Equal({0.0, 0.0, 1200.0}, lines.Select(Function(r) r.CreditAmountHUF).ToArray())
                 Assert.Equal(3800.0, lines.Last().BallanceRulliringHUF)
             End Using
+            ' The opening line has no ledger row: its document and partner check do nothing.
+            Dim cardRows = app.CreateListView(os, GetType(GLCardsRows), True)
+            window.SetView(cardRows)
+            cardRows.SetSelection({os.FindObject(Of GLCardsRows)(CriteriaOperator.Parse("GLCardsHeader.Oid=? and RowIndex=1", card.Oid))})
+            For Each id In {"aGLCardsOpenDocument", "aPCICheckDetail_GLCard"}
+                Run(Of GLCardVC)(window, cardRows, id)
+            Next
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub LedgerChain_EuroBankRowPaidInForintKeepsTheForintAmountAsItsSecondAmount()
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim bank = NewDesk(os, eLiquidAssetsType.NormalBank)
+            bank.CurrencyName = os.FindObject(Of CurrencyName)(CriteriaOperator.Parse("ShortName='EUR'"))
+            Dim income = Account(os, "91" & bank.ShortName)
+            Dim document = os.CreateObject(Of GLBank)()
+            document.CustomersFrom = bank.CustomerFrom
+            document.DateExecution = Today
+            ' the rate typed before the account is chosen
+            document.row_CurrencyRate = 400
+            document.LiquidAssets_Main = bank
+            Dim view = CType(RunOnSaved(Of GLBankVC)(app, window, os, document, "aMakeEditable_GLBank"), DetailView)
+            Dim editing = CType(view.CurrentObject, GLBank)
+            editing.row_TransactionType = eTransactionType.eNormalCredit
+            editing.row_PartnerType = ePartnerType.eNotSet
+            editing.row_ChartOfAccounts = view.ObjectSpace.GetObject(income)
+            editing.row_CurrencyName2 = view.ObjectSpace.FindObject(Of CurrencyName)(CriteriaOperator.Parse("ShortName='HUF'"))
+            ' the rate first, then the euro amount: 100 EUR at 400
+            editing.row_CurrencyRate = 400
+            editing.row_AmountDEV = 100
+            Run(Of GLBankVC)(window, view, "aToTable_GLBank")
+            Using check = TestDatabase.NewObjectSpace(app)
+                Dim row = check.GetObjectByKey(Of GLBank)(document.Oid).GLRows.Cast(Of GLRows)().Single()
+                Assert.Equal(40000.0, row.InAmountHUF)
+                Assert.Equal(40000.0, row.InAmountDEV2)
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub LedgerChain_SupplierClosedForTheYearIsOpenedOnItsAccountOfTheNextYear()
+        Dim name As String = NewName()
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim supplier = os.CreateObject(Of Customers)()
+            supplier.FullName = name
+            supplier.CustomersGLParameters = os.CreateObject(Of CustomersGLParameters)()
+            Dim payable As New List(Of ChartOfAccounts)
+            For Each accountYear In {2031, 2032}
+                Dim setting = os.CreateObject(Of CustomersGLParametersYear)()
+                setting.CustomersGLParameters = supplier.CustomersGLParameters
+                setting.AccountYear = accountYear
+                setting.ChartOfAccountsIn = Account(os, "454" & name)
+                setting.ChartOfAccountsIn.AccountYear = accountYear
+                payable.Add(setting.ChartOfAccountsIn)
+                Account(os, If(accountYear = 2031, "492", "491")).AccountYear = accountYear
+            Next
+            ' a supplier's invoice of 1000 in 2031
+            Dim invoice = os.CreateObject(Of GLAccounts)()
+            invoice.CustomersFrom = os.CreateObject(Of CustomersFrom)()
+            invoice.Customers = supplier
+            invoice.PartnerType = ePartnerType.ePayabels
+            invoice.ConnectInfo = name
+            invoice.DateExecution = New Date(2031, 6, 1)
+            invoice.IsEditable = False
+            Dim row = os.CreateObject(Of GLRows)()
+            row.GLHeader = invoice
+            row.Customer = supplier
+            row.PartnerType = ePartnerType.ePayabels
+            row.ConnectInfo = name
+            row.DebitChartOfAccounts = Account(os, "52" & name)
+            row.CreditChartOfAccounts = payable(0)
+            row.AmountHUF = 1000
+            os.CommitChanges()
+            Dim list = app.CreateListView(os, GetType(GLAccounts), True)
+            window.SetView(list)
+            list.SetSelection({invoice})
+            AcceptPopup(Of GLAccountsVC)(app, window, "aGenerateOpenClosePCIRecord", Sub(v) CType(v.CurrentObject, GLAccountsOpenClosePCIPopup).YearClose = 2031)
+            Using check = TestDatabase.NewObjectSpace(app)
+                Dim opening = check.FindObject(Of GLRows)(CriteriaOperator.Parse("Customer.Oid=? and GLRowsType=?", supplier.Oid, eGLRowsType.eOpen))
+                Assert.Equal(1000.0, opening.AmountHUF)
+                Assert.Equal(payable(1).Oid, opening.CreditChartOfAccounts.Oid)
+            End Using
         End Using
     End Sub
 

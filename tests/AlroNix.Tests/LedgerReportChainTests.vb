@@ -291,13 +291,37 @@ Public Class LedgerReportChainTests
     End Sub
 
     <Fact>
+    Public Sub ARowDividedByPercentKeepsItsAmountAcrossBothParts()
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim bank = NewDesk(os, eLiquidAssetsType.NormalBank, "HUF")
+            Dim document = Booked(os, bank, Today, 0, 0.05, Account(os, "9" & bank.ShortName))
+            os.CommitChanges()
+            Dim list = app.CreateListView(TestDatabase.NewObjectSpace(app), "GLRows_ListView_Bank", True)
+            window.SetView(list)
+            list.SetSelection(list.CollectionSource.List.Cast(Of GLRows)().Where(Function(r) r.GLHeader.Oid = document.Oid).ToArray())
+            ' 0.05 divided at 50 %: the new row gets 0.03, the divided row keeps 0.02.
+            Dim dialog As New DevExpress.ExpressApp.SystemModule.DialogController()
+            Dim popup = OpenPopup(Of BookEntryVC)(app, window, "aGLRowsDivide", dialog)
+            CType(popup.View.CurrentObject, GLRowsDivide).AmountPercent = 50
+            dialog.AcceptAction.DoExecute()
+            Using check = TestDatabase.NewObjectSpace(app)
+                Dim rows = check.GetObjectByKey(Of GLHeader)(document.Oid).GLRows.Cast(Of GLRows)().ToList()
+                Assert.Equal(2, rows.Count)
+                Assert.Equal(0.05, rows.Sum(Function(r) r.AmountHUF), 6)
+                Assert.Equal(0.05, rows.Sum(Function(r) r.InAmountHUF), 6)
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub CostHoldersOfAPersonAreSetOnlyWhenTheirPercentsMakeAHundred()
         Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
             Dim os = TestDatabase.NewObjectSpace(app)
             Dim person = os.CreateObject(Of HRPerson)()
             person.ShortName = NewName()
             Dim holders As New List(Of CostHolder)
-            For Each name In {"A", "B"}
+            For Each name In {"A", "B", "C"}
                 holders.Add(os.CreateObject(Of CostHolder)())
                 holders.Last().Name = name & person.ShortName
             Next
@@ -305,7 +329,7 @@ Public Class LedgerReportChainTests
             ' The person's cost holder list (nested in the person's form), its Set Cost Holder popup.
             Dim form = app.CreateDetailView(os, "HRPerson_DetailView", True, person)
             Dim nested = CType(form.FindItem("HRPersonCostHolder"), DevExpress.ExpressApp.Editors.ListPropertyEditor).ListView
-            For Each percents In {New Double() {60, 30}, New Double() {60, 40}}
+            For Each percents In {New Double() {60, 30, 0}, New Double() {60, 40, 0}}
                 Dim dialog As New DevExpress.ExpressApp.SystemModule.DialogController()
                 Dim popup = OpenPopup(Of CostHolderVC)(app, nested.Frame, "aSetCostHolderToHRPerson", dialog)
                 Dim lines = CType(CType(popup.View, DetailView).FindItem("SetHRPersonToCostHolderCostHolder"), DevExpress.ExpressApp.Editors.ListPropertyEditor).ListView
@@ -319,6 +343,14 @@ Public Class LedgerReportChainTests
                     dialog.AcceptAction.DoExecute()
                 End If
             Next
+            ' C's person list (nested in C's form): 20 more on C than the person's 100 is refused
+            Dim holderForm = app.CreateDetailView(os, "CostHolder_DetailView", True, holders(2))
+            Dim holderDialog As New DevExpress.ExpressApp.SystemModule.DialogController()
+            Dim holderPopup = OpenPopup(Of CostHolderVC)(app, CType(holderForm.FindItem("HRPersonCostHolder"), DevExpress.ExpressApp.Editors.ListPropertyEditor).ListView.Frame, "aSetCostHolderToHRPerson", holderDialog)
+            For Each line As SetHRPersonToCostHolderHRPerson In CType(CType(holderPopup.View, DetailView).FindItem("SetHRPersonToCostHolderHRPerson"), DevExpress.ExpressApp.Editors.ListPropertyEditor).ListView.CollectionSource.Collection
+                If line.HRPerson.Oid = person.Oid Then line.WorkPercent = 20
+            Next
+            Assert.Contains("100", Assert.ThrowsAny(Of Exception)(Sub() holderDialog.AcceptAction.DoExecute()).Message)
             Using check = TestDatabase.NewObjectSpace(app)
                 Dim assigned = New XPCollection(Of HRPersonCostHolder)(check.Session, CriteriaOperator.Parse("HRPerson.Oid=?", person.Oid)).OrderBy(Function(c) c.CostHolder.Name).ToList()
                 Assert.Equal({60.0, 40.0}, assigned.Select(Function(c) c.WorkPercent).ToArray())

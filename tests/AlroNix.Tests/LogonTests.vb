@@ -1,7 +1,7 @@
 ''' <summary>
 ''' Database update and logon: the modules' updaters seed the SysAdmin user, roles, currencies and
 ''' number generators; the program logs SysAdmin on through the sign-in service's connection and
-''' refuses a wrong password.
+''' refuses a wrong password and a company the sign-in service does not know.
 ''' </summary>
 Public Class LogonTests
     <Fact>
@@ -20,6 +20,9 @@ Public Class LogonTests
         TestDatabase.UseSignInService()
         Using app As AlroNixWindowsFormsApplication = AlroNixWindowsFormsApplication.CreateApplication()
             app.Setup()
+            ' a company the sign-in service does not know is refused with the service's answer
+            Dim unknown As New AlroNix.Module.ChangeLogon With {.UserName = "SysAdmin", .Password = "SysAdmin", .Company = "NO_SUCH_COMPANY"}
+            Assert.Contains("404", Assert.Throws(Of Net.WebException)(Function() app.Logon(unknown)).Message)
             Dim wrong As New AlroNix.Module.ChangeLogon With {.UserName = "SysAdmin", .Password = "wrong", .Company = "ALRONIX_TEST"}
             Assert.Throws(Of DevExpress.ExpressApp.Security.AuthenticationException)(Function() app.Logon(wrong))
             Assert.True(app.Logon(New AlroNix.Module.ChangeLogon With {.UserName = "SysAdmin", .Password = "SysAdmin", .Company = "ALRONIX_TEST"}))

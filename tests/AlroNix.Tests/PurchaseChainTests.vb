@@ -61,6 +61,44 @@ Public Class PurchaseChainTests
         End Using
     End Sub
 
+    ''' <summary>A note of one row of 5 sacks (unit "zsák") of a product of a top-level group, of no order; its window.</summary>
+    Private Shared Function SackNoteWindow(ByVal app As XafApplication, ByVal os As XPObjectSpace, ByVal name As String) As Window
+        Dim note = os.CreateObject(Of DeliveryNoteInHeader)()
+        note.DeliveryNoteInType = os.CreateObject(Of DeliveryNoteInType)()
+        note.DeliveryNoteInType.NumberGenerator = Generator(os, "DS" & name)
+        note.DocumentNumberIn = "SUP-" & name
+        note.Customers = New Customers(os.Session) With {.FullName = name}
+        note.CustomersFrom = New CustomersFrom(os.Session) With {.FullName = name}
+        Dim sack = os.CreateObject(Of DeliveryNoteInRows)()
+        sack.DeliveryNoteInHeader = note
+        sack.Products = os.CreateObject(Of Products)()
+        sack.Products.ShortName = "S" & name
+        sack.Products.Units = New Units(os.Session) With {.ShortName = "zsák"}
+        sack.Products.ProductGroups = New ProductsGroups(os.Session) With {.Name = "G" & name}
+        sack.QTT = 5
+        os.CommitChanges()
+        Dim window = app.CreateWindow(TemplateContext.View, Nothing, False)
+        window.SetView(app.CreateDetailView(os, "DeliveryNoteInHeader_DetailView", True, note))
+        Return window
+    End Function
+
+    <Fact>
+    Public Sub DeliveryNoteIn_SacksOfATopLevelGroupGoIntoAStorageWithoutIntakeReportAndANoteOfNoOrderIsCancelled()
+        Using app = LoggedOnApplication()
+            Dim os = TestDatabase.NewObjectSpace(app), name As String = Sales.NewName()
+            Dim storage As New Storage(os.Session) With {.ShortName = name, .NumberGeneratorIn = Generator(os, "SS" & name)}
+            Dim input As New StorageMoveType(os.Session) With {.Storage = storage, .MoveType = eMoveType.NormalInput}
+            Assert.Equal({5.0}, Sales.FinalizedIntoStorage(app, SackNoteWindow(app, os, name), storage, input))
+            Assert.Empty(dialogs.Messages)
+            Dim cancelled = SackNoteWindow(app, TestDatabase.NewObjectSpace(app), name & "C")
+            Dim note = CType(cancelled.View.CurrentObject, DeliveryNoteInHeader)
+            Sales.Press(Of DeliveryNoteInVC)(cancelled, "aStorno_DeliveryNoteIn")
+            Using check = TestDatabase.NewObjectSpace(app)
+                Assert.True(check.GetObjectByKey(Of DeliveryNoteInHeader)(note.Oid).IsStorno)
+            End Using
+        End Using
+    End Sub
+
     <Fact>
     Public Sub InvoiceRowsPivot_ShowsTheClosedInvoiceRowsOfItsCompanyInAPivotGrid()
         Using app = LoggedOnApplication()

@@ -367,6 +367,24 @@ Public Class StockChainTests
     End Sub
 
     <Fact>
+    Public Sub DirectoryChain_ACustomerWithoutAddressGetsItsFolderUnderTheCustomersRoot()
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim name As String = NewName("C")
+            Dim customer = os.CreateObject(Of Customers)()
+            customer.FullName = name
+            os.CommitChanges()
+            window.SetView(app.CreateDetailView(os, customer))
+            Run(Of CustomersVC)(window, "aCustomers_CreateBusinessDirectory")
+            Using check = TestDatabase.NewObjectSpace(app)
+                Dim folder = check.GetObjectByKey(Of Customers)(customer.Oid).MasterBusinessDirectory
+                Assert.StartsWith(name & "  ", folder.ShortName)
+                Assert.Equal("Ügyfelek", folder.BusinessDirectory_Parent.ShortName)
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub DirectoryChain_TwoProductGroupsAndAServiceEachGetTheirFolderUnderItsKindsRootOnce()
         Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
             Dim os = TestDatabase.NewObjectSpace(app)

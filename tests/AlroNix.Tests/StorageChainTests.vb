@@ -266,6 +266,7 @@ Public Class StorageChainTests
             Using check = TestDatabase.NewObjectSpace(app)
                 Dim delivered = check.FindObject(Of DeliveryNoteOutRows)(CriteriaOperator.Parse("StorageOutRowsInRows.StorageOutRows.OrderInRows.Oid=?", row.Oid))
                 Assert.Equal({3.0, 3.0, 0.0}, {delivered.QTT, delivered.StorageOutRowsInRows.QTT_To_DeliveryOut, delivered.StorageOutRowsInRows.QTT_Will})
+                Assert.Equal(3.0, delivered.StorageOutRowsInRows.StorageOutRows.QTT_To_DeliveryOut)
                 Assert.False(delivered.DeliveryNoteOutHeader.IsEditable)
                 Assert.Equal(3.0, check.GetObjectByKey(Of OrderInRows)(row.Oid).QTT_DeliveryNoted)
             End Using

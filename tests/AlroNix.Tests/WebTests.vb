@@ -105,4 +105,36 @@ Public Class WebTests
                   Assert.Contains("nem jogosult a rendszer", LogOn(url, "cust" & tag, "pw"))
               End Sub)
     End Sub
+
+    ''' <summary>
+    ''' A customer's contact runs the support site's list actions with no row selected: the business
+    ''' directory's dashboard, and the log print, whose pop-up then has no workplace to print.
+    ''' </summary>
+    <Fact>
+    Public Sub SupportSiteActionsRunWithNoRowSelected()
+        Dim tag As String = Guid.NewGuid().ToString("N").Substring(0, 8)
+        Using app = TestDatabase.UpdatedApplication(), os = TestDatabase.NewObjectSpace(app)
+            Dim user = os.CreateObject(Of DevExpress.Persistent.BaseImpl.User)()
+            user.UserName = "sup" & tag
+            user.SetPassword("pw")
+            Dim contact = os.CreateObject(Of AlroNix.Module.Contacts)()
+            contact.User = user
+            contact.Customers = os.CreateObject(Of AlroNix.Module.Customers)()
+            contact.Customers.Name = "Customer " & tag
+            os.CommitChanges()
+        End Using
+        Serve("001_part", "AlroNix.Support.Web.dll", 8099,
+              Sub(url)
+                  Dim cookies As New CookieContainer()
+                  Request(url, cookies)
+                  Assert.DoesNotContain("p_Password", Request(url, cookies, "do=logon&p_UserName=sup" & tag & "&p_Password=pw"))
+                  Assert.Contains("aOpenDashboardforView", Request(url & "?do=nav&item=BusinessDirectory_ListView", cookies))
+                  Assert.DoesNotContain("class=""error""", Request(url, cookies, "do=action&id=aOpenDashboardforView"))
+                  Request(url & "?do=nav&item=OperationalLog_ListView_Support", cookies)
+                  Dim popup As String = Request(url, cookies, "do=action&id=aOperationLog_PrintLogs")
+                  Assert.DoesNotContain("class=""error""", popup)
+                  Assert.Contains("aOperationLog_PrintLog_Execute", popup)
+                  Assert.DoesNotContain("class=""error""", Request(url, cookies, "do=action&id=aOperationLog_PrintLog_Execute"))
+              End Sub)
+    End Sub
 End Class
