@@ -228,13 +228,7 @@ Partial Public Class APCSheetVC
                     ' This updates MaxExpirationDate on the source sheet from the latest
                     ' ProductExpirationDate among its product rows. The commit below saves it as well.
                     If APCSheetObject.APCSheetByProducts.Count > 0 Then
-                        Dim SourceMaxExpirationDate As Date = APCSheetObject.APCSheetByProducts(0).ProductExpirationDate
-                        For Each SourceProduct As APCSheetByProducts In APCSheetObject.APCSheetByProducts
-                            If SourceProduct.ProductExpirationDate > SourceMaxExpirationDate Then
-                                SourceMaxExpirationDate = SourceProduct.ProductExpirationDate
-                            End If
-                        Next
-                        APCSheetObject.MaxExpirationDate = SourceMaxExpirationDate
+                        APCSheetObject.MaxExpirationDate = APCSheetObject.APCSheetByProducts.Max(Function(p) p.ProductExpirationDate)
                     End If
                     _os.CommitChanges()
                 End With

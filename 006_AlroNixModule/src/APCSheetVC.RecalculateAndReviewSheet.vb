@@ -272,10 +272,7 @@ Partial Public Class APCSheetVC
             ' The latest expiry is searched across all product rows, whatever the collection's
             ' order.
             If _APCSheetHeader.APCSheetByProducts.Count > 0 Then
-                _APCSheetHeader.MaxExpirationDate = _APCSheetHeader.APCSheetByProducts(0).ProductExpirationDate
-                For Each _APCSheetByProducts As APCSheetByProducts In _APCSheetHeader.APCSheetByProducts
-                    If _APCSheetByProducts.ProductExpirationDate > _APCSheetHeader.MaxExpirationDate Then _APCSheetHeader.MaxExpirationDate = _APCSheetByProducts.ProductExpirationDate
-                Next _APCSheetByProducts
+                _APCSheetHeader.MaxExpirationDate = _APCSheetHeader.APCSheetByProducts.Max(Function(p) p.ProductExpirationDate)
             End If
             _objectSpace.CommitChanges()
             'frissítés
