@@ -197,7 +197,6 @@ Partial Public Class ContractReceivablesVC
         ' One pass per header; _detailcount points at the first row of the current group.
         Dim _NoMore = True
         While _NoMore = True
-            _InvoiceRows = Nothing
             _InvoiceHeader = os.CreateObject(Of InvoiceHeader)
             _InvoiceHeader.PaymentOption = _collection.Item(_detailcount).PaymentOption
             _InvoiceHeader.ShipmentOption = _collection.Item(_detailcount).ShipmentOption

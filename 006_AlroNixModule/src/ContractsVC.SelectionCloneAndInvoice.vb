@@ -321,7 +321,6 @@ Partial Public Class ContractsVC
         Dim NG As NumberGenerator
 
         While vanmeg
-            Dim given As InvoiceRows = Nothing
             Dim WholeLandanexInvoiceHeader As InvoiceHeader = DirectCast(os.CreateObject(GetType(InvoiceHeader)), InvoiceHeader)
 
             WholeLandanexInvoiceHeader.PaymentOption = SelectedObjectsAdvance(i).PaymentOption

@@ -171,7 +171,6 @@ Partial Public Class FixedAssetsVC
         Dim aFixedAssetsUsingPopup As FixedAssetsUsingPopup = TryCast(e.PopupWindow.View.SelectedObjects(0),
             FixedAssetsUsingPopup)
         Dim aFixedAssets As FixedAssets = Nothing
-        Dim aFixedAssetsFirst As FixedAssets = Nothing
         Dim aCounter As Long = 0
         Dim aFixedAssetsUsingHeader As FixedAssetsUsingHeader = Nothing
         Dim aFixedAssetsUsingRows As FixedAssetsUsingRows = Nothing
@@ -180,7 +179,6 @@ Partial Public Class FixedAssetsVC
             ' When the first asset has more than one holder field set, the later checks overwrite
             ' the header type, so CostHolder wins over HRPerson, and HRPerson over Customers.
             If aCounter = 0 Then
-                aFixedAssetsFirst = aFixedAssets
                 aFixedAssetsUsingHeader = os.CreateObject(Of FixedAssetsUsingHeader)()
                 aFixedAssetsUsingHeader.CustomersFrom = os.GetObject(Of CustomersFrom)(aFixedAssets.CustomersFrom)
                 aFixedAssetsUsingHeader.FixedAssetsUsingMoveType = eFixedAssetsUsingMoveType.eIn
