@@ -85,14 +85,23 @@ Partial Public Class GLCompensationVC
         MyBase.OnDeactivated()
 
         If Me.View.Id = "GLCompensation_DetailView" Then
+            Me.Frame.GetController(Of GLCompensationVC).aFinal_GLCompensation.Active("") = True
             Me.Frame.GetController(Of GLCompensationVC).aFinalAndNew_GLCompensation.Active("") = True
-            Me.Frame.GetController(Of GLCompensationVC).aFinalAndNew_GLCompensation.Active("") = True
+            Me.Frame.GetController(Of GLCompensationVC).aBackToRowEdit_GLCompensation.Active("") = True
             Me.Frame.GetController(Of GLCompensationVC).aToTable_GLCompensation.Active("") = True
             Me.Frame.GetController(Of GLCompensationVC).aToTableD_GLCompensation.Active("") = True
             Me.Frame.GetController(Of DevExpress.ExpressApp.SystemModule.ModificationsController).Active("") = True
             Me.Frame.GetController(Of DevExpress.ExpressApp.SystemModule.DeleteObjectsViewController).Active("") = True
 
 
+        End If
+        If Me.View.Id = "GLCompensation_ListView" Then
+            Me.Frame.GetController(Of DevExpress.ExpressApp.SystemModule.DeleteObjectsViewController).Active("") = True
+            Me.Frame.GetController(Of DevExpress.ExpressApp.SystemModule.NewObjectViewController).Active("") = True
+            Me.Frame.GetController(Of DevExpress.ExpressApp.CloneObject.CloneObjectViewController).Active("") = True
+        End If
+        If Me.View.Id = "GLCompensation_ListView_Editable" Then
+            RemoveHandler Me.Frame.GetController(Of DevExpress.ExpressApp.SystemModule.DeleteObjectsViewController).DeleteAction.Executed, AddressOf GLCompensation_DeleteAction_Executed
         End If
     End Sub
     Private Sub aToTable_Execute(ByVal sender As Object, ByVal e As DevExpress.ExpressApp.Actions.SimpleActionExecuteEventArgs) Handles aToTable_GLCompensation.Execute
@@ -426,6 +435,7 @@ Partial Public Class GLCompensationVC
             Dim __DEv, __HUF As Double
             __DEv = 0
             __HUF = 0
+            selection.Clear()
             For Each __currGLRows In __GLCOllection
                 __DEv += __currGLRows.AmountDEV
                 __HUF += __currGLRows.AmountHUF
