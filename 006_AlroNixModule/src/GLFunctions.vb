@@ -232,7 +232,7 @@ Public Module GLFunctions
                     xPCI.DateCreated = xInvoiceHeader.DateCreated
                     xPCI.DateExecution_Account = xInvoiceHeader.DateExecution
                     xPCI.DatePayment_Account = xInvoiceHeader.DatePayment
-                    xPCI.Paymode_Account = xInvoiceHeader.PaymentOption.PayMode
+                    xPCI.Paymode_Account = If(xInvoiceHeader.PaymentOption Is Nothing, ePayMode.InTransfer, xInvoiceHeader.PaymentOption.PayMode)
                     xPCI.CurrencyName_Account = xInvoiceHeader.CurrencyName
                     xPCI.AmountDEV_Account = xInvoiceHeader.TotalBruttoDEV
                     xPCI.AmountHUF_Account = xInvoiceHeader.TotalBruttoHUF
@@ -256,7 +256,7 @@ Public Module GLFunctions
                         xPCIGroup.DateCreated_Account = xInvoiceHeader.DateCreated
                         xPCIGroup.DateExecution_Account = xDateExecution
                         xPCIGroup.DatePayment_Account = xInvoiceHeader.DatePayment
-                        xPCIGroup.Paymode_Account = xInvoiceHeader.PaymentOption.PayMode
+                        xPCIGroup.Paymode_Account = If(xInvoiceHeader.PaymentOption Is Nothing, ePayMode.InTransfer, xInvoiceHeader.PaymentOption.PayMode)
                         xPCIGroup.InvoiceHeader = xInvoiceHeader
                         xPCIGroup.AmountDEV_Account = xInvoiceHeader.TotalBruttoDEV
                         xPCIGroup.AmountHUF_Account = xInvoiceHeader.TotalBruttoHUF
@@ -499,9 +499,8 @@ Public Module GLFunctions
                                 ' 6000. The spreading loop marks 5000 and 1000 as paid, and the
                                 ' last loop turns these into open amounts of 0 and 4000.
                                 Dim HUFFEV As Double = xPCIGroup.AmountHUF_Account - xPCIGroup.BallanceHUF
-                                ' When nothing has been paid (HUFFEV zero or negative), the
-                                ' installments are not touched and keep the balances they held
-                                ' before.
+                                ' When nothing has been paid (HUFFEV zero or negative), every
+                                ' installment is set fully open.
                                 If HUFFEV > 0 Then
                                     ' Earliest payment date first, so the oldest installments use
                                     ' up the settled amount first.
@@ -532,6 +531,10 @@ Public Module GLFunctions
                                     Next
                                     For Each xInvoiceHold In xPCIGroup.InvoiceHeader.InvoiceHold
                                         xInvoiceHold.BallanceHUF = xInvoiceHold.AmountHUF - xInvoiceHold.BallanceHUF
+                                    Next
+                                Else
+                                    For Each xOpenHold As InvoiceHold In xPCIGroup.InvoiceHeader.InvoiceHold
+                                        xOpenHold.BallanceHUF = xOpenHold.AmountHUF
                                     Next
                                 End If
                             End If
@@ -570,6 +573,10 @@ Public Module GLFunctions
                                     Next
                                     For Each xRegistryHold In xPCIGroup.RegistryHeader.RegistryBankTransfer
                                         xRegistryHold.BallanceHUF = xRegistryHold.AmountHUF - xRegistryHold.BallanceHUF
+                                    Next
+                                Else
+                                    For Each xOpenHold As RegistryBankTransfer In xPCIGroup.RegistryHeader.RegistryBankTransfer
+                                        xOpenHold.BallanceHUF = xOpenHold.AmountHUF
                                     Next
                                 End If
                             End If
