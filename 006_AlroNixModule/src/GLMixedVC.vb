@@ -379,10 +379,17 @@ Public Class GLMixedVC
     Protected Overrides Sub OnDeactivated()
         ' Unsubscribe from previously subscribed events and release other references and resources.
         MyBase.OnDeactivated()
-        ' The standard Clone controller is switched back on under the same key. Other views shown
-        ' in this frame then get it again.
+        ' The standard controllers switched off in OnActivated are switched back on under the same
+        ' key. Other views shown in this frame then get them again.
         Dim aControllerC = Frame.GetController(Of CloneObjectViewController)()
         aControllerC.Active.SetItemValue("", True)
+        Frame.GetController(Of NewObjectViewController)().Active.SetItemValue("", True)
+        Frame.GetController(Of DeleteObjectsViewController)().Active.SetItemValue("", True)
+        Frame.GetController(Of ModificationsController)().Active.SetItemValue("", True)
+        Frame.GetController(Of ModificationsController)().SaveAndNewAction.Active.SetItemValue("", True)
+        Frame.GetController(Of ModificationsController)().SaveAndCloseAction.Active.SetItemValue("", True)
+        Frame.GetController(Of LinkUnlinkController)().Active.SetItemValue("", True)
+        Frame.GetController(Of ListViewProcessCurrentObjectController)().Active.SetItemValue("", True)
 
         If View.Id = "GLRows_ListView_RateDiff" Then
             RemoveHandler Frame.GetController(Of DeleteObjectsViewController).DeleteAction.Executing, AddressOf Delete_Executing
@@ -408,11 +415,11 @@ Public Class GLMixedVC
     Private Sub aMakeEditable_GLMixed_Execute(ByVal sender As Object, ByVal e As SimpleActionExecuteEventArgs) Handles aMakeEditable_GLMixed.Execute
         Dim ch As GLMixed = TryCast(View.SelectedObjects(0), GLMixed)
         Dim os1 As XPObjectSpace = TryCast(View.ObjectSpace, XPObjectSpace)
-        Dim os2 As XPObjectSpace = Application.CreateObjectSpace
         If ch IsNot Nothing Then
             ch.IsEditable = True
             os1.CommitChanges()
             If TypeOf View Is ListView Then
+                Dim os2 As XPObjectSpace = Application.CreateObjectSpace
                 e.ShowViewParameters.CreatedView = Application.CreateDetailView(os2, "GLMixed_DetailView", True, os2.GetObjectByKey(Of GLMixed)(ch.Oid))
             End If
 
@@ -463,8 +470,9 @@ Public Class GLMixedVC
                     ' Rows without a partner type affect no partner balance, so they are skipped.
                     If GLRows1.PartnerType = ePartnerType.eNotSet Then
                     Else
-                        Dim uow1 As New UnitOfWork(os1.Session.DataLayer)
-                        GLFunctions.ReconfigurePCI(uow1, GLRows1.GLHeader.CustomersFrom, GLRows1.Customer, GLRows1.PartnerType, GLRows1.ConnectInfo)
+                        Using uow1 As New UnitOfWork(os1.Session.DataLayer)
+                            GLFunctions.ReconfigurePCI(uow1, GLRows1.GLHeader.CustomersFrom, GLRows1.Customer, GLRows1.PartnerType, GLRows1.ConnectInfo)
+                        End Using
                     End If
                 Next
             Next
@@ -508,8 +516,9 @@ Public Class GLMixedVC
                 ' Each deletion is committed before ReconfigurePCI so the separate unit of work
                 ' reads the reduced row set.
                 os1.CommitChanges()
-                Dim uow As New UnitOfWork(os1.Session.DataLayer)
-                GLFunctions.ReconfigurePCI(uow, CustomersFrom1, Customer1, PartnerType1, ConnectInfo1)
+                Using uow As New UnitOfWork(os1.Session.DataLayer)
+                    GLFunctions.ReconfigurePCI(uow, CustomersFrom1, Customer1, PartnerType1, ConnectInfo1)
+                End Using
             Next
             View.Refresh()
         End If
@@ -734,23 +743,24 @@ Public Class GLMixedVC
     End Sub
     Private Sub Delete_Executed(ByVal sender As Object, ByVal e As ActionBaseEventArgs)
         Dim os1 As XPObjectSpace = TryCast(View.ObjectSpace, XPObjectSpace)
-        Dim uow As New UnitOfWork(os1.Session.DataLayer)
-        ' The deletion is committed first so the separate unit of work recalculates without the
-        ' deleted rows. The rows in reconfigure still supply their customer, partner type and
-        ' connect info.
-        os1.CommitChanges()
+        Using uow As New UnitOfWork(os1.Session.DataLayer)
+            ' The deletion is committed first so the separate unit of work recalculates without the
+            ' deleted rows. The rows in reconfigure still supply their customer, partner type and
+            ' connect info.
+            os1.CommitChanges()
 
-        ' Balances are recalculated for every CustomersFrom, not only the document's own. For
-        ' example, 3 deleted rows and 2 CustomersFrom records give 6 ReconfigurePCI calls.
-        For i As Long = 0 To reconfigure.Count - 1
-            Dim TR1 As GLRows = reconfigure(i)
-            Dim CustomersFromPRI1 As New XPCollection(Of CustomersFrom)(os1.Session)
-            For Each CustomersFromPRI2 As CustomersFrom In CustomersFromPRI1
-                GLFunctions.ReconfigurePCI(uow, CustomersFromPRI2, TR1.Customer, TR1.PartnerType, TR1.ConnectInfo)
+            ' Balances are recalculated for every CustomersFrom, not only the document's own. For
+            ' example, 3 deleted rows and 2 CustomersFrom records give 6 ReconfigurePCI calls.
+            For i As Long = 0 To reconfigure.Count - 1
+                Dim TR1 As GLRows = reconfigure(i)
+                Dim CustomersFromPRI1 As New XPCollection(Of CustomersFrom)(os1.Session)
+                For Each CustomersFromPRI2 As CustomersFrom In CustomersFromPRI1
+                    GLFunctions.ReconfigurePCI(uow, CustomersFromPRI2, TR1.Customer, TR1.PartnerType, TR1.ConnectInfo)
+                Next
+
             Next
-
-        Next
-        os1.CommitChanges()
+            os1.CommitChanges()
+        End Using
 
     End Sub
     Private Sub aSetDateGLMixed_Execute(ByVal sender As Object, ByVal e As SimpleActionExecuteEventArgs) Handles aSetDateGLMixed.Execute
