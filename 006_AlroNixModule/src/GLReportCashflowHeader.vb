@@ -12,12 +12,12 @@ Imports DevExpress.ExpressApp.Utils
 Imports DevExpress.ExpressApp.Xpo
 
 ''' <summary>
-''' This rule shows CustomersFrom whenever IsCustomersFrom is True. IsCustomersFrom posts
-''' immediately, so the rule reacts as soon as the box is ticked.
+''' This rule hides CustomersFrom whenever IsCustomersFrom is True, as every company is then
+''' reported. IsCustomersFrom posts immediately, so the rule reacts as soon as the box is ticked.
 ''' </summary>
 <DefaultClassOptions, NavigationItem(False), CreatableItem(False)>
 <Appearance("Hide CustomersFrom if IsCustomersFrom=True", AppearanceItemType:="ViewItem", TargetItems:="CustomersFrom",
-            Criteria:="IsCustomersFrom=True", Visibility:=ViewItemVisibility.Show)>
+            Criteria:="IsCustomersFrom=True", Visibility:=ViewItemVisibility.Hide)>
 Public Class GLReportCashflowHeader
     Inherits BaseObject
     ' Header BO for store runnig Cash flow statements
