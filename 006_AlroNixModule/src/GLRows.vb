@@ -250,7 +250,7 @@ Public Class GLRows
         Get
             Dim _defaultValue As Boolean = True
 
-            If _defaultValue = True Then
+            If _defaultValue = True AndAlso CreditChartOfAccounts IsNot Nothing Then
                 Select Case CreditChartOfAccounts.AccountNumber
                     Case "599", "491", "492", "493"
                         _defaultValue = False
@@ -259,7 +259,7 @@ Public Class GLRows
                         _defaultValue = True
                 End Select
             End If
-            If _defaultValue = True Then
+            If _defaultValue = True AndAlso DebitChartOfAccounts IsNot Nothing Then
                 Select Case DebitChartOfAccounts.AccountNumber
                     Case "599", "491", "492", "493"
                         _defaultValue = False
@@ -654,8 +654,9 @@ Public Class GLRows
                     If p_WithCommit Then
                         _ocur.CommitChanges()
                         If _GLRows.PartnerType = ePartnerType.ePayabels Or _GLRows.PartnerType = ePartnerType.eReceivables Then
-                            Dim _uow As New UnitOfWork(_ocur.Session.DataLayer)
-                            GLFunctions.ReconfigurePCI(_uow, _gl.CustomersFrom, _GLRows.Customer, _GLRows.PartnerType, _GLRows.ConnectInfo)
+                            Using _uow As New UnitOfWork(_ocur.Session.DataLayer)
+                                GLFunctions.ReconfigurePCI(_uow, _gl.CustomersFrom, _GLRows.Customer, _GLRows.PartnerType, _GLRows.ConnectInfo)
+                            End Using
                         End If
                     End If
                 Next
@@ -668,8 +669,9 @@ Public Class GLRows
             If p_WithCommit Then
                 _ocur.CommitChanges()
                 If _PartnerType = ePartnerType.ePayabels Or _PartnerType = ePartnerType.eReceivables Then
-                    Dim _uow As New UnitOfWork(_ocur.Session.DataLayer)
-                    GLFunctions.ReconfigurePCI(_uow, _PartnerFrom, _Partner, _PartnerType, _ConnectInfo)
+                    Using _uow As New UnitOfWork(_ocur.Session.DataLayer)
+                        GLFunctions.ReconfigurePCI(_uow, _PartnerFrom, _Partner, _PartnerType, _ConnectInfo)
+                    End Using
                 End If
             End If
         End If
