@@ -19,10 +19,10 @@ Imports DevExpress.ExpressApp.Xpo
 <Appearance("GLRowsDivideH-row_AmountDEV disable", TargetItems:="row_AmountDEV;AmountDiffDEV", Criteria:="GLRowsBase.GLHeader.CurrencyName.ShortName='HUF'", Visibility:=ViewItemVisibility.Show)>
 <Appearance("GLRowsDivideH-row_CashType disable", TargetItems:="row_ChartOfAccounts", Criteria:="row_CashType=0", Visibility:=ViewItemVisibility.Show)>
 <RuleCriteria("RuleCriteria GLRowsDivideH-row_Controlling.IsParent=False", "aToTable_GLRowsDivide", "row_Controlling.IsParent=False", "Csak gyermek objektum választható ki!", SkipNullOrEmptyValues:=False, TargetCriteria:="row_PartnerType=-1")>
-<Appearance("GLRowsDivideH-hide if not GLMixed", "ViewItem", TargetItems:="row_DebitChartOfAccounts;row_CreditChartOfAccounts", Criteria:="GLRowsBase.GLHeader.GLDocumentType != 0", Visibility:=ViewItemVisibility.Show)>
-<Appearance("GLRowsDivideH-hide if GLMixed", "ViewItem", TargetItems:="row_ChartOfAccounts", Criteria:="GLRowsBase.GLHeader.GLDocumentType = 0", Visibility:=ViewItemVisibility.Show)>
-<Appearance("GLRowsDivideH-hide if not Partner ViewItem", "ViewItem", TargetItems:="row_Customers;row_ConnectInfo", Criteria:="row_PartnerType=-1", Visibility:=ViewItemVisibility.Show)>
-<Appearance("GLRowsDivideH-hide if not Partner Action", AppearanceItemType:="Action", TargetItems:="aFindPCI", Criteria:="row_PartnerType=-1", Visibility:=ViewItemVisibility.Show)>
+<Appearance("GLRowsDivideH-hide if not GLMixed", "ViewItem", TargetItems:="row_DebitChartOfAccounts;row_CreditChartOfAccounts", Criteria:="GLRowsBase.GLHeader.GLDocumentType != 0", Visibility:=ViewItemVisibility.Hide)>
+<Appearance("GLRowsDivideH-hide if GLMixed", "ViewItem", TargetItems:="row_ChartOfAccounts", Criteria:="GLRowsBase.GLHeader.GLDocumentType = 0", Visibility:=ViewItemVisibility.Hide)>
+<Appearance("GLRowsDivideH-hide if not Partner ViewItem", "ViewItem", TargetItems:="row_Customers;row_ConnectInfo", Criteria:="row_PartnerType=-1", Visibility:=ViewItemVisibility.Hide)>
+<Appearance("GLRowsDivideH-hide if not Partner Action", AppearanceItemType:="Action", TargetItems:="aFindPCI", Criteria:="row_PartnerType=-1", Visibility:=ViewItemVisibility.Hide)>
 <RuleCriteria("RuleCriteria GLRowsDivideH-row_ChartOfAccounts", "aToTable_GLRowsDivide", "row_ChartOfAccounts.Children.Count=0", "Csak gyermek objektum választható ki!", SkipNullOrEmptyValues:=False)>
 <RuleCriteria("RuleCriteria GLRowsDivideH-row_DebitChartOfAccounts", "aToTable_GLRowsDivide", "row_DebitChartOfAccounts.Children.Count=0", "Csak gyermek objektum választható ki!", SkipNullOrEmptyValues:=False)>
 <RuleCriteria("RuleCriteria GLRowsDivideH-row_CreditChartOfAccounts", "aToTable_GLRowsDivide", "row_CreditChartOfAccounts.Children.Count=0", "Csak gyermek objektum választható ki!", SkipNullOrEmptyValues:=False)>
@@ -72,17 +72,17 @@ Public Class GLRowsDivideH
     <RuleRange("GLRowsDivideH-AmountDiffDEV", "DialogOk_Contexts", 0, 0)>
     Public ReadOnly Property AmountDiffDEV() As Double
         Get
-            Dim nAct As Double = 0
+            Dim nAct As Decimal = 0
             Dim rAct As GLRows = Session.FindObject(Of GLRows)(CriteriaOperator.Parse("Oid=?", GLRows_Oid))
             For Each child As GLRowsDivideR In GLRowsDivideR
-                nAct += child.AmountDEV
+                nAct += CDec(child.AmountDEV)
             Next
             ' If the source row is missing, the result is minus the summed AmountDEV of the
             ' children.
             If Not rAct Is Nothing Then
-                AmountDiffDEV = rAct.AmountDEV - nAct
+                AmountDiffDEV = CDbl(CDec(rAct.AmountDEV) - nAct)
             Else
-                AmountDiffDEV = -nAct
+                AmountDiffDEV = CDbl(-nAct)
             End If
         End Get
     End Property
@@ -352,7 +352,7 @@ Public Class GLRowsDivideH
         If Not Session.IsObjectsSaving And Not Session.IsObjectsLoading Then
             ' A zero rate leaves the HUF amount as entered rather than zeroing it. A HUF
             ' document has no separate foreign amount to convert.
-            If Not GLRowsBase.CurrencyRate = 0 And Not GLRowsBase.GLHeader.CurrencyName.ShortName = "HUF" Then
+            If Not GLRowsBase Is Nothing AndAlso Not GLRowsBase.CurrencyRate = 0 AndAlso Not GLRowsBase.GLHeader.CurrencyName.ShortName = "HUF" Then
                 ' For example, 100 in the foreign currency at a rate of 390 sets row_AmountHUF
                 ' to 39000.
                 row_AmountHUF = value * GLRowsBase.CurrencyRate
