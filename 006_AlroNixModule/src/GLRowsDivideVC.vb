@@ -80,7 +80,7 @@ Public Partial Class GLRowsDivideVC
         If View.Id Like "GLRowsDivideH_DetailView*" Then
             Frame.GetController(Of GLRowsDivideVC).aFindPCI.Active.SetItemValue("", False)
             Frame.GetController(Of GLRowsDivideVC).aToTable_GLRowsDivide.Active.SetItemValue("", False)
-            Frame.GetController(Of GLRowsDivideVC).aToTableD_GLRowsDivide.Active.SetItemValue("", True)
+            Frame.GetController(Of GLRowsDivideVC).aToTableD_GLRowsDivide.Active.SetItemValue("", False)
             RemoveHandler Frame.GetController(Of DevExpress.ExpressApp.SystemModule.DialogController).AcceptAction.Executing, AddressOf GLRowsDivideH_DetailView_AcceptAction_Executing
         End If
     End Sub
