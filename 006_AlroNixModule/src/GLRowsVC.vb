@@ -201,8 +201,9 @@ Partial Public Class GLRowsVC
 
     Private Sub aGenerateGLReport_Execute(ByVal sender As Object, ByVal e As DevExpress.ExpressApp.Actions.SimpleActionExecuteEventArgs) Handles aGenerateGLReport.Execute
 
-        ' Auditing is off for the bulk generation and is set back to True near the end.
+        ' Auditing is off for the bulk generation and is set back to True when it ends.
         GeneralFunction.GLOBAL_HAS_Audit = False
+        Try
 
         Dim _GLReport As GLReport = Nothing
         ' This object space is used only for its data layer, which both units of work are built
@@ -727,6 +728,7 @@ Partial Public Class GLRowsVC
                 ' of 1000 gives +1000 on the debit row and -1000 on the credit row, so every pair
                 ' sums to zero.
                 _GLReportRows.GLRows = Item
+                _GLReportRows.CurrencyName = Item.GLHeader.CurrencyName
 
                 s = Strings.Mid(Item.CreditChartOfAccounts.AccountNumber, 1, 1)
 
@@ -1010,11 +1012,13 @@ Partial Public Class GLRowsVC
             CType(Me.View, ListView).CollectionSource.Reload()
         End If
 
-        GeneralFunction.GLOBAL_HAS_Audit = True
-
         ' FinalWork is raised after each phase and once more here, so listeners must accept
         ' repeated calls.
         RaiseEvent FinalWork()
+
+        Finally
+            GeneralFunction.GLOBAL_HAS_Audit = True
+        End Try
 
     End Sub
 
@@ -1945,6 +1949,7 @@ Partial Public Class GLRowsVC
         ' Persistence validation is off while rows are rewritten and is switched back on at the
         ' end.
         Me.Frame.GetController(Of Validation.PersistenceValidationController).Active.SetItemValue("", False)
+        Try
 
         Dim _ObjSpace As XPObjectSpace = TryCast(Me.View.ObjectSpace, XPObjectSpace)
         Dim _NewGLRowsCheck As GLRowsCheck = TryCast(e.PopupWindow.View.SelectedObjects(0), GLRowsCheck)
@@ -2139,7 +2144,9 @@ Partial Public Class GLRowsVC
             myview.ObjectSpace.Refresh()
         End If
 
-        Me.Frame.GetController(Of Validation.PersistenceValidationController).Active.SetItemValue("", True)
+        Finally
+            Me.Frame.GetController(Of Validation.PersistenceValidationController).Active.SetItemValue("", True)
+        End Try
 
     End Sub
 
