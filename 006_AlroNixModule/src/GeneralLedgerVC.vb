@@ -101,6 +101,7 @@ Partial Public Class GeneralLedgerVC
                 If Detailview.IsStorno Then
                     icGLVC.aGLStorno.Active.SetItemValue("", False)
                     icGLVC.aGLFinal.Active.SetItemValue("", False)
+                    icGLVC.aGLFinalAndNew.Active.SetItemValue("", False)
                
                 End If
 
@@ -127,7 +128,7 @@ Partial Public Class GeneralLedgerVC
         Dim HeaderObject As GLHeader = TryCast(cs.MasterObject, GLHeader)
 
         ' This handler only hides the action. It never turns it back on for an editable header.
-        If Not HeaderObject.IsEditable Then
+        If HeaderObject IsNot Nothing AndAlso Not HeaderObject.IsEditable Then
             Frame.GetController(Of GeneralLedgerVC)().aGLToTable.Active.SetItemValue("", False)
         End If
     End Sub
