@@ -402,7 +402,7 @@ Public Class Pricing
                     _lc_intX = _lc_intX + 1
                 End If
                 If _lc_intX >= PricingFixStaged.Count Then
-                    Return _p_Products.ListPriceOutHUF
+                    Exit For
                 End If
             End If
         Next
@@ -429,24 +429,32 @@ Public Class Pricing
                 Else
                     Return _p_Products.ListPriceOutHUF - ((_lc_PricingProductsGroups.DiscountPercent / 100) * _p_Products.ListPriceOutHUF)
                 End If
-            Else
+            ElseIf HasParentProductsGroups(_p_Products.ProductGroups, _lc_PricingProductsGroups.ProductsGroups) Then
                 Return RecurziveProductsGroupsHUF(_p_Products, _lc_PricingProductsGroups, _p_Products.ProductGroups)
             End If
 
         Next
 
-
+        If Me.PartnerType = ePartnerType.ePayabels Then
+            Return _p_Products.ListPriceInHUF
+        Else
+            Return _p_Products.ListPriceOutHUF
+        End If
     End Function
     ''' <summary>
     ''' Walks up the Parent chain from the given group until a parent is the row's group. It then
-    ''' returns the outgoing HUF list price less the discount. At the top of the chain it returns
+    ''' returns the HUF list price for the partner type less the discount. At the top of the chain it returns
     ''' the undiscounted outgoing list price. The group passed in must not be Nothing, because its
     ''' Parent is read first.
     ''' </summary>
     Function RecurziveProductsGroupsHUF(_p_Products As Products, ByVal _p_PricingProductsGroups As PricingProductsGroups, ByVal _p_ProductsGroups As ProductsGroups)
         If _p_ProductsGroups.Parent IsNot Nothing Then
             If _p_ProductsGroups.Parent Is _p_PricingProductsGroups.ProductsGroups Then
-                Return _p_Products.ListPriceOutHUF - ((_p_PricingProductsGroups.DiscountPercent / 100) * _p_Products.ListPriceOutHUF)
+                If Me.PartnerType = ePartnerType.ePayabels Then
+                    Return _p_Products.ListPriceInHUF - ((_p_PricingProductsGroups.DiscountPercent / 100) * _p_Products.ListPriceInHUF)
+                Else
+                    Return _p_Products.ListPriceOutHUF - ((_p_PricingProductsGroups.DiscountPercent / 100) * _p_Products.ListPriceOutHUF)
+                End If
             Else
                 ' Each step moves one level up, so the recursion ends at the first group whose
                 ' Parent is Nothing.
@@ -458,13 +466,17 @@ Public Class Pricing
 
     End Function
     ''' <summary>
-    ''' Same walk as RecurziveProductsGroupsHUF, but priced from the outgoing foreign-currency list
+    ''' Same walk as RecurziveProductsGroupsHUF, but priced from the foreign-currency list
     ''' price.
     ''' </summary>
     Function RecurziveProductsGroupsDEV(_p_Products As Products, ByVal _p_PricingProductsGroups As PricingProductsGroups, ByVal _p_ProductsGroups As ProductsGroups)
         If _p_ProductsGroups.Parent IsNot Nothing Then
             If _p_ProductsGroups.Parent Is _p_PricingProductsGroups.ProductsGroups Then
-                Return _p_Products.ListPriceOutDEV - ((_p_PricingProductsGroups.DiscountPercent / 100) * _p_Products.ListPriceOutDEV)
+                If Me.PartnerType = ePartnerType.ePayabels Then
+                    Return _p_Products.ListPriceInDEV - ((_p_PricingProductsGroups.DiscountPercent / 100) * _p_Products.ListPriceInDEV)
+                Else
+                    Return _p_Products.ListPriceOutDEV - ((_p_PricingProductsGroups.DiscountPercent / 100) * _p_Products.ListPriceOutDEV)
+                End If
             Else
                 Return RecurziveProductsGroupsDEV(_p_Products, _p_PricingProductsGroups, CType(_p_ProductsGroups.Parent, ProductsGroups))
             End If
@@ -520,7 +532,7 @@ Public Class Pricing
                     _lc_intX = _lc_intX + 1
                 End If
                 If _lc_intX >= PricingFixStaged.Count Then
-                    Return _p_Products.ListPriceOutDEV
+                    Exit For
                 End If
             End If
         Next
@@ -546,13 +558,28 @@ Public Class Pricing
                 Else
                     Return _p_Products.ListPriceOutDEV - ((_lc_PricingProductsGroups.DiscountPercent / 100) * _p_Products.ListPriceOutDEV)
                 End If
-            Else
+            ElseIf HasParentProductsGroups(_p_Products.ProductGroups, _lc_PricingProductsGroups.ProductsGroups) Then
                 Return RecurziveProductsGroupsDEV(_p_Products, _lc_PricingProductsGroups, _p_Products.ProductGroups)
             End If
 
         Next
 
+        If Me.PartnerType = ePartnerType.ePayabels Then
+            Return _p_Products.ListPriceInDEV
+        Else
+            Return _p_Products.ListPriceOutDEV
+        End If
+    End Function
 
+    Private Function HasParentProductsGroups(ByVal _p_ProductsGroups As ProductsGroups, ByVal _p_Target As ProductsGroups) As Boolean
+        Dim _lc_Group As ProductsGroups = _p_ProductsGroups
+        While _lc_Group IsNot Nothing AndAlso _lc_Group.Parent IsNot Nothing
+            If _lc_Group.Parent Is _p_Target Then
+                Return True
+            End If
+            _lc_Group = CType(_lc_Group.Parent, ProductsGroups)
+        End While
+        Return False
     End Function
 End Class
 
