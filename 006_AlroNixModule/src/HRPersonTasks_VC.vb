@@ -49,10 +49,11 @@ Partial Public Class HRPersonTasks_VC
     End Sub
 
     Private Sub aHRPersonTask_SetViewID_CustomizePopupWindowParams(sender As Object, e As CustomizePopupWindowParamsEventArgs) Handles aHRPersonTask_SetViewID.CustomizePopupWindowParams
+        Dim XOS As XPObjectSpace = Nothing
         Try
             ' A separate object space holds the temporary popup items, so they never enter the
             ' task view's space.
-            Dim XOS As XPObjectSpace = CType(Application.CreateObjectSpace(), XPObjectSpace)
+            XOS = CType(Application.CreateObjectSpace(), XPObjectSpace)
 
             Dim currCollection As CollectionSource = New CollectionSource(XOS, GetType(HRPErsonTask_ViewList_PopUp))
 
@@ -67,9 +68,12 @@ Partial Public Class HRPersonTasks_VC
                     currCollection.Add(pItem)
                 End If
             Next
-            ' Third argument False creates the list as a non-root view.
-            e.View = Application.CreateListView("HRPErsonTask_ViewList_PopUp_ListView", currCollection, False)
+            ' Third argument True creates the list as a root view, which disposes its object space.
+            e.View = Application.CreateListView("HRPErsonTask_ViewList_PopUp_ListView", currCollection, True)
         Catch ex As Exception
+            If XOS IsNot Nothing Then
+                XOS.Dispose()
+            End If
             MsgBox(ex.Message, vbCritical, String.Format(CaptionHelper.GetLocalizedText("Exceptions\AlroNixExceptions", "MsgBoxCheckItAgain")))
         End Try
     End Sub
