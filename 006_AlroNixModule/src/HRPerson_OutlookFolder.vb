@@ -28,10 +28,34 @@ Public Class HRPerson_OutlookFolder
     ''' <summary>
     ''' FolderPath and EntryID are stored in columns of at most 255 characters.
     ''' </summary>
+    Private _folderPath As String
     <Size(255)>
     Public Property FolderPath As String
+        Get
+            Return _folderPath
+        End Get
+        Set(ByVal value As String)
+            SetPropertyValue("FolderPath", _folderPath, value)
+        End Set
+    End Property
+    Private _entryID As String
     <Size(255)>
     Public Property EntryID As String
+        Get
+            Return _entryID
+        End Get
+        Set(ByVal value As String)
+            SetPropertyValue("EntryID", _entryID, value)
+        End Set
+    End Property
 
+    Private _hrPerson As HRPerson
     Public Property HRPerson As HRPerson
+        Get
+            Return _hrPerson
+        End Get
+        Set(ByVal value As HRPerson)
+            SetPropertyValue("HRPerson", _hrPerson, value)
+        End Set
+    End Property
 End Class
