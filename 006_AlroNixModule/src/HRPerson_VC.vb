@@ -35,11 +35,11 @@ Partial Public Class HRPerson_VC
     Private Sub aCreateUniqeObjects_Execute(ByVal sender As System.Object, ByVal e As DevExpress.ExpressApp.Actions.SimpleActionExecuteEventArgs) Handles aCreateUniqeObjects.Execute
         Dim mObjectSpace As XPObjectSpace = CType(Me.View.ObjectSpace, XPObjectSpace)
         Dim mUniqueObjects As UniqueObjects
-        Dim mUow As New UnitOfWork(mObjectSpace.Session.DataLayer)
+        Using mUow As New UnitOfWork(mObjectSpace.Session.DataLayer)
         For Each mHRPerson As HRPerson In Me.View.SelectedObjects
             ' Persons that already have a link are skipped, so running the action twice creates no
             ' duplicates.
-            If mHRPerson.UniqueObjects Is Nothing Then
+            If mUow.GetObjectByKey(Of HRPerson)(mHRPerson.Oid).UniqueObjects Is Nothing Then
                 mUniqueObjects = New UniqueObjects(mUow)
                 mUniqueObjects.Name = mHRPerson.FullName
                 ' The person is reloaded in mUow because XPO rejects references to objects from
@@ -49,6 +49,7 @@ Partial Public Class HRPerson_VC
             End If
         Next mHRPerson
         mUow.CommitChanges()
+        End Using
     End Sub
     Private Sub aCloneHRPersonTasks_CustomizePopupWindowParams(ByVal sender As System.Object, ByVal e As DevExpress.ExpressApp.Actions.CustomizePopupWindowParamsEventArgs) Handles aCloneHRPersonTasks.CustomizePopupWindowParams
         ' The popup parameters live in their own object space, so they are never committed with
@@ -71,6 +72,7 @@ Partial Public Class HRPerson_VC
     Public Event FinalWork()
     Private Sub aCloneHRPersonTasks_Execute(ByVal sender As System.Object, ByVal e As DevExpress.ExpressApp.Actions.PopupWindowShowActionExecuteEventArgs) Handles aCloneHRPersonTasks.Execute
         Dim mObjectSpace As XPObjectSpace = TryCast(Me.View.ObjectSpace, XPObjectSpace)
+        Dim mCreated As New System.Collections.Generic.List(Of HRPersonTasks)
         Try
             Dim mHRPersonTasks As HRPersonTasks = TryCast(Me.View.SelectedObjects(0), HRPersonTasks)
             If mHRPersonTasks Is Nothing Then Throw New Exception("*Nincs kiválasztott feladat!")
@@ -80,6 +82,7 @@ Partial Public Class HRPerson_VC
             ' With an ActionCount of zero, no copies are made and the commit saves nothing new.
             For i As Long = 1 To mParam.ActionCount
                 Dim mHRPersonTasksLine As HRPersonTasks = mObjectSpace.CreateObject(Of HRPersonTasks)()
+                mCreated.Add(mHRPersonTasksLine)
                 mHRPersonTasksLine.AlertPeriod = mHRPersonTasks.AlertPeriod
                 mHRPersonTasksLine.AlertPeriodAlias = mHRPersonTasks.AlertPeriodAlias
                 mHRPersonTasksLine.AssignedTo = mHRPersonTasks.AssignedTo
@@ -104,9 +107,9 @@ Partial Public Class HRPerson_VC
                     Else
                         mDate = DateAdd(DateInterval.Month, i, DueDate)
                         ' The enum's numeric value is used as the day. The string is converted to
-                        ' Date using the current culture. A day past the month's end fails the
-                        ' conversion, so Catch runs and CommitChanges is skipped.
-                        mDate = DateAndTime.Year(mDate) & "/" & DateAndTime.Month(mDate) & "/" & CType(mParam.DayOfExecution, Integer)
+                        ' Date using the current culture. A day past the month's end is limited to
+                        ' the month's last day.
+                        mDate = DateAndTime.Year(mDate) & "/" & DateAndTime.Month(mDate) & "/" & Math.Min(CType(mParam.DayOfExecution, Integer), Date.DaysInMonth(DateAndTime.Year(mDate), DateAndTime.Month(mDate)))
                     End If
                 End If
                 If mParam.ActionFrequency = eActionFrequency.eWeekly Then
@@ -125,11 +128,11 @@ Partial Public Class HRPerson_VC
                 End If
                 If mParam.ActionFrequency = eActionFrequency.eQuarter Then
                     mDate = DateAdd(DateInterval.Quarter, i, DueDate)
-                    mDate = DateAndTime.Year(mDate) & "/" & DateAndTime.Month(mDate) & "/" & CType(mParam.DayOfExecution, Integer)
+                    mDate = DateAndTime.Year(mDate) & "/" & DateAndTime.Month(mDate) & "/" & Math.Min(CType(mParam.DayOfExecution, Integer), Date.DaysInMonth(DateAndTime.Year(mDate), DateAndTime.Month(mDate)))
                 End If
                 If mParam.ActionFrequency = eActionFrequency.eYear Then
                     mDate = DateAdd(DateInterval.Year, i, DueDate)
-                    mDate = DateAndTime.Year(mDate) & "/" & DateAndTime.Month(mDate) & "/" & CType(mParam.DayOfExecution, Integer)
+                    mDate = DateAndTime.Year(mDate) & "/" & DateAndTime.Month(mDate) & "/" & Math.Min(CType(mParam.DayOfExecution, Integer), Date.DaysInMonth(DateAndTime.Year(mDate), DateAndTime.Month(mDate)))
                 End If
                 mHRPersonTasksLine.DueDate = mDate
                 RaiseEvent DoWork()
@@ -137,6 +140,7 @@ Partial Public Class HRPerson_VC
             ' A single commit saves all copies, so a failure partway through saves none of them.
             mObjectSpace.CommitChanges()
         Catch ex As System.Exception
+            If mCreated.Count > 0 Then mObjectSpace.Delete(mCreated)
             MsgBox(ex.Message, MsgBoxStyle.Critical, String.Format(CaptionHelper.GetLocalizedText("Exceptions\AlroNixExceptions", "MsgBoxCheckItAgain")))
         Finally
             RaiseEvent FinalWork()
@@ -147,7 +151,7 @@ Partial Public Class HRPerson_VC
             ' Validation is turned off so rules on the rewired objects cannot block the commit.
             ' Finally restores it even after an error.
             Me.Frame.GetController(Of DevExpress.ExpressApp.Validation.PersistenceValidationController).Active.SetItemValue("", False)
-            Dim mObjectSpace As XPObjectSpace = CType(Application.CreateObjectSpace, XPObjectSpace)
+            Using mObjectSpace As XPObjectSpace = CType(Application.CreateObjectSpace, XPObjectSpace)
             Dim mUser As User
             For Each mDelUser As User In Me.View.SelectedObjects
                 ' The live counterpart is the non-deleted User with the same UserName. A deleted
@@ -161,10 +165,9 @@ Partial Public Class HRPerson_VC
                         RaiseEvent DoWork()
                         Try
                             For Each prop As PropertyInfo In mObject.GetType.GetProperties
-                                ' Matching is by simple type name. Any property whose type is
-                                ' called User is repointed, including ones that referred to some
-                                ' other user.
-                                If prop.PropertyType.Name = "User" Then
+                                ' Matching is by simple type name. Only a property whose type is
+                                ' called User and that holds the deleted user is repointed.
+                                If prop.PropertyType.Name = "User" AndAlso prop.GetValue(mObject, Nothing) Is mObjectSpace.GetObjectByKey(Of User)(mDelUser.Oid) Then
                                     prop.SetValue(mObject, mObjectSpace.GetObjectByKey(Of User)(mUser.Oid), Nothing)
                                 End If
                             Next
@@ -179,6 +182,7 @@ Partial Public Class HRPerson_VC
             Next
             ' One commit covers every selected user.
             mObjectSpace.CommitChanges()
+            End Using
         Catch ex As System.Exception
             MsgBox(ex.Message)
         Finally
@@ -188,7 +192,7 @@ Partial Public Class HRPerson_VC
     Private Sub aMergeHRPerson_Execute(ByVal sender As Object, ByVal e As SimpleActionExecuteEventArgs) Handles aMergeHRPerson.Execute
         Try
             Me.Frame.GetController(Of DevExpress.ExpressApp.Validation.PersistenceValidationController).Active.SetItemValue("", False)
-            Dim mObjectSpace As XPObjectSpace = CType(Application.CreateObjectSpace, XPObjectSpace)
+            Using mObjectSpace As XPObjectSpace = CType(Application.CreateObjectSpace, XPObjectSpace)
             Dim mHRPerson As HRPerson
             For Each mDelHRPerson As HRPerson In Me.View.SelectedObjects
                 ' The counterpart is found through the linked User's UserName. A person with no
@@ -200,9 +204,9 @@ Partial Public Class HRPerson_VC
                         RaiseEvent DoWork()
                         Try
                             For Each prop As PropertyInfo In mObject.GetType.GetProperties
-                                ' Any property whose type is named HRPerson is repointed to the
-                                ' live person.
-                                If prop.PropertyType.Name = "HRPerson" Then
+                                ' Any property whose type is named HRPerson and that holds the
+                                ' deleted person is repointed to the live person.
+                                If prop.PropertyType.Name = "HRPerson" AndAlso prop.GetValue(mObject, Nothing) Is mObjectSpace.GetObjectByKey(Of HRPerson)(mDelHRPerson.Oid) Then
                                     prop.SetValue(mObject, mObjectSpace.GetObjectByKey(Of HRPerson)(mHRPerson.Oid), Nothing)
                                 End If
                             Next
@@ -214,6 +218,7 @@ Partial Public Class HRPerson_VC
                 End If
             Next
             mObjectSpace.CommitChanges()
+            End Using
         Catch ex As System.Exception
             MsgBox(ex.Message)
         Finally
