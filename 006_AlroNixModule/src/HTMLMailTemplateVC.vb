@@ -57,7 +57,7 @@ Public Class HTMLMailTemplateVC
 
     Private Sub aCopyProperty_Execute(ByVal sender As Object, ByVal e As DevExpress.ExpressApp.Actions.SimpleActionExecuteEventArgs) Handles aCopyProperty.Execute
         Try
-            Dim objspc As XPObjectSpace = Application.CreateObjectSpace()
+            Using objspc As XPObjectSpace = Application.CreateObjectSpace()
             Dim mDetailView As DetailView = TryCast(View, DetailView)
             Dim mTemplate As HTMLMailTemplate = TryCast(mDetailView.CurrentObject, HTMLMailTemplate)
             ' With no property chosen, nothing is copied and the clipboard keeps its previous
@@ -69,6 +69,7 @@ Public Class HTMLMailTemplateVC
                 System.Windows.Forms.Clipboard.Clear()
                 System.Windows.Forms.Clipboard.SetData(System.Windows.Forms.DataFormats.Text, mText)
             End If
+            End Using
         Catch ex As Exception
             ' Any error is shown in a message box and not passed on.
             MsgBox(ex.Message, MsgBoxStyle.Critical, String.Format(CaptionHelper.GetLocalizedText("Exceptions\AlroNixExceptions", "MsgBoxCheckItAgain")))
