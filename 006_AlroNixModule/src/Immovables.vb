@@ -126,8 +126,8 @@ Public Class Immovables
     End Property
 
     ''' <summary>
-    ''' The image setters assign the field directly instead of calling SetPropertyValue, so no
-    ''' change notification is raised. NonCloneable keeps the images out of copies.
+    ''' The image setters ignore reassignment of the same instance and otherwise call
+    ''' SetPropertyValue, which raises the change notification. NonCloneable keeps the images out of copies.
     ''' </summary>
     Dim _ImagePicture1 As Image
     <ValueConverter(GetType(ImageValueConverter))> _
@@ -140,7 +140,7 @@ Public Class Immovables
             If _ImagePicture1 Is value Then
                 Return
             End If
-            _ImagePicture1 = value
+            SetPropertyValue("ImagePicture1", _ImagePicture1, value)
         End Set
     End Property
 
@@ -155,7 +155,7 @@ Public Class Immovables
             If _ImagePicture2 Is value Then
                 Return
             End If
-            _ImagePicture2 = value
+            SetPropertyValue("ImagePicture2", _ImagePicture2, value)
         End Set
     End Property
 
@@ -171,7 +171,7 @@ Public Class Immovables
             If _ImagePicture3 Is value Then
                 Return
             End If
-            _ImagePicture3 = value
+            SetPropertyValue("ImagePicture3", _ImagePicture3, value)
         End Set
     End Property
 
