@@ -75,7 +75,7 @@ Partial Class ImmovablesCostRecordExcelVC
         Me.aImportImmovables.TargetObjectsCriteria = Nothing
         Me.aImportImmovables.TargetObjectType = GetType(AlroNix.Module.ImmovablesCostRecordExcelImmovables)
         Me.aImportImmovables.TargetViewId = Nothing
-        Me.aImportImmovables.TargetViewType = DevExpress.ExpressApp.ViewType.DetailView
+        Me.aImportImmovables.TargetViewType = DevExpress.ExpressApp.ViewType.ListView
         Me.aImportImmovables.ToolTip = Nothing
         Me.aImportImmovables.TypeOfView = GetType(DevExpress.ExpressApp.ListView)
         '
