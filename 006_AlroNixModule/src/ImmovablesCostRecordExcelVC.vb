@@ -92,6 +92,13 @@ Partial Public Class ImmovablesCostRecordExcelVC
             Frame.GetController(Of ListViewProcessCurrentObjectController).Active("") = True
         End If
 
+        If View.Id = "ImmovablesCostRecordExcel_ImmovablesCostRecordExcelImmovables_ListView" Then
+            Frame.GetController(Of NewObjectViewController).Active("") = True
+            Frame.GetController(Of LinkUnlinkController).Active("") = True
+            Frame.GetController(Of ListViewProcessCurrentObjectController).Active("") = True
+            Frame.GetController(Of CloneObjectViewController).Active("") = True
+        End If
+
     End Sub
 
     Private Sub aCreateContractRows_Costs_Execute(ByVal sender As System.Object, ByVal e As DevExpress.ExpressApp.Actions.SimpleActionExecuteEventArgs) Handles aCreateContractRows_Costs.Execute
@@ -223,6 +230,7 @@ Partial Public Class ImmovablesCostRecordExcelVC
 
         ' False opens the popup as a nested view rather than a root view.
         e.View = Application.CreateDetailView(os, "ImmovablesPriceListHeader_DetailView_Finder", False, Head)
+        AddHandler e.View.Closed, Sub(s As Object, a As EventArgs) os.Dispose()
 
     End Sub
     Private Sub aImportImmovables_Execute(ByVal sender As System.Object, ByVal e As DevExpress.ExpressApp.Actions.PopupWindowShowActionExecuteEventArgs) Handles aImportImmovables.Execute
