@@ -149,7 +149,7 @@ Imports DevExpress.Persistent.Base.General
                 Return _Description
             End Get
             Set(ByVal value As String)
-                SetPropertyValue(Of String)("Description", _Description, value)
+                SetPropertyValue(Of String)("Desctiption", _Description, value)
             End Set
         End Property
         ''' <summary>
