@@ -107,14 +107,16 @@ Imports DevExpress.Persistent.Base.General
                     ' from zero. For example, 100.01 / 1.25 = 80.008 → 80.01. The property already
                     ' holds the new value here.
                     ListPriceNettoDEV = Math.Round(ListPriceBruttoDEV / 1.25, 2, MidpointRounding.AwayFromZero)
-                    ' Apartments must be set: if it is Nothing, this line throws. The division is
+                    ' The area prices are derived only when Apartments is set. The division is
                     ' Double, so an area of 0 gives Infinity (or NaN when the price is also 0)
                     ' instead of an exception. For example, 125000 / 62.5 = 2000.
-                    AreaListPriceBruttoDEV = Math.Round(value / Apartments.AreaNettoForSale, 2, MidpointRounding.AwayFromZero)
-                    ' This is taken from the rounded area brutto, not from ListPriceNettoDEV /
-                    ' area, so the two routes can differ in the last decimal. For example, 2000 /
-                    ' 1.25 = 1600.
-                    AreaListPriceNettoDEV = Math.Round(AreaListPriceBruttoDEV / 1.25, 2, MidpointRounding.AwayFromZero)
+                    If Not Apartments Is Nothing Then
+                        AreaListPriceBruttoDEV = Math.Round(value / Apartments.AreaNettoForSale, 2, MidpointRounding.AwayFromZero)
+                        ' This is taken from the rounded area brutto, not from ListPriceNettoDEV /
+                        ' area, so the two routes can differ in the last decimal. For example, 2000 /
+                        ' 1.25 = 1600.
+                        AreaListPriceNettoDEV = Math.Round(AreaListPriceBruttoDEV / 1.25, 2, MidpointRounding.AwayFromZero)
+                    End If
                 End If
             End Set
         End Property
@@ -132,11 +134,13 @@ Imports DevExpress.Persistent.Base.General
                     ' 801.
                     ListPriceNettoHUF = Math.Round(ListPriceBruttoHUF / 1.25, 0, MidpointRounding.AwayFromZero)
 
-                    ' This has the same Apartments requirement and zero-area behaviour as the DEV
+                    ' This has the same Apartments check and zero-area behaviour as the DEV
                     ' sale price. For example, 10000000 / 50 = 200000, and the netto below is
                     ' 160000.
-                    AreaListPriceBruttoHUF = Math.Round(value / Apartments.AreaNettoForSale, 0, MidpointRounding.AwayFromZero)
-                    AreaListPriceNettoHUF = Math.Round(AreaListPriceBruttoHUF / 1.25, 0, MidpointRounding.AwayFromZero)
+                    If Not Apartments Is Nothing Then
+                        AreaListPriceBruttoHUF = Math.Round(value / Apartments.AreaNettoForSale, 0, MidpointRounding.AwayFromZero)
+                        AreaListPriceNettoHUF = Math.Round(AreaListPriceBruttoHUF / 1.25, 0, MidpointRounding.AwayFromZero)
+                    End If
                 End If
             End Set
         End Property
@@ -172,9 +176,11 @@ Imports DevExpress.Persistent.Base.General
                     ' Rent in DEV uses 2 decimals. For example, 250.05 / 1.25 = 200.04.
                     ListPriceNettoDEVRent = Math.Round(ListPriceBruttoDEVRent / 1.25, 2, MidpointRounding.AwayFromZero)
                     ' The rent per-area price also divides by AreaNettoForSale, the same area as
-                    ' the sale prices. Apartments must be set here too.
-                    AreaListPriceBruttoDEVRent = Math.Round(value / Apartments.AreaNettoForSale, 2, MidpointRounding.AwayFromZero)
-                    AreaListPriceNettoDEVRent = Math.Round(AreaListPriceBruttoDEVRent / 1.25, 2, MidpointRounding.AwayFromZero)
+                    ' the sale prices, and only when Apartments is set.
+                    If Not Apartments Is Nothing Then
+                        AreaListPriceBruttoDEVRent = Math.Round(value / Apartments.AreaNettoForSale, 2, MidpointRounding.AwayFromZero)
+                        AreaListPriceNettoDEVRent = Math.Round(AreaListPriceBruttoDEVRent / 1.25, 2, MidpointRounding.AwayFromZero)
+                    End If
                 End If
             End Set
         End Property
@@ -191,8 +197,10 @@ Imports DevExpress.Persistent.Base.General
                     ListPriceNettoHUFRent = Math.Round(ListPriceBruttoHUFRent / 1.25, 0, MidpointRounding.AwayFromZero)
                     ' This uses the same AreaNettoForSale divisor. For example, 150000 / 50 =
                     ' 3000, and the netto below is 2400.
-                    AreaListPriceBruttoHUFRent = Math.Round(value / Apartments.AreaNettoForSale, 0, MidpointRounding.AwayFromZero)
-                    AreaListPriceNettoHUFRent = Math.Round(AreaListPriceBruttoHUFRent / 1.25, 0, MidpointRounding.AwayFromZero)
+                    If Not Apartments Is Nothing Then
+                        AreaListPriceBruttoHUFRent = Math.Round(value / Apartments.AreaNettoForSale, 0, MidpointRounding.AwayFromZero)
+                        AreaListPriceNettoHUFRent = Math.Round(AreaListPriceBruttoHUFRent / 1.25, 0, MidpointRounding.AwayFromZero)
+                    End If
                 End If
             End Set
         End Property
