@@ -107,10 +107,9 @@ Imports DevExpress.Persistent.Base.General
                     ' from zero. For example, 100.01 / 1.25 = 80.008 → 80.01. The property already
                     ' holds the new value here.
                     ListPriceNettoDEV = Math.Round(ListPriceBruttoDEV / 1.25, 2, MidpointRounding.AwayFromZero)
-                    ' The area prices are derived only when Apartments is set. The division is
-                    ' Double, so an area of 0 gives Infinity (or NaN when the price is also 0)
-                    ' instead of an exception. For example, 125000 / 62.5 = 2000.
-                    If Not Apartments Is Nothing Then
+                    ' The area prices are derived only when Apartments is set and its area is not
+                    ' 0; otherwise they keep their values. For example, 125000 / 62.5 = 2000.
+                    If Not Apartments Is Nothing AndAlso Apartments.AreaNettoForSale <> 0 Then
                         AreaListPriceBruttoDEV = Math.Round(value / Apartments.AreaNettoForSale, 2, MidpointRounding.AwayFromZero)
                         ' This is taken from the rounded area brutto, not from ListPriceNettoDEV /
                         ' area, so the two routes can differ in the last decimal. For example, 2000 /
@@ -134,10 +133,10 @@ Imports DevExpress.Persistent.Base.General
                     ' 801.
                     ListPriceNettoHUF = Math.Round(ListPriceBruttoHUF / 1.25, 0, MidpointRounding.AwayFromZero)
 
-                    ' This has the same Apartments check and zero-area behaviour as the DEV
+                    ' This has the same Apartments and zero-area check as the DEV
                     ' sale price. For example, 10000000 / 50 = 200000, and the netto below is
                     ' 160000.
-                    If Not Apartments Is Nothing Then
+                    If Not Apartments Is Nothing AndAlso Apartments.AreaNettoForSale <> 0 Then
                         AreaListPriceBruttoHUF = Math.Round(value / Apartments.AreaNettoForSale, 0, MidpointRounding.AwayFromZero)
                         AreaListPriceNettoHUF = Math.Round(AreaListPriceBruttoHUF / 1.25, 0, MidpointRounding.AwayFromZero)
                     End If
@@ -176,8 +175,8 @@ Imports DevExpress.Persistent.Base.General
                     ' Rent in DEV uses 2 decimals. For example, 250.05 / 1.25 = 200.04.
                     ListPriceNettoDEVRent = Math.Round(ListPriceBruttoDEVRent / 1.25, 2, MidpointRounding.AwayFromZero)
                     ' The rent per-area price also divides by AreaNettoForSale, the same area as
-                    ' the sale prices, and only when Apartments is set.
-                    If Not Apartments Is Nothing Then
+                    ' the sale prices, and only when Apartments is set and that area is not 0.
+                    If Not Apartments Is Nothing AndAlso Apartments.AreaNettoForSale <> 0 Then
                         AreaListPriceBruttoDEVRent = Math.Round(value / Apartments.AreaNettoForSale, 2, MidpointRounding.AwayFromZero)
                         AreaListPriceNettoDEVRent = Math.Round(AreaListPriceBruttoDEVRent / 1.25, 2, MidpointRounding.AwayFromZero)
                     End If
@@ -197,7 +196,7 @@ Imports DevExpress.Persistent.Base.General
                     ListPriceNettoHUFRent = Math.Round(ListPriceBruttoHUFRent / 1.25, 0, MidpointRounding.AwayFromZero)
                     ' This uses the same AreaNettoForSale divisor. For example, 150000 / 50 =
                     ' 3000, and the netto below is 2400.
-                    If Not Apartments Is Nothing Then
+                    If Not Apartments Is Nothing AndAlso Apartments.AreaNettoForSale <> 0 Then
                         AreaListPriceBruttoHUFRent = Math.Round(value / Apartments.AreaNettoForSale, 0, MidpointRounding.AwayFromZero)
                         AreaListPriceNettoHUFRent = Math.Round(AreaListPriceBruttoHUFRent / 1.25, 0, MidpointRounding.AwayFromZero)
                     End If

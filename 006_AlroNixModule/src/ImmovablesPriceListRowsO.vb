@@ -35,7 +35,7 @@ Public Class ImmovablesPriceListRowsO
                 If Not value Is Nothing Then
                     ' Order matters. The gross setters further down recompute the net and per-area
                     ' fields. So the per-area values copied here are replaced by values derived
-                    ' from the office's AreaNettoForSale. The net list prices are copied after the
+                    ' from the office's AreaNettoForSale when it is not zero. The net list prices are copied after the
                     ' gross ones, so the office's own net prices are what remain.
                     Me.AreaListPriceBruttoDEVRent = value.PriceAreaBruttoDEVRent
                     Me.AreaListPriceBruttoHUFRent = value.PriceAreaBruttoHUFRent
@@ -82,14 +82,15 @@ Public Class ImmovablesPriceListRowsO
                 ' Net is gross divided by 1.25, rounded to 2 decimals for DEV. For example,
                 ' 100,000.00 gross gives 80,000.00 net.
                 Me.ListPriceNettoDEV = System.Math.Round(Me.ListPriceBruttoDEV / 1.25, 2, MidpointRounding.AwayFromZero)
-                ' Offices must be set before any gross price, because the area comes from it.
-                ' Double division by an AreaNettoForSale of zero gives Infinity or NaN, not an
-                ' error. Example: 50,000,000 / 80 m² = 625,000 per m².
-                Me.AreaListPriceBruttoDEV = System.Math.Round(value / Me.Offices.AreaNettoForSale, 2, MidpointRounding.AwayFromZero)
-                ' The per-area net is taken from the rounded per-area gross, not from the net
-                ' total. So it can differ by a rounding step from ListPriceNettoDEV divided by the
-                ' area.
-                Me.AreaListPriceNettoDEV = System.Math.Round(Me.AreaListPriceBruttoDEV / 1.25, 2, MidpointRounding.AwayFromZero)
+                ' Per-area prices are derived only when Offices is set and its AreaNettoForSale is
+                ' not zero; otherwise they keep their values. Example: 50,000,000 / 80 m² = 625,000 per m².
+                If Not Me.Offices Is Nothing AndAlso Me.Offices.AreaNettoForSale <> 0 Then
+                    Me.AreaListPriceBruttoDEV = System.Math.Round(value / Me.Offices.AreaNettoForSale, 2, MidpointRounding.AwayFromZero)
+                    ' The per-area net is taken from the rounded per-area gross, not from the net
+                    ' total. So it can differ by a rounding step from ListPriceNettoDEV divided by the
+                    ' area.
+                    Me.AreaListPriceNettoDEV = System.Math.Round(Me.AreaListPriceBruttoDEV / 1.25, 2, MidpointRounding.AwayFromZero)
+                End If
             End If
         End Set
     End Property
@@ -105,8 +106,10 @@ Public Class ImmovablesPriceListRowsO
                 ' HUF values are rounded to whole units; AwayFromZero sends .5 up. Example: 1,000
                 ' gross gives 800 net.
                 Me.ListPriceNettoHUF = System.Math.Round(Me.ListPriceBruttoHUF / 1.25, 0, MidpointRounding.AwayFromZero)
-                Me.AreaListPriceBruttoHUF = System.Math.Round(value / Me.Offices.AreaNettoForSale, 0, MidpointRounding.AwayFromZero)
-                Me.AreaListPriceNettoHUF = System.Math.Round(Me.AreaListPriceBruttoHUF / 1.25, 0, MidpointRounding.AwayFromZero)
+                If Not Me.Offices Is Nothing AndAlso Me.Offices.AreaNettoForSale <> 0 Then
+                    Me.AreaListPriceBruttoHUF = System.Math.Round(value / Me.Offices.AreaNettoForSale, 0, MidpointRounding.AwayFromZero)
+                    Me.AreaListPriceNettoHUF = System.Math.Round(Me.AreaListPriceBruttoHUF / 1.25, 0, MidpointRounding.AwayFromZero)
+                End If
             End If
         End Set
     End Property
@@ -143,8 +146,10 @@ Public Class ImmovablesPriceListRowsO
             If Not Session.IsObjectsLoading And Not Session.IsObjectsSaving Then
                 Me.ListPriceNettoDEVRent = System.Math.Round(Me.ListPriceBruttoDEVRent / 1.25, 2, MidpointRounding.AwayFromZero)
                 ' Rent prices are also spread over AreaNettoForSale, the same area as sale prices.
-                Me.AreaListPriceBruttoDEVRent = System.Math.Round(value / Me.Offices.AreaNettoForSale, 2, MidpointRounding.AwayFromZero)
-                Me.AreaListPriceNettoDEVRent = System.Math.Round(Me.AreaListPriceBruttoDEVRent / 1.25, 2, MidpointRounding.AwayFromZero)
+                If Not Me.Offices Is Nothing AndAlso Me.Offices.AreaNettoForSale <> 0 Then
+                    Me.AreaListPriceBruttoDEVRent = System.Math.Round(value / Me.Offices.AreaNettoForSale, 2, MidpointRounding.AwayFromZero)
+                    Me.AreaListPriceNettoDEVRent = System.Math.Round(Me.AreaListPriceBruttoDEVRent / 1.25, 2, MidpointRounding.AwayFromZero)
+                End If
             End If
         End Set
     End Property
@@ -158,8 +163,10 @@ Public Class ImmovablesPriceListRowsO
             SetPropertyValue("ListPriceBruttoHUFRent", _ListPriceBruttoHUFRent, value)
             If Not Session.IsObjectsLoading And Not Session.IsObjectsSaving Then
                 Me.ListPriceNettoHUFRent = System.Math.Round(Me.ListPriceBruttoHUFRent / 1.25, 0, MidpointRounding.AwayFromZero)
-                Me.AreaListPriceBruttoHUFRent = System.Math.Round(value / Me.Offices.AreaNettoForSale, 0, MidpointRounding.AwayFromZero)
-                Me.AreaListPriceNettoHUFRent = System.Math.Round(Me.AreaListPriceBruttoHUFRent / 1.25, 0, MidpointRounding.AwayFromZero)
+                If Not Me.Offices Is Nothing AndAlso Me.Offices.AreaNettoForSale <> 0 Then
+                    Me.AreaListPriceBruttoHUFRent = System.Math.Round(value / Me.Offices.AreaNettoForSale, 0, MidpointRounding.AwayFromZero)
+                    Me.AreaListPriceNettoHUFRent = System.Math.Round(Me.AreaListPriceBruttoHUFRent / 1.25, 0, MidpointRounding.AwayFromZero)
+                End If
             End If
         End Set
     End Property
