@@ -90,7 +90,7 @@ Public Class ImmovablesPriceListVC
         ' space. The header is read again by Oid. It must already be stored; unsaved edits in the
         ' view are not seen.
         Dim Os As DevExpress.ExpressApp.Xpo.XPObjectSpace = TryCast(Me.View.ObjectSpace, DevExpress.ExpressApp.Xpo.XPObjectSpace)
-        Dim thisUow As New UnitOfWork(Os.Session.DataLayer)
+        Using thisUow As New UnitOfWork(Os.Session.DataLayer)
         Dim thisImmovablesPriceListHeader As ImmovablesPriceListHeader = thisUow.GetObjectByKey(Of ImmovablesPriceListHeader)((TryCast(Me.View.SelectedObjects(0), ImmovablesPriceListHeader).Oid))
 
         Dim xpcImmovablesPriceListRowsA As New DevExpress.Xpo.XPCollection(thisUow, GetType(ImmovablesPriceListRowsA), DevExpress.Data.Filtering.CriteriaOperator.Parse("ImmovablesPriceListHeader=?", thisImmovablesPriceListHeader))
@@ -144,6 +144,7 @@ Public Class ImmovablesPriceListVC
 
         ' The second commit stores all new rows at once.
         thisUow.CommitChanges()
+        End Using
 
         ' The view's object space did not take part in the changes, so a refresh is needed to show
         ' the new rows. It is skipped when refresh is disabled.
