@@ -43,10 +43,10 @@ Public Class Installation
     Protected Overrides Sub OnSaving()
         MyBase.OnSaving()
         'Ha nincs documentumSorszám feltöltve
-        If String.IsNullOrEmpty(Me.DocumentNumber) Then
+        If String.IsNullOrEmpty(Me.DocumentNumber) AndAlso _InstallationType IsNot Nothing AndAlso _InstallationType.NumberGenerator IsNot Nothing Then
             ' Runs on every save while DocumentNumber is empty, so a cleared number is
-            ' regenerated. This requires InstallationType and its NumberGenerator to be set,
-            ' otherwise the call fails with a null reference.
+            ' regenerated. No number is generated while InstallationType or its
+            ' NumberGenerator is not set.
             Me.DocumentNumber = CStr(_InstallationType.NumberGenerator.GetNewNumber(_InstallationType.NumberGenerator, "", ""))
         End If
         ' IsNewObject is true only until the first commit, so the creation stamp is written once
