@@ -51,7 +51,7 @@ Public Class InstallationVC
     Protected Overrides Sub OnDeactivated()
         MyBase.OnDeactivated()
         If View.Id = "Installation_InstallationDocumentations_ListView_Support" Then
-            Me.Frame.GetController(Of ListViewProcessCurrentObjectController).Active.SetItemValue("", False)
+            Me.Frame.GetController(Of ListViewProcessCurrentObjectController).Active.SetItemValue("", True)
             Me.Frame.GetController(Of InstallationVC).aInstallation_ChangeGroups.Active.SetItemValue("", True)
         End If
     End Sub
@@ -72,7 +72,7 @@ Public Class InstallationVC
             DetObj.RowGroup1 = TryCast(View.SelectedObjects(0), InstallationDocumentations).RowGroup1
             DetObj.RowGroup2 = TryCast(View.SelectedObjects(0), InstallationDocumentations).RowGroup2
 
-            e.View = Application.CreateDetailView(ObjectSpace, "Installation_ChangeGroups_PopUp_DetailView", False, DetObj)
+            e.View = Application.CreateDetailView(ObjectSpace, "Installation_ChangeGroups_PopUp_DetailView", True, DetObj)
 
         Catch ex As Exception
             MsgBox(ex.Message)
