@@ -124,7 +124,7 @@ Public Class IntrastatHeader_VC
             os.Delete(xpc)
             os.CommitChanges()
 
-            Dim lOS As DevExpress.ExpressApp.Xpo.XPObjectSpace = DirectCast(Application.CreateObjectSpace(), DevExpress.ExpressApp.Xpo.XPObjectSpace)
+            Using lOS As DevExpress.ExpressApp.Xpo.XPObjectSpace = DirectCast(Application.CreateObjectSpace(), DevExpress.ExpressApp.Xpo.XPObjectSpace)
 
             ' Only the year and month of the header date are matched. Because DateExecution is
             ' also a grouping key, notes from different days of the same month give separate rows.
@@ -179,6 +179,7 @@ Public Class IntrastatHeader_VC
 
             Next
             lOS.CommitChanges()
+            End Using
 
             ' The new rows were committed in a separate object space, so the view only shows them
             ' after a refresh.
@@ -198,6 +199,7 @@ Public Class IntrastatHeader_VC
 
         Dim os As DevExpress.ExpressApp.Xpo.XPObjectSpace = TryCast(View.ObjectSpace, DevExpress.ExpressApp.Xpo.XPObjectSpace)
         RaiseEvent InitWork(1, 1, View.SelectedObjects.Count)
+        Try
 
         Dim _row As DeliveryNoteInRows
 
@@ -231,7 +233,11 @@ Public Class IntrastatHeader_VC
 
         os.CommitChanges()
 
-        RaiseEvent FinalWork()
+        Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.Critical, "Hiba!")
+        Finally
+            RaiseEvent FinalWork()
+        End Try
     End Sub
 
 
@@ -278,7 +284,9 @@ Public Class IntrastatHeader_VC
                 Dim _StorageFromOther As New DevExpress.Xpo.XPCollection(Of StorageInRows)(os.Session, CriteriaOperator.Parse("StorageInRowsFrom=?", _rowb))
                 For Each _rowf As StorageInRows In _StorageFromOther
                     _rowf.DeliveryNoteInRows = _rowb.DeliveryNoteInRows
-                    _rowf.Weight = (_rowb.Weight / _rowb.QTT) * _rowf.QTT
+                    If _rowb.QTT <> 0 Then
+                        _rowf.Weight = (_rowb.Weight / _rowb.QTT) * _rowf.QTT
+                    End If
                 Next
 
                 ' Changes are committed once per stock row.
