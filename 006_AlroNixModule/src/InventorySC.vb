@@ -57,22 +57,16 @@ Public Class InventorySC
             If Not Me.Session.IsObjectsLoading And Not Me.Session.IsObjectsSaving Then
                 Me.QTT_Different = Math.Round(Value - Me.QTT, 4, MidpointRounding.AwayFromZero)
                 ' Example: QTT 10, QTT_Found 12 and AveragePriceHUF 150 give QTT_Different 2 and a
-                ' found sum of 1800, left unrounded here. SumAveragePriceHUF is read as stored and
-                ' not recalculated in this setter.
-                Me.SumAveragePriceHUF_Found = Me.AveragePriceHUF * Value
+                ' found sum of 1800, rounded to whole units as in the price setter. SumAveragePriceHUF
+                ' is read as stored and not recalculated in this setter.
+                Me.SumAveragePriceHUF_Found = Math.Round(Me.AveragePriceHUF * Value, 0, MidpointRounding.AwayFromZero)
                 ' Must follow the line above, because it reads the found sum just set. With a
                 ' stored sum of 1500 the difference is 300.
                 Me.SumAveragePriceHUF_Different = Me.SumAveragePriceHUF_Found - Me.SumAveragePriceHUF
                 ' A positive difference is a surplus, anything else a shortage, and at zero both
                 ' come out 0. With QTT_Found 8 in the example, the difference is -300, so Want is
                 ' 300 and Surplus is 0.
-                If Me.SumAveragePriceHUF_Different > 0 Then
-                    Me.SumAveragePriceHUF_Surplus = Me.SumAveragePriceHUF_Different
-                    Me.SumAveragePriceHUF_Want = 0
-                Else
-                    Me.SumAveragePriceHUF_Want = Math.Abs(Me.SumAveragePriceHUF_Different)
-                    Me.SumAveragePriceHUF_Surplus = 0
-                End If
+                SetSurplusAndWant()
             End If
         End Set
     End Property
@@ -94,14 +88,25 @@ Public Class InventorySC
             SetPropertyValue(Of Double)("AveragePriceHUF", _AveragePriceHUF, Value)
             If Not Me.Session.IsObjectsLoading And Not Me.Session.IsObjectsSaving Then
                 ' Here the sums are rounded to whole units, so 150.5 × 3 = 451.5 becomes 452.
-                ' QTT_Different is used as stored, and this setter leaves Surplus and Want
-                ' unchanged.
+                ' QTT_Different is used as stored, and Surplus and Want follow the new
+                ' difference.
                 Me.SumAveragePriceHUF_Found = Math.Round(Me.AveragePriceHUF * Me.QTT_Found, 0, MidpointRounding.AwayFromZero)
                 Me.SumAveragePriceHUF = Math.Round(Me.AveragePriceHUF * Me.QTT, 0, MidpointRounding.AwayFromZero)
                 Me.SumAveragePriceHUF_Different = Math.Round(Me.AveragePriceHUF * Me.QTT_Different, 0, MidpointRounding.AwayFromZero)
+                SetSurplusAndWant()
             End If
         End Set
     End Property
+
+    Private Sub SetSurplusAndWant()
+        If Me.SumAveragePriceHUF_Different > 0 Then
+            Me.SumAveragePriceHUF_Surplus = Me.SumAveragePriceHUF_Different
+            Me.SumAveragePriceHUF_Want = 0
+        Else
+            Me.SumAveragePriceHUF_Want = Math.Abs(Me.SumAveragePriceHUF_Different)
+            Me.SumAveragePriceHUF_Surplus = 0
+        End If
+    End Sub
 
     Private _SumAveragePriceHUF_Found As Double
     Public Property SumAveragePriceHUF_Found() As Double
