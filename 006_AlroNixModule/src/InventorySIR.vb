@@ -59,18 +59,14 @@ Public Class InventorySIR
             ' both are read here.
             If Not Session.IsObjectsLoading And Not Session.IsObjectsSaving Then
                 QTT_Different = Math.Round(value - QTT, 4, MidpointRounding.AwayFromZero)
-                SumAveragePriceHUF_Found = AveragePriceHUF * value
+                SumAveragePriceHUF_Found = Math.Round(AveragePriceHUF * value, 0, MidpointRounding.AwayFromZero)
                 ' Uses SumAveragePriceHUF, which only the AveragePriceHUF setter fills.
                 ' Example: QTT 10, found 12 and price 150 give a difference of 2, a found sum
                 ' of 1800, a booked sum of 1500 and a value difference of 300.
                 SumAveragePriceHUF_Different = SumAveragePriceHUF_Found - SumAveragePriceHUF
                 ' A positive difference goes to Surplus. A zero or negative difference goes to
                 ' Want as a positive amount; for example, -300 gives Want 300.
-                If SumAveragePriceHUF_Different > 0 Then
-                    SumAveragePriceHUF_Surplus = SumAveragePriceHUF_Different
-                Else
-                    SumAveragePriceHUF_Want = Math.Abs(SumAveragePriceHUF_Different)
-                End If
+                SetSurplusAndWant()
             End If
         End Set
     End Property
@@ -97,6 +93,7 @@ Public Class InventorySIR
                 SumAveragePriceHUF_Found = Math.Round(AveragePriceHUF * QTT_Found, 0, MidpointRounding.AwayFromZero)
                 SumAveragePriceHUF = Math.Round(AveragePriceHUF * QTT, 0, MidpointRounding.AwayFromZero)
                 SumAveragePriceHUF_Different = Math.Round(AveragePriceHUF * QTT_Different, 0, MidpointRounding.AwayFromZero)
+                SetSurplusAndWant()
             End If
         End Set
     End Property
@@ -145,6 +142,15 @@ Public Class InventorySIR
             SetPropertyValue("SumAveragePriceHUF_Want", _SumAveragePriceHUF_Want, value)
         End Set
     End Property
+    Private Sub SetSurplusAndWant()
+        If SumAveragePriceHUF_Different > 0 Then
+            SumAveragePriceHUF_Surplus = SumAveragePriceHUF_Different
+            SumAveragePriceHUF_Want = 0
+        Else
+            SumAveragePriceHUF_Surplus = 0
+            SumAveragePriceHUF_Want = Math.Abs(SumAveragePriceHUF_Different)
+        End If
+    End Sub
     Public Overrides Sub AfterConstruction()
         MyBase.AfterConstruction()
 
