@@ -22,7 +22,7 @@ Public Class InvoiceFactoringRows
 
     ''' <summary>
     ''' Amounts are derived on every save, so edits made directly to them are overwritten unless
-    ''' the invoice or its factoring parameter is missing.
+    ''' the invoice, its factoring parameter or the factoring header is missing.
     ''' </summary>
     Protected Overrides Sub OnSaving()
         MyBase.OnSaving()
@@ -98,6 +98,7 @@ Public Class InvoiceFactoringRows
     Private Sub RecalculateValues()
         If Me.InvoiceHeader Is Nothing Then Return
         If Me.InvoiceHeader.InvoiceFactoringParameter Is Nothing Then Return
+        If Me.InvoiceFactoringHeader Is Nothing Then Return
 
         Dim _InterestPercent As Double = 0D
         ' A positive rate on the factoring deal overrides the invoice's parameter; zero or a
