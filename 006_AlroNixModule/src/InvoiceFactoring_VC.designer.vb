@@ -98,9 +98,9 @@ Partial Class InvoiceFactoring_VC
         Me.aFactoringSendToBankPrintPreview.ImageName = "Action_Printing_Print"
         Me.aFactoringSendToBankPrintPreview.SelectionDependencyType = DevExpress.ExpressApp.Actions.SelectionDependencyType.RequireSingleObject
         Me.aFactoringSendToBankPrintPreview.TargetObjectType = GetType(AlroNix.Module.InvoiceFactoringBank)
-        Me.aFactoringSendToBankPrintPreview.TargetViewType = DevExpress.ExpressApp.ViewType.DetailView
+        Me.aFactoringSendToBankPrintPreview.TargetViewType = DevExpress.ExpressApp.ViewType.Any
         Me.aFactoringSendToBankPrintPreview.ToolTip = Nothing
-        Me.aFactoringSendToBankPrintPreview.TypeOfView = GetType(DevExpress.ExpressApp.ListView)
+        Me.aFactoringSendToBankPrintPreview.TypeOfView = GetType(DevExpress.ExpressApp.ObjectView)
 
     End Sub
     Friend WithEvents aFactoringSet As DevExpress.ExpressApp.Actions.SimpleAction
