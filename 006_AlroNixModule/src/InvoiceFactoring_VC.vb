@@ -145,7 +145,7 @@ Partial Public Class InvoiceFactoring_VC
         Frame.GetController(Of PersistenceValidationController).Active.SetItemValue("", False)
         For Each ifb As InvoiceFactoringBank In View.SelectedObjects
             ifb_delete = False
-            For Each ivh In ifb.InvoiceHeader
+            For Each ivh In ifb.InvoiceHeader.ToList()
                 ' Only invoices that were sent and are not yet in a contract are returned. A batch
                 ' is deleted if at least one of its invoices was reset.
                 If ivh.Factoring_Send = True And ivh.InvoiceFactoringRows Is Nothing Then
@@ -237,8 +237,9 @@ Partial Public Class InvoiceFactoring_VC
         If ifb IsNot Nothing Then
             civh = New XPCollection(Of InvoiceHeader)(os.Session, CriteriaOperator.Parse(String.Format("InvoiceFactoringBank =?"), ifb))
             If civh.Count > 0 Then
-                ' The report comes from the parameter of the first invoice linked to the batch.
-                Dim rpt As ReportData = os.GetObject(Of ReportData)(civh.ElementAt(0).InvoiceFactoringParameter.ReportData_Question)
+                ' The report comes from the parameter of the first invoice linked to the batch that has one.
+                Dim ivhParam As InvoiceHeader = civh.FirstOrDefault(Function(x) x.InvoiceFactoringParameter IsNot Nothing)
+                Dim rpt As ReportData = If(ivhParam Is Nothing, Nothing, os.GetObject(Of ReportData)(ivhParam.InvoiceFactoringParameter.ReportData_Question))
                 If rpt IsNot Nothing Then
                     Dim reportService As ReportServiceController = Frame.GetController(Of ReportServiceController)()
                     reportService.ShowPreview(rpt,
