@@ -511,7 +511,7 @@ Public Class InvoiceHeader
 			Return _BankInformation
 		End Get
 		Set(ByVal value As BankInformation)
-			SetPropertyValue("CustomerBankAccounts", _BankInformation, value)
+			SetPropertyValue("BankInformation", _BankInformation, value)
 		End Set
 	End Property
 
@@ -522,7 +522,7 @@ Public Class InvoiceHeader
 			Return _InvoiceHeader
 		End Get
 		Set(ByVal value As InvoiceHeader)
-			SetPropertyValue("InvoiceHeader", _InvoiceHeader, value)
+			SetPropertyValue("aav", _InvoiceHeader, value)
 		End Set
 	End Property
 	Private _LateChargesCountMode As LateChargesCountMode
@@ -1513,8 +1513,9 @@ Public Class InvoiceHeader
 		' This way the rebuilt VAT rows and totals are already in the database when
 		' ReconfigurePCI runs.
 		_ocur.CommitChanges()
-		Dim uow = New UnitOfWork(_ocur.Session.DataLayer)
-		GLFunctions.ReconfigurePCI(uow, _InvoiceHeader.CustomersFrom, _InvoiceHeader.Customers, ePartnerType.eReceivables, _InvoiceHeader.ConnectInfo)
+		Using uow = New UnitOfWork(_ocur.Session.DataLayer)
+			GLFunctions.ReconfigurePCI(uow, _InvoiceHeader.CustomersFrom, _InvoiceHeader.Customers, ePartnerType.eReceivables, _InvoiceHeader.ConnectInfo)
+		End Using
 	End Sub
 
 #End Region
@@ -1703,8 +1704,10 @@ Public Class InvoiceHeader
 				_Amount = _Amount + r.SumPriceHUF
 			Next
 			For Each r_vat In _InvoiceHeader.InvoiceVATRows
-				_GLRows = New GLRows(_uow)
-				_GLRows.AddGLRows(_GLHeader, ChartOfAccounts_Partner, r_vat.VAT.GetChartOfAccounts(_InvoiceHeader.DateExecution.Year, eVATMode.eOut), r_vat.AmountVATDEV, r_vat.AmountVATHUF, Nothing, _InvoiceHeader.Customers, r_vat.DateVAT.Date, r_vat.VAT, "", Nothing, Nothing, Nothing, Nothing, Nothing, _InvoiceHeader.ConnectInfo, eGLRowsTypeVAT.eVATRow, _RegistryNumber, eTransactionType.eNotSet, eCashType.ePartner, ePartnerType.eReceivables)
+				If r_vat.VAT IsNot Nothing Then
+					_GLRows = New GLRows(_uow)
+					_GLRows.AddGLRows(_GLHeader, ChartOfAccounts_Partner, r_vat.VAT.GetChartOfAccounts(_InvoiceHeader.DateExecution.Year, eVATMode.eOut), r_vat.AmountVATDEV, r_vat.AmountVATHUF, Nothing, _InvoiceHeader.Customers, r_vat.DateVAT.Date, r_vat.VAT, "", Nothing, Nothing, Nothing, Nothing, Nothing, _InvoiceHeader.ConnectInfo, eGLRowsTypeVAT.eVATRow, _RegistryNumber, eTransactionType.eNotSet, eCashType.ePartner, ePartnerType.eReceivables)
+				End If
 				_Amount_VAT = _Amount_VAT + (r_vat.AmountBruttoHUF - r_vat.AmountVATHUF)
 			Next
 			' When the summed line nettos differ from the summed per-rate nettos (rounded to
@@ -1828,11 +1831,11 @@ Public Class InvoiceHeader
 			' invoices use ReportData_DEV_EU, and every other currency uses ReportData_DEV.
 			Select Case _InvoiceHeader.CurrencyName.ShortName
 				Case Is = "HUF"
-					_ReportData = _ocur.FindObject(Of ReportData)(CriteriaOperator.Parse("Oid=?", _InvoiceHeader.InvoiceType.ReportData.Oid), True)
+					If _InvoiceHeader.InvoiceType.ReportData IsNot Nothing Then _ReportData = _ocur.FindObject(Of ReportData)(CriteriaOperator.Parse("Oid=?", _InvoiceHeader.InvoiceType.ReportData.Oid), True)
 				Case Is = "EUR"
-					_ReportData = _ocur.FindObject(Of ReportData)(CriteriaOperator.Parse("Oid=?", _InvoiceHeader.InvoiceType.ReportData_DEV_EU.Oid), True)
+					If _InvoiceHeader.InvoiceType.ReportData_DEV_EU IsNot Nothing Then _ReportData = _ocur.FindObject(Of ReportData)(CriteriaOperator.Parse("Oid=?", _InvoiceHeader.InvoiceType.ReportData_DEV_EU.Oid), True)
 				Case Else
-					_ReportData = _ocur.FindObject(Of ReportData)(CriteriaOperator.Parse("Oid=?", _InvoiceHeader.InvoiceType.ReportData_DEV.Oid), True)
+					If _InvoiceHeader.InvoiceType.ReportData_DEV IsNot Nothing Then _ReportData = _ocur.FindObject(Of ReportData)(CriteriaOperator.Parse("Oid=?", _InvoiceHeader.InvoiceType.ReportData_DEV.Oid), True)
 			End Select
 		End If
 
