@@ -167,7 +167,7 @@ Partial Public Class InvoiceHoldPopupVC
         Dim IsDeleted As Boolean = False
         If Not lpe Is Nothing Then
             Dim lv As ListView = lpe.ListView
-            If Not lv Is Nothing Then
+            If Not lv Is Nothing AndAlso lv.SelectedObjects.Count > 0 Then
                 ' Copies the selected row into the editor fields without removing it, so adding
                 ' again creates a second row rather than replacing this one.
                 InvoiceHold = TryCast(lv.SelectedObjects(0), InvoiceHold)
