@@ -183,7 +183,7 @@ Partial Public Class InvoiceRowVC
             ' The corrigendum layout uses the item id "@InvoiceHeader.InvoiceRows"; the normal
             ' layout uses "InvoiceRows".
             Dim _ListPropertyEditor As ListPropertyEditor = CType(TryCast(View, DetailView).FindItem("@InvoiceHeader.InvoiceRows"), ListPropertyEditor)
-            If _ListPropertyEditor IsNot Nothing Then _InvoiceRows_Corr = TryCast(_ListPropertyEditor.ListView.SelectedObjects(0), InvoiceRows)
+            If _ListPropertyEditor IsNot Nothing AndAlso _ListPropertyEditor.ListView.SelectedObjects.Count > 0 Then _InvoiceRows_Corr = TryCast(_ListPropertyEditor.ListView.SelectedObjects(0), InvoiceRows)
         End If
 
         If _InvoiceRows_Corr IsNot Nothing Then Frame.GetController(Of Validation.PersistenceValidationController).Active.SetItemValue("", False)
@@ -217,6 +217,7 @@ Partial Public Class InvoiceRowVC
             ' the object space.
             os.CommitChanges()
 
+            If Not _InvoiceRows_Corr Is Nothing Then Frame.GetController(Of Validation.PersistenceValidationController).Active.SetItemValue("", True)
             _InvoiceRows_Corr = Nothing
 
             If Not _InvoiceRows_Corr Is Nothing Then
@@ -240,7 +241,6 @@ Partial Public Class InvoiceRowVC
             _InvoiceHeader.row_CostPlace = Nothing
             _InvoiceHeader.row_JobNumberObjects = Nothing
 
-            If Not _InvoiceRows_Corr Is Nothing Then Frame.GetController(Of Validation.PersistenceValidationController).Active.SetItemValue("", True)
         Else
             Throw New Exception("*Ez a sor már módosítva lett!")
         End If
@@ -362,8 +362,8 @@ Partial Public Class InvoiceRowVC
             If _rowDecr IsNot Nothing Then
                 _rowCurr.RowIndex -= 1
                 _rowDecr.RowIndex += 1
+                _rowDecr.Save()
             End If
-            _rowDecr.Save()
             _rowCurr.Save()
             ' Unlike the delete action, reordering is committed immediately.
             os.CommitChanges()
@@ -396,8 +396,8 @@ Partial Public Class InvoiceRowVC
             If _rowIncr IsNot Nothing Then
                 _rowCurr.RowIndex += 1
                 _rowIncr.RowIndex -= 1
+                _rowIncr.Save()
             End If
-            _rowIncr.Save()
             _rowCurr.Save()
             os.CommitChanges()
             View.Refresh()
@@ -424,7 +424,7 @@ Partial Public Class InvoiceRowVC
                     If mypar.ShortName = "HUF" Then
                         Frame.GetController(Of ReportServiceController).ShowPreview(CType(rep, DevExpress.Persistent.Base.General.IReportData), _
                                                                                     CriteriaOperator.Parse("InvoiceHeader.Oid=?", _invObj.Oid), True)
-                    Else
+                    ElseIf rep_Dev IsNot Nothing Then
                         Frame.GetController(Of ReportServiceController).ShowPreview(CType(rep_Dev, DevExpress.Persistent.Base.General.IReportData), _
                                                                                     CriteriaOperator.Parse("InvoiceHeader.Oid=?", _invObj.Oid), True)
                     End If
@@ -464,6 +464,7 @@ Partial Public Class InvoiceRowVC
         Dim _InvoiceRows_Old As InvoiceRows
         Dim _InvoiceRows_Changer_Popup As InvoiceRows_Changer_Popup = TryCast(e.PopupWindow.View.SelectedObjects(0), InvoiceRows_Changer_Popup)
         Dim _GLRows As GLRows = Nothing
+        Try
         RaiseEvent InitWork(1, 1, _selection.Count)
         For Each _InvoiceRows_Old In _selection
             RaiseEvent DoWork()
@@ -501,11 +502,17 @@ Partial Public Class InvoiceRowVC
             os.CommitChanges()
         Next
         RaiseEvent FinalWork()
-        ' Lifts the freeze; the next selection change rebuilds the snapshot.
-        _noselect = False
+        Finally
+            ' Lifts the freeze; the next selection change rebuilds the snapshot.
+            _noselect = False
+        End Try
 
     End Sub
 
+
+    Private Sub aChangeInvoiceByRows_Cancel(sender As Object, e As System.EventArgs) Handles aChangeInvoiceByRows.Cancel
+        _noselect = False
+    End Sub
 
 #End Region
 
@@ -537,7 +544,7 @@ Partial Public Class InvoiceRowVC
             If _InvoiceRows Is Nothing Then Throw New Exception("*Váratlan hiba történt a folyamat megszakadt!")
             Dim _ReportData As DevExpress.Persistent.BaseImpl.ReportData = _InvoiceRows.InvoiceHeader.InvoiceType.ReportData
             If _ReportData Is Nothing Then Throw New Exception("*Nincs beállítva nyomtatvány!")
-            If Not _InvoiceRows.InvoiceHeader.IsEditable Then Throw New Exception("*Szerkeszthető számlát nem lehet nyomtatni!")
+            If _InvoiceRows.InvoiceHeader.IsEditable Then Throw New Exception("*Szerkeszthető számlát nem lehet nyomtatni!")
             Me.Frame.GetController(Of ReportServiceController).ShowPreview(_ReportData, CriteriaOperator.Parse("InvoiceHeader.DocumentNumber =?", _InvoiceRows.InvoiceHeader.DocumentNumber), True)
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.Critical, String.Format(CaptionHelper.GetLocalizedText("Exceptions\AlroNixExceptions", "MsgBoxCheckItAgain")))
