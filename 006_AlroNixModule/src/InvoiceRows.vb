@@ -18,7 +18,7 @@ Imports DevExpress.ExpressApp.ConditionalAppearance
 ''' </summary>
 <RuleCriteria("RuleCriteria InvoiceRows-ChartOfAccounts", DefaultContexts.Save, "ChartOfAccounts.Children.Count=0", "Csak gyermek objektum választható ki!", SkipNullOrEmptyValues:=False)>
 <Appearance("Disable all properties when InvoiceHeader.IsEditable = False", Enabled:=False, TargetItems:="InvoiceHeader;InvoiceRowtype;RowIndex;CustomsTariffs;ShortName;Description;ListPriceHUF;ListPriceDEV;DiscountPriceHUF;DiscountPriceDEV;QTT;Units;VAT;QualityOption;ContractRows", Criteria:="InvoiceHeader.IsEditable=False", Context:="DetailView")>
-<Appearance("Hide DEV when InvoiceHeader.CurrencyName.ShortName = 'HUF'", AppearanceItemType.ViewItem, "InvoiceHeader.CurrencyName.ShortName = 'HUF'", TargetItems:="ListPriceDEV;DiscountPriceDEV", Visibility:=DevExpress.ExpressApp.Editors.ViewItemVisibility.Show)>
+<Appearance("Hide DEV when InvoiceHeader.CurrencyName.ShortName = 'HUF'", AppearanceItemType.ViewItem, "InvoiceHeader.CurrencyName.ShortName = 'HUF'", TargetItems:="ListPriceDEV;DiscountPriceDEV", Visibility:=DevExpress.ExpressApp.Editors.ViewItemVisibility.Hide)>
 <DefaultClassOptions()> _
 <CreatableItem(False)>
 <NavigationItem(False)>
