@@ -14,7 +14,7 @@ Imports DevExpress.ExpressApp.Editors
 <DefaultClassOptions, CreatableItem(False), NavigationItem(False)>
 <Appearance("InvoiceRowsPivot - Hide InvoiceRows_Table", AppearanceItemType:="ViewItem", Criteria:="ViewMode in (1)", TargetItems:="InvoiceRows_Table", Visibility:=ViewItemVisibility.Hide)>
 <Appearance("InvoiceRowsPivot - Hide InvoiceRows_Pivot", AppearanceItemType:="ViewItem", Criteria:="ViewMode in (0)", TargetItems:="InvoiceRows_Pivot", Visibility:=ViewItemVisibility.Hide)>
-<Appearance("InvoiceRowsPivot - Hide Criteria", AppearanceItemType:="ViewItem", Criteria:="UserCreated.Oid = CurrentUserId()", TargetItems:="Criteria", Visibility:=ViewItemVisibility.Hide)>
+<Appearance("InvoiceRowsPivot - Hide Criteria", AppearanceItemType:="ViewItem", Criteria:="UserCreated Is Not Null and UserCreated.Oid <> CurrentUserId()", TargetItems:="Criteria", Visibility:=ViewItemVisibility.Hide)>
 Public Class InvoiceRowsPivot
     Inherits BaseObject
 
