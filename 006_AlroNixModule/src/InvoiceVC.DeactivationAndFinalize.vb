@@ -147,8 +147,8 @@ Partial Public Class InvoiceVC
                     If wp.SMTPHost Is Nothing Then Throw New Exception("*Nincs SMTP server beállítva!")
                     If wp.SMTPUserName = "" Then Throw New Exception("*Nincs felhasználói név beállítva!")
                     If wp.SMTPPort = 0 Then Throw New Exception("*Nincs SMTP port beállítva!")
-                    Dim message As New MailMessage
-                    Dim mySmtpClient As New SmtpClient(wp.SMTPHost)
+                    Using message As New MailMessage
+                    Using mySmtpClient As New SmtpClient(wp.SMTPHost)
                     message.From = New MailAddress(wp.Email_SupportAdmin)
                     ' When the customer has contacts, only their non-empty addresses are used and
                     ' the customer's own address is ignored. If no contact has an address, the
@@ -181,19 +181,23 @@ Partial Public Class InvoiceVC
                             mySmtpClient.Send(message)
                         End If
                     End If
+                    End Using
+                    End Using
                 Catch ex As Exception
                     ' The log goes into its own UnitOfWork, so it is committed apart from the
                     ' view's object space. One failed mail does not stop the loop over the other
                     ' invoices.
                     Dim st As New StackFrame
-                    Dim uow As UnitOfWork = New UnitOfWork(os.Session.DataLayer)
+                    Using uow As UnitOfWork = New UnitOfWork(os.Session.DataLayer)
                     Dim Log = New ErrorLog(uow)
                     Log.Description = ex.Message
                     Log.SubName = st.GetMethod.Name
                     uow.CommitTransaction()
+                    End Using
                 End Try
             End If
         Next
+        ns.Dispose()
         ' Prints with the same arguments, so the preview follows the rules of
         ' aPrintSelectedInvoices_Execute.
         aPrintSelectedInvoices_Execute(sender, e)
@@ -226,7 +230,7 @@ Partial Public Class InvoiceVC
                 If item.AmountDEV = 0 Then Throw New Exception("*Nincs megadva deviza összeg !")
             End If
         End If
-        Validator.RuleSet.ValidateAll(Me.View.ObjectSpace, View.SelectedObjects, DefaultContexts.Delete)
+        Validator.RuleSet.ValidateAll(Me.View.ObjectSpace, View.SelectedObjects, DefaultContexts.Save)
     End Sub
 #End Region
 
@@ -375,7 +379,7 @@ Partial Public Class InvoiceVC
                     If Curr.ShortName = "HUF" Then
                         Dim reportContiner1 As ReportServiceController = Frame.GetController(Of ReportServiceController)
                         reportContiner1.ShowPreview(rdHUF, io, True)
-                    Else
+                    ElseIf rdDEV IsNot Nothing Then
                         Frame.GetController(Of ReportServiceController).ShowPreview(rdDEV, io, True)
                     End If
                 End If
