@@ -30,6 +30,7 @@ Partial Public Class InvoiceVC
         ' Persistence validation is switched off so the reversal copies can be committed without
         ' validation rules. It is switched back on after printing, near the end of this method.
         Frame.GetController(Of PersistenceValidationController)().Active.SetItemValue("", False)
+        Try
 
         Dim iH1 As InvoiceHeader = os.CreateObject(Of InvoiceHeader)()
 
@@ -155,7 +156,9 @@ Partial Public Class InvoiceVC
 
         os.CommitChanges()
         PrintInvoice(iH1)
+        Finally
         Frame.GetController(Of PersistenceValidationController)().Active.SetItemValue("", True)
+        End Try
 
         ' A detail view of the reversed invoice is closed without saving. A list view is refreshed
         ' so it shows the new reversal.
@@ -171,7 +174,7 @@ Partial Public Class InvoiceVC
 
         ' Errors 91 (object reference not set) and 13 (type mismatch) resume at the next
         ' statement. A missing party, address or bank field just leaves that step undone. Any
-        ' other error jumps to L1 and ends the method without raising it.
+        ' other error jumps to L1 and is raised to the caller.
         On Error GoTo L1
 
         ' For a corrigendum the sign of the net value decides the date. Rows of 2 × 1000 and 1 ×
@@ -288,6 +291,7 @@ L1:
         If Err.Number = 13 Then
             Resume Next
         End If
+        Err.Raise(Err.Number, Err.Source, Err.Description)
 
 
     End Sub
@@ -336,6 +340,7 @@ L1:
             lInvoice.Saved_Customers_VATNumberEU = lInvoice.Customers.VATNumberEU.ToString
 
             lInvoice.Saved_CustomersFrom_Name = lInvoice.CustomersFrom.Name.ToString
+            lInvoice.Saved_CustomersFrom_Address_Country = lInvoice.CustomersFrom.Address1.Country.ToString
             lInvoice.Saved_CustomersFrom_Address_ZipPostal = lInvoice.CustomersFrom.Address1.ZipPostal.ToString
             lInvoice.Saved_CustomersFrom_Address_Street = lInvoice.CustomersFrom.Address1.Street.ToString
             lInvoice.Saved_CustomersFrom_Address_City = lInvoice.CustomersFrom.Address1.City.ToString
@@ -376,6 +381,7 @@ L0:
         If Err.Number = 13 Then
             Resume Next
         End If
+        Err.Raise(Err.Number, Err.Source, Err.Description)
 
 
     End Sub
@@ -396,7 +402,7 @@ L0:
             Dim reportDataDEV As ReportData = _InvoiceHeader.InvoiceType.ReportData_DEV
             Dim reportDataEU As ReportData = _InvoiceHeader.InvoiceType.ReportData_DEV_EU
 
-            If Not reportDataHUF Is Nothing Or _InvoiceHeader Is Nothing Then
+            If Not If(cCurrencyName.ShortName = "HUF", reportDataHUF, reportDataDEV) Is Nothing Then
                 ' HUF invoices use the HUF report and every other currency uses the DEV report.
                 ' The criteria limit the report to this header.
                 If cCurrencyName.ShortName = "HUF" Then
