@@ -117,12 +117,11 @@ Partial Public Class InvoiceVC
             End If
         End If
 
-        ' Advance rows use the 'DB' unit; if none exists, one is created in a separate object
-        ' space.
+        ' Advance rows use the 'DB' unit; if none exists, one is created in the invoice's
+        ' object space.
         myInvoiceRow.Units = myObjectSpace.FindObject(Of Units)(CriteriaOperator.Parse("ShortName = 'DB'"))
         If myInvoiceRow.Units Is Nothing Then
-            Dim os As XPObjectSpace = Application.CreateObjectSpace
-            Dim currUnits As Units = os.CreateObject(Of Units)()
+            Dim currUnits As Units = myObjectSpace.CreateObject(Of Units)()
             currUnits.ShortName = "DB"
             myInvoiceRow.Units = currUnits
 
@@ -150,11 +149,13 @@ Partial Public Class InvoiceVC
 
 ' Error 91 is a null object reference and 13 a type mismatch; both resume at the next statement,
 ' so a missing customer address, bank record or payment option leaves that field unset instead of
-' stopping the invoice. Any other error ends the procedure without running the remaining steps.
+' stopping the invoice. Any other error switches persistence validation back on and is passed on.
 ahiba:      If Err.Number = 91 Then Resume Next
         If Err.Number = 13 Then ' Type mismatch.
             Resume Next
         End If
+        Frame.GetController(Of PersistenceValidationController).Active.SetItemValue("", True)
+        Throw Err.GetException()
     End Sub
 
     Private Sub aMakeEditableProforma_Execute(ByVal sender As System.Object, ByVal e As DevExpress.ExpressApp.Actions.SimpleActionExecuteEventArgs) Handles aMakeEditableProforma.Execute
@@ -304,6 +305,7 @@ ahiba:      If Err.Number = 91 Then Resume Next
 
 inv_err:    If Err.Number = 91 Then Resume Next
         If Err.Number = 13 Then Resume Next
+        Throw Err.GetException()
     End Sub
 
     Private Sub aUp_InvoiceRow_Execute(ByVal sender As System.Object, ByVal e As DevExpress.ExpressApp.Actions.SimpleActionExecuteEventArgs)
@@ -336,11 +338,11 @@ inv_err:    If Err.Number = 91 Then Resume Next
             If InvoiceRows_ChangeRow IsNot Nothing Then
                 InvoiceRows_SelectRow.RowIndex -= 1
                 InvoiceRows_ChangeRow.RowIndex += 1
+                InvoiceRows_ChangeRow.Save()
+                InvoiceRows_SelectRow.Save()
             End If
 
 
-            InvoiceRows_ChangeRow.Save()
-            InvoiceRows_SelectRow.Save()
             os.CommitChanges()
             View.Refresh()
 
@@ -377,11 +379,11 @@ inv_err:    If Err.Number = 91 Then Resume Next
             If InvoiceRows_ChangeRow IsNot Nothing Then
                 InvoiceRows_SelectRow.RowIndex += 1
                 InvoiceRows_ChangeRow.RowIndex -= 1
+                InvoiceRows_ChangeRow.Save()
+                InvoiceRows_SelectRow.Save()
             End If
 
 
-            InvoiceRows_ChangeRow.Save()
-            InvoiceRows_SelectRow.Save()
             os.CommitChanges()
             View.Refresh()
 
