@@ -27,8 +27,11 @@ Partial Public Class InvoiceVC
                     e.ShowViewParameters.CreatedView = Application.CreateDetailView(_objectspace, "GLAccounts_DetailView_InvoiceHeader", False, _objectspace.GetObject(Of GLAccounts)(_GL))
                 Else
                     ' The invoice has no GLAccounts record yet, so there is nothing to show.
+                    _objectspace.Dispose()
                     Throw New Exception("*Nincs lekönyvelve a számla!")
                 End If
+            Else
+                _objectspace.Dispose()
             End If
         End If
     End Sub
@@ -110,7 +113,7 @@ Partial Public Class InvoiceVC
     Private Sub aInvoiceRowCloner_Execute(sender As Object, e As PopupWindowShowActionExecuteEventArgs) Handles aInvoiceRowCloner.Execute
         Dim _currentObjectSpace As XPObjectSpace = TryCast(View.ObjectSpace, XPObjectSpace)
         Dim _oIH As InvoiceHeader = TryCast(View.SelectedObjects(0), InvoiceHeader)
-        Dim _oIR As InvoiceRows = TryCast(e.PopupWindow.View.SelectedObjects(0), InvoiceRows)
+        Dim _oIR As InvoiceRows = If(e.PopupWindow.View.SelectedObjects.Count = 1, TryCast(e.PopupWindow.View.SelectedObjects(0), InvoiceRows), Nothing)
 
         ' Exactly one row must be selected. Otherwise the view's unsaved changes are rolled back
         ' before the error is thrown.
@@ -374,6 +377,8 @@ Partial Public Class InvoiceVC
             ' Errors are shown to the user rather than passed on, and the unit of work's changes
             ' are discarded.
             osUOW.RollbackTransaction()
+        Finally
+            osUOW.Dispose()
         End Try
     End Sub
 
@@ -386,7 +391,7 @@ Partial Public Class InvoiceVC
                 If _currentInvoiceHeader.PDF_Original Is Nothing Or _currentInvoiceHeader.PDF_Copy Is Nothing Then
                     Throw New Exception("*Nincs generált PDF számla!")
                 End If
-                Dim _fd As FileData = _os.CreateObject(Of FileData)()
+                Dim _fd As FileData = Nothing
                 Dim _filePath As String
 
                 Select Case e.SelectedChoiceActionItem.Id
@@ -423,7 +428,7 @@ Partial Public Class InvoiceVC
             ' For a non-HUF currency, each row's HUF list price is recalculated from the foreign
             ' price. For example, 100 × rate 385.5 gives 38550. HUF invoices keep the prices as
             ' entered.
-            If _oIH.InvoiceRows.Count > 0 And Not _oIH.CurrencyName.ShortName = "HUF" Then
+            If _oIH.InvoiceRows.Count > 0 AndAlso Not _oIH.CurrencyName.ShortName = "HUF" Then
                 For Each ir As InvoiceRows In _oIH.InvoiceRows
                     ir.ListPriceHUF = ir.ListPriceDEV * _oIH.CurrencyRate
                 Next
@@ -433,6 +438,7 @@ Partial Public Class InvoiceVC
         Catch ex As Exception
             ' Errors during saving are shown in a message box instead of being passed on.
             MsgBox(ex.Message)
+            e.Cancel = True
         End Try
     End Sub
 
