@@ -269,13 +269,14 @@ Partial Public Class InvoiceVC
         Dim objectSpace As XPObjectSpace
         objectSpace = TryCast(View.ObjectSpace, XPObjectSpace)
         Dim arr As New ArrayList
+        Dim currentEMailSendQueueHeader As EMailSendQueueHeader = Nothing
 
         Try
             Dim l_InvoiceHeader As New ArrayList
             l_InvoiceHeader.AddRange(View.SelectedObjects)
 
             'Készítünk egy EMailSendQueueHeader rekordot
-            Dim currentEMailSendQueueHeader As New EMailSendQueueHeader(objectSpace.Session)
+            currentEMailSendQueueHeader = New EMailSendQueueHeader(objectSpace.Session)
             With currentEMailSendQueueHeader
                 ' GetObject brings the parameters chosen in the popup's separate object space
                 ' into the view's object space before they are linked.
@@ -333,6 +334,12 @@ Partial Public Class InvoiceVC
 
                         End If
 
+                    End If
+
+                    If currentInvoiceHeader.PDF_Original Is Nothing Then
+                        arr.Add(currentInvoiceHeader.DocumentNumber)
+                        RaiseEvent DoWork()
+                        Continue For
                     End If
 
                     ' One queue row is kept per recipient address within this package.
@@ -432,6 +439,11 @@ Partial Public Class InvoiceVC
             View.Refresh()
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.Critical, String.Format(DevExpress.ExpressApp.Utils.CaptionHelper.GetLocalizedText("Exceptions\AlroNixExceptions", "MsgBoxCheckItAgain")))
+            objectSpace.Rollback()
+            If currentEMailSendQueueHeader IsNot Nothing AndAlso Not objectSpace.IsNewObject(currentEMailSendQueueHeader) Then
+                objectSpace.Delete(currentEMailSendQueueHeader)
+                objectSpace.CommitChanges()
+            End If
         Finally
             'ProgressBar
             RaiseEvent FinalWork()
@@ -442,7 +454,7 @@ Partial Public Class InvoiceVC
                     msg = msg & rr & vbCrLf
                 Next
 
-                msg = msg & "Nincs beállítva sem az ügyfélhez sem a kapcsothoz e-mail cím!"
+                msg = msg & "Nincs beállítva sem az ügyfélhez sem a kapcsothoz e-mail cím, vagy nincs PDF a számlához!"
 
                 MsgBox(msg, MsgBoxStyle.Critical, String.Format(DevExpress.ExpressApp.Utils.CaptionHelper.GetLocalizedText("Exceptions\AlroNixExceptions", "MsgBoxCheckItAgain")))
             End If
