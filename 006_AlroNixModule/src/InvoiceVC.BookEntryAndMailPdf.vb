@@ -38,6 +38,7 @@ Partial Public Class InvoiceVC
       ' A separate unit of work on the same data layer as the view. BookEntry gets this one, and
       ' it is committed apart from the view's object space.
       Dim uow As UnitOfWork = New UnitOfWork(os.Session.DataLayer)
+      Try
 
       ' Progress runs from 1 to the selection count in steps of 1, with one DoWork per invoice.
       ' Five selected invoices give 1..5. An empty selection still commits both sessions and
@@ -56,6 +57,9 @@ Partial Public Class InvoiceVC
       uow.CommitChanges()
       os.CommitChanges()
       RaiseEvent FinalWork()
+      Finally
+         uow.Dispose()
+      End Try
    End Sub
 
 #End Region
