@@ -213,9 +213,11 @@ Public Class Controlling
     <NonPersistent()> _
     Private ReadOnly Property CollectionOfControlling() As XPCollection(Of Controlling)
         Get
-            ' Lookup source for ParentObject. It excludes only this object, not its descendants,
-            ' and a new collection is built on every read.
-            _CollectionOfControlling = New XPCollection(Of Controlling)(Session, CriteriaOperator.Parse("Oid != ?", Oid))
+            ' Lookup source for ParentObject. It excludes this object and its descendants, and a
+            ' new collection is built on every read.
+            Dim ids As New System.Collections.Generic.List(Of Object)()
+            JobNumberObjects.AddDescendantOids(Me, ids)
+            _CollectionOfControlling = New XPCollection(Of Controlling)(Session, New NotOperator(New InOperator("Oid", ids)))
             Return _CollectionOfControlling
         End Get
     End Property

@@ -55,8 +55,10 @@ Public Class CostHolder
     NonPersistent()> _
     Private ReadOnly Property CollectionOfCostHolder As XPCollection(Of CostHolder)
         Get
-            ' Leaves out only this object itself, so it cannot be picked as its own parent.
-            Dim cs As New XPCollection(Of CostHolder)(Session, CriteriaOperator.Parse("Oid != ?", Me.Oid))
+            ' Leaves out this object and its descendants, so none of them can be picked as its parent.
+            Dim ids As New System.Collections.Generic.List(Of Object)()
+            JobNumberObjects.AddDescendantOids(Me, ids)
+            Dim cs As New XPCollection(Of CostHolder)(Session, New NotOperator(New InOperator("Oid", ids)))
             Return cs
         End Get
     End Property

@@ -40,8 +40,10 @@ Public Class CostPlace
     VisibleInLookupListView(False)> _
     Private ReadOnly Property CollectionOfCostPlace As XPCollection(Of CostPlace)
         Get
-            ' Leaves this record out so it cannot be chosen as its own parent.
-            Dim ListOfCostPlace As XPCollection(Of CostPlace) = New XPCollection(Of CostPlace)(Session, CriteriaOperator.Parse("Oid != ?", Oid))
+            ' Leaves this record and its descendants out so none of them can be chosen as its parent.
+            Dim ids As New System.Collections.Generic.List(Of Object)()
+            JobNumberObjects.AddDescendantOids(Me, ids)
+            Dim ListOfCostPlace As XPCollection(Of CostPlace) = New XPCollection(Of CostPlace)(Session, New NotOperator(New InOperator("Oid", ids)))
             Return ListOfCostPlace
         End Get
 

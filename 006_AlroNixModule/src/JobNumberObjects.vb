@@ -46,9 +46,18 @@ Public Class JobNumberObjects
     NonPersistent()> _
     Private ReadOnly Property CollectionOfJobNumberObjects As XPCollection(Of JobNumberObjects)
         Get
-            ' Leaves out only this object itself, so it cannot be picked as its own parent.
-            Dim cs As New XPCollection(Of JobNumberObjects)(Session, CriteriaOperator.Parse("Oid != ?", Me.Oid))
+            ' Leaves out this object and its descendants, so none of them can be picked as its parent.
+            Dim ids As New System.Collections.Generic.List(Of Object)()
+            AddDescendantOids(Me, ids)
+            Dim cs As New XPCollection(Of JobNumberObjects)(Session, New NotOperator(New InOperator("Oid", ids)))
             Return cs
         End Get
     End Property
+
+    Friend Shared Sub AddDescendantOids(ByVal node As HCategory, ByVal ids As System.Collections.Generic.List(Of Object))
+        ids.Add(node.Oid)
+        For Each child As HCategory In node.Children
+            If Not ids.Contains(child.Oid) Then AddDescendantOids(child, ids)
+        Next
+    End Sub
 End Class

@@ -84,8 +84,10 @@ Public Class UniqueObjects
     NonPersistent()> _
     Private ReadOnly Property CollectionOfUniqueObjects As XPCollection(Of UniqueObjects)
         Get
-            ' Leaves out only this object itself, so it cannot be picked as its own parent.
-            Dim cs As New XPCollection(Of UniqueObjects)(Session, CriteriaOperator.Parse("Oid != ?", Me.Oid))
+            ' Leaves out this object and its descendants, so none of them can be picked as its parent.
+            Dim ids As New System.Collections.Generic.List(Of Object)()
+            JobNumberObjects.AddDescendantOids(Me, ids)
+            Dim cs As New XPCollection(Of UniqueObjects)(Session, New NotOperator(New InOperator("Oid", ids)))
             Return cs
         End Get
     End Property
