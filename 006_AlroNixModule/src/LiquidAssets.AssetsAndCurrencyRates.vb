@@ -132,7 +132,7 @@ Public Class LiquidAssets
         End Get
         Set(value As Image)
             If _ImagePicture Is value Then Return
-            _ImagePicture = value
+            SetPropertyValue("ImagePicture", _ImagePicture, value)
         End Set
     End Property
 
@@ -373,8 +373,8 @@ Public Class LiquidAssets
         ' A separate unit of work on the same data layer does not see uncommitted changes of
         ' _ocur. It is not committed in this method, so deletions made through it by
         ' GetCurrencyRateAverage are not saved from here.
-        Dim _uow As UnitOfWork = New UnitOfWork(_ocur.Session.DataLayer)
         Dim _currencyRate As Double = 0
+        Using _uow As UnitOfWork = New UnitOfWork(_ocur.Session.DataLayer)
 
         Select Case _TransactionType
             Case eTransactionType.ePartnerCredit, eTransactionType.eNormalCredit
@@ -414,6 +414,7 @@ Public Class LiquidAssets
             Case eTransactionType.ePartnerDebit, eTransactionType.eNormalDebit
                 _currencyRate = _LiquidAssets.GetCurrencyRateAverage(_uow, _LiquidAssets, _DateExecution)
         End Select
+        End Using
         Return _currencyRate
     End Function
 
