@@ -525,11 +525,11 @@ Public Class GLCassa
         End If
     End Sub
     Public Function GetBallanceHUF(ByVal _LiquidAssets As LiquidAssets, ByVal _ToDate As Date) As Double
-        ' Adding 1439 minutes to the date part moves the cutoff to 23:59 of _ToDate's day, so
-        ' any time given for a day counts that whole day. Only cassa documents with a
+        ' The cutoff is the start of the day after _ToDate, so any time given for a day counts
+        ' that whole day. Only cassa documents with a
         ' non-empty DocumentNumber count, so drafts never move the balance. InTransaction also
         ' counts changes held in this session that are not yet committed.
-        Dim _XPCollectionGLCash As XPCollection(Of GLCassa) = New XPCollection(Of GLCassa)(PersistentCriteriaEvaluationBehavior.InTransaction, Session, CriteriaOperator.Parse("LiquidAssets_Cassa=? and DateExecution<=? and DocumentNumber<>''", _LiquidAssets, DateAdd(DateInterval.Minute, 1439, _ToDate.Date)))
+        Dim _XPCollectionGLCash As XPCollection(Of GLCassa) = New XPCollection(Of GLCassa)(PersistentCriteriaEvaluationBehavior.InTransaction, Session, CriteriaOperator.Parse("LiquidAssets_Cassa=? and DateExecution<? and DocumentNumber<>''", _LiquidAssets, DateAdd(DateInterval.Minute, 1440, _ToDate.Date)))
         Dim _TotalInAmountHUF As Double = 0
         Dim _TotalOutAmountHUF As Double = 0
         For Each _GLCassa As GLCassa In _XPCollectionGLCash
@@ -547,7 +547,7 @@ Public Class GLCassa
         ' Same cutoff and filter as GetBallanceHUF, summing the foreign-currency columns
         ' instead. The result is In minus Out, so a cassa that paid out more than it received
         ' gives a negative value.
-        Dim _XPCollectionGLCash As XPCollection(Of GLCassa) = New XPCollection(Of GLCassa)(PersistentCriteriaEvaluationBehavior.InTransaction, Session, CriteriaOperator.Parse("LiquidAssets_Cassa=? and DateExecution<=? and DocumentNumber<>''", _LiquidAssets, DateAdd(DateInterval.Minute, 1439, _ToDate.Date)))
+        Dim _XPCollectionGLCash As XPCollection(Of GLCassa) = New XPCollection(Of GLCassa)(PersistentCriteriaEvaluationBehavior.InTransaction, Session, CriteriaOperator.Parse("LiquidAssets_Cassa=? and DateExecution<? and DocumentNumber<>''", _LiquidAssets, DateAdd(DateInterval.Minute, 1440, _ToDate.Date)))
         Dim _TotalInAmountDEV As Double = 0
         Dim _TotalOutAmountDEV As Double = 0
         For Each _GLCassa As GLCassa In _XPCollectionGLCash

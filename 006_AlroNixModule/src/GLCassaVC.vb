@@ -575,10 +575,10 @@ Partial Public Class GLCassaVC
                 If _GLCassa.DocumentNumber = "" Then
                     Dim _GLCassaC As New XPCollection(Of GLCassa)(DevExpress.Xpo.PersistentCriteriaEvaluationBehavior.InTransaction, _
                                                                   _ObjectSpace.Session, _
-                                                                  CriteriaOperator.Parse("LiquidAssets_Cassa=? and CashMoveType=? and DateExecution > ? and IsEditable=False and GetYear(DateExecution)=?", _
+                                                                  CriteriaOperator.Parse("LiquidAssets_Cassa=? and CashMoveType=? and DateExecution >= ? and IsEditable=False and GetYear(DateExecution)=?", _
                                                                                          _GLCassa.LiquidAssets_Cassa, _
                                                                                          _GLCassa.CashMoveType, _
-                                                                                         DateAdd(DateInterval.Minute, 1439, _GLCassa.DateExecution.Date), _
+                                                                                         DateAdd(DateInterval.Minute, 1440, _GLCassa.DateExecution.Date), _
                                                                                          _GLCassa.DateExecution.Date.Year))
                     If _GLCassaC.Count > 0 Then
                         Throw New Exception(String.Format(CaptionHelper.GetLocalizedText("Exceptions\AlroNixExceptions\GLCassa", "DateIsOlderThanLastDate")))

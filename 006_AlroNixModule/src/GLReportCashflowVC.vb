@@ -59,9 +59,9 @@ Partial Public Class GLReportCashflowVC
         Dim _Query As New QueryStatistics(_Uow) With {.ObjectKey = _Header.Oid, .ObjectName = "GLReportCashflowHeader", .TimeStart = GeneralFunction.GetSQLTime(_Uow)}
         _Uow.Delete(_Header.GLReportCashflowRows)
 
-        ' The liquid assets' rows of finalized bank and cash documents up to 23:59 of ToDate, of the
+        ' The liquid assets' rows of finalized bank and cash documents up to the end of ToDate, of the
         ' header's company, or of every company with IsCustomersFrom.
-        Dim _criteria As DevExpress.Data.Filtering.CriteriaOperator = DevExpress.Data.Filtering.CriteriaOperator.Parse("GLHeader.IsEditable=False and GLHeader.GLDocumentType in (?,?) and isnull(LiquidAssets)=False and GLHeader.DateExecution<=?", eGLDocumentType.eGLBank, eGLDocumentType.eGLCassa, DateAdd(DateInterval.Minute, 1439, _Header.ToDate.Date))
+        Dim _criteria As DevExpress.Data.Filtering.CriteriaOperator = DevExpress.Data.Filtering.CriteriaOperator.Parse("GLHeader.IsEditable=False and GLHeader.GLDocumentType in (?,?) and isnull(LiquidAssets)=False and GLHeader.DateExecution<?", eGLDocumentType.eGLBank, eGLDocumentType.eGLCassa, DateAdd(DateInterval.Minute, 1440, _Header.ToDate.Date))
         If Not _Header.IsCustomersFrom Then _criteria = DevExpress.Data.Filtering.CriteriaOperator.And(_criteria, DevExpress.Data.Filtering.CriteriaOperator.Parse("GLHeader.CustomersFrom=?", _Header.CustomersFrom))
         Dim _GLRows As New DevExpress.Xpo.XPCollection(Of GLRows)(_Uow, _criteria)
         Dim _OpenRows As New Dictionary(Of LiquidAssets, GLReportCashflowRows)

@@ -321,11 +321,11 @@ Partial Public Class GLRowsVC
                 'On 29.01.2021 a Fejléc dátumra állítom a riport, miatt, hogy a bevallásba az expressz számlán fogadott összegek szerepelhessenek 
                 If _GLReport.GLReportDateExecutionMode = eDateExecutionMode.eHeader Then
                     ' Ha ez van a paraméterben
-                    _criteria = " GLHeader.DateExecution>=? and GLHeader.DateExecution<=? and GLHeader.IsEditable=False"
+                    _criteria = " GLHeader.DateExecution>=? and GLHeader.DateExecution<? and GLHeader.IsEditable=False"
 
                 Else
                     ' Ha ez van a paraméterben vagy bármi más
-                    _criteria = " DateExecution>=? and DateExecution<=? and GLHeader.IsEditable=False"
+                    _criteria = " DateExecution>=? and DateExecution<? and GLHeader.IsEditable=False"
 
                 End If
 
@@ -404,10 +404,10 @@ Partial Public Class GLRowsVC
                 End If
 
 
-                ' Parameters fill the ? marks in order: first FromDate, then ToDate.Date plus 1439
-                ' minutes. A ToDate on any day becomes 23:59 of that day, so the last day counts
-                ' up to that minute. Any clause added later with a ? must keep this order.
-                _GLRows = New XPCollection(Of GLRows)(_Uow, CriteriaOperator.Parse(_criteria, _GLReport.FromDate, DateAdd(DateInterval.Minute, 1439, _GLReport.ToDate.Date)))
+                ' Parameters fill the ? marks in order: first FromDate, then ToDate.Date plus 1440
+                ' minutes, the start of the next day, so the whole last day counts. Any clause
+                ' added later with a ? must keep this order.
+                _GLRows = New XPCollection(Of GLRows)(_Uow, CriteriaOperator.Parse(_criteria, _GLReport.FromDate, DateAdd(DateInterval.Minute, 1440, _GLReport.ToDate.Date)))
 
             Else
                 'Itt csak a két peremfeltételt kell megadok és a szöveges formából kód kell generáljak
@@ -419,11 +419,11 @@ Partial Public Class GLRowsVC
                 'On 29.01.2021 a Fejléc dátumra állítom a riport, miatt, hogy a bevallásba az expressz számlán fogadott összegek szerepelhessenek 
                 If _GLReport.GLReportDateExecutionMode = eDateExecutionMode.eHeader Then
                     ' Ha ez van a paraméterben
-                    _criteria = " GLHeader.DateExecution>=? and GLHeader.DateExecution<=? and GLHeader.IsEditable=False and GLHeader.CustomersFrom=?"
+                    _criteria = " GLHeader.DateExecution>=? and GLHeader.DateExecution<? and GLHeader.IsEditable=False and GLHeader.CustomersFrom=?"
 
                 Else
                     ' Ha ez van a paraméterben vagy bármi más
-                    _criteria = " DateExecution>=? and DateExecution<=? and GLHeader.IsEditable=False and GLHeader.CustomersFrom=?"
+                    _criteria = " DateExecution>=? and DateExecution<? and GLHeader.IsEditable=False and GLHeader.CustomersFrom=?"
 
                 End If
 
@@ -469,7 +469,7 @@ Partial Public Class GLRowsVC
                 ' Here a third value fills the GLHeader.CustomersFrom=? mark, so this path covers
                 ' one company only. The account clauses and the stored Criteria add no ? marks, so
                 ' the order stays intact.
-                _GLRows = New XPCollection(Of GLRows)(_Uow, CriteriaOperator.Parse(_criteria, _GLReport.FromDate, DateAdd(DateInterval.Minute, 1439, _GLReport.ToDate.Date), _GLReport.CustomersFrom))
+                _GLRows = New XPCollection(Of GLRows)(_Uow, CriteriaOperator.Parse(_criteria, _GLReport.FromDate, DateAdd(DateInterval.Minute, 1440, _GLReport.ToDate.Date), _GLReport.CustomersFrom))
 
             End If
             '******************************************************************************************
@@ -487,14 +487,14 @@ Partial Public Class GLRowsVC
                 'On 29.01.2021 a Fejléc dátumra állítom a riport, miatt, hogy a bevallásba az expressz számlán fogadott összegek szerepelhessenek 
                 If _GLReport.GLReportDateExecutionMode = eDateExecutionMode.eHeader Then
                     ' Ha ez van a paraméterben
-                    _criteria = " GLRowsTypeVAT <> 1 and GLHeader.DateExecution>=? and GLHeader.DateExecution<=? and GLHeader.IsEditable=False"
+                    _criteria = " GLRowsTypeVAT <> 1 and GLHeader.DateExecution>=? and GLHeader.DateExecution<? and GLHeader.IsEditable=False"
                     ' Controlling reports read only rows that carry a Controlling. No
                     ' chart-of-accounts filter is applied in this report type.
                     _criteria = _criteria & " and isnull(Controlling)=False "
 
                 Else
                     ' Ha ez van a paraméterben vagy bármi más
-                    _criteria = " GLRowsTypeVAT <> 1 and DateExecution>=? and DateExecution<=? and GLHeader.IsEditable=False"
+                    _criteria = " GLRowsTypeVAT <> 1 and DateExecution>=? and DateExecution<? and GLHeader.IsEditable=False"
                     _criteria = _criteria & " and isnull(Controlling)=False "
 
                 End If
@@ -537,7 +537,7 @@ Partial Public Class GLRowsVC
                     End If
                 End If
 
-                _GLRows = New XPCollection(Of GLRows)(_Uow, CriteriaOperator.Parse(_criteria, _GLReport.FromDate, DateAdd(DateInterval.Minute, 1439, _GLReport.ToDate.Date)))
+                _GLRows = New XPCollection(Of GLRows)(_Uow, CriteriaOperator.Parse(_criteria, _GLReport.FromDate, DateAdd(DateInterval.Minute, 1440, _GLReport.ToDate.Date)))
 
             Else
                 'Itt csak a két peremfeltételt kell megadok és a szöveges formából kód kell generáljak
@@ -549,12 +549,12 @@ Partial Public Class GLRowsVC
                 'On 29.01.2021 a Fejléc dátumra állítom a riport, miatt, hogy a bevallásba az expressz számlán fogadott összegek szerepelhessenek 
                 If _GLReport.GLReportDateExecutionMode = eDateExecutionMode.eHeader Then
                     ' Ha ez van a paraméterben
-                    _criteria = " GLRowsTypeVAT <> 1 and GLHeader.DateExecution>=? and GLHeader.DateExecution<=? and GLHeader.IsEditable=False and GLHeader.CustomersFrom=?"
+                    _criteria = " GLRowsTypeVAT <> 1 and GLHeader.DateExecution>=? and GLHeader.DateExecution<? and GLHeader.IsEditable=False and GLHeader.CustomersFrom=?"
                     _criteria = _criteria & " and isnull(Controlling)=False "
 
                 Else
                     ' Ha ez van a paraméterben vagy bármi más
-                    _criteria = " GLRowsTypeVAT <> 1 and DateExecution>=? and DateExecution<=? and GLHeader.IsEditable=False and GLHeader.CustomersFrom=?"
+                    _criteria = " GLRowsTypeVAT <> 1 and DateExecution>=? and DateExecution<? and GLHeader.IsEditable=False and GLHeader.CustomersFrom=?"
                     _criteria = _criteria & " and isnull(Controlling)=False "
 
                 End If
@@ -573,7 +573,7 @@ Partial Public Class GLRowsVC
                     End If
                 End If
 
-                _GLRows = New XPCollection(Of GLRows)(_Uow, CriteriaOperator.Parse(_criteria, _GLReport.FromDate, DateAdd(DateInterval.Minute, 1439, _GLReport.ToDate.Date), _GLReport.CustomersFrom))
+                _GLRows = New XPCollection(Of GLRows)(_Uow, CriteriaOperator.Parse(_criteria, _GLReport.FromDate, DateAdd(DateInterval.Minute, 1440, _GLReport.ToDate.Date), _GLReport.CustomersFrom))
 
             End If
             '******************************************************************************************

@@ -95,10 +95,10 @@ Partial Public Class LiquidAssetsBallanceVC
             ' the new rows are persisted by the single commit below.
             _XPObjectSpace.Delete(currObj.LiquidAssetsBallanceRows)
             Dim xpQuery = New XPQuery(Of GLRows)(_XPObjectSpace.Session)
-            ' The cut-off is the execution day's date plus 1439 minutes, i.e. 23:59:00 of that
-            ' day. Only finalized, numbered headers count, grouped per company and liquid asset.
+            ' The cut-off is the start of the day after the execution day, so the whole execution
+            ' day counts. Only finalized, numbered headers count, grouped per company and liquid asset.
             Dim result = From _GLRows In xpQuery
-               Where _GLRows.GLHeader.DateExecution <= DateAdd(DateInterval.Minute, 1439, currObj.DateExecution.Date) And _GLRows.LiquidAssets IsNot Nothing _
+               Where _GLRows.GLHeader.DateExecution < DateAdd(DateInterval.Minute, 1440, currObj.DateExecution.Date) And _GLRows.LiquidAssets IsNot Nothing _
                     And _GLRows.GLHeader.DocumentNumber <> "" And _GLRows.GLHeader.IsEditable = False And _GLRows.GLHeader IsNot Nothing
                Group By _GLRows.GLHeader.CustomersFrom, _GLRows.LiquidAssets Into g = Group
                 Select CustomersFrom, LiquidAssets, InAmountHUF = g.Sum(Function(inv) inv.InAmountHUF), _
@@ -134,7 +134,7 @@ Partial Public Class LiquidAssetsBallanceVC
         Dim _XPObjectSpace As XPObjectSpace = TryCast(View.ObjectSpace, XPObjectSpace)
         ' A separate UnitOfWork on the same data layer. Its commits bypass the view's object
         ' space, so the view does not show the new amounts until it is reloaded.
-        Dim nestedUOW As New UnitOfWork(_XPObjectSpace.Session.DataLayer)
+        Using nestedUOW As New UnitOfWork(_XPObjectSpace.Session.DataLayer)
         Dim _curr As Double
         Dim aktGL As GLRows
         ' The selected row only picks the liquid asset. Every finalized outgoing row of that asset
@@ -177,6 +177,7 @@ Partial Public Class LiquidAssetsBallanceVC
         ' FinalWork is raised before the commit, so progress may finish before the data is saved.
         RaiseEvent FinalWork()
         nestedUOW.CommitChanges()
+        End Using
     End Sub
     Private Sub aGenerateCurrencyRateFIFO_Execute(ByVal sender As Object, ByVal e As DevExpress.ExpressApp.Actions.SimpleActionExecuteEventArgs) Handles aGenerateCurrencyRateFIFO.Execute
 
@@ -275,7 +276,7 @@ Partial Public Class LiquidAssetsBallanceVC
                 xcollMNB.Sorting.Add(New SortProperty("DateValid", SortingDirection.Descending))
                 If xcollMNB.Count > 0 Then
                     For Each _currencyRate As CurrencyRate In xcollMNB
-                        If _currencyRate.DateValid.Date = aGL.GLHeader.DateExecution.Date Then
+                        If _currencyRate.DateValid.Date <= aGL.GLHeader.DateExecution.Date Then
                             aGL.InAmountHUF = Math.Round(_currencyRate.RateAverage * aGL.InAmountDEV, 2, MidpointRounding.AwayFromZero)
                             aGL.AmountHUF = aGL.InAmountHUF
                             Exit For
@@ -331,7 +332,7 @@ Partial Public Class LiquidAssetsBallanceVC
                     xcollMNB2.Sorting.Add(New SortProperty("DateValid", SortingDirection.Descending))
                     If xcollMNB2.Count > 0 Then
                         For Each _currencyRate In xcollMNB2
-                            If _currencyRate.DateValid.Date = aGL.GLHeader.DateExecution.Date Then
+                            If _currencyRate.DateValid.Date <= aGL.GLHeader.DateExecution.Date Then
                                 aGL.OutAmountHUF = Math.Round(_currencyRate.RateAverage * aGL.OutAmountDEV, 2, MidpointRounding.AwayFromZero)
                                 aGL.AmountHUF = aGL.OutAmountHUF
                                 aGL.Save()

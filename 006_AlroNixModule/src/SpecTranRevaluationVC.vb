@@ -150,10 +150,10 @@ Partial Public Class SpecTranRevaluationVC
     End Sub
 
     Private Function GetBallanceHUFCassa(ByVal _uow As UnitOfWork, ByVal _LiquidAssets As LiquidAssets, ByVal _ToDate As Date) As Double
-        ' The closing day is extended by 1439 minutes to 23:59, so entries booked during that day
-        ' are counted. Only numbered cash documents are summed, and InTransaction also evaluates
+        ' The cutoff is the start of the day after the closing day, so entries booked during that
+        ' day are counted. Only numbered cash documents are summed, and InTransaction also evaluates
         ' objects not yet committed in this unit of work.
-        Dim GLCassaCollection As New XPCollection(Of GLCassa)(PersistentCriteriaEvaluationBehavior.InTransaction, _uow, CriteriaOperator.Parse("LiquidAssets_Cassa=? and DateExecution<=? and DocumentNumber<>''", _LiquidAssets, DateAdd(DateInterval.Minute, 1439, _ToDate.Date)))
+        Dim GLCassaCollection As New XPCollection(Of GLCassa)(PersistentCriteriaEvaluationBehavior.InTransaction, _uow, CriteriaOperator.Parse("LiquidAssets_Cassa=? and DateExecution<? and DocumentNumber<>''", _LiquidAssets, DateAdd(DateInterval.Minute, 1440, _ToDate.Date)))
         Dim aGLCassa As GLCassa
         Dim aGLRow As GLRows
         Dim BallanceHUFInAmount As Double = 0
@@ -169,7 +169,7 @@ Partial Public Class SpecTranRevaluationVC
 
     End Function
     Private Function GetBallanceDEVCassa(ByVal _uow As UnitOfWork, ByVal _LiquidAssets As LiquidAssets, ByVal _ToDate As Date) As Double
-        Dim GLCassaCollection As New XPCollection(Of GLCassa)(PersistentCriteriaEvaluationBehavior.InTransaction, _uow, CriteriaOperator.Parse("LiquidAssets_Cassa=? and DateExecution<=? and DocumentNumber<>''", _LiquidAssets, DateAdd(DateInterval.Minute, 1439, _ToDate.Date)))
+        Dim GLCassaCollection As New XPCollection(Of GLCassa)(PersistentCriteriaEvaluationBehavior.InTransaction, _uow, CriteriaOperator.Parse("LiquidAssets_Cassa=? and DateExecution<? and DocumentNumber<>''", _LiquidAssets, DateAdd(DateInterval.Minute, 1440, _ToDate.Date)))
         Dim aGLCassa As GLCassa
         Dim aGLRow As GLRows
         Dim BallanceDEVInAmount As Double = 0
@@ -186,8 +186,8 @@ Partial Public Class SpecTranRevaluationVC
     End Function
 
     Public Function GetBallanceHUFBank(ByVal _uow As UnitOfWork, ByVal _LiquidAssets As LiquidAssets, ByVal _ToDate As Date) As Double        
-        ' Only bank documents with IsEditable=False are summed, up to 23:59 of the closing day.
-        Dim BankCollection As New XPCollection(Of GLBank)(_uow, CriteriaOperator.Parse("LiquidAssets_Main=? and DateExecution<=? and IsEditable=False", _LiquidAssets, DateAdd(DateInterval.Minute, 1439, _ToDate.Date)))
+        ' Only bank documents with IsEditable=False are summed, up to the end of the closing day.
+        Dim BankCollection As New XPCollection(Of GLBank)(_uow, CriteriaOperator.Parse("LiquidAssets_Main=? and DateExecution<? and IsEditable=False", _LiquidAssets, DateAdd(DateInterval.Minute, 1440, _ToDate.Date)))
         Dim aBank As GLBank
         Dim aGLRow As GLRows
         Dim BallanceHUFInAmount As Double = 0
@@ -202,7 +202,7 @@ Partial Public Class SpecTranRevaluationVC
         Return BallanceHUFInAmount - BallanceHUFOutAmount
     End Function
     Public Function GetBallanceDEVBank(ByVal _uow As UnitOfWork, ByVal _LiquidAssets As LiquidAssets, ByVal _ToDate As Date) As Double
-        Dim BankCollection As New XPCollection(Of GLBank)(_uow, CriteriaOperator.Parse("LiquidAssets_Main=? and DateExecution<=? and IsEditable=False", _LiquidAssets, DateAdd(DateInterval.Minute, 1439, _ToDate.Date)))
+        Dim BankCollection As New XPCollection(Of GLBank)(_uow, CriteriaOperator.Parse("LiquidAssets_Main=? and DateExecution<? and IsEditable=False", _LiquidAssets, DateAdd(DateInterval.Minute, 1440, _ToDate.Date)))
         Dim aBank As GLBank
         Dim aGLRow As GLRows
         Dim BallanceDEVInAmount As Double = 0
