@@ -116,11 +116,17 @@ Partial Public Class LiquidAssetsReturnVC
         If View.Id = "LiquidAssetsReturnHeader_DetailView_Cassa" Then
             Frame.GetController(Of LiquidAssetsReturnVC).aPrintLiquidAssetsReturn_Cassa.Active.SetItemValue("", False)
             Frame.GetController(Of LiquidAssetsReturnVC).aGLCassaClose.Active.SetItemValue("", False)
+            Frame.GetController(Of ModificationsController).Active.SetItemValue("", True)
             Frame.GetController(Of NewObjectViewController).Active.SetItemValue("", True)
             Frame.GetController(Of DeleteObjectsViewController).Active.SetItemValue("", True)
             Frame.GetController(Of CloneObjectViewController).Active.SetItemValue("", True)
             RemoveHandler Frame.GetController(Of LiquidAssetsReturnVC).aPrintLiquidAssetsReturn_Cassa.Executing, AddressOf LiquidAssetsReturnHeader_ListView_Cassa_PrintLiquidAssetsReturn_Cassa_Executing
             RemoveHandler Frame.GetController(Of LiquidAssetsReturnVC).aGLCassaClose.Executing, AddressOf LiquidAssetsReturnHeader_ListView_Cassa_GLCassaClose_Executing
+        End If
+
+        If View.Id = "LiquidAssetsReturnHeader_ListView_Cassa_Closed" Then
+            Frame.GetController(Of NewObjectViewController).Active.SetItemValue("", True)
+            Frame.GetController(Of DeleteObjectsViewController).Active.SetItemValue("", True)
         End If
 
         If View.Id = "LiquidAssetsReturnHeader_LiquidAssetsReturnRows_ListView" Then
@@ -224,12 +230,12 @@ Partial Public Class LiquidAssetsReturnVC
         If liquidAssetsReturnHeader IsNot Nothing Then
             ' The upper bound is midnight of DateTo plus 1439 minutes, which is 23:59:00 of that
             ' day. InTransaction means the criteria also see uncommitted changes in this session.
-            xPCollection = New XPCollection(Of GLCassa)(PersistentCriteriaEvaluationBehavior.InTransaction, objectSpace.Session, CriteriaOperator.Parse("isnull(GLClosingTime)=False and LiquidAssets_Cassa.Oid=? and DateExecution >=? and DateExecution<=?", liquidAssetsReturnHeader.LiquidAssets.Oid, liquidAssetsReturnHeader.DateFrom.Date, DateAdd(DateInterval.Minute, 1439, liquidAssetsReturnHeader.DateTo.Date)))
+            xPCollection = New XPCollection(Of GLCassa)(PersistentCriteriaEvaluationBehavior.InTransaction, objectSpace.Session, CriteriaOperator.Parse("isnull(GLClosingTime)=False and LiquidAssets_Cassa.Oid=? and GetDate(DateExecution) >=? and GetDate(DateExecution)<=?", liquidAssetsReturnHeader.LiquidAssets.Oid, liquidAssetsReturnHeader.DateFrom.Date, DateAdd(DateInterval.Minute, 1439, liquidAssetsReturnHeader.DateTo.Date)))
             If xPCollection.Count > 0 Then
                 Throw New Exception("*Van olyan pénztári tétel amely már ezen időszakon belül le lett zárva !")
             End If
 
-            xPCollection = New XPCollection(Of GLCassa)(PersistentCriteriaEvaluationBehavior.InTransaction, objectSpace.Session, CriteriaOperator.Parse("IsEditable=True and LiquidAssets_Cassa.Oid=? and DateExecution >=? and DateExecution<=?", liquidAssetsReturnHeader.LiquidAssets.Oid, liquidAssetsReturnHeader.DateFrom.Date, DateAdd(DateInterval.Minute, 1439, liquidAssetsReturnHeader.DateTo.Date)))
+            xPCollection = New XPCollection(Of GLCassa)(PersistentCriteriaEvaluationBehavior.InTransaction, objectSpace.Session, CriteriaOperator.Parse("IsEditable=True and LiquidAssets_Cassa.Oid=? and GetDate(DateExecution) >=? and GetDate(DateExecution)<=?", liquidAssetsReturnHeader.LiquidAssets.Oid, liquidAssetsReturnHeader.DateFrom.Date, DateAdd(DateInterval.Minute, 1439, liquidAssetsReturnHeader.DateTo.Date)))
             If xPCollection.Count > 0 Then
                 Throw New Exception("*Van olyan pénztári tétel amely szerkeszthető ezen időszakon belül !")
             End If
@@ -261,15 +267,18 @@ Partial Public Class LiquidAssetsReturnVC
             ' close.
             Dim destPathReportPdf As String = tempFolder & "Report.pdf"
             Dim fileStream As New IO.FileStream(destPathReportPdf, IO.FileMode.Create)
-            reportBase.ExportToPdf(fileStream)
+            Try
+                reportBase.ExportToPdf(fileStream)
 
-            glClosingTime.DocumentFile = New FileData(objectSpace.Session)
-            ' The export leaves the stream at its end, so it is rewound before being read back
-            ' into the FileData.
-            fileStream.Position = 0
-            glClosingTime.DocumentFile.LoadFromStream("Report.pdf", fileStream)
-            glClosingTime.DocumentFile.FileName = "Report.pdf"
-            fileStream.Close()
+                glClosingTime.DocumentFile = New FileData(objectSpace.Session)
+                ' The export leaves the stream at its end, so it is rewound before being read back
+                ' into the FileData.
+                fileStream.Position = 0
+                glClosingTime.DocumentFile.LoadFromStream("Report.pdf", fileStream)
+                glClosingTime.DocumentFile.FileName = "Report.pdf"
+            Finally
+                fileStream.Close()
+            End Try
 
             ' One commit saves the closing record, the header link, the entry links and the PDF
             ' together.
@@ -341,21 +350,21 @@ Partial Public Class LiquidAssetsReturnVC
 
         Dim returnBallanceMatch As Boolean = False
 
-        Dim ballanceFromTransactions As Double = 0
+        Dim ballanceFromTransactions As Decimal = 0
         Dim objectSpace As XPObjectSpace = TryCast(View.ObjectSpace, XPObjectSpace)
         Dim uow As New DevExpress.Xpo.UnitOfWork(objectSpace.Session.DataLayer) 'ez isolalja és kikapcsolja a figyelést; elvileg a findObjectterugrik; ez egy collectio-ba vagy uow csinál csak egy objectspace
         Dim liquidAssetsReturnHeader As LiquidAssetsReturnHeader = uow.GetObjectByKey(Of LiquidAssetsReturnHeader)((TryCast(View.SelectedObjects(0), LiquidAssetsReturnHeader)).Oid)
         For Each liquidAssetsReturnDenomination As LiquidAssetsReturnDenomination In liquidAssetsReturnHeader.LiquidAssetsReturnDenomination
-            ballanceFromTransactions += liquidAssetsReturnDenomination.SumValue
+            ballanceFromTransactions += CDec(liquidAssetsReturnDenomination.SumValue)
         Next
         If liquidAssetsReturnHeader.LiquidAssets.CurrencyName.ShortName = "HUF" Then
-            ' This is an exact Double comparison. HUF drawers are checked against BallanceToHUF,
+            ' This is a Decimal comparison. HUF drawers are checked against BallanceToHUF,
             ' and every other currency against BallanceToDEV.
-            If ballanceFromTransactions = liquidAssetsReturnHeader.BallanceToHUF Then
+            If ballanceFromTransactions = CDec(liquidAssetsReturnHeader.BallanceToHUF) Then
                 returnBallanceMatch = True
             End If
         Else
-            If ballanceFromTransactions = liquidAssetsReturnHeader.BallanceToDEV Then
+            If ballanceFromTransactions = CDec(liquidAssetsReturnHeader.BallanceToDEV) Then
                 returnBallanceMatch = True
             End If
         End If
