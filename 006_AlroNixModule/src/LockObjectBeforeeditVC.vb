@@ -52,6 +52,8 @@ Partial Public Class LockObjectBeforeeditVC
                     LockingModule.UnLockObject(unitOfWork, mc.TypeInfo.Type, lockSubject.Oid.ToString(), currentUser)
                 End If
             End If
+            unitOfWork.Dispose()
+            objectSpace.Dispose()
         End If
 
         If TypeOf View Is ListView Then
@@ -65,9 +67,11 @@ Partial Public Class LockObjectBeforeeditVC
     End Sub
 
     Private Sub ListView_CustomProcessSelectedItem(ByVal sender As Object, ByVal e As CustomProcessListViewSelectedItemEventArgs)
+        Dim objectSpace As XPObjectSpace = Nothing
+        Dim unitOfWork As UnitOfWork = Nothing
         Try
-            Dim objectSpace As XPObjectSpace = CType(Application.CreateObjectSpace(), XPObjectSpace)
-            Dim unitOfWork As UnitOfWork = New UnitOfWork(objectSpace.Session.DataLayer)
+            objectSpace = CType(Application.CreateObjectSpace(), XPObjectSpace)
+            unitOfWork = New UnitOfWork(objectSpace.Session.DataLayer)
             Dim currentUser As User = objectSpace.GetObject(Of User)(TryCast(DevExpress.ExpressApp.SecuritySystem.CurrentUser, User))
             Dim lv As ListView = TryCast(View, ListView)
             Dim mc As IModelClass = CType(lv.Model, IModelObjectView).ModelClass
@@ -92,6 +96,9 @@ Partial Public Class LockObjectBeforeeditVC
             ' Any exception, such as one from an empty selection, ends up in this message box
             ' instead of propagating.
             MsgBox(ex.Message, MsgBoxStyle.Critical, "Hiba!")
+        Finally
+            If unitOfWork IsNot Nothing Then unitOfWork.Dispose()
+            If objectSpace IsNot Nothing Then objectSpace.Dispose()
         End Try
     End Sub
 
