@@ -18,6 +18,13 @@ Public MustInherit Class LookupLinkViewController
         Next
     End Sub
 
+    Protected Overrides Sub OnDeactivated()
+        For Each editor As PropertyEditor In View.GetItems(Of PropertyEditor)()
+            RemoveHandler editor.ControlCreated, AddressOf editor_ControlCreated
+        Next
+        MyBase.OnDeactivated()
+    End Sub
+
     Private Sub editor_ControlCreated(sender As Object, e As EventArgs)
         ProcessLookupEditor(DirectCast(sender, PropertyEditor))
     End Sub
