@@ -25,6 +25,9 @@ Module MailSender
             ' Errors are only shown to the user, so the caller cannot tell whether the mail was
             ' sent.
             MsgBox(ex.ToString)
+        Finally
+            MyMailMessage.Dispose()
+            MySmtp.Dispose()
         End Try
     End Sub
 
