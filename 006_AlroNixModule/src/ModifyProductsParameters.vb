@@ -66,8 +66,9 @@ Public Class ModifyProductsParameters
             ' rate is found.
             SetPropertyValue("CurrencyName", _CurrencyName, value)
             ' The lookup runs only for edits, not while the session loads or saves objects,
-            ' and never for HUF or Nothing. In those cases CurrencyRate keeps whatever it held
-            ' before.
+            ' and never for HUF or Nothing. On an edit CurrencyRate is first set to 0, so it
+            ' stays 0 when no lookup runs or no rate is found.
+            If Not Session.IsObjectsSaving And Not Session.IsObjectsLoading Then Me.CurrencyRate = 0
             If Not Session.IsObjectsSaving And Not Session.IsObjectsLoading AndAlso value IsNot Nothing AndAlso value.ShortName <> "HUF" Then
                 Dim _CurrencyRate As CurrencyRate
                 ' Looks for the IsMNB rate of this currency valid on the database server's
@@ -75,7 +76,7 @@ Public Class ModifyProductsParameters
                 _CurrencyRate = Session.FindObject(Of CurrencyRate)(XpoObjectInCriteriaProcessingHelper.ParseCriteria(Session, "IsMNB=? AND GetDate(DateValid)=? AND CurrencyName=?", True, GeneralFunction.GetSQLTime(Session).Date, value))
                 ' Falls back one day only. Example: with no rate for today, yesterday's is
                 ' used. A rate from two days back is never reached, and CurrencyRate then
-                ' keeps its previous value.
+                ' stays 0.
                 If _CurrencyRate Is Nothing Then
                     _CurrencyRate = Session.FindObject(Of CurrencyRate)(XpoObjectInCriteriaProcessingHelper.ParseCriteria(Session, "IsMNB=? AND GetDate(DateValid)=? AND CurrencyName=?", True, GeneralFunction.GetSQLTime(Session).Date.AddDays(-1), value))
                     ' RateAverage becomes the rate. FindObject returns a single object even if
