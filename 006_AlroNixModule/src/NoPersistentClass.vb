@@ -16,10 +16,10 @@ Imports DevExpress.Persistent.Validation
 ''' flags, so InvoiceHeader must be assigned before the view is shown.
 ''' </summary>
 <DefaultClassOptions(), NonPersistent(), NavigationItem(False), CreatableItem(False)>
-<Appearance("Hide when CurrencyName is not HUF", AppearanceItemType:="ViewItem", Criteria:="InvoiceHeader.CurrencyName.ShortName='HUF'", TargetItems:="row_AmountDEV;", Visibility:=ViewItemVisibility.Show)>
-<Appearance("Hide when CurrencyName is HUF", AppearanceItemType:="ViewItem", Criteria:="InvoiceHeader.CurrencyName.ShortName<>'HUF'", TargetItems:="row_AmountHUF;", Visibility:=ViewItemVisibility.Show)>
-<Appearance("Hide when Finalized Action", AppearanceItemType:="Action", Criteria:="InvoiceHeader.IsEditable=False and InvoiceHeader.IsProforma=False", TargetItems:="aToTable_InvoiceHold;aToTableD_InvoiceHold;aBackToRowEdit_InvoiceHold;aUp_InvoiceHold;aDown_InvoiceHold", Visibility:=ViewItemVisibility.Show)>
-<Appearance("Hide when Finalized ViewItem", AppearanceItemType:="Action", Criteria:="InvoiceHeader.IsEditable=False and InvoiceHeader.IsProforma=False", TargetItems:="row_DatePayment;row_ShortName;row_AmountDEV;row_AmountHUF;row_Percent", Visibility:=ViewItemVisibility.Show)>
+<Appearance("Hide when CurrencyName is not HUF", AppearanceItemType:="ViewItem", Criteria:="InvoiceHeader.CurrencyName.ShortName='HUF'", TargetItems:="row_AmountDEV;", Visibility:=ViewItemVisibility.Hide)>
+<Appearance("Hide when CurrencyName is HUF", AppearanceItemType:="ViewItem", Criteria:="InvoiceHeader.CurrencyName.ShortName<>'HUF'", TargetItems:="row_AmountHUF;", Visibility:=ViewItemVisibility.Hide)>
+<Appearance("Hide when Finalized Action", AppearanceItemType:="Action", Criteria:="InvoiceHeader.IsEditable=False and InvoiceHeader.IsProforma=False", TargetItems:="aToTable_InvoiceHold;aToTableD_InvoiceHold;aBackToRowEdit_InvoiceHold;aUp_InvoiceHold;aDown_InvoiceHold", Visibility:=ViewItemVisibility.Hide)>
+<Appearance("Hide when Finalized ViewItem", AppearanceItemType:="ViewItem", Criteria:="InvoiceHeader.IsEditable=False and InvoiceHeader.IsProforma=False", TargetItems:="row_DatePayment;row_ShortName;row_AmountDEV;row_AmountHUF;row_Percent", Visibility:=ViewItemVisibility.Hide)>
 Public Class InvoiceHoldPopup
     Inherits BaseObject
 
