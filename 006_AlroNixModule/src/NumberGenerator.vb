@@ -95,8 +95,8 @@ Public Class NumberGenerator
             Sem.SerialNumber = Me.SerialNumber + 1
 
             ' Boolean compared to Nothing means "is True", so the row is marked monthly only when
-            ' this instance's NewNumberPerMonth is set.
-            If Not _NewNumberPerMonth = Nothing Then
+            ' this instance's NewNumberPerMonth and NewNumberPerYear are both set.
+            If Not _NewNumberPerMonth = Nothing And NewNumberPerYear = True Then
                 Sem.NewNumberPerMonth = True
             End If
 
@@ -105,7 +105,7 @@ Public Class NumberGenerator
             Sem.SerialNumber += 1
             ' Monthly rows keep the month they were found by. Yearly rows record the latest month
             ' used.
-            If Not _NewNumberPerMonth = Nothing Then
+            If Not _NewNumberPerMonth = Nothing And NewNumberPerYear = True Then
             Else
                 Sem.MonthString = _MonthString
             End If
