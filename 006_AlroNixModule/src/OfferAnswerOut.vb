@@ -156,7 +156,7 @@ Public Class OfferAnswerOut
             Return _OfferAnswerOut
         End Get
         Set(ByVal value As OfferAnswerOut)
-            SetPropertyValue("OfferAnswerOut", _OfferAnswerOut, value)
+            SetPropertyValue("aat", _OfferAnswerOut, value)
         End Set
     End Property
     Private _OfferAnswerOut As OfferAnswerOut
