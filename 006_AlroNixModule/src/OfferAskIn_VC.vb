@@ -128,8 +128,8 @@ Partial Public Class OfferAskIn_VC
             ' chosen, nothing is created.
             For Each ga As CustomersQualification In le.ListView.SelectedObjects
                 ' An outgoing request to the same partner for the same originating customer that
-                ' is still in progress is reused. The state is matched by its enum name.
-                Dim eao As OfferAskOut = os.FindObject(Of OfferAskOut)(CriteriaOperator.Parse("CustomersFrom=? AND Customers=? AND OfferAskOutState='eInProgress'", os.GetObject(Of CustomersFrom)(oart.OfferAskIn.CustomersFrom), os.GetObject(Of Customers)(ga.Customers)))
+                ' is still in progress is reused. The state is matched by its enum value.
+                Dim eao As OfferAskOut = os.FindObject(Of OfferAskOut)(CriteriaOperator.Parse("CustomersFrom=? AND Customers=? AND OfferAskOutState=?", os.GetObject(Of CustomersFrom)(oart.OfferAskIn.CustomersFrom), os.GetObject(Of Customers)(ga.Customers), eOfferAskOutState.eInProgress))
                 If eao Is Nothing Then
                     eao = os.CreateObject(Of OfferAskOut)()
                     eao.CustomersFrom = os.GetObject(Of CustomersFrom)(oart.OfferAskIn.CustomersFrom)
