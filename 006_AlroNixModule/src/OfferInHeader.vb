@@ -104,13 +104,13 @@ Public Class OfferInHeader
             ' Without parameters there is no number generator, so numbering is skipped.
             If OfferInParameters Is Nothing Then
             Else
-                ObjectCreated = Now()
+                ObjectCreated = GetSQLTime(Session)
                 ' A number that is already filled in is kept. In VB a Nothing string equals
                 ' "", so both empty cases get a generated number.
                 If DocumentNumber = "" Then DocumentNumber = OfferInParameters.NumberGenerator.GetNewNumber(OfferInParameters.NumberGenerator, "", "")
             End If
         End If
-        MyBase.Save()
+        MyBase.OnSaving()
     End Sub
     ''' <summary>
     ''' Runs only when a new offer is created, not when one is loaded. Each lookup leaves its
