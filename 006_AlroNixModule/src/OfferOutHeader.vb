@@ -194,11 +194,14 @@ Public Function CalculatePriceNettoHUF() As Double
             ' The product's own group matches directly. Ancestor groups are checked in
             ' RecurziveProductsGroupsHUF.
             Return row_Products.ListPriceOutHUF - (_PricingProductsGroups.DiscountPercent / 100 * row_Products.ListPriceOutHUF)
-        Else
+        ElseIf RecurziveProductsGroupsHUF(row_Products, _PricingProductsGroups, row_Products.ProductGroups) <> row_Products.ListPriceOutHUF Then
             row_DiscountPercent = _PricingProductsGroups.DiscountPercent
             Return RecurziveProductsGroupsHUF(row_Products, _PricingProductsGroups, row_Products.ProductGroups)
         End If
     Next
+    If Me.Customers.Pricing.PricingProductsGroups.Count > 0 Then
+        Return row_Products.ListPriceOutHUF
+    End If
 End Function
 
 ''' <summary>
@@ -231,10 +234,13 @@ Public Function CalculatePriceNettoDEV() As Double
     For Each _PricingProductsGroups As PricingProductsGroups In Me.Customers.Pricing.PricingProductsGroups
         If _PricingProductsGroups.ProductsGroups Is row_Products.ProductGroups Then
             Return row_Products.ListPriceOutDEV - (_PricingProductsGroups.DiscountPercent / 100 * row_Products.ListPriceOutDEV)
-        Else
+        ElseIf RecurziveProductsGroupsDEV(row_Products, _PricingProductsGroups, row_Products.ProductGroups) <> row_Products.ListPriceOutDEV Then
             Return RecurziveProductsGroupsDEV(row_Products, _PricingProductsGroups, row_Products.ProductGroups)
         End If
     Next
+    If Me.Customers.Pricing.PricingProductsGroups.Count > 0 Then
+        Return row_Products.ListPriceOutDEV
+    End If
 End Function
 
 ''' <summary>
@@ -594,6 +600,7 @@ Public ReadOnly Property SumPriceHUF As Double
             'ebben a sorban már VAT nélküli érték van
             Return _SumPriceHUF
         Else
+            Return _SumPriceHUF
         End If
     End Get
 End Property
@@ -610,6 +617,7 @@ Public ReadOnly Property SumPriceDEV As Double
             Next
             Return _SumPriceDEV
         Else
+            Return _SumPriceDEV
         End If
     End Get
 End Property
