@@ -120,7 +120,7 @@ Partial Public Class OffersInVC
         If View.Id = "OfferInHeader_ListView_Editable" Then
             Frame.GetController(Of OffersInVC).aOffersInFinal.Active.SetItemValue("", False)
         End If
-        If View.Id = "OfferInHeader_ListView" Then
+        If View.Id = "OfferInHeader_ListView_NotEditable" Or View.Id = "CRM_Opportunities_OfferInHeader_ListView" Then
             Frame.GetController(Of OffersInVC).aOfferIn_ChangeState.Active.SetItemValue("", False)
             RemoveHandler View.SelectionChanged, AddressOf OfferInHeader_OfferInRows_ListView_SelectionChanged
         End If
@@ -278,11 +278,11 @@ Partial Public Class OffersInVC
             If _prevRow IsNot Nothing Then
                 _actOfferInRow.RowIndex -= 1
                 _prevRow.RowIndex += 1
+                '
+                _prevRow.Save()
+                _actOfferInRow.Save()
+                _objectSpace.CommitChanges()
             End If
-            '
-            _prevRow.Save()
-            _actOfferInRow.Save()
-            _objectSpace.CommitChanges()
         End If
     End Sub
     '
@@ -309,11 +309,11 @@ Partial Public Class OffersInVC
             If _nextRow IsNot Nothing Then
                 _actOfferInRow.RowIndex += 1
                 _nextRow.RowIndex -= 1
+                '
+                _nextRow.Save()
+                _actOfferInRow.Save()
+                _objectSpace.CommitChanges()
             End If
-            '
-            _nextRow.Save()
-            _actOfferInRow.Save()
-            _objectSpace.CommitChanges()
         End If
     End Sub
     '
@@ -367,6 +367,7 @@ Partial Public Class OffersInVC
             ' selected row. Its lookup values are taken into that space with GetObject.
             e.View = Application.CreateDetailView(newos, "OfferInRows_ChangeGroup_DetailView", False, _ChngGrp)
         Else
+            _noselect = False
             Throw New UserFriendlyException("Nincs kijelölt elem!")
         End If
     End Sub
@@ -632,10 +633,10 @@ Partial Public Class OffersInVC
                 _act.OfferInRows = _actFromOfferInRows.OfferInRows
                 _act.Products = _actFromOfferInRows.OfferInRows.Product
                 _act.QTT = _dosQTT
-                ' VAT and Units come from the product, not the offer row. Prices come from the
-                ' offer row's final prices, and discounts are zero.
-                _act.VAT = _actFromOfferInRows.OfferInRows.Product.VAT
-                _act.Units = _actFromOfferInRows.OfferInRows.Product.Units
+                ' VAT and Units come from the product, or from the offer row when it has no
+                ' product. Prices come from the offer row's final prices, and discounts are zero.
+                _act.VAT = If(_actFromOfferInRows.OfferInRows.Product IsNot Nothing, _actFromOfferInRows.OfferInRows.Product.VAT, _actFromOfferInRows.OfferInRows.VAT)
+                _act.Units = If(_actFromOfferInRows.OfferInRows.Product IsNot Nothing, _actFromOfferInRows.OfferInRows.Product.Units, _actFromOfferInRows.OfferInRows.Units)
                 _act.ListPriceHUF = _actFromOfferInRows.OfferInRows.FinalPriceHUF
                 _act.ListPriceDEV = _actFromOfferInRows.OfferInRows.FinalPriceDEV
                 _act.DiscountPriceHUF = 0
@@ -656,6 +657,7 @@ Partial Public Class OffersInVC
             dvsvp.TargetWindow = TargetWindow.NewWindow
             Application.ShowViewStrategy.ShowView(dvsvp, svs)
         Catch ex As Exception
+            View.ObjectSpace.Rollback()
             MsgBox(ex.Message)
         End Try
     End Sub
