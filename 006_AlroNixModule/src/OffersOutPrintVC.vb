@@ -273,27 +273,31 @@ Public Class OffersOutPrintVC
 
         Dim _MemoryStream1 As FileStream
         _MemoryStream1 = New FileStream(_FileName, FileMode.Create)
-        report.ExportToPdf(_MemoryStream1)
-
-        ' Closing flushes the PDF and releases the write handle before the file is reopened for
-        ' reading.
-        _MemoryStream1.Close()
+        Try
+          report.ExportToPdf(_MemoryStream1)
+        Finally
+          ' Closing flushes the PDF and releases the write handle before the file is reopened for
+          ' reading.
+          _MemoryStream1.Close()
+        End Try
 
         _MemoryStream1 = New FileStream(_FileName, FileMode.Open, FileAccess.Read)
         Dim mySr As New StreamReader(_MemoryStream1)
-        ' Rewinds to the start so that LoadFromStream copies the whole file.
-        _MemoryStream1.Seek(0, SeekOrigin.Begin)
+        Try
+          ' Rewinds to the start so that LoadFromStream copies the whole file.
+          _MemoryStream1.Seek(0, SeekOrigin.Begin)
 
-        ' Each export creates a new FileData and points the offer at it instead of reusing the
-        ' previous one.
-        _currObjOfferOut.PDF_Original = New FileData(objSpace.Session)
-        _currObjOfferOut.PDF_Original.LoadFromStream(_FileName, _MemoryStream1)
-        ' Set after LoadFromStream, which stored the full temp path as the name, so that the
-        ' attachment keeps only the bare file name.
-        _currObjOfferOut.PDF_Original.FileName = (GeneralFunction.CorrectFileName(_currObjOfferOut.DocumentNumber)) & ".pdf"
-
-        mySr.Close()
-        _MemoryStream1.Close()
+          ' Each export creates a new FileData and points the offer at it instead of reusing the
+          ' previous one.
+          _currObjOfferOut.PDF_Original = New FileData(objSpace.Session)
+          _currObjOfferOut.PDF_Original.LoadFromStream(_FileName, _MemoryStream1)
+          ' Set after LoadFromStream, which stored the full temp path as the name, so that the
+          ' attachment keeps only the bare file name.
+          _currObjOfferOut.PDF_Original.FileName = (GeneralFunction.CorrectFileName(_currObjOfferOut.DocumentNumber)) & ".pdf"
+        Finally
+          mySr.Close()
+          _MemoryStream1.Close()
+        End Try
 
         ' Saves the new FileData and the header's link to it in one commit.
         objSpace.CommitChanges()
