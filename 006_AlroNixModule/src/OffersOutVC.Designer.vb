@@ -279,7 +279,7 @@ Partial Class OffersOutVC
     Me.aOfferOut_RecalculateDEV.ConfirmationMessage = Nothing
     Me.aOfferOut_RecalculateDEV.Id = "aOfferOut_RecalculateDEV"
     Me.aOfferOut_RecalculateDEV.TargetObjectType = GetType(OfferOutHeader)
-    Me.aOfferOut_RecalculateDEV.TargetViewType = DevExpress.ExpressApp.ViewType.ListView
+    Me.aOfferOut_RecalculateDEV.TargetViewType = DevExpress.ExpressApp.ViewType.DetailView
     Me.aOfferOut_RecalculateDEV.ToolTip = Nothing
     Me.aOfferOut_RecalculateDEV.TypeOfView = GetType(DevExpress.ExpressApp.DetailView)
     '
