@@ -215,7 +215,7 @@ Partial Public Class OffersOutVC
         Frame.GetController(Of CloneObjectViewController).Active.SetItemValue("", True)
       End If
 
-    If View.Id = "OfferOutHeader_ListView_NotEditable" Then
+    If View.Id = "OfferOutHeader_ListView_NotEditable" Or View.Id = "CRM_Opportunities_OfferOutHeader_ListView" Then
       Frame.GetController(Of CloneObjectViewController).Active.SetItemValue("", True)
       Frame.GetController(Of OffersOutVC).aOfferOut_ChangeState.Active.SetItemValue("", False)
       RemoveHandler View.SelectionChanged, AddressOf OfferOutHeader_OfferOutRows_ListView_SelectionChanged
@@ -223,6 +223,7 @@ Partial Public Class OffersOutVC
     If View.Id = "OfferOutHeader_OfferOutRows_ListView" Then
       Frame.GetController(Of OffersOutVC).aOffersOut_ChangeRows.Active.SetItemValue("", False)
       Frame.GetController(Of OffersOutVC).aImportRecipe.Active.SetItemValue("", False)
+      RemoveHandler View.SelectionChanged, AddressOf OfferOutHeader_OfferOutRows_ListView_SelectionChanged
     End If
     If View.Id Like "OrderInHeaderFromOfferOutRowsHeader_OrderInHeaderFromOfferOutRowsRows_ListView" Then
       Frame.GetController(Of DeleteObjectsViewController).Active.SetItemValue("", True)
@@ -380,8 +381,8 @@ Partial Public Class OffersOutVC
         End If
 
 
-        Dim msg As MailMessage = New MailMessage()
-        Dim smtp As SmtpClient = New SmtpClient(wp.SMTPHost)
+        Using msg As MailMessage = New MailMessage()
+        Using smtp As SmtpClient = New SmtpClient(wp.SMTPHost)
 
         msg.From = New MailAddress(wp.Email_SupportAdmin)
       ' The contact's address is used first, then the customer's. With neither, the exception goes
@@ -415,6 +416,8 @@ Partial Public Class OffersOutVC
           smtp.Send(msg)
         End If
       End If
+        End Using
+        End Using
       Catch ex As Exception
           ' A parameterless StackFrame describes the current method, so the log records this
           ' handler's name.
@@ -586,7 +589,7 @@ Partial Public Class OffersOutVC
     Dim row As OfferOutRows
     Dim b As String
 
-    If offerout.DocumentNumber.Contains(" -> ") Then
+    If Not String.IsNullOrEmpty(offerout.DocumentNumber) AndAlso offerout.DocumentNumber.Contains(" -> ") Then
 
       ' InStr is 1-based and String.Remove is 0-based, hence the -2 and +2. For "A-12 -> 1", InStr
       ' gives 6, and Remove(4, 5) drops " -> 1", leaving "A-12".
@@ -620,7 +623,7 @@ Partial Public Class OffersOutVC
     ' The count covers every offer whose number starts with the base. If only the original
     ' matches, the clone becomes "<number> -> 1". Otherwise it becomes "<base> -> <count>": with
     ' "A-12" and "A-12 -> 1" present, the clone is "A-12 -> 2".
-    If offeroutnumbers.Count > 0 Then
+    If b <> "" AndAlso offeroutnumbers.Count > 0 Then
       If offeroutnumbers.Count = 1 Then
         offeroutclone.DocumentNumber = offerout.DocumentNumber + " -> " + offeroutnumbers.Count.ToString
       Else
@@ -1228,6 +1231,7 @@ Partial Public Class OffersOutVC
   End Sub
 
   Private Sub aImportRecipe_Execute(ByVal sender As Object, ByVal e As DevExpress.ExpressApp.Actions.PopupWindowShowActionExecuteEventArgs) Handles aImportRecipe.Execute
+    Dim created As New ArrayList
     Try
       Dim popup As ImportRecipePopUp = TryCast(e.PopupWindow.View.SelectedObjects(0), ImportRecipePopUp)
       Dim os As XPObjectSpace = TryCast(View.ObjectSpace, XPObjectSpace)
@@ -1246,6 +1250,7 @@ Partial Public Class OffersOutVC
           offeroutsub.OfferOutHeader = offerout
           offeroutsub.CanChangeProperty = False
           offeroutsub.RowType = eRowType.IsProduct
+          created.Add(offeroutsub)
           offeroutsub.RowGroup1 = rf.RowGroup1
           offeroutsub.RowGroup2 = rf.RowGroup2
           offeroutsub.Product = rf.Products
@@ -1268,6 +1273,7 @@ Partial Public Class OffersOutVC
           offeroutsub.OfferOutHeader = offerout
           offeroutsub.CanChangeProperty = False
           offeroutsub.RowType = eRowType.IsOther
+          created.Add(offeroutsub)
           offeroutsub.RowGroup1 = ro.RowGroup1
           offeroutsub.RowGroup2 = ro.RowGroup2
           offeroutsub.ShortName = ro.ShortName
@@ -1290,6 +1296,7 @@ Partial Public Class OffersOutVC
       os.CommitChanges()
 
     Catch ex As Exception
+      If created.Count > 0 Then View.ObjectSpace.Delete(created)
       MsgBox(ex.Message, MsgBoxStyle.Critical, String.Format(CaptionHelper.GetLocalizedText("Exceptions\AlroNixExceptions", "MsgBoxCheckItAgain")))
     End Try
   End Sub
