@@ -46,7 +46,7 @@ Public Class Offices
         For Each obj As LocalityLists In LocalityLists
             _AreaNetto += obj.AreaNetto
             _AreaNettoUnder190 += obj.AreaUnder190
-            _PriceBruttoHUF += Me.PriceBruttoHUF + (obj.AreaNetto * _AreaPriceNettoHUF)
+            _PriceBruttoHUF += (obj.AreaNetto * _AreaPriceNettoHUF)
         Next
 
         ' Only a new record gets hierarchy nodes. A UniqueTag of "*" skips them, which leaves
