@@ -50,7 +50,7 @@ Public Class OnlineCassa
             Return _APNumber
         End Get
         Set(ByVal value As String)
-            SetPropertyValue(Of String)("_APNumber", _APNumber, value)
+            SetPropertyValue(Of String)("APNumber", _APNumber, value)
         End Set
     End Property
 
