@@ -137,6 +137,9 @@ Public Class OperationLog_ViewLogs_PopUp
             Dim UserLogged = Session.GetObjectByKey(Of User)(Session.GetKeyValue(SecuritySystem.CurrentUser))
 
             Dim LoggedContact As Contacts = Session.FindObject(Of Contacts)(CriteriaOperator.Parse("User=?", UserLogged))
+            If LoggedContact Is Nothing Then
+                Return New XPCollection(Of WorkPlace)(Session, CriteriaOperator.Parse("1=2"))
+            End If
             Dim Subcontractor As Subcontractor = Session.FindObject(Of Subcontractor)(CriteriaOperator.Parse("Customers=?", LoggedContact.Customers))
             ' "1=2" is left in place when the subcontractor has no customers, so the picker offers
             ' nothing.
