@@ -31,9 +31,10 @@ Public Class OperationalLog
         ' to objects in the same session.
         _LoggedUser = Session.GetObjectByKey(Of User)(Session.GetKeyValue(SecuritySystem.CurrentUser))
         _LoggedContacts = Session.FindObject(Of Contacts)(CriteriaOperator.Parse("User=?", _LoggedUser))
-        ' Assumes the current user has a Contacts record. Without one, reading Customers here
-        ' fails.
-        _LoggedSubcontractor = Session.FindObject(Of Subcontractor)(CriteriaOperator.Parse("Customers=?", _LoggedContacts.Customers))
+        ' When the current user has no Contacts record, no subcontractor is looked up.
+        If _LoggedContacts IsNot Nothing Then
+            _LoggedSubcontractor = Session.FindObject(Of Subcontractor)(CriteriaOperator.Parse("Customers=?", _LoggedContacts.Customers))
+        End If
     End Sub
 
     Protected Overrides Sub OnSaving()
@@ -237,18 +238,18 @@ Public Class OperationalLog
     Dim _LoggedSubcontractor As Subcontractor
 
     ''' <summary>
-    ''' Returns Nothing until CustomersFrom is chosen. Otherwise it returns the CustomersFrom
+    ''' Returns Nothing until CustomersFrom is chosen, or when no subcontractor was found. Otherwise it returns the CustomersFrom
     ''' workplaces that appear in the logged subcontractor's SubcontractorCustomers rows.
     ''' </summary>
     <VisibleInListView(False)>
     Private ReadOnly Property WorkPlace_Collection As XPCollection(Of WorkPlace)
         Get
-            If Me.CustomersFrom Is Nothing Then Return Nothing
+            If Me.CustomersFrom Is Nothing OrElse _LoggedSubcontractor Is Nothing Then Return Nothing
             Dim ListWorkplace As New XPCollection(Of WorkPlace)(Session, CriteriaOperator.Parse("CustomersFrom.Oid=?", Me.CustomersFrom.Oid))
             ' "1=2" matches nothing, giving an empty collection that is filled by hand below.
             Dim ReturnListWorkplace As New XPCollection(Of WorkPlace)(Session, CriteriaOperator.Parse("1=2"))
             Dim AddedOid As New ArrayList
-            ' Requires _LoggedSubcontractor to be set once CustomersFrom is chosen.
+            ' _LoggedSubcontractor is set here, as checked above.
             Dim ListSubcontractorCustomers As New XPCollection(Of SubcontractorCustomers)(Session, CriteriaOperator.Parse("Subcontractor.Oid=?", _LoggedSubcontractor.Oid))
 
             AddedOid.Clear()
