@@ -87,11 +87,14 @@ Public Class OperationalLog_VC
 
             Dim LoggedContact As Contacts = os.FindObject(Of Contacts)(CriteriaOperator.Parse("User=?", GLoggedUser))
 
-            Dim loggedSubcontractor As Subcontractor = os.FindObject(Of Subcontractor)(CriteriaOperator.Parse("Customers=?", LoggedContact.Customers))
+            Dim loggedSubcontractor As Subcontractor = Nothing
+            If LoggedContact IsNot Nothing Then
+                loggedSubcontractor = os.FindObject(Of Subcontractor)(CriteriaOperator.Parse("Customers=?", LoggedContact.Customers))
+            End If
 
             Dim listCollectionSource As CollectionSource = DirectCast(TryCast(View, ListView).CollectionSource, CollectionSource)
             Dim Str As String = "WorkPlace.Oid in('"
-            If loggedSubcontractor.SubcontractorCustomers.Count > 0 Then
+            If loggedSubcontractor IsNot Nothing AndAlso loggedSubcontractor.SubcontractorCustomers.Count > 0 Then
                 For Each Obbj As SubcontractorCustomers In loggedSubcontractor.SubcontractorCustomers
                     If Not Obbj.Workplace Is Nothing Then
                         Str += Obbj.Workplace.Oid.ToString & "','"
@@ -129,7 +132,10 @@ Public Class OperationalLog_VC
 
             Dim LoggedContactOSV As Contacts = osv.FindObject(Of Contacts)(CriteriaOperator.Parse("User=?", GLoggedUserOSV))
 
-            Dim WP As WorkPlace = osv.FindObject(Of WorkPlace)(CriteriaOperator.Parse("Customers=? and OperationalLogType='General'", LoggedContactOSV.Customers))
+            Dim WP As WorkPlace = Nothing
+            If LoggedContactOSV IsNot Nothing Then
+                WP = osv.FindObject(Of WorkPlace)(CriteriaOperator.Parse("Customers=? and OperationalLogType='General'", LoggedContactOSV.Customers))
+            End If
 
             Dim supportCollectionSource As CollectionSource = DirectCast(TryCast(View, ListView).CollectionSource, CollectionSource)
             Dim Str As String = ""
@@ -154,7 +160,10 @@ Public Class OperationalLog_VC
 
                 Dim LoggedContactOSV1 As Contacts = osv1.FindObject(Of Contacts)(CriteriaOperator.Parse("User=?", GLoggedUserOSV1))
 
-                Dim WP1 As WorkPlace = osv1.FindObject(Of WorkPlace)(CriteriaOperator.Parse("Customers=? and OperationalLogType='HFR'", LoggedContactOSV1.Customers))
+                Dim WP1 As WorkPlace = Nothing
+                If LoggedContactOSV1 IsNot Nothing Then
+                    WP1 = osv1.FindObject(Of WorkPlace)(CriteriaOperator.Parse("Customers=? and OperationalLogType='HFR'", LoggedContactOSV1.Customers))
+                End If
 
                 Dim collectionSource1 As CollectionSource = DirectCast(TryCast(View, ListView).CollectionSource, CollectionSource)
                 Dim Str1 As String = ""
