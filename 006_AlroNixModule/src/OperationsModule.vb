@@ -300,8 +300,8 @@ End Class
 <CreatableItem(False)> _
 <NonPersistent()> _
 <Appearance("CustomertQualificationPopUp - Disable FromCustomers and FromOperations", AppearanceItemType.ViewItem, "1=1", TargetItems:="FromOperations;FromOperations", Visibility:=ViewItemVisibility.Show)> _
-<Appearance("CustomertQualificationPopUp - Disable Customers when FromCustomers=True", AppearanceItemType.ViewItem, "FromCustomers=True", TargetItems:="Customers", Visibility:=ViewItemVisibility.Show)> _
-<Appearance("CustomertQualificationPopUp - Disable Operations when FromOperations=True", AppearanceItemType.ViewItem, "FromOperations=True", TargetItems:="Operations", Visibility:=ViewItemVisibility.Show)> _
+<Appearance("CustomertQualificationPopUp - Disable Customers when FromCustomers=True", AppearanceItemType.ViewItem, "FromCustomers=True", TargetItems:="Customers", Visibility:=ViewItemVisibility.Show, Enabled:=False)> _
+<Appearance("CustomertQualificationPopUp - Disable Operations when FromOperations=True", AppearanceItemType.ViewItem, "FromOperations=True", TargetItems:="Operations", Visibility:=ViewItemVisibility.Show, Enabled:=False)> _
 Public Class CustomersQualificationPopUp
     Inherits BaseObject
     Sub New(ByVal session As Session)
