@@ -183,6 +183,7 @@ Partial Public Class OrderInAcknowledgementVC
         ' Persistence validation is switched off for the build and commit below. It is switched
         ' back on after CommitChanges with the same empty key.
         Me.Frame.GetController(Of DevExpress.ExpressApp.Validation.PersistenceValidationController)().Active.SetItemValue("", False)
+        Try
         Dim os As XPObjectSpace = TryCast(Me.View.ObjectSpace, XPObjectSpace)
         Dim SelectedContractsFromAcknowledgement_PopUp As ContractsFromAcknowledgement_PopUp = TryCast(e.PopupWindow.View.SelectedObjects(0), ContractsFromAcknowledgement_PopUp)
         ' The template is loaded again by Oid because the popup object lives in its own object
@@ -218,7 +219,9 @@ Partial Public Class OrderInAcknowledgementVC
         Next
 
         os.CommitChanges()
+        Finally
         Me.Frame.GetController(Of DevExpress.ExpressApp.Validation.PersistenceValidationController)().Active.SetItemValue("", True)
+        End Try
 
     End Sub
 
@@ -245,8 +248,8 @@ Partial Public Class OrderInAcknowledgementVC
                 Next
             Else '0-tól nagyobb a Rowindex
                 ' If any row is still at 0, the whole list is renumbered from 1 instead of moving
-                ' the selected row. This loop sets no sort, so the collection's current order
-                ' decides the new numbers.
+                ' the selected row. This loop sorts by RowIndex first, so the new numbers keep
+                ' the current row order.
                 Dim VAN As Boolean = False
                 For Each item As OrderInAcknowledgementRows In SelectedAcknowledgementRow.OrderInAcknowledgementHeader.OrderInAcknowledgementRows
                     If item.RowIndex = 0 Then
@@ -256,6 +259,7 @@ Partial Public Class OrderInAcknowledgementVC
                 Next
                 If VAN = True Then
                     Dim i As Long = 1
+                    SelectedAcknowledgementRow.OrderInAcknowledgementHeader.OrderInAcknowledgementRows.Sorting.Add(New SortProperty("RowIndex", DevExpress.Xpo.DB.SortingDirection.Ascending))
                     For Each item As OrderInAcknowledgementRows In SelectedAcknowledgementRow.OrderInAcknowledgementHeader.OrderInAcknowledgementRows
                         item.RowIndex = i
                         i = i + 1
@@ -312,6 +316,7 @@ Partial Public Class OrderInAcknowledgementVC
                 If VAN = True Then
 
                     Dim i As Long = 1
+                    SelectedAcknowledgementRow.OrderInAcknowledgementHeader.OrderInAcknowledgementRows.Sorting.Add(New SortProperty("RowIndex", DevExpress.Xpo.DB.SortingDirection.Ascending))
                     For Each item As OrderInAcknowledgementRows In SelectedAcknowledgementRow.OrderInAcknowledgementHeader.OrderInAcknowledgementRows
                         item.RowIndex = i
                         i = i + 1
