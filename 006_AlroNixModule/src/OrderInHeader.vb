@@ -707,12 +707,11 @@ Public Class OrderInHeader
 
         '2. Osszesites normal row
         Dim _select As New XPQuery(Of OrderInRows)(_ocur.Session)
-        ' Normal rows are grouped by their product's VAT, while other rows below are grouped by
-        ' the row's own VAT. Netto is (list price minus discount price) times quantity, summed per
-        ' group.
+        ' Normal rows, like other rows below, are grouped by the row's own VAT. Netto is (list
+        ' price minus discount price) times quantity, summed per group.
         For Each itm In (From orderinrow In _select
             Where orderinrow.OrderInHeader.Oid = _OrderInHeader.Oid
-            Group By VAT = orderinrow.Products.VAT Into NettoHUF = Sum((orderinrow.ListPriceHUF - orderinrow.DiscountPriceHUF) * orderinrow.QTT), NettoDEV = Sum((orderinrow.ListPriceDEV - orderinrow.DiscountPriceDEV) * orderinrow.QTT), PriceDEVonly = Sum(orderinrow.ListPriceDEV), PriceHUF = Max(orderinrow.DiscountPriceHUF * orderinrow.QTT))
+            Group By VAT = orderinrow.VAT Into NettoHUF = Sum((orderinrow.ListPriceHUF - orderinrow.DiscountPriceHUF) * orderinrow.QTT), NettoDEV = Sum((orderinrow.ListPriceDEV - orderinrow.DiscountPriceDEV) * orderinrow.QTT), PriceDEVonly = Sum(orderinrow.ListPriceDEV), PriceHUF = Max(orderinrow.DiscountPriceHUF * orderinrow.QTT))
             _OrderInHeaderVAT = _ocur.CreateObject(Of OrderInHeaderVAT)()
             _OrderInHeaderVAT.OrderInHeader = _OrderInHeader
             ' HUF is rounded to whole units and DEV to two decimals, halves away from zero. For
