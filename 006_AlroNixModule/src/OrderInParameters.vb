@@ -295,7 +295,7 @@ Public Class OrderInParameters
 			Return _Controlling_RowsOther_Default
 		End Get
 		Set(value As Controlling)
-			SetPropertyValue("Controlling_RowsOther_Default", _Controlling_RowsOther_Default, value)
+			SetPropertyValue("Controlling_OtherRows_Default", _Controlling_RowsOther_Default, value)
 		End Set
 	End Property
 	Private _Controlling_InvoiceAdvance_Default As Controlling
