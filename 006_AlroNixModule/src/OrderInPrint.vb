@@ -19,6 +19,7 @@ Partial Public Class OrderInPrint
    Private Sub aOrderInPrint_Execute(ByVal sender As Object, ByVal e As DevExpress.ExpressApp.Actions.SimpleActionExecuteEventArgs) Handles aOrderInPrint.Execute
       Dim os As XPObjectSpace = TryCast(View.ObjectSpace, XPObjectSpace)
       ' Only the first selected object is used. Any other type does nothing.
+      If View.SelectedObjects.Count = 0 Then Return
       Dim _OrderInAcknowledgementHeader As OrderInAcknowledgementHeader = _
      TryCast(View.SelectedObjects(0), OrderInAcknowledgementHeader)
       If Not _OrderInAcknowledgementHeader Is Nothing Then
