@@ -93,7 +93,28 @@ Public Class OrderInRows
 
         End If
 
+        ' A sheet this row was moved away from no longer counts the row's amount.
+        If _PreviousAPCSheetByProducts IsNot Nothing AndAlso _PreviousAPCSheetByProducts IsNot APCSheetByProducts Then
+            RecalculateFunding(_PreviousAPCSheetByProducts)
+            Session.CommitTransaction()
+        End If
+        _PreviousAPCSheetByProducts = Nothing
 
+
+    End Sub
+
+    Friend Shared Sub RecalculateFunding(ByVal _p_APCSheetByProducts As APCSheetByProducts)
+        _p_APCSheetByProducts.FundingAmountUsedHUF = 0
+        Dim xcOrderInRows As XPCollection(Of OrderInRows) = New XPCollection(Of OrderInRows)(_p_APCSheetByProducts.Session, CriteriaOperator.Parse("APCSheetByProducts=?", _p_APCSheetByProducts))
+        For Each itmOrderInRows As OrderInRows In xcOrderInRows
+            _p_APCSheetByProducts.FundingAmountUsedHUF += itmOrderInRows.SumPriceBruttoHUF
+        Next
+        Dim xcOrderInRowsOther As XPCollection(Of OrderInRowsOther) = New XPCollection(Of OrderInRowsOther)(_p_APCSheetByProducts.Session, CriteriaOperator.Parse("APCSheetByProducts=?", _p_APCSheetByProducts))
+        For Each itmOrderInRowsOther As OrderInRowsOther In xcOrderInRowsOther
+            _p_APCSheetByProducts.FundingAmountUsedHUF += itmOrderInRowsOther.SumPriceBruttoHUF
+        Next
+        _p_APCSheetByProducts.FundingAmountAvailableHUF = _p_APCSheetByProducts.FundingAmountHUF - _p_APCSheetByProducts.FundingAmountUsedHUF
+        _p_APCSheetByProducts.Save()
     End Sub
 
     Protected Overrides Sub OnDeleted()
@@ -517,11 +538,14 @@ Public Class OrderInRows
 
             Dim result As Double = 0
 
-            ' The percentage is derived from the HUF prices only. A zero list price yields 0
+            ' The percentage is derived from the HUF prices, or from the DEV prices when no HUF
+            ' list price is set. A zero list price yields 0
             ' rather than dividing by zero. For example, 1,235 / 12,345 * 100 = 10.004, which
             ' shows as 10.
             If Me.ListPriceHUF <> 0 Then
                 result = Me.DiscountPriceHUF / Me.ListPriceHUF * 100
+            ElseIf Me.ListPriceDEV <> 0 Then
+                result = Me.DiscountPriceDEV / Me.ListPriceDEV * 100
             End If
 
             Return Math.Round(result, 2, MidpointRounding.AwayFromZero)
@@ -531,12 +555,16 @@ Public Class OrderInRows
 
 
     Private _APCSheetByProducts As APCSheetByProducts
+    Private _PreviousAPCSheetByProducts As APCSheetByProducts
     Public Property APCSheetByProducts() As APCSheetByProducts
         Get
             Return _APCSheetByProducts
         End Get
         Set(ByVal value As APCSheetByProducts)
-            SetPropertyValue(Of APCSheetByProducts)("APCSheetByProducts", _APCSheetByProducts, value)
+            Dim oldValue As APCSheetByProducts = _APCSheetByProducts
+            If SetPropertyValue(Of APCSheetByProducts)("APCSheetByProducts", _APCSheetByProducts, value) AndAlso Not IsLoading AndAlso _PreviousAPCSheetByProducts Is Nothing Then
+                _PreviousAPCSheetByProducts = oldValue
+            End If
         End Set
     End Property
 

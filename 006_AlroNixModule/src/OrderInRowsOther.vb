@@ -67,6 +67,13 @@ Public Class OrderInRowsOther
             Me.Session.CommitTransaction()
         End If
 
+        ' A sheet this row was moved away from no longer counts the row's amount.
+        If _PreviousAPCSheetByProducts IsNot Nothing AndAlso _PreviousAPCSheetByProducts IsNot Me.APCSheetByProducts Then
+            OrderInRows.RecalculateFunding(_PreviousAPCSheetByProducts)
+            Me.Session.CommitTransaction()
+        End If
+        _PreviousAPCSheetByProducts = Nothing
+
     End Sub
 
 
@@ -434,10 +441,14 @@ Public Class OrderInRowsOther
             Return _APCSheetByProducts
         End Get
         Set(ByVal value As APCSheetByProducts)
-            SetPropertyValue("APCSheetByProducts", _APCSheetByProducts, value)
+            Dim oldValue As APCSheetByProducts = _APCSheetByProducts
+            If SetPropertyValue("APCSheetByProducts", _APCSheetByProducts, value) AndAlso Not IsLoading AndAlso _PreviousAPCSheetByProducts Is Nothing Then
+                _PreviousAPCSheetByProducts = oldValue
+            End If
         End Set
     End Property
     Private _APCSheetByProducts As APCSheetByProducts
+    Private _PreviousAPCSheetByProducts As APCSheetByProducts
 
 #Region "Procedures"
 
