@@ -118,7 +118,7 @@ Public Class OrderInRowsOtherVC
         Me.aInsertServicesToOrderIn.Tag = Nothing
         Me.aInsertServicesToOrderIn.TargetObjectsCriteria = Nothing
         Me.aInsertServicesToOrderIn.TargetObjectType = GetType(OrderInRowsOther)
-        Me.aInsertServicesToOrderIn.TargetViewId = ""
+        Me.aInsertServicesToOrderIn.TargetViewId = "OrderInHeader_OrderInRowsOther_ListView"
         Me.aInsertServicesToOrderIn.ToolTip = Nothing
         Me.aInsertServicesToOrderIn.TypeOfView = GetType(DevExpress.ExpressApp.View)
 
@@ -254,7 +254,7 @@ Public Class OrderInRowsOtherVC
                 loccOrderInRowsOtherKicserel.RowIndex += 1
             End If
 
-            loccOrderInRowsOtherKicserel.Save()
+            loccOrderInRowsOtherKicserel?.Save()
             loccOrderInRowsOther.Save()
             os.CommitChanges()
             Me.View.Refresh()
@@ -281,7 +281,7 @@ Public Class OrderInRowsOtherVC
                 loccOrderInRowsOtherKicserel.RowIndex -= 1
             End If
 
-            loccOrderInRowsOtherKicserel.Save()
+            loccOrderInRowsOtherKicserel?.Save()
             loccOrderInRowsOther.Save()
             os.CommitChanges()
             Me.View.Refresh()
