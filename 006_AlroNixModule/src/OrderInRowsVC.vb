@@ -39,6 +39,9 @@ Public Class OrderInRowsVC
         If View.Id = "ORI_ChangeQTT_PopUp_DetailView" Then
             RemoveHandler Frame.GetController(Of DialogController).AcceptAction.Executing, AddressOf ORI_ChangeQTT_PopUp_DetailView_AcceptAction_Executing
         End If
+        If View.Id = "OrderInRowsAdvanceBallanceInfo_ListView" Then
+            RemoveHandler Frame.GetController(Of RefreshController).RefreshAction.Executed, AddressOf OrderInRowsAdvanceBallanceInfo_ListView_RefreshAction_Executed
+        End If
     End Sub
 
     Private Sub aMoveOrderInRowsToOtherOrderInHeader_CustomizePopupWindowParams(ByVal sender As Object, ByVal e As DevExpress.ExpressApp.Actions.CustomizePopupWindowParamsEventArgs) Handles aMoveOrderInRowsToOtherOrderInHeader.CustomizePopupWindowParams
@@ -132,7 +135,7 @@ Public Class OrderInRowsVC
             .QTT_Storaged_Will = _oi.QTT_Storaged_Will
             .OrderInRows = _os.GetObject(Of OrderInRows)(_oi)
         End With
-        e.View = Application.CreateDetailView(_os, "ORI_ChangeQTT_PopUp_DetailView", False, _BF)
+        e.View = Application.CreateDetailView(_os, "ORI_ChangeQTT_PopUp_DetailView", True, _BF)
     End Sub
 
     Private Sub aORI_ChangeQTT_Execute(ByVal sender As Object, ByVal e As DevExpress.ExpressApp.Actions.PopupWindowShowActionExecuteEventArgs) Handles aORI_ChangeQTT.Execute
