@@ -61,9 +61,10 @@ Partial Public Class OrderInToDisposeVC
 
 
     Private Sub aOrderToSetCustomerOrder_CustomizePopupWindowParams(sender As Object, e As DevExpress.ExpressApp.Actions.CustomizePopupWindowParamsEventArgs) Handles aOrderToSetCustomerOrder.CustomizePopupWindowParams
+        Dim os As XPObjectSpace = Nothing
         Try
             ' The popup gets its own object space, apart from the view's.
-            Dim os As XPObjectSpace = CType(Application.CreateObjectSpace, XPObjectSpace)
+            os = CType(Application.CreateObjectSpace, XPObjectSpace)
             Dim currentOrderOutDispose As OrderInToDispose = TryCast(View.SelectedObjects(0), OrderInToDispose)
 
             Dim dpeOrderInTo As ListPropertyEditor
@@ -83,6 +84,7 @@ Partial Public Class OrderInToDisposeVC
 
             e.View = Application.CreateListView("OrderOutHeader_ListView_Select", cs, False)
         Catch ex As Exception
+            If os IsNot Nothing Then os.Dispose()
             MsgBox(ex.Message)
         End Try
     End Sub
@@ -130,6 +132,7 @@ Partial Public Class OrderInToDisposeVC
                 os.CommitChanges()
             End If
         Catch ex As Exception
+            View.ObjectSpace.Rollback()
             MsgBox(ex.Message)
         Finally
             CType(Frame.GetController(Of PersistenceValidationController)(), PersistenceValidationController).Active.SetItemValue("", True)
@@ -137,8 +140,9 @@ Partial Public Class OrderInToDisposeVC
     End Sub
 
     Private Sub aOrderToIncoming_CustomizePopupWindowParams(sender As Object, e As DevExpress.ExpressApp.Actions.CustomizePopupWindowParamsEventArgs) Handles aOrderToIncoming.CustomizePopupWindowParams
+        Dim os As XPObjectSpace = Nothing
         Try
-            Dim os As XPObjectSpace = CType(Application.CreateObjectSpace, XPObjectSpace)
+            os = CType(Application.CreateObjectSpace, XPObjectSpace)
             Dim currentOrderOutDispose As OrderInToDispose = TryCast(View.SelectedObjects(0), OrderInToDispose)
 
             Dim dpeOrderInTo As ListPropertyEditor
@@ -153,11 +157,12 @@ Partial Public Class OrderInToDisposeVC
             cs.Criteria.Clear()
             ' Lists editable headers that share the customer order of the first selected line's
             ' existing outgoing header.
-            cs.Criteria("First") = CriteriaOperator.Parse("IsEditable=True AND CustomersOrder=?", TryCast(dpeOrderInTo.View.SelectedObjects(0), OrderInTo).OrderOutRows.OrderOutHeader.CustomersOrder)
+            cs.Criteria("First") = CriteriaOperator.Parse("IsEditable=True AND CustomersOrder=?", os.GetObject(TryCast(dpeOrderInTo.View.SelectedObjects(0), OrderInTo).OrderOutRows.OrderOutHeader.CustomersOrder))
             cs.EndUpdateCriteria()
             e.View = Application.CreateListView("OrderOutHeader_ListView", cs, False)
 
         Catch ex As Exception
+            If os IsNot Nothing Then os.Dispose()
             MsgBox(ex.Message)
         End Try
     End Sub
