@@ -347,6 +347,8 @@ ErrorHandler:
                         ' not yet committed.
                         Dim so As XPCollection(Of StorageOutRowsInRows) = New XPCollection(Of StorageOutRowsInRows)(PersistentCriteriaEvaluationBehavior.InTransaction, os.Session, CriteriaOperator.Parse("StorageOutRows=?", os.GetObject(sr)))
                         For Each sori As StorageOutRowsInRows In so
+                            ' The whole issue is reversed, so a delivered row that was not selected stops it too.
+                            If sori.QTT_To_DeliveryOut > 0 Then Throw New Exception("Probléma merült fel a következő kitárolásokkal:" & vbCrLf & sr.RowIndex.ToString & " " & sr.Products.ShortName & " " & sr.QTT.ToString & vbCrLf & "Kérem, ellenőrizze!")
                             Dim aru As StorageComputed = os.FindObject(Of StorageComputed)(CriteriaOperator.Parse("Storage=? AND Products=?", os.GetObject(sh.Storage), os.GetObject(sr.Products)))
                             Dim os1 As XPCollection(Of StorageMoveEvents) = New XPCollection(Of StorageMoveEvents)(os.Session, CriteriaOperator.Parse("StorageInRows=? AND StorageOutRows=?", os.GetObject(sori.StorageInRows), os.GetObject(sr)))
                             ' Newest first, so os1(0) is the latest movement for this
@@ -407,6 +409,8 @@ ErrorHandler:
             Exit Sub
         Finally
             LockingModule.UnLockObject(ssUnlock, GetType(StorageComputed), "-", actUser)
+            ssUnlock.Dispose()
+            os.Dispose()
         End Try
     End Sub
 
