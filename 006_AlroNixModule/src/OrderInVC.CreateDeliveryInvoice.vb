@@ -144,6 +144,8 @@ Partial Public Class OrderInVC
             ' lock and any exception thrown before the lock was attempted, so UnLockObject is
             ' also called when this user never obtained the lock.
             LockingModule.UnLockObject(nUoW, GetType(StorageComputed), "-", OwnerUser)
+            nUoW.Dispose()
+            aOS.Dispose()
         End Try
     End Sub
 
