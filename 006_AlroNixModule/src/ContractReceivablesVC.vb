@@ -380,7 +380,7 @@ ErrHand:
                     ' HUF invoices use ReportData; every other currency uses ReportData_DEV.
                     If _currency.ShortName = "HUF" Then
                         Frame.GetController(Of DevExpress.ExpressApp.Reports.ReportServiceController).ShowPreview(_reportdata, theInOperator, True)
-                    Else
+                    ElseIf _reportdata_DEV IsNot Nothing Then
                         Frame.GetController(Of DevExpress.ExpressApp.Reports.ReportServiceController).ShowPreview(_reportdata_DEV, theInOperator, True)
                     End If
 

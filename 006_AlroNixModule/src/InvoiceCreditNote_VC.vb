@@ -446,7 +446,7 @@ Public Class InvoiceCreditNote_VC
                                 ' ReportData_DEV.
                                 If _InvoiceCurrency.ShortName = "HUF" Then
                                     Me.Frame.GetController(Of DevExpress.ExpressApp.Reports.ReportServiceController).ShowPreview(_ReportData, DevExpress.Data.Filtering.CriteriaOperator.Parse("InvoiceHeader.Oid=?", _newInvoiceHeader.Oid), True)
-                                Else
+                                ElseIf _ReportData_DEV IsNot Nothing Then
                                     Me.Frame.GetController(Of DevExpress.ExpressApp.Reports.ReportServiceController).ShowPreview(_ReportData_DEV, DevExpress.Data.Filtering.CriteriaOperator.Parse("InvoiceHeader.Oid=?", _newInvoiceHeader.Oid), True)
 
                                 End If

@@ -331,12 +331,12 @@ Partial Public Class OrderInVC
               Dim tmpReportDataDEV As ReportData = .InvoiceType.ReportData_DEV
               Dim tmpReportDataDEVEU As ReportData = .InvoiceType.ReportData_DEV_EU
               Dim cCurrencyName As CurrencyName = oInvoiceHeader.CurrencyName
-              ' Only the HUF report data is checked. For other currencies the DEV report is used
-              ' even if it is Nothing.
+              ' The HUF report data must be set. Other currencies preview only when the DEV report
+              ' is set too.
               If Not tmpReportDataHUF Is Nothing Or oInvoiceHeader Is Nothing Then
                 If cCurrencyName.ShortName = "HUF" Then
                   ServiceController.ShowPreview(tmpReportDataHUF, CriteriaOperator.Parse("InvoiceHeader.Oid=?", oInvoiceHeader.Oid), True)
-                Else
+                ElseIf Not tmpReportDataDEV Is Nothing Then
                   ServiceController.ShowPreview(tmpReportDataDEV, CriteriaOperator.Parse("InvoiceHeader.Oid=?", oInvoiceHeader.Oid), True)
                 End If
               End If

@@ -454,9 +454,10 @@ Partial Public Class OrderInVC
             End If
 
             ' HUF invoices use ReportData and other currencies use ReportData_DEV.
+            _ReportData = Nothing
             If _InvoiceHeader.CurrencyName.ShortName = "HUF" Then
                 _ReportData = os.FindObject(Of ReportData)(CriteriaOperator.Parse("Oid=?", _InvoiceHeader.InvoiceType.ReportData.Oid), True)
-            Else
+            ElseIf _InvoiceHeader.InvoiceType.ReportData_DEV IsNot Nothing Then
                 _ReportData = os.FindObject(Of ReportData)(CriteriaOperator.Parse("Oid=?", _InvoiceHeader.InvoiceType.ReportData_DEV.Oid), True)
             End If
             If _ReportData IsNot Nothing Then

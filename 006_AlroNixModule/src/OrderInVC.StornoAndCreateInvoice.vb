@@ -287,7 +287,7 @@ Partial Public Class OrderInVC
                     ' ReportData_DEV.
                     If Inv.CurrencyName.ShortName = "HUF" Then
                         Frame.GetController(Of ReportServiceController)().ShowPreview(ReportData, CriteriaOperator.Parse("InvoiceHeader.Oid=?", Inv.Oid), True)
-                    Else
+                    ElseIf ReportData_DEV IsNot Nothing Then
                         Frame.GetController(Of ReportServiceController)().ShowPreview(ReportData_DEV, CriteriaOperator.Parse("InvoiceHeader.Oid=?", Inv.Oid), True)
                     End If
                 End If
@@ -420,7 +420,7 @@ Partial Public Class OrderInVC
             ORIPopup.InvoiceType = InvoiceHeader.InvoiceType
             ' The APC flag comes from the order parameters. It decides whether the due date
             ' entered in the popup is used as it stands.
-            ORIPopup.IsAPCSheet = OrderInHeader.OrderInParameters.IsAPCSheet
+            If OrderInHeader.OrderInParameters IsNot Nothing Then ORIPopup.IsAPCSheet = OrderInHeader.OrderInParameters.IsAPCSheet
             ORIPopup.QualityOption = InvoiceHeader.QualityOption
 
             e.View = Me.Application.CreateDetailView(os, "ORI_Invoice_Popup_DetailView", False, ORIPopup)

@@ -68,7 +68,7 @@ Public Module ViewAttachments
                         If _CurrencyName.ShortName = "HUF" Then
                             ' The criteria limits the preview to this invoice's data.
                             _Frame.GetController(Of ReportServiceController)().ShowPreview(_ReportData, CriteriaOperator.Parse("InvoiceHeader=?", _InvoiceHeader), True)
-                        Else
+                        ElseIf _ReportData_DEV IsNot Nothing Then
                             _Frame.GetController(Of ReportServiceController)().ShowPreview(_ReportData_DEV, CriteriaOperator.Parse("InvoiceHeader=?", _InvoiceHeader), True)
                         End If
 

@@ -1096,7 +1096,7 @@ Partial Public Class WorkSheet_VC
                 ' The HUF sheets use the invoice type's ReportData layout and all other currencies
                 ' use ReportData_DEV. The preview is filtered to the new invoice only.
                 If _WorkSheet_Header.CurrencyName.ShortName = "HUF" Then _ReportData = _OS.FindObject(Of ReportData)(CriteriaOperator.Parse("Oid=?", _InvoiceHeader.InvoiceType.ReportData.Oid), True)
-                If _WorkSheet_Header.CurrencyName.ShortName <> "HUF" Then _ReportData = _OS.FindObject(Of ReportData)(CriteriaOperator.Parse("Oid=?", _InvoiceHeader.InvoiceType.ReportData_DEV.Oid), True)
+                If _WorkSheet_Header.CurrencyName.ShortName <> "HUF" AndAlso _InvoiceHeader.InvoiceType.ReportData_DEV IsNot Nothing Then _ReportData = _OS.FindObject(Of ReportData)(CriteriaOperator.Parse("Oid=?", _InvoiceHeader.InvoiceType.ReportData_DEV.Oid), True)
                 If _ReportData IsNot Nothing Then Frame.GetController(Of ReportServiceController).ShowPreview(_ReportData, CriteriaOperator.Parse("InvoiceHeader.Oid=?", _InvoiceHeader.Oid), True)
             End If
         Catch ex As NullReferenceException
