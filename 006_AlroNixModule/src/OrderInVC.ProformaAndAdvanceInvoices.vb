@@ -30,10 +30,11 @@ Partial Public Class OrderInVC
   ByVal sender As Object _
   , ByVal e As PopupWindowShowActionExecuteEventArgs _
   ) Handles aOrderIn_InvoiceRowFinalize.Execute
+    Dim os As XPObjectSpace = Nothing
     Try
       ' Changes are made in a separate object space, so the view is refreshed at the end to show
       ' them.
-      Dim os As XPObjectSpace = CType(Application.CreateObjectSpace, XPObjectSpace)
+      os = CType(Application.CreateObjectSpace, XPObjectSpace)
       Dim LPE As ListPropertyEditor
       LPE = CType(TryCast(View, DetailView).FindItem("InvoiceRows"), ListPropertyEditor)
       If LPE Is Nothing Then Throw New Exception("*Váratlan hiba történt, a folyamat megszakadt!")
@@ -99,14 +100,17 @@ Partial Public Class OrderInVC
 
       ' ReconfigurePCI runs only after both commits, in its own unit of work on the same data
       ' layer.
-      Dim unitofwork As New DevExpress.Xpo.UnitOfWork(os.Session.DataLayer)
-      GLFunctions.ReconfigurePCI(unitofwork, tmpInvoiceHeader.CustomersFrom, tmpInvoiceHeader.Customers _
-                                           , ePartnerType.eReceivables _
-                                           , tmpInvoiceHeader.ConnectInfo)
+      Using unitofwork As New DevExpress.Xpo.UnitOfWork(os.Session.DataLayer)
+        GLFunctions.ReconfigurePCI(unitofwork, tmpInvoiceHeader.CustomersFrom, tmpInvoiceHeader.Customers _
+                                             , ePartnerType.eReceivables _
+                                             , tmpInvoiceHeader.ConnectInfo)
+      End Using
       Dim rrp As RefreshController = CType(Frame.GetController(Of RefreshController), RefreshController)
       rrp.RefreshAction.DoExecute()
     Catch ex As Exception
       MsgBox(ex.Message, MsgBoxStyle.Critical, String.Format(CaptionHelper.GetLocalizedText("Exceptions\AlroNixExceptions", "MsgBoxCheckItAgain")))
+    Finally
+      If os IsNot Nothing Then os.Dispose()
     End Try
   End Sub
 #End Region
@@ -184,7 +188,7 @@ Partial Public Class OrderInVC
   , ByVal e As PopupWindowShowActionExecuteEventArgs _
   ) Handles aOrderInInvoiceAdvance.Execute
     ' Errors 13 (type mismatch) and 91 (object not set) resume at the next statement, so a
-    ' missing popup value or partner field skips only that assignment and the run goes on. Any
+    ' missing optional popup value or partner field skips only that assignment and the run goes on. Any
     ' other error stops the method as a UserFriendlyException.
     On Error GoTo Err_
     Dim os As XPObjectSpace = CType(View.ObjectSpace, XPObjectSpace)
@@ -213,6 +217,7 @@ Partial Public Class OrderInVC
           , Is = "03-Cassa" _
           , Is = "02-Bank"
 
+            If tmpOrderIn.OrderInParameters Is Nothing OrElse tmpOrderIn.OrderInParameters.InvoiceTypeAdvanced Is Nothing OrElse ihp.CurrencyName Is Nothing Then Throw New Exception("*Váratlan hiba történt, a folyamat megszakadt!")
             oInvoiceHeader.IsProforma = False
             oInvoiceHeader.IsEditable = False
 
@@ -286,6 +291,7 @@ Partial Public Class OrderInVC
               Case Else
                 oVAT = os.FindObject(Of VAT)(CriteriaOperator.Parse("DefaultForBusinnes"))
             End Select
+            If oVAT Is Nothing Then Throw New Exception("*Váratlan hiba történt, a folyamat megszakadt!")
 
             ' Math.Abs drops the balance sign, so -12700 and 12700 give the same price. HUF
             ' invoices set only HUF prices, while other currencies set both DEV and HUF.
@@ -325,6 +331,7 @@ Partial Public Class OrderInVC
             GLFunctions.ReconfigurePCI(unitofwork, oInvoiceHeader.CustomersFrom, oInvoiceHeader.Customers _
                                                  , ePartnerType.eReceivables _
                                                  , oInvoiceHeader.ConnectInfo)
+            unitofwork.Dispose()
             Dim ServiceController As ReportServiceController = Frame.GetController(Of ReportServiceController)
             With oInvoiceHeader
               Dim tmpReportDataHUF As ReportData = .InvoiceType.ReportData
