@@ -48,9 +48,7 @@ Partial Class OrderInVC
         ' Because of the Resume Next branches in the handler, objects built below can end up
         ' partly filled instead of the whole action failing.
         On Error GoTo err_aGenerateInvoiceFromOrderInFinal
-        ' The invoice is created before any of the checks. An early Exit Sub leaves it uncommitted
-        ' in the object space.
-        objInvoice = o_XPObjectSpace.CreateObject(Of InvoiceHeader)()
+        ' The invoice is created only after all the checks below have passed.
         objOrderIn = o_XPObjectSpace.GetObject(Of OrderInHeader)(View.SelectedObjects(0))
 
         ' The rate is read once here and used for every DEV to HUF conversion below. It is the
@@ -184,6 +182,7 @@ Partial Class OrderInVC
 
         ' proceed further
 
+        objInvoice = o_XPObjectSpace.CreateObject(Of InvoiceHeader)()
         objInvoice.IsProforma = True
         objInvoice.IsEditable = False
         objInvoice.CustomersFrom = objOrderIn.CustomersFrom
@@ -327,7 +326,7 @@ Partial Class OrderInVC
 
             For Each objDeliveryNoteOutRows In objOrderIn.DeliveryNoteOutRows
 
-                If objDeliveryNoteOutRows.QTT_Will > 0 Then
+                If Math.Round(objDeliveryNoteOutRows.QTT_Will, 4, MidpointRounding.AwayFromZero) > 0 Then
 
                     ' Both sides are rounded to 4 decimals before subtracting, so a sum like
                     ' 2.99999999 + 0 against 3 still passes.
@@ -453,6 +452,15 @@ Partial Class OrderInVC
         Next
 
 
+        If intRowIndex = 0 Then
+
+            o_XPObjectSpace.Rollback()
+            MsgBox(String.Format(CaptionHelper.GetLocalizedText("Exceptions\AlroNixExceptions\OrderInHeader", "NoSelectionforFinalInvoice")), MsgBoxStyle.Exclamation, String.Format(CaptionHelper.GetLocalizedText("Exceptions\AlroNixExceptions", "MsgBoxCheckItAgain")))
+
+            Exit Sub
+
+        End If
+
         ' előleg számla kezelése
         ' Figyelem, az előleg sorokat nem lehet akárhogy kezelni
         ' Karbantartásnál csak az előleg összegét lehet módosítani - a számlafej módosításával
@@ -544,8 +552,8 @@ err_aGenerateInvoiceFromOrderInFinal:
         ' Error 91 and error 13 resume at the next statement, so a missing reference or a type
         ' mismatch only skips that one assignment. A customer without Address1, for example, still
         ' gets an invoice with those Saved_ fields left unset. Error 5 becomes a
-        ' UserFriendlyException. Any other error number reaches End Sub and ends the method with
-        ' no message.
+        ' UserFriendlyException. Any other error number rolls back the pending changes and becomes
+        ' a UserFriendlyException.
         If Err.Number = 91 Then
 
             '0 bejegyzés
@@ -558,6 +566,11 @@ err_aGenerateInvoiceFromOrderInFinal:
 
         ElseIf Err.Number = 5 Then
 
+            Throw New UserFriendlyException(Err.Description)
+
+        Else
+
+            o_XPObjectSpace.Rollback()
             Throw New UserFriendlyException(Err.Description)
 
         End If
