@@ -252,6 +252,7 @@ Partial Public Class OrderInVC
         Try
             obj = l.ListView.SelectedObjects(0)
         Catch
+            os0.Dispose()
             Throw New Exception("*Legalább egy sort ki kell választani!")
         End Try
 
@@ -362,8 +363,9 @@ Partial Public Class OrderInVC
     Private Sub aGenerateStorageOutFromOrderInFIFO_CustomizePopupWindowParams(ByVal sender As Object, ByVal e As CustomizePopupWindowParamsEventArgs) Handles aGenerateStorageOutFromOrderInFIFO.CustomizePopupWindowParams
         ' Any failure, including an empty selection on the index below, is shown in a message box
         ' instead of being raised.
+        Dim os0 As XPObjectSpace = Nothing
         Try
-            Dim os0 As XPObjectSpace = Application.CreateObjectSpace
+            os0 = Application.CreateObjectSpace
             Dim l As ListPropertyEditor
             l = CType(TryCast(View, DetailView).FindItem("OrderInRows"), ListPropertyEditor)
             Dim OSR As OrderInRows = TryCast(l.ListView.SelectedObjects(0), OrderInRows)
@@ -376,6 +378,7 @@ Partial Public Class OrderInVC
             Dim dv As DetailView = Application.CreateDetailView(os0, "StorageOutFromOrderInFIFO_PopUp_DetailView", True, soutfifo)
             e.View = dv
         Catch ex As Exception
+            If os0 IsNot Nothing Then os0.Dispose()
             MsgBox(ex.Message, MsgBoxStyle.Critical, String.Format(CaptionHelper.GetLocalizedText("Exceptions\AlroNixExceptions", "MsgBoxCheckItAgain")))
         End Try
     End Sub
