@@ -31,12 +31,14 @@ Partial Public Class OrderInVC
             Dim obj_inrows As StorageOutFromOrderInFIFO_PopUp = TryCast(e.PopupWindow.View.SelectedObjects(0), StorageOutFromOrderInFIFO_PopUp)
             Dim lpe_inrows As ListPropertyEditor = CType(CType(e.PopupWindow.View, DetailView).FindItem("StorageInRows"), ListPropertyEditor)
             '----------------------------------
+            Dim qtt_will_sum As Double = 0
             For Each row_io_in As StorageInRows In lpe_inrows.ListView.CollectionSource.Collection
-                ' Checked per receipt row against the ordered quantity, not against the sum of all
-                ' intents. With QTT 10, two rows of 8 each pass.
-                If row_io_in.QTT_Will > row_ii.QTT Then
+                ' The intents of all receipt rows are summed and checked against the ordered
+                ' quantity. With QTT 10, two rows of 8 each fail.
+                qtt_will_sum += row_io_in.QTT_Will
+                If qtt_will_sum > row_ii.QTT Then
                     Throw New Exception(String.Format("A {0}  termék esetében a rendelet mennyiség {1} volt, így ennél többet nem lehet kitárolni!", row_ii.Products.ShortName, row_ii.QTT) & vbCrLf &
-                                        String.Format("A kitárolásszándék: {0}", row_io_in.QTT_Will) & vbCrLf &
+                                        String.Format("A kitárolásszándék: {0}", qtt_will_sum) & vbCrLf &
                                         String.Format("Maximálisan kitárolható: {0}", row_ii.QTT))
                 End If
             Next
@@ -135,6 +137,8 @@ Partial Public Class OrderInVC
         Dim reservedold As Double = 0 'a régi foglalás, hogy beállítjuk az újat a helyére
         Dim reservedcalc As Double = 0 'új foglalás
         If row_st Is Nothing Then
+            uow.Dispose()
+            os_sd.Dispose()
             Exit Sub
         End If
         '-----------------------
@@ -256,7 +260,7 @@ Partial Public Class OrderInVC
                             '---   hogy foglalatlanul 1200-ból mennyi marad
                             row_computed.QTTFree -= (reservedcalc - reservedold)
                             '--------------------------------------------------- foglalás átállítása
-                            row_computed.QTTReservedOut += reservedcalc
+                            row_computed.QTTReservedOut = reservedcalc
                             '==================================================================
                         End If
                     End If
@@ -271,6 +275,8 @@ Partial Public Class OrderInVC
             Throw New Exception(ex.Message)
         Finally
             LockingModule.UnLockObject(uow, GetType(StorageComputed), "-", user)
+            uow.Dispose()
+            os_sd.Dispose()
         End Try
     End Sub
 
