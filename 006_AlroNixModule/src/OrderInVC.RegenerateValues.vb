@@ -225,7 +225,7 @@ Partial Public Class OrderInVC
         Dim _st As String = ""
         ' This unit of work shares the view's data layer but not its session. The minimum
         ' price is therefore read from the committed database state, not from unsaved edits.
-        Dim _uow As New UnitOfWork((TryCast(Me.View.ObjectSpace, XPObjectSpace)).Session.DataLayer)
+        Using _uow As New UnitOfWork((TryCast(Me.View.ObjectSpace, XPObjectSpace)).Session.DataLayer)
         For Each row As OrderInRows In _OrderInHeader.OrderInRows
             If row.QTT_Process = 0 Then Continue For
             ' The row is flagged at or below 1, so 1.00 is flagged and 1.01 is not. "#,##0"
@@ -242,6 +242,7 @@ Partial Public Class OrderInVC
                 End If
             End If
         Next
+        End Using
         Dim _Sum_FundingAmount As Double = 0.0
         For Each _row As OrderInRows In _OrderInHeader.OrderInRows
             If Not _row.APCSheetByProducts Is Nothing Then
