@@ -42,10 +42,11 @@ Partial Public Class OrderInVC
 
     Private Sub InvoiceCustomization(ByVal sender As Object, ByVal e As CustomizePopupWindowParamsEventArgs) Handles aGenerateInvoicefromOrderIn.CustomizePopupWindowParams, aOrderInStorageOutDeliveryNoteOutInvoice.CustomizePopupWindowParams, aORI_Create_Invoice.CustomizePopupWindowParams, _
     aORI_Create_DeliveryInvoice.CustomizePopupWindowParams, aOrderInInvoiceAdvanceAsk.CustomizePopupWindowParams, aOrderInInvoiceAdvance.CustomizePopupWindowParams, aGenerateInvoiceFromOrderInFinal.CustomizePopupWindowParams
+        Dim ObjectSpace As XPObjectSpace = Nothing
         Try
             ' Each popup gets a fresh object space, and every referenced object is brought into it
             ' with GetObject, so the popup never holds objects from the view's space.
-            Dim ObjectSpace As XPObjectSpace = CType(Application.CreateObjectSpace, XPObjectSpace)
+            ObjectSpace = CType(Application.CreateObjectSpace, XPObjectSpace)
             ' Only the first selected order is used. An empty selection throws and ends in the
             ' message box below.
             Dim OIH As OrderInHeader = TryCast(View.SelectedObjects(0), OrderInHeader)
@@ -92,6 +93,8 @@ Partial Public Class OrderInVC
                     ' The new payment option is committed in its own object space so that
                     ' GetObject below can load it into the popup's object space by key.
                     os.CommitChanges()
+                    _FundingPPDay = ObjectSpace.GetObject(_FundingPPDay)
+                    os.Dispose()
                 End If
             End If
             With ORI
@@ -197,6 +200,7 @@ Partial Public Class OrderInVC
             ' The popup view owns the new object space together with the prepared popup object.
             e.View = Application.CreateDetailView(ObjectSpace, "ORI_Invoice_Popup_DetailView", False, ORI)
         Catch ex As Exception
+            If ObjectSpace IsNot Nothing Then ObjectSpace.Dispose()
             MsgBox(ex.Message, MsgBoxStyle.Critical, String.Format(CaptionHelper.GetLocalizedText("Exceptions\AlroNixExceptions", "MsgBoxCheckItAgain")))
         End Try
     End Sub
