@@ -66,7 +66,7 @@ Partial Public Class OrderInVC
                     If Not pStorageComputed Is Nothing Then
                         Dim pOption1 = TryCast(Application.Model.Options, IModelOptionsExtender)
                         If pOption1.RequreMinimumPriceCheck Then
-                            If pStorageComputed.MimumumPriceOutHUF < row.FinalPriceHUF Then
+                            If row.FinalPriceHUF < pStorageComputed.MimumumPriceOutHUF Then
                                 Throw New Exception(String.Format(CaptionHelper.GetLocalizedText("Exceptions\AlroNixExceptions\StorageComputed", "BadMinimumPrice"), row.RowIndex, row.Products.ShortName, pStorageComputed.MimumumPriceOutHUF, row.FinalPriceHUF) & vbCrLf & String.Format(CaptionHelper.GetLocalizedText("Exceptions\AlroNixExceptions", "MsgBoxCheckItAgain")))
                             End If
                         End If
@@ -306,6 +306,8 @@ Partial Public Class OrderInVC
         Finally
             'unLock 
             LockingModule.UnLockObject(uow, GetType(StorageComputed), "-", currentOwner)
+            uow.Dispose()
+            objectSpace.Dispose()
         End Try
     End Sub
 
