@@ -76,7 +76,7 @@ Partial Public Class OrderInVC
                         Return
                     End If
                     If tmpStorageComputed IsNot Nothing AndAlso TryCast(Application.Model.Options, IModelOptionsExtender).RequreMinimumPriceCheck = True Then
-                        If tmpStorageComputed.MimumumPriceOutHUF < v.FinalPriceHUF Then
+                        If tmpStorageComputed.MimumumPriceOutHUF > v.FinalPriceHUF Then
                             MsgBox(String.Format(CaptionHelper.GetLocalizedText("Exceptions\AlroNixExceptions\StorageComputed", "BadMinimumPrice"), v.RowIndex, v.Products.ShortName, tmpStorageComputed.MimumumPriceOutHUF, v.FinalPriceHUF), MsgBoxStyle.Information, String.Format(CaptionHelper.GetLocalizedText("Exceptions\AlroNixExceptions", "MsgBoxCheckItAgain")))
                             Return
                         End If
@@ -471,6 +471,8 @@ Partial Public Class OrderInVC
         Finally
             ' This runs on every exit path, including the early Returns.
             LockingModule.UnLockObject(uow, GetType(StorageComputed), "-", curUser)
+            uow.Dispose()
+            os.Dispose()
         End Try
     End Sub
 
