@@ -31,7 +31,7 @@ Partial Public Class OrderOutStockVC
         Dim SessionS As XPObjectSpace = TryCast(View.ObjectSpace, XPObjectSpace)
         ' Works in a separate unit of work on the same data layer, so its commits do not depend on
         ' the view's unsaved edits.
-        Dim session As UnitOfWork = New UnitOfWork(SessionS.Session.DataLayer)
+        Using session As UnitOfWork = New UnitOfWork(SessionS.Session.DataLayer)
 
         ' The header is reloaded by Oid because an object from the view's session cannot be linked
         ' to rows created in this unit of work.
@@ -117,6 +117,7 @@ Partial Public Class OrderOutStockVC
         ' The rows were committed outside the view's object space, so the view must reload to show
         ' them.
         Frame.GetController(Of RefreshController)().RefreshAction.DoExecute()
+        End Using
     End Sub
 
     Private Sub aCreateOrderfromOrderOutStock_Execute(sender As Object, e As SimpleActionExecuteEventArgs) Handles aCreateOrderfromOrderOutStock.Execute
