@@ -318,7 +318,7 @@ Partial Public Class PCICheckVC
         Dim os As XPObjectSpace = TryCast(View.ObjectSpace, XPObjectSpace)
         ' ReconfigurePCI writes through this unit of work, which is opened on the same data layer
         ' but kept apart from the view's object space.
-        Dim uow As New UnitOfWork(os.Session.DataLayer)
+        Using uow As New UnitOfWork(os.Session.DataLayer)
         Dim _PCICheck As PCICheck
 
         ' Progress is counted over the selected rows, one DoWork per row, whether or not any
@@ -344,6 +344,7 @@ Partial Public Class PCICheckVC
         Next
 
         RaiseEvent FinalWork()
+        End Using
     End Sub
 
     Private Sub aViewPCI_PCICheck_Execute(ByVal sender As Object, ByVal e As DevExpress.ExpressApp.Actions.SimpleActionExecuteEventArgs) Handles aViewPCI_PCICheck.Execute
