@@ -126,7 +126,7 @@ Public Class PCICheckerVC
     ''' partner and ConnectInfo.
     ''' </summary>
     Private Sub aGeneratePCIChecker_Execute(ByVal sender As System.Object, ByVal e As DevExpress.ExpressApp.Actions.SimpleActionExecuteEventArgs) Handles aGeneratePCIChecker.Execute
-        Dim OS As XPObjectSpace = CType(Application.CreateObjectSpace, XPObjectSpace)
+        Dim OS As XPObjectSpace = TryCast(View.ObjectSpace, XPObjectSpace)
         Dim uow As New UnitOfWork(OS.Session.DataLayer)
 
         ' The selected checker is fetched again by Oid inside this unit of work, so its deletes
@@ -194,7 +194,7 @@ Public Class PCICheckerVC
                 ' time on the closing day are included. Month and day are not zero-padded.
                 strSQL = strSQL & " AND t5.DateExecution<'" & pciglchecked.DateClose.AddDays(1).Year.ToString & "-" & pciglchecked.DateClose.AddDays(1).Month.ToString & "-" & pciglchecked.DateClose.AddDays(1).Day.ToString & "'"
 
-                strSQL = strSQL & " GROUP BY t4.FullName,t2.ConnectInfo"
+                strSQL = strSQL & " GROUP BY t4.Oid,t2.ConnectInfo"
                 ' This test always subtracts 'K' from 'T', even for payables. Flipping the sign
                 ' cannot change whether a sum is zero. Balances that round to 0 whole units are
                 ' dropped.
