@@ -97,7 +97,7 @@ Partial Public Class PCIDetailVC
         ' This unit of work is separate from the view's object space, so the list does not see
         ' its changes until it reloads. Hence the refresh below.
         Dim currentuow As New UnitOfWork(os.Session.DataLayer)
-        Dim currentgl As PCIDetail = TryCast(Me.View.SelectedObjects(0), PCIDetail)
+        Dim currentgl As PCIDetail = If(Me.View.SelectedObjects.Count > 0, TryCast(Me.View.SelectedObjects(0), PCIDetail), Nothing)
         If (currentgl IsNot Nothing) Then
             GLFunctions.ReconfigurePCI(currentuow, currentgl.CustomersFrom, currentgl.Customers, currentgl.PartnerType, currentgl.ConnectInfo)
             ' The refresh runs only while the refresh action is enabled; otherwise the list
@@ -106,6 +106,7 @@ Partial Public Class PCIDetailVC
                 Frame.GetController(Of RefreshController).RefreshAction.DoExecute()
             End If
         End If
+        currentuow.Dispose()
     End Sub
 
     Private Sub aChangeCurrencyRatePCIDetail_CustomizePopupWindowParams(sender As Object, e As DevExpress.ExpressApp.Actions.CustomizePopupWindowParamsEventArgs) Handles aChangeCurrencyRatePCIDetail.CustomizePopupWindowParams
@@ -154,6 +155,7 @@ Partial Public Class PCIDetailVC
                 End If
             End If
         End If
+        currentuow.Dispose()
 
 
     End Sub
