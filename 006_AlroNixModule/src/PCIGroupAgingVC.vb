@@ -134,8 +134,8 @@ Partial Public Class PCIGroupAgingVC
                         ' gives 1, and one due later today gives 0.
                         Dim day As Long = DateDiff(DateInterval.Day, Now, hold.DatePayment)
 
-                        ' A hold row due today (day 0) or already past due matches no branch, so
-                        ' it lands in no bucket. This loop has no expired bucket.
+                        ' A hold row due today (day 0) or already past due goes to the expired
+                        ' bucket.
                         If (day >= 1) And (day <= 30) Then
                             ' The DEV amount is added only when the HUF balance is positive, so a
                             ' row's HUF and DEV are either both counted or both skipped.
@@ -194,6 +194,14 @@ Partial Public Class PCIGroupAgingVC
                                 aging.F08_6PLUSYEARDEV += hold.BallanceDEV
                             End If
 
+                        ElseIf (day <= 0) Then
+                            If hold.BallanceHUF > 0 Then
+                                aging.F01_EXPIREDHUF += hold.BallanceHUF
+                            End If
+                            If hold.BallanceHUF > 0 Then
+                                aging.F01_EXPIREDDEV += hold.BallanceDEV
+                            End If
+
                         End If
                     Next
                 End If
@@ -201,7 +209,7 @@ Partial Public Class PCIGroupAgingVC
                 If Not isroot Then 'Nincs hold sor.
                     ' With no hold rows, the whole group balance goes into the single bucket
                     ' chosen by the group's own payment date, assigned rather than added. Day 0
-                    ' matches no branch here either.
+                    ' goes to the expired bucket here too.
                     Dim day As Long = DateDiff(DateInterval.Day, Now, aging.DatePayment)
 
                     If (day >= 1) And (day <= 30) Then
@@ -232,8 +240,8 @@ Partial Public Class PCIGroupAgingVC
                         aging.F08_6PLUSYEARDEV = groupItem.BallanceDEV
                         aging.F08_6PLUSYEARHUF = aging.BallanceHUF
 
-                    ElseIf (day < 0) Then
-                        aging.F01_EXPIREDDEV = aging.BallanceDEV
+                    ElseIf (day <= 0) Then
+                        aging.F01_EXPIREDDEV = groupItem.BallanceDEV
                         aging.F01_EXPIREDHUF = aging.BallanceHUF
 
                     End If
@@ -319,6 +327,14 @@ Partial Public Class PCIGroupAgingVC
                                 aging.F08_6PLUSYEARDEV += hold.BallanceDEV
                             End If
 
+                        ElseIf (day <= 0) Then
+                            If hold.BallanceHUF > 0 Then
+                                aging.F01_EXPIREDHUF += hold.BallanceHUF
+                            End If
+                            If hold.BallanceHUF > 0 Then
+                                aging.F01_EXPIREDDEV += hold.BallanceDEV
+                            End If
+
                         End If
                     Next
                 End If
@@ -354,8 +370,8 @@ Partial Public Class PCIGroupAgingVC
                         aging.F08_6PLUSYEARDEV = groupItem.BallanceDEV
                         aging.F08_6PLUSYEARHUF = aging.BallanceHUF
 
-                    ElseIf (day < 0) Then
-                        aging.F01_EXPIREDDEV = aging.BallanceDEV
+                    ElseIf (day <= 0) Then
+                        aging.F01_EXPIREDDEV = groupItem.BallanceDEV
                         aging.F01_EXPIREDHUF = aging.BallanceHUF
 
                     End If
@@ -412,6 +428,8 @@ Partial Public Class PCIGroupAgingVC
         RaiseEvent FinalWork()
 
         uow.CommitChanges()
+        uow.Dispose()
+        os.Dispose()
 
         ' Refreshing reloads the list so it shows the rows written through the separate unit of
         ' work.
