@@ -235,7 +235,7 @@ Partial Public Class PCIVC
 
         For Each action4 As RegistryHeader In actions4
             RaiseEvent DoWork()
-            GLFunctions.ReconfigurePCI(uow, action4.CustomersFrom, action4.Customers, ePartnerType.ePayabels, action4.DocumentNumber)
+            GLFunctions.ReconfigurePCI(uow, action4.CustomersFrom, action4.Customers, ePartnerType.ePayabels, action4.F_ConnectInfo)
         Next
         RaiseEvent FinalWork()
 
@@ -322,6 +322,7 @@ Partial Public Class PCIVC
                 Case "03-Cassa", "02-Bank", "04-Compensation"
                     If row.CustomersFrom.Oid <> ACCOUNT.Oid Or row.Customers.Oid <> CUSTOMER.Oid Or row.PartnerType <> PARTNER Then
                         objectSpace.Rollback()
+                        noselect = False
                         Throw New Exception("*Csak azonos saját cég, partner és partner tipusú bizonylatokat lehet kijelölni !")
                     End If
 
@@ -620,6 +621,12 @@ Partial Public Class PCIVC
             End Select
         Next
 
+        If PCILOCAL Is Nothing Then
+            objectSpace.Rollback()
+            noselect = False
+            Throw New Exception("*Csak egy számlát és egy pénzügyi teljesítést kell kiválazstani !")
+        End If
+
         ' The invoice and the payment must share company, partner and partner type.
         If PCIHUF.CustomersFrom.Oid <> PCILOCAL.CustomersFrom.Oid Then
             objectSpace.Rollback()
@@ -829,7 +836,10 @@ Partial Public Class PCIVC
         ' year, and the controlling codes. Without such a record the action ends with no message.
         Dim PARAM As GLHeader_RateDiffParameter = os.FindObject(Of GLHeader_RateDiffParameter)(CriteriaOperator.Parse("1=1"))
 
-        If PARAM Is Nothing Then Exit Sub
+        If PARAM Is Nothing Then
+            noselect = False
+            Exit Sub
+        End If
 
         Dim GCRateDiffWin As ChartOfAccounts = PARAM.GetChartOfAccounts(RDH.DateExecution.Year, eWinLoss.eRateDiffWin)
         Dim GCRateDiffLoss As ChartOfAccounts = PARAM.GetChartOfAccounts(RDH.DateExecution.Year, eWinLoss.eRateDiffLoss)
@@ -840,7 +850,10 @@ Partial Public Class PCIVC
         Dim DEVIZADEBET As Double = 0
         Dim DEVIZAKREDIT As Double = 0
 
-        If selection.Count <= 0 Then Exit Sub
+        If selection.Count <= 0 Then
+            noselect = False
+            Exit Sub
+        End If
 
         ' All selected groups must belong to one own company, because they are booked into a
         ' single ledger document.
@@ -1349,7 +1362,7 @@ Partial Public Class PCIVC
 
         ' Ledger account documents without a connection code get their own document number, and
         ' each of their rows gets the header's number.
-        Dim actions = New XPCollection(Of GLAccounts)(uow, CriteriaOperator.Parse("IsNull(ConnectInfo)=True or ConnectInfo='' and IsEditable=False"))
+        Dim actions = New XPCollection(Of GLAccounts)(uow, CriteriaOperator.Parse("(IsNull(ConnectInfo)=True or ConnectInfo='') and IsEditable=False"))
         RaiseEvent InitWork(1, 1, actions.Count)
 
         For Each action0 As GLAccounts In actions
