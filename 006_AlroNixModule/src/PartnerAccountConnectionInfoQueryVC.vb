@@ -86,7 +86,7 @@ Partial Public Class PartnerAccountConnectionInfoQueryVC
     Private Sub aGenerateReport_Execute(ByVal sender As System.Object, ByVal e As DevExpress.ExpressApp.Actions.SimpleActionExecuteEventArgs) Handles aGenerateReport.Execute
 
         Dim os As XPObjectSpace = TryCast(View.ObjectSpace, XPObjectSpace)
-        Dim uow As UnitOfWork = New UnitOfWork(os.Session.DataLayer)
+        Using uow As UnitOfWork = New UnitOfWork(os.Session.DataLayer)
         Dim Indx As Int64 = 0
         Dim ScInsert As Boolean = False
         Dim strAnd As String = ""
@@ -430,6 +430,7 @@ Partial Public Class PartnerAccountConnectionInfoQueryVC
         If rrc.RefreshAction.Enabled Then
             rrc.RefreshAction.DoExecute()
         End If
+        End Using
 
     End Sub
 
@@ -443,13 +444,13 @@ Partial Public Class PartnerAccountConnectionInfoQueryVC
         ' linking.
         Dim osPopup As XPObjectSpace = CType(Application.CreateObjectSpace(), XPObjectSpace)
         Dim cs As New CollectionSource(osPopup, GetType(Customers))
-        e.View = Application.CreateListView("Customers_ListView_Select", cs, False)
+        e.View = Application.CreateListView("Customers_ListView_Select", cs, True)
     End Sub
 
 
     Private Sub aSelectCustomers_Execute(ByVal sender As Object, ByVal e As DevExpress.ExpressApp.Actions.PopupWindowShowActionExecuteEventArgs) Handles aSelectCustomers.Execute
         Dim os As XPObjectSpace = TryCast(View.ObjectSpace, XPObjectSpace)
-        Dim uow As UnitOfWork = New UnitOfWork(os.Session.DataLayer)
+        Using uow As UnitOfWork = New UnitOfWork(os.Session.DataLayer)
 
         ' The header is the master object of the nested list. Picked customers are reloaded by Oid
         ' into a fresh UnitOfWork. No existing link is checked, so picking the same customer again
@@ -476,6 +477,7 @@ Partial Public Class PartnerAccountConnectionInfoQueryVC
             ' UnitOfWork become visible.
             detailView.ObjectSpace.Refresh()
         End If
+        End Using
 
     End Sub
 
@@ -484,13 +486,13 @@ Partial Public Class PartnerAccountConnectionInfoQueryVC
         Dim os As XPObjectSpace = TryCast(View.ObjectSpace, XPObjectSpace)
         Dim osPopup As XPObjectSpace = CType(Application.CreateObjectSpace(), XPObjectSpace)
         Dim cs As New CollectionSource(osPopup, GetType(CustomersFrom))
-        e.View = Application.CreateListView("CustomersFrom_ListView_Select", cs, False)
+        e.View = Application.CreateListView("CustomersFrom_ListView_Select", cs, True)
     End Sub
 
 
     Private Sub aSelectCustomersFrom_Execute(ByVal sender As Object, ByVal e As DevExpress.ExpressApp.Actions.PopupWindowShowActionExecuteEventArgs) Handles aSelectCustomersFrom.Execute
         Dim os As XPObjectSpace = TryCast(View.ObjectSpace, XPObjectSpace)
-        Dim uow As UnitOfWork = New UnitOfWork(os.Session.DataLayer)
+        Using uow As UnitOfWork = New UnitOfWork(os.Session.DataLayer)
 
         Dim hw As PartnerAccountConnectionInfoQueryHeader = TryCast((TryCast(View, ListView).CollectionSource), PropertyCollectionSource).MasterObject
         If hw Is Nothing Then
@@ -512,6 +514,7 @@ Partial Public Class PartnerAccountConnectionInfoQueryVC
             Dim detailView As DevExpress.ExpressApp.View = nestedFrame.View
             detailView.ObjectSpace.Refresh()
         End If
+        End Using
 
     End Sub
 
@@ -556,7 +559,7 @@ Partial Public Class PartnerAccountConnectionInfoQueryVC
     Private Sub aCreateRounding_PACIQ_Execute(ByVal sender As Object, ByVal e As DevExpress.ExpressApp.Actions.PopupWindowShowActionExecuteEventArgs) Handles aCreateRounding_PACIQ.Execute
 
         Dim os As XPObjectSpace = TryCast(View.ObjectSpace, XPObjectSpace)
-        Dim uow As UnitOfWork = New UnitOfWork(os.Session.DataLayer)
+        Using uow As UnitOfWork = New UnitOfWork(os.Session.DataLayer)
 
         Dim pr As RateDiffPopUp = TryCast(e.PopupWindow.View.SelectedObjects(0), RateDiffPopUp)
         Dim PCIRow As PartnerAccountConnectionInfoQueryRows
@@ -749,6 +752,7 @@ Partial Public Class PartnerAccountConnectionInfoQueryVC
         Dim RefreshController As RefreshController = Frame.GetController(Of RefreshController)()
         RefreshController.RefreshAction.DoExecute()
         noselect = False
+        End Using
     End Sub
 
 
