@@ -41,7 +41,7 @@ Partial Public Class PricingActionVC
     ''' </summary>
     Private Sub aGeneratePricingAction_Execute(ByVal sender As Object, ByVal e As SimpleActionExecuteEventArgs) Handles aGeneratePricingAction.Execute
         Dim ObjSpace As XPObjectSpace = TryCast(View.ObjectSpace, XPObjectSpace)
-        Dim uW As UnitOfWork = New UnitOfWork(ObjSpace.Session.DataLayer)
+        Using uW As UnitOfWork = New UnitOfWork(ObjSpace.Session.DataLayer)
 
         ' The header is loaded again by Oid into uW so that it shares a session with the new rows.
         Dim CurPricingActionHeader As PricingActionHeader = uW.GetObjectByKey(Of PricingActionHeader)(TryCast(View.SelectedObjects(0), PricingActionHeader).Oid)
@@ -74,6 +74,7 @@ Partial Public Class PricingActionVC
         Next
         uW.CommitChanges()
         RaiseEvent FinalWork()
+        End Using
 
         ' Needed because the view's object space did not take part in uW's changes.
         Frame.GetController(Of RefreshController).RefreshAction.DoExecute()
@@ -130,7 +131,8 @@ Partial Public Class PricingActionVC
             RaiseEvent FinalWork()
             ObjectSpace.CommitChanges()
         Catch ex As System.Exception
-            ' Any error is shown and nothing is committed.
+            ' Any error is shown, nothing is committed and the changes are rolled back.
+            View.ObjectSpace.Rollback()
             MsgBox(ex.Message)
         End Try
     End Sub
