@@ -118,8 +118,9 @@ Partial Public Class ProductFinderVC
     Private Sub aToTableD_ProductFinder_Execute(ByVal sender As Object, ByVal e As DevExpress.ExpressApp.Actions.SimpleActionExecuteEventArgs) Handles aToTableD_ProductFinder.Execute
         ' Deletion runs in a new object space, separate from the view's, so only these lines are
         ' committed.
-        Dim os As XPObjectSpace = DirectCast(Application.CreateObjectSpace(), XPObjectSpace)
-        Dim pe_o As ListPropertyEditor = DirectCast(TryCast(Me.View, DetailView).FindItem("ProductSelected"), ListPropertyEditor)
+        Using os As XPObjectSpace = DirectCast(Application.CreateObjectSpace(), XPObjectSpace)
+        Dim dv As DetailView = TryCast(Me.View, DetailView)
+        Dim pe_o As ListPropertyEditor = If(dv Is Nothing, Nothing, DirectCast(dv.FindItem("ProductSelected"), ListPropertyEditor))
         Dim curobj As ProductFinder = TryCast(View.SelectedObjects(0), ProductFinder)
         ' 1=2 never matches, so the collection starts empty and holds only the lines added below.
         Dim s As New XPCollection(Of ProductSelected)(os.Session, CriteriaOperator.Parse("1=2"))
@@ -136,6 +137,7 @@ Partial Public Class ProductFinderVC
             ' removed lines.
             pe_o.ListView.CollectionSource.Reload()
         End If
+        End Using
 
     End Sub
 End Class
