@@ -95,7 +95,7 @@ Public Class Products
             Return _ProductsGroups
         End Get
         Set(ByVal value As ProductsGroups)
-            SetPropertyValue("ProductsGroups", _ProductsGroups, value)
+            SetPropertyValue("ProductGroups", _ProductsGroups, value)
         End Set
     End Property
     '_______________________________________
