@@ -113,8 +113,8 @@ Public Class ProductsGant_CreateCustomersReport_PopUp
 
 
     ''' <summary>
-    ''' This is rebuilt on every read. It holds a new unsaved row for each invoiced product plus the
-    ''' saved rows for this customer, product and day. Each read creates new objects in the session.
+    ''' This is rebuilt on every read. For each invoiced product it holds the rows already in the
+    ''' session or database for this customer and day, or a new unsaved row when there are none.
     ''' </summary>
     Public ReadOnly Property ProductsGantCustomersReport() As XPCollection(Of ProductsGantCustomersReport)
         Get
@@ -141,6 +141,13 @@ Public Class ProductsGant_CreateCustomersReport_PopUp
             ' Count runs the query once, and the For Each runs it again.
             If mProductsQuery.Count > 0 Then
                 For Each mProductRow In mProductsQuery
+                    Dim mProductReportCollection As New XPCollection(Of ProductsGantCustomersReport)(PersistentCriteriaEvaluationBehavior.InTransaction, Session, CriteriaOperator.Parse("Customers=? AND Products=? AND GetDate(DateExecution)=?", Customers, mProductRow.Products, DateExecution.Date))
+                    If mProductReportCollection.Count > 0 Then
+                        For Each mReportRow As ProductsGantCustomersReport In mProductReportCollection
+                            tmpProductsGantCustomersReportCollection.Add(mReportRow)
+                        Next
+                        Continue For
+                    End If
                     Dim tmpProductsGantCustomersReport As New ProductsGantCustomersReport(Session)
                     With tmpProductsGantCustomersReport
                         .Customers = Me.Customers
@@ -151,13 +158,14 @@ Public Class ProductsGant_CreateCustomersReport_PopUp
                 Next
             End If
 
-            ' Saved rows are matched on the pop-up's own Products, not on each invoiced product,
-            ' so only that one product's saved rows are appended. That product can therefore
-            ' appear both as a new row and as a saved row.
+            ' Saved rows of the pop-up's own Products are also appended, unless they are
+            ' already in the list.
             Dim mExistingReportCollection As New XPCollection(Of ProductsGantCustomersReport)(Session, CriteriaOperator.Parse("Customers=? AND Products=? AND GetDate(DateExecution)=?", Customers, Products, DateExecution.Date))
             If mExistingReportCollection.Count > 0 Then
                 For Each item As ProductsGantCustomersReport In mExistingReportCollection
-                    tmpProductsGantCustomersReportCollection.Add(item)
+                    If Not tmpProductsGantCustomersReportCollection.Contains(item) Then
+                        tmpProductsGantCustomersReportCollection.Add(item)
+                    End If
                 Next
             End If
             Return tmpProductsGantCustomersReportCollection
