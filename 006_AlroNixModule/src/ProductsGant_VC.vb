@@ -140,6 +140,7 @@ Public Class ProductsGant_VC
             _UOW.Delete(_XPCProductsGantRowsBar)
             _UOW.CommitChanges()
         End If
+        _UOW.Dispose()
         Dim _XPQInvoiceRows As New XPQuery(Of InvoiceRows)(_XPObjectSpace.Session)
 
         ' Gives one result per distinct customer and product pair from final invoice rows. A row
@@ -174,7 +175,7 @@ Public Class ProductsGant_VC
                     .ManualRotation = 0
                 End With
                 'Számlák betöltése
-                Dim _XPCInvoiceRows As XPCollection(Of InvoiceRows) = New XPCollection(Of InvoiceRows)(_XPObjectSpace.Session, CriteriaOperator.Parse("InvoiceHeader.Customers=? AND OrderInRows.Products=? AND InvoiceHeader.IsEditable=False AND InvoiceHeader.IsStorno=False AND (IsNull(InvoiceHeader.DocumentNumber)=False OR InvoiceHeader.DocumentNumber<>'')", _JoinedSPROC_ElementName.Customers, _JoinedSPROC_ElementName.Products))
+                Dim _XPCInvoiceRows As XPCollection(Of InvoiceRows) = New XPCollection(Of InvoiceRows)(_XPObjectSpace.Session, CriteriaOperator.Parse("InvoiceHeader.Customers=? AND OrderInRows.Products=? AND InvoiceHeader.IsEditable=False AND InvoiceHeader.IsStorno=False AND (IsNull(InvoiceHeader.DocumentNumber)=False AND InvoiceHeader.DocumentNumber<>'')", _JoinedSPROC_ElementName.Customers, _JoinedSPROC_ElementName.Products))
                 If _XPCInvoiceRows.Count > 0 Then
                     _XPCInvoiceRows.Sorting.Add(New SortProperty("DateExecution", DevExpress.Xpo.DB.SortingDirection.Ascending))
                     For Each _InvoiceRows As InvoiceRows In _XPCInvoiceRows
@@ -264,8 +265,9 @@ Public Class ProductsGant_VC
             ' pair saves none of the rows and bars built in this run.
             _XPObjectSpace.CommitChanges()
         Catch ex As Exception
-            ' On failure the message is shown and the object space keeps its unsaved changes;
-            ' nothing here rolls them back.
+            ' On failure the object space's unsaved changes are rolled back and the message is
+            ' shown.
+            _XPObjectSpace.Rollback()
             MsgBox(ex.Message, MsgBoxStyle.Critical, String.Format(CaptionHelper.GetLocalizedText("Exceptions\AlroNixExceptions", "MsgBoxCheckItAgain")))
         Finally
             ' Raised on success and failure alike, so the listener can close its progress display.
@@ -281,6 +283,7 @@ Public Class ProductsGant_VC
         Dim _XPObjectSpace As XPObjectSpace = TryCast(Me.View.ObjectSpace, XPObjectSpace)
         Dim _UOW As UnitOfWork = New UnitOfWork(_XPObjectSpace.Session.DataLayer)
         Dim _ProductsGant As ProductsGant = TryCast(Me.View.SelectedObjects(0), ProductsGant)
+        _UOW.Dispose()
         Dim _XPQInvoiceRows = New XPQuery(Of InvoiceRows)(_XPObjectSpace.Session)
 
         Dim _JoinedSPROC = From _InvoiceRowsXPQ In _XPQInvoiceRows
@@ -313,7 +316,7 @@ Public Class ProductsGant_VC
                     End With
                 End If
                 'Számlák betöltése
-                Dim _XPCInvoiceRows As XPCollection(Of InvoiceRows) = New XPCollection(Of InvoiceRows)(_XPObjectSpace.Session, CriteriaOperator.Parse("InvoiceHeader.Customers=? AND OrderInRows.Products=? AND InvoiceHeader.IsEditable=False AND InvoiceHeader.IsStorno=False AND (IsNull(InvoiceHeader.DocumentNumber)=False OR InvoiceHeader.DocumentNumber<>'')", _JoinedSPROC_ElementName.Customers, _JoinedSPROC_ElementName.Products))
+                Dim _XPCInvoiceRows As XPCollection(Of InvoiceRows) = New XPCollection(Of InvoiceRows)(_XPObjectSpace.Session, CriteriaOperator.Parse("InvoiceHeader.Customers=? AND OrderInRows.Products=? AND InvoiceHeader.IsEditable=False AND InvoiceHeader.IsStorno=False AND (IsNull(InvoiceHeader.DocumentNumber)=False AND InvoiceHeader.DocumentNumber<>'')", _JoinedSPROC_ElementName.Customers, _JoinedSPROC_ElementName.Products))
                 If _XPCInvoiceRows.Count > 0 Then
                     _XPCInvoiceRows.Sorting.Add(New SortProperty("DateExecution", DevExpress.Xpo.DB.SortingDirection.Ascending))
                     For Each _InvoiceRows As InvoiceRows In _XPCInvoiceRows
@@ -372,12 +375,12 @@ Public Class ProductsGant_VC
                         Dim _FromDate As Date = ProductsGantCustomersReport_Element.DateExecution
                         Dim _ToDate As Date
                         _ProductsGantRows.Products.CustomersOrderPriority.Sorting.Add(New SortProperty("RowIndex", DevExpress.Xpo.DB.SortingDirection.Ascending))
-                        ' Without priorities the bar ends at midnight of the report date; with
+                        ' Without priorities the bar lasts QTT days; with
                         ' them it lasts DeadlineWeek weeks from the report's DateExecution.
                         If _ProductsGantRows.Products.CustomersOrderPriority.Count > 0 Then
                             _ToDate = _FromDate.AddDays(_ProductsGantRows.Products.CustomersOrderPriority(0).DeadlineWeek * 7)
                         Else
-                            _ToDate = _FromDate.Date
+                            _ToDate = _FromDate.AddDays(ProductsGantCustomersReport_Element.QTT)
                         End If
                         ' BarType=2 must stay equal to eReported. The dates computed above are
                         ' part of the match, so changing their formula makes each run add another
@@ -432,6 +435,7 @@ Public Class ProductsGant_VC
             Next
             _XPObjectSpace.CommitChanges()
         Catch ex As Exception
+            _XPObjectSpace.Rollback()
             MsgBox(ex.Message, MsgBoxStyle.Critical, String.Format(CaptionHelper.GetLocalizedText("Exceptions\AlroNixExceptions", "MsgBoxCheckItAgain")))
         Finally
             RaiseEvent FinalWork()
