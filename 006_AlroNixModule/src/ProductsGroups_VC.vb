@@ -17,9 +17,10 @@ Public Class ProductsGroups_VC
     ''' </summary>
     Private Sub aProductsGroups_CreateBusinessDirectory_Execute(sender As Object, e As SimpleActionExecuteEventArgs) Handles aProductsGroups_CreateBusinessDirectory.Execute
         Dim os As XPObjectSpace = TryCast(View.ObjectSpace, XPObjectSpace)
+        If View.SelectedObjects.Count = 0 Then Return
         Dim oProductsGroups As ProductsGroups = TryCast(View.SelectedObjects(0), ProductsGroups)
 
-        If oProductsGroups.MasterBusinessDirectory Is Nothing Then
+        If oProductsGroups IsNot Nothing AndAlso oProductsGroups.MasterBusinessDirectory Is Nothing Then
             ' Reuses the top-level 'Termékek' directory when it exists. Otherwise it creates one
             ' in the same session, and the same commit saves it.
             Dim _cProduct As BusinessDirectory = os.FindObject(Of BusinessDirectory)(CriteriaOperator.Parse("ShortName='Termékek' AND IsNull(BusinessDirectory_Parent)=True"))
