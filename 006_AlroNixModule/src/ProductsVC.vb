@@ -93,6 +93,7 @@ Partial Public Class ProductsVC
         MyBase.OnDeactivated()
         If View.Id = "Products_ListView" Then
             RemoveHandler View.SelectionChanged, AddressOf Me.SelectionChanged
+            RemoveHandler Frame.GetController(Of DeleteObjectsViewController).DeleteAction.Executing, AddressOf Me.Products_ListView_DeleteAction_Executing
         End If
         If View.Id = "Products_LookupListView" Then
             Frame.GetController(Of CloneObjectViewController).Active.SetItemValue("", True)
@@ -303,10 +304,10 @@ Partial Public Class ProductsVC
                     LastBarcode += 1
                 End If
             Next
-            unit.CommitChanges()
+            _BaseObjectSpace.CommitChanges()
             RaiseEvent FinalWork()
         Catch ex As Exception
-
+            MsgBox(ex.Message, , "Hiba")
         End Try
     End Sub
 
@@ -420,7 +421,7 @@ Partial Public Class ProductsVC
                         _presentBusinessDirectory = Item.ProductGroups.MasterBusinessDirectory
                     Else
                         ' Itt oldjuk meg, hogy nincs hozzá rendelve alólap, ezért készíttetink egyet.
-                        Dim _ProductParentBusinessDirectory As BusinessDirectory = os.FindObject(Of BusinessDirectory)(CriteriaOperator.Parse("ShortName='Termékek' AND IsNull(BusinessDirectory_Parent)=True"))
+                        Dim _ProductParentBusinessDirectory As BusinessDirectory = os.FindObject(Of BusinessDirectory)(CriteriaOperator.Parse("ShortName='Termékek' AND IsNull(BusinessDirectory_Parent)=True"), True)
                         ' The top-level "Termékek" entry is created when it is missing.
                         If _ProductParentBusinessDirectory Is Nothing Then
                             _ProductParentBusinessDirectory = New BusinessDirectory(os.Session)
