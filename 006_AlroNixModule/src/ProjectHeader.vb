@@ -14,7 +14,7 @@ Imports DevExpress.ExpressApp.Editors
 <DefaultClassOptions> _
 <NavigationItem(False)> _
 <CreatableItem(False)> _
-<Appearance("Hide detail action when DocumentNumber is empty", AppearanceItemType:="Action", Criteria:="isnull(DocumentNumber)=True or DocumentNumber=''", Visibility:=ViewItemVisibility.Show, TargetItems:="aProjectDeleteRow;aProjectAddRow;aProjectEditRow")>
+<Appearance("Hide detail action when DocumentNumber is empty", AppearanceItemType:="Action", Criteria:="isnull(DocumentNumber)=True or DocumentNumber=''", Visibility:=ViewItemVisibility.Hide, TargetItems:="aProjectDeleteRow;aProjectAddRow;aProjectEditRow")>
 Public Class ProjectHeader
     Inherits BaseObject
     Public Sub New(ByVal session As Session)
