@@ -71,6 +71,16 @@ Public Class BalanceChainTests
     End Sub
 
     <Fact>
+    Public Sub InvoiceDueTodayIsAgedExpired()
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim books = New R.Books(TestDatabase.NewObjectSpace(app))
+            BookedInvoice(app, window, books, 0)
+            Dim row = Aging(app, window, books).Single()
+            Assert.Equal(12700.0, Math.Abs(row.F01_EXPIREDHUF))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub PartnerItemsOfABookedInvoiceAgreeWithItsSupplierAccount()
         Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
             Dim books = New R.Books(TestDatabase.NewObjectSpace(app))

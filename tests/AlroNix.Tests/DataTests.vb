@@ -72,4 +72,19 @@ Public Class DataTests
             Assert.Contains("0002", second)
         End Using
     End Sub
+
+    <Fact>
+    Public Sub NumberGeneratorWithoutYearlyRestartCountsOnWithMonthlyFlagLeftSet()
+        Using app = TestDatabase.UpdatedApplication(), os = TestDatabase.NewObjectSpace(app)
+            Dim generator = os.CreateObject(Of NumberGenerator)()
+            generator.ShortName = NewName()
+            generator.NewNumberPerMonth = True
+            generator.NewNumberPerYear = False
+            os.CommitChanges()
+            For Each serial In {"0001", "0002"}
+                Assert.Contains(serial, CStr(generator.GetNewNumber(generator)))
+                os.CommitChanges()
+            Next
+        End Using
+    End Sub
 End Class

@@ -130,6 +130,25 @@ Public Class EstateChainTests
     End Sub
 
     <Fact>
+    Public Sub AnOfficeSavesTheGrossPriceOfItsLocalitiesAreas()
+        Using app = LoggedOnApplication()
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim office = os.CreateObject(Of Offices)()
+            office.UniqueTag = "*"
+            office.AreaPriceNettoHUF = 100
+            For Each area In {10.0, 20.0}
+                Dim room = os.CreateObject(Of LocalityLists)()
+                room.AreaNetto = area
+                room.Offices = office
+            Next
+            os.CommitChanges()
+            Using check = TestDatabase.NewObjectSpace(app)
+                Assert.Equal(3000.0, check.GetObjectByKey(Of Offices)(office.Oid).PriceBruttoHUF)
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub EstateChain_ApartmentsArePriceListedSelectedByALeadAndReserved()
         Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
             Dim group = NewGroup(TestDatabase.NewObjectSpace(app), Tuple.Create(50.0, 1000000.0, True), Tuple.Create(60.0, 800000.0, True))
@@ -162,6 +181,28 @@ Public Class EstateChainTests
             Assert.Equal(20000000.0, rows(0).ListPriceNettoHUF)
             Assert.Equal(25000000.0, rows(0).ListPriceBruttoHUF)
             Assert.Equal(625000.0, rows(0).AreaListPriceBruttoHUF) ' brutto price per m² of the 40 m²
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub PriceListTakesAnApartmentAndAnOfficeWhoseAreaIsNotFilledIn()
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim os = TestDatabase.NewObjectSpace(app)
+            ' an apartment without area (its price 0) and an office with a price but no area
+            Dim group = NewGroup(os, Tuple.Create(0.0, 500000.0, True))
+            Dim office = os.CreateObject(Of Offices)()
+            office.ImmovableGroups = os.GetObject(group)
+            office.UniqueTag = "O1"
+            Dim flat = os.FindObject(Of Apartments)(CriteriaOperator.Parse("ImmovableGroups=?", group))
+            office.Stairway = flat.Stairway
+            office.Floor = flat.Floor
+            office.CanForSale = True
+            office.PriceBruttoDEV = 4000.0
+            os.CommitChanges()
+            Dim header = GeneratedPriceList(app, window, group)
+            Dim check = TestDatabase.NewObjectSpace(app)
+            Assert.Equal(1, check.GetObjects(Of ImmovablesPriceListRowsA)(CriteriaOperator.Parse("ImmovablesPriceListHeader.Oid=?", header.Oid)).Count)
+            Assert.Equal(4000.0, check.GetObjects(Of ImmovablesPriceListRowsO)(CriteriaOperator.Parse("ImmovablesPriceListHeader.Oid=?", header.Oid)).Single().ListPriceBruttoDEV)
         End Using
     End Sub
 

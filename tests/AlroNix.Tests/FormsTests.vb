@@ -51,4 +51,20 @@ Public Class FormsTests
             Assert.DoesNotContain(parameters2, offerParameters)
         End Using
     End Sub
+
+    <Fact>
+    Public Sub ParentLookupOfAJobNumberOffersNeitherItselfNorItsDescendants()
+        Using app = TestDatabase.UpdatedApplication(), os = app.CreateObjectSpace()
+            Dim top = os.CreateObject(Of JobNumberObjects)(), child = os.CreateObject(Of JobNumberObjects)()
+            Dim grandchild = os.CreateObject(Of JobNumberObjects)(), other = os.CreateObject(Of JobNumberObjects)()
+            child.ParentObject = top
+            grandchild.ParentObject = child
+            os.CommitChanges()
+            Dim parents = CType(Editor(app, os, top, "ParentObject"), LookupPropertyEditor).LookupObjects().Cast(Of Object)().ToList()
+            Assert.Contains(other, parents)
+            Assert.DoesNotContain(top, parents)
+            Assert.DoesNotContain(child, parents)
+            Assert.DoesNotContain(grandchild, parents)
+        End Using
+    End Sub
 End Class

@@ -168,6 +168,42 @@ Public Class HrProjectChainTests
         Assert.Equal({New Date(2032, 2, 29), New Date(2032, 3, 31)}, CloneTask(New Date(2032, 1, 20), eActionFrequency.eMonthly, eDayOfMonth.eLastDay, 2))
     End Sub
 
+    <Fact>
+    Public Sub TaskClonedMonthlyForThe31stFallsOnTheLastDayOfAShorterMonth()
+        Assert.Equal({New Date(2032, 2, 29), New Date(2032, 3, 31)}, CloneTask(New Date(2032, 1, 20), eActionFrequency.eMonthly, eDayOfMonth.e31, 2))
+    End Sub
+
+    <Fact>
+    Public Sub MergingADeletedPersonMovesOnlyItsOwnReferencesToTheLivePerson()
+        Dim name As String = NewName()
+        Using app = TestDatabase.UpdatedApplication()
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim user = os.CreateObject(Of DevExpress.Persistent.BaseImpl.User)()
+            user.UserName = name
+            Dim live = os.CreateObject(Of HRPerson)()
+            live.User = user
+            Dim gone = os.CreateObject(Of HRPerson)()
+            gone.User = user
+            Dim other = os.CreateObject(Of HRPerson)()
+            Dim task = os.CreateObject(Of HRPersonTasks)()
+            task.Subject = name
+            task.HRPerson = gone
+            task.HRPersonAlias = other
+            os.CommitChanges()
+            os.Delete(gone)
+            os.CommitChanges()
+            Dim list = app.CreateListView(TestDatabase.NewObjectSpace(app), "HRPerson_ListView_Deleted", True)
+            Dim window = Show(app, list)
+            list.SetSelection(list.CollectionSource.List.Cast(Of HRPerson)().Where(Function(p) p.Oid = gone.Oid).ToArray())
+            CType(window.GetController(Of HRPerson_VC)().Actions("aMergeHRPerson"), SimpleAction).DoExecute()
+            Using check = TestDatabase.NewObjectSpace(app)
+                Dim merged = check.GetObjectByKey(Of HRPersonTasks)(task.Oid)
+                Assert.Equal(live.Oid, merged.HRPerson.Oid)
+                Assert.Equal(other.Oid, merged.HRPersonAlias.Oid)
+            End Using
+        End Using
+    End Sub
+
     ''' <summary>New cards of one company and group, with a 12 % a year rate depreciated monthly, activated on the given day.</summary>
     Private Shared Function NewCards(ByVal os As XPObjectSpace, ByVal name As String, ByVal activation As Date, ByVal ParamArray gross As Double()) As List(Of FixedAssetsCard)
         Dim company = os.CreateObject(Of CustomersFrom)()

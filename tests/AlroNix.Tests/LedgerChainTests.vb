@@ -465,4 +465,31 @@ Public Class LedgerChainTests
             End Using
         End Using
     End Sub
+
+    <Fact>
+    Public Sub PartnerCheckRebuildsTheItemOfAFinalizedInvoiceWithoutPaymentOption()
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim name = NewName()
+            Dim invoice = os.CreateObject(Of InvoiceHeader)()
+            invoice.DocumentNumber = name
+            invoice.ConnectInfo = name
+            invoice.CustomersFrom = os.CreateObject(Of CustomersFrom)()
+            invoice.Customers = os.CreateObject(Of Customers)()
+            invoice.CurrencyName = os.FindObject(Of CurrencyName)(CriteriaOperator.Parse("ShortName='HUF'"))
+            invoice.IsEditable = False
+            ' The customer's item listed in the partner items, checked (rebuilt) from there.
+            Dim item = os.CreateObject(Of PCIDetail)()
+            item.CustomersFrom = invoice.CustomersFrom
+            item.Customers = invoice.Customers
+            item.PartnerType = ePartnerType.eReceivables
+            item.ConnectInfo = name
+            os.CommitChanges()
+            RegistryChainTests.RunOnList(Of PCIDetailVC)(app, window, "PCIDetail_ListView", GetType(PCIDetail), {item}, "aPCICheckDetail")
+            Using check = TestDatabase.NewObjectSpace(app)
+                Dim rebuilt = New XPCollection(Of PCIDetail)(check.Session, CriteriaOperator.Parse("Customers.Oid=? and ConnectInfo=?", invoice.Customers.Oid, name)).Single()
+                Assert.Equal(invoice.Oid, rebuilt.InvoiceHeader.Oid)
+            End Using
+        End Using
+    End Sub
 End Class

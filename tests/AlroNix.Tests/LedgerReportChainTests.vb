@@ -142,6 +142,28 @@ Public Class LedgerReportChainTests
     End Sub
 
     <Fact>
+    Public Sub FifoRatesRunTwiceTakeTheOutflowFromTheIncomingRowOnce()
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim bank = NewDesk(os, eLiquidAssetsType.NormalBank, "EUR")
+            Dim counter = Account(os, "9" & bank.ShortName)
+            Booked(os, bank, Today.AddDays(-2), 100, 40000, counter)
+            Booked(os, bank, Today.AddDays(-1), -60, -23000, counter)
+            os.CommitChanges()
+            Dim rows = app.CreateListView("GLRows_ListView_Regenerate", New CollectionSource(os, GetType(GLRows)), True)
+            window.SetView(rows)
+            rows.SetSelection({os.FindObject(Of GLRows)(CriteriaOperator.Parse("LiquidAssets.Oid=? and OutAmountDEV>0", bank.Oid))})
+            Run(Of LiquidAssetsBallanceVC)(window, rows, "aGenerateCurrencyRateFIFO")
+            Run(Of LiquidAssetsBallanceVC)(window, rows, "aGenerateCurrencyRateFIFO")
+            Using check = TestDatabase.NewObjectSpace(app)
+                Dim booked = New XPCollection(Of GLRows)(check.Session, CriteriaOperator.Parse("LiquidAssets.Oid=?", bank.Oid)).ToList()
+                Assert.Equal(60.0, booked.Single(Function(r) r.InAmountDEV > 0).AmountDEVFIFO)
+                Assert.Equal(24000.0, booked.Single(Function(r) r.OutAmountDEV > 0).OutAmountHUF)
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub RevaluationValuesForeignBalancesAtTheClosingRateAndBooksAndRemovesTheDifference()
         Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
             Dim os = TestDatabase.NewObjectSpace(app)
@@ -538,6 +560,20 @@ Public Class LedgerReportChainTests
                 Assert.Equal({bank.ShortName & " " & d & "0 0 1200 " & counter.AccountNumber, bank.ShortName & " " & d & "0 5000 0 " & counter.AccountNumber,
                               cassa.ShortName & " 0101 01 700 0 0 ", cassa.ShortName & " " & d & "0 0 300 " & counter.AccountNumber}.OrderBy(Function(r) r), shown)
             End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub CashflowHeaderHidesItsCompanyOnlyWhileEveryCompanyIsTicked()
+        Using app = LoggedOnApplication()
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim header = os.CreateObject(Of GLReportCashflowHeader)()
+            Dim window = Show(app, app.CreateDetailView(os, "GLReportCashflowHeader_DetailView", True, header))
+            Dim rules = window.GetController(Of DevExpress.ExpressApp.ConditionalAppearance.AppearanceController)()
+            Dim hidden = Function() rules.GetAppearance(header, "ViewItem", "CustomersFrom", "DetailView").Visibility.GetValueOrDefault() = DevExpress.ExpressApp.Editors.ViewItemVisibility.Hide
+            Assert.False(hidden())
+            header.IsCustomersFrom = True
+            Assert.True(hidden())
         End Using
     End Sub
 

@@ -34,4 +34,29 @@ Public Class OfferFormChainTests
             Assert.Equal(offer.Customers.FullName, merged.Partner_Teljesnév)
         End Using
     End Sub
+
+    <Fact>
+    Public Sub OfferOutRowTakesTheDiscountOfItsProductsGroupListedSecondInThePricing()
+        Using app = LoggedOnApplication()
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim offer = os.CreateObject(Of OfferOutHeader)()
+            offer.Customers = os.CreateObject(Of Customers)()
+            offer.Customers.Pricing = os.CreateObject(Of Pricing)()
+            offer.OfferOutParameters = os.CreateObject(Of OfferOutParameters)()
+            offer.OfferOutParameters.OfferOutMainType = eOfferOutMainType.eFromProducts
+            offer.CurrencyName = os.FindObject(Of CurrencyName)(CriteriaOperator.Parse("ShortName='HUF'"))
+            Dim product = os.CreateObject(Of Products)()
+            product.ListPriceOutHUF = 1000
+            For Each percent In {10.0, 20.0}
+                Dim discount = os.CreateObject(Of PricingProductsGroups)()
+                discount.Pricing = offer.Customers.Pricing
+                discount.ProductsGroups = os.CreateObject(Of ProductsGroups)()
+                discount.DiscountPercent = percent
+                product.ProductGroups = discount.ProductsGroups
+            Next
+            offer.row_QTT = 1
+            offer.row_Products = product
+            Assert.Equal(800.0, offer.row_ListPriceHUF)
+        End Using
+    End Sub
 End Class

@@ -145,6 +145,50 @@ Public Class OrderChainTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub OrderIn_ARowMovedToAnotherFundingSheetIsCountedOnTheNewSheetOnly()
+        Using app = LoggedOnApplication()
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim sheets = {1, 2}.Select(Function(n) New APCSheetByProducts(os.Session) With {.FundingAmountHUF = 1000, .APCSheetHeader = New APCSheetHeader(os.Session) With {.APCParameters = New APCParameters(os.Session) With {.NumberGenerator = Generator(os, "AP" & Sales.NewName())}}}).ToArray()
+            Dim row = os.CreateObject(Of OrderInRows)()
+            row.OrderInHeader = NewOrderIn(os, Sales.NewName())
+            row.Products = os.CreateObject(Of Products)()
+            row.QTT = 2
+            row.ListPriceHUF = 100
+            row.APCSheetByProducts = sheets(0)
+            os.CommitChanges()
+            row.APCSheetByProducts = sheets(1)
+            os.CommitChanges()
+            Using check = TestDatabase.NewObjectSpace(app)
+                Assert.Equal({0.0, 200.0}, sheets.Select(Function(f) check.GetObjectByKey(Of APCSheetByProducts)(f.Oid).FundingAmountUsedHUF).ToArray())
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub OrderIn_RecalculatedWithoutVATForAnEUBuyerSumsUpTheRowsVATNotTheProducts()
+        Using app = LoggedOnApplication()
+            Dim os = TestDatabase.NewObjectSpace(app)
+            If os.FindObject(Of VAT)(CriteriaOperator.Parse("DefaultForExternalEUNoVAT=True")) Is Nothing Then os.CreateObject(Of VAT)().DefaultForExternalEUNoVAT = True
+            os.CommitChanges()
+            Dim row = os.CreateObject(Of OrderInRows)()
+            row.OrderInHeader = NewOrderIn(os, Sales.NewName())
+            row.OrderInHeader.OrderInParameters.ExportMode = eExportMode.eExternalEUNoVAT
+            row.Products = os.CreateObject(Of Products)()
+            row.Products.VAT = os.CreateObject(Of VAT)()
+            row.Products.VAT.KeyValue = 0.27
+            row.QTT = 2
+            row.ListPriceHUF = 500
+            os.CommitChanges()
+            Dim window = Show(app, app.CreateDetailView(os, "OrderInHeader_DetailView", True, row.OrderInHeader))
+            Sales.Press(Of OrderInVC)(window, "aRecalculateOrder")
+            Dim expected = 1000 * (1 + os.FindObject(Of VAT)(CriteriaOperator.Parse("DefaultForExternalEUNoVAT=True")).KeyValue)
+            Using check = TestDatabase.NewObjectSpace(app)
+                Assert.Equal({expected}, check.GetObjectByKey(Of OrderInHeader)(row.OrderInHeader.Oid).OrderInHeaderVAT.Cast(Of OrderInHeaderVAT)().Select(Function(v) v.AmountBruttoHUF).ToArray())
+            End Using
+        End Using
+    End Sub
+
     ''' <summary>A new order in of a new customer, numbered by its own generator, in HUF.</summary>
     Private Shared Function NewOrderIn(ByVal os As XPObjectSpace, ByVal name As String) As OrderInHeader
         Dim order = os.CreateObject(Of OrderInHeader)()
@@ -223,6 +267,26 @@ Public Class OrderChainTests
             Using check = TestDatabase.NewObjectSpace(app)
                 Assert.Equal(2.0, check.GetObjectByKey(Of OrderInRows)(row.Oid).QTT_Process)
             End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub OrderIn_PricingRecalculatedForAProductItsCustomersPricingDoesNotNameKeepsItsListPrice()
+        Using app = LoggedOnApplication()
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim row = StoredRow(os, 2, 0)
+            row.Products.ListPriceOutHUF = 500
+            row.OrderInHeader.Customers.Pricing = os.CreateObject(Of Pricing)()
+            row.OrderInHeader.Customers.Pricing.ShortName = Sales.NewName()
+            row.OrderInHeader.Customers.Pricing.PartnerType = ePartnerType.eReceivables
+            os.CommitChanges()
+            Dim orderView = app.CreateDetailView(os, "OrderInHeader_DetailView", True, row.OrderInHeader)
+            Show(app, orderView)
+            DevExpress.ExpressApp.Win.WinViews.CreateViewControl(orderView, CType(app.ShowViewStrategy, DevExpress.ExpressApp.Win.WinShowViewStrategy))
+            Dim rows = CType(orderView.FindItem("OrderInRows"), DevExpress.ExpressApp.Editors.ListPropertyEditor).ListView
+            rows.SetSelection({row})
+            CType(rows.Frame.GetController(Of OrderInVC)().Actions("aReCalculatePricing_OrderInRows"), DevExpress.ExpressApp.Actions.SimpleAction).DoExecute()
+            Assert.Equal(500.0, row.ListPriceHUF)
         End Using
     End Sub
 

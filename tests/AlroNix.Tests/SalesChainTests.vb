@@ -202,6 +202,21 @@ Public Class SalesChainTests
     End Sub
 
     <Fact>
+    Public Sub InvoiceRowPrint_PreviewsTheRowsOfAFinalInvoice()
+        Using app = LoggedOnApplication()
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim invoice = FinalInvoice(os, Nothing)
+            invoice.InvoiceType.ReportData = New DevExpress.Persistent.BaseImpl.ReportData(os.Session) With {.Name = "Invoice " & invoice.DocumentNumber}
+            os.CommitChanges()
+            Dim window = Selected(app, "InvoiceRows_ListView", invoice.InvoiceRows(0))
+            Dim previewed = Previews(window)
+            Press(Of InvoiceRowVC)(window, "aInvoiceRowPrint")
+            Assert.Empty(dialogs.Messages)
+            Assert.Contains(invoice.DocumentNumber, previewed.Single())
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub OfferRowKeepsItsTypedPriceOverItsProductsListPriceWhenReadAgain()
         Using app = TestDatabase.UpdatedApplication(), os = TestDatabase.NewObjectSpace(app)
             Dim product = os.CreateObject(Of Products)()
@@ -316,6 +331,23 @@ Public Class SalesChainTests
     End Sub
 
     <Fact>
+    Public Sub AdvanceProformaPopupWithoutACustomerIsRefusedByItsSaveRules()
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            TestDatabase.Previews(window)
+            window.SetView(StorageChainTests.Navigated(app, "InvoiceHeader_ListView_Proforma_Advanced"))
+            Dim name As String = NewName()
+            Assert.ThrowsAny(Of Exception)(Sub() Press(Of InvoiceVC)(window, "aCreateInvoice_Advance_Proforma",
+                Sub(v)
+                    CType(v.CurrentObject, InvoiceAdvancePopup).AmountHUF = 12700
+                    CType(v.CurrentObject, InvoiceAdvancePopup).Description = name
+                End Sub))
+            Using check = TestDatabase.NewObjectSpace(app)
+                Assert.Null(check.FindObject(Of InvoiceHeader)(CriteriaOperator.Parse("Description=?", name)))
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub DeliveredOrderRowInvoicedFromTheDeliveredRowsListBecomesAProformaOfTheQuantityTyped()
         Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
             TestDatabase.Previews(window)
@@ -369,6 +401,37 @@ Public Class SalesChainTests
             Assert.Empty(dialogs.Messages)
             Using check = TestDatabase.NewObjectSpace(app)
                 Assert.Equal(2.0, check.FindObject(Of InvoiceRows)(CriteriaOperator.Parse("OrderInRows.Oid=?", row.Oid)).QTT)
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub FinalInvoiceOfAnOrderWhoseRowIsAlreadyInvoicedLeavesNoEmptyProforma()
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim name As String = NewName()
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim order = os.CreateObject(Of OrderInHeader)()
+            order.OrderInParameters = os.CreateObject(Of OrderInParameters)()
+            order.OrderInParameters.NumberGenerator = Generator(os, "OI" & name)
+            order.OrderInParameters.CurrencyName_Invoice = os.FindObject(Of CurrencyName)(CriteriaOperator.Parse("ShortName='HUF'"))
+            order.OrderInParameters.InvoiceType = os.CreateObject(Of InvoiceType)()
+            order.OrderInParameters.InvoiceType.NumberGeneratorProforma = Generator(os, "PF" & name)
+            order.CustomersFrom = os.CreateObject(Of CustomersFrom)()
+            order.Customers = os.CreateObject(Of Customers)()
+            Dim cash = os.CreateObject(Of PaymentOption)()
+            cash.PayMode = ePayMode.InCash
+            ' all 5 ordered are invoiced already, 2 are still typed to process
+            Dim row = os.CreateObject(Of OrderInRows)()
+            row.OrderInHeader = order
+            row.Products = os.CreateObject(Of Products)()
+            row.QTT = 5
+            row.QTT_Invoiced = 5
+            row.QTT_Process = 2
+            os.CommitChanges()
+            window.SetView(app.CreateDetailView(os, order))
+            Press(Of OrderInVC)(window, "aGenerateInvoiceFromOrderInFinal", Sub(v) CType(v.CurrentObject, ORI_Invoice_Popup).PaymentOption = v.ObjectSpace.GetObject(cash))
+            Using check = TestDatabase.NewObjectSpace(app)
+                Assert.Null(check.FindObject(Of InvoiceHeader)(CriteriaOperator.Parse("InvoiceType.Oid=?", order.OrderInParameters.InvoiceType.Oid)))
             End Using
         End Using
     End Sub

@@ -420,6 +420,20 @@ Public Class StockChainTests
     End Sub
 
     <Fact>
+    Public Sub BarcodeGeneratorSavesABarcodeForASelectedProductWithNone()
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim product = NewProducts(os, 1)(0)
+            os.CommitChanges()
+            Dim list = app.CreateListView("Products_ListView", app.CreateCollectionSource(os, GetType(Products), "Products_ListView"), True)
+            window.SetView(list)
+            list.SetSelection({product})
+            Run(Of ProductsVC)(window, "aProductsBarcodeGenerator")
+            Assert.NotNull(TestDatabase.NewObjectSpace(app).GetObjectByKey(Of Products)(product.Oid).Barcode)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub TechnologyChain_TwoProductsAddedToATechnologyOneTakenOffAgain()
         Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
             Dim os = TestDatabase.NewObjectSpace(app)
