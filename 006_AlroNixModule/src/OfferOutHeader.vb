@@ -194,9 +194,12 @@ Public Function CalculatePriceNettoHUF() As Double
             ' The product's own group matches directly. Ancestor groups are checked in
             ' RecurziveProductsGroupsHUF.
             Return row_Products.ListPriceOutHUF - (_PricingProductsGroups.DiscountPercent / 100 * row_Products.ListPriceOutHUF)
-        ElseIf RecurziveProductsGroupsHUF(row_Products, _PricingProductsGroups, row_Products.ProductGroups) <> row_Products.ListPriceOutHUF Then
-            row_DiscountPercent = _PricingProductsGroups.DiscountPercent
-            Return RecurziveProductsGroupsHUF(row_Products, _PricingProductsGroups, row_Products.ProductGroups)
+        Else
+            Dim _GroupPriceHUF As Double = RecurziveProductsGroupsHUF(row_Products, _PricingProductsGroups, row_Products.ProductGroups)
+            If _GroupPriceHUF <> row_Products.ListPriceOutHUF Then
+                row_DiscountPercent = _PricingProductsGroups.DiscountPercent
+                Return _GroupPriceHUF
+            End If
         End If
     Next
     If Me.Customers.Pricing.PricingProductsGroups.Count > 0 Then
@@ -234,8 +237,11 @@ Public Function CalculatePriceNettoDEV() As Double
     For Each _PricingProductsGroups As PricingProductsGroups In Me.Customers.Pricing.PricingProductsGroups
         If _PricingProductsGroups.ProductsGroups Is row_Products.ProductGroups Then
             Return row_Products.ListPriceOutDEV - (_PricingProductsGroups.DiscountPercent / 100 * row_Products.ListPriceOutDEV)
-        ElseIf RecurziveProductsGroupsDEV(row_Products, _PricingProductsGroups, row_Products.ProductGroups) <> row_Products.ListPriceOutDEV Then
-            Return RecurziveProductsGroupsDEV(row_Products, _PricingProductsGroups, row_Products.ProductGroups)
+        Else
+            Dim _GroupPriceDEV As Double = RecurziveProductsGroupsDEV(row_Products, _PricingProductsGroups, row_Products.ProductGroups)
+            If _GroupPriceDEV <> row_Products.ListPriceOutDEV Then
+                Return _GroupPriceDEV
+            End If
         End If
     Next
     If Me.Customers.Pricing.PricingProductsGroups.Count > 0 Then

@@ -64,28 +64,7 @@ Public Class OrderInRows
 
         If Not APCSheetByProducts Is Nothing Then
 
-            ' The used amount is rebuilt from zero on every save, so it cannot drift. Rows of
-            ' both OrderInRows and OrderInRowsOther that point at the same sheet count against
-            ' one funding.
-            APCSheetByProducts.FundingAmountUsedHUF = 0
-
-            Dim xcOrderInRows As XPCollection(Of OrderInRows) = New XPCollection(Of OrderInRows)(Session, CriteriaOperator.Parse("APCSheetByProducts=?", APCSheetByProducts))
-
-            For Each itmOrderInRows As OrderInRows In xcOrderInRows
-                APCSheetByProducts.FundingAmountUsedHUF += itmOrderInRows.SumPriceBruttoHUF
-            Next
-
-            Dim xcOrderInRowsOther As XPCollection(Of OrderInRowsOther) = New XPCollection(Of OrderInRowsOther)(Session, CriteriaOperator.Parse("APCSheetByProducts=?", APCSheetByProducts))
-
-            For Each itmOrderInRowsOther As OrderInRowsOther In xcOrderInRowsOther
-                APCSheetByProducts.FundingAmountUsedHUF += itmOrderInRowsOther.SumPriceBruttoHUF
-            Next
-
-            ' Nothing here clamps the result, so it goes negative when usage exceeds the
-            ' funding. For example, 1,000,000 funded and 750,000 used leaves 250,000.
-            APCSheetByProducts.FundingAmountAvailableHUF = APCSheetByProducts.FundingAmountHUF - APCSheetByProducts.FundingAmountUsedHUF
-
-            APCSheetByProducts.Save()
+            RecalculateFunding(APCSheetByProducts)
             ' Commits the session's open transaction so that the sheet totals are stored as
             ' well.
             Session.CommitTransaction()
@@ -103,6 +82,12 @@ Public Class OrderInRows
 
     End Sub
 
+    ''' <summary>
+    ''' The used amount is rebuilt from zero, so it cannot drift. Rows of both OrderInRows and
+    ''' OrderInRowsOther that point at the same sheet count against one funding. Nothing here
+    ''' clamps the result, so it goes negative when usage exceeds the funding. For example,
+    ''' 1,000,000 funded and 750,000 used leaves 250,000.
+    ''' </summary>
     Friend Shared Sub RecalculateFunding(ByVal _p_APCSheetByProducts As APCSheetByProducts)
         _p_APCSheetByProducts.FundingAmountUsedHUF = 0
         Dim xcOrderInRows As XPCollection(Of OrderInRows) = New XPCollection(Of OrderInRows)(_p_APCSheetByProducts.Session, CriteriaOperator.Parse("APCSheetByProducts=?", _p_APCSheetByProducts))

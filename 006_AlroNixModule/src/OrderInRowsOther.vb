@@ -44,23 +44,7 @@ Public Class OrderInRowsOther
         ' twice. It sums the gross HUF of every catalogue and non-catalogue row linked to the same
         ' sheet.
         If (Not Me.APCSheetByProducts Is Nothing) Then
-            Me.APCSheetByProducts.FundingAmountUsedHUF = 0
-
-            ' Both row types draw on the same funding, so both collections must be summed.
-            Dim _colL = New XPCollection(Of OrderInRows)(Me.Session, CriteriaOperator.Parse("APCSheetByProducts=?", Me.APCSheetByProducts))
-            For Each _L In _colL
-                Me.APCSheetByProducts.FundingAmountUsedHUF = Me.APCSheetByProducts.FundingAmountUsedHUF + _L.SumPriceBruttoHUF
-            Next _L
-
-            Dim _colM = New XPCollection(Of OrderInRowsOther)(Me.Session, CriteriaOperator.Parse("APCSheetByProducts=?", Me.APCSheetByProducts))
-            For Each _M In _colM
-                Me.APCSheetByProducts.FundingAmountUsedHUF = Me.APCSheetByProducts.FundingAmountUsedHUF + _M.SumPriceBruttoHUF
-            Next _M
-
-            ' Available funding can become negative when linked rows exceed FundingAmountHUF;
-            ' nothing here stops that.
-            Me.APCSheetByProducts.FundingAmountAvailableHUF = Me.APCSheetByProducts.FundingAmountHUF - Me.APCSheetByProducts.FundingAmountUsedHUF
-            Me.APCSheetByProducts.Save()
+            OrderInRows.RecalculateFunding(Me.APCSheetByProducts)
 
             ' Commits the session after the sheet is saved, so the sheet totals and this row are
             ' written together.

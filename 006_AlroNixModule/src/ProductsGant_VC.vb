@@ -281,9 +281,7 @@ Public Class ProductsGant_VC
     ''' </summary>
     Private Sub aProductsGant_UpdateProductsGantRows_Execute(ByVal sender As System.Object, ByVal e As DevExpress.ExpressApp.Actions.SimpleActionExecuteEventArgs) Handles aProductsGant_UpdateProductsGantRows.Execute
         Dim _XPObjectSpace As XPObjectSpace = TryCast(Me.View.ObjectSpace, XPObjectSpace)
-        Dim _UOW As UnitOfWork = New UnitOfWork(_XPObjectSpace.Session.DataLayer)
         Dim _ProductsGant As ProductsGant = TryCast(Me.View.SelectedObjects(0), ProductsGant)
-        _UOW.Dispose()
         Dim _XPQInvoiceRows = New XPQuery(Of InvoiceRows)(_XPObjectSpace.Session)
 
         Dim _JoinedSPROC = From _InvoiceRowsXPQ In _XPQInvoiceRows
