@@ -29,6 +29,7 @@ Partial Public Class ProjectPlanVC
         ' separate UnitOfWork on the same data layer.
         Dim os As XPObjectSpace = CType(Application.CreateObjectSpace(), XPObjectSpace)
         Dim uow As UnitOfWork = New UnitOfWork(os.Session.DataLayer)
+        Try
         ' The plan is reloaded by key into uow because an XPO reference must point to an
         ' object of the same session. The view's own object cannot be assigned to
         ' r.ProjectPlan. Only the first selected object is used, and it must be a ProjectPlan.
@@ -100,7 +101,7 @@ Partial Public Class ProjectPlanVC
             ' dimensions. A missing dimension is matched with isnull, so a group without that
             ' reference only finds rows that have none. Any change to the grouping key has to
             ' be mirrored here, or groups will merge into or split from the wrong rows.
-            sqlstring = " AccountNumber='" & ProjectPlanRow.AccountNumber & "' and"
+            sqlstring = " ProjectPlan.Oid='" & vp.Oid.ToString() & "' and AccountNumber='" & ProjectPlanRow.AccountNumber & "' and"
             sqlstring += " DateYear=" & ProjectPlanRow.DateYear & " and "
             sqlstring += " DateMonth=" & ProjectPlanRow.DateMonth & " and "
 
@@ -197,7 +198,7 @@ Partial Public Class ProjectPlanVC
         For Each ProjectPlanRow In SQLFact
             RaiseEvent DoWork()
 
-            sqlstring = " AccountNumber='" & ProjectPlanRow.AccountNumber & "' and"
+            sqlstring = " ProjectPlan.Oid='" & vp.Oid.ToString() & "' and AccountNumber='" & ProjectPlanRow.AccountNumber & "' and"
             sqlstring += " DateYear=" & ProjectPlanRow.DateYear & " and "
             sqlstring += " DateMonth=" & ProjectPlanRow.DateMonth & " and "
 
@@ -298,9 +299,11 @@ Partial Public Class ProjectPlanVC
             coa = Customer.CustomersGLParameters.GetChartOfAccounts(ProjectPlanRow.DateYear, eVATMode.eOut)
             If Not coa Is Nothing Then
                 CoaAccountNumber = coa.AccountNumber
+            Else
+                CoaAccountNumber = ""
             End If
 
-            sqlstring = " AccountNumber='" & CoaAccountNumber & "' and"
+            sqlstring = " ProjectPlan.Oid='" & vp.Oid.ToString() & "' and AccountNumber='" & CoaAccountNumber & "' and"
 
             sqlstring += " DateYear=" & ProjectPlanRow.DateYear & " and "
             sqlstring += " DateMonth=" & ProjectPlanRow.DateMonth & " and "
@@ -383,7 +386,7 @@ Partial Public Class ProjectPlanVC
                 coa = Controlling.GetChartOfAccounts(ProjectPlanRow.DateYear, False)
                 If Not coa Is Nothing Then
                     CoaAccountNumber = coa.AccountNumber
-                    sqlstring = " AccountNumber='" & CoaAccountNumber & "' and"
+                    sqlstring = " ProjectPlan.Oid='" & vp.Oid.ToString() & "' and AccountNumber='" & CoaAccountNumber & "' and"
                     sqlstring += " DateYear=" & ProjectPlanRow.DateYear & " and "
                     sqlstring += " DateMonth=" & ProjectPlanRow.DateMonth & " and "
 
@@ -449,7 +452,7 @@ Partial Public Class ProjectPlanVC
                 coa = VAT.GetChartOfAccounts(ProjectPlanRow.DateYear, eVATMode.eOut)
                 If Not coa Is Nothing Then
                     CoaAccountNumber = coa.AccountNumber
-                    sqlstring = " AccountNumber='" & CoaAccountNumber & "' and"
+                    sqlstring = " ProjectPlan.Oid='" & vp.Oid.ToString() & "' and AccountNumber='" & CoaAccountNumber & "' and"
                     sqlstring += " DateYear=" & ProjectPlanRow.DateYear & " and "
                     sqlstring += " DateMonth=" & ProjectPlanRow.DateMonth & " and "
 
@@ -547,9 +550,11 @@ Partial Public Class ProjectPlanVC
 
             If Not coa Is Nothing Then
                 CoaAccountNumber = coa.AccountNumber
+            Else
+                CoaAccountNumber = ""
             End If
 
-            sqlstring = " AccountNumber='" & CoaAccountNumber & "' and"
+            sqlstring = " ProjectPlan.Oid='" & vp.Oid.ToString() & "' and AccountNumber='" & CoaAccountNumber & "' and"
             sqlstring += " DateYear=" & ProjectPlanRow.DateYear & " and "
             sqlstring += " DateMonth=" & ProjectPlanRow.DateMonth & " and "
 
@@ -620,7 +625,7 @@ Partial Public Class ProjectPlanVC
                 coa = Controlling.GetChartOfAccounts(ProjectPlanRow.DateYear, False)
                 If Not coa Is Nothing Then
                     CoaAccountNumber = coa.AccountNumber
-                    sqlstring = " AccountNumber='" & CoaAccountNumber & "' and"
+                    sqlstring = " ProjectPlan.Oid='" & vp.Oid.ToString() & "' and AccountNumber='" & CoaAccountNumber & "' and"
                     sqlstring += " DateYear=" & ProjectPlanRow.DateYear & " and "
                     sqlstring += " DateMonth=" & ProjectPlanRow.DateMonth & " and "
 
@@ -684,7 +689,7 @@ Partial Public Class ProjectPlanVC
                 coa = VAT.GetChartOfAccounts(ProjectPlanRow.DateYear, eVATMode.eIn)
                 If Not coa Is Nothing Then
                     CoaAccountNumber = coa.AccountNumber
-                    sqlstring = " AccountNumber='" & CoaAccountNumber & "' and"
+                    sqlstring = " ProjectPlan.Oid='" & vp.Oid.ToString() & "' and AccountNumber='" & CoaAccountNumber & "' and"
                     sqlstring += " DateYear=" & ProjectPlanRow.DateYear & " and "
                     sqlstring += " DateMonth=" & ProjectPlanRow.DateMonth & " and "
 
@@ -761,6 +766,9 @@ Partial Public Class ProjectPlanVC
         ' ended up at zero are already stored and are removed as well.
         os.Session.ExecuteNonQuery(sqlstring)
         RaiseEvent FinalWork()
-
+        Finally
+            uow.Dispose()
+            os.Dispose()
+        End Try
     End Sub
 End Class
