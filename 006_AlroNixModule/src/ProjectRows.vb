@@ -54,11 +54,11 @@ Public Class ProjectRows
         Set(ByVal value As ProjectRows)
             SetPropertyValue(Of ProjectRows)("ProjectRows", _ProjectRows, value)
             ' Renumbering is skipped while XPO loads or saves, so stored RowPos values are not
-            ' rewritten when fields are filled from the database. Siblings are counted by a plain
-            ' query, which leaves out uncommitted ones. A parent "2." with one saved child gives
-            ' "2.2."; with none it gives "2.1.".
+            ' rewritten when fields are filled from the database. Siblings are counted including
+            ' uncommitted ones in this session, leaving out this row. A parent "2." with one other
+            ' child gives "2.2."; with none it gives "2.1.".
             If (Not Session.IsObjectsLoading) And (Not Session.IsObjectsSaving) Then
-                Dim d As XPCollection(Of ProjectRows) = New XPCollection(Of ProjectRows)(Session, CriteriaOperator.Parse("ProjectHeader=? AND ProjectRows=?", Me.ProjectHeader, value))
+                Dim d As XPCollection(Of ProjectRows) = New XPCollection(Of ProjectRows)(PersistentCriteriaEvaluationBehavior.InTransaction, Session, CriteriaOperator.Parse("ProjectHeader=? AND ProjectRows=? AND Oid<>?", Me.ProjectHeader, value, Me.Oid))
                 ' Clearing the parent clears RowPos, so OnSaving numbers the row again as a root
                 ' row.
                 If value Is Nothing Then
