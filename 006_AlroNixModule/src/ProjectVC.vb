@@ -243,6 +243,7 @@ Partial Public Class ProjectVC
                 ' every subcontractor.
                 cs.Criteria.Add("1", CriteriaOperator.Parse("1=2"))
             End If
+            cs.EndUpdateCriteria()
 
             popupView = Application.CreateListView("Subcontractor_ListView", cs, False)
             e.View = popupView
@@ -571,6 +572,7 @@ Partial Public Class ProjectVC
             Else
                 cs.Criteria.Add("1", CriteriaOperator.Parse("1=2"))
             End If
+            cs.EndUpdateCriteria()
 
             popupView = Application.CreateListView("Subcontractor_ListView", cs, False)
             e.View = popupView
