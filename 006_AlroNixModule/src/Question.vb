@@ -258,7 +258,11 @@ Public Class Question
         Get
             ' The SupportNG record with SupportType 0 is queried again on every read of this
             ' property.
-            Return Session.FindObject(Of SupportNG)(CriteriaOperator.Parse("SupportType=0")).NumberGenerator
+            Dim oSupportNG As SupportNG = Session.FindObject(Of SupportNG)(CriteriaOperator.Parse("SupportType=0"))
+            If oSupportNG Is Nothing Then
+                Return Nothing
+            End If
+            Return oSupportNG.NumberGenerator
         End Get
     End Property
 
