@@ -71,6 +71,9 @@ Public Class RRFCQueryVC
             ' Gives clone back under the same key when the query list view closes.
             Frame.GetController(Of DevExpress.ExpressApp.CloneObject.CloneObjectViewController).Active.SetItemValue("", True)
         End If
+        If View.Id = "RRFCQueryHeader_ListView" OrElse View.Id = "RRFCQueryHeader_DetailView" Then
+            Frame.GetController(Of DevExpress.ExpressApp.SystemModule.DeleteObjectsViewController).DeleteAction.TargetObjectsCriteria = Nothing
+        End If
     End Sub
 
     Private Sub aQueryRRFC_Execute(sender As Object, e As SimpleActionExecuteEventArgs) Handles aQueryRRFC.Execute
@@ -78,7 +81,7 @@ Public Class RRFCQueryVC
         Dim objectSpace As XPObjectSpace = TryCast(View.ObjectSpace, XPObjectSpace)
         'OBLIGED TO DOING THE STEPS MANUALLY TO AVOID APPLICATION-WIDE MODEL CHANGES
         'OTHERWISE YOU MUST FROCE THE SAVING
-        Dim uow As UnitOfWork = New UnitOfWork(objectSpace.Session.DataLayer)
+        Using uow As UnitOfWork = New UnitOfWork(objectSpace.Session.DataLayer)
 
         'We instance the main object that comes from one obtained by the ObjectSpace
         Dim mv_newCurrentRRFCQueryHeader As RRFCQueryHeader = uow.GetObjectByKey(Of RRFCQueryHeader)((TryCast(View.SelectedObjects(0), RRFCQueryHeader)).Oid)
@@ -127,6 +130,7 @@ Public Class RRFCQueryVC
 
         ' Saves the remainder, and the deletions too when fewer than 100 rows were added.
         uow.CommitTransaction()
+        End Using
 
 
         RaiseEvent FinalWork()
