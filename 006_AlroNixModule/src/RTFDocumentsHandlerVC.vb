@@ -15,8 +15,9 @@ Partial Public Class RTFDocumentsHandlerVC
     ''' body after that change. The rows live in a fresh object space and are never committed.
     ''' </summary>
     Private Sub aRTFDocumentsHandlerOpenPreviousDocument_CustomizePopupWindowParams(sender As Object, e As CustomizePopupWindowParamsEventArgs) Handles aRTFDocumentsHandlerOpenPreviousDocument.CustomizePopupWindowParams
+        Dim myos As DevExpress.ExpressApp.Xpo.XPObjectSpace = Nothing
         Try
-            Dim myos As DevExpress.ExpressApp.Xpo.XPObjectSpace = CType(Application.CreateObjectSpace, DevExpress.ExpressApp.Xpo.XPObjectSpace)
+            myos = CType(Application.CreateObjectSpace, DevExpress.ExpressApp.Xpo.XPObjectSpace)
             ' The action requires a single object, so only the first selected object is used.
             Dim MyRTFDocumentsHandler As RTFDocumentsHandler = TryCast(View.SelectedObjects(0), RTFDocumentsHandler)
             If MyRTFDocumentsHandler Is Nothing Then Throw New Exception("*Nincs kiválasztva egyetlen sor sem!")
@@ -35,9 +36,12 @@ Partial Public Class RTFDocumentsHandlerVC
             e.View = Application.CreateListView("RTFDocumentsAuditBody_ListView",
                                                  objds,
                                                  False)
+            Dim popupos As DevExpress.ExpressApp.Xpo.XPObjectSpace = myos
+            AddHandler e.View.Disposing, Sub() popupos.Dispose()
 
 
         Catch ex As Exception
+            If myos IsNot Nothing AndAlso e.View Is Nothing Then myos.Dispose()
             MsgBox(ex.Message)
         End Try
 
@@ -68,7 +72,7 @@ Partial Public Class RTFDocumentsHandlerVC
             Dim svs As New ShowViewSource(Frame, Nothing)
             ' True makes the view own MyHandler, so nothing is saved until the user saves the new
             ' record.
-            e.ShowViewParameters.CreatedView = Application.CreateDetailView(MyHandler, "RTFDocumentsHandler_DetailView", True, newrecord)
+            svp.CreatedView = Application.CreateDetailView(MyHandler, "RTFDocumentsHandler_DetailView", True, newrecord)
 
             svp.NewWindowTarget = NewWindowTarget.Separate
             svp.TargetWindow = TargetWindow.NewWindow
