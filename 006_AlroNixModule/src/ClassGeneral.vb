@@ -153,10 +153,9 @@ Public Class ORI_Invoice_Popup
                 Me.DatePayment = DateTime.MinValue
             End If
 
-            ' Only the newest MNB rate dated on or before the execution date is examined. It is
-            ' copied into CurrencyRate only when it is dated that same day. If the newest rate is
-            ' from an earlier day, or no rate exists, CurrencyRate keeps its current value. HUF
-            ' needs no lookup.
+            ' Only the newest MNB rate dated on or before the execution date is examined and
+            ' copied into CurrencyRate. If no rate exists, CurrencyRate keeps its current value.
+            ' HUF needs no lookup.
             If Not Session.IsObjectsLoading And Not Session.IsObjectsSaving AndAlso Not Me.CurrencyName Is Nothing Then
                 If Not Me.CurrencyName.ShortName = "HUF" Then
                     Dim _Osszes As XPCollection(Of CurrencyRate)
@@ -168,7 +167,7 @@ Public Class ORI_Invoice_Popup
                         For Each _CR As CurrencyRate In _Osszes
                             ' Both branches leave the loop, so at most the first row of the
                             ' descending list is read.
-                            If _CR.DateValid.Date = Me._DateExecution.Date Then
+                            If _CR.DateValid.Date <= Me._DateExecution.Date Then
                                 Me.CurrencyRate = _CR.RateAverage
                                 Exit For
                             Else

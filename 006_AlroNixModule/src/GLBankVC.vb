@@ -500,7 +500,7 @@ Partial Public Class GLBankVC
         For Each _GLRows In _GLRowsCollection
             RaiseEvent DoWork()
             ' Pass one changes only inflow rows. Their HUF becomes RateAverage times DEV, using
-            ' the MNB rate valid on the execution day itself.
+            ' the newest MNB rate valid on or before the execution day.
             If _GLRows.InAmountDEV > 0 Then
 
                 Dim _CurrencyRateCollection As New XPCollection(Of CurrencyRate)(_uow, _
@@ -508,10 +508,9 @@ Partial Public Class GLBankVC
                 _CurrencyRateCollection.Sorting.Add(New SortProperty("DateValid", SortingDirection.Descending))
                 If _CurrencyRateCollection.Count > 0 Then
                     For Each _CurrencyRate As CurrencyRate In _CurrencyRateCollection
-                        ' The list holds every MNB rate up to the execution day, newest first, but
-                        ' only an exact date match is used. On a day with no rate, the row keeps
-                        ' its previous HUF.
-                        If _CurrencyRate.DateValid.Date = _GLRows.GLHeader.DateExecution.Date Then
+                        ' The list holds every MNB rate up to the execution day, newest first, and
+                        ' the first is used.
+                        If _CurrencyRate.DateValid.Date <= _GLRows.GLHeader.DateExecution.Date Then
                             _GLRows.InAmountHUF = Math.Round(_CurrencyRate.RateAverage * _GLRows.InAmountDEV, 2, MidpointRounding.AwayFromZero)
                             _GLRows.AmountHUF = _GLRows.InAmountHUF
                             Exit For
@@ -543,8 +542,8 @@ Partial Public Class GLBankVC
         For Each _GLRows In _GLRowsCollection
             RaiseEvent DoWork()
             If _GLRows.OutAmountDEV > 0 Then
-                ' An empty pool has no average, so the outflow falls back to the exact-day MNB
-                ' rate, the same way pass one values inflows.
+                ' An empty pool has no average, so the outflow falls back to the MNB rate valid
+                ' that day, the same way pass one values inflows.
                 If _InAmountDEV = 0 Then
 
                     Dim _CurrencyRateCollection As New XPCollection(Of CurrencyRate)(_uow, _
@@ -552,7 +551,7 @@ Partial Public Class GLBankVC
                     _CurrencyRateCollection.Sorting.Add(New SortProperty("DateValid", SortingDirection.Descending))
                     If _CurrencyRateCollection.Count > 0 Then
                         For Each _CurrencyRate As CurrencyRate In _CurrencyRateCollection
-                            If _CurrencyRate.DateValid.Date = _GLRows.GLHeader.DateExecution.Date Then
+                            If _CurrencyRate.DateValid.Date <= _GLRows.GLHeader.DateExecution.Date Then
                                 _GLRows.OutAmountHUF = Math.Round(_CurrencyRate.RateAverage * _GLRows.OutAmountDEV, 2, MidpointRounding.AwayFromZero)
                                 _GLRows.AmountHUF = _GLRows.OutAmountHUF
                                 _GLRows.Save()

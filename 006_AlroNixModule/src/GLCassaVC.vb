@@ -1017,9 +1017,8 @@ Partial Public Class GLCassaVC
 
                     Dim _CR As CurrencyRate
                     For Each _CR In _CurrencyColmnbnoneofmonth
-                        ' Only a rate valid on the row's exact execution date is used. An older
-                        ' rate from the list never applies, and the row then keeps its HUF amount.
-                        If Date.Compare(_CR.DateValid.Date, _GLR.GLHeader.DateExecution.Date) = 0 Then
+                        ' The newest rate valid on or before the row's execution date is used.
+                        If Date.Compare(_CR.DateValid.Date, _GLR.GLHeader.DateExecution.Date) <= 0 Then
 
                             _GLR.InAmountHUF = Math.Round((_CR.RateAverage * _GLR.InAmountDEV), 2, MidpointRounding.AwayFromZero)
                             _GLR.AmountHUF = _GLR.InAmountHUF
@@ -1047,8 +1046,8 @@ Partial Public Class GLCassaVC
             RaiseEvent DoWork()
             If _GLR.OutAmountDEV > 0 Then
                 ' With no DEV left in the running balance there is nothing to average. The outflow
-                ' then takes the MNB rate valid exactly on its own day; with no such rate the row
-                ' keeps its HUF amount.
+                ' then takes the MNB rate valid on its own day; with no such rate the row keeps its
+                ' HUF amount.
                 If _oldamountdev <> 0 Then
                     ' Outflows are valued at the running average of the desk: the HUF balance
                     ' divided by the DEV balance. For example, a balance of 1000 DEV and 400000
@@ -1073,7 +1072,7 @@ Partial Public Class GLCassaVC
 
                         Dim _CR As CurrencyRate
                         For Each _CR In _CurrencyColmnbnoneofmonth
-                            If Date.Compare(_CR.DateValid.Date, _GLR.GLHeader.DateExecution.Date) = 0 Then
+                            If Date.Compare(_CR.DateValid.Date, _GLR.GLHeader.DateExecution.Date) <= 0 Then
                                 _GLR.OutAmountHUF = Math.Round((_CR.RateAverage * _GLR.OutAmountDEV), 2, MidpointRounding.AwayFromZero)
                                 _GLR.AmountHUF = _GLR.OutAmountHUF
                                 _GLR.Save()

@@ -384,12 +384,11 @@ Public Class LiquidAssets
                 _CurrencyRateLista.Sorting.Add(New SortProperty("DateValid", SortingDirection.Descending))
 
                 ' Only the newest rate on or before the date is examined, because Exit For
-                ' runs unconditionally. It is used only if it falls on the execution date
-                ' itself, otherwise the result is 0. The MNB fallback runs only when this
+                ' runs unconditionally, and it is used. The MNB fallback runs only when this
                 ' asset has no rates at all.
                 If _CurrencyRateLista.Count > 0 Then
                     For Each _Currencyitem As CurrencyRate In _CurrencyRateLista
-                        If _Currencyitem.DateValid.Date = _DateExecution.Date Then
+                        If _Currencyitem.DateValid.Date <= _DateExecution.Date Then
                             _currencyRate = _Currencyitem.RateAverage
                         End If
                         Exit For
@@ -401,7 +400,7 @@ Public Class LiquidAssets
 
                     If _CurrencyRateLista.Count > 0 Then
                         For Each _Currencyitem As CurrencyRate In _CurrencyRateLista
-                            If _Currencyitem.DateValid.Date = _DateExecution.Date Then
+                            If _Currencyitem.DateValid.Date <= _DateExecution.Date Then
                                 _currencyRate = _Currencyitem.RateAverage
                             End If
                             Exit For

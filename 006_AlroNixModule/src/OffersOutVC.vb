@@ -1680,9 +1680,8 @@ Partial Public Class OffersOutVC
     If crcs.Count > 0 Then
       For Each crc As CurrencyRate In crcs
         ' The rates are sorted newest first and the loop always stops at the first one. The rate
-        ' is prefilled only when that newest MNB rate is dated today. Otherwise it keeps its
-        ' default and must be typed.
-        If crc.DateValid.Date = Now.Date Then
+        ' is prefilled with that newest MNB rate dated today or earlier.
+        If crc.DateValid.Date <= Now.Date Then
           obj.CurrencyRate = crc.RateAverage
           Exit For
         Else

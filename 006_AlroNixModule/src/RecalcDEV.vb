@@ -83,11 +83,11 @@ Public Class RecalcDEV
                     CRs.Sorting.Add(New SortProperty("DateValid", DevExpress.Xpo.DB.SortingDirection.Descending))
                     If CRs.Count > 0 Then
                         ' Only the first item is examined. With rates valid on day 3 and day
-                        ' 5, choosing day 5 gives the day-5 RateAverage, but choosing day 6
-                        ' gives 0. With no candidate at all, CurrencyRate keeps its previous
+                        ' 5, choosing day 5 gives the day-5 RateAverage, and choosing day 6
+                        ' gives it too. With no candidate at all, CurrencyRate keeps its previous
                         ' value.
                         For Each itm In CRs
-                            If itm.DateValid.Date = Value.Date Then
+                            If itm.DateValid.Date <= Value.Date Then
                                 CurrencyRate = itm.RateAverage
                                 Exit For
                             Else
