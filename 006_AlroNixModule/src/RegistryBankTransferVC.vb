@@ -41,7 +41,7 @@ Partial Class RegistryBankTransferVC
     ''' </summary>
     Private Sub aBlockBankTransfer_Execute(ByVal sender As Object, ByVal e As DevExpress.ExpressApp.Actions.SimpleActionExecuteEventArgs) Handles aBlockBankTransfer.Execute
         Dim xpView As DevExpress.ExpressApp.Xpo.XPObjectSpace = TryCast(Me.View.ObjectSpace, DevExpress.ExpressApp.Xpo.XPObjectSpace)
-        Dim uow As New DevExpress.Xpo.UnitOfWork(xpView.Session.DataLayer)
+        Using uow As New DevExpress.Xpo.UnitOfWork(xpView.Session.DataLayer)
         For Each rowview As RegistryBankTransferView In Me.View.SelectedObjects
             Dim bank As RegistryBankTransfer = uow.GetObjectByKey(Of RegistryBankTransfer)(rowview.Oid)
             If (bank IsNot Nothing) Then
@@ -60,6 +60,7 @@ Partial Class RegistryBankTransferVC
         ' One commit covers all selected rows. The refresh follows because the edits were made
         ' outside the view's object space.
         uow.CommitChanges()
+        End Using
         Me.Frame.GetController(Of DevExpress.ExpressApp.SystemModule.RefreshController)().RefreshAction.DoExecute()
     End Sub
 End Class
