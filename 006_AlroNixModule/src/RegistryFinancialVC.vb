@@ -323,8 +323,9 @@ Public Class RegistryFinancialVC
     ''' </summary>
     Private Sub aToTable_RRFC_With_TContract_Execute(sender As Object, e As DevExpress.ExpressApp.Actions.SimpleActionExecuteEventArgs) Handles aToTable_RRFC_With_TContract.Execute
         ' Turns off persistence validation in this frame so that the commit below is not stopped
-        ' by validation rules. Nothing in this method turns it back on.
+        ' by validation rules. It is turned back on when this method ends.
         Me.Frame.GetController(Of DevExpress.ExpressApp.Validation.PersistenceValidationController)().Active.SetItemValue("", False)
+        Try
 
         Dim _objectSpace As XPObjectSpace = TryCast(View.ObjectSpace, XPObjectSpace)
         Dim _RegHead As RegistryHeader = TryCast(View.SelectedObjects(0), RegistryHeader)
@@ -335,6 +336,9 @@ Public Class RegistryFinancialVC
 
         ' A limit of zero on the controlling item means no limit is set, so 200000 is used
         ' instead. With limit 0, an amount of 150000 is accepted and 250000 throws.
+        If _RegHead.row_RRFC_Controlling Is Nothing Then
+            Throw New Exception("Nincs kiválasztva kontrolling tétel !")
+        End If
         Dim LimitTecConrtact As Double = _RegHead.row_RRFC_Controlling.TechnicalContractLimit
         If LimitTecConrtact = 0 Then
             LimitTecConrtact = 200000
@@ -428,6 +432,9 @@ Public Class RegistryFinancialVC
             Dim msg As String = String.Format("Technikai limit van beállítva ! {0}", LimitTecConrtact)
             Throw New Exception(msg)
         End If
+        Finally
+            Me.Frame.GetController(Of DevExpress.ExpressApp.Validation.PersistenceValidationController)().Active.SetItemValue("", True)
+        End Try
     End Sub
 
     Private Sub aToTable_RRFC_With_RContract_CustomizePopupWindowParams(sender As Object, e As DevExpress.ExpressApp.Actions.CustomizePopupWindowParamsEventArgs) Handles aToTable_RRFC_With_RContract.CustomizePopupWindowParams
@@ -457,6 +464,9 @@ Public Class RegistryFinancialVC
         Dim _objectSpace As XPObjectSpace = TryCast(View.ObjectSpace, XPObjectSpace)
         Dim _RegHead As RegistryHeader = TryCast(View.SelectedObjects(0), RegistryHeader)
         Dim _Contract As Contracts
+        If e.PopupWindow.View.SelectedObjects.Count = 0 Then
+            Exit Sub
+        End If
         _Contract = _objectSpace.GetObject(Of Contracts)(TryCast(e.PopupWindow.View.SelectedObjects(0), Contracts))
 
         If _Contract Is Nothing Then
