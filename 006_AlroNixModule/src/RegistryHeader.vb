@@ -151,7 +151,7 @@ Imports DevExpress.ExpressApp.Editors
               "row_RRFC_CostPlace;" &
               "row_RRFC_CostHolder;" &
               "row_RRFC_Note;" &
-              "row_RRFC_Amount As Double;" &
+              "row_RRFC_Amount;" &
               "row_RRFC_ContractRows",
  Visibility:=ViewItemVisibility.Hide)>
 <AppearanceAttribute("Hide RegistryBankTransfer when not BANK LayoutItem",
@@ -544,11 +544,10 @@ Public Class RegistryHeader
                         If t_CurrencyRates.Count > 0 Then
                             For Each t_CurrencyRate As CurrencyRate In t_CurrencyRates
                                 ' The loop looks at the newest rate only and exits after one
-                                ' pass. The rate is taken only when that rate is dated exactly
-                                ' on the execution day. Otherwise F_CurrencyRate keeps its
-                                ' previous value. Taking a rate also recomputes
+                                ' pass. That newest rate dated on or before the execution day
+                                ' is taken. Taking a rate also recomputes
                                 ' F_AmountBruttoHUF through the rate setter.
-                                If t_CurrencyRate.DateValid.Date = F_DateExecution.Date Then
+                                If t_CurrencyRate.DateValid.Date <= F_DateExecution.Date Then
                                     F_CurrencyRate = t_CurrencyRate.RateAverage
                                 Else
                                 End If
@@ -670,7 +669,7 @@ Public Class RegistryHeader
 
                         If t_CurrencyRates.Count > 0 Then
                             For Each t_CurrencyRate As CurrencyRate In t_CurrencyRates
-                                If t_CurrencyRate.DateValid.Date = F_DateExecution.Date Then
+                                If t_CurrencyRate.DateValid.Date <= F_DateExecution.Date Then
                                     F_CurrencyRate = t_CurrencyRate.RateAverage
                                 Else
 
@@ -793,7 +792,7 @@ Public Class RegistryHeader
             Return Math.Round(_BruttoAmountRemaining, 2, MidpointRounding.AwayFromZero)
         End Get
         Set(value As Double)
-            SetPropertyValue(Of Double)("BruttoAmountRemainig", _BruttoAmountRemaining, value)
+            SetPropertyValue(Of Double)("BruttoAmountRemaining", _BruttoAmountRemaining, value)
         End Set
     End Property
     Dim _BruttoAmountRemaining As Double
@@ -824,7 +823,7 @@ Public Class RegistryHeader
             Return Math.Round(_NettoAmountRemaining, 2, MidpointRounding.AwayFromZero)
         End Get
         Set(value As Double)
-            SetPropertyValue(Of Double)("NettoAmountRemainig", _NettoAmountRemaining, value)
+            SetPropertyValue(Of Double)("NettoAmountRemaining", _NettoAmountRemaining, value)
             If Not Session.IsObjectsSaving And Not Session.IsObjectsLoading Then
                 If Not Me.RegistryType Is Nothing Then
                     If Me.RegistryType.RegistryMainType = eRegistryMainType.eAccount Then
@@ -856,7 +855,7 @@ Public Class RegistryHeader
             End If
         End Get
         Set(value As Double)
-            SetPropertyValue(Of Double)("BruttoAmountRemainigBank", _BruttoAmountRemainingBank, value)
+            SetPropertyValue(Of Double)("BruttoAmountRemainingBank", _BruttoAmountRemainingBank, value)
         End Set
     End Property
     Dim _BruttoAmountRemainingBank As Double = 0
@@ -1248,7 +1247,11 @@ Public Class RegistryHeader
 
                     End If
                 Else
-                    t_chartofaccountspartner = t_RegistryRowsFinancialControlling.ChartOfAccounts
+                    If t_RegistryHeader.RegistryType.RegistryDirection = eRegistryDirection.eOutput Then
+                        t_chartofaccounts = t_RegistryRowsFinancialControlling.ChartOfAccounts
+                    Else
+                        t_chartofaccountspartner = t_RegistryRowsFinancialControlling.ChartOfAccounts
+                    End If
                 End If
 
                 'Ha nem HUF, akkor számoljon át devizáról HUF-re!
@@ -1451,7 +1454,7 @@ Public Class RegistryHeader
                         itemRFC.ContractRows.NettoPriceHUF = itemRFC.Amount
                     Else
                         itemRFC.ContractRows.NettoPriceHUF = itemRFC.Amount
-                        itemRFC.ContractRows.NettoPriceDEV = itemRFC.ContractRows.NettoPriceHUF * _RegistryHeader.F_CurrencyRate
+                        If Not _RegistryHeader.F_CurrencyRate = 0 Then itemRFC.ContractRows.NettoPriceDEV = itemRFC.ContractRows.NettoPriceHUF / _RegistryHeader.F_CurrencyRate
                     End If
                 End If
             Next
@@ -1471,6 +1474,7 @@ Public Class RegistryHeader
                 t_CollectionResults = _ocur.CreateCollection(GetType(RegistryRowsFinancialControlling), CriteriaOperator.Parse("RegistryHeader=?", _RegistryHeader))
                 'Mindig kell Rendezési szempont!
                 t_CollectionResults.Sorting.Add(New SortProperty("Amount", DevExpress.Xpo.DB.SortingDirection.Ascending))
+                If t_CollectionResults.Count = 0 Then Exit Sub
                 ' The collection is sorted by Amount ascending, so Object(0) is the row with
                 ' the smallest amount. Among equal amounts, the order is whatever the sort
                 ' returns.
@@ -1480,7 +1484,7 @@ Public Class RegistryHeader
                         t_CollectionResults.Object(0).ContractRows.NettoPriceHUF = t_CollectionResults.Object(0).Amount
                     Else
                         t_CollectionResults.Object(0).ContractRows.NettoPriceHUF = t_CollectionResults.Object(0).Amount
-                        t_CollectionResults.Object(0).ContractRows.NettoPriceDEV = t_CollectionResults.Object(0).Amount * _RegistryHeader.F_CurrencyRate
+                        If Not _RegistryHeader.F_CurrencyRate = 0 Then t_CollectionResults.Object(0).ContractRows.NettoPriceDEV = t_CollectionResults.Object(0).Amount / _RegistryHeader.F_CurrencyRate
                     End If
                 End If
             End If
