@@ -60,7 +60,7 @@ Public Class RegistryRowsFinancial
             If Not Session.IsObjectsLoading And Not Session.IsObjectsSaving And Not value Is Nothing Then
                 If IsDate(Me.RegistryHeader.F_DateVAT) Then
                     'Refresh DateVAT
-                    DateVAT = Me.RegistryHeader.F_DateExecution
+                    DateVAT = Me.RegistryHeader.F_DateVAT
                 End If
             End If
         End Set
