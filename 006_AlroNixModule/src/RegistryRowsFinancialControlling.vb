@@ -451,6 +451,11 @@ Public Class RegistryRowsFinancialControlling
             Return _Amount
         End Get
         Set(value As Double)
+            If Not Session.IsObjectsLoading And Not Session.IsObjectsSaving Then
+                If Me.ContractRows IsNot Nothing Then
+                    value = Math.Round(value, 2, MidpointRounding.AwayFromZero)
+                End If
+            End If
             SetPropertyValue(Of Double)("Amount", _Amount, value)
             If Not Session.IsObjectsLoading And Not Session.IsObjectsSaving Then
                 If Me.ContractRows IsNot Nothing Then
@@ -458,7 +463,6 @@ Public Class RegistryRowsFinancialControlling
                         Me.ContractRows.NettoPriceHUF = value
                         Me.ContractRows.NettoPriceHUF = Math.Round(Me.ContractRows.NettoPriceHUF, 2, MidpointRounding.AwayFromZero)
                     End If
-                    value = Math.Round(value, 2, MidpointRounding.AwayFromZero)
                 End If
             End If
         End Set
@@ -502,7 +506,7 @@ Public Class RegistryRowsFinancialControlling
             Return _ReInvoiceMode
         End Get
         Set(value As eReinvoiceMode)
-            SetPropertyValue(Of eReinvoiceMode)("ReinvoiceMode", _ReInvoiceMode, value)
+            SetPropertyValue(Of eReinvoiceMode)("ReInvoiceMode", _ReInvoiceMode, value)
             If Not Session.IsObjectsLoading And Not Session.IsObjectsSaving Then
             End If
         End Set
