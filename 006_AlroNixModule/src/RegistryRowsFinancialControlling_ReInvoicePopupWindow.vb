@@ -90,14 +90,14 @@ Public Class RegistryRowsFinancialControlling_ReInvoicePopupWindow
     ''' their TargetCriteria flag on ContractTemplate.Rule5DMatrix is True; otherwise the field may
     ''' stay empty.
     ''' </summary>
-    <RuleRequiredField("RegistryRowsFinancialControlling_ReInvoicePopupWindow.Controlling", "Reinvoice_ok", TargetCriteria:="ContractTemplate.Rule5DMatrix.RequireControlling=True")>
+    <RuleRequiredField("RegistryRowsFinancialControlling_ReInvoicePopupWindow.Controlling", "Reinvoice_ok", TargetCriteria:="Contracts.ContractTemplate.Rule5DMatrix.RequireControlling=True")>
     Public ReadOnly Property ReInvoiceReason As Controlling
         Get
             Return Me.RegistryRowsFinancialControlling.ReInvoiceReason
         End Get
     End Property
     Private _CostHolder As CostHolder
-    <RuleRequiredField("RegistryRowsFinancialControlling_ReInvoicePopupWindow.CostHolder", "Reinvoice_ok", TargetCriteria:="ContractTemplate.Rule5DMatrix.RequireCostHolder=True")>
+    <RuleRequiredField("RegistryRowsFinancialControlling_ReInvoicePopupWindow.CostHolder", "Reinvoice_ok", TargetCriteria:="Contracts.ContractTemplate.Rule5DMatrix.RequireCostHolder=True")>
     Public Property CostHolder As CostHolder
         Get
             Return _CostHolder
@@ -107,7 +107,7 @@ Public Class RegistryRowsFinancialControlling_ReInvoicePopupWindow
         End Set
     End Property
     Private _CostPlace As CostPlace
-    <RuleRequiredField("RegistryRowsFinancialControlling_ReInvoicePopupWindow.CostPlace", "Reinvoice_ok", TargetCriteria:="ContractTemplate.Rule5DMatrix.RequireCostPlace=True")>
+    <RuleRequiredField("RegistryRowsFinancialControlling_ReInvoicePopupWindow.CostPlace", "Reinvoice_ok", TargetCriteria:="Contracts.ContractTemplate.Rule5DMatrix.RequireCostPlace=True")>
     Public Property CostPlace As CostPlace
         Get
             Return _CostPlace
@@ -117,7 +117,7 @@ Public Class RegistryRowsFinancialControlling_ReInvoicePopupWindow
         End Set
     End Property
     Private _JobNumberObjects As JobNumberObjects
-    <RuleRequiredField("RegistryRowsFinancialControlling_ReInvoicePopupWindow.JobNumberObjects", "Reinvoice_ok", TargetCriteria:="ContractTemplate.Rule5DMatrix.RequireJobNumberObjects=True")>
+    <RuleRequiredField("RegistryRowsFinancialControlling_ReInvoicePopupWindow.JobNumberObjects", "Reinvoice_ok", TargetCriteria:="Contracts.ContractTemplate.Rule5DMatrix.RequireJobNumberObjects=True")>
     Public Property JobNumberObjects As JobNumberObjects
         Get
             Return _JobNumberObjects
@@ -127,7 +127,7 @@ Public Class RegistryRowsFinancialControlling_ReInvoicePopupWindow
         End Set
     End Property
     Private _UniqueObjects As UniqueObjects
-    <RuleRequiredField("RegistryRowsFinancialControlling_ReInvoicePopupWindow.UniqueObjects", "Reinvoice_ok", TargetCriteria:="ContractTemplate.Rule5DMatrix.RequireUniqueObjects=True")>
+    <RuleRequiredField("RegistryRowsFinancialControlling_ReInvoicePopupWindow.UniqueObjects", "Reinvoice_ok", TargetCriteria:="Contracts.ContractTemplate.Rule5DMatrix.RequireUniqueObjects=True")>
     Public Property UniqueObjects As UniqueObjects
         Get
             Return _UniqueObjects
