@@ -33,6 +33,14 @@ Public Class RegistryRowsFinancialControllingVC
 
             Frame.GetController(Of NewObjectViewController).Active.SetItemValue("", False)
             Frame.GetController(Of DeleteObjectsViewController).Active.SetItemValue("", False)
+            AddHandler View.ObjectSpace.ObjectChanged, AddressOf _RegistryRowsFinancialControlling_ListView_ObjectChanged
+            AddHandler View.ObjectSpace.ObjectReloaded, AddressOf _RegistryRowsFinancialControlling_ListView_ObjectReloaded
+            AddHandler View.ObjectSpace.ObjectSaved, AddressOf _RegistryRowsFinancialControlling_ListView_ObjectSaved
+            AddHandler View.ObjectSpace.ObjectDeleted, AddressOf _RegistryRowsFinancialControlling_ListView_ObjectDeleted
+            Dim _source As PropertyCollectionSource = TryCast(TryCast(View, ListView).CollectionSource, PropertyCollectionSource)
+            If _source IsNot Nothing Then
+                Action_NEW_DELETE_Hide_RegistryHeader_RegistryRowsFinancialControlling(TryCast(_source.MasterObject, RegistryHeader))
+            End If
         End If
 
 
@@ -62,6 +70,10 @@ Public Class RegistryRowsFinancialControllingVC
 
         If View.Id = "RegistryHeader_RegistryRowsFinancialControlling_ListView" Then
 
+            RemoveHandler View.ObjectSpace.ObjectChanged, AddressOf _RegistryRowsFinancialControlling_ListView_ObjectChanged
+            RemoveHandler View.ObjectSpace.ObjectReloaded, AddressOf _RegistryRowsFinancialControlling_ListView_ObjectReloaded
+            RemoveHandler View.ObjectSpace.ObjectSaved, AddressOf _RegistryRowsFinancialControlling_ListView_ObjectSaved
+            RemoveHandler View.ObjectSpace.ObjectDeleted, AddressOf _RegistryRowsFinancialControlling_ListView_ObjectDeleted
             Frame.GetController(Of NewObjectViewController).Active.SetItemValue("", True)
             Frame.GetController(Of DeleteObjectsViewController).Active.SetItemValue("", True)
         End If

@@ -51,6 +51,17 @@ Public Class RegistryRowsFinancialVC
 
             Frame.GetController(Of NewObjectViewController).Active.SetItemValue("", False)
             Frame.GetController(Of DeleteObjectsViewController).Active.SetItemValue("", False)
+            AddHandler View.ObjectSpace.ObjectChanged, AddressOf _RegistryRowsFinancial_ListView_ObjectChanged
+            AddHandler View.ObjectSpace.ObjectReloaded, AddressOf _RegistryRowsFinancial_ListView_ObjectReloaded
+            AddHandler View.ObjectSpace.ObjectSaved, AddressOf _RegistryRowsFinancial_ListView_ObjectSaved
+            AddHandler View.ObjectSpace.ObjectDeleted, AddressOf _RegistryRowsFinancial_ListView_ObjectDeleted
+            Dim _listView As ListView = TryCast(View, ListView)
+            If _listView IsNot Nothing Then
+                Dim _source As PropertyCollectionSource = TryCast(_listView.CollectionSource, PropertyCollectionSource)
+                If _source IsNot Nothing Then
+                    Action_NEW_DELETE_Hide_RegistryHeader_RegistryRowsFinancial(TryCast(_source.MasterObject, RegistryHeader))
+                End If
+            End If
         End If
 
     End Sub
@@ -63,6 +74,10 @@ Public Class RegistryRowsFinancialVC
 
         If View.Id = "RegistryHeader_RegistryRowsFinancial_ListView" Then
 
+            RemoveHandler View.ObjectSpace.ObjectChanged, AddressOf _RegistryRowsFinancial_ListView_ObjectChanged
+            RemoveHandler View.ObjectSpace.ObjectReloaded, AddressOf _RegistryRowsFinancial_ListView_ObjectReloaded
+            RemoveHandler View.ObjectSpace.ObjectSaved, AddressOf _RegistryRowsFinancial_ListView_ObjectSaved
+            RemoveHandler View.ObjectSpace.ObjectDeleted, AddressOf _RegistryRowsFinancial_ListView_ObjectDeleted
             Frame.GetController(Of NewObjectViewController).Active.SetItemValue("", True)
             Frame.GetController(Of DeleteObjectsViewController).Active.SetItemValue("", True)
         End If

@@ -35,6 +35,9 @@ namespace DevExpress.ExpressApp
         event EventHandler Committed;
         event EventHandler<ObjectChangedEventArgs> ObjectChanged;
         event EventHandler Reloaded;
+        event EventHandler<ObjectManipulatingEventArgs> ObjectReloaded;
+        event EventHandler<ObjectManipulatingEventArgs> ObjectSaved;
+        event EventHandler<ObjectsManipulatingEventArgs> ObjectDeleted;
     }
 
     public class ObjectChangedEventArgs : EventArgs

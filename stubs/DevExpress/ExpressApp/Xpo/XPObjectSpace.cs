@@ -28,6 +28,12 @@ namespace DevExpress.ExpressApp.Xpo
         /// <summary>Raised before the changes are stored; a handler may cancel or throw to stop the commit.</summary>
         public event EventHandler<System.ComponentModel.CancelEventArgs> Committing;
         public event EventHandler<ObjectChangedEventArgs> ObjectChanged;
+        /// <summary>Raised for each object a commit stored.</summary>
+        public event EventHandler<ObjectManipulatingEventArgs> ObjectSaved;
+        /// <summary>Raised by Delete with the objects it marked deleted.</summary>
+        public event EventHandler<ObjectsManipulatingEventArgs> ObjectDeleted;
+        /// <summary>Raised when one object is read again (nothing in the stand-in reloads a single object).</summary>
+        public event EventHandler<ObjectManipulatingEventArgs> ObjectReloaded;
 
         public T CreateObject<T>() { return (T)CreateObject(typeof(T)); }
         public object CreateObject(Type type) { return Activator.CreateInstance(type, new object[] { Session }); }
@@ -72,8 +78,9 @@ namespace DevExpress.ExpressApp.Xpo
 
         public void Delete(object obj)
         {
-            if (obj is IEnumerable list && !(obj is PersistentBase)) { foreach (var o in list.Cast<object>().ToList()) Session.Delete(o); }
-            else Session.Delete(obj);
+            var objects = obj is IEnumerable list && !(obj is PersistentBase) ? list.Cast<object>().ToList() : new List<object> { obj };
+            foreach (var o in objects) Session.Delete(o);
+            ObjectDeleted?.Invoke(this, new ObjectsManipulatingEventArgs(objects));
         }
 
         public override void CommitChanges()
@@ -81,7 +88,9 @@ namespace DevExpress.ExpressApp.Xpo
             var e = new System.ComponentModel.CancelEventArgs();
             Committing?.Invoke(this, e);
             if (e.Cancel) return;
+            var saved = Session.GetObjectsToSave().Cast<object>().ToList();
             Session.CommitChanges();
+            foreach (var o in saved) ObjectSaved?.Invoke(this, new ObjectManipulatingEventArgs(o));
             Committed?.Invoke(this, EventArgs.Empty);
         }
         public void Rollback() { Session.Rollback(); }
