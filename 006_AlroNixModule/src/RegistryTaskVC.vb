@@ -113,9 +113,9 @@ Partial Public Class RegistryTaskVC
             newRRFC = objectSpace.CreateObject(Of RegistryRowsFinancialControlling)
             newRRFC.RegistryHeader = os.RegistryHeader
             newRRFC.ContractRows = objectSpace.GetObject(Of ContractRows)(os.row_RRFC_ContractRows)
-            ' The link is set both ways, so the contract row points back to the controlling row
-            ' that books it.
-            newRRFC.ContractRows.RegistryRowsFinancialControlling = newRRFC
+            ' When a contract row is staged, the link is set both ways, so the contract row points
+            ' back to the controlling row that books it.
+            If newRRFC.ContractRows IsNot Nothing Then newRRFC.ContractRows.RegistryRowsFinancialControlling = newRRFC
             newRRFC.Amount = os.row_RRFC_Amount
             newRRFC.Controlling = os.row_RRFC_Controlling
             newRRFC.CostHolder = os.row_RRFC_CostHolder
@@ -150,6 +150,7 @@ Partial Public Class RegistryTaskVC
     ''' </summary>
     Private Sub aToTable_RRFC_With_TContract_RegistryTask_Execute(ByVal sender As System.Object, ByVal e As DevExpress.ExpressApp.Actions.SimpleActionExecuteEventArgs) Handles aToTable_RRFC_With_TContract_RegistryTask.Execute
         Me.Frame.GetController(Of PersistenceValidationController).Active.SetItemValue("", False)
+        Try
 
         Dim objectSpace As XPObjectSpace = TryCast(Me.View.ObjectSpace, XPObjectSpace)
         Dim os As RegistryTasks = TryCast(MyBase.View.SelectedObjects(0), RegistryTasks)
@@ -241,6 +242,9 @@ Partial Public Class RegistryTaskVC
             Throw New Exception(String.Format("Technikai limit van beállítva ! {0}", technicalLimit))
         End If
 
+        Finally
+            Me.Frame.GetController(Of PersistenceValidationController).Active.SetItemValue("", True)
+        End Try
 
     End Sub
     ''' <summary>
@@ -509,7 +513,7 @@ Partial Public Class RegistryTaskVC
     Private Sub aPaymentCertificates_Execute(ByVal sender As Object, ByVal e As PopupWindowShowActionExecuteEventArgs) Handles aPaymentCertificates.Execute
         Try
             Dim objectSpace As XPObjectSpace = TryCast(Me.View.ObjectSpace, XPObjectSpace)
-            Dim nestedObjectSpace As XPObjectSpace = CType(Application.CreateObjectSpace(), XPObjectSpace)
+            Using nestedObjectSpace As XPObjectSpace = CType(Application.CreateObjectSpace(), XPObjectSpace)
 
             Dim _RegistryTask As RegistryTasks = TryCast(Me.View.SelectedObjects(0), RegistryTasks)
             ' A controlling number is required, because every created row takes it.
@@ -542,7 +546,8 @@ Partial Public Class RegistryTaskVC
 
             '------------------------------------------------------------------------------
 
-            RaiseEvent InitWork(1, 1, e.PopupWindow.View.SelectedObjects.Count)
+            Dim _sum As Double = 0
+            RaiseEvent InitWork(1, 1, TryCast(e.PopupWindow.View, ListView).CollectionSource.List.Count)
             For Each _Row As DeliveryNoteInRows In TryCast(e.PopupWindow.View, ListView).CollectionSource.Collection
                 RaiseEvent DoWork()
 
@@ -604,6 +609,8 @@ Partial Public Class RegistryTaskVC
                         End If
                     End With
                     _CR.RegistryRowsFinancialControlling = _RRFC
+                    _sum += _RRFC.Amount
+                    If _sum > _contractLimit Then Throw New Exception(String.Format("Technikai limit van beállítva ! {0}", _contractLimit))
 
                     'Certificate
                     Dim _DNIRRFC As New DeliveryNoteInRRFC(nestedObjectSpace.Session)
@@ -628,9 +635,12 @@ Partial Public Class RegistryTaskVC
             ElseIf Me.Frame.GetController(Of RefreshController).RefreshAction.Enabled Then
                 Me.Frame.GetController(Of RefreshController).RefreshAction.DoExecute()
             End If
+            End Using
 
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.Critical, String.Format(DevExpress.ExpressApp.Utils.CaptionHelper.GetLocalizedText("Exceptions\AlroNixExceptions", "MsgBoxCheckItAgain")))
+        Finally
+            Me.Frame.GetController(Of PersistenceValidationController).Active.SetItemValue("", True)
         End Try
     End Sub
 
