@@ -99,7 +99,7 @@ Public Class RegistryTelephoneVC
         cs.Criteria("ByTelephone") = CriteriaOperator.Parse("RegistryHeader.Oid=?", _RegistryHeader.Oid)
         cs.EndUpdateCriteria()
 
-        e.View = Application.CreateListView("RegistryTelephone_ListView", cs, False)
+        e.View = Application.CreateListView("RegistryTelephone_ListView", cs, True)
     End Sub
 
     Private Sub aControllRegistryTelephone_Execute(ByVal sender As Object, ByVal e As DevExpress.ExpressApp.Actions.PopupWindowShowActionExecuteEventArgs) Handles aControllRegistryTelephone.Execute
@@ -151,6 +151,7 @@ Public Class RegistryTelephoneVC
         End If
 
 
+        Try
         If _listView IsNot Nothing Then
             ' Persistence validation is switched off for the deletes and commits below and
             ' switched back on at the end. The earlier Exit Sub paths return before this point, so
@@ -218,21 +219,23 @@ Public Class RegistryTelephoneVC
                     If _RegistryHeader.NettoAmountRemaining > 0 Then
                         _RRFC.Amount += _RegistryHeader.NettoAmountRemaining
                     Else
-                        _RRFC.Amount -= _RegistryHeader.NettoAmountRemaining
+                        _RRFC.Amount += _RegistryHeader.NettoAmountRemaining
                     End If
                     ObjectSpace.CommitChanges()
                     Exit For
                 End If
             Next
         End If
-        Me.Frame.GetController(Of DevExpress.ExpressApp.Validation.PersistenceValidationController).Active.SetItemValue("", True)
+        Finally
+            Me.Frame.GetController(Of DevExpress.ExpressApp.Validation.PersistenceValidationController).Active.SetItemValue("", True)
+        End Try
     End Sub
 
     Private Sub Create_RRF_Row(ByVal _ocur As DevExpress.ExpressApp.Xpo.XPObjectSpace, ByVal _RegistryHeader As RegistryHeader, ByVal _BruttoAmount As Double, ByVal _VAT As VAT)
         Dim _RegistryRowsFinancial As RegistryRowsFinancial
         ' Create_RRF_Row keeps one financial row per header and VAT. A later call with the same
         ' VAT adds to its brutto and leaves DateVAT as first set.
-        _RegistryRowsFinancial = _ocur.FindObject(Of RegistryRowsFinancial)(CriteriaOperator.Parse("RegistryHeader=? and VAT=?", _RegistryHeader, _VAT))
+        _RegistryRowsFinancial = _ocur.FindObject(Of RegistryRowsFinancial)(CriteriaOperator.Parse("RegistryHeader=? and VAT=?", _RegistryHeader, _VAT), True)
         If _RegistryRowsFinancial Is Nothing Then
             _RegistryRowsFinancial = _ocur.CreateObject(Of RegistryRowsFinancial)
             _RegistryRowsFinancial.RegistryHeader = _RegistryHeader
