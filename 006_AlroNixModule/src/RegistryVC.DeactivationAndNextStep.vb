@@ -196,6 +196,7 @@ Partial Public Class RegistryVC
     End Sub
     'Goto next step From Registry (Folyóiratszám->Teljesítés->Kiállítás) ONLY -> Ostatable
     Private Sub aRegistryGotoNextStep_Execute(ByVal sender As Object, ByVal e As PopupWindowShowActionExecuteEventArgs) Handles aRegistryGotoNextStep.Execute
+        noselect_RegistryVC = False
         Dim objectSpace As XPObjectSpace = TryCast(View.ObjectSpace, XPObjectSpace)
         ' This unit of work is the view's own session. Changes made through it are therefore
         ' the same changes that objectSpace.CommitChanges saves below.
@@ -220,14 +221,14 @@ Partial Public Class RegistryVC
             End If
         End If
 
+        If CheckNextStep(uow, currentRegistry, currentChoice.WorkflowSystemSteps) Then
+            isValid = True
+        End If
         ' Tasks are closed before the step changes further down, because CloseRegistryTask
         ' selects tasks by the registry's current step. Moving this call below the step change
         ' would close tasks of the new step instead.
-        If currentRegistry.CurrentWorkflowSystemSteps.StepIndex = 1 Then 'Close Registry Task 
+        If currentRegistry.CurrentWorkflowSystemSteps.StepIndex = 1 And currentRegistry.IsEditable = True And isValid = True Then 'Close Registry Task 
             CloseRegistryTask(uow, currentRegistry)
-        End If
-        If CheckNextStep(uow, currentRegistry, currentChoice.WorkflowSystemSteps) Then
-            isValid = True
         End If
 
         ' Nothing is moved or committed when the registry is not editable or CheckNextStep
@@ -300,8 +301,9 @@ Partial Public Class RegistryVC
             If currentRegistry.RegistryType.RegistryMainType = eRegistryMainType.eAccount Then
                 ' A fresh unit of work on the same data layer is used, after the commit, so
                 ' ReconfigurePCI works apart from the view's session.
-                Dim nUOW As New UnitOfWork(objectSpace.Session.DataLayer)
-                GLFunctions.ReconfigurePCI(nUOW, currentRegistry.CustomersFrom, currentRegistry.Customers, ePartnerType.ePayabels, currentRegistry.F_ConnectInfo)
+                Using nUOW As New UnitOfWork(objectSpace.Session.DataLayer)
+                    GLFunctions.ReconfigurePCI(nUOW, currentRegistry.CustomersFrom, currentRegistry.Customers, ePartnerType.ePayabels, currentRegistry.F_ConnectInfo)
+                End Using
             End If
             View.Close(False)
         End If
@@ -315,10 +317,11 @@ Partial Public Class RegistryVC
     End Sub
     'Goto next step From RegistryHeaderTasks (Folyóiratszám->Teljesítés->Kiállítás) ONLY -> Ostatable
     Private Sub aRegistryTaskGotoNextStep_Execute(ByVal sender As Object, ByVal e As PopupWindowShowActionExecuteEventArgs) Handles aRegistryTaskGotoNextStep.Execute
+        noselect_RegistryVC = False
         Dim objectSpace As XPObjectSpace = TryCast(View.ObjectSpace, XPObjectSpace)
         ' A separate unit of work is used here, so the task is reloaded into it by Oid. All
         ' changes below are saved only by the commit at the end of this method.
-        Dim uow As New UnitOfWork(objectSpace.Session.DataLayer)
+        Using uow As New UnitOfWork(objectSpace.Session.DataLayer)
         Dim currentRegistryTask As RegistryTasks = uow.GetObjectByKey(Of RegistryTasks)(TryCast(View.SelectedObjects(0), RegistryTasks).Oid)
         Dim nextRegistryTaks As RegistryTasks
         Dim currentRegistry As RegistryHeader = currentRegistryTask.RegistryHeader
@@ -387,6 +390,7 @@ Partial Public Class RegistryVC
         uow.CommitChanges()
         ' Only a detail view is closed; a list view stays open after the step change.
         If TypeOf View Is DetailView Then View.Close(False)
+        End Using
     End Sub
     Private Sub CloseRegistryTask(ByVal _uow As UnitOfWork, ByVal _RegistryHeader As RegistryHeader)
         ' InTransaction evaluation also matches tasks that were created or changed in this
@@ -435,8 +439,8 @@ Partial Public Class RegistryVC
         ' popup.
         newChoice.HRPerson = newChoice.RegistryHeader.HRResponsible
         newChoice.WorkflowSystemSteps = newStep
-        ' Selection tracking is paused while the popup is open. The Cancel handlers switch it
-        ' back on.
+        ' Selection tracking is paused while the popup is open. The Cancel and Execute handlers
+        ' switch it back on.
         noselect_RegistryVC = True
         e.View = Application.CreateDetailView(objectSpace, "RegistryChoiceNextStep_DetailView", False, newChoice)
     End Sub
