@@ -65,8 +65,8 @@ Partial Public Class RegistryVC
                         End If
                     Else
                         ' On the last step no new task is made. Instead the choice description is
-                        ' written onto the controlling rows of the first selected task's header.
-                        For Each rr As RegistryRowsFinancialControlling In l_RegistryHeader.RegistryRowsFinancialControlling
+                        ' written onto the controlling rows of each moved task's header.
+                        For Each rr As RegistryRowsFinancialControlling In l_Task.RegistryHeader.RegistryRowsFinancialControlling
                             rr.WorkflowMessage = l_Choice.Description
                         Next rr
                     End If
@@ -209,7 +209,10 @@ Partial Public Class RegistryVC
                 If Not l_COCRows Is Nothing Then
                     l_COCHeader = l_COCRows.CertificateofContractHeader
                     ' The report layout comes from the contract template's COC_ReportData.
-                    Dim l_ReportData As DevExpress.Persistent.BaseImpl.ReportData = l_currentOS.FindObject(Of DevExpress.Persistent.BaseImpl.ReportData)(CriteriaOperator.Parse("Oid=?", l_COCHeader.Contracts.ContractTemplate.COC_ReportData.Oid), True)
+                    Dim l_ReportData As DevExpress.Persistent.BaseImpl.ReportData = Nothing
+                    If Not l_COCHeader Is Nothing AndAlso Not l_COCHeader.Contracts.ContractTemplate.COC_ReportData Is Nothing Then
+                        l_ReportData = l_currentOS.FindObject(Of DevExpress.Persistent.BaseImpl.ReportData)(CriteriaOperator.Parse("Oid=?", l_COCHeader.Contracts.ContractTemplate.COC_ReportData.Oid), True)
+                    End If
                     If l_ReportData Is Nothing Or l_COCHeader Is Nothing Then
                         'hiányzó paraméterek
                     Else
@@ -515,6 +518,7 @@ Partial Public Class RegistryVC
             Frame.GetController(Of DevExpress.ExpressApp.Validation.PersistenceValidationController)().Active.SetItemValue("", True)
         Else
             Dim l_mess As String = String.Format("Technikai limit van beállítva ! {0}", lmaxvalue)
+            Frame.GetController(Of DevExpress.ExpressApp.Validation.PersistenceValidationController)().Active.SetItemValue("", True)
             Throw New Exception(l_mess)
 
         End If
