@@ -25,16 +25,13 @@ Partial Public Class RegistryVC
         Dim _lastobjectSpace As XPObjectSpace = CType(Application.CreateObjectSpace(), XPObjectSpace)
 
         Dim DSB As DocumentSentBackView
-        DSB = _currentObjectSpace.CreateObject(Of DocumentSentBackView)()
+        DSB = _lastobjectSpace.CreateObject(Of DocumentSentBackView)()
         DSB.CauseOfRefuse = ""
         DSB.ReturnType = eDeliveryType.eLetter
 
         DSB.Save()
-        ' This commit also saves any other pending changes in the view's object space.
-        _currentObjectSpace.CommitChanges()
-        ' The record must be committed before this call, because a separate object space can
-        ' only load it by key once it is stored. The popup then edits this copy, not the
-        ' instance in the view's object space.
+        ' The record is created in the popup's own object space, so nothing is committed
+        ' before the user accepts. The popup edits this instance directly.
         Dim FilteredPCI As DocumentSentBackView = _lastobjectSpace.GetObject(DSB)
 
         e.View = Application.CreateDetailView(_lastobjectSpace, "DocumentSentBackView_DetailView", False, FilteredPCI)
@@ -106,9 +103,10 @@ Partial Public Class RegistryVC
                 ' The new UnitOfWork on the same data layer reads only what is already stored.
                 ' That is why these calls come after CommitChanges. ReconfigurePCI runs once
                 ' for F_ConnectInfo and once for DocumentNumber.
-                Dim UOW As New UnitOfWork(_currentObjectSpace.Session.DataLayer)
-                Call GLFunctions.ReconfigurePCI(UOW, _currObj.CustomersFrom, _currObj.Customers, ePartnerType.ePayabels, _currObj.F_ConnectInfo)
-                Call GLFunctions.ReconfigurePCI(UOW, _currObj.CustomersFrom, _currObj.Customers, ePartnerType.ePayabels, _currObj.DocumentNumber)
+                Using UOW As New UnitOfWork(_currentObjectSpace.Session.DataLayer)
+                    Call GLFunctions.ReconfigurePCI(UOW, _currObj.CustomersFrom, _currObj.Customers, ePartnerType.ePayabels, _currObj.F_ConnectInfo)
+                    Call GLFunctions.ReconfigurePCI(UOW, _currObj.CustomersFrom, _currObj.Customers, ePartnerType.ePayabels, _currObj.DocumentNumber)
+                End Using
             End If
             View.Close(False)
         Else
