@@ -91,7 +91,7 @@ Partial Public Class RegistryVC
                 RaiseEvent DoWork()
                 ' Completed tasks are left untouched.
                 If Not (task.Status = DevExpress.Persistent.Base.General.TaskStatus.Completed) Then
-                    item = task.RegistryHeader
+                    item = uow.GetObjectByKey(Of RegistryHeader)(task.RegistryHeader.Oid)
                     CookieReadOnly = False
                     If item.CurrentWorkflowSystemSteps.StepFinancialType = eStepFinancialType.eCheckVAT Then
                         If item.RegistryType.RegistryMainType = eRegistryMainType.eAccount Then
@@ -114,7 +114,8 @@ Partial Public Class RegistryVC
                                     ' The old task is completed and a NotStarted task for the
                                     ' chosen step goes to the chosen person. The header's current
                                     ' step moves with it so task and header agree.
-                                    task.Status = DevExpress.Persistent.Base.General.TaskStatus.Completed
+                                    Dim uowTask As RegistryTasks = uow.GetObjectByKey(Of RegistryTasks)(task.Oid)
+                                    uowTask.Status = DevExpress.Persistent.Base.General.TaskStatus.Completed
                                     newtask = New RegistryTasks(uow)
                                     newtask.Status = DevExpress.Persistent.Base.General.TaskStatus.NotStarted
                                     newtask.Subject = item.ShortName
@@ -212,7 +213,7 @@ Partial Public Class RegistryVC
         xpParams.SelectedTasks = New ArrayList()
         xpParams.SelectedTasks.AddRange(selection_RegistryVC)
         Dim task As RegistryTasks = TryCast(View.SelectedObjects(0), RegistryTasks)
-        xpParams.CustomersFrom = os.GetObject(task.RegistryHeader.CustomersFrom)
+        xpParams.CustomersFrom = os1.GetObject(task.RegistryHeader.CustomersFrom)
         noselect_RegistryVC = True
         e.View = Application.CreateDetailView(os1, "RegistryTaskGoToNewtStepWithGLAccount_DetailView", True, xpParams)
     End Sub
@@ -228,6 +229,7 @@ Partial Public Class RegistryVC
         Dim currentXPObject As RegistryTaskGoToNewtStepWithGLAccount = TryCast(e.PopupWindow.View.SelectedObjects(0), RegistryTaskGoToNewtStepWithGLAccount)
         Dim currentdetailviewController As PersistenceValidationController = Frame.GetController(Of PersistenceValidationController)()
         If Not currentdetailviewController Is Nothing Then
+            RemoveHandler currentdetailviewController.NeedToValidateObject, New EventHandler(Of NeedToValidateObjectEventArgs)(AddressOf NeedToValidateObject)
             AddHandler currentdetailviewController.NeedToValidateObject, New EventHandler(Of NeedToValidateObjectEventArgs)(AddressOf NeedToValidateObject)
         End If
         Dim task As RegistryTasks
@@ -245,7 +247,9 @@ Partial Public Class RegistryVC
                 cs.DateCreated = task.RegistryHeader.F_DateCreated
                 cs.DateExecution = task.RegistryHeader.F_DateExecution
                 ' The document number comes from the template's own number generator.
-                cs.DocumentNumber = cs.ContractTemplate.NumberGenerator.GetNewNumber(cs.ContractTemplate.NumberGenerator, "", "")
+                If Not cs.ContractTemplate Is Nothing Then
+                    cs.DocumentNumber = cs.ContractTemplate.NumberGenerator.GetNewNumber(cs.ContractTemplate.NumberGenerator, "", "")
+                End If
                 cs.State = State.Signed
                 cs.ShortName = "TECHNIKAI SZRERZŐDÉS"
             End If
@@ -397,6 +401,7 @@ Partial Public Class RegistryVC
                 Exit For
             End If
         Next
+        os.Dispose()
     End Sub
 
     ''' <summary>
