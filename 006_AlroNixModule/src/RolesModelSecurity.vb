@@ -236,6 +236,7 @@ Partial Public Class RolesModelSecurity
                 End If
             End If
         End If
+        uow.Dispose()
     End Sub
     ''' <summary>
     ''' Enabling deletes the denial row for each selected role and each picked item. Denial rows on
@@ -303,6 +304,7 @@ Partial Public Class RolesModelSecurity
                 End If
             End If
         End If
+        uow.Dispose()
     End Sub
     ''' <summary>
     ''' Disabling stores one row per role and picked item, and an existing row is kept. Descendants
