@@ -90,11 +90,12 @@ Public Class RoundingController
                         ' The log entry is committed through its own UnitOfWork on the same data
                         ' layer. The caught exception does not stop the loop, so the remaining
                         ' members are still rounded.
-                        Dim objUOW As New UnitOfWork(ObjectSpace_Report.Session.DataLayer)
-                        Dim objNewErrorLog As New ErrorLog(objUOW)
-                        objNewErrorLog.Description = ex.Message.ToString & " (" & sSql & ")"
-                        objNewErrorLog.Save()
-                        objUOW.CommitChanges()
+                        Using objUOW As New UnitOfWork(ObjectSpace_Report.Session.DataLayer)
+                            Dim objNewErrorLog As New ErrorLog(objUOW)
+                            objNewErrorLog.Description = ex.Message.ToString & " (" & sSql & ")"
+                            objNewErrorLog.Save()
+                            objUOW.CommitChanges()
+                        End Using
                     End Try
                 End If
             End If
