@@ -134,11 +134,11 @@ Public Class SISChatVC
         Try
             Dim _URL As String = _SISChatURL + _newText
             Dim _Request As HttpWebRequest = TryCast(HttpWebRequest.Create(_URL), HttpWebRequest)
-            Dim _Response As HttpWebResponse = TryCast(_Request.GetResponse(), HttpWebResponse)
-            Dim _Reader As StreamReader = New StreamReader(_Response.GetResponseStream())
-            Dim _text As String = _Reader.ReadToEnd()
+            Using _Response As HttpWebResponse = TryCast(_Request.GetResponse(), HttpWebResponse), _Reader As StreamReader = New StreamReader(_Response.GetResponseStream())
+                Dim _text As String = _Reader.ReadToEnd()
 
-            _SISChat.HTMLEvents = _text
+                _SISChat.HTMLEvents = _text
+            End Using
 
             RaiseEvent MyAutoscroll(sender, e)
 
@@ -158,11 +158,11 @@ Public Class SISChatVC
         Try
             Dim _URL As String = _SISChatURL + _newText
             Dim _Request As HttpWebRequest = TryCast(HttpWebRequest.Create(_URL), HttpWebRequest)
-            Dim _Response As HttpWebResponse = TryCast(_Request.GetResponse(), HttpWebResponse)
-            Dim _Reader As StreamReader = New StreamReader(_Response.GetResponseStream())
-            Dim _text As String = _Reader.ReadToEnd()
+            Using _Response As HttpWebResponse = TryCast(_Request.GetResponse(), HttpWebResponse), _Reader As StreamReader = New StreamReader(_Response.GetResponseStream())
+                Dim _text As String = _Reader.ReadToEnd()
 
-            _SISChat.HTMLEvents = _text
+                _SISChat.HTMLEvents = _text
+            End Using
 
         Catch exp As Exception
             _SISChat.HTMLEvents = exp.Message

@@ -136,9 +136,10 @@ Public Class SISChatVC
         Try
             Dim URL As String = _SISChatURL & StrJSON
             Dim request As HttpWebRequest = TryCast(WebRequest.Create(URL), HttpWebRequest)
-            Dim response As HttpWebResponse = TryCast(request.GetResponse(), HttpWebResponse)
-            Dim reader As New StreamReader(response.GetResponseStream())
-            Dim dataTextReceived As String = reader.ReadToEnd()
+            Dim dataTextReceived As String
+            Using response As HttpWebResponse = TryCast(request.GetResponse(), HttpWebResponse), reader As New StreamReader(response.GetResponseStream())
+                dataTextReceived = reader.ReadToEnd()
+            End Using
 
             If Task.HTMLEvents <> dataTextReceived Then
                 Task.HTMLEvents = dataTextReceived
