@@ -147,8 +147,11 @@ Public Class Storage
         Get
             ' "Oid<>Oid" matches no record, so the collection starts empty. It is then filled
             ' by hand with the customer's two main addresses and every CustomersAddress linked
-            ' to that customer. CustomersFrom must be set before this lookup is read.
+            ' to that customer. Without a CustomersFrom the lookup stays empty.
             Dim result As New XPCollection(Of Address)(Session, CriteriaOperator.Parse("Oid<>Oid"))
+            If CustomersFrom Is Nothing Then
+                Return result
+            End If
             result.Add(CustomersFrom.Address1)
             result.Add(CustomersFrom.Address2)
             Dim YearList As New XPCollection(Of CustomersAddress)(Session, CriteriaOperator.Parse("Customers.Oid=?", CustomersFrom.Oid))
@@ -498,10 +501,10 @@ Public Class StorageInRows
             sc.QTTReservedOut = 0
         Else
             ' A missing total is created on the first save for this warehouse and product
-            ' pair. Its warehouse comes from the header, which OnSaving also copied into
-            ' Storage.
+            ' pair. Its warehouse comes from Storage, which OnSaving copies from the header
+            ' when there is one.
             sc = New StorageComputed(Session)
-            sc.Storage = StorageInHeader.Storage
+            sc.Storage = Storage
             sc.Products = Products
         End If
         ' Example: QTT 10, QTT_Out 3, QTT_Out_Will 2 and QTT_Will 0 add 5 to QTTFree, 0 to
@@ -513,7 +516,9 @@ Public Class StorageInRows
             sc.QTTReservedOut += sr.QTT_Out_Will
         Next
         sc.Save()
-        Session.CommitTransaction()
+        If Not Session.IsObjectsSaving Then
+            Session.CommitTransaction()
+        End If
     End Sub
     ''' <summary>
     ''' Copies the header's unsaved entry fields into this row. Nothing happens unless a header
