@@ -1,6 +1,7 @@
 Imports System.ComponentModel
 Imports System.ComponentModel.Design
 Imports System.Drawing.Design
+Imports System.Windows.Forms
 Imports System.Windows.Forms.Design
 Imports DevExpress.ExpressApp.HtmlPropertyEditor.Win
 Imports System.Security.Permissions
@@ -22,8 +23,13 @@ Public Class SISHtmlEditor
 		' unchanged.
 		If editorService IsNot Nothing Then
 			Dim editor As New HtmlEditor()
-			editorService.ShowDialog(editor.FindForm())
-			Return editor.Html
+			editor.Html = TryCast(value, String)
+			editor.Dock = DockStyle.Fill
+			Using form As New Form()
+				form.Controls.Add(editor)
+				editorService.ShowDialog(form)
+				Return editor.Html
+			End Using
 		End If
 		Return value
 	End Function
