@@ -63,7 +63,6 @@ Public Class SMTP
             .Subject = strSubject
             .Body = strBody
             .IsBodyHtml = IsHTML
-            .IsBodyHtml = True
 
             If Not AltView Is Nothing Then
                 .AlternateViews.Add(AltView)
@@ -152,6 +151,11 @@ Public Class SMTP
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.Exclamation, "Mail Error")
             Return False
+        Finally
+            If Not AltView Is Nothing Then
+                objMailMsg.AlternateViews.Remove(AltView)
+            End If
+            objMailMsg.Dispose()
         End Try
 
         Return True
