@@ -32,9 +32,9 @@ Partial Public Class SpecTranRevaluationVC
         Dim ColDeleteRevaluationLiquidAssets As New XPCollection(Of SpecTranRevaluationLiquidAssets)(_uow, CriteriaOperator.Parse("SpecTranRevaluation=?", vo))
         _uow.Delete(ColDeleteRevaluationLiquidAssets)
 
-        ' Only non-HUF cash and bank assets of the revaluing company are revalued, because HUF
-        ' balances have no rate difference.
-        Dim ColLiquidAssets As New XPCollection(Of LiquidAssets)(_uow, CriteriaOperator.Parse("CurrencyName.ShortName <>'HUF' and CustomerFrom=?", vo.CustomersFrom))
+        ' Only non-HUF cash and bank assets of the revaluing company in the revaluation's currency
+        ' are revalued, because HUF balances have no rate difference.
+        Dim ColLiquidAssets As New XPCollection(Of LiquidAssets)(_uow, CriteriaOperator.Parse("CurrencyName.ShortName <>'HUF' and CurrencyName=? and CustomerFrom=?", vo.CurrencyName, vo.CustomersFrom))
         Dim aLiquidAsset As LiquidAssets
         Dim aSpecTranRevaluationLiquidAssets As SpecTranRevaluationLiquidAssets
         Dim _BallanceDEV As Double = 0
