@@ -62,7 +62,7 @@ Partial Public Class StorageComputedLocations_VC
             obj.Criteria = obj.Criteria.Remove(obj.Criteria.Length - 2, 2)
             obj.Criteria &= ")"
 
-            e.View = Application.CreateDetailView(os, "MoveProductsOtherLocation_PopUp_DetailView", False, obj)
+            e.View = Application.CreateDetailView(os, "MoveProductsOtherLocation_PopUp_DetailView", True, obj)
         Catch ex As Exception
             MsgBox(ex.Message)
         End Try
@@ -93,7 +93,7 @@ Partial Public Class StorageComputedLocations_VC
             Dim obj As MoveLocationOtherLocation_PopUp = os.CreateObject(Of MoveLocationOtherLocation_PopUp)()
             Dim row As StorageComputedLocations = TryCast(Me.View.SelectedObjects(0), StorageComputedLocations)
             obj.StorageLocation = os.GetObject(Of StorageLocation)(row.StorageLocation)
-            e.View = Application.CreateDetailView(os, "MoveLocationOtherLocation_PopUp_DetailView", False, obj)
+            e.View = Application.CreateDetailView(os, "MoveLocationOtherLocation_PopUp_DetailView", True, obj)
             Me.View.Refresh()
         Catch ex As Exception
             MsgBox(ex.Message)
