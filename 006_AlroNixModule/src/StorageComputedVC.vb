@@ -98,6 +98,7 @@ Public Class StorageComputedVC
         ' per row.
         RaiseEvent InitWork(1, 1, View.SelectedObjects.Count)
 #End Region
+        Try
 
         For Each _curStorageComputed As StorageComputed In View.SelectedObjects
 #Region "ValueBar"
@@ -109,10 +110,12 @@ Public Class StorageComputedVC
         Next
         ' A single commit after the loop saves every recalculated row together.
         _Session.CommitChanges()
+        Finally
 
 #Region "ValueBar"
         RaiseEvent FinalWork()
 #End Region
+        End Try
 
     End Sub
 #End Region
