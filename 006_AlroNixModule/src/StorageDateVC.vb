@@ -282,13 +282,13 @@ Partial Public Class StorageDateVC
 
                 _ArrayListDate = GeneralFunction.GenerateDateCollection(New Date(2013, 1, 1), GeneralFunction.GetSQLTime(uow), False)
                 For Each _aDate In _ArrayListDate
-                    ' Outbound rows are tried first, latest day first and then smallest QTT_After.
-                    ' The snapshot therefore takes the lowest stock left on the most recent issue
-                    ' day.
-                    xpc_StorageDateClearingPrice = New XPCollection(Of StorageDateClearingPrice)(uow, CriteriaOperator.Parse("Products.Oid=? and GetDate(DateExecution)<=? and RowIndex=1", _Products.Oid, _aDate))
+                    ' All rows are tried, latest day first and then the last one in walk order.
+                    ' The snapshot therefore takes the stock left after the most recent movement
+                    ' up to that day.
+                    xpc_StorageDateClearingPrice = New XPCollection(Of StorageDateClearingPrice)(uow, CriteriaOperator.Parse("Products.Oid=? and GetDate(DateExecution)<=?", _Products.Oid, _aDate))
                     xpc_StorageDateClearingPrice.Sorting.Add(New SortProperty("GetDate(DateExecution)", DevExpress.Xpo.DB.SortingDirection.Descending))
-                    xpc_StorageDateClearingPrice.Sorting.Add(New SortProperty("QTT_After", DevExpress.Xpo.DB.SortingDirection.Ascending))
-                    ' When there is no outbound row up to that day, inbound rows are used instead,
+                    xpc_StorageDateClearingPrice.Sorting.Add(New SortProperty("MainIndex", DevExpress.Xpo.DB.SortingDirection.Descending))
+                    ' When there is no row up to that day, inbound rows are queried as well,
                     ' taking the largest QTT_After of the latest day.
                     If xpc_StorageDateClearingPrice.Count <= 0 Then
                         xpc_StorageDateClearingPrice = New XPCollection(Of StorageDateClearingPrice)(uow, CriteriaOperator.Parse("Products.Oid=? and GetDate(DateExecution)<=?  and RowIndex=0", _Products.Oid, _aDate))
@@ -315,9 +315,9 @@ Partial Public Class StorageDateVC
                 ' none exists yet for that site, product and day.
                 _ArrayListDate = GeneralFunction.GenerateDateCollection(New Date(2013, 1, 1), GeneralFunction.GetSQLTime(uow), True)
                 For Each _aDate In _ArrayListDate
-                    xpc_StorageDateClearingPrice = New XPCollection(Of StorageDateClearingPrice)(uow, CriteriaOperator.Parse("Products.Oid=? and GetDate(DateExecution)<=? and RowIndex=1", _Products.Oid, _aDate))
+                    xpc_StorageDateClearingPrice = New XPCollection(Of StorageDateClearingPrice)(uow, CriteriaOperator.Parse("Products.Oid=? and GetDate(DateExecution)<=?", _Products.Oid, _aDate))
                     xpc_StorageDateClearingPrice.Sorting.Add(New SortProperty("GetDate(DateExecution)", DevExpress.Xpo.DB.SortingDirection.Descending))
-                    xpc_StorageDateClearingPrice.Sorting.Add(New SortProperty("QTT_After", DevExpress.Xpo.DB.SortingDirection.Ascending))
+                    xpc_StorageDateClearingPrice.Sorting.Add(New SortProperty("MainIndex", DevExpress.Xpo.DB.SortingDirection.Descending))
                     If xpc_StorageDateClearingPrice.Count <= 0 Then
                         xpc_StorageDateClearingPrice = New XPCollection(Of StorageDateClearingPrice)(uow, CriteriaOperator.Parse("Products.Oid=? and GetDate(DateExecution)<=?  and RowIndex=0", _Products.Oid, _aDate))
                         xpc_StorageDateClearingPrice.Sorting.Add(New SortProperty("GetDate(DateExecution)", DevExpress.Xpo.DB.SortingDirection.Descending))
@@ -558,7 +558,7 @@ Partial Public Class StorageDateVC
                         ' Its margin is set from SumPriceHUF minus that cost in the same
                         ' statement.
                         _SQL = String.Format("update InvoiceRows set SumAveragePriceHUF=QTT*{0},", GeneralFunction.SQLNum(Math.Round(_StorageDateClearingPrice.AveragePriceHUF_After, 0, MidpointRounding.AwayFromZero).ToString()))
-                        _SQL = _SQL & " SumGrossMarginHUF=SumPriceHUF-SumAveragePriceHUF "
+                        _SQL = _SQL & String.Format(" SumGrossMarginHUF=SumPriceHUF-QTT*{0} ", GeneralFunction.SQLNum(Math.Round(_StorageDateClearingPrice.AveragePriceHUF_After, 0, MidpointRounding.AwayFromZero).ToString()))
                         _SQL = _SQL & String.Format(" Where Oid='{0}'", _StorageDateClearingPrice.InvoiceRows.Oid)
                     Case eSQLType.MySQL
                         _SQL = String.Format("update InvoiceRows set SumAveragePriceHUF=QTT*{0},", GeneralFunction.SQLNum(Math.Round(_StorageDateClearingPrice.AveragePriceHUF_After, 0, MidpointRounding.AwayFromZero).ToString()))
@@ -566,7 +566,7 @@ Partial Public Class StorageDateVC
                         _SQL = _SQL & String.Format(" Where Oid='{0}'", _StorageDateClearingPrice.InvoiceRows.Oid)
                     Case eSQLType.PostgreSQL
                         _SQL = String.Format("update ""InvoiceRows"" set ""SumAveragePriceHUF""=""QTT""*{0},", GeneralFunction.SQLNum(Math.Round(_StorageDateClearingPrice.AveragePriceHUF_After, 0, MidpointRounding.AwayFromZero).ToString()))
-                        _SQL = _SQL & " ""SumGrossMarginHUF""=""SumPriceHUF""-""SumAveragePriceHUF"" "
+                        _SQL = _SQL & String.Format(" ""SumGrossMarginHUF""=""SumPriceHUF""-""QTT""*{0} ", GeneralFunction.SQLNum(Math.Round(_StorageDateClearingPrice.AveragePriceHUF_After, 0, MidpointRounding.AwayFromZero).ToString()))
                         _SQL = _SQL & String.Format(" Where ""Oid""='{0}'", _StorageDateClearingPrice.InvoiceRows.Oid)
                 End Select
                 uow.ExecuteNonQuery(_SQL)
@@ -624,7 +624,7 @@ Partial Public Class StorageDateVC
                 uow.Delete(xpc)
                 uow.CommitChanges()
 
-                Dim xpc_BonusKoszt As XPCollection(Of DeliveryNoteInRRFC) = New XPCollection(Of DeliveryNoteInRRFC)(uow, CriteriaOperator.Parse("DeliveryNoteInRows.Products=? AND RegistryRowsFinancialControlling.RegistryHeader.F_DateExecution>=? AND RegistryRowsFinancialControlling.RegistryHeader.F_DateExecution<=?", _Products, _EndDate, _StartDate))
+                Dim xpc_BonusKoszt As XPCollection(Of DeliveryNoteInRRFC) = New XPCollection(Of DeliveryNoteInRRFC)(uow, CriteriaOperator.Parse("DeliveryNoteInRows.Products=? AND GetDate(RegistryRowsFinancialControlling.RegistryHeader.F_DateExecution)>=? AND GetDate(RegistryRowsFinancialControlling.RegistryHeader.F_DateExecution)<=?", _Products, _EndDate, _StartDate))
                 xpc_BonusKoszt.Sorting.Add(New SortProperty("GetDate(RegistryRowsFinancialControlling.RegistryHeader.F_DateExecution)", DevExpress.Xpo.DB.SortingDirection.Ascending))
                 For Each _BonusKosztInRC As DeliveryNoteInRRFC In xpc_BonusKoszt
                     _StorageDateClearingPrice = New StorageDateClearingPrice(uow)
@@ -636,7 +636,7 @@ Partial Public Class StorageDateVC
                     _StorageDateClearingPrice.QTT_In = _BonusKosztInRC.QTT_Controlled
                 Next
 
-                Dim xpc2 As XPCollection(Of InvoiceRows) = New XPCollection(Of InvoiceRows)(uow, CriteriaOperator.Parse("isnull(InvoiceHeader.GCRecord)=True and InvoiceHeader.IsEditable=False and InvoiceHeader.IsStorno=False and InvoiceHeader.DocumentNumber !='' and OrderInRows.Products.Oid=? AND InvoiceHeader.DateExecution>=? AND InvoiceHeader.DateExecution<=?", _Products.Oid, _EndDate, _StartDate))
+                Dim xpc2 As XPCollection(Of InvoiceRows) = New XPCollection(Of InvoiceRows)(uow, CriteriaOperator.Parse("isnull(InvoiceHeader.GCRecord)=True and InvoiceHeader.IsEditable=False and InvoiceHeader.IsStorno=False and InvoiceHeader.DocumentNumber !='' and OrderInRows.Products.Oid=? AND GetDate(InvoiceHeader.DateExecution)>=? AND GetDate(InvoiceHeader.DateExecution)<=?", _Products.Oid, _EndDate, _StartDate))
                 xpc2.Sorting.Add(New SortProperty("GetDate(InvoiceHeader.DateExecution)", DevExpress.Xpo.DB.SortingDirection.Ascending))
                 For Each _InvoiceRows As InvoiceRows In xpc2
                     _StorageDateClearingPrice = New StorageDateClearingPrice(uow)
@@ -648,7 +648,7 @@ Partial Public Class StorageDateVC
                     _StorageDateClearingPrice.QTT_Out = _InvoiceRows.QTT
                 Next
 
-                Dim xpc2_Storno As XPCollection(Of StorageOutRowsInRows) = New XPCollection(Of StorageOutRowsInRows)(uow, CriteriaOperator.Parse("StorageOutRows.StorageOutHeader.StorageMoveType.MoveType in (5,3,4) AND StorageOutRows.StorageOutHeader.IsEditable = False AND StorageOutRows.StorageOutHeader.DocumentNumber !='' and StorageOutRows.Products.Oid=? AND StorageOutRows.StorageOutHeader.CreateDate>=? AND StorageOutRows.StorageOutHeader.CreateDate<=?", _Products.Oid, _EndDate, _StartDate))
+                Dim xpc2_Storno As XPCollection(Of StorageOutRowsInRows) = New XPCollection(Of StorageOutRowsInRows)(uow, CriteriaOperator.Parse("StorageOutRows.StorageOutHeader.StorageMoveType.MoveType in (5,3,4) AND StorageOutRows.StorageOutHeader.IsEditable = False AND StorageOutRows.StorageOutHeader.DocumentNumber !='' and StorageOutRows.Products.Oid=? AND GetDate(StorageOutRows.StorageOutHeader.CreateDate)>=? AND GetDate(StorageOutRows.StorageOutHeader.CreateDate)<=?", _Products.Oid, _EndDate, _StartDate))
                 For Each _StorageOutRowsInRows As StorageOutRowsInRows In xpc2_Storno
                     _StorageDateClearingPrice = New StorageDateClearingPrice(uow)
                     _StorageDateClearingPrice.RowIndex = 1
@@ -659,7 +659,7 @@ Partial Public Class StorageDateVC
                     _StorageDateClearingPrice.StorageOutRowsInRows = _StorageOutRowsInRows
                 Next
 
-                Dim xpc3_SIR As XPCollection(Of StorageInRows) = New XPCollection(Of StorageInRows)(uow, CriteriaOperator.Parse("StorageInHeader.StorageMoveType.MoveType in (5,3) AND StorageInHeader.IsEditable = False AND StorageInHeader.DocumentNumber !='' and Products.Oid=? and StorageInHeader.CreateDate>=? AND StorageInHeader.CreateDate<=?", _Products.Oid, _EndDate, _StartDate))
+                Dim xpc3_SIR As XPCollection(Of StorageInRows) = New XPCollection(Of StorageInRows)(uow, CriteriaOperator.Parse("StorageInHeader.StorageMoveType.MoveType in (5,3) AND StorageInHeader.IsEditable = False AND StorageInHeader.DocumentNumber !='' and Products.Oid=? and GetDate(StorageInHeader.CreateDate)>=? AND GetDate(StorageInHeader.CreateDate)<=?", _Products.Oid, _EndDate, _StartDate))
                 For Each _StorageInRows As StorageInRows In xpc3_SIR
                     _StorageDateClearingPrice = New StorageDateClearingPrice(uow)
                     _StorageDateClearingPrice.RowIndex = 0
