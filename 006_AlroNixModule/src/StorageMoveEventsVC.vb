@@ -57,14 +57,16 @@ Public Class StorageMoveEventsVC
         XPOS = TryCast(View.ObjectSpace, XPObjectSpace)
         ' A separate UnitOfWork on the same data layer. Its commits bypass the view's object
         ' space.
-        Dim uow As UnitOfWork = New UnitOfWork(XPOS.Session.DataLayer)
+        Using uow As UnitOfWork = New UnitOfWork(XPOS.Session.DataLayer)
         RaiseEvent InitWork(1, 1, View.SelectedObjects.Count)
         For Each sme As StorageMoveEvents In View.SelectedObjects
             RaiseEvent DoWork()
+            If sme.StorageInRows Is Nothing Then Continue For
             ' Each selected event recalculates the whole sequence for its storage and product.
             ' Selecting several events of the same pair repeats that work, with the same result.
             RecalcStorageMoveEvents(uow, sme.StorageInRows.StorageInHeader.Storage, sme.StorageInRows.Products)
         Next
+        End Using
         RaiseEvent FinalWork()
     End Sub
 
@@ -97,7 +99,7 @@ Public Class StorageMoveEventsVC
     Private Sub aRecalcStorageMoveEvents_StorageComputed_Execute(sender As Object, e As SimpleActionExecuteEventArgs) Handles aRecalcStorageMoveEvents_StorageComputed.Execute
         Dim XPOS As XPObjectSpace
         XPOS = TryCast(View.ObjectSpace, XPObjectSpace)
-        Dim uow As UnitOfWork = New UnitOfWork(XPOS.Session.DataLayer)
+        Using uow As UnitOfWork = New UnitOfWork(XPOS.Session.DataLayer)
         ' StorageComputed supplies Storage and Products directly, so the same recalculation runs
         ' with the same progress events.
         RaiseEvent InitWork(1, 1, View.SelectedObjects.Count)
@@ -105,6 +107,7 @@ Public Class StorageMoveEventsVC
             RaiseEvent DoWork()
             RecalcStorageMoveEvents(uow, sme.Storage, sme.Products)
         Next
+        End Using
         RaiseEvent FinalWork()
 
     End Sub
