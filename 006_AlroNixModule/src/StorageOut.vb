@@ -163,7 +163,7 @@ Public Class StorageOutHeader
                 ' In transfer mode the target storage decides Customers. Clearing StorageTo clears
                 ' Customers, while clearing Storage leaves Customers unchanged. Whichever of
                 ' Storage or StorageTo is set last wins.
-                If Me.StorageMoveType.MoveType = eMoveType.InventoryTransfer Then
+                If Me.StorageMoveType IsNot Nothing AndAlso Me.StorageMoveType.MoveType = eMoveType.InventoryTransfer Then
                     If value Is Nothing Then
                         Me.Customers = Nothing
                     Else
@@ -530,7 +530,7 @@ Public Class StorageOutRows
             Return _QTT_Will
         End Get
         Set(ByVal value As Double)
-            _QTT_Will = value
+            SetPropertyValue("QTT_Will", _QTT_Will, value)
         End Set
     End Property
 
