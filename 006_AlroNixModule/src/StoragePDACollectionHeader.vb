@@ -17,8 +17,8 @@ Imports DevExpress.ExpressApp.ConditionalAppearance
 <DefaultClassOptions()> _
 <AppearanceAttribute("StoragePDACollectionHeader - Disable ObjectCreated, UserCreated, DocumentNumber", AppearanceItemType.ViewItem, "1=1", TargetItems:="ObjectCreated;UserCreated;DocumentNumber", Enabled:=False)> _
 <AppearanceAttribute("StoragePDACollectionHeader - Disable all properties, when StoragePDACollectionHeaderStatus=1", AppearanceItemType.ViewItem, "StoragePDACollectionHeaderStatus=1", TargetItems:="*", Enabled:=False)> _
-<AppearanceAttribute("StoragePDACollectionHeader - Disable aInsertStoragePDARows, when StoragePDACollectionHeaderStatus=1", AppearanceItemType.Action, "StoragePDACollectionHeaderStatus=1", TargetItems:="aInsertStoragePDARows", Visibility:=Editors.ViewItemVisibility.Show)> _
-<AppearanceAttribute("StoragePDACollectionHeader - Disable aDeleteStoragePDARows, when StoragePDACollectionHeaderStatus=1", AppearanceItemType.Action, "StoragePDACollectionHeaderStatus=1", TargetItems:="aDeleteStoragePDARows", Visibility:=Editors.ViewItemVisibility.Show)> _
+<AppearanceAttribute("StoragePDACollectionHeader - Disable aInsertStoragePDARows, when StoragePDACollectionHeaderStatus=1", AppearanceItemType.Action, "StoragePDACollectionHeaderStatus=1", TargetItems:="aInsertStoragePDARows", Enabled:=False)> _
+<AppearanceAttribute("StoragePDACollectionHeader - Disable aDeleteStoragePDARows, when StoragePDACollectionHeaderStatus=1", AppearanceItemType.Action, "StoragePDACollectionHeaderStatus=1", TargetItems:="aDeleteStoragePDARows", Enabled:=False)> _
 Public Class StoragePDACollectionHeader
     Inherits BaseObject
     Public Sub New(ByVal session As Session)
@@ -49,7 +49,7 @@ Public Class StoragePDACollectionHeader
             Return _StoragePDACollectionType
         End Get
         Set(ByVal value As eStoragePDACollectionType)
-            SetPropertyValue("StoragePDACollectionType", _StoragePDACollectionType, value)
+            SetPropertyValue("StorageCollectionType", _StoragePDACollectionType, value)
         End Set
     End Property
     Dim _StoragePDAParameters As StoragePDAParameters
