@@ -93,11 +93,12 @@ Partial Public Class StoragePDACollectionHeaderVC
         Dim objectSpace As XPObjectSpace = CType(Application.CreateObjectSpace(), XPObjectSpace)
         Dim createdObject As StoragePDACollectionRows = objectSpace.CreateObject(Of StoragePDACollectionRows)()
         e.View = Application.CreateDetailView(objectSpace, "StoragePDACollectionRows_DetailView", False, createdObject)
+        AddHandler e.View.Disposing, Sub(s, a) objectSpace.Dispose()
     End Sub
 
     Private Sub aInsertStoragePDARows_Execute(sender As Object, e As PopupWindowShowActionExecuteEventArgs) Handles aInsertStoragePDARows.Execute
         Try
-            Dim os As XPObjectSpace = CType(Application.CreateObjectSpace(), XPObjectSpace)
+            Using os As XPObjectSpace = CType(Application.CreateObjectSpace(), XPObjectSpace)
             Dim pa As StoragePDACollectionHeader = TryCast(Me.View.SelectedObjects(0), StoragePDACollectionHeader)
             Dim pr As StoragePDACollectionRows = TryCast(e.PopupWindow.View.SelectedObjects(0), StoragePDACollectionRows)
 
@@ -116,8 +117,9 @@ Partial Public Class StoragePDACollectionHeaderVC
 
             ' The row was saved in a separate object space, so the nested list refreshes its own
             ' space to show it.
-            Dim nstFR As DevExpress.ExpressApp.NestedFrame = TryCast(Frame, DevExpress.ExpressApp.NestedFrame)
-            If nstFR IsNot Nothing Then nstFR.View.ObjectSpace.Refresh()
+            Dim lpeRows As ListPropertyEditor = TryCast(TryCast(View, DevExpress.ExpressApp.DetailView).FindItem("StoragePDACollectionRows"), ListPropertyEditor)
+            If lpeRows IsNot Nothing AndAlso lpeRows.ListView IsNot Nothing Then lpeRows.ListView.ObjectSpace.Refresh()
+            End Using
         Catch ex As Exception
             MsgBox(ex.Message)
         End Try
@@ -185,7 +187,7 @@ Partial Public Class StoragePDACollectionHeaderVC
                     Else
                         ' Other products are merged per computed entry and location. For example,
                         ' an existing quantity of 10 plus a row of 4 gives 14.
-                        sc = os.FindObject(Of StorageComputedLocations)(CriteriaOperator.Parse("StorageComputed=? AND StorageLocation=?", pt, i.StorageLocation))
+                        sc = os.FindObject(Of StorageComputedLocations)(CriteriaOperator.Parse("StorageComputed=? AND StorageLocation=?", pt, i.StorageLocation), True)
                         If sc Is Nothing Then
                             sc = os.CreateObject(Of StorageComputedLocations)
                             sc.StorageComputed = pt
