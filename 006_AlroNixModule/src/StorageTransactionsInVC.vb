@@ -121,7 +121,7 @@ Partial Public Class StorageTransactionsInVC
                 Frame.GetController(Of StorageTransactionsInVC).aFinalize_StorageIn.Active.SetItemValue("", False)
                 Frame.GetController(Of StorageTransactionsInVC).aFinalizeAndNew_StorageIn.Active.SetItemValue("", False)
                 Frame.GetController(Of ModificationsController).Active.SetItemValue("", False)
-                Frame.GetController(Of StorageTransactionsInVC).aStorageInStorno.Active.SetItemValue("", False)
+                Frame.GetController(Of StorageTransactionsInVC).aStorageInStorno.Active.SetItemValue("", Not _StorageInHeader.IsStorno)
                 Frame.GetController(Of NewObjectViewController).Active.SetItemValue("", False)
                 Frame.GetController(Of CloneObjectViewController).Active.SetItemValue("", False)
                 Frame.GetController(Of StorageTransactionsInPrint).aStorageTransactionsInPrint.Active.SetItemValue("", False)
@@ -153,6 +153,9 @@ Partial Public Class StorageTransactionsInVC
         'Kimentjk a -controllerek alapertelmezett aktivitasi allapotat.
         MyBase.OnDeactivated()
         Frame.GetController(Of CloneObjectViewController).Active.SetItemValue("", True)
+        If View.Id Like "Storage*Header_*View" Or View.Id Like "Products*" Then
+            Frame.GetController(Of DeleteObjectsViewController).Active.SetItemValue("", True)
+        End If
         'Storage In Header-------------------------------
         If View.Id = "StorageInHeader_ListView" Then
             Frame.GetController(Of NewObjectViewController).Active.SetItemValue("", True)
@@ -241,9 +244,9 @@ Partial Public Class StorageTransactionsInVC
                     ' The newest event comes first, so index 0 is the last recorded state of this
                     ' row.
                     _StorageMoveEvents.Sorting = New DevExpress.Xpo.SortingCollection(New DevExpress.Xpo.SortProperty("ObjectCreated", DevExpress.Xpo.DB.SortingDirection.Descending))
-                    Dim _StorageMoveEvents_temp As StorageMoveEvents = New StorageMoveEvents(_objectSpace.Session)
                     ' Rows with QTT_Will 0 or less are skipped and keep their QTT.
                     If _StorageInRows.QTT_Will > 0 Then
+                        Dim _StorageMoveEvents_temp As StorageMoveEvents = New StorageMoveEvents(_objectSpace.Session)
                         _StorageInRows.QTT = _StorageInRows.QTT_Will
                         ' Example: QTTFree 30, QTTReservedIn 10 and QTT_Will 10 give QTTFree 40
                         ' and QTTReservedIn 0.
@@ -282,8 +285,8 @@ Partial Public Class StorageTransactionsInVC
                     Dim _StorageComputed As StorageComputed = _objectSpace.FindObject(Of StorageComputed)(CriteriaOperator.Parse("Products=? and Storage=?" _
                                                                                                                                 , _objectSpace.GetObject(Of Products)(_StorageInRows.Products) _
                                                                                                                                 , _objectSpace.GetObject(Of Storage)(_storageInHeader.Storage)))
-                    Dim _StorageMoveEvents As StorageMoveEvents = New StorageMoveEvents(_objectSpace.Session)
                     If _StorageInRows.QTT_Will > 0 Then
+                        Dim _StorageMoveEvents As StorageMoveEvents = New StorageMoveEvents(_objectSpace.Session)
                         _StorageInRows.QTT = _StorageInRows.QTT_Will
                         _StorageComputed.QTTFree = _StorageComputed.QTTFree + _StorageInRows.QTT_Will
                         _StorageComputed.QTTReservedIn = _StorageComputed.QTTReservedIn - _StorageInRows.QTT_Will
@@ -400,6 +403,8 @@ Partial Public Class StorageTransactionsInVC
                 Throw New Exception("*Nem lehet véglegesíteni a betárolási bizonylatot!" & vbCrLf & vbCrLf & "Kérem ellenőrizze, hogy be lett-e állítva raktár, illetve" & vbCrLf & "definiált-e betárolási sorokat!")
             End If
             Frame.GetController(Of StorageTransactionsInVC).aFinalize_StorageIn.DoExecute()
+            Dim _CheckHeader As StorageInHeader = Application.CreateObjectSpace().GetObjectByKey(Of StorageInHeader)(_StorageInHeader.Oid)
+            If _CheckHeader Is Nothing OrElse _CheckHeader.IsEditable Then Exit Sub
             Frame.GetController(Of NewObjectViewController).NewObjectAction.DoExecute(Frame.GetController(Of NewObjectViewController).NewObjectAction.Items(0))
             View.Close(False)
         Catch ex As Exception
@@ -656,11 +661,11 @@ Partial Public Class StorageTransactionsInVC
                 Exit Sub
             End If
             ' Nothing changes for an inactive header, and that includes reversed ones.
-            If _StorageInHeader.Active Then
+            If _StorageInHeader.Active And Not _StorageInHeader.IsEditable Then
                 Dim _BackToEdit As Boolean = False
                 For Each _SIR As StorageInRows In _StorageInHeader.StorageInRows
                     ' One row with nothing issued (QTT_Out = 0) is enough; once it is found, every
-                    ' row of the receipt is reopened.
+                    ' such row of the receipt is reopened.
                     If _SIR.QTT_Out = 0 Then
                         _BackToEdit = True
                         Exit For
@@ -671,6 +676,7 @@ Partial Public Class StorageTransactionsInVC
                     ' from these events.
                     _StorageInHeader.IsEditable = True
                     For Each _StorageInRows As StorageInRows In _StorageInHeader.StorageInRows
+                        If _StorageInRows.QTT_Out > 0 Then Continue For
                         Dim _StorageComputed As StorageComputed = _objectSpace.FindObject(Of StorageComputed)(CriteriaOperator.Parse("Storage=? AND Products=?", _objectSpace.GetObject(Of Storage)(_StorageInRows.StorageInHeader.Storage), _objectSpace.GetObject(Of Products)(_StorageInRows.Products)))
                         With _StorageComputed
                             ' Example: QTT 8 with QTTFree 50 and QTTReservedIn 0 gives QTTFree 42,
@@ -759,7 +765,7 @@ Partial Public Class StorageTransactionsInVC
             For Each _StorageInFromPDACollectionPopup As StorageInRowsFromPDACollectionPopup In e.PopupWindow.View.SelectedObjects
                 ' Collections without rows are neither closed nor imported.
                 If _StorageInFromPDACollectionPopup.StoragePDACollectionHeader.StoragePDACollectionRows.Count > 0 Then
-                    _StorageInFromPDACollectionPopup.StoragePDACollectionHeader.StoragePDACollectionHeaderStatus = eStoragePDACollectionHeaderStatus.eClosed
+                    _objectSpace.GetObject(_StorageInFromPDACollectionPopup.StoragePDACollectionHeader).StoragePDACollectionHeaderStatus = eStoragePDACollectionHeaderStatus.eClosed
                     For Each _StoragePDACollection As StoragePDACollectionRows In _StorageInFromPDACollectionPopup.StoragePDACollectionHeader.StoragePDACollectionRows
                         _StorageInHeader.row_Products = _objectSpace.GetObjectByKey(Of Products)(_StoragePDACollection.Products.Oid)
                         _StorageInHeader.row_QTT_WILL = _StoragePDACollection.QTT
