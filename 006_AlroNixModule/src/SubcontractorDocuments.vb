@@ -22,7 +22,7 @@ Imports DevExpress.Persistent.AuditTrail
 ''' UserCreated read-only in every view.
 ''' </summary>
 <DefaultClassOptions, NavigationItem(False), CreatableItem(False)>
-<Appearance("SubcontractorDocuments - Hide XML properties, when IsDashboard = False", AppearanceItemType.ViewItem, "IsDashboard = False", TargetItems:="XML_ServerName;XML_UserName;XML_DatabaseName;XML_Password;XML_SqlType", Visibility:=ViewItemVisibility.Show)>
+<Appearance("SubcontractorDocuments - Hide XML properties, when IsDashboard = False", AppearanceItemType.ViewItem, "IsDashboard = False", TargetItems:="XML_ServerName;XML_UserName;XML_DatabaseName;XML_Password;XML_SqlType", Visibility:=ViewItemVisibility.Hide)>
 <Appearance("SubcontractorDocuments - ObjectCreated Disable all time", AppearanceItemType.ViewItem, "1=1", TargetItems:="ObjectCreated", Enabled:=False)>
 <Appearance("SubcontractorDocuments - UserCreated Disable all time", AppearanceItemType.ViewItem, "1=1", TargetItems:="UserCreated", Enabled:=False)>
 Public Class SubcontractorDocuments
