@@ -114,7 +114,7 @@ Partial Public Class Subcontractor_VC
         ' pick with GetObject before linking it.
         Dim os As XPObjectSpace = CType(Application.CreateObjectSpace(), XPObjectSpace)
         Dim cs As New CollectionSource(os, GetType(Customers))
-        e.View = Application.CreateListView("Customers_ListView_Select", cs, False)
+        e.View = Application.CreateListView("Customers_ListView_Select", cs, True)
     End Sub
 
     Private Sub aSelectCustomersSubcontractor_Execute(ByVal sender As Object, ByVal e As DevExpress.ExpressApp.Actions.PopupWindowShowActionExecuteEventArgs) Handles aSelectCustomersSubcontractor.Execute
@@ -163,7 +163,7 @@ Partial Public Class Subcontractor_VC
         Try
             Dim _objectspace As XPObjectSpace = CType(Application.CreateObjectSpace(), XPObjectSpace)
             Dim cs As New CollectionSource(_objectspace, GetType(SubcontractorRoles))
-            e.View = Application.CreateListView("SubcontractorRoles_ListView", cs, False)
+            e.View = Application.CreateListView("SubcontractorRoles_ListView", cs, True)
         Catch ex As Exception
             MsgBox(ex.Message)
         End Try
