@@ -111,6 +111,9 @@ Partial Public Class Support_VC
             Frame.GetController(Of CloneObjectViewController).Active.SetItemValue("", True)
             Frame.GetController(Of NewObjectViewController).Active.SetItemValue("", True)
         End If
+        If View.Id = "PCIGroup_ListView_Support" Then
+            Frame.GetController(Of PCIVC).aRepairPCIGroup.Active.SetItemValue("", True)
+        End If
     End Sub
 
     Private Sub aCreateSupportUserRoles_CustomizePopupWindowParams(sender As Object, e As DevExpress.ExpressApp.Actions.CustomizePopupWindowParamsEventArgs) Handles aCreateSupportUserRoles.CustomizePopupWindowParams
@@ -121,7 +124,7 @@ Partial Public Class Support_VC
             Dim os As XPObjectSpace = CType(Application.CreateObjectSpace(), XPObjectSpace)
             Dim cs As New CollectionSource(os, GetType(SupportRoles))
 
-            e.View = Application.CreateListView("SupportRoles_ListView", cs, False)
+            e.View = Application.CreateListView("SupportRoles_ListView", cs, True)
 
         Catch ex As Exception
             ' The error is logged in a fresh object space, so its commit carries no pending
@@ -134,6 +137,7 @@ Partial Public Class Support_VC
             errorLog.Description = ex.Message
             errorLog.SubName = stackTrace.GetMethod().Name
             currentObjectSpace.CommitChanges()
+            currentObjectSpace.Dispose()
             MsgBox(ex.Message)
         End Try
     End Sub
@@ -162,6 +166,7 @@ Partial Public Class Support_VC
             errorLog.Description = ex.Message
             errorLog.SubName = stackTrace.GetMethod().Name
             currentObjectSpace.CommitChanges()
+            currentObjectSpace.Dispose()
             MsgBox(ex.Message)
         End Try
     End Sub
