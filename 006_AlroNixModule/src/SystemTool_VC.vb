@@ -55,8 +55,8 @@ Partial Public Class SystemTool_VC
         ' ActualYear->SystemTool
         Dim _ActualSystemTool As SystemTool = TryCast(View.SelectedObjects(0), SystemTool)
 
-        ' Slave_ObjectSpace_CopyChartOfAccounts_PopUp -> Összekapcsolás a mostani ObjectSpace -el
-        Dim _Master_CopyChartOfAccounts_PopUp As CopyChartOfAccounts_PopUp = CType(_UnitOfWork_Actual.GetObject(e.PopupWindow.View.SelectedObjects(0)), CopyChartOfAccounts_PopUp)
+        ' Slave_ObjectSpace_CopyChartOfAccounts_PopUp -> read directly from the popup view
+        Dim _Master_CopyChartOfAccounts_PopUp As CopyChartOfAccounts_PopUp = TryCast(e.PopupWindow.View.SelectedObjects(0), CopyChartOfAccounts_PopUp)
 
         '-------------------------------
         ' Másolás az új évre
@@ -380,10 +380,13 @@ Partial Public Class SystemTool_VC
                                 ' disable and enable statements.
                                 _uow_To.ExecuteNonQuery("ALTER TABLE HCategory NOCHECK CONSTRAINT ALL")
                                 _uow_To.ExecuteNonQuery("ALTER TABLE CostHolder NOCHECK CONSTRAINT ALL")
-                                _uow_To.ExecuteNonQuery("UPDATE HCategory SET Oid='" & row_CostHolder_From.Oid.ToString & "' WHERE Oid='" & _CostHolder_To.Oid.ToString & "'")
-                                _uow_To.ExecuteNonQuery("UPDATE CostHolder SET Oid='" & row_CostHolder_From.Oid.ToString & "' WHERE Oid='" & _CostHolder_To.Oid.ToString & "'")
-                                _uow_To.ExecuteNonQuery("ALTER TABLE HCategory CHECK CONSTRAINT ALL")
-                                _uow_To.ExecuteNonQuery("ALTER TABLE CostHolder CHECK CONSTRAINT ALL")
+                                Try
+                                    _uow_To.ExecuteNonQuery("UPDATE HCategory SET Oid='" & row_CostHolder_From.Oid.ToString & "' WHERE Oid='" & _CostHolder_To.Oid.ToString & "'")
+                                    _uow_To.ExecuteNonQuery("UPDATE CostHolder SET Oid='" & row_CostHolder_From.Oid.ToString & "' WHERE Oid='" & _CostHolder_To.Oid.ToString & "'")
+                                Finally
+                                    _uow_To.ExecuteNonQuery("ALTER TABLE HCategory CHECK CONSTRAINT ALL")
+                                    _uow_To.ExecuteNonQuery("ALTER TABLE CostHolder CHECK CONSTRAINT ALL")
+                                End Try
                             Case eSQLType.MySQL
                                 ' foreign_key_checks is a session setting, so it must be switched
                                 ' back on the same connection after the two updates.
@@ -396,10 +399,13 @@ Partial Public Class SystemTool_VC
                                 _uow_To.ExecuteNonQuery("ALTER TABLE ""CostHolder"" DISABLE TRIGGER ALL")
                                 ' Triggers are disabled on both tables, so the update order does
                                 ' not matter here. The other branches update HCategory first.
-                                _uow_To.ExecuteNonQuery("UPDATE ""CostHolder"" SET ""Oid""='" & row_CostHolder_From.Oid.ToString & "' WHERE ""Oid""='" & _CostHolder_To.Oid.ToString & "'")
-                                _uow_To.ExecuteNonQuery("UPDATE ""HCategory"" SET ""Oid""='" & row_CostHolder_From.Oid.ToString & "' WHERE ""Oid""='" & _CostHolder_To.Oid.ToString & "'")
-                                _uow_To.ExecuteNonQuery("ALTER TABLE ""HCategory"" ENABLE TRIGGER ALL")
-                                _uow_To.ExecuteNonQuery("ALTER TABLE ""CostHolder"" ENABLE TRIGGER ALL")
+                                Try
+                                    _uow_To.ExecuteNonQuery("UPDATE ""CostHolder"" SET ""Oid""='" & row_CostHolder_From.Oid.ToString & "' WHERE ""Oid""='" & _CostHolder_To.Oid.ToString & "'")
+                                    _uow_To.ExecuteNonQuery("UPDATE ""HCategory"" SET ""Oid""='" & row_CostHolder_From.Oid.ToString & "' WHERE ""Oid""='" & _CostHolder_To.Oid.ToString & "'")
+                                Finally
+                                    _uow_To.ExecuteNonQuery("ALTER TABLE ""HCategory"" ENABLE TRIGGER ALL")
+                                    _uow_To.ExecuteNonQuery("ALTER TABLE ""CostHolder"" ENABLE TRIGGER ALL")
+                                End Try
                         End Select
 
                         RaiseEvent DoWork()
@@ -495,10 +501,13 @@ Partial Public Class SystemTool_VC
                             Case eSQLType.MSSQL
                                 _uow_To.ExecuteNonQuery("ALTER TABLE HCategory NOCHECK CONSTRAINT ALL")
                                 _uow_To.ExecuteNonQuery("ALTER TABLE Controlling NOCHECK CONSTRAINT ALL")
-                                _uow_To.ExecuteNonQuery("UPDATE HCategory SET Oid='" & row_Controlling_From.Oid.ToString & "' WHERE Oid='" & _Controlling_To.Oid.ToString & "'")
-                                _uow_To.ExecuteNonQuery("UPDATE Controlling SET Oid='" & row_Controlling_From.Oid.ToString & "' WHERE Oid='" & _Controlling_To.Oid.ToString & "'")
-                                _uow_To.ExecuteNonQuery("ALTER TABLE HCategory CHECK CONSTRAINT ALL")
-                                _uow_To.ExecuteNonQuery("ALTER TABLE Controlling CHECK CONSTRAINT ALL")
+                                Try
+                                    _uow_To.ExecuteNonQuery("UPDATE HCategory SET Oid='" & row_Controlling_From.Oid.ToString & "' WHERE Oid='" & _Controlling_To.Oid.ToString & "'")
+                                    _uow_To.ExecuteNonQuery("UPDATE Controlling SET Oid='" & row_Controlling_From.Oid.ToString & "' WHERE Oid='" & _Controlling_To.Oid.ToString & "'")
+                                Finally
+                                    _uow_To.ExecuteNonQuery("ALTER TABLE HCategory CHECK CONSTRAINT ALL")
+                                    _uow_To.ExecuteNonQuery("ALTER TABLE Controlling CHECK CONSTRAINT ALL")
+                                End Try
                             Case eSQLType.MySQL
                                 _uow_To.ExecuteNonQuery("SET foreign_key_checks = 0")
                                 _uow_To.ExecuteNonQuery("UPDATE HCategory SET Oid='" & row_Controlling_From.Oid.ToString & "' WHERE Oid='" & _Controlling_To.Oid.ToString & "'")
@@ -507,10 +516,13 @@ Partial Public Class SystemTool_VC
                             Case eSQLType.PostgreSQL
                                 _uow_To.ExecuteNonQuery("ALTER TABLE ""HCategory"" DISABLE TRIGGER ALL")
                                 _uow_To.ExecuteNonQuery("ALTER TABLE ""Controlling"" DISABLE TRIGGER ALL")
-                                _uow_To.ExecuteNonQuery("UPDATE ""HCategory"" SET ""Oid""='" & row_Controlling_From.Oid.ToString & "' WHERE ""Oid""='" & _Controlling_To.Oid.ToString & "'")
-                                _uow_To.ExecuteNonQuery("UPDATE ""Controlling"" SET ""Oid""='" & row_Controlling_From.Oid.ToString & "' WHERE ""Oid""='" & _Controlling_To.Oid.ToString & "'")
-                                _uow_To.ExecuteNonQuery("ALTER TABLE ""HCategory"" ENABLE TRIGGER ALL")
-                                _uow_To.ExecuteNonQuery("ALTER TABLE ""Controlling"" ENABLE TRIGGER ALL")
+                                Try
+                                    _uow_To.ExecuteNonQuery("UPDATE ""HCategory"" SET ""Oid""='" & row_Controlling_From.Oid.ToString & "' WHERE ""Oid""='" & _Controlling_To.Oid.ToString & "'")
+                                    _uow_To.ExecuteNonQuery("UPDATE ""Controlling"" SET ""Oid""='" & row_Controlling_From.Oid.ToString & "' WHERE ""Oid""='" & _Controlling_To.Oid.ToString & "'")
+                                Finally
+                                    _uow_To.ExecuteNonQuery("ALTER TABLE ""HCategory"" ENABLE TRIGGER ALL")
+                                    _uow_To.ExecuteNonQuery("ALTER TABLE ""Controlling"" ENABLE TRIGGER ALL")
+                                End Try
                         End Select
 
                         RaiseEvent DoWork()
@@ -576,7 +588,7 @@ Partial Public Class SystemTool_VC
                         _StreamWriter.WriteLine("<!--" & _Controlling.Name & "-->")
                         ' Keys are a running counter starting at 1 in collection order, so they
                         ' are not stable across databases or runs.
-                        _StreamWriter.WriteLine("<add key=" & _Counter.ToString & " value=" & _Controlling.Oid.ToString & "></add>")
+                        _StreamWriter.WriteLine("<add key=""" & _Counter.ToString & """ value=""" & _Controlling.Oid.ToString & """></add>")
                         _Counter += 1
                     Next
 
@@ -589,7 +601,7 @@ Partial Public Class SystemTool_VC
                     Dim _Counter As Integer = 1
                     For Each _CostHolder As CostHolder In _XPOCollection_CostHolder
                         _StreamWriter.WriteLine("<!--" & _CostHolder.Name & "-->")
-                        _StreamWriter.WriteLine("<add key=" & _Counter.ToString & " value=" & _CostHolder.Oid.ToString & "></add>")
+                        _StreamWriter.WriteLine("<add key=""" & _Counter.ToString & """ value=""" & _CostHolder.Oid.ToString & """></add>")
                         _Counter += 1
                     Next
 
@@ -606,7 +618,7 @@ Partial Public Class SystemTool_VC
                         _StreamWriter.WriteLine("<!--" & _VAT.ShortName & "-->")
                         ' VAT entries are keyed by KeyValuePercent, not by a counter, so VATs that
                         ' share a percentage get the same key.
-                        _StreamWriter.WriteLine("<add key=" & _VAT.KeyValuePercent.ToString & " value=" & _VAT.Oid.ToString & "></add>")
+                        _StreamWriter.WriteLine("<add key=""" & _VAT.KeyValuePercent.ToString & """ value=""" & _VAT.Oid.ToString & """></add>")
                     Next
 
                     _StreamWriter.WriteLine("</Services_VAT>")
@@ -748,13 +760,13 @@ Partial Public Class SystemTool_VC
 
     End Sub
     Private Sub aSystemTool_CopyWorkflowSystem_Execute(sender As Object, e As PopupWindowShowActionExecuteEventArgs) Handles aSystemTool_CopyWorkflowSystem.Execute
+        Dim _XpoSession_From As New Session
+        Dim _XpoSession_To As New Session
         Try
             Dim _Actual_ObjectSpace As XPObjectSpace = TryCast(View.ObjectSpace, XPObjectSpace)
 
             Dim _Actual_SystemTool As SystemTool = TryCast(View.SelectedObjects(0), SystemTool)
 
-            Dim _XpoSession_From As New Session
-            Dim _XpoSession_To As New Session
             _XpoSession_From.ConnectionString = GetConnectionString(0, _Actual_SystemTool)
             _XpoSession_To.ConnectionString = GetConnectionString(1, _Actual_SystemTool)
 
@@ -818,6 +830,9 @@ Partial Public Class SystemTool_VC
             ' the message.
             MsgBox(ex.Message, MsgBoxStyle.Critical + MsgBoxStyle.OkOnly, "Hiba!")
         Finally
+            If _XpoSession_From.IsConnected = True Then _XpoSession_From.Disconnect()
+            If _XpoSession_To.IsConnected = True Then _XpoSession_To.Disconnect()
+
             RaiseEvent FinalWork()
         End Try
     End Sub
