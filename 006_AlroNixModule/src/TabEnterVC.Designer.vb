@@ -42,6 +42,7 @@ Public Class TabEnterVC
     Protected Overrides Sub OnViewControlsCreated()
         MyBase.OnViewControlsCreated()
         For Each propertyEditor As DevExpress.ExpressApp.Editors.PropertyEditor In View.GetItems(Of DevExpress.ExpressApp.Editors.PropertyEditor)()
+            RemoveHandler propertyEditor.ControlCreated, AddressOf propertyEditor_ControlCreated
             AddHandler propertyEditor.ControlCreated, AddressOf propertyEditor_ControlCreated
         Next
     End Sub
@@ -60,6 +61,9 @@ Public Class TabEnterVC
     End Sub
 
     Protected Overrides Sub OnDeactivated()
+        For Each propertyEditor As DevExpress.ExpressApp.Editors.PropertyEditor In View.GetItems(Of DevExpress.ExpressApp.Editors.PropertyEditor)()
+            RemoveHandler propertyEditor.ControlCreated, AddressOf propertyEditor_ControlCreated
+        Next
 		MyBase.OnDeactivated()
 	End Sub
 End Class
