@@ -242,6 +242,7 @@ Public Class TakeOverProtocolVC
             TPR_Header = TryCast(View.SelectedObjects(0), TakeoverProtocolHeader)
             If TPR_Header Is Nothing Then Throw New Exception("*Váratlan hiba történt, a folyamat megszakadt!")
 
+            If TPR_Header.row_Installation Is Nothing Then Throw New Exception("*Váratlan hiba történt, a folyamat megszakadt!")
             TPR = TPR_Os.CreateObject(Of TakeoverProtocolRows)()
             TPR.TakeoverProtocolHeader = TPR_Header
             TPR.Installation = TPR_Header.row_Installation
@@ -429,6 +430,7 @@ Public Class TakeOverProtocolVC
             e.ShowViewParameters.CreatedView = Application.CreateDetailView(TPR_Os_DV, "TakeoverProtocolHeader_DetailView", False, TPR_Os_DV.GetObject(TPR_Header))
 
         Catch ex As Exception
+            If TPR_Os_DV IsNot Nothing Then TPR_Os_DV.Dispose()
             MsgBox(ex.Message, MsgBoxStyle.Critical, String.Format(CaptionHelper.GetLocalizedText("Exceptions\AlroNixExceptions", "MsgBoxCheckItAgain")))
         Finally
 
