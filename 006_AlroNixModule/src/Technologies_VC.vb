@@ -285,8 +285,9 @@ Public Class Technologies_VC
         ' PropertyCollectionSource. Its master object is the technology being edited.
         Dim master As Technologies = TryCast(CType(TryCast(View, ListView).CollectionSource, PropertyCollectionSource).MasterObject, Technologies)
         For Each customer As Customers In e.PopupWindow.View.SelectedObjects
-            ' No check is made for an existing link, so choosing a customer that is already linked
-            ' adds another TechnologiesCustomers record.
+            ' A customer that is already linked is skipped, so no second TechnologiesCustomers
+            ' record is added for the same pair.
+            If objectSpace.FindObject(Of TechnologiesCustomers)(CriteriaOperator.Parse("Technologies=? AND Customers=?", master, objectSpace.GetObject(customer))) IsNot Nothing Then Continue For
             Dim TechnologiesCustomers As TechnologiesCustomers = New TechnologiesCustomers(objectSpace.Session)
             With TechnologiesCustomers
                 ' Objects selected in the popup belong to the popup's separate object space.
@@ -316,6 +317,7 @@ Public Class Technologies_VC
         Dim os As XPObjectSpace = TryCast(View.ObjectSpace, XPObjectSpace)
         Dim master As Technologies = TryCast(CType(TryCast(View, ListView).CollectionSource, PropertyCollectionSource).MasterObject, Technologies)
         For Each obj As Products In e.PopupWindow.View.SelectedObjects
+            If os.FindObject(Of TechnologiesProducts)(CriteriaOperator.Parse("Technologies=? AND Products=?", master, os.GetObject(obj))) IsNot Nothing Then Continue For
             Dim TechnologiesProducts As TechnologiesProducts = New TechnologiesProducts(os.Session)
             With TechnologiesProducts
                 .Products = os.GetObject(obj)
@@ -338,6 +340,7 @@ Public Class Technologies_VC
         Dim os As XPObjectSpace = TryCast(View.ObjectSpace, XPObjectSpace)
         Dim master As Technologies = TryCast(CType(TryCast(View, ListView).CollectionSource, PropertyCollectionSource).MasterObject, Technologies)
         For Each obj As Services In e.PopupWindow.View.SelectedObjects
+            If os.FindObject(Of TechnologiesServices)(CriteriaOperator.Parse("Technologies=? AND Services=?", master, os.GetObject(obj))) IsNot Nothing Then Continue For
             Dim TechnologiesServices As TechnologiesServices = New TechnologiesServices(os.Session)
             With TechnologiesServices
                 .Services = os.GetObject(obj)
@@ -452,6 +455,7 @@ Public Class Technologies_VC
         Dim os As XPObjectSpace = TryCast(View.ObjectSpace, XPObjectSpace)
         Dim master As Technologies = TryCast(CType(TryCast(View, ListView).CollectionSource, PropertyCollectionSource).MasterObject, Technologies)
         For Each obj As Contacts In e.PopupWindow.View.SelectedObjects
+            If os.FindObject(Of TechnologiesContacts)(CriteriaOperator.Parse("Technologies=? AND Contacts=?", master, os.GetObject(obj))) IsNot Nothing Then Continue For
             Dim TechnologiesContacts As TechnologiesContacts = New TechnologiesContacts(os.Session)
             With TechnologiesContacts
                 .Contacts = os.GetObject(obj)
