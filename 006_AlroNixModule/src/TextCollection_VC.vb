@@ -113,8 +113,8 @@ Partial Public Class TextCollection_VC
             Dim poz As ChangeFileAttachment_PopUp = TryCast(View.SelectedObjects(0), ChangeFileAttachment_PopUp)
             ' Only the first row chosen in the picker is used; the flag is set together with the
             ' new group value.
-            poz.ChangeRowGroup1 = True
             poz.RowGroup1 = TryCast(e.PopupWindow.View.SelectedObjects(0), TextCollection).RowGroup
+            poz.ChangeRowGroup1 = True
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.Critical, String.Format(CaptionHelper.GetLocalizedText("Exceptions\AlroNixExceptions", "MsgBoxCheckItAgain")))
         End Try
@@ -196,8 +196,8 @@ Partial Public Class TextCollection_VC
         Try
             Dim poz As ChangeFileAttachment_PopUp = TryCast(View.SelectedObjects(0), ChangeFileAttachment_PopUp)
             ' Only the first chosen row is used; the flag is set together with RowGroup2.
-            poz.ChangeRowGroup2 = True
             poz.RowGroup2 = TryCast(e.PopupWindow.View.SelectedObjects(0), TextCollection).RowGroup
+            poz.ChangeRowGroup2 = True
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.Critical, String.Format(CaptionHelper.GetLocalizedText("Exceptions\AlroNixExceptions", "MsgBoxCheckItAgain")))
         End Try
