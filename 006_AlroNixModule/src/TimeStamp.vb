@@ -21,7 +21,8 @@ Public Class TimeStamp
     Public Sub OnBeginSaveTransaction(ByVal session As DevExpress.Xpo.Session) Implements IAuditTimestampStrategy.OnBeginSaveTransaction
         ' Runs on the session's own connection. It requires a SqlConnection, as the CType cast
         ' fails otherwise.
-        Dim command As New SqlCommand("select getdate()", CType(session.Connection, SqlConnection))
-        cachedTimestamp = CDate(command.ExecuteScalar())
+        Using command As New SqlCommand("select getdate()", CType(session.Connection, SqlConnection))
+            cachedTimestamp = CDate(command.ExecuteScalar())
+        End Using
     End Sub
 End Class
