@@ -49,7 +49,7 @@ Public Class UniqueObjects_VC
             ' repointed objects.
             Me.Frame.GetController(Of PersistenceValidationController).Active.SetItemValue("", False)
             ' A separate object space keeps the merge apart from the view's unsaved changes.
-            Dim xos As XPObjectSpace = CType(Application.CreateObjectSpace(), XPObjectSpace)
+            Using xos As XPObjectSpace = CType(Application.CreateObjectSpace(), XPObjectSpace)
 
             For Each uniqueObject As UniqueObjects In View.SelectedObjects
                 Dim uniqueObjectToRemove As UniqueObjects = xos.FindObject(Of UniqueObjects)(CriteriaOperator.Parse("Name=?", uniqueObject.Name))
@@ -60,9 +60,9 @@ Public Class UniqueObjects_VC
                         Try
                             Dim referencingObjectTypeProperty As Reflection.PropertyInfo() = referencingObject.GetType().GetProperties()
                             For Each param As Reflection.PropertyInfo In referencingObjectTypeProperty
-                                ' Matching is by the exact type name, so every property of
-                                ' that type is overwritten, not only one.
-                                If param.PropertyType.Name = "UniqueObjects" Then
+                                ' Matching is by the exact type name, and only properties
+                                ' that point at the selected entry are overwritten.
+                                If param.PropertyType.Name = "UniqueObjects" AndAlso param.GetValue(referencingObject, Nothing) Is xos.GetObjectByKey(Of UniqueObjects)(uniqueObject.Oid) Then
                                     ' The target is loaded from the same object space so that
                                     ' the reference is valid on commit.
                                     param.SetValue(referencingObject, xos.GetObjectByKey(Of UniqueObjects)(uniqueObjectToRemove.Oid), Nothing)
@@ -77,6 +77,7 @@ Public Class UniqueObjects_VC
             Next
             ' One commit for all selected entries; if anything throws first, nothing is saved.
             xos.CommitChanges()
+            End Using
 
 
         Catch ex As Exception
