@@ -504,7 +504,7 @@ Public Class Updater
         Next
     End Sub
     Private Sub _2011_11_22(ByVal ObjectSpace As DevExpress.ExpressApp.Xpo.XPObjectSpace, ByVal currentDBVersion As Version)
-        If currentDBVersion.ToString <= "11.1.8.1083" Then
+        If currentDBVersion <= New Version("11.1.8.1083") Then
             Dim rhs As XPCollection(Of RegistryHeader)
             rhs = New XPCollection(Of RegistryHeader)(ObjectSpace.Session, CriteriaOperator.Parse("RegistryType.RegistryMainType='eAccount'"))
             For Each rh As RegistryHeader In rhs
@@ -526,12 +526,12 @@ Public Class Updater
             coy.Save()
         End If
 
-        ' Runs only for databases whose version text compares at or below "11.2.8.1018" as a
-        ' string. Accounts without a year are placed in 2011. Each liquid asset, VAT, customer
+        ' Runs only for databases whose version is at or below "11.2.8.1018". Accounts
+        ' without a year are placed in 2011. Each liquid asset, VAT, customer
         ' GL parameter, controlling and rate-difference parameter record with no year rows
         ' gets a 2011 row that copies its account links, so per-year lookups find a value. The
         ' Count <= 0 tests keep a rerun from adding a second 2011 row.
-        If currentDBVersion.ToString <= "11.2.8.1018" Then
+        If currentDBVersion <= New Version("11.2.8.1018") Then
             Dim cocol As XPCollection(Of ChartOfAccounts)
             Dim co As ChartOfAccounts
             ' Null AccountYear and zero or negative values are all treated as missing.
@@ -610,14 +610,14 @@ Public Class Updater
         End If
     End Sub
     ''' <summary>
-    ''' Runs only for databases whose version text compares at or below "11.2.8.1020". Where the
+    ''' Runs only for databases whose version is at or below "11.2.8.1020". Where the
     ''' cost-record area is still 0, it copies the sale area for apartments and the net area for
     ''' garages, offices and containers. A non-zero value is never overwritten. Example: an
     ''' apartment with AreaNettoForSale 54.2 and AreaNettoForCostRecord 0 ends with 54.2 in
     ''' both.
     ''' </summary>
     Private Sub _2012_04_13(ByVal ObjectSpace As DevExpress.ExpressApp.Xpo.XPObjectSpace, ByVal currentDBVersion As Version)
-        If currentDBVersion.ToString <= "11.2.8.1020" Then
+        If currentDBVersion <= New Version("11.2.8.1020") Then
             Dim s_Apartments As XPCollection(Of Apartments)
             s_Apartments = New XPCollection(Of Apartments)(ObjectSpace.Session)
             For Each i_Apartmentst As Apartments In s_Apartments
@@ -657,18 +657,18 @@ Public Class Updater
         End If
     End Sub
     Private Sub _2012_03_10(ByVal ObjectSpace As DevExpress.ExpressApp.Xpo.XPObjectSpace, ByVal currentDBVersion As Version)
-        If currentDBVersion.ToString < "11.2.8.1026" Then
+        If currentDBVersion < New Version("11.2.8.1026") Then
         End If
     End Sub
     ''' <summary>
-    ''' Runs only for databases whose version text compares at or below "11.2.8.1027". For each
+    ''' Runs only for databases whose version is at or below "11.2.8.1027". For each
     ''' CustomersFrom it ensures a GLMixedNG and fills any of its four generators that is still
     ''' missing: general, rate difference, revaluation and rounding. All four restart every
     ''' year, use a two-digit year and a three-digit serial, and sit in the 'Vegyes könyvelési
     ''' tranzakciók' group.
     ''' </summary>
     Private Sub _2012_05_02(ByVal ObjectSpace As DevExpress.ExpressApp.Xpo.XPObjectSpace, ByVal currentDBVersion As Version)
-        If currentDBVersion.ToString <= "11.2.8.1027" Then
+        If currentDBVersion <= New Version("11.2.8.1027") Then
             Dim s_CustomersFrom As XPCollection(Of CustomersFrom)
             s_CustomersFrom = New XPCollection(Of CustomersFrom)(ObjectSpace.Session)
             Dim l_NumberGeneratorGroups As NumberGeneratorGroups
@@ -778,11 +778,11 @@ Public Class Updater
         Next
     End Sub
     ''' <summary>
-    ''' Runs only while the stored version's text compares below "12.1.7.1002". It recalculates
+    ''' Runs only while the stored version is below "12.1.7.1002". It recalculates
     ''' sums on invoice rows whose header is no longer editable.
     ''' </summary>
     Private Sub _2012_10_29(ByVal ObjectSpace As DevExpress.ExpressApp.Xpo.XPObjectSpace, ByVal currentDBVersion As Version)
-        If currentDBVersion.ToString < "12.1.7.1002" Then
+        If currentDBVersion < New Version("12.1.7.1002") Then
             Dim l_ObjectSpace As DevExpress.ExpressApp.Xpo.XPObjectSpace
             l_ObjectSpace = ObjectSpace
             Dim s_InvoiceRows As XPCollection(Of InvoiceRows)
@@ -796,13 +796,13 @@ Public Class Updater
         End If
     End Sub
     ''' <summary>
-    ''' Runs only while the stored version's text compares below "12.1.7.1002". It restores
+    ''' Runs only while the stored version is below "12.1.7.1002". It restores
     ''' FundingAmountAvailableHUF = FundingAmountHUF − FundingAmountUsedHUF on rows where the
     ''' equation does not hold. Example: funding 1,000,000 and used 250,000 give available
     ''' 750,000. Each row is committed right after it is fixed.
     ''' </summary>
     Private Sub _2012_11_08(ByVal ObjectSpace As DevExpress.ExpressApp.Xpo.XPObjectSpace, ByVal currentDBVersion As Version)
-        If currentDBVersion.ToString < "12.1.7.1002" Then
+        If currentDBVersion < New Version("12.1.7.1002") Then
             Dim l_ObjectSpace As DevExpress.ExpressApp.Xpo.XPObjectSpace
             l_ObjectSpace = ObjectSpace
             Dim s_APCSheetByProducts As XPCollection(Of APCSheetByProducts)
@@ -816,11 +816,11 @@ Public Class Updater
         End If
     End Sub
     ''' <summary>
-    ''' Runs only while the stored version's text compares below "12.1.8.1036". GL documents
+    ''' Runs only while the stored version is below "12.1.8.1036". GL documents
     ''' without ConnectInfo take their own DocumentNumber as ConnectInfo.
     ''' </summary>
     Private Sub _2013_04_17(ByVal ObjectSpace As DevExpress.ExpressApp.Xpo.XPObjectSpace, ByVal currentDBVersion As Version)
-        If currentDBVersion.ToString < "12.1.8.1036" Then
+        If currentDBVersion < New Version("12.1.8.1036") Then
             Dim l_ObjectSpace As DevExpress.ExpressApp.Xpo.XPObjectSpace
             l_ObjectSpace = ObjectSpace
             Dim s_uow As New UnitOfWork(l_ObjectSpace.Session.DataLayer)
@@ -840,12 +840,12 @@ Public Class Updater
         End If
     End Sub
     ''' <summary>
-    ''' Runs only while the stored version's text compares below "12.1.8.1036". It aligns the
+    ''' Runs only while the stored version is below "12.1.8.1036". It aligns the
     ''' payment date of each GL document imported from a registry header with that header's
     ''' F_DatePayment.
     ''' </summary>
     Private Sub _2013_04_25(ByVal ObjectSpace As DevExpress.ExpressApp.Xpo.XPObjectSpace, ByVal currentDBVersion As Version)
-        If currentDBVersion.ToString < "12.1.8.1036" Then
+        If currentDBVersion < New Version("12.1.8.1036") Then
             Dim l_ObjectSpace As DevExpress.ExpressApp.Xpo.XPObjectSpace
             l_ObjectSpace = ObjectSpace
 
@@ -877,13 +877,13 @@ Public Class Updater
         End If
     End Sub
     ''' <summary>
-    ''' Runs only while the stored version's text compares below "12.2.11.1001". Factored
+    ''' Runs only while the stored version is below "12.2.11.1001". Factored
     ''' invoices that were sent but have no InvoiceFactoringBank are grouped into one bank
     ''' record per Factoring_Send_Number. Send date and partner are taken from the first invoice
     ''' seen with that number.
     ''' </summary>
     Private Sub _2013_07_23(ByVal ObjectSpace As DevExpress.ExpressApp.Xpo.XPObjectSpace, ByVal currentDBVersion As Version)
-        If currentDBVersion.ToString < "12.2.11.1001" Then
+        If currentDBVersion < New Version("12.2.11.1001") Then
             Dim l_ObjectSpace As DevExpress.ExpressApp.Xpo.XPObjectSpace
             l_ObjectSpace = ObjectSpace
 
@@ -918,7 +918,7 @@ Public Class Updater
     ''' whose invoices have none stay empty.
     ''' </summary>
     Private Sub _2013_07_23_1(ByVal ObjectSpace As DevExpress.ExpressApp.Xpo.XPObjectSpace, ByVal currentDBVersion As Version)
-        If currentDBVersion.ToString < "12.2.11.1001" Then
+        If currentDBVersion < New Version("12.2.11.1001") Then
             Dim l_ObjectSpace As DevExpress.ExpressApp.Xpo.XPObjectSpace
             l_ObjectSpace = ObjectSpace
 
@@ -938,11 +938,11 @@ Public Class Updater
         End If
     End Sub
     ''' <summary>
-    ''' Runs only while the stored version's text compares below "13.2.6.1001". GL rows with
+    ''' Runs only while the stored version is below "13.2.6.1001". GL rows with
     ''' PartnerType not -1 and no ConnectInfo inherit ConnectInfo from their header.
     ''' </summary>
     Private Sub _2014_02_14(ByVal ObjectSpace As DevExpress.ExpressApp.Xpo.XPObjectSpace, ByVal currentDBVersion As Version)
-        If currentDBVersion.ToString < "13.2.6.1001" Then
+        If currentDBVersion < New Version("13.2.6.1001") Then
             Dim l_ObjectSpace As DevExpress.ExpressApp.Xpo.XPObjectSpace
             l_ObjectSpace = ObjectSpace
 
@@ -965,10 +965,10 @@ Public Class Updater
         End If
     End Sub
     ''' <summary>
-    ''' Runs only while the stored version's text compares below "13.2.6.1004".
+    ''' Runs only while the stored version is below "13.2.6.1004".
     ''' </summary>
     Private Sub _2014_03_07(ByVal ObjectSpace As DevExpress.ExpressApp.Xpo.XPObjectSpace, ByVal currentDBVersion As Version)
-        If currentDBVersion.ToString < "13.2.6.1004" Then
+        If currentDBVersion < New Version("13.2.6.1004") Then
             Dim l_ObjectSpace As DevExpress.ExpressApp.Xpo.XPObjectSpace
             l_ObjectSpace = ObjectSpace
 
@@ -988,12 +988,12 @@ Public Class Updater
         End If
     End Sub
     ''' <summary>
-    ''' Runs only while the stored version's text compares below "15.1.8.1002". It sets
+    ''' Runs only while the stored version is below "15.1.8.1002". It sets
     ''' Parameter_10 to "-" on each product that a CustomersOrderPriority points to and that
     ''' lacks CustomersOrder01 or CustomersOrder02.
     ''' </summary>
     Private Sub _2016_01_28(ByVal ObjectSpace As DevExpress.ExpressApp.Xpo.XPObjectSpace, ByVal currentDBVersion As Version)
-        If currentDBVersion.ToString < "15.1.8.1002" Then
+        If currentDBVersion < New Version("15.1.8.1002") Then
             Dim l_ObjectSpace As DevExpress.ExpressApp.Xpo.XPObjectSpace
             l_ObjectSpace = ObjectSpace
 
