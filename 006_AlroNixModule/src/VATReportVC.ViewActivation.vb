@@ -139,9 +139,13 @@ Partial Public Class VATReportVC
             End If
         End If
 
-        ' This restores what OnActivated hid for this list. The preview action is not touched
+        If View.Id = "VATReport_ListView" Then
+            Me.Frame.GetController(Of DeleteObjectsViewController).DeleteAction.TargetObjectsCriteria = Nothing
+        End If
+
+        ' This restores what OnActivated hid for these lists. The preview action is not touched
         ' because OnActivated hides it again on the next view anyway.
-        If View.Id = "VATReport_VATReportGroupCustomers2M_ListView" Then
+        If View.Id = "VATReport_VATReportGroupCustomers2M_ListView" Or View.Id = "VATReport_ListView_Closed" Then
             Me.Frame.GetController(Of DevExpress.ExpressApp.SystemModule.NewObjectViewController).Active.SetItemValue("", True)
             Me.Frame.GetController(Of DevExpress.ExpressApp.SystemModule.DeleteObjectsViewController).Active.SetItemValue("", True)
             Me.Frame.GetController(Of DevExpress.ExpressApp.CloneObject.CloneObjectViewController).Active.SetItemValue("", True)
