@@ -58,10 +58,10 @@ Partial Public Class VATReportVC
                 CommandStr += " t1.InvoiceHeader = t2.Oid"
                 CommandStr += " WHERE t1.DateVAT Is NULL And t2.GCRecord Is NULL"
             Case eSQLType.PostgreSQL
-                CommandStr = "UPDATE ""InvoiceVATRows"" set ""DateVAT""=t2.""DateExecution"""
-                CommandStr += " from ""InvoiceVATRows"" t1 JOIN ""InvoiceHeader"" t2 ON"
-                CommandStr += " t1.""InvoiceHeader""=t2.""Oid"""
-                CommandStr += " WHERE t1.""DateVAT"" IS NULL AND t2.""GCRecord"" IS NULL"
+                CommandStr = "UPDATE ""InvoiceVATRows"" t1 set ""DateVAT""=t2.""DateExecution"""
+                CommandStr += " from ""InvoiceHeader"" t2"
+                CommandStr += " WHERE t1.""InvoiceHeader""=t2.""Oid"""
+                CommandStr += " AND t1.""DateVAT"" IS NULL AND t2.""GCRecord"" IS NULL"
         End Select
         Session.ExecuteNonQuery(CommandStr)
         Session.CommitChanges()
@@ -537,11 +537,11 @@ Partial Public Class VATReportVC
                 VATD.VATReport = vatrep
                 If GLRows.DebitChartOfAccounts.AccountNumber = GLRows.VAT.GetChartOfAccounts(GLRows.GLHeader.DateExecution.Year, eVATMode.eIn).AccountNumber Then
                     VATD.AmountVATIn = GLRows.AmountHUF
-                    VATD.AmountVATInBase = Math.Round(GLRows.AmountHUF / GLRows.VAT.KeyValue, 0, MidpointRounding.AwayFromZero)
+                    VATD.AmountVATInBase = If(GLRows.VAT.KeyValue <> 0, Math.Round(GLRows.AmountHUF / GLRows.VAT.KeyValue, 0, MidpointRounding.AwayFromZero), 0)
                 End If
                 If GLRows.CreditChartOfAccounts.AccountNumber = GLRows.VAT.GetChartOfAccounts(GLRows.GLHeader.DateExecution.Year, eVATMode.eOut).AccountNumber Then
                     VATD.AmountVATOut = GLRows.AmountHUF
-                    VATD.AmountVATOutBase = Math.Round(GLRows.AmountHUF / GLRows.VAT.KeyValue, 0, MidpointRounding.AwayFromZero)
+                    VATD.AmountVATOutBase = If(GLRows.VAT.KeyValue <> 0, Math.Round(GLRows.AmountHUF / GLRows.VAT.KeyValue, 0, MidpointRounding.AwayFromZero), 0)
                 End If
                 VATD.DocumentNumber = GLRows.GLHeader.DocumentNumber & ", " & GLRows.ConnectInfo
                 VATD.DateExecution = GLRows.GLHeader.DateExecution
@@ -872,7 +872,7 @@ Partial Public Class VATReportVC
         Dim DvatreportNonInv As DevExpress.Xpo.XPCollection(Of VATReportGroupCustomers2M)
         For Each repdet In VATgroupedCUSTOMER3
             If repdet.AmountVATIn >= inVatLimit Or repdet.AmountVATOut >= inVatLimit Then
-                DvatreportNonInv = New DevExpress.Xpo.XPCollection(Of VATReportGroupCustomers2M)(Session, CriteriaOperator.Parse("VATReport.Oid=? and VAT2MType=0 and Customers.Oid=? and PartnerType=?", vatrep.Oid, repdet.Customers.Oid, repdet.PartnerType))
+                DvatreportNonInv = New DevExpress.Xpo.XPCollection(Of VATReportGroupCustomers2M)(Session, CriteriaOperator.Parse("VATReport.Oid=? and VAT2MType=0 and Customers=? and PartnerType=?", vatrep.Oid, repdet.Customers, repdet.PartnerType))
                 AmountVATIn2M = 0
                 AmountVATOut2M = 0
                 AmountVATInBase2M = 0
