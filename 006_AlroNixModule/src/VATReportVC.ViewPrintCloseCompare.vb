@@ -107,7 +107,7 @@ Partial Public Class VATReportVC
     ''' </summary>
     Private Sub CheckVATAvowalType(ByVal _ocur As XPObjectSpace, ByVal _FromDate As Date, ByVal _ToDate As Date)
         'Letrehozzuk az uj Sessiont a szalon belul
-        Dim _uow = New UnitOfWork(_ocur.Session.DataLayer)
+        Using _uow = New UnitOfWork(_ocur.Session.DataLayer)
 
         ' GetDate drops the time part, so both bounds include whole days. For example, with
         ' _ToDate at midnight on the 31st, a row executed at 15:00 on the 31st is included.
@@ -128,13 +128,14 @@ Partial Public Class VATReportVC
                 Next
             Next
         Next
+        End Using
     End Sub
 
     Private Sub aGenerateVATCompare_Execute(ByVal sender As Object, ByVal e As SimpleActionExecuteEventArgs) Handles aGenerateVATCompare.Execute
         Dim os = TryCast(View.ObjectSpace, XPObjectSpace)
         ' The work runs in a separate UnitOfWork on the same data layer, so the view's object
         ' space does not see the changes until the refresh at the end.
-        Dim uow = New UnitOfWork(os.Session.DataLayer)
+        Using uow = New UnitOfWork(os.Session.DataLayer)
         Dim _Message As String = ""
         Dim _VATCompare As VATCompare = uow.GetObjectByKey(Of VATCompare)(TryCast(View.SelectedObjects(0), VATCompare).Oid)
         ' Each phase resets the progress range to 1..count with step 1 and raises DoWork once per
@@ -204,6 +205,7 @@ Partial Public Class VATReportVC
         Next
         uow.CommitChanges()
         RaiseEvent FinalWork()
+        End Using
 
         ' Refresh reloads the view so it shows rows written through the separate UnitOfWork. It is
         ' skipped when the refresh action is disabled.
