@@ -60,7 +60,7 @@ Public Module ViewAttachments
                     Dim _ReportData_DEV As ReportData = _InvoiceHeader.InvoiceType.ReportData_DEV
                     Dim _ReportData_DEV_EU As ReportData = _InvoiceHeader.InvoiceType.ReportData_DEV_EU
 
-                    If (_ReportData IsNot Nothing) Or (_InvoiceHeader Is Nothing) Then
+                    If (_CurrencyName.ShortName = "HUF" AndAlso _ReportData IsNot Nothing) OrElse (_CurrencyName.ShortName <> "HUF" AndAlso _ReportData_DEV IsNot Nothing) Then
 
 
                         ' HUF invoices use ReportData and all other currencies use ReportData_DEV.
