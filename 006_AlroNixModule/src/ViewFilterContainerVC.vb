@@ -157,10 +157,11 @@ Partial Public Class ViewFilterContainerVC
         showViewParameters.Controllers.Add(dialogCotnroller)
     End Sub
     Private Sub AcceptAction_Execute(ByVal sender As System.Object, ByVal e As DevExpress.ExpressApp.Actions.SimpleActionExecuteEventArgs)
+        Dim objectSpace As XPObjectSpace = Nothing
         Try
 
             Dim filterContainerObject As ViewFilterContainer = CType(e.CurrentObject, ViewFilterContainer)
-            Dim objectSpace As XPObjectSpace = CType(MyBase.Application.CreateObjectSpace, XPObjectSpace)
+            objectSpace = CType(MyBase.Application.CreateObjectSpace, XPObjectSpace)
             Dim listViewModel As IModelListView = TryCast(oldListView.Model, IModelListView)
             Dim classInfo As IModelClass = CType(listViewModel, IModelObjectView).ModelClass
             Dim gameCollectionSource As New CollectionSource(objectSpace, classInfo.TypeInfo.Type)
@@ -175,13 +176,16 @@ Partial Public Class ViewFilterContainerVC
 
             ' The new list view reuses the old view's Id, so it gets the same model settings,
             ' including RequireCriteriaBeforeView.
-            e.ShowViewParameters.CreatedView = MyBase.Application.CreateListView(oldListView.Id, gameCollectionSource, False)
+            e.ShowViewParameters.CreatedView = MyBase.Application.CreateListView(oldListView.Id, gameCollectionSource, True)
             e.ShowViewParameters.TargetWindow = TargetWindow.Current
 
         Catch ex As Exception
             ' Exceptions are shown to the user instead of being rethrown. If one occurs before
             ' CreatedView is set, no list view is shown.
             MsgBox(ex.Message, , "Hiba")
+            If objectSpace IsNot Nothing AndAlso e.ShowViewParameters.CreatedView Is Nothing Then
+                objectSpace.Dispose()
+            End If
         End Try
 
 
