@@ -30,6 +30,8 @@ Public Module ViewRegistry
             ' GetObject brings the found object into the new object space. The detail view then
             ' edits it there, apart from the caller's space and its unsaved changes.
             e.ShowViewParameters.CreatedView = Application.CreateDetailView(_onew, "RegistryHeader_DetailView", False, _onew.GetObject(Of RegistryHeader)(_RegistryHeader))
+        Else
+            _onew.Dispose()
         End If
     End Sub
 
