@@ -65,9 +65,9 @@ Public Class WebParameters_VC
                 Throw New Exception("*Nincs beállítva Válasz e-mail sablon!")
             End If
 
-            Dim mMail As New MailMessage()
+            Using mMail As New MailMessage()
             ' Only the host is given here; port, credentials and SSL are set later, before Send.
-            Dim mSmtpClient As New System.Net.Mail.SmtpClient(mWebParameters.SMTPHost)
+            Using mSmtpClient As New System.Net.Mail.SmtpClient(mWebParameters.SMTPHost)
             mMail.From = New MailAddress(mWebParameters.Email_SupportAdmin)
             mMail.To.Add(mWebParameters.Email_SupportAdmin)
             mMail.Subject = "Sis Business SMTP beállítások - T E S Z T    E M A I L"
@@ -75,7 +75,7 @@ Public Class WebParameters_VC
             mMail.IsBodyHtml = True
             Dim mBody As String = ""
             mBody += String.Format("<b>SMTP szerver: </b>{0}<br><b>SMTP Port: </b>{1}<br><b>SMTP Felhasználó: </b>{2}<br><b>SMTP jelszó: </b>{3}<br><br>",
-                                   mWebParameters.SMTPHost, mWebParameters.SMTPPort, mWebParameters.SMTPUserName, mWebParameters.SMTPPassword)
+                                   mWebParameters.SMTPHost, mWebParameters.SMTPPort, mWebParameters.SMTPUserName, "********")
 
             mBody += "<h1><b><u>Kérdés sablon:</h1></b></u><br><br>"
             mBody += mWebParameters.HTMLMailTemplate_QuestionUpdate.HTMLBody
@@ -98,6 +98,8 @@ Public Class WebParameters_VC
             ' recipient, in the message box.
             Throw New Exception("*A teszt sikeres!" + vbNewLine + "Kérem ellenőrizze az e-mail-t!" + vbNewLine +
                                 String.Format("A címzett: {0}", mWebParameters.Email_SupportAdmin))
+            End Using
+            End Using
         Catch ex As Exception
             ' Every outcome ends here as a message box showing only the message: a failed check, a
             ' send failure or success.
