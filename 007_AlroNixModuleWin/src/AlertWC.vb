@@ -100,10 +100,13 @@ Public Class AlertWC
         ' The timer is paused while the three passes run and restarted afterwards, so the
         ' 20-second gap counts from the end of the last pass.
         alertTimerCore.Enabled = False
-        ActivateAlert_HRPersonTask()
-        ActivateAlert_HRPersonTask_Alias()
-        ActivateAlert_CRM_Leads_Activity_Task()
-        alertTimerCore.Enabled = True
+        Try
+            ActivateAlert_HRPersonTask()
+            ActivateAlert_HRPersonTask_Alias()
+            ActivateAlert_CRM_Leads_Activity_Task()
+        Finally
+            alertTimerCore.Enabled = True
+        End Try
     End Sub
     Private Sub alertTimerCoreLoggedOn_Tick(sender As Object, e As EventArgs)
         alertTimerCoreLoggedOn.Enabled = False
@@ -173,10 +176,11 @@ Public Class AlertWC
         For Each _ViewHRPersonTasks In _HRPersonTasks
             If DateTime.Compare(DateAdd(DateInterval.Day, _ViewHRPersonTasks.AlertPeriod.DateDayBefore, GetSQLTime(uow)), _ViewHRPersonTasks.DueDate) >= 0 Then
                 If _ViewHRPersonTasks.AlertPeriod Is Nothing Then Continue For
-                ' Here only PeriodMinute sets the repeat, and PeriodHour is not used. A task with
-                ' hours but 0 minutes is skipped.
-                If _ViewHRPersonTasks.AlertPeriod.PeriodMinute <= 0 Then Continue For
-                If (GetSQLTime(uow).Minute Mod _ViewHRPersonTasks.AlertPeriod.PeriodMinute) = 0 Then
+                ' The repeat period in minutes is PeriodHour * 60 plus PeriodMinute, as in the HR
+                ' pass. A zero period is skipped.
+                Dim _CurretMinute As Int64 = (_ViewHRPersonTasks.AlertPeriod.PeriodHour * 60) + (_ViewHRPersonTasks.AlertPeriod.PeriodMinute)
+                If Not _CurretMinute > 0 Then Continue For
+                If (GetSQLTime(uow).Minute Mod _CurretMinute) = 0 Then
                     Dim info1 As New AlertInfo("Figyelem !", _ViewHRPersonTasks.Subject, _ViewHRPersonTasks.Description, ImageLoader.Instance.GetImageInfo("BO_Task").Image, _ViewHRPersonTasks)
                     alertControlCore.Show(_win, info1)
                     _ViewHRPersonTasksCount += 1
@@ -288,9 +292,11 @@ Public Class AlertWC
             Dim requestUriString As String = "http://push.example/SISChat/SISPushActivitySSL.ashx?id=" & PostCode
 
             Dim request As HttpWebRequest = TryCast(HttpWebRequest.Create(requestUriString), HttpWebRequest)
-            Dim resp As HttpWebResponse = TryCast(request.GetResponse, HttpWebResponse)
-            Dim rd As StreamReader = New StreamReader(resp.GetResponseStream())
-            PostCode = rd.ReadToEnd()
+            Using resp As HttpWebResponse = TryCast(request.GetResponse, HttpWebResponse)
+                Using rd As StreamReader = New StreamReader(resp.GetResponseStream())
+                    PostCode = rd.ReadToEnd()
+                End Using
+            End Using
         Catch ex As Exception
         End Try
 
