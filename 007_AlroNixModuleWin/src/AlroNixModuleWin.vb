@@ -174,6 +174,7 @@ Public Class CustomersVC
 
     Private components As System.ComponentModel.IContainer
     Private _WaitFormClass As New WaitFormClass
+    Private _NameEditor As Editors.PropertyEditor
 
     <System.Diagnostics.DebuggerNonUserCode()> _
     Public Sub New(ByVal Container As System.ComponentModel.IContainer)
@@ -213,6 +214,7 @@ Public Class CustomersVC
                     ' The editor's control may not exist yet at activation, so the hookup
                     ' waits for ControlCreated. Exit For stops after the first Name editor.
                     AddHandler pi.ControlCreated, AddressOf editor_ControlCreated
+                    _NameEditor = pi
                     Exit For
                 End If
             Next
@@ -225,6 +227,10 @@ Public Class CustomersVC
         RemoveHandler MyBase.DoWork, AddressOf _WaitFormClass.DoWork
         RemoveHandler MyBase.InitWork, AddressOf _WaitFormClass.Initwork
         RemoveHandler MyBase.FinalWork, AddressOf _WaitFormClass.FinalWork
+        If _NameEditor IsNot Nothing Then
+            RemoveHandler _NameEditor.ControlCreated, AddressOf editor_ControlCreated
+            _NameEditor = Nothing
+        End If
     End Sub
     Private Sub editor_ControlCreated(ByVal sender As Object, ByVal e As EventArgs)
         ' Handle the ControlCreated event to access the underlying editor's control
