@@ -44,7 +44,7 @@ Partial Public Class AnonymVC
             Dim Zip1 As ZIPHU = ObjectSpace.FindObject(Of ZIPHU)(CriteriaOperator.Parse("ID=?", CType(Math.Round(Rnd() * 3570, 0, MidpointRounding.AwayFromZero), Double)))
             Dim Zip2 As ZIPHU = ObjectSpace.FindObject(Of ZIPHU)(CriteriaOperator.Parse("ID=?", CType(Math.Round(Rnd() * 3570, 0, MidpointRounding.AwayFromZero), Double)))
 
-            org.Name = String.Format("{0} {1}", Zip1.City, Zip2.City)
+            org.Name = String.Format("{0} {1}", If(Zip1 Is Nothing, "", Zip1.City), If(Zip2 Is Nothing, "", Zip2.City))
             org.FullName = org.Name
             If org.Address1 IsNot Nothing Then
                 org.Address1.Street = org.Name
@@ -72,5 +72,8 @@ Partial Public Class AnonymVC
 
             unitOfWork.CommitChanges()
         Next
+
+        unitOfWork.Dispose()
+        os.Dispose()
     End Sub
 End Class
