@@ -62,6 +62,10 @@ Partial Public Class BallanceVC
         RemoveHandler MyBase.DoWork, AddressOf _WaitFormClass.DoWork
         RemoveHandler MyBase.InitWork, AddressOf _WaitFormClass.Initwork
         RemoveHandler MyBase.FinalWork, AddressOf _WaitFormClass.FinalWork
+
+        If View.Id = "BallanceHeader_DetailView" Then
+            RemoveHandler Me.Frame.GetController(Of Modificationscontroller).SaveAction.Executing, AddressOf SaveAction_Executing
+        End If
     End Sub
 
 #Region "SpreadHandle"
@@ -214,7 +218,7 @@ Partial Public Class BallanceVC
 
     Private Sub aSpreadPrintPreview_Execute(ByVal sender As Object, ByVal e As SimpleActionExecuteEventArgs) Handles aSpreadPrintPreview.Execute
         Dim _Workbook As IWorkbook
-        _Workbook = _SpreadsheetControl.Document
+        If Not (_SpreadsheetControl Is Nothing) Then _Workbook = _SpreadsheetControl.Document
 
         If Not (_Workbook Is Nothing) Then
             ' ShowPreviewDialog is modal, so the printing system is disposed only after the
@@ -255,8 +259,10 @@ Partial Public Class BallanceVC
 
     Private Sub aSpreadRecalculate_Execute(ByVal sender As Object, ByVal e As SimpleActionExecuteEventArgs) Handles aSpreadRecalculate.Execute
         Dim _Workbook As IWorkbook
-        _Workbook = _SpreadsheetControl.Document
-        _Workbook.Calculate()
+        If Not (_SpreadsheetControl Is Nothing) Then
+            _Workbook = _SpreadsheetControl.Document
+            _Workbook.Calculate()
+        End If
     End Sub
 
 #End Region
