@@ -164,7 +164,7 @@ Partial Class BankVC
         '
         Me.aBankNoTransfer.AcceptButtonCaption = Nothing
         Me.aBankNoTransfer.CancelButtonCaption = Nothing
-        Me.aBankNoTransfer.Caption = "Save electra format HUF"
+        Me.aBankNoTransfer.Caption = "No transfer"
         Me.aBankNoTransfer.ConfirmationMessage = "Do you want to execute command ?"
         Me.aBankNoTransfer.Id = "aBankNoTransfer"
         Me.aBankNoTransfer.ImageName = Nothing
