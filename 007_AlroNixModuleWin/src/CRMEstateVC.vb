@@ -78,6 +78,8 @@ Partial Public Class CRMEstateVC
     Protected Overrides Sub OnDeactivated()
         MyBase.OnDeactivated()
 
+        RemoveHandler Me.CreateReservationReminder, AddressOf _CreateReservationReminder
+
         If View.Id = "CRMEstate_Leads_CRMEstate_Leads_Immovables_ListView" Or View.Id = "CRMEstate_Opportunity_CRMEstate_Opportunity_Immovables_ListView" Then
             Frame.GetController(Of WinModificationsController).ModificationsHandlingMode = ModificationsHandlingMode.Disabled
         End If
@@ -134,6 +136,7 @@ Partial Public Class CRMEstateVC
             ' RequireSingleObject makes sure that index 0 exists.
             Dim _CRMEstate_Leads_Activity As CRMEstate_Leads_Activity = TryCast(View.SelectedObjects(0), CRMEstate_Leads_Activity)
             If _CRMEstate_Leads_Activity Is Nothing Then
+                _DevExpress_ExpressApp_Xpo_XPObjectSpace_Target.Dispose()
                 Throw New Exception("*Nincs kijelölve egyetlen sor sem!")
             End If
 
@@ -141,6 +144,7 @@ Partial Public Class CRMEstateVC
             Dim _OutlookEMailIn As OutlookEMailIn = _DevExpress_ExpressApp_Xpo_XPObjectSpace_Target.FindObject(Of OutlookEMailIn)(CriteriaOperator.Parse("Oid=?", _CRMEstate_Leads_Activity.Email_Oid))
 
             If _OutlookEMail Is Nothing And _OutlookEMailIn Is Nothing Then
+                _DevExpress_ExpressApp_Xpo_XPObjectSpace_Target.Dispose()
                 Throw New Exception("*Váratlan hiba történt, a folyamat megszakadt!")
             End If
 
