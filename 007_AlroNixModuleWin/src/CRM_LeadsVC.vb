@@ -136,6 +136,7 @@ Public Class CRM_LeadsVC
             ' object space is assigned instead.
             _NewObject.BusinessDirectory = objectSpace.GetObject(Of BusinessDirectory)(_BusinessDirectory)
             _NewObject.RTFText = rtc.RtfText
+            rtc.Dispose()
             _NewObject.CRM_Opportunities = objectSpace.GetObject(Of CRM_Opportunities)(TryCast(TryCast(TryCast(View, ListView).CollectionSource, PropertyCollectionSource).MasterObject, CRM_Opportunities))
             'Delete temp file
             DeleteTempFile(_BusinessDirectory.FileData)
