@@ -100,6 +100,7 @@ Partial Public Class CRM_OpportunitiesVC
             ' wins when it is found.
             Dim OutlookEMail As OutlookEMail = os.FindObject(Of OutlookEMail)(CriteriaOperator.Parse("Oid=?", CRM_Leads_Activity.Email_Oid))
             Dim OutlookEMailIn As OutlookEMailIn = os.FindObject(Of OutlookEMailIn)(CriteriaOperator.Parse("Oid=?", CRM_Leads_Activity.Email_Oid))
+            If OutlookEMail Is Nothing AndAlso OutlookEMailIn Is Nothing Then Throw New UserFriendlyException("Nincs kapcsolódó e-mail üzenet!")
             If OutlookEMail IsNot Nothing Then
                 e.ShowViewParameters.CreatedView = Application.CreateDetailView(os, "OutlookEMail_DetailView", False, OutlookEMail)
             Else
@@ -115,7 +116,6 @@ Partial Public Class CRM_OpportunitiesVC
     Private Sub aCRM_Opportunities_Contact_Role_CreateMail_Execute(sender As Object, e As SimpleActionExecuteEventArgs) Handles aCRM_Opportunities_Contact_Role_CreateMail.Execute
         Try
             Dim os As XPObjectSpace = TryCast(View.ObjectSpace, XPObjectSpace)
-            Dim EMail As OutlookEMail = os.CreateObject(Of OutlookEMail)()
             Dim Contact As Contacts = (TryCast(View.SelectedObjects(0), CRM_Opportunities_Contacts_Roles)).Contacts
             ' The opportunity is the master object of this nested list, not one of the selected
             ' rows.
@@ -138,6 +138,7 @@ Partial Public Class CRM_OpportunitiesVC
 
                 Throw New Exception(strErr)
             End If
+            Dim EMail As OutlookEMail = os.CreateObject(Of OutlookEMail)()
             EMail.CRM_Leads = CRM_Opportunities.CRM_Leads
             EMail.CRM_Opportunities = CRM_Opportunities
 
