@@ -119,7 +119,7 @@ Public Class CentralListViewVC
     ''' </summary>
     Private Sub View_ControlCreating(ByVal sender As Object, ByVal e As EventArgs)
 
-        Dim obs As XPObjectSpace = Application.CreateObjectSpace()
+        Using obs As XPObjectSpace = Application.CreateObjectSpace()
         Dim MLV As ModelListView
         Dim Model As IModelListView = View.Model
 
@@ -193,6 +193,7 @@ Public Class CentralListViewVC
 
             View.SaveModel()
         End If
+        End Using
     End Sub
     Private Sub aSaveCentralListViewSettings_Execute(ByVal sender As System.Object, ByVal e As DevExpress.ExpressApp.Actions.SimpleActionExecuteEventArgs) Handles aSaveCentralListViewSettings.Execute
         Dim obs As XPObjectSpace = Application.CreateObjectSpace
@@ -261,10 +262,9 @@ Public Class CentralListViewVC
                     ModelListViewColumn.SortIndex = Column_Loop.SortIndex
                     ' Width is taken from the live grid only for visible columns. A hidden column
                     ' (Index -1 or Nothing) fails this test and keeps its default width. The grid
-                    ' column is found by the model Index, so a column with Index 2 takes the width
-                    ' of grid column 2.
+                    ' column is found by the model column Id.
                     If Column_Loop.Index >= 0 Then
-                        ModelListViewColumn.Width = TryCast(View.Editor, GridListEditor).Columns(Column_Loop.Index.Value).Width
+                        ModelListViewColumn.Width = TryCast(View.Editor, GridListEditor).FindColumn(Column_Loop.Id).Width
                     End If
 
                     ModelListViewColumn.Caption = Column_Loop.Caption
@@ -283,6 +283,7 @@ Public Class CentralListViewVC
         Finally
             GLOBAL_HAS_Audit = True
             _WaitFormClass.FinalWork()
+            obs.Dispose()
         End Try
     End Sub
     ''' <summary>
@@ -291,7 +292,7 @@ Public Class CentralListViewVC
     ''' again.
     ''' </summary>
     Private Sub aResetCentralListViewSettings_Execute(ByVal sender As System.Object, ByVal e As DevExpress.ExpressApp.Actions.SimpleActionExecuteEventArgs) Handles aResetCentralListViewSettings.Execute
-        Dim obs As XPObjectSpace = Application.CreateObjectSpace
+        Using obs As XPObjectSpace = Application.CreateObjectSpace
         Dim MLV As ModelListView
         Dim Model As IModelListView = View.Model
         If Not TryCast(View.CollectionSource, PropertyCollectionSource) Is Nothing AndAlso Not TryCast(View.CollectionSource, PropertyCollectionSource).MasterObject Is Nothing Then
@@ -307,6 +308,7 @@ Public Class CentralListViewVC
             obs.Delete(MLV)
             obs.CommitChanges()
         End If
+        End Using
     End Sub
 
 End Class
