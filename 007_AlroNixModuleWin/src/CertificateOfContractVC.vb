@@ -52,4 +52,10 @@ Public Class CertificateOfContractVC
         AddHandler InitWork, AddressOf _WaitFormClass.Initwork
         AddHandler FinalWork, AddressOf _WaitFormClass.FinalWork
     End Sub
+    Protected Overrides Sub OnDeactivated()
+        RemoveHandler DoWork, AddressOf _WaitFormClass.DoWork
+        RemoveHandler InitWork, AddressOf _WaitFormClass.Initwork
+        RemoveHandler FinalWork, AddressOf _WaitFormClass.FinalWork
+        MyBase.OnDeactivated()
+    End Sub
 End Class
