@@ -142,6 +142,7 @@ Public Class ContactsVC
                 _OsDelete.Delete(_XpCollection)
             End If
             _OsDelete.CommitChanges()
+            _OsDelete.Dispose()
             'end xoa folder id
             Dim aContacts_SysncOutlook = _Os.CreateObject(Of Contacts_SysncOutlook)()
             ' The popup object lives in _Os and is not committed here.
@@ -197,7 +198,7 @@ Public Class ContactsVC
                                 If Not Item.Address1 Is Nothing Then
                                     .BusinessAddress = Item.Address1.FullAddress
                                     .BusinessAddressCity = Item.Address1.City
-                                    .BusinessAddressCountry = Item.Address1.Country.Name
+                                    If Not Item.Address1.Country Is Nothing Then .BusinessAddressCountry = Item.Address1.Country.Name
                                     .BusinessAddressPostalCode = Item.Address1.ZipPostal
                                     .BusinessAddressState = Item.Address1.StateProvince
                                     .BusinessAddressStreet = Item.Address1.Street
@@ -259,7 +260,7 @@ Public Class ContactsVC
                                         If Not item.Address1 Is Nothing Then
                                             .BusinessAddress = item.Address1.FullAddress
                                             .BusinessAddressCity = item.Address1.City
-                                            .BusinessAddressCountry = item.Address1.Country.Name
+                                            If Not item.Address1.Country Is Nothing Then .BusinessAddressCountry = item.Address1.Country.Name
                                             .BusinessAddressPostalCode = item.Address1.ZipPostal
                                             .BusinessAddressState = item.Address1.StateProvince
                                             .BusinessAddressStreet = item.Address1.Street
@@ -356,6 +357,7 @@ Public Class ContactsVC
                 _OsDelete.Delete(_XpCollection)
             End If
             _OsDelete.CommitChanges()
+            _OsDelete.Dispose()
             'end xoa folder id
             Dim aContacts_SysncOutlook = _Os.CreateObject(Of Contacts_SysncOutlook)()
             ' The Execute handler below reads only OverWriteDataType and the chosen folder. It
@@ -416,7 +418,7 @@ Public Class ContactsVC
                                 If Not _ItemDelete.Address1 Is Nothing Then
                                     .BusinessAddress = _ItemDelete.Address1.FullAddress
                                     .BusinessAddressCity = _ItemDelete.Address1.City
-                                    .BusinessAddressCountry = _ItemDelete.Address1.Country.Name
+                                    If Not _ItemDelete.Address1.Country Is Nothing Then .BusinessAddressCountry = _ItemDelete.Address1.Country.Name
                                     .BusinessAddressPostalCode = _ItemDelete.Address1.ZipPostal
                                     .BusinessAddressState = _ItemDelete.Address1.StateProvince
                                     .BusinessAddressStreet = _ItemDelete.Address1.Street
