@@ -45,7 +45,7 @@ Public Class ContractRowsFreeVC
         MyBase.OnDeactivated()
         ' Handlers are detached per view id, so the grid stops calling into this controller once
         ' it is deactivated.
-        If Me.View.Id = "Contracts_ContractRows_ListView" Then
+        If Me.View.Id = "Contracts_ContractRows_ListView" Or Me.View.Id = "ContractRows_ListView_Invoice_Not_MileStone" Then
             If _GridListEditor IsNot Nothing Then
                 Dim _GridView As XafGridView
                 _GridView = TryCast(_GridListEditor.GridView, XafGridView)
@@ -53,7 +53,7 @@ Public Class ContractRowsFreeVC
             End If
 
         End If
-        If Me.View.Id = "StorageInHeader_StorageInRows_ListView" Then
+        If Me.View.Id = "Contracts_ContractRows_ListView" Or Me.View.Id = "ContractRows_ListView_Invoice_Not_MileStone" Then
             If _GridListEditor IsNot Nothing Then
                 RemoveHandler _GridListEditor.GridView.CellValueChanged, AddressOf Contracts_ContractRows_ListView_CellValueChanged
             End If
@@ -97,8 +97,8 @@ Public Class ContractRowsFreeVC
     ''' </summary>
     Sub _GridView_ShowingEditor(ByVal ender As Object, ByVal e As CancelEventArgs)
         Dim os As XPObjectSpace = CType(View.ObjectSpace, XPObjectSpace)
-        Dim cr As ContractRows = TryCast(View.SelectedObjects(0), ContractRows)
-        If cr.RegistryRowsFinancialControlling IsNot Nothing Or cr.CertificateofContractRows IsNot Nothing Then
+        Dim cr As ContractRows = TryCast(CType(ender, ColumnView).GetFocusedRow(), ContractRows)
+        If cr IsNot Nothing AndAlso (cr.RegistryRowsFinancialControlling IsNot Nothing Or cr.CertificateofContractRows IsNot Nothing) Then
             e.Cancel = True
         End If
 
