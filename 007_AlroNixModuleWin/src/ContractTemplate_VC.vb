@@ -104,7 +104,7 @@ Public Class ContractTemplate_VC
     End Sub
 
     Private Sub aInsertRTFText_Execute(ByVal sender As System.Object, ByVal e As DevExpress.ExpressApp.Actions.SimpleActionExecuteEventArgs) Handles aInsertRTFText.Execute
-        Dim dbObjectSpaceLocal As XPObjectSpace = CType(Application.CreateObjectSpace, XPObjectSpace)
+        Using dbObjectSpaceLocal As XPObjectSpace = CType(Application.CreateObjectSpace, XPObjectSpace)
         Dim dbObjectSpace = TryCast(View.ObjectSpace, XPObjectSpace)
 
         Dim lSecUser As User = dbObjectSpaceLocal.GetObjectByKey(Of User)(dbObjectSpaceLocal.GetKeyValue(SecuritySystem.CurrentUser))
@@ -116,9 +116,11 @@ Public Class ContractTemplate_VC
         Dim pos = _RichEditControl.Document.CaretPosition
 
         ' RTFString is passed to the HTML insert, not an RTF insert.
-        _RichEditControl.Document.InsertHtmlText(pos, RTFCopyAdd.RTFString)
+        If RTFCopyAdd IsNot Nothing Then
+            _RichEditControl.Document.InsertHtmlText(pos, RTFCopyAdd.RTFString)
+        End If
 
-
+        End Using
     End Sub
 
 
