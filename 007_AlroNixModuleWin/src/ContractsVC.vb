@@ -91,9 +91,6 @@ Partial Public Class ContractsVC
                 col.UnboundType = DevExpress.Data.UnboundColumnType.Object
 
             End If
-            ' The loop exits after its first pass, so only the column at index 0 is examined.
-            Exit For
-
         Next
 
     End Sub
@@ -108,13 +105,15 @@ Partial Public Class ContractsVC
     Public Sub _gridView_SelectionChanged(ByVal sender As Object, ByVal e As DevExpress.Data.SelectionChangedEventArgs)
 
         Dim grid As DevExpress.XtraGrid.Views.Grid.GridView = TryCast(sender, DevExpress.XtraGrid.Views.Grid.GridView)
-        ' Deletion is only ever switched off here. It is disabled for zero or several selected
-        ' objects, or for one contract in the Code or FirstStatement state.
+        ' Deletion is disabled here for zero or several selected objects, or for one contract
+        ' in the Code or FirstStatement state, and enabled again for any other single contract.
         If View.SelectedObjects.Count = 1 Then
             Dim cont As Contracts = TryCast(View.SelectedObjects(0), Contracts)
             If Not cont Is Nothing Then
                 If cont.State = State.Code Or cont.State = State.FirstStatement Then
                     Me.Frame.GetController(Of DevExpress.ExpressApp.SystemModule.DeleteObjectsViewController).Active.SetItemValue("", False)
+                Else
+                    Me.Frame.GetController(Of DevExpress.ExpressApp.SystemModule.DeleteObjectsViewController).Active.SetItemValue("", True)
                 End If
 
             End If
@@ -145,7 +144,7 @@ Partial Public Class ContractsVC
         Dim _APCSheetByProducts As APCSheetByProducts = Nothing
         ' The APC sheet is looked up only for APC-sheet templates. Otherwise it stays Nothing,
         ' and paths starting with "APCSheetByProducts" resolve to the unset text.
-        If _Contracts.ContractTemplate.IsAPCSheet Then
+        If Not _Contracts.ContractTemplate Is Nothing AndAlso _Contracts.ContractTemplate.IsAPCSheet Then
             _APCSheetByProducts = xos.FindObject(Of APCSheetByProducts)(CriteriaOperator.Parse("Contracts=?", _Contracts))
         End If
 
@@ -236,7 +235,7 @@ Partial Public Class ContractsVC
             ElseIf Not _Contracts Is Nothing And _APCSheetByProducts Is Nothing Then
                 objtyp = _Contracts.GetType
                 objval = _Contracts
-                ic = 1
+                ic = If(_FiledLocation(0) = "Contracts", 1, 0)
             ElseIf _Contracts Is Nothing And Not _APCSheetByProducts Is Nothing Then
                 objtyp = _APCSheetByProducts.GetType
                 objval = _APCSheetByProducts
@@ -248,7 +247,7 @@ Partial Public Class ContractsVC
             End If
 
             If String.IsNullOrEmpty(rtn_value) Then
-                ' With a single root, ic = 1 skips the first segment because it only names the
+                ' With a single root, ic = 1 skips a first segment that only names the
                 ' root. For example, {"Contracts","Partner","Name"} reads Partner, then Name.
                 ' With both roots, the walk starts on Contracts at segment 0.
                 For i = ic To _FiledLocation.Length - 1
@@ -317,7 +316,7 @@ Partial Public Class ContractsVC
             End If
 
         Catch ex As Exception
-
+            If rtn_value = "" Then rtn_value = "[Nincs beállítva]"
         End Try
         Return rtn_value
 
@@ -390,7 +389,7 @@ Partial Public Class ContractsVC
 
 
     Private Sub aInsertRTFTextContracts_Execute(ByVal sender As Object, ByVal e As DevExpress.ExpressApp.Actions.SimpleActionExecuteEventArgs) Handles aInsertRTFTextContracts.Execute
-        Dim _ObjectSpace2 As XPObjectSpace = CType(Application.CreateObjectSpace, XPObjectSpace)
+        Using _ObjectSpace2 As XPObjectSpace = CType(Application.CreateObjectSpace, XPObjectSpace)
         Dim _ObjectSpace = TryCast(View.ObjectSpace, DevExpress.ExpressApp.Xpo.XPObjectSpace)
         ' The current user is loaded through a separate object space and used to find that
         ' user's saved RTFCopy.
@@ -401,7 +400,10 @@ Partial Public Class ContractsVC
 
 
         ' The saved string is inserted as HTML at the caret position.
-        _RichEditControl.Document.InsertHtmlText(pos, RTFCopy.RTFString)
+        If Not RTFCopy Is Nothing Then
+            _RichEditControl.Document.InsertHtmlText(pos, RTFCopy.RTFString)
+        End If
+        End Using
 
     End Sub
 End Class
