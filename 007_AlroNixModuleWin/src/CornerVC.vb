@@ -230,6 +230,7 @@ Public Class CornerVC
             Frame.GetController(Of OpenObjectController).Active.SetItemValue("", True)
             Frame.GetController(Of ExportController).Active.SetItemValue("", True)
             Frame.GetController(Of RecordsNavigationController).Active.SetItemValue("", True)
+            Frame.GetController(Of PrintingController).Active.SetItemValue("", True)
 
         End If
         If View.Id = "Corner_CustomerNameParameters_ListView" Then
@@ -241,6 +242,7 @@ Public Class CornerVC
             Frame.GetController(Of OpenObjectController).Active.SetItemValue("", True)
             Frame.GetController(Of ExportController).Active.SetItemValue("", True)
             Frame.GetController(Of RecordsNavigationController).Active.SetItemValue("", True)
+            Frame.GetController(Of PrintingController).Active.SetItemValue("", True)
 
         End If
 
@@ -280,6 +282,12 @@ Public Class CornerVC
             End If
         End If
 
+        If View.Id = "Corner_DetailView" Then
+            RemoveHandler Frame.GetController(Of ModificationsController).SaveAction.Executing, AddressOf SaveAction_Executing
+            RemoveHandler Frame.GetController(Of ModificationsController).SaveAndCloseAction.Executing, AddressOf SaveAction_Executing
+            RemoveHandler Frame.GetController(Of ModificationsController).SaveAndNewAction.Executing, AddressOf SaveAction_Executing
+        End If
+
 
     End Sub
     ''' <summary>
@@ -310,6 +318,7 @@ Public Class CornerVC
             End If
 
         End If
+        streammodOut.Close()
 
     End Sub
     Protected Overrides Sub OnViewControlsCreated()
@@ -543,6 +552,7 @@ Public Class CornerVC
 
         _WaitFormClass.Initwork(1, 1, (_FpSpread.ActiveSheet.GetLastNonEmptyRow(NonEmptyItemFlag.Data)))
 
+        Try
         ' Data starts on the row after the header row.
         For j As Integer = RowNumberI + 1 To (_FpSpread.ActiveSheet.GetLastNonEmptyRow(NonEmptyItemFlag.Data))
 
@@ -569,7 +579,7 @@ Public Class CornerVC
                     _GLAccounts_Find = _Session.FindObject(Of GLAccounts)(CriteriaOperator.Parse("DocumentNumber=? And CustomersFrom=?", _FpSpread.ActiveSheet.Cells(j, ColumnNumberDokument).Text, _Corner.CustomersFrom))
 
                     If _GLAccounts_Find IsNot Nothing Then
-                        _XPObjectSpace.Rollback()
+                        _Session.RollbackTransaction()
                         _WaitFormClass.FinalWork()
 
                         Throw New UserFriendlyException("A művelet nem végezhető el, már létezik számla ezzel a számmal: " & _GLAccounts_Find.DocumentNumber)
@@ -612,7 +622,7 @@ Public Class CornerVC
                     _GLAccounts.CurrencyName = _Session.FindObject(Of CurrencyName)(CriteriaOperator.Parse("ShortName=?", _FpSpread.ActiveSheet.Cells(j, ColumnNumberVAT).Text))
 
                     If _GLAccounts.CurrencyName Is Nothing Then
-                        _XPObjectSpace.Rollback()
+                        _Session.RollbackTransaction()
                         _WaitFormClass.FinalWork()
 
                         Throw New UserFriendlyException("Nem sikerült beazonosítani az alábbi devizanemet: " & _FpSpread.ActiveSheet.Cells(j, ColumnNumberVAT).Text)
@@ -670,7 +680,7 @@ Public Class CornerVC
                     _InvoiceParameter = _Session.FindObject(Of InvoiceNameParameters)(CriteriaOperator.Parse("PHImportType=0 And ShortName=?", _FpSpread.ActiveSheet.Cells(j, ColumnNumberFM).Text))
 
                     If _InvoiceParameter Is Nothing Then
-                        _XPObjectSpace.Rollback()
+                        _Session.RollbackTransaction()
                         _WaitFormClass.FinalWork()
 
                         Throw New UserFriendlyException("A művelet nem végezhető el, végre kell hajtani a Megnevezés paraméterek feldolgozását!")
@@ -710,7 +720,7 @@ Public Class CornerVC
                     End If
 
                     If VAT Is Nothing Then
-                        _XPObjectSpace.Rollback()
+                        _Session.RollbackTransaction()
                         _WaitFormClass.FinalWork()
 
                         Throw New UserFriendlyException("Nem sikerült megtalálni az Áfa-kulcs paramétert: " & WaybillText)
@@ -813,6 +823,10 @@ Public Class CornerVC
 
             End If
         Next
+        Catch ex As Exception When Not TypeOf ex Is UserFriendlyException
+            _WaitFormClass.FinalWork()
+            Throw
+        End Try
         ' There is one commit for the whole sheet, so either every document is stored or none is.
         _Session.CommitChanges()
         _WaitFormClass.FinalWork()
@@ -901,12 +915,13 @@ Public Class CornerVC
                     _InvoiceParameter = New InvoiceNameParameters(_Session)
                     _InvoiceParameter.PHImportType = ePHImportType.eCorner 'Asztal Corner
                     _InvoiceParameter.ShortName = _FpSpread.ActiveSheet.Cells(i, ColumnNumberFM).Text
-                    ' A failed commit is swallowed after the wait form is closed.
+                    ' A failed commit is rethrown after the wait form is closed.
                     Try
                         _InvoiceParameter.Save()
                         _Session.CommitChanges()
                     Catch
                         _WaitFormClass.FinalWork()
+                        Throw
                     End Try
                 End If
             End If
@@ -929,6 +944,7 @@ Public Class CornerVC
                         _Session.CommitChanges()
                     Catch
                         _WaitFormClass.FinalWork()
+                        Throw
                     End Try
                 End If
             End If
