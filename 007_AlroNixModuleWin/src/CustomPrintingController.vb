@@ -43,16 +43,17 @@ Public Class CustomPrintingController
         ' The company name comes from the CustomersFrom record marked IsDefault. If more than one
         ' is marked, only one is used.
         Dim cus As CustomersFrom = View.ObjectSpace.FindObject(Of CustomersFrom)(CriteriaOperator.Parse("IsDefault=True"))
+        Dim companyName As String = If(cus Is Nothing, String.Empty, cus.FullName)
         ' Each model text is a String.Format pattern: {0} is the company full name, {1} the view
         ' caption and {2} GLOBAL_MainModuleVersion. For example, "{0} - {1}" on an "Invoices" view
         ' prints the company name, a dash and "Invoices".
-        Dim HeaderLeft As String = String.Format(extender.HeaderLeft, cus.FullName, View.Model.Caption, GLOBAL_MainModuleVersion)
-        Dim HeaderCenter As String = String.Format(extender.HeaderCenter, cus.FullName, View.Model.Caption, GLOBAL_MainModuleVersion)
-        Dim HeaderRight As String = String.Format(extender.HeaderRight, cus.FullName, View.Model.Caption, GLOBAL_MainModuleVersion)
+        Dim HeaderLeft As String = String.Format(extender.HeaderLeft, companyName, View.Model.Caption, GLOBAL_MainModuleVersion)
+        Dim HeaderCenter As String = String.Format(extender.HeaderCenter, companyName, View.Model.Caption, GLOBAL_MainModuleVersion)
+        Dim HeaderRight As String = String.Format(extender.HeaderRight, companyName, View.Model.Caption, GLOBAL_MainModuleVersion)
 
-        Dim FooterLeft As String = String.Format(extender.FooterLeft, cus.FullName, View.Model.Caption, GLOBAL_MainModuleVersion)
-        Dim FooterCenter As String = String.Format(extender.FooterCenter, cus.FullName, View.Model.Caption, GLOBAL_MainModuleVersion)
-        Dim FooterRight As String = String.Format(extender.FooterRight, cus.FullName, View.Model.Caption, GLOBAL_MainModuleVersion)
+        Dim FooterLeft As String = String.Format(extender.FooterLeft, companyName, View.Model.Caption, GLOBAL_MainModuleVersion)
+        Dim FooterCenter As String = String.Format(extender.FooterCenter, companyName, View.Model.Caption, GLOBAL_MainModuleVersion)
+        Dim FooterRight As String = String.Format(extender.FooterRight, companyName, View.Model.Caption, GLOBAL_MainModuleVersion)
 
 
         Dim pageHF As PageHeaderFooter = TryCast(link.PageHeaderFooter, PageHeaderFooter)
@@ -68,23 +69,29 @@ Public Class CustomPrintingController
 
         ' Setting Handled stops the default printing, so only this link prints.
         e.Handled = True
-        Dim link As New PrintableComponentLink(New PrintingSystem())
+        Dim ps As New PrintingSystem()
+        Dim link As New PrintableComponentLink(ps)
         link.Component = GetPrintable()
         CustomizePrintingSystem(link)
 
         ' Invoke the Print dialog box, to print the PrintingSystem's document.
         link.PrintDlg()
+        link.Dispose()
+        ps.Dispose()
     End Sub
 
     Private Sub CustomPrintingController_CustomShowPrintPreview(ByVal sender As Object, ByVal e As CustomShowPrintPreviewEventArgs) Handles MyBase.CustomShowPrintPreview
         ' Each preview builds a new PrintingSystem, so headers from an earlier print do not carry
         ' over.
         e.Handled = True
-        Dim link As New PrintableComponentLink(New PrintingSystem())
+        Dim ps As New PrintingSystem()
+        Dim link As New PrintableComponentLink(ps)
         link.Component = GetPrintable()
         CustomizePrintingSystem(link)
 
         ' Invoke a DocumentPreview dialog box, to preview the PrintingSystem's document.
         link.ShowPreviewDialog()
+        link.Dispose()
+        ps.Dispose()
     End Sub
 End Class
