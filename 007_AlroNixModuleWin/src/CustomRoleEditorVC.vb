@@ -308,7 +308,7 @@ Partial Public Class CustomRoleEditorVC
             rec.IsNavigate = C5
             rec.Save()
         Next
-        objectSpaceInPopup.CommitChanges()
+        View.ObjectSpace.CommitChanges()
         _noselect = False
     End Sub
     Private Sub aCreateCustomRoleObjectTypes_Execute(ByVal sender As Object, ByVal e As DevExpress.ExpressApp.Actions.PopupWindowShowActionExecuteEventArgs) Handles aCreateCustomRoleObjectTypes.Execute
