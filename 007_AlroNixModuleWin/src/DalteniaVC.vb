@@ -177,6 +177,7 @@ Public Class DalteniaVC
             Frame.GetController(Of DevExpress.ExpressApp.Win.SystemModule.OpenObjectController).Active.SetItemValue("", True)
             Frame.GetController(Of DevExpress.ExpressApp.SystemModule.ExportController).Active.SetItemValue("", True)
             Frame.GetController(Of RecordsNavigationController).Active.SetItemValue("", True)
+            Frame.GetController(Of DevExpress.ExpressApp.Win.SystemModule.PrintingController).Active.SetItemValue("", True)
         End If
         If View.Id = "Daltenia_CustomerNameParameters_ListView" Then
             Frame.GetController(Of ListViewProcessCurrentObjectController).Active.SetItemValue("", True)
@@ -187,6 +188,7 @@ Public Class DalteniaVC
             Frame.GetController(Of DevExpress.ExpressApp.Win.SystemModule.OpenObjectController).Active.SetItemValue("", True)
             Frame.GetController(Of DevExpress.ExpressApp.SystemModule.ExportController).Active.SetItemValue("", True)
             Frame.GetController(Of RecordsNavigationController).Active.SetItemValue("", True)
+            Frame.GetController(Of DevExpress.ExpressApp.Win.SystemModule.PrintingController).Active.SetItemValue("", True)
         End If
         If View.Id = "Daltenia_GLAccounts_ListView" Then
             Frame.GetController(Of ListViewProcessCurrentObjectController).Active.SetItemValue("", True)
@@ -211,6 +213,11 @@ Public Class DalteniaVC
             Frame.GetController(Of RecordsNavigationController).Active.SetItemValue("", True)
             Frame.GetController(Of DevExpress.ExpressApp.Win.SystemModule.PrintingController).Active.SetItemValue("", True)
         End If
+        If View.Id = "Daltenia_DetailView" Then
+            RemoveHandler Frame.GetController(Of ModificationsController).SaveAction.Executing, AddressOf SaveAction_Executing
+            RemoveHandler Frame.GetController(Of ModificationsController).SaveAndCloseAction.Executing, AddressOf SaveAction_Executing
+            RemoveHandler Frame.GetController(Of ModificationsController).SaveAndNewAction.Executing, AddressOf SaveAction_Executing
+        End If
     End Sub
     Protected Overrides Sub OnViewControlsCreated()
         MyBase.OnViewControlsCreated()
@@ -230,7 +237,7 @@ Public Class DalteniaVC
         Dim _Daltenia As Daltenia = _ObjectSpace.GetObject(TryCast(View.SelectedObjects(0), Daltenia))
         Dim iRecCount As Long = 0
         ' Nothing happens when no file is attached.
-        If _Daltenia.ExcelFile Is Nothing Then Exit Sub
+        If _Daltenia.ExcelFile Is Nothing Then _ObjectSpace.Dispose() : Exit Sub
         Dim _GLAccount As GLAccounts = Nothing
         Dim _GLRows As GLRows
         Dim _VAT As VAT
@@ -412,7 +419,7 @@ Public Class DalteniaVC
                                 ' A second, VAT-type row is added only when column 16 is positive.
                                 ' It books that amount against the account in column 15, with the
                                 ' same direction rule.
-                                If Val(currentRow(16)) > 0 Then
+                                If Val(GeneralFunction.SQLNum(currentRow(16))) > 0 Then
                                     _GLRows = _ObjectSpace.CreateObject(Of GLRows)()
                                     _GLRows.GLHeader = _GLAccount
                                     _GLRows.AmountDEV = 0
@@ -466,10 +473,12 @@ Public Class DalteniaVC
         Catch ex As Exception
             ' Any other error stops the import with a message. Documents already committed stay
             ' saved.
+            _WaitFormClass.FinalWork()
             MsgBox(ex.Message, MsgBoxStyle.Critical, Nothing)
         Finally
             GLOBAL_HAS_Audit = True
             Frame.GetController(Of PersistenceValidationController).Active.SetItemValue("", True)
+            _ObjectSpace.Dispose()
         End Try
     End Sub
     ''' <summary>
@@ -481,7 +490,7 @@ Public Class DalteniaVC
         Dim _ObjectSpace As XPObjectSpace = Application.CreateObjectSpace
         Dim _Daltenia As Daltenia = _ObjectSpace.GetObject(TryCast(View.SelectedObjects(0), Daltenia))
         Dim iRecCount As Long = 0
-        If _Daltenia.ExcelFile Is Nothing Then Exit Sub
+        If _Daltenia.ExcelFile Is Nothing Then _ObjectSpace.Dispose() : Exit Sub
         Dim _GLAccount As GLAccounts
         Dim _GLRows As GLRows
         Dim _VAT As VAT
@@ -546,6 +555,7 @@ Public Class DalteniaVC
         Finally
             GLOBAL_HAS_Audit = True
             Frame.GetController(Of PersistenceValidationController).Active.SetItemValue("", True)
+            _ObjectSpace.Dispose()
         End Try
     End Sub
     ''' <summary>
@@ -559,6 +569,7 @@ Public Class DalteniaVC
         Dim glacc As New XPCollection(Of GLAccounts)(uow, CriteriaOperator.Parse("ImportedOther=?", _Daltenia.Oid))
         uow.Delete(glacc)
         uow.CommitChanges()
+        uow.Dispose()
         ' The view's object space has not seen the deletion, so a refresh is needed to reload it.
         Frame.GetController(Of DevExpress.ExpressApp.SystemModule.RefreshController).RefreshAction.DoExecute()
     End Sub
