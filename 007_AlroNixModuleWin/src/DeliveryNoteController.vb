@@ -53,6 +53,7 @@ Public Class DeliveryNoteInVC
     Protected Overrides Sub OnDeactivated()
         ' Unsubscribe from previously subscribed events and release other references and resources.
         MyBase.OnDeactivated()
+        RemoveHandler Me.View.ControlsCreated, AddressOf DeliveryNoteInHeader_DetailView_ControlCreated
         RemoveHandler Me.DoWork, AddressOf Me._WaitFormClass.DoWork
         RemoveHandler Me.InitWork, AddressOf Me._WaitFormClass.Initwork
         RemoveHandler Me.FinalWork, AddressOf Me._WaitFormClass.FinalWork
@@ -64,6 +65,7 @@ Public Class DeliveryNoteInVC
             Dim v As DevExpress.ExpressApp.DetailView
             v = TryCast(Me.View, DevExpress.ExpressApp.DetailView)
             Dim pe As LookupPropertyEditor = v.FindItem("row_Products")
+            RemoveHandler pe.ControlValueChanged, AddressOf _row_Products_Editor_ControlValueChanged
             AddHandler pe.ControlValueChanged, AddressOf _row_Products_Editor_ControlValueChanged
         End If
     End Sub
