@@ -85,6 +85,9 @@ Public Class DragAndDropBusinessDirectory_VC
 			' The tree list control exists only after ControlsCreated, so the drag handlers
 			' are attached there.
 			AddHandler View.ControlsCreated, AddressOf View_ControlsCreated
+			If View.IsControlCreated Then
+				View_ControlsCreated(View, EventArgs.Empty)
+			End If
 
 		End If
 
@@ -92,6 +95,13 @@ Public Class DragAndDropBusinessDirectory_VC
 
 	Protected Overrides Sub OnDeactivated()
 		MyBase.OnDeactivated()
+		RemoveHandler View.ControlsCreated, AddressOf View_ControlsCreated
+		RemoveHandler View.SelectionChanged, AddressOf BusinessDirectory_ListView_SelectionChanged
+		If _TreeList IsNot Nothing Then
+			RemoveHandler _TreeList.DragOver, AddressOf _TreeList_DragOver
+			RemoveHandler _TreeList.DragDrop, AddressOf _TreeList_DragDrop
+			RemoveHandler _TreeList.DragLeave, AddressOf _TreeList_DragLeave
+		End If
 		If View.Id = "BusinessDirectory_ListView" Then
 			' The Delete action is made active again when leaving the exact list view.
 			Frame.GetController(Of DeleteObjectsViewController).DeleteAction.Active.SetItemValue("", True)
@@ -186,7 +196,7 @@ Public Class DragAndDropBusinessDirectory_VC
 			ElseIf e.Data.GetDataPresent("FileGroupDescriptor") Then
 				_OutlookMailAdded = True
 			Else
-				If TypeOf CType(FinalNode, ObjectTreeListNode).[Object] Is BusinessDirectory Then
+				If FinalNode IsNot Nothing AndAlso TypeOf CType(FinalNode, ObjectTreeListNode).[Object] Is BusinessDirectory Then
 					_FinalNodeAdded = True
 				End If
 			End If
@@ -211,7 +221,9 @@ Public Class DragAndDropBusinessDirectory_VC
 						' while the loop iterates over it.
 						_EnabledSelection = False
 						For Each iSelectedObject As BusinessDirectory In _Selection
-							iSelectedObject.BusinessDirectory_Parent = _Object
+							If iSelectedObject.Oid <> _Object.Oid Then
+								iSelectedObject.BusinessDirectory_Parent = _Object
+							End If
 						Next
 
 						' A single commit saves all the moved items.
@@ -235,6 +247,7 @@ Public Class DragAndDropBusinessDirectory_VC
 			If Not (o Is Nothing) Then
 				' Töröljük a selection-t.
 				_Selection.Clear()
+				_Selection.AddRange(View.SelectedObjects)
 				Try
 					' DoWork runs once per dropped path, including folders that File.Exists
 					' skips.
@@ -265,7 +278,7 @@ Public Class DragAndDropBusinessDirectory_VC
 					' skips it.
 					os.CommitChanges()
 				Catch ex As Exception
-
+					MsgBox(ex.Message, MsgBoxStyle.Critical, "Hiba!")
 				Finally
 					_WaitFormClass.FinalWork()
 				End Try
@@ -456,17 +469,17 @@ Public Class DragAndDropBusinessDirectory_VC
 							_WaitFormClass.DoWork()
 							Dim _Test As New StringBuilder("")
 							_Test.Append(Path.GetTempPath())
-							' The name is read from offset 76 of the descriptor bytes, one
-							' byte per character, up to the first zero byte, and is then put
+							' The name is read from offset 76 of the descriptor bytes, in the
+							' system ANSI code page, up to the first zero byte, and is then put
 							' after the temp path. Only this first name is read, so only
 							' attachments with this one name are matched.
 							Dim _File(512) As Byte
 							ms.Read(_File, 0, 512)
 							Dim j As Integer = 76
 							Do While (_File(j) <> 0)
-								_Test.Append(Convert.ToChar(_File(j)))
 								j += 1
 							Loop
+							_Test.Append(Encoding.Default.GetString(_File, 76, j - 76))
 							' Only the first selected Outlook item is examined here, and it is
 							' read as a mail.
 							Dim oDragDropItem = _outlookActiveExplorer.Selection(1)
