@@ -404,6 +404,7 @@ Public Class DragAndDropCRMOutlookCRM_VC
                 End If
             End If
         Catch ex As Exception
+            _WaitFormClass.FinalWork()
             MsgBox(ex.Message, MsgBoxStyle.Critical, String.Format(DevExpress.ExpressApp.Utils.CaptionHelper.GetLocalizedText("Exceptions\AlroNixExceptions", "MsgBoxCheckItAgain")))
         Finally
             ' This runs after both success and failure, so the list shows whatever was committed.
@@ -456,6 +457,7 @@ Public Class DragAndDropCRMOutlookCRM_VC
                 _ToDragGridViewCRM_LeadsDocumentation.Tag = ""
             End If
         Else
+            _ActSelection = Nothing
             e.Effect = DragDropEffects.Copy
         End If
     End Sub
@@ -544,6 +546,11 @@ Public Class DragAndDropCRMOutlookCRM_VC
                     ' This logs on without a profile dialog, in a new session.
                     _MSOutlookMAPI.Logon(, , False, True)
                     For Each Act As OutlookEMailIn In collection
+                        Dim mail As Outlook.MailItem = TryCast(_MSOutlookMAPI.GetItemFromID(Act.EntryID), Outlook.MailItem)
+                        If mail Is Nothing Then
+                            _WaitFormClass.DoWork()
+                            Continue For
+                        End If
                         Dim _CRM_LeadsDocumentation As New CRM_LeadsDocumentation(_Os.Session)
                         With _CRM_LeadsDocumentation
                             If Not rowObject Is Nothing Then
@@ -555,7 +562,6 @@ Public Class DragAndDropCRMOutlookCRM_VC
                                 .RowGroup2 = ""
                                 .CRM_Leads = _Os.GetObjectByKey(Of CRM_Leads)(rowOpportunities.CRM_Leads.Oid)
                             End If
-                            Dim mail As Outlook.MailItem = TryCast(_MSOutlookMAPI.GetItemFromID(Act.EntryID), Outlook.MailItem)
 
                             ' The same temp path is used for every message. Each file is loaded,
                             ' closed and deleted before the next one is saved.
