@@ -502,6 +502,6 @@ Partial Public Class BusinessDirectory_VC
     End Function
 
     Private Function GetFileModifiedDate(_ActFile As String) As Date
-        Return System.IO.File.GetLastAccessTime(_ActFile)
+        Return System.IO.File.GetLastWriteTime(_ActFile)
     End Function
 End Class

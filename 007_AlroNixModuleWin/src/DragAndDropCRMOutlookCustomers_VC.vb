@@ -566,9 +566,10 @@ Public Class DragAndDropCRMOutlookCustomers_VC
     ''' GetObject, and only the fields whose Change flags are set are overwritten.
     ''' </summary>
     Private Sub aDragDrop_CRM_Customer_Change_Execute(ByVal sender As Object, ByVal e As PopupWindowShowActionExecuteEventArgs) Handles aDragDrop_CRM_Customer_Change.Execute
+        Dim _objectSpace As XPObjectSpace = Nothing
         Try
 
-            Dim _objectSpace = TryCast(Application.CreateObjectSpace(), XPObjectSpace)
+            _objectSpace = TryCast(Application.CreateObjectSpace(), XPObjectSpace)
             Dim _ChangeFileAttachment As ChangeFileAttachment_PopUp = TryCast(e.PopupWindow.View.SelectedObjects(0), ChangeFileAttachment_PopUp)
             Dim _ProspectOrCustomer As Customers = _objectSpace.GetObject(Of Customers)(View.SelectedObjects(0))
             _WaitFormClass.Initwork(1, 1, _Selection.Count)
@@ -588,6 +589,7 @@ Public Class DragAndDropCRMOutlookCustomers_VC
         Finally
             _WaitFormClass.FinalWork()
             _Selection.Clear()
+            If _objectSpace IsNot Nothing Then _objectSpace.Dispose()
         End Try
 
     End Sub
@@ -596,7 +598,7 @@ Public Class DragAndDropCRMOutlookCustomers_VC
         Return IO.File.GetCreationTime(_ActFile)
     End Function
     Private Function GetFileModifiedDate(_ActFile As String) As Date
-        Return IO.File.GetLastAccessTime(_ActFile)
+        Return IO.File.GetLastWriteTime(_ActFile)
     End Function
     ''' <summary>
     ''' Every character from GetInvalidFileNameChars becomes an underscore, and the result keeps the
