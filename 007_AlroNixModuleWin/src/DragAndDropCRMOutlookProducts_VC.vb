@@ -457,6 +457,7 @@ Public Class DragAndDropCRMOutlookProducts_VC
             Dim _FromOutlookAttach As OutlookEMailAttachments
             Dim _NewDocument As ProductsDocumentations
             If _alist IsNot Nothing Then
+                _Selection.Clear()
                 _WaitFormClass.Initwork(1, 1, _alist.Count)
                 For Each _FromOutlookAttach In _alist
                     _NewDocument = New ProductsDocumentations(_ObjectSpace.Session)
@@ -470,7 +471,7 @@ Public Class DragAndDropCRMOutlookProducts_VC
                         .File = _ObjectSpace.GetObject(Of FileData)(_FromOutlookAttach.DocumentFileData.File)
                         .ShortName = .File.FileName
                     End With
-                    _Selection.Add(_RowObject)
+                    _Selection.Add(_NewDocument)
                     _FromOutlookAttach.OutlookEMailIn.IsReaded = True
                     _FromOutlookAttach.OutlookEMailIn.Qualified = True
                     _WaitFormClass.DoWork()
@@ -760,7 +761,7 @@ Public Class DragAndDropCRMOutlookProducts_VC
             Dim _ChangeFileAttachment_PopUp As ChangeFileAttachment_PopUp = TryCast(e.PopupWindow.View.SelectedObjects(0), ChangeFileAttachment_PopUp)
             ' Only the first item's type is checked; the remaining items are taken to be the same
             ' type. A products drop fills _Selection with ProductsDocumentations only.
-            If TypeOf _Selection(0) Is ProductsDocumentations Then
+            If _Selection.Count > 0 AndAlso TypeOf _Selection(0) Is ProductsDocumentations Then
                 _WaitFormClass.Initwork(1, 1, _Selection.Count)
                 For Each obj In _Selection
                     Dim _SelectedObject As ProductsDocumentations = obj
@@ -807,7 +808,7 @@ Public Class DragAndDropCRMOutlookProducts_VC
             Dim _ChangeFileAttachment_PopUp As ChangeFileAttachment_PopUp = TryCast(e.PopupWindow.View.SelectedObjects(0), ChangeFileAttachment_PopUp)
             ' Only the first item's type is checked, as in the products handler. A customer drop
             ' fills _Selection with CustomersFileAttachment only.
-            If TypeOf _Selection(0) Is CustomersFileAttachment Then
+            If _Selection.Count > 0 AndAlso TypeOf _Selection(0) Is CustomersFileAttachment Then
                 _WaitFormClass.Initwork(1, 1, _Selection.Count)
                 For Each obj In _Selection
                     Dim _SelectedObject As CustomersFileAttachment = obj
