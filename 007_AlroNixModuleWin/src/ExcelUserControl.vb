@@ -131,7 +131,7 @@ Public Class ExcelUserControl
     End Sub
 
     Private Sub BarButtonItem10_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles BarButtonItem10.ItemClick
-        SetColor("Any")
+        SetColor("CellBackColor")
     End Sub
 
 
