@@ -17,7 +17,8 @@ Public Class FolderUserControl
     End Sub
 
     Private Sub SimpleButton1_Click(sender As Object, e As EventArgs) Handles SimpleButton1.Click
-        FolderBrowserDialog.ShowDialog()
-        TextEdit1.Text = FolderBrowserDialog.SelectedPath.ToString
+        If FolderBrowserDialog.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
+            TextEdit1.Text = FolderBrowserDialog.SelectedPath.ToString
+        End If
     End Sub
 End Class
