@@ -72,6 +72,7 @@ Partial Public Class GIROInfo_VC
                 conn.Close()
             Catch ex As Exception
                 MsgBox(ex.Message)
+                al_GIROID.Clear()
                 conn.Close()
             End Try
 
@@ -84,7 +85,7 @@ Partial Public Class GIROInfo_VC
         For Each st As String In al_GIROID
             _WaitFormClass.DoWork()
             ' ik moves in step with the For Each, indexing the parallel lists.
-            Dim os_GIROInfo As GIROInfo = os.FindObject(Of GIROInfo)(CriteriaOperator.Parse("GIROID=?", al_GIROID(ik)))
+            Dim os_GIROInfo As GIROInfo = os.FindObject(Of GIROInfo)(CriteriaOperator.Parse("GIROID=?", al_GIROID(ik)), True)
             If os_GIROInfo Is Nothing Then
                 os_GIROInfo = New GIROInfo(os.Session)
                 With os_GIROInfo
