@@ -129,6 +129,8 @@ Public Class GLReportCashflowVC
             _DetailCs.EndUpdateCriteria()
             ' Show a new list view built on the newly created collection source via the ShowViewParameters.CreatedView property.
             e.ShowViewParameters.CreatedView = Application.CreateListView("GLReportCashflowRows_ListView_PivotDetail", _DetailCs, True)
+        Else
+            _MasterOs.Dispose()
         End If
     End Sub
     ''' <summary>
