@@ -120,7 +120,7 @@ Public Class GLReportCashflowVC
                 _MasterHeader = TryCast(TryCast(View, DevExpress.ExpressApp.ListView).CollectionSource.List.Item(0), GLReportCashflowRows).GLReportCashflowHeader
             End If
         End If
-        If LTrim(RTrim(_Criteria <> "")) Then
+        If LTrim(RTrim(_Criteria <> "")) AndAlso _MasterHeader IsNot Nothing Then
 
             ' set the special criteria to the new CollectionSource
             _DetailCs.BeginUpdateCriteria()

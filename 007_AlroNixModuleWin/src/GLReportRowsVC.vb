@@ -87,6 +87,11 @@ Partial Public Class GLReportRowsVC
         If _PivotGrdidControl IsNot Nothing Then
             RemoveHandler _PivotGrdidControl.CellClick, AddressOf PivotGrdidControl_CellClick
         End If
+        If View.Id Like "GLReport_DetailView" Then
+            RemoveHandler Frame.GetController(Of ModificationsController).SaveAction.Executing, AddressOf Save_Executing
+            RemoveHandler Frame.GetController(Of ModificationsController).SaveAndCloseAction.Executing, AddressOf Save_Executing
+            RemoveHandler Frame.GetController(Of ModificationsController).SaveAndNewAction.Executing, AddressOf Save_Executing
+        End If
     End Sub
     Private Sub Save_Executing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs)
         If View.Id Like "GLReport_DetailView" Then
@@ -143,6 +148,10 @@ Partial Public Class GLReportRowsVC
                 mGLReport = TryCast(TryCast(View, ListView).CollectionSource.List(0), GLReportRows).GLReport
             End If
         End If
+        If mGLReport Is Nothing Then
+            mNonPersistentObjectSpace.Dispose()
+            Exit Sub
+        End If
 
         If LTrim(RTrim(_Criteria <> "")) Then
             ' Both criteria are set inside one update block so the collection reloads once
@@ -154,6 +163,8 @@ Partial Public Class GLReportRowsVC
             mCollectionSource.Criteria("DetailFilter") = CriteriaOperator.Parse(_Criteria)
             mCollectionSource.EndUpdateCriteria()
             e.ShowViewParameters.CreatedView = Application.CreateListView("GLReportRows_ListView_PivotDetail", mCollectionSource, True)
+        Else
+            mNonPersistentObjectSpace.Dispose()
         End If
     End Sub
 #End Region
@@ -175,6 +186,7 @@ Partial Public Class GLReportRowsVC
         End If
         ' An empty standalone list has no row to take the report from, so nothing is opened.
         If mGLReport Is Nothing Then
+            mNonPersistentObjectSpace.Dispose()
             Exit Sub
         End If
         If LTrim(RTrim(_Criteria <> "")) Then
@@ -183,6 +195,8 @@ Partial Public Class GLReportRowsVC
             mCollectionSource.Criteria("DetailFilter") = CriteriaOperator.Parse(_Criteria)
             mCollectionSource.EndUpdateCriteria()
             e.ShowViewParameters.CreatedView = Application.CreateListView("GLReportRows_ListView_PivotDetail_2", mCollectionSource, True)
+        Else
+            mNonPersistentObjectSpace.Dispose()
         End If
     End Sub
 #End Region
@@ -327,8 +341,8 @@ Partial Public Class GLReportRowsVC
 
     ''' <summary>
     ''' Applies the popup's choices to every selected report row and to each source row behind
-    ''' it. Persistence validation is switched off for the batch and switched back on only after
-    ''' the final commit.
+    ''' it. Persistence validation is switched off for the batch and switched back on after the
+    ''' final commit, or when the chosen values are rejected.
     ''' </summary>
     Private Sub aGLReportRows_ChangeParam_Execute(ByVal sender As Object, ByVal e As DevExpress.ExpressApp.Actions.PopupWindowShowActionExecuteEventArgs) Handles aGLReportRows_ChangeParam.Execute
         Frame.GetController(Of DevExpress.ExpressApp.Validation.PersistenceValidationController)().Active.SetItemValue("", False)
@@ -348,6 +362,7 @@ Partial Public Class GLReportRowsVC
             ' Only a leaf controlling item can be assigned. An item that has children stops
             ' the whole action before any row is changed.
             If mControlling.Children.Count > 0 Then
+                Frame.GetController(Of DevExpress.ExpressApp.Validation.PersistenceValidationController)().Active.SetItemValue("", True)
                 Throw New Exception(String.Format("Nem gyermekobjektum. <<{0}>> Csak gyermekobjektum választható ki !", mControlling.Name))
             End If
         Else
@@ -400,6 +415,7 @@ Partial Public Class GLReportRowsVC
         ' be different accounts.
         If mDebitChartOfAccounts IsNot Nothing And mCreditChartOfAccounts IsNot Nothing Then
             If mDebitChartOfAccounts.Oid = mCreditChartOfAccounts.Oid Then
+                Frame.GetController(Of DevExpress.ExpressApp.Validation.PersistenceValidationController)().Active.SetItemValue("", True)
                 Throw New Exception("*A tartozik és a követel számlaszám NEM lehet azonos !")
             End If
         End If
@@ -626,6 +642,7 @@ Partial Public Class GLReportRowsVC
         ' Same rule as above for cost-holder rows: without a report there is no master filter,
         ' so nothing is opened.
         If mGLReport Is Nothing Then
+            mNonPersistentObjectSpace.Dispose()
             Exit Sub
         End If
 
@@ -635,6 +652,8 @@ Partial Public Class GLReportRowsVC
             mCollectionSource.Criteria("DetailFilter") = CriteriaOperator.Parse(_Criteria)
             mCollectionSource.EndUpdateCriteria()
             e.ShowViewParameters.CreatedView = Application.CreateListView("GLReportRowsCostHolder_ListView_PivotDetail", mCollectionSource, True)
+        Else
+            mNonPersistentObjectSpace.Dispose()
         End If
     End Sub
 
