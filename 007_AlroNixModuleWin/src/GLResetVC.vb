@@ -162,7 +162,7 @@ Public Class GLResetVC
 
         ' A separate object space keeps the bulk delete apart from any pending edits in the view's
         ' space. That is why the view's space is refreshed at the end.
-        Dim os As XPObjectSpace = Application.CreateObjectSpace
+        Using os As XPObjectSpace = Application.CreateObjectSpace
         Dim AR As New System.Collections.ArrayList
         Dim type As Type = SelectedObjects.ObjectType
         Dim DB_Name As String = Application.ConnectionString.ToUpper
@@ -178,6 +178,7 @@ Public Class GLResetVC
         ' Deletes are only sent to the database on commit. If the commit throws, the view is not
         ' refreshed.
         os.CommitChanges()
+        End Using
         ObjectSpace.Refresh()
     End Sub
 
@@ -185,7 +186,7 @@ Public Class GLResetVC
         Dim objspaceTrans As DevExpress.ExpressApp.Xpo.XPObjectSpace = TryCast(Me.View.ObjectSpace, XPObjectSpace)
         ' A new UnitOfWork on the same data layer works outside the view's object space. Its
         ' deletes do not touch that space's pending changes.
-        Dim objectsession2 As New UnitOfWork(objspaceTrans.Session.DataLayer)
+        Using objectsession2 As New UnitOfWork(objspaceTrans.Session.DataLayer)
 
 
         Dim xpcoll As XPCollection
@@ -216,6 +217,7 @@ Public Class GLResetVC
         ' One commit sends all six types together, so a failure here leaves none of them committed
         ' by this unit of work.
         objectsession2.CommitChanges()
+        End Using
         ' Reloads the view's object space, which still holds objects deleted through the separate
         ' unit of work.
         ObjectSpace.Refresh()
