@@ -92,7 +92,7 @@ Public Class GLRowsVC
         ' Only edits to the second exchange rate trigger the recalculation.
         If e.Column.FieldName = "CurrencyRate2" Then
             Dim objectSpace As DevExpress.ExpressApp.Xpo.XPObjectSpace = TryCast(View.ObjectSpace, DevExpress.ExpressApp.Xpo.XPObjectSpace)
-            Dim _Myuow As DevExpress.Xpo.UnitOfWork = New DevExpress.Xpo.UnitOfWork(objectSpace.Session.DataLayer)
+            Using _Myuow As DevExpress.Xpo.UnitOfWork = New DevExpress.Xpo.UnitOfWork(objectSpace.Session.DataLayer)
             Dim MyRowObj As GLRows = View.SelectedObjects(0)
             If MyRowObj IsNot Nothing Then
                 ' Amounts are rounded to 2 decimals with ties away from zero, e.g. 10 × 4.12345 =
@@ -112,6 +112,7 @@ Public Class GLRowsVC
                     GLFunctions.ReconfigurePCI(_Myuow, MyRowObj.GLHeader.CustomersFrom, MyRowObj.Customer, MyRowObj.PartnerType, MyRowObj.ConnectInfo)
                 End If
             End If
+            End Using
         End If
     End Sub
 End Class
