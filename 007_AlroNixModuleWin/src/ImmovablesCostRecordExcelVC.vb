@@ -212,6 +212,7 @@ Public Class ImmovablesCostRecordExcelVC
 
     ' A new object has no stored file to load.
     If _currentObjectSpace.Session.IsNewObject(_object) Then
+      stream.Close()
       Return
     Else
       If _object IsNot Nothing Then
@@ -223,6 +224,7 @@ Public Class ImmovablesCostRecordExcelVC
         End If
       End If
     End If
+    stream.Close()
   End Sub
 
   Sub SaveAction_Executing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs)
@@ -245,6 +247,7 @@ Public Class ImmovablesCostRecordExcelVC
         newStream.Close()
       End If
     End If
+    stream.Close()
   End Sub
 
 #End Region
@@ -538,6 +541,7 @@ Public Class ImmovablesCostRecordExcelVC
     Next
 
     ' The copy is only needed during the rebuild.
+    _savedFpSpread.Dispose()
     If IO.File.Exists(System.IO.Path.GetTempPath() & "SaveSp.xml") Then
       IO.File.Delete(System.IO.Path.GetTempPath() & "SaveSp.xml")
     End If
@@ -838,7 +842,7 @@ Public Class ImmovablesCostRecordExcelVC
         If _connectionold.State = ConnectionState.Open Then
           _datareader = _sqlcommands.ExecuteReader(CommandBehavior.SingleResult)
           While _datareader.Read()
-            If _datareader(0).ToString() <> "" Or _datareader(0).ToString() <> "RTIME" Then
+            If _datareader(0).ToString() <> "" And _datareader(0).ToString() <> "RTIME" Then
               _immo.Add(_datareader(0).ToString())
               _sid.Add(_datareader(1).ToString())
             End If
@@ -849,6 +853,8 @@ Public Class ImmovablesCostRecordExcelVC
         End If
       Catch ex As Exception
         MsgBox(ex.Message)
+      Finally
+        _connectionold.Close()
       End Try
 
     End If
