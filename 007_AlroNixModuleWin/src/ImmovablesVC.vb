@@ -95,6 +95,7 @@ Public Class ImmovablesVC
     Private Sub aImmovables_ImportLotNumber_Execute(ByVal sender As Object, ByVal e As DevExpress.ExpressApp.Actions.SimpleActionExecuteEventArgs) Handles aImmovables_ImportLotNumber.Execute
         ' Validációk kikapcsolása
         Frame.GetController(Of PersistenceValidationController)().Active.SetItemValue("", False)
+        Try
 
         Dim os As XPObjectSpace = TryCast(View.ObjectSpace, XPObjectSpace)
         Dim ColName As ArrayList = New ArrayList
@@ -161,6 +162,13 @@ Public Class ImmovablesVC
                 Catch ex As Exception
                     MsgBox(ex.Message)
                     ExcelConnection.Close()
+                    ColName.Clear()
+                    ColValue.Clear()
+                    ColValue1.Clear()
+                    ColValue2.Clear()
+                    ColValue3.Clear()
+                    ColValue4.Clear()
+                    ColValue5.Clear()
                 End Try
 
                 ' The wait form is started with the number of kept rows. DoWork runs once per
@@ -215,7 +223,12 @@ Public Class ImmovablesVC
             End If
         End If
 
+        Catch
+            _WaitFormClass.FinalWork()
+            Throw
+        Finally
         ' Validációk visszakapcsolása
         Frame.GetController(Of PersistenceValidationController)().Active.SetItemValue("", True)
+        End Try
     End Sub
 End Class
