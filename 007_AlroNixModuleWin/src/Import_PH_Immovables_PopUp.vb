@@ -9,8 +9,8 @@ Imports DevExpress.ExpressApp.ConditionalAppearance
 Imports AlroNix.Module
 
 <DefaultClassOptions, NonPersistent(), NavigationItem(False), DevExpress.Persistent.Base.CreatableItem(False), AppearanceAttribute("Import_PH_Immovables_PopUp - Disable OFileName", DevExpress.ExpressApp.ConditionalAppearance.AppearanceItemType.ViewItem, "1=1", TargetItems:="FileName", Enabled:=False)> _
-<AppearanceAttribute("Import_PH_Immovables_PopUp - Hide Customers", TargetItems:="Customers", Criteria:="ImportPHType != 4", Visibility:=ViewItemVisibility.Show, Context:="DetailView")> _
-<AppearanceAttribute("Import_PH_Immovables_PopUp - Hide CustomersFrom", TargetItems:="CustomersFrom", Criteria:="ImportPHType != 4", Visibility:=ViewItemVisibility.Show, Context:="DetailView")> _
+<AppearanceAttribute("Import_PH_Immovables_PopUp - Hide Customers", TargetItems:="Customers", Criteria:="ImportPHType != 4", Visibility:=ViewItemVisibility.Hide, Context:="DetailView")> _
+<AppearanceAttribute("Import_PH_Immovables_PopUp - Hide CustomersFrom", TargetItems:="CustomersFrom", Criteria:="ImportPHType != 4", Visibility:=ViewItemVisibility.Hide, Context:="DetailView")> _
 Public Class Import_PH_Immovables_PopUp
     Inherits DevExpress.Persistent.BaseImpl.BaseObject
 
