@@ -39,7 +39,7 @@ Public Class InsertGridToRTF_VC
         ' Fallback order: the lead's own document, then the project's template, then a built-in
         ' template holding the four table placeholders.
         If _CRMEstate_Leads.DocumentBody Is Nothing Then
-            _CRMEstate_Leads.DocumentBody = _vImmovablesGroupsParameters.DocumentBody
+            If _vImmovablesGroupsParameters IsNot Nothing Then _CRMEstate_Leads.DocumentBody = _vImmovablesGroupsParameters.DocumentBody
 
             If _CRMEstate_Leads.DocumentBody Is Nothing Then
                 'Lekérdezett template ami 4 lapra van
@@ -73,9 +73,8 @@ Public Class InsertGridToRTF_VC
         For _color As Integer = 0 To listofcolor.Length - 2
             _sb_Rtftable.Append(listofcolor(_color) + ";")
         Next
-        ' The shading colour is appended on every run. RTFTableCreator's "240,240,240" branch uses
-        ' index 2 without looking it up, which matches only when the table held two entries before
-        ' this, as in the built-in template.
+        ' The shading colour is appended on every run. RTFTableCreator looks up its index in the
+        ' colour table, so the number of entries already there does not matter.
         _sb_Rtftable.Append("\red240\green240\blue240 ;}")
         ' This is rebuilt from the same cut text, so it matches the original table verbatim and
         ' Replace swaps exactly that block.
@@ -96,8 +95,8 @@ Public Class InsertGridToRTF_VC
             Dim _vGridListEditor As GridListEditor = TryCast(_ListPropertyEditor.ListView.Editor, GridListEditor)
             Dim _vGridView As DevExpress.XtraGrid.Views.Grid.GridView = _vGridListEditor.GridView
             If _vGridView IsNot Nothing Then
-                ' Passing "240,240,240" makes RTFTableCreator use colour index 2 without touching
-                ' the colour table. That index refers to the entry added above.
+                ' Passing "240,240,240" makes RTFTableCreator look that colour up in the colour
+                ' table, where the entry added above holds it.
                 _CRMEstate_Leads.DocumentBody = RTFTableCreator(_vGridView, "imapartmentsim", _CRMEstate_Leads.DocumentBody, "8", "Tahoma", "240,240,240")
             End If
         End If
@@ -188,7 +187,7 @@ Public Class InsertGridToRTF_VC
         'Cplumn caption
         For i As Integer = 0 To _iTotalColumn - 1
             If _Grid.Columns(i).Visible Then
-                _sb_Rtftable.Append(("\pard\plain\ql\intbl{\b\cf0" + _Grid.Columns(i).Caption + "}\b\cell"))
+                _sb_Rtftable.Append(("\pard\plain\ql\intbl{\b\cf0" + EscapeRtfText(_Grid.Columns(i).Caption) + "}\b\cell"))
             End If
         Next
 
@@ -206,9 +205,9 @@ Public Class InsertGridToRTF_VC
 
         For j As Integer = 0 To (_iTotalRow - 2)
             _sb_Rtftable.Append("\row")
-            For i As Integer = 0 To _iTotalColumn - 2
+            For i As Integer = 0 To _iTotalColumn - 1
                 If _Grid.Columns(i).Visible Then
-                    _sb_Rtftable.Append(("\pard\plain\ql\intbl{\cf0" + _Grid.GetRowCellValue(j, _Grid.Columns(i)).ToString + "}\cell"))
+                    _sb_Rtftable.Append(("\pard\plain\ql\intbl{\cf0" + EscapeRtfText(Convert.ToString(_Grid.GetRowCellValue(j, _Grid.Columns(i)))) + "}\cell"))
                 End If
             Next
             _sb_Rtftable.Append("\trowd\irow" & _iCurrentRow & "\irowband" & _iCurrentRow & "\trbrdrt\brdrs\brdrw10\trbrdrl\brdrs\brdrw10\trbrdrb\brdrs\brdrw10\trbrdrr\brdrs\brdrw10\trleft-108\trautofit1\trpaddfl3\trpaddl108\trpaddfr3\trpaddr108")
@@ -223,9 +222,9 @@ Public Class InsertGridToRTF_VC
         Next
 
         _sb_Rtftable.Append("\row")
-        For i As Integer = 0 To _iTotalColumn - 2
+        For i As Integer = 0 To _iTotalColumn - 1
             If _Grid.Columns(i).Visible Then
-                _sb_Rtftable.Append(("\pard\plain\ql\intbl{\cf0" + _Grid.GetRowCellValue(_iTotalRow - 1, _Grid.Columns(i)).ToString + "}\cell"))
+                _sb_Rtftable.Append(("\pard\plain\ql\intbl{\cf0" + EscapeRtfText(Convert.ToString(_Grid.GetRowCellValue(_iTotalRow - 1, _Grid.Columns(i)))) + "}\cell"))
             End If
         Next
         _sb_Rtftable.Append("\trowd\irow" & _iCurrentRow & "\irowband" & _iCurrentRow & "\lastrow\trbrdrt\brdrs\brdrw10\trbrdrl\brdrs\brdrw10\trbrdrb\brdrs\brdrw10\trbrdrr\brdrs\brdrw10\trleft-108\trautofit1\trpaddfl3\trpaddl108\trpaddfr3\trpaddr108")
@@ -270,17 +269,21 @@ Public Class InsertGridToRTF_VC
         End Try
 
     End Sub
+    Private Function EscapeRtfText(_Text As String) As String
+        If _Text Is Nothing Then Return _Text
+        Return _Text.Replace("\", "\\").Replace("{", "\{").Replace("}", "\}")
+    End Function
     ''' <summary>
     ''' Replaces every occurrence of _Tag in _DocumentBody with an RTF table of the grid's visible
-    ''' columns and rows, and returns the result. "240,240,240" assumes that colour already sits at
-    ''' index 2. Any other RGB is looked up, or appended, by ColorTablereplacement.
+    ''' columns and rows, and returns the result. Without a colour table, "240,240,240" assumes that
+    ''' colour sits at index 2. Otherwise the RGB is looked up, or appended, by ColorTablereplacement.
     ''' </summary>
     Public Function RTFTableCreator(_Grid As DevExpress.XtraGrid.Views.Grid.GridView, _Tag As String, _DocumentBody As String, Optional _FontSize As String = "8", Optional _FontType As String = "Tahoma", Optional _RGB As String = "240,240,240") As String
         'Visszaadott érték
         Dim _Document As String
         'Színkezelés
         Dim _Index As Integer
-        If _RGB <> "240,240,240" Then
+        If _RGB <> "240,240,240" OrElse _DocumentBody.Contains("{\colortbl") Then
             Dim listofcolor() As String
             'Parameter
             listofcolor = ColorTablereplacement(_DocumentBody, _RGB)
@@ -312,7 +315,7 @@ Public Class InsertGridToRTF_VC
             Next
             'Column caption
             For i As Integer = 0 To _Grid.Columns.View.VisibleColumns.Count - 1
-                _sb_Rtftable.Append(("\pard\plain\ql\intbl{\b\fs" & _FontSizeCalculated & "\cf0 " & _Grid.Columns.View.VisibleColumns(i).Caption & "}\b\cell"))
+                _sb_Rtftable.Append(("\pard\plain\ql\intbl{\b\fs" & _FontSizeCalculated & "\cf0 " & EscapeRtfText(_Grid.Columns.View.VisibleColumns(i).Caption) & "}\b\cell"))
             Next
             _sb_Rtftable.Append("\trowd\irow" & _iCurrentRow & "\irowband" & _iCurrentRow & "\trbrdrt\brdrs\brdrw10\trbrdrl\brdrs\brdrw10\trbrdrb\brdrs\brdrw10\trbrdrr\brdrs\brdrw10\trleft-108\trautofit1\trpaddfl3\trpaddl108\trpaddfr3\trpaddr108")
             For i As Integer = 0 To _Grid.Columns.View.VisibleColumns.Count - 1
@@ -331,7 +334,7 @@ Public Class InsertGridToRTF_VC
                 ' of one cell per column.
                 If (_Grid.IsGroupRow(_Grid.Columns.View.GetVisibleRowHandle(j))) Then
                     _sb_Rtftable.Append("\row")
-                    _sb_Rtftable.Append(("\pard\plain\ql\intbl{\fs" & _FontSizeCalculated & "\cf0 " & _Grid.GetGroupRowDisplayText(_Grid.Columns.View.GetVisibleRowHandle(j)).ToString & "}\cell"))
+                    _sb_Rtftable.Append(("\pard\plain\ql\intbl{\fs" & _FontSizeCalculated & "\cf0 " & EscapeRtfText(_Grid.GetGroupRowDisplayText(_Grid.Columns.View.GetVisibleRowHandle(j)).ToString) & "}\cell"))
                     _sb_Rtftable.Append("\trowd\irow" & _iCurrentRow & "\irowband" & _iCurrentRow & "\trbrdrt\brdrs\brdrw10\trbrdrl\brdrs\brdrw10\trbrdrb\brdrs\brdrw10\trbrdrr\brdrs\brdrw10\trleft-108\trftsWidth1\trautofit1\trpaddfl3\trpaddl108\trpaddfr3\trpaddr108\tblindtype3\tblind0")
 
                     'Break a soronkénytikarikát
@@ -346,7 +349,7 @@ Public Class InsertGridToRTF_VC
                         ' Boolean columns print Van or Nincs. Every other column uses the grid's
                         ' display text.
                         If _Grid.Columns.View.VisibleColumns(i).ColumnType.FullName <> "System.Double" And _Grid.Columns.View.VisibleColumns(i).ColumnType.FullName <> "System.Boolean" Then
-                            _sb_Rtftable.Append(("\pard\plain\ql\intbl{\fs" & _FontSizeCalculated & "\cf0 " & _Grid.GetRowCellDisplayText(_Grid.Columns.View.GetVisibleRowHandle(j), _Grid.Columns.View.VisibleColumns(i)) & "}\cell"))
+                            _sb_Rtftable.Append(("\pard\plain\ql\intbl{\fs" & _FontSizeCalculated & "\cf0 " & EscapeRtfText(_Grid.GetRowCellDisplayText(_Grid.Columns.View.GetVisibleRowHandle(j), _Grid.Columns.View.VisibleColumns(i))) & "}\cell"))
 
                             'Bizonyos esetekben jóvá kell tenni bool értékek megjelenítését
                         ElseIf _Grid.Columns.View.VisibleColumns(i).ColumnType.FullName = "System.Boolean" Then
@@ -373,14 +376,14 @@ Public Class InsertGridToRTF_VC
             Next
             If (_Grid.IsGroupRow(_Grid.Columns.View.GetVisibleRowHandle(_iTotalRow - 1))) Then
                 _sb_Rtftable.Append("\row")
-                _sb_Rtftable.Append(("\pard\plain\ql\intbl{\fs" & _FontSizeCalculated & "\cf0 " & _Grid.GetGroupRowDisplayText(_Grid.Columns.View.GetVisibleRowHandle(_iTotalRow - 1)).ToString & "}\cell"))
+                _sb_Rtftable.Append(("\pard\plain\ql\intbl{\fs" & _FontSizeCalculated & "\cf0 " & EscapeRtfText(_Grid.GetGroupRowDisplayText(_Grid.Columns.View.GetVisibleRowHandle(_iTotalRow - 1)).ToString) & "}\cell"))
                 _sb_Rtftable.Append("\trowd\irow" & _iCurrentRow & "\irowband" & _iCurrentRow & "\trbrdrt\brdrs\brdrw10\trbrdrl\brdrs\brdrw10\trbrdrb\brdrs\brdrw10\trbrdrr\brdrs\brdrw10\trleft-108\trftsWidth1\trautofit1\trpaddfl3\trpaddl108\trpaddfr3\trpaddr108\tblindtype3\tblind0")
                 _sb_Rtftable.Append("\clvertalt\clbrdrt\brdrs\brdrw10\clbrdrl\brdrs\brdrw10\clbrdrb\brdrs\brdrw10\clbrdrr\brdrs\brdrw10\cltxlrtb\clftsWidth3\clwWidth" + "9619" + "\clpadfr3\clpadr108\clpadft3\clpadt108\cellx" + CStr(_iBraceleftWidth))
             Else
                 _sb_Rtftable.Append("\row")
                 For i As Integer = 0 To _Grid.Columns.View.VisibleColumns.Count - 1
                     If _Grid.Columns.View.VisibleColumns(i).ColumnType.FullName <> "System.Double" And _Grid.Columns.View.VisibleColumns(i).ColumnType.FullName <> "System.Boolean" Then
-                        _sb_Rtftable.Append(("\pard\plain\ql\intbl{\fs" & _FontSizeCalculated & "\cf0 " & _Grid.Columns.View.GetRowCellDisplayText(_iTotalDataRow - 1, _Grid.Columns.View.VisibleColumns(i)) & "}\cell"))
+                        _sb_Rtftable.Append(("\pard\plain\ql\intbl{\fs" & _FontSizeCalculated & "\cf0 " & EscapeRtfText(_Grid.Columns.View.GetRowCellDisplayText(_iTotalDataRow - 1, _Grid.Columns.View.VisibleColumns(i))) & "}\cell"))
 
                         'Bizonyos esetekben jóvá kell tenni bool értékek megjelenítését
                     ElseIf _Grid.Columns.View.VisibleColumns(i).ColumnType.FullName = "System.Boolean" Then
