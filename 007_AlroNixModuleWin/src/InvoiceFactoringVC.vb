@@ -73,6 +73,15 @@ Public Class InvoiceFactoringVC
     End Sub
     Protected Overrides Sub OnDeactivated()
         ' Unsubscribe from previously subscribed events and release other references and resources.
+        If Me.View.Id = "InvoiceFactoringHeader_DetailView" Then
+            Dim dv As DetailView = TryCast(Me.View, DetailView)
+            Dim _SpreadXML As ViewItem = dv.FindItem("SpreadXML")
+            If _SpreadXML IsNot Nothing Then
+                RemoveHandler _SpreadXML.ControlCreated, AddressOf _SpreadXML_ViewItem_ControlCreated
+                RemoveHandler Me.Frame.GetController(Of DevExpress.ExpressApp.SystemModule.ModificationsController).SaveAction.Executing, AddressOf SaveAction_Executing
+                RemoveHandler Me.Frame.GetController(Of DevExpress.ExpressApp.SystemModule.ModificationsController).SaveAndCloseAction.Executing, AddressOf SaveAction_Executing
+            End If
+        End If
 
         MyBase.OnDeactivated()
     End Sub
