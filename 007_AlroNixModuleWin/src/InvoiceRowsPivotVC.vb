@@ -88,6 +88,9 @@ Public Class InvoiceRowsPivotVC
     Protected Overrides Sub OnDeactivated()
         ' Unsubscribe from previously subscribed events and release other references and resources.
         MyBase.OnDeactivated()
+        If Me.View.Id = "InvoiceRowsPivot_InvoiceRows_Pivot_ListView" Then
+            RemoveHandler View.ControlsCreated, AddressOf View_ControlCreated
+        End If
         ' Saving is reactivated on every deactivation of the table view, whether or not it was
         ' switched off.
         If Me.View.Id = "InvoiceRowsPivot_InvoiceRows_Table_ListView" Then
