@@ -340,4 +340,22 @@ Public Class AdminChainTests
             Assert.Equal(AlroNix.Module.Win.ePermissionType.NotSet, row.IsWrite)
         End Using
     End Sub
+
+    <Fact>
+    Public Sub CustomRoleGroupSetUpStoresTheRightsOfTheSelectedMatrixRows()
+        Dim name As String = NewName()
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim os = TestDatabase.NewObjectSpace(app)
+            NewRole(os, name).AddPermission(New ObjectAccessPermission(GetType(Contacts), ObjectAccess.Read))
+            os.CommitChanges()
+            Dim list = app.CreateListView(TestDatabase.NewObjectSpace(app), "PermissionMatrix_ListView", True)
+            window.SetView(list)
+            CType(window.GetController(Of AlroNix.Module.Win.CustomRoleEditorVC)().Actions("aCustomRoleLoad"), SimpleAction).DoExecute()
+            list.SetSelection({list.ObjectSpace.FindObject(Of AlroNix.Module.Win.PermissionMatrix)(CriteriaOperator.Parse("Role.Name = ?", name))})
+            ' Write allowed in the group set-up popup for the selected row
+            Assert.True(TestDatabase.AcceptPopup(Of AlroNix.Module.Win.CustomRoleEditorVC)(app, window, "aCustomRoleGroupSetUp", Sub(v) CType(v.CurrentObject, AlroNix.Module.Win.CustomRoleGroupSetUpPopUp).IsWrite = AlroNix.Module.Win.ePermissionType.Allow))
+            Dim row = TestDatabase.NewObjectSpace(app).FindObject(Of AlroNix.Module.Win.PermissionMatrix)(CriteriaOperator.Parse("Role.Name = ?", name))
+            Assert.Equal(AlroNix.Module.Win.ePermissionType.Allow, row.IsWrite)
+        End Using
+    End Sub
 End Class

@@ -166,6 +166,38 @@ Public Class BalanceChainTests
     End Sub
 
     <Fact>
+    Public Sub VATReportListsTheVATOfGeneralLedgerDocumentsWithoutAPartnerOverTheLimitTogether()
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim books = New R.Books(TestDatabase.NewObjectSpace(app))
+            Dim os = TestDatabase.NewObjectSpace(app)
+            ' two general ledger documents of the month, each booking 600000 input VAT (no partner): under the limit one by one, over it together
+            For Each number In {"A", "B"}
+                Dim document = os.CreateObject(Of GLMixed)()
+                document.CustomersFrom = os.GetObject(books.Type.CustomersFrom)
+                document.DocumentNumber = number & books.Prefix
+                document.DateExecution = Today
+                document.IsEditable = False
+                Dim row = os.CreateObject(Of GLRows)()
+                row.GLHeader = document
+                row.VAT = os.GetObject(books.VAT)
+                row.DebitChartOfAccounts = os.GetObject(books.VAT.ChartOfAccountsIn)
+                row.CreditChartOfAccounts = os.GetObject(books.Controlling(0).ChartOfAccounts)
+                row.AmountHUF = 600000
+            Next
+            Dim report = os.CreateObject(Of VATReport)()
+            report.ShortName = books.Prefix
+            report.CustomersFrom = os.GetObject(books.Type.CustomersFrom)
+            report.DateFrom = New Date(Today.Year, Today.Month, 1)
+            report.DateTo = report.DateFrom.AddMonths(1).AddDays(-1)
+            report.DateVAT = report.DateTo
+            os.CommitChanges()
+            Run(Of VATReportVC)(window, app.CreateDetailView(os, "VATReport_DetailView", True, report), "aGenerateVATReport")
+            Dim listed = New XPCollection(Of VATReportGroupCustomers2M)(TestDatabase.NewObjectSpace(app).Session, CriteriaOperator.Parse("VATReport.Oid=?", report.Oid))
+            Assert.Equal({Tuple.Create(eVAT2MType.eCummulative, 1200000.0)}, listed.Select(Function(g) Tuple.Create(g.VAT2MType, g.AmountVATIn)).ToArray())
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub IntrastatSumsTheMonthsDeliveryNoteRowsFromEUSendersByTariff()
         Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
             Dim os = TestDatabase.NewObjectSpace(app)

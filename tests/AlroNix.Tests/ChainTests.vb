@@ -151,6 +151,44 @@ Public Class ChainTests
     End Sub
 
     <Fact>
+    Public Sub OfferRecalculatedForADayWithoutARateTakesTheLastRateBeforeIt()
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim offer = NewOfferOut(os)
+            Dim contact = os.CreateObject(Of Contacts)()
+            contact.Customers = offer.Customers
+            offer.Contact = contact
+            offer.PaymentOption = os.CreateObject(Of PaymentOption)()
+            offer.DateDue = Today.AddDays(30)
+            ' A currency of its own whose last MNB rate is from three days ago.
+            Dim currency = os.CreateObject(Of CurrencyName)()
+            currency.ShortName = offer.Customers.FullName
+            offer.CurrencyName = currency
+            Dim rate = os.CreateObject(Of CurrencyRate)()
+            rate.CurrencyName = currency
+            rate.IsMNB = True
+            rate.DateValid = Today.AddDays(-3)
+            rate.RateAverage = 400
+            Dim row = os.CreateObject(Of OfferOutRows)()
+            row.OfferOutHeader = offer
+            row.QTT = 1
+            row.ListPriceDEV = 10
+            os.CommitChanges()
+            window.SetView(app.CreateDetailView(os, "OfferOutHeader_DetailView", True, offer))
+            Assert.True(AcceptPopup(Of OffersOutVC)(app, window, "aOfferOut_RecalculateDEV",
+                Sub(v)
+                    Dim recalc = CType(v.CurrentObject, RecalcDEV)
+                    recalc.PriceMode = ePriceMode.eDEVToHUF
+                    recalc.CurrencyName = v.ObjectSpace.GetObject(currency)
+                    recalc.DateExecution = Today
+                End Sub))
+            Using check = TestDatabase.NewObjectSpace(app)
+                Assert.Equal(4000.0, check.GetObjectByKey(Of OfferOutRows)(row.Oid).ListPriceHUF)
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub OfferOutIsMailedWithItsPDFAndNoError()
         Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
             Dim os = TestDatabase.NewObjectSpace(app)
@@ -359,6 +397,55 @@ Public Class ChainTests
             Assert.Equal(12.0, FreeStock(app, storageIn.Storage, products(0)))
             Using check = TestDatabase.NewObjectSpace(app)
                 Assert.Equal(0, check.GetObjectByKey(Of StorageOutHeader)(CType(view.CurrentObject, StorageOutHeader).Oid).StorageOutRows.Count)
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub BackToEditReopensOnlyTheUnissuedRowsOfAStorageInAndASecondRunKeepsTheirQuantity()
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim products As New List(Of Products)
+            Dim storageIn = FinalizedStorageIn(app, window, products)
+            Dim view = StorageOutOf(app, window, storageIn.Storage, products(0), 5)
+            Run(Of StorageTransactionsOutVC)(window, view, "aFinalize_StorageOut")
+            RunOnSelected(Of StorageTransactionsInVC)(app, window, storageIn, "aBackToEdit_StorageInHeader")
+            RunOnSelected(Of StorageTransactionsInVC)(app, window, storageIn, "aBackToEdit_StorageInHeader")
+            Assert.Empty(dialogs.Messages)
+            ' the row 5 of which were issued stays booked; the other goes back to planned once
+            Assert.Equal(7.0, FreeStock(app, storageIn.Storage, products(0)))
+            Assert.Equal(0.0, FreeStock(app, storageIn.Storage, products(1)))
+            Using check = TestDatabase.NewObjectSpace(app)
+                Dim rows = check.GetObjectByKey(Of StorageInHeader)(storageIn.Oid).StorageInRows.Cast(Of StorageInRows)().OrderBy(Function(r) r.RowIndex).ToList()
+                Assert.Equal({12.0, 0.0}, rows.Select(Function(r) r.QTT).ToArray())
+                Assert.Equal({0.0, 3.5}, rows.Select(Function(r) r.QTT_Will).ToArray())
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub StorageInFromAPDACollectionTakesItsRowsAndClosesTheCollection()
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim products As New List(Of Products)
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim move = NewStorage(os, products)
+            Dim collection = os.CreateObject(Of StoragePDACollectionHeader)()
+            collection.StoragePDAParameters = os.CreateObject(Of StoragePDAParameters)()
+            collection.StoragePDAParameters.NumberGenerator = Generator(os, "PDA" & move.Storage.ShortName)
+            Dim scanned = os.CreateObject(Of StoragePDACollectionRows)()
+            scanned.StoragePDACollectionHeader = collection
+            scanned.Products = products(0)
+            scanned.QTT = 6
+            Dim header = os.CreateObject(Of StorageInHeader)()
+            header.Storage = move.Storage
+            header.StorageMoveType = move
+            os.CommitChanges()
+            window.SetView(app.CreateDetailView(os, header))
+            Assert.True(AcceptPopup(Of StorageTransactionsInVC)(app, window, "aStorageInFromPdaCollection", Sub(v) CType(v, DevExpress.ExpressApp.ListView).SetSelection(CType(v, DevExpress.ExpressApp.ListView).CollectionSource.List.Cast(Of StorageInRowsFromPDACollectionPopup)().Where(Function(p) p.StoragePDACollectionHeader.Oid = collection.Oid).ToList())))
+            Assert.Empty(dialogs.Messages)
+            Using check = TestDatabase.NewObjectSpace(app)
+                Assert.Equal({6.0}, check.GetObjectByKey(Of StorageInHeader)(header.Oid).StorageInRows.Cast(Of StorageInRows)().Select(Function(r) r.QTT_Will).ToArray())
+                ' imported once: the collection is no longer offered
+                Assert.Equal(eStoragePDACollectionHeaderStatus.eClosed, check.GetObjectByKey(Of StoragePDACollectionHeader)(collection.Oid).StoragePDACollectionHeaderStatus)
             End Using
         End Using
     End Sub

@@ -83,6 +83,28 @@ Public Class CrmChainTests
     End Sub
 
     <Fact>
+    Public Sub AContactWhoseAddressHasNoCountryIsCopiedToOutlook()
+        Dim name As String = NewName()
+        Using app = TestDatabase.UpdatedApplication()
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim contact = os.CreateObject(Of Contacts)()
+            contact.LastName = name
+            contact.IsOutlookSync = True
+            contact.Address1 = New DevExpress.Persistent.BaseImpl.Address(os.Session) With {.City = "Szeged"} ' no country
+            os.CommitChanges()
+            Dim detail = app.CreateDetailView(os, contact, True)
+            RunPopup(Show(app, detail).GetController(Of AlroNix.Module.Win.ContactsVC)().Actions("aContacts_SysncToOutlook"),
+                Sub(p)
+                    Dim copy = CType(p, Contacts_SysncOutlook)
+                    copy.Contacts_OutlookFolderContact = ContactsFolder(copy)
+                    copy.SyscType = eSyscType.SPZtoOutlook
+                End Sub)
+            Dim items = New Outlook.Application().GetNamespace("MAPI").GetDefaultFolder(Outlook.OlDefaultFolders.olFolderContacts).Items
+            Assert.Equal("Szeged", items.Cast(Of Outlook.ContactItem)().Single(Function(c) c.LastName = name).BusinessAddressCity)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub AnOutlookContactOfNoContactIsDeletedWhenTheProgramsDataWins()
         Dim name As String = NewName()
         Using app = TestDatabase.UpdatedApplication()

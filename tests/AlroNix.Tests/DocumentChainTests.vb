@@ -198,6 +198,70 @@ Public Class DocumentChainTests
     End Sub
 
     <Fact>
+    Public Sub EntryDraggedIntoAFolderAfterAFileWasDroppedOnTheDirectoryTree()
+        Dim file = Path.Combine(Path.GetTempPath(), name & ".txt")
+        IO.File.WriteAllText(file, "offer")
+        Using app = TestDatabase.UpdatedApplication(), form As New System.Windows.Forms.Form With {.Width = 800, .Height = 400}
+            Dim os = TestDatabase.NewObjectSpace(app)
+            For Each entry As String In {"first " & name, "second " & name, "entry " & name}
+                Dim b = os.CreateObject(Of BusinessDirectory)()
+                b.ShortName = entry
+                b.IsFolder = Not entry.StartsWith("entry")
+            Next
+            os.CommitChanges()
+            Dim list = app.CreateListView(os, GetType(BusinessDirectory), True)
+            list.CollectionSource.Criteria("test") = CriteriaOperator.Parse("EndsWith(ShortName, ?)", name)
+            TestDatabase.Show(app, list)
+            Dim control = CType(DevExpress.ExpressApp.Win.WinViews.CreateViewControl(list, CType(app.ShowViewStrategy, DevExpress.ExpressApp.Win.WinShowViewStrategy)), System.Windows.Forms.Control)
+            control.Dock = System.Windows.Forms.DockStyle.Fill
+            form.Controls.Add(control)
+            form.Show()
+            System.Windows.Forms.Application.DoEvents()
+            Dim treeList = CType(list.Editor, DevExpress.ExpressApp.TreeListEditors.Win.TreeListEditor).TreeList
+            Dim tree = treeList.Controls.OfType(Of System.Windows.Forms.TreeView)().Single()
+            Dim node = Function(text As String) tree.Nodes.Cast(Of System.Windows.Forms.TreeNode)().Single(Function(n) n.Text = text)
+            Dim drop = Sub(data As System.Windows.Forms.DataObject, onto As String)
+                           Dim p = tree.PointToScreen(New Drawing.Point(node(onto).Bounds.X + 2, node(onto).Bounds.Y + 2))
+                           GetType(System.Windows.Forms.Control).GetMethod("OnDragDrop", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(treeList, {New System.Windows.Forms.DragEventArgs(data, 0, p.X, p.Y, System.Windows.Forms.DragDropEffects.All, System.Windows.Forms.DragDropEffects.All)})
+                       End Sub
+            ' the entry picked, a file dropped into the first folder, then the still picked entry dragged into the second
+            tree.SelectedNode = node("entry " & name)
+            drop(New System.Windows.Forms.DataObject(System.Windows.Forms.DataFormats.FileDrop, {file}), "first " & name)
+            drop(New System.Windows.Forms.DataObject(tree.SelectedNode), "second " & name)
+            Dim check = TestDatabase.NewObjectSpace(app)
+            Assert.Equal("first " & name, check.FindObject(Of BusinessDirectory)(CriteriaOperator.Parse("ShortName = ?", name)).BusinessDirectory_Parent.ShortName)
+            Assert.Equal("second " & name, check.FindObject(Of BusinessDirectory)(CriteriaOperator.Parse("ShortName = ?", "entry " & name)).BusinessDirectory_Parent.ShortName)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub LeadWhoseProjectHasNoParametersGetsItsGridInTheBuiltInOffer()
+        Using app = TestDatabase.UpdatedApplication()
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim group = os.CreateObject(Of ImmovablesGroups)()
+            group.ShortName = name
+            Dim lead = os.CreateObject(Of CRMEstate_Leads)()
+            lead.ImmovablesPriceListHeader = os.CreateObject(Of ImmovablesPriceListHeader)()
+            lead.ImmovablesPriceListHeader.ImmovablesGroups = group
+            Dim flat = os.CreateObject(Of Apartments)()
+            flat.ImmovableGroups = group
+            flat.UniqueTag = "A" & name
+            flat.Stairway = os.CreateObject(Of Stairways)()
+            flat.Floor = os.CreateObject(Of Floors)()
+            Dim chosen = os.CreateObject(Of CRMEstate_Leads_Immovables)()
+            chosen.CRMEstate_Leads = lead
+            chosen.Immovables = flat
+            os.CommitChanges()
+            Dim window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            window.SetView(app.CreateDetailView(os, "CRMEstate_Leads_DetailView", True, lead))
+            DevExpress.ExpressApp.Win.WinViews.CreateViewControl(window.View, CType(app.ShowViewStrategy, DevExpress.ExpressApp.Win.WinShowViewStrategy))
+            ' no parameters record for the lead's project: the built-in offer template takes the table
+            CType(window.GetController(Of InsertGridToRTF_VC)().Actions("aInsertGridToRTF"), SimpleAction).DoExecute()
+            Assert.Contains("{\fs16\cf0 A" & name & "}\cell", lead.DocumentBody)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub GridCopiedAndInsertedIntoAnRTFDocumentOfTheDirectory()
         TestDatabase.UpdatedApplication().Dispose()
         TestDatabase.UseSignInService()

@@ -207,6 +207,19 @@ Public Class EstateChainTests
     End Sub
 
     <Fact>
+    Public Sub AReservationMakesOneOutlookReminderAlsoWhenTheWindowShowedAnotherViewBefore()
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim group = NewGroup(TestDatabase.NewObjectSpace(app), Tuple.Create(45.0, 100000.0, True))
+            ' the window shows the price list, then the lead
+            LeadWithApartments(app, window, GeneratedPriceList(app, window, group))
+            Dim tasks = New Microsoft.Office.Interop.Outlook.Application().GetNamespace("MAPI").GetDefaultFolder(Microsoft.Office.Interop.Outlook.OlDefaultFolders.olFolderTasks)
+            Dim before As Integer = tasks.Items.Count
+            Assert.True(Reserve(app, window, Sub(p) p.DateFrom = New DateTime(2027, 6, 1)))
+            Assert.Equal(before + 1, tasks.Items.Count)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub AReservedImmovableIsNotReservedAgainForAnOverlappingTime()
         Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
             Dim group = NewGroup(TestDatabase.NewObjectSpace(app), Tuple.Create(30.0, 100000.0, True))

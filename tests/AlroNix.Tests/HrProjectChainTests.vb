@@ -78,6 +78,46 @@ Public Class HrProjectChainTests
     End Sub
 
     <Fact>
+    Public Sub TwoProjectPlansOfOneCompanyEachKeepTheirOwnFactRows()
+        Dim name As String = NewName()
+        Using app = TestDatabase.UpdatedApplication()
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim company = os.CreateObject(Of CustomersFrom)()
+            company.Name = name
+            Dim header = os.CreateObject(Of GLHeader)()
+            header.CustomersFrom = company
+            header.DateExecution = New Date(2033, 3, 5)
+            header.IsEditable = False
+            Dim row = os.CreateObject(Of GLRows)()
+            row.GLHeader = header
+            row.DebitChartOfAccounts = os.CreateObject(Of ChartOfAccounts)()
+            row.DebitChartOfAccounts.AccountNumber = name & "5"
+            row.CreditChartOfAccounts = os.CreateObject(Of ChartOfAccounts)()
+            row.CreditChartOfAccounts.AccountNumber = name & "4"
+            row.AmountHUF = 1000.0
+            Dim plans As New List(Of ProjectPlan)
+            For Each shortName In {name & "A", name & "B"}
+                Dim plan = os.CreateObject(Of ProjectPlan)()
+                plan.ShortName = shortName
+                plan.CustomersFrom = company
+                plan.DateFrom = New Date(2033, 1, 1)
+                plan.DateTo = New Date(2034, 1, 1)
+                plans.Add(plan)
+            Next
+            os.CommitChanges()
+            For Each plan In plans
+                Dim window = Show(app, app.CreateDetailView(os, "ProjectPlan_DetailView", True, plan))
+                CType(window.GetController(Of AlroNix.Module.ProjectPlanVC)().Actions("aProjectPlanGenerateFact"), SimpleAction).DoExecute()
+            Next
+            Dim check = TestDatabase.NewObjectSpace(app)
+            For Each plan In plans
+                Dim rows = check.GetObjects(Of ProjectPlanRows)(CriteriaOperator.Parse("ProjectPlan.Oid=?", plan.Oid)).ToList()
+                Assert.Equal(1000.0, rows.Single(Function(r) r.AccountNumber = name & "5").DebitAmountFactHUF)
+            Next
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub SupportChatSendsTheTypedMessageAndShowsTheConversation()
         TestDatabase.UpdatedApplication().Dispose()
         TestDatabase.UseSignInService()

@@ -164,6 +164,30 @@ Public Class LedgerReportChainTests
     End Sub
 
     <Fact>
+    Public Sub RevaluationOfOneCurrencyLeavesTheCompanysDeskOfAnotherCurrencyOut()
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim euro = NewDesk(os, eLiquidAssetsType.NormalBank, "EUR")
+            Dim dollar = NewDesk(os, eLiquidAssetsType.NormalBank, "USD")
+            dollar.CustomerFrom = euro.CustomerFrom
+            Dim counter = Account(os, "9" & euro.ShortName)
+            Booked(os, euro, Today, 100, 39000, counter)
+            Booked(os, dollar, Today, 100, 35000, counter)
+            Dim revaluation = os.CreateObject(Of SpecTranRevaluation)()
+            revaluation.ShortName = euro.ShortName
+            revaluation.CustomersFrom = euro.CustomerFrom
+            revaluation.CurrencyName = euro.CurrencyName
+            revaluation.CurrencyRate = 400
+            os.CommitChanges()
+            Run(Of SpecTranRevaluationVC)(window, app.CreateDetailView(os, "SpecTranRevaluation_DetailView", True, revaluation), "aGenerateSpecTranRevaluationQuery")
+            Using check = TestDatabase.NewObjectSpace(app)
+                Dim desks = check.GetObjectByKey(Of SpecTranRevaluation)(revaluation.Oid).SpecTranRevaluationLiquidAssets.Cast(Of SpecTranRevaluationLiquidAssets)()
+                Assert.Equal({euro.Oid}, desks.Select(Function(d) d.LiquidAssets.Oid))
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub RevaluationValuesForeignBalancesAtTheClosingRateAndBooksAndRemovesTheDifference()
         Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
             Dim os = TestDatabase.NewObjectSpace(app)

@@ -246,6 +246,27 @@ Public Class RegistryChainTests
     End Sub
 
     <Fact>
+    Public Sub SendBackOpenedAndCancelledSavesNeitherTheTypedChangeNorASendBackRecord()
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim books = New Books(TestDatabase.NewObjectSpace(app))
+            Dim registry = TypedInvoice(app, window, books, False)
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim sentBack = os.GetObjects(Of DocumentSentBackView)().Count
+            window.SetView(app.CreateDetailView(os, "RegistryHeader_DetailView", True, os.GetObject(registry)))
+            CType(window.View.CurrentObject, RegistryHeader).ShortName = "typed, not saved"
+            ' Send Back opens its popup on the saved first-step invoice, and the user cancels it
+            Dim action = CType(window.GetController(Of RegistryVC)().Actions("aDocumentSentBack"), PopupWindowShowAction)
+            Assert.True(action.Active.ResultValue)
+            action.GetPopupWindowParams()
+            action.DoCancel()
+            Using check = TestDatabase.NewObjectSpace(app)
+                Assert.Equal(books.Type.ShortName, check.GetObjectByKey(Of RegistryHeader)(registry.Oid).ShortName)
+                Assert.Equal(sentBack, check.GetObjects(Of DocumentSentBackView)().Count)
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub ControllingRowOnTheTechnicalContractIsKeptWithinTheControllingLimit()
         Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
             Dim books = New Books(TestDatabase.NewObjectSpace(app))
@@ -321,6 +342,54 @@ Public Class RegistryChainTests
                 Assert.Equal("Account " & books.Prefix, held.ShortName)
                 Assert.Equal(books.Supplier.Oid, held.Customers.Oid)
             End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AnInvoicesFormOffersNewAndDeleteInItsRowListsOnAStepThatChecksItsRows()
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim books = New Books(TestDatabase.NewObjectSpace(app))
+            Dim registry = TypedInvoice(app, window, books, False)
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim header = os.GetObjectByKey(Of RegistryHeader)(registry.Oid)
+            header.CurrentWorkflowSystemSteps = header.RegistryType.WorkflowSystem.WorkflowSystemSteps.Cast(Of WorkflowSystemSteps)().OrderBy(Function(s) s.StepIndex).First()
+            header.CurrentWorkflowSystemSteps.StepFinancialType = eStepFinancialType.eCheckVATPlusControlling
+            os.CommitChanges()
+            window.SetView(app.CreateDetailView(os, "RegistryHeader_DetailView", True, header))
+            DevExpress.ExpressApp.Win.WinViews.CreateViewControl(window.View, CType(app.ShowViewStrategy, DevExpress.ExpressApp.Win.WinShowViewStrategy))
+            Dim vat = CType(CType(window.View, DetailView).FindItem("RegistryRowsFinancial"), DevExpress.ExpressApp.Editors.ListPropertyEditor).Frame
+            Dim controlling = CType(CType(window.View, DetailView).FindItem("RegistryRowsFinancialControlling"), DevExpress.ExpressApp.Editors.ListPropertyEditor).Frame
+            ' The VAT rows cover the gross: no New, but Delete; the net is not yet on controlling rows: New and Delete.
+            Assert.False(vat.GetController(Of DevExpress.ExpressApp.SystemModule.NewObjectViewController)().Active)
+            Assert.True(vat.GetController(Of DevExpress.ExpressApp.SystemModule.DeleteObjectsViewController)().Active)
+            Assert.True(controlling.GetController(Of DevExpress.ExpressApp.SystemModule.NewObjectViewController)().Active)
+            Assert.True(controlling.GetController(Of DevExpress.ExpressApp.SystemModule.DeleteObjectsViewController)().Active)
+            ' A higher gross typed leaves some of it to a new VAT row.
+            header.F_AmountBruttoHUF = 13970
+            Assert.True(vat.GetController(Of DevExpress.ExpressApp.SystemModule.NewObjectViewController)().Active)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AForeignCurrencyInvoiceExecutedOnASundayTakesTheCentralBankRateOfTheFridayBefore()
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim books = New Books(TestDatabase.NewObjectSpace(app))
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim eur = os.FindObject(Of CurrencyName)(CriteriaOperator.Parse("ShortName='EUR'"))
+            Dim rate = os.CreateObject(Of CurrencyRate)()
+            rate.CurrencyName = eur
+            rate.IsMNB = True
+            rate.DateValid = New Date(2001, 6, 1)
+            rate.RateAverage = 390
+            os.CommitChanges()
+            Dim registry = os.CreateObject(Of RegistryHeader)()
+            registry.RegistryType = os.GetObject(books.Type)
+            window.SetView(app.CreateDetailView(os, "RegistryHeader_DetailView", True, registry))
+            registry.F_CurrencyName = eur
+            registry.F_AmountBruttoDEV = 100
+            registry.F_DateExecution = New Date(2001, 6, 3)
+            Assert.Equal(390.0, registry.F_CurrencyRate)
+            Assert.Equal(39000.0, registry.F_AmountBruttoHUF)
         End Using
     End Sub
 End Class

@@ -367,6 +367,29 @@ Public Class StockChainTests
     End Sub
 
     <Fact>
+    Public Sub TakeoverChain_AFinalProtocolOpensLockedWithoutItsRowEntry()
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim name As String = NewName("T")
+            Dim header = os.CreateObject(Of TakeoverProtocolHeader)()
+            header.TakeoverProtocolType = os.CreateObject(Of TakeoverProtocolType)()
+            header.TakeoverProtocolType.ShortName = name
+            header.TakeoverProtocolType.NumberGenerator = NewGenerator(os, "H" & name)
+            header.CustomersFrom = os.CreateObject(Of CustomersFrom)()
+            header.Customers = os.CreateObject(Of Customers)()
+            header.Customers.FullName = name
+            header.DateExecution = Today
+            header.IsEditable = False
+            os.CommitChanges()
+            Dim view = app.CreateDetailView(os, "TakeoverProtocolHeader_DetailView", True, header)
+            window.SetView(view)
+            DevExpress.ExpressApp.Win.WinViews.CreateViewControl(view, CType(app.ShowViewStrategy, DevExpress.ExpressApp.Win.WinShowViewStrategy))
+            Assert.False(window.GetController(Of TakeOverProtocolVC)().Actions("aToTable_TPR").Active)
+            Assert.False(CType(view.FindItem("DateExecution"), DevExpress.ExpressApp.Editors.PropertyEditor).AllowEdit)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub DirectoryChain_ACustomerWithoutAddressGetsItsFolderUnderTheCustomersRoot()
         Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
             Dim os = TestDatabase.NewObjectSpace(app)
@@ -455,6 +478,32 @@ Public Class StockChainTests
             Using check = TestDatabase.NewObjectSpace(app)
                 Assert.Equal({products(1).Oid}, check.GetObjectByKey(Of Technologies)(technology.Oid).Products.Cast(Of Products)().Select(Function(p) p.Oid).ToArray())
             End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub TechnologyChain_ACustomerAddedTwiceIsTakenOffOnce()
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim technology = os.CreateObject(Of Technologies)()
+            technology.ShortName = NewName("T")
+            technology.TechnologiesParameters = os.CreateObject(Of TechnologiesParameters)()
+            technology.TechnologiesParameters.ShortName = technology.ShortName
+            technology.TechnologiesParameters.NumberGenerator = NewGenerator(os, technology.ShortName)
+            Dim customer = os.CreateObject(Of Customers)()
+            customer.FullName = technology.ShortName
+            os.CommitChanges()
+            Dim view = app.CreateDetailView(os, technology)
+            window.SetView(view)
+            Dim nested = CType(view.FindItem("Customers"), DevExpress.ExpressApp.Editors.ListPropertyEditor).ListView
+            For i = 1 To 2
+                Accept(Of Technologies_VC)(nested.Frame, "aTechnologies_AddCustomers",
+                    Sub(v) CType(v, DevExpress.ExpressApp.ListView).SetSelection({v.ObjectSpace.GetObjectByKey(Of Customers)(customer.Oid)}))
+            Next
+            nested.CollectionSource.Reload()
+            nested.SetSelection({nested.CollectionSource.List.Cast(Of Customers)().Single(Function(c) c.Oid = customer.Oid)})
+            Run(Of Technologies_VC)(nested.Frame, "aTechnologies_RemoveCustomers")
+            Assert.Empty(TestDatabase.NewObjectSpace(app).GetObjectByKey(Of Technologies)(technology.Oid).Customers)
         End Using
     End Sub
 

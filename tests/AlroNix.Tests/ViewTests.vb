@@ -58,4 +58,17 @@ Public Class ViewTests
             End Using
         End Using
     End Sub
+
+    <Fact>
+    Public Sub ListPrintPreviewOfACompanyWithoutADefaultOwnCompanyShowsThePreview()
+        Using app = LoggedOnApplication(), os = TestDatabase.NewObjectSpace(app), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            ' the test database's own companies are none of them the default
+            Dim list = app.CreateListView(os, GetType(CurrencyName), True)
+            window.SetView(list)
+            DevExpress.ExpressApp.Win.WinViews.CreateViewControl(list, CType(app.ShowViewStrategy, DevExpress.ExpressApp.Win.WinShowViewStrategy))
+            TestDatabase.Dialogs.Messages.Clear()
+            window.GetController(Of AlroNix.Module.Win.CustomPrintingController)().PrintPreviewAction.DoExecute()
+            Assert.Equal({"Print Preview"}, TestDatabase.Dialogs.Messages)
+        End Using
+    End Sub
 End Class
