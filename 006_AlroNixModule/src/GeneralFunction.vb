@@ -407,6 +407,14 @@ Public Module GeneralFunction
         Return Replace(Replace(_NumberText, _GSep, ""), _DSep, ".")
     End Function
     ''' <summary>
+    ''' Escapes the characters that RTF reserves (backslash and braces), so a text shows as
+    ''' written inside an RTF group.
+    ''' </summary>
+    Public Function EscapeRtfText(_Text As String) As String
+        If _Text Is Nothing Then Return _Text
+        Return _Text.Replace("\", "\\").Replace("{", "\{").Replace("}", "\}")
+    End Function
+    ''' <summary>
     ''' Shows a modal critical message box and always returns True. No exception is raised, so the
     ''' caller must stop its own work. Needs an interactive desktop session.
     ''' </summary>

@@ -207,7 +207,7 @@ Partial Public Class ImmovablesPriceListVCWIN
             For i As Int16 = 0 To GRowCount - 2
                 If _Grid.IsGroupRow(_Grid.Columns.View.GetVisibleRowHandle(i)) Then
                     StrRTF.Append("\row")
-                    StrRTF.Append("\pard\plain\ql\intbl{\fs" + LabelFontSize.ToString + "\cf0 " + RtfEscape(_Grid.GetGroupRowDisplayText(_Grid.Columns.View.GetVisibleRowHandle(i)).ToString) & "}\cell")
+                    StrRTF.Append("\pard\plain\ql\intbl{\fs" + LabelFontSize.ToString + "\cf0 " + GeneralFunction.EscapeRtfText(_Grid.GetGroupRowDisplayText(_Grid.Columns.View.GetVisibleRowHandle(i)).ToString) & "}\cell")
                     StrRTF.Append("\trowd\irow" + CStr(GProgress) + "\irowband" + CStr(GProgress) + "\trbrdrt\brdrs\brdrw10\trbrdrl\brdrs\brdrw10\trbrdrb\brdrs\brdrw10\trbrdrr\brdrs\brdrw10\trleft-108\trftsWidth1\trautofit1\trpaddfl3\trpaddl108\trpaddfr3\trpaddr108\tblindtype3\tblind0")
                     StrRTF.Append("\clvertalt\clbrdrt\brdrs\brdrw10\clbrdrl\brdrs\brdrw10\clbrdrb\brdrs\brdrw10\clbrdrr\brdrs\brdrw10\cltxlrtb\clftsWidth3\clwWidth9619\clpadfr3\clpadr108\clpadft3\clpadt108\cellx" + CStr(LastI))
                     GProgress = GProgress + 1
@@ -219,7 +219,7 @@ Partial Public Class ImmovablesPriceListVCWIN
                         ' one of two fixed words, and every other type prints the grid's display
                         ' text.
                         If (_Grid.Columns.View.VisibleColumns(j).ColumnType.FullName <> "System.Double" And _Grid.Columns.View.VisibleColumns(j).ColumnType.FullName <> "System.Boolean") Then
-                            StrRTF.Append("\pard\plain\ql\intbl{\fs" + LabelFontSize.ToString + "\cf0 " + RtfEscape(_Grid.GetRowCellDisplayText(_Grid.Columns.View.GetVisibleRowHandle(i), _Grid.Columns.View.VisibleColumns(j))) + "}\cell")
+                            StrRTF.Append("\pard\plain\ql\intbl{\fs" + LabelFontSize.ToString + "\cf0 " + GeneralFunction.EscapeRtfText(_Grid.GetRowCellDisplayText(_Grid.Columns.View.GetVisibleRowHandle(i), _Grid.Columns.View.VisibleColumns(j))) + "}\cell")
                         ElseIf _Grid.Columns.View.VisibleColumns(j).ColumnType.FullName = "System.Boolean" Then
 
                             If _Grid.GetRowCellValue(_Grid.Columns.View.GetVisibleRowHandle(i), _Grid.Columns.View.VisibleColumns(j)) = True Then
@@ -242,14 +242,14 @@ Partial Public Class ImmovablesPriceListVCWIN
             ' The final row is written separately so that its row definition can carry \lastrow.
             If _Grid.IsGroupRow(_Grid.Columns.View.GetVisibleRowHandle(RowCount - 1)) Then
                 StrRTF.Append("\row")
-                StrRTF.Append("\pard\plain\ql\intbl{\fs" + LabelFontSize.ToString + "\cf0 " + RtfEscape(_Grid.GetGroupRowDisplayText(_Grid.Columns.View.GetVisibleRowHandle(RowCount - 1)).ToString) & "}\cell")
+                StrRTF.Append("\pard\plain\ql\intbl{\fs" + LabelFontSize.ToString + "\cf0 " + GeneralFunction.EscapeRtfText(_Grid.GetGroupRowDisplayText(_Grid.Columns.View.GetVisibleRowHandle(RowCount - 1)).ToString) & "}\cell")
                 StrRTF.Append("\trowd\irow" + CStr(GProgress) + "\irowband" + CStr(GProgress) + "\trbrdrt\brdrs\brdrw10\trbrdrl\brdrs\brdrw10\trbrdrb\brdrs\brdrw10\trbrdrr\brdrs\brdrw10\trleft-108\trftsWidth1\trautofit1\trpaddfl3\trpaddl108\trpaddfr3\trpaddr108\tblindtype3\tblind0")
                 StrRTF.Append("\clvertalt\clbrdrt\brdrs\brdrw10\clbrdrl\brdrs\brdrw10\clbrdrb\brdrs\brdrw10\clbrdrr\brdrs\brdrw10\cltxlrtb\clftsWidth3\clwWidth9619\clpadfr3\clpadr108\clpadft3\clpadt108\cellx" + CStr(LastI))
             Else
                 StrRTF.Append("\row")
                 For j As Integer = 0 To _Grid.Columns.View.VisibleColumns.Count - 1
                     If (_Grid.Columns.View.VisibleColumns(j).ColumnType.FullName <> "System.Double" And _Grid.Columns.View.VisibleColumns(j).ColumnType.FullName <> "System.Boolean") Then
-                        StrRTF.Append("\pard\plain\ql\intbl{\fs" + LabelFontSize.ToString + "\cf0 " + RtfEscape(_Grid.Columns.View.GetRowCellDisplayText(_Grid.Columns.View.GetVisibleRowHandle(RowCount - 1), _Grid.Columns.View.VisibleColumns(j))) + "}\cell")
+                        StrRTF.Append("\pard\plain\ql\intbl{\fs" + LabelFontSize.ToString + "\cf0 " + GeneralFunction.EscapeRtfText(_Grid.Columns.View.GetRowCellDisplayText(_Grid.Columns.View.GetVisibleRowHandle(RowCount - 1), _Grid.Columns.View.VisibleColumns(j))) + "}\cell")
                     ElseIf _Grid.Columns.View.VisibleColumns(j).ColumnType.FullName = "System.Boolean" Then
                         If _Grid.GetRowCellValue(_Grid.Columns.View.GetVisibleRowHandle(RowCount - 1), _Grid.Columns.View.VisibleColumns(j)) = True Then
                             StrRTF.Append("\pard\plain\ql\intbl{\fs" + LabelFontSize.ToString + "\cf0 Van}\cell")
@@ -391,10 +391,5 @@ Partial Public Class ImmovablesPriceListVCWIN
         Dim control = (DirectCast(sender, ViewItem)).Control
         _RichEditControl = (TryCast(control, RichEditUserControl)).RichEditControl
     End Sub
-
-    Private Function RtfEscape(ByVal text As String) As String
-        If text Is Nothing Then Return text
-        Return text.Replace("\", "\\").Replace("{", "\{").Replace("}", "\}")
-    End Function
 
 End Class

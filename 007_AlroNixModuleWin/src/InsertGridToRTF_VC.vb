@@ -187,7 +187,7 @@ Public Class InsertGridToRTF_VC
         'Cplumn caption
         For i As Integer = 0 To _iTotalColumn - 1
             If _Grid.Columns(i).Visible Then
-                _sb_Rtftable.Append(("\pard\plain\ql\intbl{\b\cf0" + EscapeRtfText(_Grid.Columns(i).Caption) + "}\b\cell"))
+                _sb_Rtftable.Append(("\pard\plain\ql\intbl{\b\cf0" + GeneralFunction.EscapeRtfText(_Grid.Columns(i).Caption) + "}\b\cell"))
             End If
         Next
 
@@ -207,7 +207,7 @@ Public Class InsertGridToRTF_VC
             _sb_Rtftable.Append("\row")
             For i As Integer = 0 To _iTotalColumn - 1
                 If _Grid.Columns(i).Visible Then
-                    _sb_Rtftable.Append(("\pard\plain\ql\intbl{\cf0" + EscapeRtfText(Convert.ToString(_Grid.GetRowCellValue(j, _Grid.Columns(i)))) + "}\cell"))
+                    _sb_Rtftable.Append(("\pard\plain\ql\intbl{\cf0" + GeneralFunction.EscapeRtfText(Convert.ToString(_Grid.GetRowCellValue(j, _Grid.Columns(i)))) + "}\cell"))
                 End If
             Next
             _sb_Rtftable.Append("\trowd\irow" & _iCurrentRow & "\irowband" & _iCurrentRow & "\trbrdrt\brdrs\brdrw10\trbrdrl\brdrs\brdrw10\trbrdrb\brdrs\brdrw10\trbrdrr\brdrs\brdrw10\trleft-108\trautofit1\trpaddfl3\trpaddl108\trpaddfr3\trpaddr108")
@@ -224,7 +224,7 @@ Public Class InsertGridToRTF_VC
         _sb_Rtftable.Append("\row")
         For i As Integer = 0 To _iTotalColumn - 1
             If _Grid.Columns(i).Visible Then
-                _sb_Rtftable.Append(("\pard\plain\ql\intbl{\cf0" + EscapeRtfText(Convert.ToString(_Grid.GetRowCellValue(_iTotalRow - 1, _Grid.Columns(i)))) + "}\cell"))
+                _sb_Rtftable.Append(("\pard\plain\ql\intbl{\cf0" + GeneralFunction.EscapeRtfText(Convert.ToString(_Grid.GetRowCellValue(_iTotalRow - 1, _Grid.Columns(i)))) + "}\cell"))
             End If
         Next
         _sb_Rtftable.Append("\trowd\irow" & _iCurrentRow & "\irowband" & _iCurrentRow & "\lastrow\trbrdrt\brdrs\brdrw10\trbrdrl\brdrs\brdrw10\trbrdrb\brdrs\brdrw10\trbrdrr\brdrs\brdrw10\trleft-108\trautofit1\trpaddfl3\trpaddl108\trpaddfr3\trpaddr108")
@@ -269,10 +269,6 @@ Public Class InsertGridToRTF_VC
         End Try
 
     End Sub
-    Private Function EscapeRtfText(_Text As String) As String
-        If _Text Is Nothing Then Return _Text
-        Return _Text.Replace("\", "\\").Replace("{", "\{").Replace("}", "\}")
-    End Function
     ''' <summary>
     ''' Replaces every occurrence of _Tag in _DocumentBody with an RTF table of the grid's visible
     ''' columns and rows, and returns the result. Without a colour table, "240,240,240" assumes that
@@ -315,7 +311,7 @@ Public Class InsertGridToRTF_VC
             Next
             'Column caption
             For i As Integer = 0 To _Grid.Columns.View.VisibleColumns.Count - 1
-                _sb_Rtftable.Append(("\pard\plain\ql\intbl{\b\fs" & _FontSizeCalculated & "\cf0 " & EscapeRtfText(_Grid.Columns.View.VisibleColumns(i).Caption) & "}\b\cell"))
+                _sb_Rtftable.Append(("\pard\plain\ql\intbl{\b\fs" & _FontSizeCalculated & "\cf0 " & GeneralFunction.EscapeRtfText(_Grid.Columns.View.VisibleColumns(i).Caption) & "}\b\cell"))
             Next
             _sb_Rtftable.Append("\trowd\irow" & _iCurrentRow & "\irowband" & _iCurrentRow & "\trbrdrt\brdrs\brdrw10\trbrdrl\brdrs\brdrw10\trbrdrb\brdrs\brdrw10\trbrdrr\brdrs\brdrw10\trleft-108\trautofit1\trpaddfl3\trpaddl108\trpaddfr3\trpaddr108")
             For i As Integer = 0 To _Grid.Columns.View.VisibleColumns.Count - 1
@@ -334,7 +330,7 @@ Public Class InsertGridToRTF_VC
                 ' of one cell per column.
                 If (_Grid.IsGroupRow(_Grid.Columns.View.GetVisibleRowHandle(j))) Then
                     _sb_Rtftable.Append("\row")
-                    _sb_Rtftable.Append(("\pard\plain\ql\intbl{\fs" & _FontSizeCalculated & "\cf0 " & EscapeRtfText(_Grid.GetGroupRowDisplayText(_Grid.Columns.View.GetVisibleRowHandle(j)).ToString) & "}\cell"))
+                    _sb_Rtftable.Append(("\pard\plain\ql\intbl{\fs" & _FontSizeCalculated & "\cf0 " & GeneralFunction.EscapeRtfText(_Grid.GetGroupRowDisplayText(_Grid.Columns.View.GetVisibleRowHandle(j)).ToString) & "}\cell"))
                     _sb_Rtftable.Append("\trowd\irow" & _iCurrentRow & "\irowband" & _iCurrentRow & "\trbrdrt\brdrs\brdrw10\trbrdrl\brdrs\brdrw10\trbrdrb\brdrs\brdrw10\trbrdrr\brdrs\brdrw10\trleft-108\trftsWidth1\trautofit1\trpaddfl3\trpaddl108\trpaddfr3\trpaddr108\tblindtype3\tblind0")
 
                     'Break a soronkénytikarikát
@@ -349,7 +345,7 @@ Public Class InsertGridToRTF_VC
                         ' Boolean columns print Van or Nincs. Every other column uses the grid's
                         ' display text.
                         If _Grid.Columns.View.VisibleColumns(i).ColumnType.FullName <> "System.Double" And _Grid.Columns.View.VisibleColumns(i).ColumnType.FullName <> "System.Boolean" Then
-                            _sb_Rtftable.Append(("\pard\plain\ql\intbl{\fs" & _FontSizeCalculated & "\cf0 " & EscapeRtfText(_Grid.GetRowCellDisplayText(_Grid.Columns.View.GetVisibleRowHandle(j), _Grid.Columns.View.VisibleColumns(i))) & "}\cell"))
+                            _sb_Rtftable.Append(("\pard\plain\ql\intbl{\fs" & _FontSizeCalculated & "\cf0 " & GeneralFunction.EscapeRtfText(_Grid.GetRowCellDisplayText(_Grid.Columns.View.GetVisibleRowHandle(j), _Grid.Columns.View.VisibleColumns(i))) & "}\cell"))
 
                             'Bizonyos esetekben jóvá kell tenni bool értékek megjelenítését
                         ElseIf _Grid.Columns.View.VisibleColumns(i).ColumnType.FullName = "System.Boolean" Then
@@ -376,14 +372,14 @@ Public Class InsertGridToRTF_VC
             Next
             If (_Grid.IsGroupRow(_Grid.Columns.View.GetVisibleRowHandle(_iTotalRow - 1))) Then
                 _sb_Rtftable.Append("\row")
-                _sb_Rtftable.Append(("\pard\plain\ql\intbl{\fs" & _FontSizeCalculated & "\cf0 " & EscapeRtfText(_Grid.GetGroupRowDisplayText(_Grid.Columns.View.GetVisibleRowHandle(_iTotalRow - 1)).ToString) & "}\cell"))
+                _sb_Rtftable.Append(("\pard\plain\ql\intbl{\fs" & _FontSizeCalculated & "\cf0 " & GeneralFunction.EscapeRtfText(_Grid.GetGroupRowDisplayText(_Grid.Columns.View.GetVisibleRowHandle(_iTotalRow - 1)).ToString) & "}\cell"))
                 _sb_Rtftable.Append("\trowd\irow" & _iCurrentRow & "\irowband" & _iCurrentRow & "\trbrdrt\brdrs\brdrw10\trbrdrl\brdrs\brdrw10\trbrdrb\brdrs\brdrw10\trbrdrr\brdrs\brdrw10\trleft-108\trftsWidth1\trautofit1\trpaddfl3\trpaddl108\trpaddfr3\trpaddr108\tblindtype3\tblind0")
                 _sb_Rtftable.Append("\clvertalt\clbrdrt\brdrs\brdrw10\clbrdrl\brdrs\brdrw10\clbrdrb\brdrs\brdrw10\clbrdrr\brdrs\brdrw10\cltxlrtb\clftsWidth3\clwWidth" + "9619" + "\clpadfr3\clpadr108\clpadft3\clpadt108\cellx" + CStr(_iBraceleftWidth))
             Else
                 _sb_Rtftable.Append("\row")
                 For i As Integer = 0 To _Grid.Columns.View.VisibleColumns.Count - 1
                     If _Grid.Columns.View.VisibleColumns(i).ColumnType.FullName <> "System.Double" And _Grid.Columns.View.VisibleColumns(i).ColumnType.FullName <> "System.Boolean" Then
-                        _sb_Rtftable.Append(("\pard\plain\ql\intbl{\fs" & _FontSizeCalculated & "\cf0 " & EscapeRtfText(_Grid.Columns.View.GetRowCellDisplayText(_iTotalDataRow - 1, _Grid.Columns.View.VisibleColumns(i))) & "}\cell"))
+                        _sb_Rtftable.Append(("\pard\plain\ql\intbl{\fs" & _FontSizeCalculated & "\cf0 " & GeneralFunction.EscapeRtfText(_Grid.Columns.View.GetRowCellDisplayText(_iTotalDataRow - 1, _Grid.Columns.View.VisibleColumns(i))) & "}\cell"))
 
                         'Bizonyos esetekben jóvá kell tenni bool értékek megjelenítését
                     ElseIf _Grid.Columns.View.VisibleColumns(i).ColumnType.FullName = "System.Boolean" Then
