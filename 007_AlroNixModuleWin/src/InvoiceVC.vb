@@ -73,6 +73,10 @@ Public Class InvoiceVC
             RemoveHandler DoWork, AddressOf _WaitFormClass.DoWork
             RemoveHandler InitWork, AddressOf _WaitFormClass.Initwork
             RemoveHandler FinalWork, AddressOf _WaitFormClass.FinalWork
+            Dim gridEditor As GridListEditor = TryCast(CType(View, ListView).Editor, GridListEditor)
+            If gridEditor IsNot Nothing AndAlso gridEditor.GridView IsNot Nothing Then
+                RemoveHandler gridEditor.GridView.SelectionChanged, AddressOf GridView_SelectionChanged
+            End If
         End If
         ' Base deactivation runs last, the reverse of the order in OnActivated.
         MyBase.OnDeactivated()
@@ -185,7 +189,7 @@ Public Class InvoiceVC
                     ' skipped, so "x; ;y" adds two recipients.
                     Dim sep() As Char = {";"c}
                     Dim i As String
-                    For Each i In _InvoiceHeader.Customers.EMail_Invoice.Split(sep)
+                    For Each i In If(_InvoiceHeader.Customers.EMail_Invoice, "").Split(sep)
                         If LTrim(RTrim(i)) <> "" Then
 
                             _outlookMailRecipient = _outlookMailRecipients.Add(i)
@@ -193,11 +197,13 @@ Public Class InvoiceVC
 
                     Next
                     ' Only the last added recipient is resolved, and the message is shown only if
-                    ' that one resolves.
-                    _outlookMailRecipient.Resolve()
+                    ' that one resolves, or if there is no recipient at all.
+                    If _outlookMailRecipient IsNot Nothing Then
+                        _outlookMailRecipient.Resolve()
+                    End If
 
                     '// Display, send or edit your e-mail
-                    If _outlookMailRecipient.Resolved = True Then
+                    If _outlookMailRecipient Is Nothing OrElse _outlookMailRecipient.Resolved = True Then
                         ' Display(True) opens the message modally. The application waits until the
                         ' user closes it.
                         _outlookMailItem.Display(True)
