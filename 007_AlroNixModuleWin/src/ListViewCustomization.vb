@@ -29,6 +29,7 @@ Public Class ListViewCustomization
     Private _SQLType As eSQLType
     Private _XMLFileName As String
     Private _User As User
+    Private _LookupSession As Session
     Public Sub New(ByVal session As Session)
         MyBase.New(session)
     End Sub
@@ -132,14 +133,20 @@ Public Class ListViewCustomization
     Private ReadOnly Property XMLDatabaseUser() As XPCollection(Of User)
         Get
             Dim S As XPCollection(Of User) = Nothing
+            If _LookupSession IsNot Nothing Then
+                _LookupSession.Dispose()
+            End If
             Dim C As Session = New Session
+            _LookupSession = C
             Try
                 ' An empty string here, from an unsupported SQLType, makes Connect fail, and
                 ' the lookup stays empty.
                 C.ConnectionString = GetConnectionString()
                 C.Connect()
                 If C.IsConnected Then
-                    S = New XPCollection(Of User)(C)
+                    Dim L As New XPCollection(Of User)(C)
+                    L.Load()
+                    S = L
                 End If
             Catch ex As Exception
 
