@@ -159,6 +159,7 @@ Public Class ListViewModelManagerVC
                     Dim _xmlFileset As New Xml.XmlDocument
                     _xmlFileset.Load(_f)
                     Dim _xmlNodeset As Xml.XmlNode = _xmlFileset.SelectSingleNode("/Application/Views/ListView[@Id='" & View.Id & "']")
+                    If _xmlNodeset Is Nothing Then Exit Sub
 
                     Dim _xmlFile As New Xml.XmlDocument
                     _xmlFile.Load(_ListViewCustomization.XMLFileName)
@@ -183,6 +184,7 @@ Public Class ListViewModelManagerVC
                 ' A separate XPO session to the database given by the customization's SQL
                 ' settings. When it is not connected, nothing is written.
                 Dim _session As New Session()
+                Try
                 _session.ConnectionString = GetConnectionString(_ListViewCustomization)
                 _session.Connect()
                 If _session.IsConnected Then
@@ -210,11 +212,15 @@ Public Class ListViewModelManagerVC
                         _xmlFile.Save(IO.Path.GetTempPath & View.Id & ".xml")
                     Else
                         _xmlParentNode = _xmlFile.SelectSingleNode("/Application/Views")
+                        If _xmlParentNode Is Nothing Then
+                            _xmlParentNode = _xmlFile.DocumentElement.AppendChild(_xmlFile.CreateElement("Views"))
+                        End If
                     End If
 
                     Dim _xmlFileset As New Xml.XmlDocument
                     _xmlFileset.Load(_f)
                     Dim _xmlNodeset As Xml.XmlNode = _xmlFileset.SelectSingleNode("/Application/Views/ListView[@Id='" & View.Id & "']")
+                    If _xmlNodeset Is Nothing Then Exit Sub
 
                     Dim _xmlImportNode As Xml.XmlNode = _xmlFile.ImportNode(_xmlNodeset, True)
                     _xmlParentNode.AppendChild(_xmlImportNode)
@@ -226,6 +232,11 @@ Public Class ListViewModelManagerVC
                     _XmlStore.Save()
                     _session.CommitTransaction()
                 End If
+                Finally
+                    If _session.InTransaction Then _session.RollbackTransaction()
+                    _session.Disconnect()
+                    _session.Dispose()
+                End Try
         End Select
     End Sub
 
