@@ -93,6 +93,7 @@ Partial Public Class LockObjectBeforeeditVC
                 End If
             End If
         Catch ex As Exception
+            CType(e, System.ComponentModel.HandledEventArgs).Handled = True
             ' Any exception, such as one from an empty selection, ends up in this message box
             ' instead of propagating.
             MsgBox(ex.Message, MsgBoxStyle.Critical, "Hiba!")

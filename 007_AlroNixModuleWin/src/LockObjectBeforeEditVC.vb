@@ -48,12 +48,18 @@ Public Class LockObjectBeforeEditVC
             AddHandler Me.Frame.GetController(Of OpenObjectController).CustomOpenObject, AddressOf ListView_CustomOpenObject
         End If
     End Sub
+    Protected Overrides Sub OnDeactivated()
+        If TypeOf View Is ListView Then
+            RemoveHandler Me.Frame.GetController(Of OpenObjectController).CustomOpenObject, AddressOf ListView_CustomOpenObject
+        End If
+        MyBase.OnDeactivated()
+    End Sub
     Private Sub ListView_CustomOpenObject(ByVal sender As Object, ByVal e As CustomOpenObjectEventArgs)
         Try
-            Dim ObjectSpace As XPObjectSpace = DirectCast(Application.CreateObjectSpace(), XPObjectSpace)
+            Using ObjectSpace As XPObjectSpace = DirectCast(Application.CreateObjectSpace(), XPObjectSpace)
             ' The lock call gets its own UnitOfWork on the same data layer, not the object
             ' space used for the lookups below.
-            Dim uow As New UnitOfWork(ObjectSpace.Session.DataLayer)
+            Using uow As New UnitOfWork(ObjectSpace.Session.DataLayer)
             Dim _User As User = ObjectSpace.GetObject(Of User)(TryCast(DevExpress.ExpressApp.SecuritySystem.CurrentUser, User))
             Dim SelectedObject As Object = e.ObjectToOpen
             Dim Result As Boolean
@@ -74,7 +80,10 @@ Public Class LockObjectBeforeEditVC
 
                 End If
             End If
+            End Using
+            End Using
         Catch ex As Exception
+            e.Handled = True
             ' Every failure in this handler, the lock message included, ends as a message box
             ' instead of propagating.
             MsgBox(ex.Message, MsgBoxStyle.Critical Or MsgBoxStyle.OkOnly, "Hiba!")
