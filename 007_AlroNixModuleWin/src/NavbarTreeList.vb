@@ -27,6 +27,7 @@ Public Class NavbarTreeList
     Private _TreeNode As TreeListNode
     Private _ObjectSpace As XPObjectSpace
     Private _ListViewModel As IModelListView
+    Private _BoldFont As Font
 
     <System.Diagnostics.DebuggerNonUserCode()> _
     Public Sub New(ByVal Container As System.ComponentModel.IContainer)
@@ -71,8 +72,17 @@ Public Class NavbarTreeList
         ' removes it.
         RemoveHandler Window.ProcessActionContainer, New EventHandler(Of ProcessActionContainerEventArgs)(AddressOf _
             Window_ProcessActionContainer)
+        UnsubscribeFromTreeEvents()
         UnsubscribeFromContainerEvents()
         navActionContainer = Nothing
+        If _ObjectSpace IsNot Nothing Then
+            _ObjectSpace.Dispose()
+            _ObjectSpace = Nothing
+        End If
+        If _BoldFont IsNot Nothing Then
+            _BoldFont.Dispose()
+            _BoldFont = Nothing
+        End If
 
         MyBase.OnDeactivated()
     End Sub
@@ -80,9 +90,9 @@ Public Class NavbarTreeList
     Private Sub Window_ProcessActionContainer(ByVal sender As Object, ByVal e As ProcessActionContainerEventArgs)
         ' Dropping the old subscription first keeps a repeated call from attaching a second
         ' handler to the same container.
-        UnsubscribeFromContainerEvents()
-
         If TypeOf e.ActionContainer Is NavigationActionContainer Then
+            UnsubscribeFromTreeEvents()
+            UnsubscribeFromContainerEvents()
             navActionContainer = TryCast(e.ActionContainer, NavigationActionContainer)
             SubscribeToContainerEvents()
             SetupNavBar()
@@ -107,6 +117,15 @@ Public Class NavbarTreeList
         SetupNavBar()
     End Sub
 
+    Private Sub UnsubscribeFromTreeEvents()
+        If navActionContainer IsNot Nothing AndAlso TypeOf navActionContainer.NavigationControl Is _
+            TreeListNavigationControl Then
+            Dim navigationControl As TreeListNavigationControl = DirectCast(navActionContainer.NavigationControl, TreeListNavigationControl)
+            RemoveHandler navigationControl.AfterExpand, New NodeEventHandler(AddressOf NavigationTreeList_AfterExpand)
+            RemoveHandler navigationControl.NodeCellStyle, New GetCustomNodeCellStyleEventHandler(AddressOf NavigationTreeList_NodeCellStyle)
+        End If
+    End Sub
+
     ''' <summary>
     ''' Called both when the container is processed and when its control is created, because the
     ''' tree may not exist yet at the first call.
@@ -125,6 +144,8 @@ Public Class NavbarTreeList
             If itemRegistryTasks IsNot Nothing Then
                 _TreeNode = navigationControl.FindNodeByActionItem(itemRegistryTasks)
 
+                RemoveHandler navigationControl.AfterExpand, New NodeEventHandler(AddressOf NavigationTreeList_AfterExpand)
+                RemoveHandler navigationControl.NodeCellStyle, New GetCustomNodeCellStyleEventHandler(AddressOf NavigationTreeList_NodeCellStyle)
                 AddHandler navigationControl.AfterExpand, New NodeEventHandler(AddressOf NavigationTreeList_AfterExpand)
 
                 AddHandler navigationControl.NodeCellStyle, New GetCustomNodeCellStyleEventHandler(AddressOf NavigationTreeList_NodeCellStyle)
@@ -137,7 +158,8 @@ Public Class NavbarTreeList
         ' The " [" suffix is the marker written in AfterExpand, so only nodes with a count are
         ' bold.
         If e.Node.GetDisplayText(e.Node.TreeList.Columns(0)).Contains(" [") Then
-            e.Appearance.Font = New Font(e.Appearance.Font, FontStyle.Bold)
+            If _BoldFont Is Nothing Then _BoldFont = New Font(e.Appearance.Font, FontStyle.Bold)
+            e.Appearance.Font = _BoldFont
         End If
     End Sub
 
