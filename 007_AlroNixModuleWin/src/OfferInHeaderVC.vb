@@ -127,16 +127,18 @@ Public Class OfferInHeaderVC
         Dim ObjectSpace = TryCast(View.ObjectSpace, XPObjectSpace)
         If _Offer Is Nothing Then Exit Sub
         If _FpSpread Is Nothing Then Exit Sub
-        Dim stream As New System.IO.FileStream(tmpFileName, System.IO.FileMode.Create)
+        Using stream As New System.IO.FileStream(tmpFileName, System.IO.FileMode.Create)
         _FpSpread.SaveExcel(stream)
         ' The writer is closed before the file is reopened for reading.
         stream.Close()
-        Dim ReadStream As New System.IO.FileStream(tmpFileName, System.IO.FileMode.Open)
+        End Using
+        Using ReadStream As New System.IO.FileStream(tmpFileName, System.IO.FileMode.Open)
         ' Each save attaches a fresh FileData, and "Excel worksheet" becomes its file name.
         _Offer.ExcelFile = New FileData(ObjectSpace.Session)
         _Offer.ExcelFile.LoadFromStream("Excel worksheet", ReadStream)
         _Offer.Save()
         ReadStream.Close()
+        End Using
 
     End Sub
 

@@ -116,15 +116,17 @@ Public Class OfferOutHeaderVC
 
         If _Offer Is Nothing Then Exit Sub
         If _FpSpread Is Nothing Then Exit Sub
-        Dim stream As New System.IO.FileStream(tmpFileName, System.IO.FileMode.Create)
+        Using stream As New System.IO.FileStream(tmpFileName, System.IO.FileMode.Create)
         _FpSpread.SaveExcel(stream)
         stream.Close()
-        Dim ReadStream As New System.IO.FileStream(tmpFileName, System.IO.FileMode.Open)
+        End Using
+        Using ReadStream As New System.IO.FileStream(tmpFileName, System.IO.FileMode.Open)
         ' A new FileData is attached on every save.
         _Offer.ExcelFile = New FileData(ObjectSpace.Session)
         _Offer.ExcelFile.LoadFromStream("Excel worksheet", ReadStream)
         _Offer.Save()
         ReadStream.Close()
+        End Using
 
     End Sub
 
