@@ -84,6 +84,7 @@ Public Class OffersOutPrintVC
     End Sub
     Protected Overrides Sub OnDeactivated()
         MyBase.OnDeactivated()
+        _RichEditControl = Nothing
         If View.Id = "OfferOutHeader_DetailView" Then
             Me.Frame.GetController(Of OffersOutPrintVC).aOfferOutSendMailDeatil.Active.SetItemValue("", False)
         End If
@@ -163,6 +164,7 @@ Public Class OffersOutPrintVC
                     Dim Attach1 As DocumentFileData = objectspace.CreateObject(Of DocumentFileData)
 
                     str = New FileStream(path, FileMode.Open)
+                    Try
                     If Offersheader.CRM_Opportunities IsNot Nothing Then
                         Mail.CRM_Leads = Offersheader.CRM_Opportunities.CRM_Leads
                         Mail.CRM_Opportunities = Offersheader.CRM_Opportunities
@@ -180,12 +182,14 @@ Public Class OffersOutPrintVC
                     MailAttach.DocumentFileData = Attach1
 
                     Mail.OutlookEMailAttachments.Add(MailAttach)
+                    Finally
                     str.Close()
-                    ' By this point the attachment's FileData has already read the PDF, so the
-                    ' temp file can go.
+                    ' Once the attachment's FileData has read the PDF, or building the mail has
+                    ' failed, the temp file can go.
                     If System.IO.File.Exists(path) Then
                         System.IO.File.Delete(path)
                     End If
+                    End Try
                     e.ShowViewParameters.CreatedView = Application.CreateDetailView(objectspace, "OutlookEMail_DetailView", False, Mail)
                     Me.View.Refresh()
 
@@ -274,10 +278,12 @@ Public Class OffersOutPrintVC
 
             docTEMP.Save(pathPDF)
             docTEMP.Close()
+            docTEMP1.Close()
+            docOriginalPDF.Close()
 
             FileStream = New System.IO.FileStream(pathPDF, System.IO.FileMode.Open)
             Dim file1 As New DevExpress.Persistent.BaseImpl.FileData(os.Session)
-            file1.LoadFromStream(pathPDF, FileStream)
+            file1.LoadFromStream(pathPDF2, FileStream)
             Offersheader.PDF_Original = file1
 
             FileStream.Close()
