@@ -58,6 +58,11 @@ Public Class OrderInVC
 
     End Sub
 
+    Protected Overrides Sub OnDeactivated()
+        RemoveHandler Me.View.ControlsCreated, AddressOf OrderInHeader_DetailView_ControlCreated
+        MyBase.OnDeactivated()
+    End Sub
+
     Private Sub OrderInHeader_DetailView_ControlCreated(ByVal sender As Object, ByVal e As System.EventArgs)
 
 
@@ -68,6 +73,7 @@ Public Class OrderInVC
             ' without a Nothing check.
             row_Products = CType(CType(Me.View, DetailView).FindItem("row_Products"), LookupPropertyEditor)
 
+            RemoveHandler row_Products.ControlValueChanged, AddressOf _row_Products_Editor_ControlValueChanged
             AddHandler row_Products.ControlValueChanged, AddressOf _row_Products_Editor_ControlValueChanged
 
         End If
