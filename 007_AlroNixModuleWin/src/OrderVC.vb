@@ -110,8 +110,8 @@ Public Class OrderVC
                     .OptionsColumn.AllowEdit = True
                     .OptionsColumn.AllowFocus = True
                     .OptionsColumn.ReadOnly = False
-                    ' The grid handles this column's value as a decimal.
-                    .UnboundType = UnboundColumnType.Decimal
+                    ' The column stays bound to the row's QTT_Process value.
+                    .UnboundType = UnboundColumnType.Bound
                 End With
                 Exit For
             End If
