@@ -284,11 +284,11 @@ Public Class OutlookEmailVC
             Dim ItemSelectedIn = TryCast(View.SelectedObjects.Item(0), OutlookEMailIn)
             If ItemSelected IsNot Nothing Then
                 If ItemSelected.EntryID <> "" Then
-                    Frame.GetController(Of OutlookEmailVC)().aSendOutlookEmail.Active.SetItemValue("", False)
+                    Frame.GetController(Of OutlookEmailVC)().aSendOutlookEmail.Active.SetItemValue("", True)
                 End If
             Else
                 If ItemSelectedIn.EntryID <> "" Then
-                    Frame.GetController(Of OutlookEmailVC)().aSendOutlookEmail.Active.SetItemValue("", False)
+                    Frame.GetController(Of OutlookEmailVC)().aSendOutlookEmail.Active.SetItemValue("", True)
                 End If
             End If
         End If
@@ -388,7 +388,7 @@ Public Class OutlookEmailVC
         Dim fstream As FileStream
 
         Dim _Counter As Long = 0
-        Dim uok As UnitOfWork = New UnitOfWork(os.Session.DataLayer)
+        Using uok As UnitOfWork = New UnitOfWork(os.Session.DataLayer)
 
 
         Dim currentUser = os.Session.GetObjectByKey(Of User)(os.Session.GetKeyValue(SecuritySystem.CurrentUser))
@@ -472,6 +472,7 @@ Public Class OutlookEmailVC
             Throw New Exception("Nincs beállítva e-mail cím a bejelentkezett felhasználónak!")
 
         End If
+        End Using
 
     End Sub
 
@@ -624,7 +625,7 @@ Public Class OutlookEmailVC
                         _WaitFormClass.DoWork()
                         _CurrentOutLook.IsReaded = True
                         _CurrentOutLook.Qualified = True
-                        Dim _Est_osLead = os.GetObjectByKey(Of CRMEstate_Leads)(objOutlookEmailIn_To_CRMLeads.CRMEstate_Leads.Oid)
+                        Dim _Est_osLead = If(objOutlookEmailIn_To_CRMLeads.CRMEstate_Leads Is Nothing, Nothing, os.GetObjectByKey(Of CRMEstate_Leads)(objOutlookEmailIn_To_CRMLeads.CRMEstate_Leads.Oid))
                         If _Est_osLead Is Nothing Then
                             Throw New Exception("Nem lett kiválasztva a felugró ablakban egyetlen ingatlan ügy sem!" + vbCrLf + "A folyamat megszakadt!")
 
@@ -642,8 +643,10 @@ Public Class OutlookEmailVC
             noselect = False
             os.CommitChanges()
         Catch ex As Exception
+            View.ObjectSpace.Rollback()
             MsgBox(ex.Message)
         Finally
+            noselect = False
             _WaitFormClass.FinalWork()
         End Try
     End Sub
@@ -706,16 +709,18 @@ Public Class OutlookEmailVC
 
 
         If openFileDialog1.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
+            Dim _AttachmentFile As DocumentFileData = Nothing
+            Dim _OutlookEMailAttachments As OutlookEMailAttachments = Nothing
             Try
                 myStream = openFileDialog1.OpenFile()
 
                 If (myStream IsNot Nothing) Then
-                    Dim _AttachmentFile As DocumentFileData = os.CreateObject(Of DocumentFileData)()
+                    _AttachmentFile = os.CreateObject(Of DocumentFileData)()
 
                     _AttachmentFile.File = os.CreateObject(Of FileData)()
 
                     _AttachmentFile.File.LoadFromStream(System.IO.Path.GetFileName(openFileDialog1.FileName), myStream)
-                    Dim _OutlookEMailAttachments = os.CreateObject(Of OutlookEMailAttachments)()
+                    _OutlookEMailAttachments = os.CreateObject(Of OutlookEMailAttachments)()
 
                     _OutlookEMailAttachments.DocumentFileData = _AttachmentFile
                     _MasterObj.OutlookEMailAttachments.Add(os.GetObject(Of OutlookEMailAttachments)(_OutlookEMailAttachments))
@@ -724,6 +729,11 @@ Public Class OutlookEmailVC
                     View.Refresh()
                 End If
             Catch
+                If _OutlookEMailAttachments IsNot Nothing Then os.Delete(_OutlookEMailAttachments)
+                If _AttachmentFile IsNot Nothing Then
+                    If _AttachmentFile.File IsNot Nothing Then os.Delete(_AttachmentFile.File)
+                    os.Delete(_AttachmentFile)
+                End If
                 System.Windows.Forms.MessageBox.Show("Nem tudtam csatolni a file-t!")
             Finally
                 ' Check this again, since we need to make sure we didn't throw an exception on open.
