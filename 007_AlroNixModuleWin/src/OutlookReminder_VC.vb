@@ -100,9 +100,9 @@ Public Class OutlookReminder_VC
         newReminder.ReminderSet = True
         newReminder.Body = CurrentRecord.Body
         ' Only the date part of DueDate is kept, and the time comes from Hours and Minutes. Hours
-        ' 14 and Minutes 30 give 14:30:00 on that day. Hours above 23 or Minutes above 59 make the
-        ' DateTime constructor throw.
-        newReminder.DueDate = New DateTime(CurrentRecord.DueDate.Year, CurrentRecord.DueDate.Month, CurrentRecord.DueDate.Day, CurrentRecord.Hours, CurrentRecord.Minutes, 0)
+        ' 14 and Minutes 30 give 14:30:00 on that day. Hours 24 or Minutes 60 roll over into the
+        ' next day or hour.
+        newReminder.DueDate = CurrentRecord.DueDate.Date.AddHours(CurrentRecord.Hours).AddMinutes(CurrentRecord.Minutes)
         newReminder.ReminderTime = CurrentRecord.ReminderTimeDay
         newReminder.Subject = CurrentRecord.Subject
         newReminder.UnRead = True
