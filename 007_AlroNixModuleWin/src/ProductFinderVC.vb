@@ -134,7 +134,7 @@ Partial Public Class ProductFinderVC
         If e.Column.FieldName = "QTT_Will" Then
             ' A separate object space, so this commit saves only the ProductSelected change and
             ' not pending edits of the finder view.
-            Dim new_os As XPObjectSpace = Application.CreateObjectSpace
+            Using new_os As XPObjectSpace = Application.CreateObjectSpace
             Dim list_view As ListView = Me.View
             Dim collection_source As PropertyCollectionSource = TryCast(list_view.CollectionSource, PropertyCollectionSource)
             Dim pf As ProductFinder = TryCast(collection_source.MasterObject, ProductFinder)
@@ -154,6 +154,7 @@ Partial Public Class ProductFinderVC
                 selected.QTT += _GridListEditor_Select.GridView.GetRowCellValue(e.RowHandle, "QTT_Will")
             End If
             new_os.CommitChanges()
+            End Using
         End If
         ' After a quantity is entered, focus returns to the ProductNumber filter cell so the next
         ' product can be searched. The flow is filter, then timer to the quantity cell, then back
