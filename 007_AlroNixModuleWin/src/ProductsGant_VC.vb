@@ -208,6 +208,7 @@ Public Class ProductsGant_VC
 
         If View.Id = "ProductsGant_DetailView" Then
             Frame.GetController(Of CloneObjectViewController).Active.SetItemValue("", True)
+            RemoveHandler Frame.GetController(Of RefreshController).RefreshAction.Executing, AddressOf RefreshAction_Executing
         End If
 
         If View.Id = "ProductsGant_ProductsGantRows_ListView" Then
@@ -297,6 +298,8 @@ Public Class ProductsGant_VC
             ' being written back to the database or the model. It is set True again only after
             ' EndUpdate.
             _GantChange = False
+            RemoveHandler _GanttControl.Change, AddressOf GanttControl_Change
+            RemoveHandler _GanttControl.LayoutChanged, AddressOf GanttControl_LayoutChanged
             AddHandler _GanttControl.Change, AddressOf GanttControl_Change
             AddHandler _GanttControl.LayoutChanged, AddressOf GanttControl_LayoutChanged
             With _GanttControl
@@ -649,6 +652,7 @@ Public Class ProductsGant_VC
                 _GantChange = True
             End With
         End If
+        _objectSpace.Dispose()
     End Sub
 
     Private Sub SetItemBars(ByVal _item As Long, ByVal _ProductsGantRows As ProductsGantRows)
@@ -714,6 +718,7 @@ Public Class ProductsGant_VC
 
         ' Only column widths are applied to the open chart. New order, visibility and grouping
         ' appear after the chart is rebuilt by the refresh action.
+        If _GanttControl Is Nothing Then Exit Sub
         _GanttControl.BeginUpdate()
         For Each _GanttControlColumn As exontrol.EXG2ANTTLib.Column In _GanttControl.Columns
             For Each _ModelColumn As IModelColumn In _ProductsGantRows_ListView.Columns
@@ -823,6 +828,7 @@ Public Class ProductsGant_VC
                     _ProductsGantCustomersReport2.QTT = _objectSpace.GetObject(_ProductsGantCustomersReport.QTT)
                     _ProductsGantCustomersReport2.DateExecution = _objectSpace.GetObject(_ProductsGantCustomersReport.DateExecution)
                 End If
+                _ProductsGantCustomersReport2.QTT = _ProductsGantCustomersReport.QTT
 
                 'Ezt a Sort végi megoldást  a módosíthatók része miatt kellett így megcsinálni, nem volt kurva idő, hogy erőforsítsam ezt hitvitákba....
                 Dim _ProductsGantRows As ProductsGantRows = _objectSpace.FindObject(Of ProductsGantRows)(CriteriaOperator.Parse("ProductsGant=? AND Customers.Oid=? AND Products.Oid=?", _ProductsGant, _ProductsGantCustomersReport2.Customers.Oid, _ProductsGantCustomersReport2.Products.Oid))
@@ -892,6 +898,7 @@ Public Class ProductsGant_VC
         Dim _objectSpace As XPObjectSpace = DirectCast(Application.CreateObjectSpace, XPObjectSpace)
         Dim _ProductsGant As ProductsGant = TryCast(View.SelectedObjects(0), ProductsGant)
 
+        If _GanttControl Is Nothing Then Exit Sub
         Dim _Item As Long = _GanttControl.Items.SelectedItem(0)
         If _Item > 0 Then
             Dim _OidFormGanttItem As String = _GanttControl.Items.CellValue(_GanttControl.Items.SelectedItem(0), 0)
@@ -927,16 +934,19 @@ Public Class ProductsGant_VC
                     Next
 
                     If Not String.IsNullOrEmpty(_ColumnName) Then
-                        Select Case _ColumnName
-                            Case "CalculatedRotation"
-                                _ProductsGantRows.CalculatedRotation = NewValue
-                            Case "ManualRotation"
-                                _ProductsGantRows.ManualRotation = NewValue
-                        End Select
+                        If IsNumeric(NewValue) Then
+                            Select Case _ColumnName
+                                Case "CalculatedRotation"
+                                    _ProductsGantRows.CalculatedRotation = NewValue
+                                Case "ManualRotation"
+                                    _ProductsGantRows.ManualRotation = NewValue
+                            End Select
+                        End If
                         _objectSpace.CommitChanges()
                     End If
                 End If
             End If
+            _objectSpace.Dispose()
         End If
     End Sub
 
@@ -1050,6 +1060,6 @@ Public Class ProductsGant_VC
     Private Sub _GanttControl_SelectionChanged(ByVal sender As Object)
         ' The Oid from column 0 is kept instead of the item handle, so the refresh can find the
         ' row again with FindItem.
-        _FocusedItem = _GanttControl.Items.CellValue(_GanttControl.Items.FocusItem, 0).ToString
+        _FocusedItem = Convert.ToString(_GanttControl.Items.CellValue(_GanttControl.Items.FocusItem, 0))
     End Sub
 End Class
