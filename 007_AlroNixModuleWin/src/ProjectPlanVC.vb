@@ -228,13 +228,12 @@ Public Class ProjectPlanVC
                 pp = TryCast(TryCast(Me.View, ListView).CollectionSource.List(0), ProjectPlanRows).ProjectPlan
             End If
         End If
-        ' The plan serves only as a guard here. CustomersFrom is later read through the found
-        ' row's own plan.
-        If pp Is Nothing Then Return
+        ' The filter is looked up among this plan's rows only.
+        If pp Is Nothing Then os.Dispose() : Return
         If LTrim(RTrim(_Criteria <> "")) Then
             ' The filter picks one plan row, the first match, which supplies the account, cost
             ' assignment, year, month and plan for the ledger query.
-            Dim pr As ProjectPlanRows = os.FindObject(Of ProjectPlanRows)(CriteriaOperator.Parse(_Criteria))
+            Dim pr As ProjectPlanRows = os.FindObject(Of ProjectPlanRows)(CriteriaOperator.And(CriteriaOperator.Parse(_Criteria), CriteriaOperator.Parse("ProjectPlan=?", os.GetObject(pp))))
             If pr IsNot Nothing Then
                 Dim cs As New CollectionSource(os, GetType(GLRows))
                 ' Criteria are batched so the collection reloads once, at EndUpdateCriteria. Each
@@ -275,7 +274,11 @@ Public Class ProjectPlanVC
                 cs.Criteria("DateExecution") = CriteriaOperator.Parse("GetYear(GLHeader.DateExecution)=? and GetMonth(GLHeader.DateExecution)=? and GLHeader.IsEditable=False and GLHeader.CustomersFrom=?", pr.DateYear, pr.DateMonth, pr.ProjectPlan.CustomersFrom)
                 cs.EndUpdateCriteria()
                 e.ShowViewParameters.CreatedView = Application.CreateListView("GLRows_ListView_ProjectPlan", cs, True)
+            Else
+                os.Dispose()
             End If
+        Else
+            os.Dispose()
         End If
     End Sub
     Private Sub aProjectPlanEditPlan_Execute(sender As Object, e As DevExpress.ExpressApp.Actions.SimpleActionExecuteEventArgs) Handles aProjectPlanEditPlan.Execute
@@ -288,15 +291,18 @@ Public Class ProjectPlanVC
                 pp = TryCast(TryCast(Me.View, ListView).CollectionSource.List(0), ProjectPlanRows).ProjectPlan
             End If
         End If
-        If pp Is Nothing Then Return
+        If pp Is Nothing Then os.Dispose() : Return
         If LTrim(RTrim(_Criteria <> "")) Then
             Dim cs As New CollectionSource(os, GetType(ProjectPlanRows))
             cs.BeginUpdateCriteria()
             ' Here the cell filter is applied directly to plan rows rather than used to find one
             ' row.
             cs.Criteria("Criteris") = CriteriaOperator.Parse(_Criteria)
+            cs.Criteria("ProjectPlan") = CriteriaOperator.Parse("ProjectPlan=?", os.GetObject(pp))
             cs.EndUpdateCriteria()
             e.ShowViewParameters.CreatedView = Application.CreateListView("ProjectPlanRows_ListView_Controlling", cs, True)
+        Else
+            os.Dispose()
         End If
     End Sub
     Private Sub aProjectPlanViewContractsPivot_Execute(sender As Object, e As DevExpress.ExpressApp.Actions.SimpleActionExecuteEventArgs) Handles aProjectPlanViewContractsPivot.Execute
@@ -309,9 +315,9 @@ Public Class ProjectPlanVC
                 pp = TryCast(TryCast(Me.View, ListView).CollectionSource.List(0), ProjectPlanRows).ProjectPlan
             End If
         End If
-        If pp Is Nothing Then Return
+        If pp Is Nothing Then os.Dispose() : Return
         If LTrim(RTrim(_Criteria <> "")) Then
-            Dim pr As ProjectPlanRows = os.FindObject(Of ProjectPlanRows)(CriteriaOperator.Parse(_Criteria))
+            Dim pr As ProjectPlanRows = os.FindObject(Of ProjectPlanRows)(CriteriaOperator.And(CriteriaOperator.Parse(_Criteria), CriteriaOperator.Parse("ProjectPlan=?", os.GetObject(pp))))
             If pr IsNot Nothing Then
                 Dim cs As New CollectionSource(os, GetType(ContractRows))
                 cs.BeginUpdateCriteria()
@@ -345,7 +351,11 @@ Public Class ProjectPlanVC
                 cs.Criteria("DateExecution") = CriteriaOperator.Parse("GetYear(DateExecution)=? and GetMonth(DateExecution)=? and Contracts.CustomersFrom=?", pr.DateYear, pr.DateMonth, pr.ProjectPlan.CustomersFrom)
                 cs.EndUpdateCriteria()
                 e.ShowViewParameters.CreatedView = Application.CreateListView("ContractRows_ListView_ProjectPlan", cs, True)
+            Else
+                os.Dispose()
             End If
+        Else
+            os.Dispose()
         End If
     End Sub
 End Class
