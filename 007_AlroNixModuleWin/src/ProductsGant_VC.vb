@@ -895,10 +895,10 @@ Public Class ProductsGant_VC
     End Sub
 
     Private Sub aProductsGant_OpenProducts_Execute(ByVal sender As Object, ByVal e As SimpleActionExecuteEventArgs) Handles aProductsGant_OpenProducts.Execute
+        If _GanttControl Is Nothing Then Exit Sub
         Dim _objectSpace As XPObjectSpace = DirectCast(Application.CreateObjectSpace, XPObjectSpace)
         Dim _ProductsGant As ProductsGant = TryCast(View.SelectedObjects(0), ProductsGant)
 
-        If _GanttControl Is Nothing Then Exit Sub
         Dim _Item As Long = _GanttControl.Items.SelectedItem(0)
         If _Item > 0 Then
             Dim _OidFormGanttItem As String = _GanttControl.Items.CellValue(_GanttControl.Items.SelectedItem(0), 0)
@@ -941,6 +941,9 @@ Public Class ProductsGant_VC
                                 Case "ManualRotation"
                                     _ProductsGantRows.ManualRotation = NewValue
                             End Select
+                        ElseIf _ColumnName = "CalculatedRotation" Or _ColumnName = "ManualRotation" Then
+                            ' A rotation that is no number is refused: the cell keeps its value.
+                            NewValue = _GanttControl.Items.CellValue(Item, ColIndex)
                         End If
                         _objectSpace.CommitChanges()
                     End If

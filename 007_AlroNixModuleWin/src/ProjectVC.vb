@@ -60,6 +60,12 @@ Partial Public Class ProjectVC
             End If
         End If
     End Sub
+    Protected Overrides Sub OnDeactivated()
+        MyBase.OnDeactivated()
+        If Me.View.Id = "ProjectHeader_DetailView" Then
+            RemoveHandler Frame.GetController(Of DevExpress.ExpressApp.SystemModule.RefreshController)().RefreshAction.Executing, AddressOf RefreshAction_Executing
+        End If
+    End Sub
     Private Sub aProjectAddRow_Execute_1(ByVal sender As System.Object, ByVal e As DevExpress.ExpressApp.Actions.SimpleActionExecuteEventArgs) Handles aProjectAddRow.Execute
         ' The new row lives in its own object space. The header is brought into that space with
         ' GetObject, because a reference must come from the same session as the row.
@@ -92,8 +98,7 @@ Partial Public Class ProjectVC
         Dim _CurrentObject As ProjectHeader = TryCast(View.SelectedObjects(0), ProjectHeader)
         If _CurrentObject IsNot Nothing Then
             Dim _XPCollection As DevExpress.Xpo.XPCollection(Of ProjectRows) = New DevExpress.Xpo.XPCollection(Of ProjectRows)(_ObjectSpace.Session, CriteriaOperator.Parse("ProjectHeader=?", _CurrentObject))
-            ' With no rows, the chart is neither cleared nor reloaded, so it keeps whatever it
-            ' showed before.
+            ' With no rows, the chart is only cleared.
             If _XPCollection.Count > 0 Then
                 ' Rows are loaded in RowPos order, which sets the order of siblings. A child met
                 ' before its parent is handled by RecursiveLoadItems.
@@ -120,6 +125,8 @@ Partial Public Class ProjectVC
                     _GanttControl.EndUpdate()
 
                 End If
+            ElseIf _GanttControl IsNot Nothing Then
+                _GanttControl.Items.RemoveAllItems()
             End If
         End If
     End Sub
@@ -483,8 +490,8 @@ Partial Public Class ProjectVC
                         ' Each failed send is logged on its own, and the loop moves on to the next
                         ' HR person.
                         Try
-                            Dim _Mailmessage As System.Net.Mail.MailMessage = New System.Net.Mail.MailMessage
-                            Dim _client As System.Net.Mail.SmtpClient = New System.Net.Mail.SmtpClient(_WebParameters.SMTPHost)
+                            Using _Mailmessage As System.Net.Mail.MailMessage = New System.Net.Mail.MailMessage
+                            Using _client As System.Net.Mail.SmtpClient = New System.Net.Mail.SmtpClient(_WebParameters.SMTPHost)
 
                             _Mailmessage.From = New System.Net.Mail.MailAddress(_WebParameters.Email_SupportAdmin)
                             _Mailmessage.To.Add(_HRPerson.Email)
@@ -496,6 +503,8 @@ Partial Public Class ProjectVC
                             _client.Credentials = New System.Net.NetworkCredential(_WebParameters.SMTPUserName, _WebParameters.SMTPPassword)
                             _client.EnableSsl = _WebParameters.EnableSsl
                             _client.Send(_Mailmessage)
+                            End Using
+                            End Using
                         Catch ex As Exception
                             Dim _NewObjectSpace As XPObjectSpace = CType(Application.CreateObjectSpace(), XPObjectSpace)
                             ' A StackFrame built here reports this method, whose name is stored in
@@ -624,7 +633,7 @@ Partial Public Class ProjectVC
     ''' </summary>
     Private Sub SendEmail(ByVal _Events As Events, _User As DevExpress.Persistent.BaseImpl.User, _ProjectHeader As ProjectHeader)
         Try
-            Dim _NewObjectSpace As XPObjectSpace = CType(Application.CreateObjectSpace(), XPObjectSpace)
+            Using _NewObjectSpace As XPObjectSpace = CType(Application.CreateObjectSpace(), XPObjectSpace)
             ' The criterion "1=1" matches any record, so the first WebParameters found is used.
             Dim _WebParameters As WebParameters = _NewObjectSpace.FindObject(Of WebParameters)(CriteriaOperator.Parse("1=1"))
             If _WebParameters Is Nothing Then Throw New Exception("*Nincsnek e-mail paraméterek beállítva!")
@@ -633,8 +642,8 @@ Partial Public Class ProjectVC
             If _WebParameters.SMTPPort = 0 Then Throw New Exception("*Nincs SMTP port beállítva!")
 
             If Not String.IsNullOrEmpty(_User.Email) Then
-                Dim _Mailmessage As System.Net.Mail.MailMessage = New System.Net.Mail.MailMessage
-                Dim _client As System.Net.Mail.SmtpClient = New System.Net.Mail.SmtpClient(_WebParameters.SMTPHost)
+                Using _Mailmessage As System.Net.Mail.MailMessage = New System.Net.Mail.MailMessage
+                Using _client As System.Net.Mail.SmtpClient = New System.Net.Mail.SmtpClient(_WebParameters.SMTPHost)
 
                 _Mailmessage.From = New System.Net.Mail.MailAddress(_WebParameters.Email_SupportAdmin)
                 _Mailmessage.To.Add(_User.Email)
@@ -647,14 +656,18 @@ Partial Public Class ProjectVC
                 _client.Credentials = New System.Net.NetworkCredential(_WebParameters.SMTPUserName, _WebParameters.SMTPPassword)
                 _client.EnableSsl = _WebParameters.EnableSsl
                 _client.Send(_Mailmessage)
+                End Using
+                End Using
             End If
+            End Using
         Catch ex As Exception
-            Dim _NewObjectSpace As XPObjectSpace = CType(Application.CreateObjectSpace(), XPObjectSpace)
+            Using _NewObjectSpace As XPObjectSpace = CType(Application.CreateObjectSpace(), XPObjectSpace)
             Dim _Stack As System.Diagnostics.StackFrame = New System.Diagnostics.StackFrame
             Dim _NewLog As ErrorLog = _NewObjectSpace.CreateObject(Of ErrorLog)()
             _NewLog.Description = ex.Message
             _NewLog.SubName = _Stack.GetMethod.Name
             _NewObjectSpace.CommitChanges()
+            End Using
         End Try
     End Sub
     ''' <summary>
@@ -662,7 +675,7 @@ Partial Public Class ProjectVC
     ''' chart is not reloaded here; it changes on the next refresh.
     ''' </summary>
     Private Sub aProjectDeleteRow_Execute_1(ByVal sender As System.Object, ByVal e As DevExpress.ExpressApp.Actions.SimpleActionExecuteEventArgs) Handles aProjectDeleteRow.Execute
-        Dim _NewObjectSpace As XPObjectSpace = CType(Application.CreateObjectSpace(), XPObjectSpace)
+        Using _NewObjectSpace As XPObjectSpace = CType(Application.CreateObjectSpace(), XPObjectSpace)
         Dim _NewObject As ProjectRows
         Dim _item As Long = 0
         If _GanttControl IsNot Nothing Then
@@ -674,6 +687,7 @@ Partial Public Class ProjectVC
                 _NewObjectSpace.CommitChanges()
             End If
         End If
+        End Using
     End Sub
 
 End Class
