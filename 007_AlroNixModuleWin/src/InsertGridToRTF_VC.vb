@@ -379,7 +379,7 @@ Public Class InsertGridToRTF_VC
                 _sb_Rtftable.Append("\row")
                 For i As Integer = 0 To _Grid.Columns.View.VisibleColumns.Count - 1
                     If _Grid.Columns.View.VisibleColumns(i).ColumnType.FullName <> "System.Double" And _Grid.Columns.View.VisibleColumns(i).ColumnType.FullName <> "System.Boolean" Then
-                        _sb_Rtftable.Append(("\pard\plain\ql\intbl{\fs" & _FontSizeCalculated & "\cf0 " & GeneralFunction.EscapeRtfText(_Grid.Columns.View.GetRowCellDisplayText(_iTotalDataRow - 1, _Grid.Columns.View.VisibleColumns(i))) & "}\cell"))
+                        _sb_Rtftable.Append(("\pard\plain\ql\intbl{\fs" & _FontSizeCalculated & "\cf0 " & GeneralFunction.EscapeRtfText(_Grid.Columns.View.GetRowCellDisplayText(_Grid.Columns.View.GetVisibleRowHandle(_iTotalRow - 1), _Grid.Columns.View.VisibleColumns(i))) & "}\cell"))
 
                         'Bizonyos esetekben jóvá kell tenni bool értékek megjelenítését
                     ElseIf _Grid.Columns.View.VisibleColumns(i).ColumnType.FullName = "System.Boolean" Then

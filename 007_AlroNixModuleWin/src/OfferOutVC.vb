@@ -397,11 +397,6 @@ Public Class OfferOutVC
         _Grid.SelectAll()
     End Sub
 
-    Private Function EscapeRtfText(ByVal _Text As String) As String
-        If _Text Is Nothing Then Return ""
-        Return _Text.Replace("\", "\\").Replace("{", "\{").Replace("}", "\}")
-    End Function
-
     Private Sub aInsertGridToRTFCurrentPos_OfferOut_Execute(sender As Object, e As SimpleActionExecuteEventArgs) Handles aInsertGridToRTFCurrentPos_OfferOut.Execute
 
         Dim _View As DetailView = CType(View, DetailView)
@@ -532,7 +527,7 @@ Public Class OfferOutVC
             Next
 
             For i As Integer = 0 To _Grid.Columns.View.VisibleColumns.Count - 1
-                sb.Append("\pard\plain\ql\intbl{\b\fs" & _LF & "\cf0 " & EscapeRtfText(_Grid.Columns.View.VisibleColumns.Item(i).Caption) & "}\b\cell")
+                sb.Append("\pard\plain\ql\intbl{\b\fs" & _LF & "\cf0 " & GeneralFunction.EscapeRtfText(_Grid.Columns.View.VisibleColumns.Item(i).Caption) & "}\b\cell")
             Next
 
             'szöveg sor lezárása
@@ -556,7 +551,7 @@ Public Class OfferOutVC
                 'Csoportosító sor ellenőrzése és beszúása  '
                 If _Grid.IsGroupRow(_Grid.Columns.View.GetVisibleRowHandle(LoopWrite)) Then
                     sb.Append("\row")
-                    sb.Append("\pard\plain\ql\intbl{\fs" & _LF & "\cf0 " & EscapeRtfText(_Grid.GetGroupRowDisplayText(_Grid.Columns.View.GetVisibleRowHandle(LoopWrite)).ToString) & "}\cell")
+                    sb.Append("\pard\plain\ql\intbl{\fs" & _LF & "\cf0 " & GeneralFunction.EscapeRtfText(_Grid.GetGroupRowDisplayText(_Grid.Columns.View.GetVisibleRowHandle(LoopWrite)).ToString) & "}\cell")
                     sb.Append("\trowd\irow" & _Rowcountwrite & "\irowband" & _Rowcountwrite & "\trbrdrt\brdrs\brdrw10\trbrdrl\brdrs\brdrw10\trbrdrb\brdrs\brdrw10\trbrdrr\brdrs\brdrw10\trleft-108\trftsWidth1\trautofit1\trpaddfl3\trpaddl108\trpaddfr3\trpaddr108\tblindtype3\tblind0")
                     sb.Append("\clvertalt\clbrdrt\brdrs\brdrw10\clbrdrl\brdrs\brdrw10\clbrdrb\brdrs\brdrw10\clbrdrr\brdrs\brdrw10\cltxlrtb\clftsWidth3\clwWidth9619\clpadfr3\clpadr108\clpadft3\clpadt108\cellx" & _Borderaligncol)
                     _Rowcountwrite += 1
@@ -569,7 +564,7 @@ Public Class OfferOutVC
                         'ha nem double akkor a simen formázott tartalom  
                         If _Grid.Columns.View.VisibleColumns.Item(i).ColumnType.FullName <> "System.Double" And _Grid.Columns.View.VisibleColumns.Item(i).ColumnType.FullName <> "System.Boolean" Then
                             'A DocTypeVariantName
-                            sb.Append("\pard\plain\ql\intbl{\fs" & _LF & "\cf0 " & EscapeRtfText(_Grid.GetRowCellDisplayText(_Grid.Columns.View.GetVisibleRowHandle(LoopWrite), _Grid.Columns.View.VisibleColumns.Item(i))) & "}\cell")
+                            sb.Append("\pard\plain\ql\intbl{\fs" & _LF & "\cf0 " & GeneralFunction.EscapeRtfText(_Grid.GetRowCellDisplayText(_Grid.Columns.View.GetVisibleRowHandle(LoopWrite), _Grid.Columns.View.VisibleColumns.Item(i))) & "}\cell")
                         Else
                             ' Boolean cells are written as the fixed texts "Van" or "Nincs"
                             ' rather than the grid's display text.
@@ -601,7 +596,7 @@ Public Class OfferOutVC
             'Utolsó sor: csoport sor vagy normál sor
             If _Grid.IsGroupRow(_Grid.Columns.View.GetVisibleRowHandle(_rowcount - 1)) Then
                 sb.Append("\row")
-                sb.Append("\pard\plain\ql\intbl{\fs" & _LF & "\cf0 " & EscapeRtfText(_Grid.GetGroupRowDisplayText(_Grid.Columns.View.GetVisibleRowHandle(_rowcount - 1)).ToString) & "}\cell")
+                sb.Append("\pard\plain\ql\intbl{\fs" & _LF & "\cf0 " & GeneralFunction.EscapeRtfText(_Grid.GetGroupRowDisplayText(_Grid.Columns.View.GetVisibleRowHandle(_rowcount - 1)).ToString) & "}\cell")
                 sb.Append("\trowd\irow" & _Rowcountwrite & "\irowband" & _Rowcountwrite & "\trbrdrt\brdrs\brdrw10\trbrdrl\brdrs\brdrw10\trbrdrb\brdrs\brdrw10\trbrdrr\brdrs\brdrw10\trleft-108\trftsWidth1\trautofit1\trpaddfl3\trpaddl108\trpaddfr3\trpaddr108\tblindtype3\tblind0")
                 sb.Append("\clvertalt\clbrdrt\brdrs\brdrw10\clbrdrl\brdrs\brdrw10\clbrdrb\brdrs\brdrw10\clbrdrr\brdrs\brdrw10\cltxlrtb\clftsWidth3\clwWidth9619\clpadfr3\clpadr108\clpadft3\clpadt108\cellx" & _Borderaligncol)
                 'Utolsó sor lezárása
@@ -611,7 +606,7 @@ Public Class OfferOutVC
                     'ha nem double akkor a simen formázott tartalom  
                     If _Grid.Columns.View.VisibleColumns.Item(i).ColumnType.FullName <> "System.Double" And _Grid.Columns.View.VisibleColumns.Item(i).ColumnType.FullName <> "System.Boolean" Then
                         'Sor függő rész
-                        sb.Append("\pard\plain\ql\intbl{\fs" & _LF & "\cf0 " & EscapeRtfText(_Grid.Columns.View.GetRowCellDisplayText(_Grid.Columns.View.GetVisibleRowHandle(_rowcount - 1), _Grid.Columns.View.VisibleColumns.Item(i))) & "}\cell")
+                        sb.Append("\pard\plain\ql\intbl{\fs" & _LF & "\cf0 " & GeneralFunction.EscapeRtfText(_Grid.Columns.View.GetRowCellDisplayText(_Grid.Columns.View.GetVisibleRowHandle(_rowcount - 1), _Grid.Columns.View.VisibleColumns.Item(i))) & "}\cell")
                     Else
                         If _Grid.Columns.View.VisibleColumns.Item(i).ColumnType.FullName = "System.Boolean" Then
                             If _Grid.GetRowCellValue(_Grid.Columns.View.GetVisibleRowHandle(_rowcount - 1), _Grid.Columns.View.VisibleColumns.Item(i)) = True Then

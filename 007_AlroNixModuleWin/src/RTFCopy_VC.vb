@@ -55,10 +55,10 @@ Public Class RTFCopy_VC
         Me.aGetGridToRTFText.Tag = Nothing
         Me.aGetGridToRTFText.TargetObjectsCriteria = Nothing
         Me.aGetGridToRTFText.TargetViewId = Nothing
-        Me.aGetGridToRTFText.TargetViewType = DevExpress.ExpressApp.ViewType.DetailView
+        Me.aGetGridToRTFText.TargetViewType = DevExpress.ExpressApp.ViewType.ListView
         Me.aGetGridToRTFText.ToolTip = Nothing
         Me.aGetGridToRTFText.TypeOfView = GetType(DevExpress.ExpressApp.ListView)
-        Me.TargetViewType = DevExpress.ExpressApp.ViewType.DetailView
+        Me.TargetViewType = DevExpress.ExpressApp.ViewType.ListView
         Me.TypeOfView = GetType(DevExpress.ExpressApp.ListView)
     End Sub
     Friend WithEvents aGetGridToRTFText As DevExpress.ExpressApp.Actions.SimpleAction
@@ -84,7 +84,7 @@ Public Class RTFCopy_VC
                     Dim TmpName As String = System.IO.Path.GetTempPath() & "Grid.html"
                     myColumnViewFoView.ExportToHtml(TmpName)
 
-                    Dim ObjectSpace As XPObjectSpace = DirectCast(Application.CreateObjectSpace(), XPObjectSpace)
+                    Using ObjectSpace As XPObjectSpace = DirectCast(Application.CreateObjectSpace(), XPObjectSpace)
                     Dim _User As User = DirectCast(DevExpress.ExpressApp.SecuritySystem.CurrentUser, User)
                     ' Each user has one RTFCopy, found by UserCreated; a new record is made
                     ' only when none exists, so later exports overwrite RTFString.
@@ -96,6 +96,7 @@ Public Class RTFCopy_VC
                     ' RTFString receives the exported HTML text, read back from the temp file.
                     _RTFCopy.RTFString = System.IO.File.ReadAllText(TmpName)
                     ObjectSpace.CommitChanges()
+                    End Using
                 End If
             End If
         End If
@@ -149,7 +150,7 @@ Public Class RTFCopy_VC
                 If _Grid.IsGroupRow(_Grid.Columns.View.GetVisibleRowHandle(i)) Then
                     _ReturnValue.Append("\row")
 
-                    _ReturnValue.Append("\pard\plain\ql\intbl{\fs" & intNagy & "\cf0 " & _Grid.GetGroupRowDisplayText(_Grid.Columns.View.GetVisibleRowHandle(i)).ToString() & "}\cell")
+                    _ReturnValue.Append("\pard\plain\ql\intbl{\fs" & intNagy & "\cf0 " & GeneralFunction.EscapeRtfText(_Grid.GetGroupRowDisplayText(_Grid.Columns.View.GetVisibleRowHandle(i)).ToString()) & "}\cell")
                     _ReturnValue.Append("\trowd\irow" & RowNum & "\irowband" & RowNum & "\trbrdrt\brdrs\brdrw10\trbrdrl\brdrs\brdrw10\trbrdrb\brdrs\brdrw10\trbrdrr\brdrs\brdrw10\trleft-108\trftsWidth1\trautofit1\trpaddfl3\trpaddl108\trpaddfr3\trpaddr108\tblindtype3\tblind0")
                     _ReturnValue.Append("\clvertalt\clbrdrt\brdrs\brdrw10\clbrdrl\brdrs\brdrw10\clbrdrb\brdrs\brdrw10\clbrdrr\brdrs\brdrw10\cltxlrtb\clftsWidth3\clwWidth9619\clpadfr3\clpadr108\clpadft3\clpadt108\cellx" & iMaxColNedd)
                     RowNum += 1
@@ -160,7 +161,7 @@ Public Class RTFCopy_VC
                         ' Cells are written by column type: Double right-aligned, Boolean as
                         ' "Van" or "Nincs", anything else as the grid's display text.
                         If _Grid.Columns.View.VisibleColumns.Item(x).ColumnType.FullName <> "System.Double" And _Grid.Columns.View.VisibleColumns.Item(x).ColumnType.FullName <> "System.Boolean" Then
-                            _ReturnValue.Append("\pard\plain\ql\intbl{\fs" & intNagy & "\cf0 " & _Grid.GetRowCellDisplayText(_Grid.Columns.View.GetVisibleRowHandle(i), _Grid.Columns.View.VisibleColumns.Item(x)) & "}\cell")
+                            _ReturnValue.Append("\pard\plain\ql\intbl{\fs" & intNagy & "\cf0 " & GeneralFunction.EscapeRtfText(_Grid.GetRowCellDisplayText(_Grid.Columns.View.GetVisibleRowHandle(i), _Grid.Columns.View.VisibleColumns.Item(x))) & "}\cell")
                         ElseIf _Grid.Columns.View.VisibleColumns.Item(x).ColumnType.FullName = "System.Boolean" Then
                             If _Grid.GetRowCellValue(_Grid.Columns.View.GetVisibleRowHandle(i), _Grid.Columns.View.VisibleColumns.Item(x)) = True Then
                                 _ReturnValue.Append("\pard\plain\ql\intbl{\fs" & intNagy & "\cf0 Van}\cell")
@@ -185,7 +186,7 @@ Public Class RTFCopy_VC
             If _Grid.IsGroupRow(_Grid.Columns.View.GetVisibleRowHandle(iMaxRows - 1)) Then
                 _ReturnValue.Append("\row")
 
-                _ReturnValue.Append("\pard\plain\ql\intbl{\fs" & intNagy & "\cf0 " & _Grid.GetGroupRowDisplayText(_Grid.Columns.View.GetVisibleRowHandle(iMaxRows - 1)).ToString() & "}\cell")
+                _ReturnValue.Append("\pard\plain\ql\intbl{\fs" & intNagy & "\cf0 " & GeneralFunction.EscapeRtfText(_Grid.GetGroupRowDisplayText(_Grid.Columns.View.GetVisibleRowHandle(iMaxRows - 1)).ToString()) & "}\cell")
                 _ReturnValue.Append("\trowd\irow" & RowNum & "\irowband" & RowNum & "\trbrdrt\brdrs\brdrw10\trbrdrl\brdrs\brdrw10\trbrdrb\brdrs\brdrw10\trbrdrr\brdrs\brdrw10\trleft-108\trftsWidth1\trautofit1\trpaddfl3\trpaddl108\trpaddfr3\trpaddr108\tblindtype3\tblind0")
                 _ReturnValue.Append("\clvertalt\clbrdrt\brdrs\brdrw10\clbrdrl\brdrs\brdrw10\clbrdrb\brdrs\brdrw10\clbrdrr\brdrs\brdrw10\cltxlrtb\clftsWidth3\clwWidth9619\clpadfr3\clpadr108\clpadft3\clpadt108\cellx" & iMaxColNedd)
             Else
@@ -193,7 +194,7 @@ Public Class RTFCopy_VC
                 _ReturnValue.Append("\row")
                 For x As Integer = 0 To _Grid.Columns.View.VisibleColumns.Count - 1
                     If _Grid.Columns.View.VisibleColumns.Item(x).ColumnType.FullName <> "System.Double" And _Grid.Columns.View.VisibleColumns.Item(x).ColumnType.FullName <> "System.Boolean" Then
-                        _ReturnValue.Append("\pard\plain\ql\intbl{\fs" & intNagy & "\cf0 " & _Grid.Columns.View.GetRowCellDisplayText(iMaxDataRows - 1, _Grid.Columns.View.VisibleColumns.Item(x)) & "}\cell")
+                        _ReturnValue.Append("\pard\plain\ql\intbl{\fs" & intNagy & "\cf0 " & GeneralFunction.EscapeRtfText(_Grid.Columns.View.GetRowCellDisplayText(_Grid.Columns.View.GetVisibleRowHandle(iMaxRows - 1), _Grid.Columns.View.VisibleColumns.Item(x))) & "}\cell")
                     ElseIf _Grid.Columns.View.VisibleColumns.Item(x).ColumnType.FullName = "System.Boolean" Then
                         If _Grid.GetRowCellValue(_Grid.Columns.View.GetVisibleRowHandle(iMaxRows - 1), _Grid.Columns.View.VisibleColumns.Item(x)) = True Then
                             _ReturnValue.Append("\pard\plain\ql\intbl{\fs" & intNagy & "\cf0 Van}\cell")
