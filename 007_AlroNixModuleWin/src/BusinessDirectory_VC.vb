@@ -122,6 +122,7 @@ Partial Public Class BusinessDirectory_VC
             _DocumentFile.Reload()
             _RichEditControl.LoadDocument(GetFile(_DocumentFile.FileData))
             _DocText.RTFText = _RichEditControl.RtfText
+            _RichEditControl.Dispose()
             ' Brings the directory object into the new object space, so the popup object and its
             ' reference share one session.
             _DocText.BusinessDirectory = _Session.GetObject(Of BusinessDirectory)(_DocumentFile)
@@ -238,6 +239,7 @@ Partial Public Class BusinessDirectory_VC
                 End With
                 rtfDocumentsCreatorHeader.RTFDocumentsCreatorRows.Add(_RTFDocumentsCreatorRows)
             Next
+            _RichEditControl.Dispose()
 
             rtfDocumentsCreatorHeader.FileName = _CurrObject.BusinessDirectory.FileData.FileName
 
@@ -313,6 +315,7 @@ Partial Public Class BusinessDirectory_VC
                     _ExportToFile = _ExportName & ".docx"
                     _RichEditControl.SaveDocument(_Path & _ExportToFile, DevExpress.XtraRichEdit.DocumentFormat.WordML)
             End Select
+            _RichEditControl.Dispose()
 
             ' If no export type matched, _ExportToFile stays empty and this checks the temp folder
             ' itself. File.Exists then returns False, so no record is made, though the commit

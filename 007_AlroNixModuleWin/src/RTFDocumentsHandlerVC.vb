@@ -76,7 +76,7 @@ Public Class RTFDocumentsHandlerVC
             End If
 
             ' Off-screen control used only to read the template's fields.
-            Dim RREC As New DevExpress.XtraRichEdit.RichEditControl
+            Using RREC As New DevExpress.XtraRichEdit.RichEditControl
             RREC.RtfText = RTFD_F.DocumentBody
 
             Dim hf As New RTFDocumentsCreatorHeader(os.Session)
@@ -100,6 +100,7 @@ Public Class RTFDocumentsHandlerVC
             hf.FileName = RTFD_F.ShortName
 
             e.View = Application.CreateDetailView(os, "RTFDocumentsCreatorHeader_DetailView", False, hf)
+            End Using
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.Critical, "Hiba!")
         End Try
@@ -118,7 +119,7 @@ Public Class RTFDocumentsHandlerVC
                 Throw New Exception("*Váratlan hiba történt a folyamat megszakadt!")
             End If
 
-            Dim RREC As New DevExpress.XtraRichEdit.RichEditControl
+            Using RREC As New DevExpress.XtraRichEdit.RichEditControl
             RREC.RtfText = RTFD_F.DocumentBody
 
 
@@ -192,6 +193,7 @@ Public Class RTFDocumentsHandlerVC
                 System.IO.File.Delete(PathS + CombineS)
             End If
             os.CommitChanges()
+            End Using
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.Critical, "Hiba!")
         End Try
