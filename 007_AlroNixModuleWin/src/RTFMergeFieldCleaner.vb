@@ -10,7 +10,8 @@ Public Class RTFMergeFieldCleaner
     Public Function CleanDocument(ByVal rtfSring As String, Optional ByVal detectStartChar As Char = "["c, Optional ByVal detectEndChar As Char = "]"c) As String
 
         ''begin timer
-        Dim StartTime As Integer = Date.Now.TimeOfDay.Milliseconds
+        Dim StartTime As Date = Date.Now
+        bcounter = 0
         '' create both a stringbuilder buffer and a main stringbuild object 
         '' the buffer is used to keep a copy of the original intact
 
@@ -50,14 +51,15 @@ Public Class RTFMergeFieldCleaner
         Loop
 
         ''End Timer
-        processedinmillisecconds = Date.Now.TimeOfDay.Milliseconds - StartTime
+        processedinmillisecconds = CInt((Date.Now - StartTime).TotalMilliseconds)
         Return sbMain.ToString
     End Function
 
     Public Function CleanDocument(ByRef sb As StringBuilder, Optional ByVal detectStartChar As Char = "["c, Optional ByVal detectEndChar As Char = "]"c) As StringBuilder
 
         ''begin timer
-        Dim StartTime As Integer = Date.Now.TimeOfDay.Milliseconds
+        Dim StartTime As Date = Date.Now
+        bcounter = 0
 
         Dim sbMain As New StringBuilder(sb.ToString)
 
@@ -85,7 +87,7 @@ Public Class RTFMergeFieldCleaner
         Loop
 
         ''End Timer
-        processedinmillisecconds = Date.Now.TimeOfDay.Milliseconds - StartTime
+        processedinmillisecconds = CInt((Date.Now - StartTime).TotalMilliseconds)
         Return sbMain
     End Function
 
@@ -108,7 +110,7 @@ Public Class RTFMergeFieldCleaner
 
     Private Function ReturnNextRtfString(ByRef sb As StringBuilder, ByVal startchar As Char, ByVal endchar As Char, Optional ByVal autoclean As Boolean = False) As String()
         Dim startSearchingFrom As Integer
-        Dim startkey As Integer
+        Dim startkey As Integer = -1
         Dim endkey As Integer
 
         Dim aryReturn(1) As String
@@ -126,7 +128,7 @@ Public Class RTFMergeFieldCleaner
                 bcounter = x + 1
             End If
 
-            If startkey > 0 AndAlso endkey > startkey Then
+            If startkey >= 0 AndAlso endkey > startkey Then
                 If autoclean Then
                     aryReturn(1) = CleanRtfString(sb.ToString.Substring(startkey, endkey - startkey))
                     aryReturn(0) = sb.ToString.Substring(startkey, endkey - startkey)
