@@ -55,6 +55,9 @@ Public Class RegistryTaskVC
         AddHandler FinalWork, AddressOf _WaitFormClass.FinalWork
     End Sub
     Protected Overrides Sub OnDeactivated()
+        RemoveHandler InitWork, AddressOf _WaitFormClass.Initwork
+        RemoveHandler DoWork, AddressOf _WaitFormClass.DoWork
+        RemoveHandler FinalWork, AddressOf _WaitFormClass.FinalWork
         MyBase.OnDeactivated()
     End Sub
 
