@@ -279,6 +279,8 @@ Public Class GLAccountsVC
         'Gestione implementazione visibilità note
         'Lanciato dopo che generato i controlli ho inserito l'handler nell'activated altrimenti il control non è visibile
         AddHandler View.ControlsCreated, AddressOf View_Controlcreated
+        ' Reactivated on a list whose grid exists: OnDeactivated unhooked the selection, hook it again.
+        If View.Id = "GLAccounts_ListView" AndAlso View.IsControlCreated Then HookSelection(True)
     End Sub
 
     Protected Overrides Sub OnDeactivated()
@@ -287,6 +289,8 @@ Public Class GLAccountsVC
             Frame.GetController(Of ToolbarVisibilityController).Active.SetItemValue("", True)
             Frame.GetController(Of ToolbarVisibilityController)().SetToolbarVisibility(True)
         End If
+        RemoveHandler View.ControlsCreated, AddressOf View_Controlcreated
+        If View.Id = "GLAccounts_ListView" Then HookSelection(False)
         RemoveHandler MyBase.DoWork, AddressOf _WaitFormClass.DoWork
         RemoveHandler MyBase.InitWork, AddressOf _WaitFormClass.Initwork
         RemoveHandler MyBase.FinalWork, AddressOf _WaitFormClass.FinalWork
@@ -299,19 +303,20 @@ Public Class GLAccountsVC
 
         ' The grid exists only once the view's controls are created, so SelectionChanged is hooked
         ' here and not in OnActivated.
-        If View.Id = "GLAccounts_ListView" Then
-            Dim listEditor As ListEditor
-            Dim grid As GridView
-
-            ' Retrieve a reference to a GridControl
-            listEditor = (CType(View, DevExpress.ExpressApp.ListView)).Editor
-            ' This cast throws if the list view uses an editor other than GridListEditor.
-            grid = CType(listEditor, GridListEditor).GridView
-            AddHandler grid.SelectionChanged, AddressOf GridView_SelectionChanged
-
-        End If
+        If View.Id = "GLAccounts_ListView" Then HookSelection(True)
 
 
+    End Sub
+
+    ''' <summary>
+    ''' Hooks (or unhooks) the delete rule to the grid's selection, once: a hook already there is
+    ''' removed first. The cast throws if the list view uses an editor other than GridListEditor.
+    ''' </summary>
+    Private Sub HookSelection(ByVal hook As Boolean)
+        Dim grid As GridView = CType(CType(View, DevExpress.ExpressApp.ListView).Editor, GridListEditor).GridView
+        If grid Is Nothing Then Return
+        RemoveHandler grid.SelectionChanged, AddressOf GridView_SelectionChanged
+        If hook Then AddHandler grid.SelectionChanged, AddressOf GridView_SelectionChanged
     End Sub
 
     ''' <summary>
@@ -394,6 +399,7 @@ End Sub
                     AddHandler Combo.KeyDown, AddressOf StringComboUserControl_KeyDown
                 End If
             End If
+            ObjectspaceNote.Dispose()
         End If
 
     End Sub
@@ -421,6 +427,7 @@ End Sub
                     _DocumentNote.IsActive = True
                     _fm.CommitChanges()
                 End If
+                _fm.Dispose()
             End If
             ' F12 is marked handled even when the sender is not a ComboBoxEdit.
             e.Handled = True
