@@ -52,5 +52,11 @@ Public Class RepairRegistryVC
 
 
     End Sub
+    Protected Overrides Sub OnDeactivated()
+        RemoveHandler DoWork, AddressOf _WaitFormClass.DoWork
+        RemoveHandler InitWork, AddressOf _WaitFormClass.Initwork
+        RemoveHandler FinalWork, AddressOf _WaitFormClass.FinalWork
+        MyBase.OnDeactivated()
+    End Sub
 
 End Class
