@@ -87,6 +87,7 @@ Public Class RichTextViewVC
     Friend WithEvents aViewRichText As DevExpress.ExpressApp.Actions.SimpleAction
     Friend WithEvents aViewRichText_Save As DevExpress.ExpressApp.Actions.SimpleAction
     Friend WithEvents aViewRichText_SaveAndClose As DevExpress.ExpressApp.Actions.SimpleAction
+    Private lastSaveSucceeded As Boolean
 
     Public Sub New()
         InitializeComponent()
@@ -148,6 +149,7 @@ Public Class RichTextViewVC
     End Sub
 
     Private Sub aViewRichText_Save_Execute(ByVal sender As System.Object, ByVal e As DevExpress.ExpressApp.Actions.SimpleActionExecuteEventArgs) Handles aViewRichText_Save.Execute
+        lastSaveSucceeded = False
         Try
             Dim datSpace As XPObjectSpace = CType(View.ObjectSpace, XPObjectSpace)
             Dim CtoSave As RichTextView = TryCast(View.SelectedObjects(0), RichTextView)
@@ -163,6 +165,7 @@ Public Class RichTextViewVC
                 If datSpace.IsNewObject(CT) = False Then
                     datSpace.CommitChanges()
                 End If
+                lastSaveSucceeded = True
             End If
         Catch ex As Exception
             MsgBox(ex.Message, vbCritical, String.Format(CaptionHelper.GetLocalizedText("Exceptions\AlroNixExceptions", "MsgBoxCheckItAgain")))
@@ -173,9 +176,9 @@ Public Class RichTextViewVC
 
 
         ' DoExecute runs the save handler, which catches its own exceptions, so the view closes
-        ' even when saving failed.
+        ' only when saving succeeded.
         Frame.GetController(Of RichTextViewVC).aViewRichText_Save.DoExecute()
-        View.Close()
+        If Frame.GetController(Of RichTextViewVC).lastSaveSucceeded Then View.Close()
 
     End Sub
 
