@@ -131,7 +131,7 @@ Partial Public Class SOLLADORTelecomVC
         Dim _VAT As VAT
 
         ' Clearing the names keeps items from an earlier import from matching in GetItembyName.
-        For i As Integer = 0 To _ItemNumber - 1
+        For i As Integer = 0 To _ItemNumber
             _aItems(i).Name = ""
         Next
 
@@ -164,6 +164,8 @@ Partial Public Class SOLLADORTelecomVC
                         _aItems(st).VAT = "EU 0"
                     Case "W00"
                         _aItems(st).VAT = "0 % Export"
+                    Case Else
+                        _aItems(st).VAT = ""
                 End Select
 
                 _VAT = osXPO.FindObject(Of VAT)(CriteriaOperator.Parse("ShortName=?", _aItems(st).VAT))
@@ -177,6 +179,7 @@ HibaVan:
         ' The check of the VAT code above throws inside this handler's reach: it is thrown on.
         If TypeOf Err.GetException() Is UserFriendlyException Then Throw Err.GetException()
         If Err.Number = 9 Then Throw New UserFriendlyException("Hiba történt. Kérem ellenõrizze a bemeneti fájlokat.")
+        If Err.Number <> 0 Then Throw Err.GetException()
     End Sub
 
     ''' <summary>
@@ -184,7 +187,7 @@ HibaVan:
     ''' </summary>
     Private Function GetItembyName(vName As String) As Long
         Dim _return As Long = -1
-        For i = 0 To _ItemNumber - 1
+        For i = 0 To _ItemNumber
             If _aItems(i).Name = vName Then Return (i)
         Next
         Return (_return)
@@ -449,7 +452,7 @@ HibaVan:
                 If _newUnit Is Nothing Then
                     _newUnit = osXPO.CreateObject(Of Units)
                     _newUnit.ShortName = _newImportRow.Col04.Substring(0, 2)
-                    _newUnit.ShortName_Gb = _newImportRow.Col04.Substring(3, 4)
+                    _newUnit.ShortName_Gb = _newImportRow.Col04.Substring(3, Math.Min(4, _newImportRow.Col04.Length - 3))
                 End If
 
                 _newInvoiceRow.Units = _newUnit
@@ -484,6 +487,8 @@ CurrencyNameError:
             _WaitFormClass.FinalWork()
             Throw New UserFriendlyException(Err.Description)
         End If
+        _WaitFormClass.FinalWork()
+        Throw New UserFriendlyException(Err.Description)
     End Sub
 
     Private Sub aFinalizeInvoices_Execute(ByVal sender As Object, ByVal e As SimpleActionExecuteEventArgs) Handles aFinalizeInvoices.Execute
@@ -643,9 +648,10 @@ CurrencyNameError:
                 exportStream.Close()
                 Dim process As New System.Diagnostics.Process
                 process.StartInfo.FileName = _tmp
-                process.Start()
-                process.WaitForExit()
-                System.IO.File.Delete(_tmp)
+                If process.Start() Then
+                    process.WaitForExit()
+                    System.IO.File.Delete(_tmp)
+                End If
             End If
         End If
 
