@@ -24,6 +24,7 @@ Partial Public Class SQLImportsVC
         ' break the application's rules. It is switched back on at the end of this method, so
         ' keep the two calls paired.
         _PersistentValidationController.Active.SetItemValue("", False)
+        Try
         Dim _ObjectSpaceP As XPObjectSpace = TryCast(View.ObjectSpace, XPObjectSpace)
         ' A separate UnitOfWork on the view's data layer writes imported objects straight to
         ' the database. The view's own pending edits are not touched.
@@ -246,8 +247,12 @@ Partial Public Class SQLImportsVC
                 _SessionP.CommitChanges()
             End While
         End If
+        _Connection.Close()
+        _SessionP.Dispose()
+        Finally
         _WaitFormClass.FinalWork()
         _PersistentValidationController.Active.SetItemValue("", True)
+        End Try
 
     End Sub
 
@@ -322,6 +327,7 @@ Partial Public Class SQLImportsVC
                     System.Windows.Forms.Application.DoEvents()
                 End While
             End If
+            _Connection.Close()
         Catch ex As Exception
             ' Any error stops the import after the message. Rows committed before it stay
             ' saved.
@@ -410,7 +416,9 @@ Partial Public Class SQLImportsVC
                     System.Windows.Forms.Application.DoEvents()
                 End While
             End If
+            _Connection.Close()
         Catch ex As Exception
+            MsgBox(ex.Message)
         End Try
         _WaitFormClass.FinalWork()
     End Sub
@@ -496,6 +504,7 @@ Partial Public Class SQLImportsVC
                     System.Windows.Forms.Application.DoEvents()
                 End While
             End If
+            _Connection.Close()
         Catch ex As Exception
             MsgBox(ex.Message)
         End Try
