@@ -40,7 +40,6 @@ Partial Public Class SQLImportsVC
         ' Validation is switched off under this key so that each per-row commit goes through
         ' without the persistence rules. The same key is switched back on at the end. The Try
         ' below catches any failure in the queries or commits, so that last line is still reached.
-        _Validation.Active.SetItemValue("", False)
 
         Dim os As XPObjectSpace = TryCast(View.ObjectSpace, XPObjectSpace)
         ' The import writes through its own UnitOfWork on the view's data layer. Rows are
@@ -67,6 +66,7 @@ Partial Public Class SQLImportsVC
         _Maximum = 0
 
         Try
+            _Validation.Active.SetItemValue("", False)
             sYSQL = "select DB=count(*)"
             sYSQL += " from Raktár_Tipus"
 
@@ -223,6 +223,7 @@ Partial Public Class SQLImportsVC
             MsgBox(ex.Message)
         End Try
         ' This runs after the Catch as well, so the wait form is closed on error too.
+        _SqlConnection.Close()
         _WaitFormClass.FinalWork()
         _Validation.Active.SetItemValue("", True)
     End Sub
@@ -342,7 +343,7 @@ Partial Public Class SQLImportsVC
                         _ProductGrioupsF.Name = _SqlDataReader("FőCsoport")
                     End If
 
-                    _ProductGrioups = uow.FindObject(Of ProductsGroups)(CriteriaOperator.Parse("ShortName=?", _SqlDataReader("Csoport")))
+                    _ProductGrioups = uow.FindObject(Of ProductsGroups)(PersistentCriteriaEvaluationBehavior.InTransaction, CriteriaOperator.Parse("ShortName=?", _SqlDataReader("Csoport")))
                     If _ProductGrioups Is Nothing Then
                         _ProductGrioups = New ProductsGroups(uow)
                         _ProductGrioups.ShortName = _SqlDataReader("Csoport")
@@ -451,6 +452,7 @@ Partial Public Class SQLImportsVC
         Catch ex As Exception
             MsgBox(ex.Message)
         End Try
+        _SqlConnection.Close()
         _WaitFormClass.FinalWork()
     End Sub
 
@@ -579,7 +581,7 @@ Partial Public Class SQLImportsVC
             If _SqlConnection.State = ConnectionState.Open Then
                 _SqlDataReader = _SqlCommand.ExecuteReader(CommandBehavior.SingleResult)
 
-                _WaitFormClass.Initwork(1, 1, _Maximum)
+                _WaitFormClass.Initwork(1, 1, _Maximum * 2)
 
                 Do While _SqlDataReader.Read()
                     _WaitFormClass.DoWork()
@@ -607,6 +609,7 @@ Partial Public Class SQLImportsVC
         Catch ex As Exception
             MsgBox(ex.Message)
         End Try
+        _SqlConnection.Close()
         _WaitFormClass.FinalWork()
 
     End Sub
