@@ -145,6 +145,8 @@ Partial Public Class SQLImportsVC
 
         Catch ex As Exception
             MsgBox(ex.Message)
+        Finally
+            _ss.Close()
         End Try
         _WaitFormClass.FinalWork()
 
@@ -160,12 +162,11 @@ Partial Public Class SQLImportsVC
         Dim _XObjectSpace As XPObjectSpace = CType(Me.View.ObjectSpace, XPObjectSpace)
         Dim _UW As New UnitOfWork(_XObjectSpace.Session.DataLayer)
 
-        ' Oid=Oid matches every row, so the first CustomersFrom found becomes the owner of all
-        ' imported assets. If none exists this is Nothing, and the first bank row then fails on
-        ' the Oid access below.
-        Dim _ActualCustomersFrom As CustomersFrom = _UW.FindObject(Of CustomersFrom)(CriteriaOperator.Parse("Oid=Oid"))
-
         Dim sm As SQLImports = CType(Me.View.SelectedObjects(0), SQLImports)
+
+        ' The CustomersFrom selected in the import settings becomes the owner of all imported
+        ' assets. It is fetched again through _UW. With none selected, the first one found is taken.
+        Dim _ActualCustomersFrom As CustomersFrom = If(sm.CustomersFrom Is Nothing, _UW.FindObject(Of CustomersFrom)(CriteriaOperator.Parse("Oid=Oid")), _UW.GetObjectByKey(Of CustomersFrom)(sm.CustomersFrom.Oid))
 
         Dim _ss As SqlConnection
         Dim _sc As New SqlCommand
@@ -320,6 +321,8 @@ Partial Public Class SQLImportsVC
 
         Catch ex As Exception
             MsgBox(ex.Message)
+        Finally
+            _ss.Close()
         End Try
 
         _WaitFormClass.FinalWork()
@@ -452,13 +455,15 @@ Partial Public Class SQLImportsVC
             End If
         Catch ex As Exception
             MsgBox(ex.Message)
+        Finally
+            _ss.Close()
         End Try
         _WaitFormClass.FinalWork()
 
     End Sub
 
     ''' <summary>
-    ''' There is no Try here, so a failure while counting or importing propagates out of the action.
+    ''' Nothing is caught here, so a failure while counting or importing propagates out of the action.
     ''' It also skips FinalWork and the final commit.
     ''' </summary>
     Private Sub Import_GL_Execute(sender As Object, e As SimpleActionExecuteEventArgs) Handles Import_GL.Execute
@@ -497,6 +502,8 @@ Partial Public Class SQLImportsVC
         _sqlStr += " where t1.Feladásból=0 and "
         ' Both ends of the date range are inclusive.
         _sqlStr += " t1.ED <=@DateTo and t1.ED >=@DateFrom"
+
+        Try
 
         _sc.CommandTimeout = 60
         _sc.Connection = _ss
@@ -546,6 +553,9 @@ Partial Public Class SQLImportsVC
                 End If
             Loop
         End If
+        Finally
+            _ss.Close()
+        End Try
         ' This final commit saves whatever the loop left uncommitted.
         _UW.CommitChanges()
         _WaitFormClass.FinalWork()
@@ -629,6 +639,7 @@ Partial Public Class SQLImportsVC
         Catch ex As Exception
             MsgBox(ex.Message)
         End Try
+        _ss.Close()
         ' Runs even after a caught exception, so changes pending from the last rows are committed
         ' before the progress window closes.
         _UW.CommitChanges()
