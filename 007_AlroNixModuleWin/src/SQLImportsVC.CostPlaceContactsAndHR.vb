@@ -88,7 +88,9 @@ Partial Public Class SQLImportsVC
                 Loop
             End If
         Catch ex As Exception
+            MsgBox(ex.Message)
         End Try
+        SQLConnection.Close()
         _WaitFormClass.FinalWork()
     End Sub
     Private Sub JobNumberObject_Execute(ByVal sender As Object, ByVal e As DevExpress.ExpressApp.Actions.SimpleActionExecuteEventArgs) Handles JobNumberObject.Execute
@@ -160,7 +162,9 @@ Partial Public Class SQLImportsVC
                 Loop
             End If
         Catch ex As Exception
+            MsgBox(ex.Message)
         End Try
+        SQLConnection.Close()
         _WaitFormClass.FinalWork()
     End Sub
 #End Region
@@ -176,7 +180,7 @@ Partial Public Class SQLImportsVC
         Dim _Count As Int64 = 0
 
         ListPropertyEditor = CType(TryCast(View, DetailView).FindItem("LiquidAssets_SpecTran"), ListPropertyEditor)
-        Dim LiquidAssets_Anal As LiquidAssets = TryCast(ListPropertyEditor.ListView.SelectedObjects(0), LiquidAssets)
+        Dim LiquidAssets_Anal As LiquidAssets = If(ListPropertyEditor.ListView.SelectedObjects.Count > 0, TryCast(ListPropertyEditor.ListView.SelectedObjects(0), LiquidAssets), Nothing)
         If LiquidAssets_Anal Is Nothing Then
             Exit Sub
         End If
@@ -248,6 +252,7 @@ Partial Public Class SQLImportsVC
                 If _Count Mod 1000 <> 0 Then UnitOfWork.CommitChanges()
             Loop
         End If
+        SQLConnection.Close()
         UnitOfWork.CommitChanges()
         _WaitFormClass.FinalWork()
     End Sub
@@ -366,6 +371,7 @@ Partial Public Class SQLImportsVC
                 UnitOfWork.CommitChanges()
             Loop
         End If
+        SQLConnection.Close()
         _WaitFormClass.FinalWork()
         Exit Sub
 Err01:
@@ -375,6 +381,10 @@ Err01:
         If Err.Number = 13 Then
             Resume Next
         End If
+        Dim ErrorText As String = Err.Description
+        If Not SQLConnection Is Nothing Then SQLConnection.Close()
+        _WaitFormClass.FinalWork()
+        MsgBox(ErrorText)
     End Sub
 #End Region
 #Region "HR"
@@ -530,6 +540,7 @@ Err01:
         Catch ex As Exception
             MsgBox(ex.Message)
         End Try
+        SQLConnection.Close()
 
         _WaitFormClass.FinalWork()
     End Sub

@@ -319,7 +319,6 @@ Partial Public Class SQLImportsVC
                     Else
 
                     End If
-                    _WaitFormClass.DoWork()
 
                     _SessionP.CommitChanges()
                     ' DoEvents lets the wait form repaint while this loop runs on the UI
@@ -411,7 +410,6 @@ Partial Public Class SQLImportsVC
                     End If
                     _xControlling.Save()
 
-                    _WaitFormClass.DoWork()
                     _SessionP.CommitChanges()
                     System.Windows.Forms.Application.DoEvents()
                 End While
@@ -499,7 +497,6 @@ Partial Public Class SQLImportsVC
                     _xChartOfAccounts.AccountNumber = _DataReader_Main("Számlaszám")
                     _xChartOfAccounts.Save()
 
-                    _WaitFormClass.DoWork()
                     _SessionP.CommitChanges()
                     System.Windows.Forms.Application.DoEvents()
                 End While

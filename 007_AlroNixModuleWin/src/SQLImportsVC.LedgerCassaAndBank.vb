@@ -127,6 +127,7 @@ Partial Public Class SQLImportsVC
             Loop
 
         End If
+        _SQLConnection.Close()
         ' Commits whatever the loop left pending. This also runs when the connection did not open,
         ' in which case nothing is pending.
         uow.CommitChanges()
@@ -149,7 +150,7 @@ Partial Public Class SQLImportsVC
         Dim _Count As Long = 0
 
         Dim _ListPropertyEditor As ListPropertyEditor = CType(TryCast(View, DetailView).FindItem("LiquidAssets_Cassa"), ListPropertyEditor)
-        Dim _LiquidAsset As LiquidAssets = TryCast(_ListPropertyEditor.ListView.SelectedObjects(0), LiquidAssets)
+        Dim _LiquidAsset As LiquidAssets = If(_ListPropertyEditor.ListView.SelectedObjects.Count > 0, TryCast(_ListPropertyEditor.ListView.SelectedObjects(0), LiquidAssets), Nothing)
         If Not _LiquidAsset Is Nothing Then
 
             strConnection = String.Format(" User ID={0}; ", im.SQLUser)
@@ -233,6 +234,7 @@ Partial Public Class SQLImportsVC
                 Loop
 
             End If
+            _SQLConnection.Close()
             uow.CommitChanges()
             _WaitFormClass.FinalWork()
         End If
@@ -254,7 +256,7 @@ Partial Public Class SQLImportsVC
         Dim _Count As Long = 0
 
         Dim _ListPropertyEditor As ListPropertyEditor = CType(TryCast(View, DetailView).FindItem("BankInformation"), ListPropertyEditor)
-        Dim _BankInformation As BankInformation = TryCast(_ListPropertyEditor.ListView.SelectedObjects(0), BankInformation)
+        Dim _BankInformation As BankInformation = If(_ListPropertyEditor.ListView.SelectedObjects.Count > 0, TryCast(_ListPropertyEditor.ListView.SelectedObjects(0), BankInformation), Nothing)
         If Not _BankInformation Is Nothing Then
 
             strConnection = String.Format(" User ID={0}; ", im.SQLUser)
@@ -334,6 +336,7 @@ Partial Public Class SQLImportsVC
                 Loop
 
             End If
+            _SQLConnection.Close()
             uow.CommitChanges()
             _WaitFormClass.FinalWork()
         End If
@@ -355,7 +358,7 @@ Partial Public Class SQLImportsVC
         Dim _Count As Long = 0
 
         Dim _ListPropertyEditor As ListPropertyEditor = CType(TryCast(View, DetailView).FindItem("LiquidAssets_Compensation"), ListPropertyEditor)
-        Dim _LiquidAsset As LiquidAssets = TryCast(_ListPropertyEditor.ListView.SelectedObjects(0), LiquidAssets)
+        Dim _LiquidAsset As LiquidAssets = If(_ListPropertyEditor.ListView.SelectedObjects.Count > 0, TryCast(_ListPropertyEditor.ListView.SelectedObjects(0), LiquidAssets), Nothing)
         If Not _LiquidAsset Is Nothing Then
 
             strConnection = String.Format(" User ID={0}; ", im.SQLUser)
@@ -428,6 +431,7 @@ Partial Public Class SQLImportsVC
                 Loop
 
             End If
+            _SQLConnection.Close()
             uow.CommitChanges()
             _WaitFormClass.FinalWork()
         End If
@@ -512,7 +516,6 @@ Partial Public Class SQLImportsVC
                         obj.Parent = parentobj
                     End If
                     obj.Save()
-                    _WaitFormClass.DoWork()
                     uow.CommitChanges()
                     ' DoEvents lets the window repaint while this loop runs on the UI thread.
                     System.Windows.Forms.Application.DoEvents()
@@ -521,7 +524,9 @@ Partial Public Class SQLImportsVC
 
             End If
         Catch ex As Exception
+            XtraMessageBox.Show(ex.Message)
         End Try
+        _SQLConnection.Close()
 
         _WaitFormClass.FinalWork()
         Exit Sub
@@ -532,7 +537,8 @@ Partial Public Class SQLImportsVC
     ''' </summary>
     Private Sub Import_Invoices_Business_Execute(ByVal sender As Object, ByVal e As DevExpress.ExpressApp.Actions.SimpleActionExecuteEventArgs) Handles Import_Invoices_Business.Execute
         ' Error 91 (object variable not set) and error 13 (type mismatch) resume at the next
-        ' statement. Any other error leaves the sub through L0 without calling FinalWork.
+        ' statement. Any other error leaves the sub through L0, which closes the connections,
+        ' calls FinalWork and shows the error.
         On Error GoTo L0
 
         Dim assist As DevExpress.ExpressApp.Xpo.XPObjectSpace = TryCast(Me.View.ObjectSpace, DevExpress.ExpressApp.Xpo.XPObjectSpace)
@@ -550,6 +556,7 @@ Partial Public Class SQLImportsVC
         Dim _SQLConnection As New SqlConnection(strConnection)
         Dim _SQLCommand As New SqlCommand()
         Dim _SQLCommand_1 As New SqlCommand()
+        Dim _SQLConnection_1 As New SqlConnection(strConnection)
 
         _Maximum = 0
 
@@ -588,6 +595,7 @@ Partial Public Class SQLImportsVC
             _WaitFormClass.Initwork(1, 1, _Maximum)
             Dim qq As InvoiceHeader
             Dim _SQLDataReader_1 As SqlDataReader
+            _SQLConnection_1.Open()
             Do While _SQLDataReader.Read
                 _WaitFormClass.DoWork()
                 ' A header is looked up by document number within the selected CustomersFrom, so
@@ -602,16 +610,17 @@ Partial Public Class SQLImportsVC
                 _SQLCommand_1.Parameters.Clear()
                 _SQLCommand_1.Parameters.AddWithValue("@Bizonylatszam", _SQLDataReader("Bizonylatszám"))
                 _SQLCommand_1.CommandTimeout = 60
-                _SQLCommand_1.Connection = _SQLConnection
+                _SQLCommand_1.Connection = _SQLConnection_1
                 _SQLCommand_1.CommandType = CommandType.Text
                 _SQLCommand_1.CommandText = strSQL
 
-                If _SQLConnection.State = ConnectionState.Open Then
+                If _SQLConnection_1.State = ConnectionState.Open Then
                     _SQLDataReader_1 = _SQLCommand_1.ExecuteReader(CommandBehavior.SingleResult)
 
                     Do While _SQLDataReader_1.Read
 
                     Loop
+                    _SQLDataReader_1.Close()
 
                 End If
 
@@ -619,15 +628,21 @@ Partial Public Class SQLImportsVC
 
         End If
 
+        _SQLConnection_1.Close()
+        _SQLConnection.Close()
         _WaitFormClass.FinalWork()
         Exit Sub
 L0:
-        If Err.Number = 91 Then
-            Resume Next
+        If Err.Number = 91 Or Err.Number = 13 Then Resume Next
+        Dim _ErrorText As String = Err.Description
+        If Not _SQLConnection_1 Is Nothing Then
+            _SQLConnection_1.Close()
         End If
-        If Err.Number = 13 Then
-            Resume Next
+        If Not _SQLConnection Is Nothing Then
+            _SQLConnection.Close()
         End If
+        _WaitFormClass.FinalWork()
+        XtraMessageBox.Show(_ErrorText)
     End Sub
     ''' <summary>
     ''' Copies the Költségviselő hierarchy into CostHolder by Name, following the same rules as the
@@ -709,7 +724,9 @@ L0:
 
             End If
         Catch ex As Exception
+            XtraMessageBox.Show(ex.Message)
         End Try
+        _SQLConnection.Close()
 
         _WaitFormClass.FinalWork()
 
