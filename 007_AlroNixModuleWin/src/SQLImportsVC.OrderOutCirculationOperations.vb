@@ -78,8 +78,9 @@ Partial Public Class SQLImportsVC
                 .Parameters.Clear()
                 ' Dates are sent as text. Format replaces "/" with the current culture's date
                 ' separator, and Replace turns dots back into slashes so the server always
-                ' receives yyyy/MM/dd.
-                .Parameters.AddWithValue("@DateTo", Replace(Format(obj.DateTo, "yyyy/MM/dd"), ".", "/"))
+                ' receives yyyy/MM/dd. DateTo is sent as the end of its day, so the records
+                ' of the last day are included.
+                .Parameters.AddWithValue("@DateTo", Replace(Format(obj.DateTo, "yyyy/MM/dd"), ".", "/") & " 23:59:59")
                 .Parameters.AddWithValue("@DateFrom", Replace(Format(obj.DateFrom, "yyyy/MM/dd"), ".", "/"))
                 sqlCnnHeadWait.Open()
 
@@ -112,7 +113,7 @@ Partial Public Class SQLImportsVC
                 .CommandType = CommandType.Text
                 .CommandText = sql
                 .Parameters.Clear()
-                .Parameters.AddWithValue("@DateTo", Replace(Format(obj.DateTo, "yyyy/MM/dd"), ".", "/"))
+                .Parameters.AddWithValue("@DateTo", Replace(Format(obj.DateTo, "yyyy/MM/dd"), ".", "/") & " 23:59:59")
                 .Parameters.AddWithValue("@DateFrom", Replace(Format(obj.DateFrom, "yyyy/MM/dd"), ".", "/"))
                 sqlCnnHeadWait.Open()
                 
@@ -136,6 +137,7 @@ Partial Public Class SQLImportsVC
                             ' existing header. FindObject's default search reads the database
                             ' only, which is why each header is committed before the next lookup.
                             oOHead = uow.FindObject(Of OrderOutHeader)(CriteriaOperator.Parse("CustomersOrder=? and DocumentNumber=?", oOrder, sqlDtrHeadWait("TömbSorszám")))
+                            Dim bNewHead As Boolean = oOHead Is Nothing
                             If oOHead Is Nothing Then
                                 oOHead = New OrderOutHeader(uow)
                             End If
@@ -170,9 +172,12 @@ Partial Public Class SQLImportsVC
                             ' 0.15. It is 0 when ÁrS is 0, which avoids division by zero.
                             sql = sql & "  Perc=isnull(case when ÁrS<>0 then round(AES/ÁrS ,4) end,0)  "
                             sql = sql & " from Rendelés_Lezárt"
-                            ' Rows are selected by customer and order number only, without the
-                            ' date and Megjött filters used for the header.
+                            ' Rows are selected by the header's group, with the same date and
+                            ' Megjött filters used for the header.
                             sql = sql & " Where Ügyfélszám=@CustomerNumber and RendSzám=@OrderNumber"
+                            sql = sql & " and case when ltrim(rtrim(isnull(TömbSorszám,'')))='' then 'BR-'+convert(varchar(10),RendSzám) else TömbSorszám end=@DocumentNumber"
+                            sql = sql & " and Megjött<Rendelt+Foglalt and Megjött>=0"
+                            sql = sql & " and  Time <=@DateTo and Time >=@DateFrom"
 
                             With sqlCmd
                                 .CommandTimeout = 60
@@ -183,15 +188,18 @@ Partial Public Class SQLImportsVC
                                 ' Both keys come from the current row of the header reader.
                                 .Parameters.AddWithValue("@CustomerNumber", sqlDtrHeadWait("Ügyfélszám"))
                                 .Parameters.AddWithValue("@OrderNumber", sqlDtrHeadWait("RendSzám"))
+                                .Parameters.AddWithValue("@DocumentNumber", sqlDtrHeadWait("TömbSorszám"))
+                                .Parameters.AddWithValue("@DateTo", Replace(Format(obj.DateTo, "yyyy/MM/dd"), ".", "/") & " 23:59:59")
+                                .Parameters.AddWithValue("@DateFrom", Replace(Format(obj.DateFrom, "yyyy/MM/dd"), ".", "/"))
                                 sqlCnn.Open()
 
-                                If sqlCnn.State = ConnectionState.Open Then
+                                ' Rows are read only for a new header; an existing header keeps
+                                ' the rows it already has.
+                                If sqlCnn.State = ConnectionState.Open AndAlso bNewHead Then
                                     sqlDtr = .ExecuteReader(CommandBehavior.SingleResult)
 
 
                                     While sqlDtr.Read()
-                                        ' Rows are always created new and attached to the found or
-                                        ' new header.
                                         oVTetel = New OrderOutRows(uow)
                                         oVTetel.DiscountPercent = sqlDtr("Perc")
                                         oVTetel.ListPriceDEV = sqlDtr("DÁrS")
@@ -213,6 +221,9 @@ Partial Public Class SQLImportsVC
         Catch ex As Exception
             ' Any error ends the whole import at the current row after showing its message.
             MsgBox(ex.Message)
+        Finally
+            sqlCnn.Close()
+            sqlCnnHeadWait.Close()
         End Try
         ' Placed after Try so that the progress display is closed on success and on error.
         _WaitFormClass.FinalWork()
@@ -325,10 +336,9 @@ Partial Public Class SQLImportsVC
                             oCirculation.Storage = oStorage
                             oCirculation.Products = oEntity
                             oCirculation.YearExecution = CLng(sqlDtr("YearExecution"))
-                            ' The month slot is assigned, while Total is added to, starting from
-                            ' the stored value if the record existed. For a new record, Month01=4
-                            ' and Month02=6 give Total=10. Month values outside 1 to 12 set
-                            ' nothing.
+                            ' The month slot is assigned, and Total is then set to the sum of the
+                            ' twelve months, so Month01=4 and Month02=6 give Total=10. Month
+                            ' values outside 1 to 12 set no month.
                             Select Case sqlDtr("MonthExecution")
                                 Case 1
                                     oCirculation.Month01 = sqlDtr("Mennyiség")
@@ -381,6 +391,7 @@ Partial Public Class SQLImportsVC
                                     oCirculation.Total += sqlDtr("Mennyiség")
 
                             End Select
+                            oCirculation.Total = oCirculation.Month01 + oCirculation.Month02 + oCirculation.Month03 + oCirculation.Month04 + oCirculation.Month05 + oCirculation.Month06 + oCirculation.Month07 + oCirculation.Month08 + oCirculation.Month09 + oCirculation.Month10 + oCirculation.Month11 + oCirculation.Month12
                             ' Committed per source row, so an error keeps all rows imported before
                             ' it.
                             uow.CommitChanges()
@@ -390,6 +401,8 @@ Partial Public Class SQLImportsVC
             End With
         Catch ex As Exception
             MsgBox(ex.Message)
+        Finally
+            sqlCnn.Close()
         End Try
         _WaitFormClass.FinalWork()
 
@@ -472,6 +485,8 @@ Partial Public Class SQLImportsVC
             End With
         Catch ex As Exception
             MsgBox(ex.Message)
+        Finally
+            sqlCnn.Close()
         End Try
         _WaitFormClass.FinalWork()
 
