@@ -144,9 +144,11 @@ Partial Public Class SQLImportsVC
                     t_OfferAskIn.ContactsPhone = t_Reader("Mark07")
                     t_OfferAskIn.ContactsEMail = t_Reader("Mark08")
                     t_OfferAskIn.JobNumberName = t_Reader("Mark09")
-                    ' Mark02 is text converted to a date on assignment; an empty or unparsable
-                    ' value throws, which ends the run.
-                    t_OfferAskIn.DateValid = t_Reader("Mark02")
+                    ' Mark02 is text converted to a date on assignment; an empty value leaves the
+                    ' date as it was, and an unparsable value throws, which ends the run.
+                    If t_Reader("Mark02").ToString <> "" Then
+                        t_OfferAskIn.DateValid = t_Reader("Mark02")
+                    End If
                     ' Text not in this list leaves the state as it was: the default for a new
                     ' offer, the previous value for an existing one.
                     Select Case t_Reader("Mark01")
@@ -177,6 +179,8 @@ Partial Public Class SQLImportsVC
             ' The catch is outside the row loop: the first failing row ends the whole run after a
             ' message, and FinalWork below still runs.
             MsgBox(ex.Message)
+        Finally
+            t_ConnectionSQL.Close()
         End Try
 
         _WaitFormClass.FinalWork()
@@ -268,6 +272,8 @@ Partial Public Class SQLImportsVC
 
         Catch ex As Exception
             MsgBox(ex.Message)
+        Finally
+            t_ConnectionSQL.Close()
         End Try
 
         _WaitFormClass.FinalWork()
@@ -378,6 +384,7 @@ Partial Public Class SQLImportsVC
                         ' The upsert key is customer plus document number, so the same MegbSzám
                         ' under two customers gives two headers.
                         t_OrderInHeader = t_UW.FindObject(Of OrderInHeader)(CriteriaOperator.Parse("Customers=? and DocumentNumber=?", t_Customers, t_Reader("MegbSzám")))
+                        Dim t_NewHeader As Boolean = t_OrderInHeader Is Nothing
                         If t_OrderInHeader Is Nothing Then
                             t_OrderInHeader = New OrderInHeader(t_UW)
                         End If
@@ -416,8 +423,11 @@ Partial Public Class SQLImportsVC
                         ' The order number is passed as a text parameter.
                         t_CommandHeader.Parameters.AddWithValue("@MegbSzam", t_Reader("MegbSzám").ToString)
 
-                        ' The line connection is opened and closed once per order.
-                        t_ConnectionSQLHeader.Open()
+                        ' The line connection is opened and closed once per newly created order;
+                        ' an existing order keeps the line items it already has.
+                        If t_NewHeader Then
+                            t_ConnectionSQLHeader.Open()
+                        End If
 
                         If t_ConnectionSQLHeader.State = ConnectionState.Open Then
                             t_ReaderHeader = t_CommandHeader.ExecuteReader(CommandBehavior.SingleResult)
@@ -452,6 +462,9 @@ Partial Public Class SQLImportsVC
 
         Catch ex As Exception
             MsgBox(ex.Message)
+        Finally
+            t_ConnectionSQLHeader.Close()
+            t_ConnectionSQL.Close()
         End Try
 
         _WaitFormClass.FinalWork()
@@ -554,15 +567,20 @@ Partial Public Class SQLImportsVC
                         t_Pricing.ShortName = t_Pricingname
                         t_Pricing.PartnerType = ePartnerType.eReceivables
 
-                        ' A price line is keyed by pricing plus product number, so a re-run
-                        ' updates PriceNetto in place.
-                        t_PricingFix = t_UW.FindObject(Of PricingFix)(CriteriaOperator.Parse("Pricing=? and Products.ProductNumber=?", t_Pricing, t_Reader("Cikkszám")))
+                        ' A price line is keyed by pricing plus product; a row whose product is not
+                        ' found uses the line without a product, so a re-run updates PriceNetto in place.
+                        t_Products = t_UW.FindObject(Of Products)(CriteriaOperator.Parse("ProductNumber=?", t_Reader("Cikkszám")))
+                        If t_Products Is Nothing Then
+                            t_PricingFix = t_UW.FindObject(Of PricingFix)(CriteriaOperator.Parse("Pricing=? and Products Is Null", t_Pricing))
+                        Else
+                            t_PricingFix = t_UW.FindObject(Of PricingFix)(CriteriaOperator.Parse("Pricing=? and Products=?", t_Pricing, t_Products))
+                        End If
                         If t_PricingFix Is Nothing Then
                             t_PricingFix = New PricingFix(t_UW)
                         End If
                         t_PricingFix.Pricing = t_Pricing
                         t_PricingFix.CurrencyName = t_UW.FindObject(Of CurrencyName)(CriteriaOperator.Parse("ShortName=?", t_Reader("Devizanem")))
-                        t_PricingFix.Products = t_UW.FindObject(Of Products)(CriteriaOperator.Parse("ProductNumber=?", t_Reader("Cikkszám")))
+                        t_PricingFix.Products = t_Products
                         ' HUF rows take the forint price and all others the currency price, so
                         ' PriceNetto is in the currency set just above.
                         If t_Reader("Devizanem") = "HUF" Then
@@ -580,6 +598,8 @@ Partial Public Class SQLImportsVC
 
         Catch ex As Exception
             MsgBox(ex.Message)
+        Finally
+            t_ConnectionSQL.Close()
         End Try
 
         _WaitFormClass.FinalWork()
