@@ -145,10 +145,13 @@ Public Class SendMailVC
             ' The temp file has a fixed name, so every run overwrites the previous PDF.
             Dim fileName As String = Path.GetTempPath & "Ajánlat.pdf"
             Dim fs As FileStream = New FileStream(fileName, FileMode.Create)
-            _RichEditControl.ExportToPdf(fs)
-            ' The write stream is closed before the file is reopened for reading. This way
-            ' LoadFromStream receives the complete, flushed PDF from its first byte.
-            fs.Close()
+            Try
+                _RichEditControl.ExportToPdf(fs)
+            Finally
+                ' The write stream is closed before the file is reopened for reading. This way
+                ' LoadFromStream receives the complete, flushed PDF from its first byte.
+                fs.Close()
+            End Try
             fs = New FileStream(fileName, FileMode.Open, FileAccess.Read)
             Dim _StreamReader1 As New StreamReader(fs)
             fs.Seek(0, SeekOrigin.Begin)
@@ -225,8 +228,11 @@ Public Class SendMailVC
 
             Dim fileName As String = Path.GetTempPath & "Ügyvédi segédlet.pdf"
             Dim fs As FileStream = New FileStream(fileName, FileMode.Create)
-            _XafReport.ExportToPdf(fs)
-            fs.Close()
+            Try
+                _XafReport.ExportToPdf(fs)
+            Finally
+                fs.Close()
+            End Try
             fs = New FileStream(fileName, FileMode.Open, FileAccess.Read)
             Dim _StreamReader1 As New StreamReader(fs)
             fs.Seek(0, SeekOrigin.Begin)
