@@ -28,7 +28,7 @@ Public Class SetUnitPrice_PopUp
             Return _ImmovablesCostRecordMainGroup
         End Get
         Set(value As ImmovablesCostRecordMainGroup)
-            SetPropertyValue("ImmovablesCostRecordMainGroup", _ImmovablesCostRecordMainGroup, value)
+            SetPropertyValue("ImmovablesCostRecordExcelMainGroup", _ImmovablesCostRecordMainGroup, value)
         End Set
     End Property
     Private _ImmovablesCostRecordGroup As ImmovablesCostRecordGroup
