@@ -48,7 +48,7 @@ Partial Public Class StorageOperation_VC
         Dim os As XPObjectSpace = TryCast(View.ObjectSpace, XPObjectSpace)
         ' All changes go through this separate unit of work on the view's data layer, not the
         ' view's object space, and each CommitChanges below saves one stage on its own.
-        Dim uow As New UnitOfWork(os.Session.DataLayer)
+        Using uow As New UnitOfWork(os.Session.DataLayer)
 
         Dim __colStorageOutHeader As XPCollection(Of StorageOutHeader) = New XPCollection(Of StorageOutHeader)(uow)
         Dim __colStorageOutRows As XPCollection(Of StorageOutRows) = New XPCollection(Of StorageOutRows)(uow)
@@ -98,6 +98,10 @@ Partial Public Class StorageOperation_VC
         uow.Delete(__colDeliveryNoteOutRows)
         _WaitFormClass.DoWork()
         uow.Delete(__colStorageComputedLocations)
+        _WaitFormClass.DoWork()
+        uow.Delete(__colStoragePDACollectionHeader)
+        _WaitFormClass.DoWork()
+        uow.Delete(__colStoragePDACollectionRows)
         _WaitFormClass.FinalWork()
         uow.CommitChanges()
 
@@ -129,7 +133,7 @@ Partial Public Class StorageOperation_VC
             ' The planned quantity is between 1 and 999.
             __StorageINRow.QTT_Will = rnd.Next(1, 1000)
             __StorageINRow.RowIndex = __StorageINHeader.StorageInRows.Count
-            Dim _StorageComputed As StorageComputed = uow.FindObject(Of StorageComputed)(CriteriaOperator.Parse("Products=? and Storage=?", __StorageINRow.Products, __StorageOutBase))
+            Dim _StorageComputed As StorageComputed = uow.FindObject(Of StorageComputed)(PersistentCriteriaEvaluationBehavior.InTransaction, CriteriaOperator.Parse("Products=? and Storage=?", __StorageINRow.Products, __StorageOutBase))
 
             If _StorageComputed Is Nothing Then
                 _StorageComputed = New StorageComputed(uow)
@@ -220,6 +224,8 @@ Partial Public Class StorageOperation_VC
         _StorageOutHeader.StorageMoveType = uow.FindObject(Of StorageMoveType)(CriteriaOperator.Parse("Storage=? AND MoveType=?", _StorageOutHeader.Storage, eMoveType.InventoryOUT))
 
         uow.CommitChanges()
+
+        End Using
 
     End Sub
 
