@@ -21,6 +21,7 @@ Public Class TrialBalanceVC
     Dim InBold As Boolean = False
     Dim CurrentRowHandle As Integer = -1
     Dim LastRowHandle As Integer = -1
+    Dim BoldFont As Font = Nothing
 
     <System.Diagnostics.DebuggerNonUserCode()> _
     Public Sub New(ByVal Container As System.ComponentModel.IContainer)
@@ -38,6 +39,10 @@ Public Class TrialBalanceVC
     Protected Overrides Sub Dispose(ByVal disposing As Boolean)
         If disposing AndAlso (Not components Is Nothing) Then
             components.Dispose()
+        End If
+        If disposing AndAlso BoldFont IsNot Nothing Then
+            BoldFont.Dispose()
+            BoldFont = Nothing
         End If
         MyBase.Dispose(disposing)
     End Sub
@@ -94,7 +99,8 @@ Public Class TrialBalanceVC
             End If
         End If
         If InBold Then
-            e.Appearance.Font = New Font(e.Appearance.Font, FontStyle.Bold)
+            If BoldFont Is Nothing Then BoldFont = New Font(e.Appearance.Font, FontStyle.Bold)
+            e.Appearance.Font = BoldFont
         End If
     End Sub
 
