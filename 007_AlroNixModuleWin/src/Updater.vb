@@ -19,17 +19,19 @@ Public Class Updater
     Public Overrides Sub UpdateDatabaseAfterUpdateSchema()
         MyBase.UpdateDatabaseAfterUpdateSchema()
 
-        Dim mXLSFD As FileData = ObjectSpace.CreateObject(Of FileData)()
+        Dim mXLSFD As FileData
         Dim mXLSIMports As XLSImports
-        ' The path is relative to the working directory; a missing file throws and stops the
-        ' update.
-        Dim mFileStream As IO.FileStream = IO.File.OpenRead("Excels\XLSImports.xlsx")
         ' Oid=Oid matches any record; False searches only saved data, not objects created in
         ' this update.
         mXLSIMports = ObjectSpace.FindObject(Of XLSImports)(CriteriaOperator.Parse("Oid=Oid"), False)
         If (mXLSIMports Is Nothing) Then
             mXLSIMports = ObjectSpace.CreateObject(Of XLSImports)()
-            mXLSFD.LoadFromStream("XLSImports.xlsx", mFileStream)
+            mXLSFD = ObjectSpace.CreateObject(Of FileData)()
+            ' The path is relative to the working directory; a missing file throws and stops the
+            ' update.
+            Using mFileStream As IO.FileStream = IO.File.OpenRead("Excels\XLSImports.xlsx")
+                mXLSFD.LoadFromStream("XLSImports.xlsx", mFileStream)
+            End Using
             mXLSIMports.XLSFileName = mXLSFD
             mXLSIMports.Save()
         End If
