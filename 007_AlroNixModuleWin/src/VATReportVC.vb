@@ -65,10 +65,10 @@ Partial Public Class VATReportVC
             If String.IsNullOrEmpty(_VATReportGroupCustomers2M.Customers.VATNumber) Then
                 If String.IsNullOrEmpty(_errorString) Then
                     _errorString = "Hiányzó adószám(ok)!" & vbNewLine
-                    _errorString = _errorString & "2 millió ÁFA érték feletti partnerek lap:"
-                    _errorString = _errorString & _VATReportGroupCustomers2M.Customers.FullName
+                    _errorString = _errorString & "2 millió ÁFA érték feletti partnerek lap:" & vbNewLine
+                    _errorString = _errorString & _VATReportGroupCustomers2M.Customers.FullName & vbNewLine
                 Else
-                    _errorString = _errorString & _VATReportGroupCustomers2M.Customers.FullName
+                    _errorString = _errorString & _VATReportGroupCustomers2M.Customers.FullName & vbNewLine
                 End If
             End If
         Next
@@ -159,11 +159,12 @@ Partial Public Class VATReportVC
     ''' <summary>
     ''' Writes one "nyomtatvanyok" root holding the "65A" main form, followed by one "65M" form for
     ''' each distinct customer of VATReportGroupCustomers2M. The file at _FileName65 is created or
-    ''' replaced. Exceptions are not caught here, so missing data such as a null VAT number or a
-    ''' short bank account stops the export.
+    ''' replaced. Exceptions are not caught here, so missing data such as a null VAT number or an
+    ''' empty bank account number stops the export; the writer is closed either way.
     ''' </summary>
     Private Sub Create65XML(ByVal _ocur As XPObjectSpace, ByVal _FileName65 As String, ByVal _VATReport As VATReport)
         Dim _XmlTextWriter As New XmlTextWriter(_FileName65, System.Text.Encoding.UTF8)
+        Try
         _XmlTextWriter.WriteStartDocument()
         _XmlTextWriter.Formatting = System.Xml.Formatting.Indented
         _XmlTextWriter.WriteStartElement("nyomtatvanyok")
@@ -247,12 +248,12 @@ Partial Public Class VATReportVC
         UploadField(_XmlTextWriter, "0A0001F002A", _VATReport.DateTo.Year.ToString() & _VATReport.DateTo.Month.ToString("00") & _VATReport.DateTo.Day.ToString("00"))
         If _VATReport.CustomersFrom.DefaultCustomerBankAccounts IsNot Nothing Then
             ' AccountNumber is split on dashes with empty parts dropped. For example,
-            ' "11111111-22222222-33333333" gives G001A "11111111" and G002A "2222222233333333". At
-            ' least three parts are required, or _BankAccount(2) throws. Parts after the third are
+            ' "11111111-22222222-33333333" gives G001A "11111111" and G002A "2222222233333333". With
+            ' two parts, G002A holds the second part alone. Parts after the third are
             ' not written.
             Dim _BankAccount() As String = _VATReport.CustomersFrom.DefaultCustomerBankAccounts.AccountNumber.Split(New Char() {"-"c}, StringSplitOptions.RemoveEmptyEntries)
             UploadField(_XmlTextWriter, "0A0001G001A", _BankAccount(0))
-            UploadField(_XmlTextWriter, "0A0001G002A", _BankAccount(1) & _BankAccount(2))
+            UploadField(_XmlTextWriter, "0A0001G002A", String.Join("", _BankAccount, 1, Math.Min(2, _BankAccount.Length - 1)))
             UploadField(_XmlTextWriter, "0A0001G003A", _VATReport.CustomersFrom.DefaultCustomerBankAccounts.ShortName)
         End If
         UploadField(_XmlTextWriter, "0A0001I001A", _VATReport.CustomersFrom.Address1.City.ToString())
@@ -557,8 +558,7 @@ Partial Public Class VATReportVC
                 _XmlTextWriter.WriteEndElement()
                 _XmlTextWriter.WriteStartElement("azonosito")
                 ' This line has no null guard, unlike the C006A field below. The create action
-                ' rejects empty partner numbers before calling this method, but the check action
-                ' calls it without that test.
+                ' rejects empty partner numbers before calling this method.
                 _XmlTextWriter.WriteString(_Customers.VATNumber.Replace("-", ""))
                 _XmlTextWriter.WriteEndElement()
                 _XmlTextWriter.WriteEndElement()
@@ -686,20 +686,22 @@ Partial Public Class VATReportVC
         End If
         _XmlTextWriter.WriteEndElement()
         _XmlTextWriter.Flush()
-        _XmlTextWriter.Close()
+        Finally
+            _XmlTextWriter.Close()
+        End Try
     End Sub
 
     ''' <summary>
     ''' Writes the same envelope as Create65XML, but with a different header hash and program
     ''' version, address fields, and page counts for the 07 and 08 sheets. Main-sheet amounts come
     ''' from the XML65A field IDs configured on each VAT. The 07 rows use the "0L" prefix and the 08
-    ''' rows "0M", with their totals on the "0E" sheet. Only the open-in-program path calls this
-    ''' method.
+    ''' rows "0M", with their totals on the "0E" sheet. The open-in-program path and the check
+    ''' action call this method.
     ''' </summary>
     Private Sub Create1465XML(ByVal _ocur As XPObjectSpace, ByVal _FileName65 As String, ByVal _VATReport As VATReport)
         ' With On Error Resume Next, any statement that throws is skipped and execution continues
-        ' with the next one. This covers a missing address, a bank account with fewer than three
-        ' parts, a null VAT number and so on. The method then returns normally with those fields,
+        ' with the next one. This covers a missing address, an empty bank account number, a null
+        ' VAT number and so on. The method then returns normally with those fields,
         ' or even closing elements, left out of the file.
         On Error Resume Next
         Dim _XmlTextWriter As New XmlTextWriter(_FileName65, System.Text.Encoding.UTF8)
@@ -810,7 +812,7 @@ Partial Public Class VATReportVC
         If _VATReport.CustomersFrom.DefaultCustomerBankAccounts IsNot Nothing Then
             Dim _BankAccount() As String = _VATReport.CustomersFrom.DefaultCustomerBankAccounts.AccountNumber.Split(New Char() {"-"c}, StringSplitOptions.RemoveEmptyEntries)
             UploadField(_XmlTextWriter, "0A0001G001A", _BankAccount(0))
-            UploadField(_XmlTextWriter, "0A0001G002A", _BankAccount(1) & _BankAccount(2))
+            UploadField(_XmlTextWriter, "0A0001G002A", String.Join("", _BankAccount, 1, Math.Min(2, _BankAccount.Length - 1)))
             UploadField(_XmlTextWriter, "0A0001G003A", _VATReport.CustomersFrom.DefaultCustomerBankAccounts.ShortName)
         End If
         UploadField(_XmlTextWriter, "0A0001I001A", _VATReport.CustomersFrom.Address1.City.ToString())
@@ -1009,11 +1011,10 @@ Partial Public Class VATReportVC
             Next
         Next
         For Each _NAVCode In _NAVCodes
-            ' CLng rounds a half to the nearest even number. For example, 2500 / 1000 = 2.5
-            ' becomes 2 and 3500 / 1000 = 3.5 becomes 4, where the Math.Round calls with
-            ' MidpointRounding.AwayFromZero used elsewhere give 3 and 4. Every collected field ID
+            ' Amounts are rounded half away from zero, as elsewhere. For example, 2500 / 1000 = 2.5
+            ' becomes 3 and 3500 / 1000 = 3.5 becomes 4. Every collected field ID
             ' is written, as "0" when no group added to it.
-            UploadField(_XmlTextWriter, _NAVCode.VATCode, CStr(CLng(_NAVCode.VATValue / 1000)))
+            UploadField(_XmlTextWriter, _NAVCode.VATCode, CStr(CLng(Math.Round(_NAVCode.VATValue / 1000, 0, MidpointRounding.AwayFromZero))))
         Next
 
         _XmlTextWriter.WriteComment("01-02 lap")
@@ -1334,10 +1335,9 @@ Partial Public Class VATReportVC
             If File.Exists(_xmlFileName) Then File.Delete(_xmlFileName)
             If File.Exists(_resultFileName) Then File.Delete(_resultFileName)
 
-            ' The check always builds the file with Create65XML, while the open path of the create
-            ' action builds it with Create1465XML, so the file that is checked and the file that
-            ' is opened in the form program come from different routines with different field IDs.
-            Create65XML(os, _xmlFileName, _VATReport)
+            ' The check builds the file with Create1465XML, the same routine the open path of the
+            ' create action uses, so the file that is checked is the file opened in the form program.
+            Create1465XML(os, _xmlFileName, _VATReport)
 
             myProcess = New Process()
             With myProcess.StartInfo
