@@ -93,7 +93,7 @@ Public Class GLRowsVC
         If e.Column.FieldName = "CurrencyRate2" Then
             Dim objectSpace As DevExpress.ExpressApp.Xpo.XPObjectSpace = TryCast(View.ObjectSpace, DevExpress.ExpressApp.Xpo.XPObjectSpace)
             Using _Myuow As DevExpress.Xpo.UnitOfWork = New DevExpress.Xpo.UnitOfWork(objectSpace.Session.DataLayer)
-            Dim MyRowObj As GLRows = View.SelectedObjects(0)
+            Dim MyRowObj As GLRows = TryCast(CType(sender, DevExpress.XtraGrid.Views.Base.ColumnView).GetRow(e.RowHandle), GLRows)
             If MyRowObj IsNot Nothing Then
                 ' Amounts are rounded to 2 decimals with ties away from zero, e.g. 10 × 4.12345 =
                 ' 41.2345 → 41.23, and 0.125 → 0.13.

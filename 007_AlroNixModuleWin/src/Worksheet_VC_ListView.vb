@@ -123,14 +123,14 @@ Public Class Worksheet_VC_ListView
 
             If _NestedFrame IsNot Nothing Then
                 Dim View As View = _NestedFrame.View
-                ' The first selected row is taken as the row whose cell changed.
-                Dim currentObject As Worksheet_CostRows = TryCast(View.SelectedObjects(0), Worksheet_CostRows)
-                ' A row sum is recomputed only when its own price column was edited, for example
-                ' 120 × 3 = 360.
-                If e.Column.FieldName = "FinalPriceHUF_Out" Then
+                ' The row whose cell changed is taken from the grid by its row handle.
+                Dim currentObject As Worksheet_CostRows = TryCast(CType(sender, ColumnView).GetRow(e.RowHandle), Worksheet_CostRows)
+                ' A row sum is recomputed when its own price column or the quantity was edited,
+                ' for example 120 × 3 = 360.
+                If e.Column.FieldName = "FinalPriceHUF_Out" OrElse e.Column.FieldName = "QTT" Then
                     currentObject.SumPriceHUF_Out = currentObject.FinalPriceHUF_Out * currentObject.QTT
                 End If
-                If e.Column.FieldName = "FinalPriceDEV_Out" Then
+                If e.Column.FieldName = "FinalPriceDEV_Out" OrElse e.Column.FieldName = "QTT" Then
                     currentObject.SumPriceDEV_Out = currentObject.FinalPriceDEV_Out * currentObject.QTT
                 End If
                 ' The header currency decides which price pair drives the margin. A non-HUF header
