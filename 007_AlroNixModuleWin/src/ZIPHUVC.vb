@@ -132,7 +132,7 @@ Partial Public Class ZIPHUVC
             System.Windows.Forms.Application.DoEvents()
             ' Matches on all three fields, so one zip listed with a different city or county gets
             ' its own record.
-            Dim ZH As ZIPHU = os.FindObject(Of ZIPHU)(CriteriaOperator.Parse("Zip=? AND City=? AND County=?", ZIPArr(i), CityArr(i), CountyArr(i)))
+            Dim ZH As ZIPHU = os.FindObject(Of ZIPHU)(CriteriaOperator.Parse("Zip=? AND City=? AND County=?", ZIPArr(i), CityArr(i), CountyArr(i)), True)
             If ZH Is Nothing Then
                 ZH = os.CreateObject(Of ZIPHU)()
                 With ZH
@@ -157,5 +157,6 @@ Partial Public Class ZIPHUVC
         _WaitFormClass.FinalWork()
         ' A single commit, so nothing is stored until every row is processed.
         os.CommitChanges()
+        os.Dispose()
     End Sub
 End Class
