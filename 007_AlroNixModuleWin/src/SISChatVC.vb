@@ -74,6 +74,7 @@ Public Class SISChatVC
         If ChatTimerCore IsNot Nothing Then
 
             RemoveHandler ChatTimerCore.Tick, AddressOf Me.ChatTimerCore_Tick
+            ChatTimerCore.Dispose()
         End If
 
     End Sub
