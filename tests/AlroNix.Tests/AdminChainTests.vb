@@ -312,6 +312,34 @@ Public Class AdminChainTests
     End Sub
 
     <Fact>
+    Public Sub ListViewModelManagerStoresAListsColumnsInTheModelOfAUserWhoseModelHasNoViewsYet()
+        Dim name As String = NewModelManager()
+        Dim target As String = NewName()
+        Using app = LoggedOnApplication(), os = TestDatabase.NewObjectSpace(app)
+            Dim store = os.CreateObject(Of XmlStore)() ' the user's own model, in the database, holds nothing of views yet
+            store.User = os.CreateObject(Of XmlUser)()
+            store.User.User = os.CreateObject(Of User)()
+            store.User.User.UserName = target
+            store.User.User.SetPassword("pw")
+            store.XmlData = "<Application />"
+            os.CommitChanges()
+        End Using
+        Using app = LoggedOnApplication(name), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            CurrencyColumn(app, window).Width = 321 ' the manager widens a column and stores it in that user's model
+            Assert.True(AcceptPopup(Of AlroNix.Module.Win.ListViewModelManagerVC)(app, window, "aManageListViewModel", Sub(v)
+                                                                                                                     Dim c = CType(v.CurrentObject, AlroNix.Module.Win.ListViewCustomization)
+                                                                                                                     c.eEditMode = AlroNix.Module.Win.eEditMode.eUserXML
+                                                                                                                     c.SQLType = eSQLType.MySQL
+                                                                                                                     c.SQLServer = "127.0.0.1" : c.SQLUser = "root" : c.SQLPassword = "" : c.SQLDatabase = "alronix_test" ' the test database
+                                                                                                                     c.User = v.ObjectSpace.FindObject(Of User)(CriteriaOperator.Parse("UserName = ?", target))
+                                                                                                                 End Sub))
+        End Using
+        Using app = LoggedOnApplication(target), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Assert.Equal(321, CurrencyColumn(app, window).Width)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub AColumnTheUserWidensInAListOfTheMainWindowComesBackAtTheUsersNextLogon()
         Dim name As String = NewModelManager()
         Using app = LoggedOnApplication(name), window As New Window(app, TemplateContext.ApplicationWindow, True), form As New DevExpress.ExpressApp.Win.MainForm(app, window)

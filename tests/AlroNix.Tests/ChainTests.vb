@@ -212,6 +212,60 @@ Public Class ChainTests
     End Sub
 
     <Fact>
+    Public Sub OfferOutWithoutContactIsMailedOnceItHasOne()
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim offer = NewOfferOut(os)
+            With offer ' a final offer whose contact is missing
+                .IsEditable = False
+                .DocumentNumber = .Customers.FullName
+                .OfferOutParameters.ReportData = New DevExpress.Persistent.BaseImpl.ReportData(os.Session) With {.Name = offer.DocumentNumber}
+            End With
+            os.CommitChanges()
+            window.SetView(app.CreateDetailView(os, "OfferOutHeader_DetailView", True, offer))
+            Dim print = window.GetController(Of AlroNix.Module.Win.OffersOutPrintVC)()
+            print.aOfferOutPrintChoice.SelectedItem = print.aOfferOutPrintChoice.Items(0)
+            Dim opened As View = Nothing
+            AddHandler print.Actions("aOfferOutSendMailDeatil").Executed, Sub(s, e) opened = e.ShowViewParameters.CreatedView
+            ' no contact yet: the mailing stops with a message; with the contact added it goes
+            Run(Of AlroNix.Module.Win.OffersOutPrintVC)(window, window.View, "aOfferOutSendMailDeatil")
+            Assert.Single(dialogs.Messages)
+            dialogs.Messages.Clear()
+            Dim contact = os.CreateObject(Of Contacts)()
+            contact.Customers = offer.Customers
+            contact.Email = offer.DocumentNumber & "@customer.example"
+            offer.Contact = contact
+            Run(Of AlroNix.Module.Win.OffersOutPrintVC)(window, window.View, "aOfferOutSendMailDeatil")
+            Assert.Empty(dialogs.Messages)
+            Assert.Equal(offer.Contact.Email, CType(opened.CurrentObject, AlroNix.Module.Win.OutlookEMail).Recipients)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub OfferOutRowsWithBracesInsertedIntoTheOfferTextKeepThem()
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim offer = NewOfferOut(os)
+            ' the header complete, so its document tab shows
+            Dim contact = os.CreateObject(Of Contacts)()
+            contact.Customers = offer.Customers
+            offer.Contact = contact
+            offer.PaymentOption = os.CreateObject(Of PaymentOption)()
+            Dim row = os.CreateObject(Of OfferOutRows)()
+            row.OfferOutHeader = offer
+            row.ShortName = "Cable {2 m}"
+            os.CommitChanges()
+            Dim view = app.CreateDetailView(os, "OfferOutHeader_DetailView", True, offer)
+            window.SetView(view)
+            DevExpress.ExpressApp.Win.WinViews.CreateViewControl(view, CType(app.ShowViewStrategy, DevExpress.ExpressApp.Win.WinShowViewStrategy))
+            Run(Of AlroNix.Module.Win.OfferOutVC)(window, view, "aInsertGridToRTFCurrentPos_OfferOut")
+            Using text As New DevExpress.XtraRichEdit.RichEditControl With {.RtfText = offer.DocumentBody}
+                Assert.Contains("Cable {2 m}", text.Text)
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub SalesChain_OfferOutWithTwoRowsIsOrderedThenIssuedDeliveredAndInvoiced()
         Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
             Dim stocked As New List(Of Products)
@@ -572,6 +626,35 @@ Public Class ChainTests
                 Dim rows = New XPCollection(Of VATReportDetail)(check.Session, CriteriaOperator.Parse("VATReport.Oid=?", report.Oid))
                 Assert.Equal({270.0, 2700.0}, rows.Select(Function(r) r.AmountVATIn).OrderBy(Function(a) a).ToArray())
             End Using
+        End Using
+    End Sub
+
+    ''' <summary>With the form program set, the check hands it the very file the create action opens in it, a 16-digit account whole in it.</summary>
+    <Fact>
+    Public Sub VATReportCheckHandsTheFormProgramTheFileTheCreateActionOpens()
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            CType(app.Model.Options, IModelOptionsExtender).NAVProgramPath = "/bin/true"
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim report = os.CreateObject(Of VATReport)()
+            report.ShortName = NewName()
+            report.CustomersFrom = os.CreateObject(Of CustomersFrom)()
+            report.CustomersFrom.FullName = report.ShortName
+            report.CustomersFrom.VATNumber = "12345678-1-12"
+            Dim account = os.CreateObject(Of CustomerBankAccounts)()
+            account.Customers = report.CustomersFrom
+            account.AccountNumber = "11111111-22222222"
+            account.IsDefault = True
+            report.DateFrom = New Date(2026, 3, 1)
+            report.DateTo = New Date(2026, 3, 31)
+            report.DateVAT = report.DateTo
+            os.CommitChanges()
+            Dim view = app.CreateDetailView(os, "VATReport_DetailView", True, report)
+            Dim file = IO.Path.Combine(IO.Path.GetTempPath(), report.ShortName & ".xml")
+            Run(Of VATReportVC)(window, view, "aVATReport_Create65XML")
+            Dim opened = IO.File.ReadAllText(file)
+            Run(Of VATReportVC)(window, view, "aVATReport_Check65XML")
+            Assert.Equal(opened, IO.File.ReadAllText(file))
+            Assert.Contains("<mezo eazon=""0A0001G002A"">22222222</mezo>", opened)
         End Using
     End Sub
 

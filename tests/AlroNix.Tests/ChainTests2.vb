@@ -428,6 +428,43 @@ Public Class ChainTests2
         End Using
     End Sub
     <Fact>
+    Public Sub CostRowPriceTypedWithTwoRowsSelectedRecomputesTheEditedRow()
+        Using app = TestDatabase.UpdatedApplication()
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim sheet = os.CreateObject(Of WorkSheet_Header)()
+            sheet.CurrencyName = os.FindObject(Of CurrencyName)(CriteriaOperator.Parse("ShortName='HUF'"))
+            For i = 1 To 2
+                Dim row = os.CreateObject(Of Worksheet_CostRows)()
+                row.ShortName = "row" & i
+                row.QTT = 3
+                row.FinalPriceHUF_In = 60
+                row.FinalPriceHUF_Out = 100
+                row.SumPriceHUF_Out = 300
+                sheet.Worksheet_CostRows.Add(row)
+            Next
+            os.CommitChanges()
+            Dim view = app.CreateDetailView(os, "WorkSheet_Header_DetailView", True, sheet)
+            Show(app, view)
+            Using form As New System.Windows.Forms.Form With {.Width = 900, .Height = 700}
+                form.Controls.Add(CType(DevExpress.ExpressApp.Win.WinViews.CreateViewControl(view, CType(app.ShowViewStrategy, DevExpress.ExpressApp.Win.WinShowViewStrategy)), System.Windows.Forms.Control))
+                form.Show()
+                System.Windows.Forms.Application.DoEvents()
+                Dim costRows = CType(view.FindItem("Worksheet_CostRows"), DevExpress.ExpressApp.Editors.ListPropertyEditor).ListView
+                Dim table = CType(CType(costRows.Editor, DevExpress.ExpressApp.Win.Editors.GridListEditor).Grid, System.Windows.Forms.Control).Controls.OfType(Of System.Windows.Forms.DataGridView)().Single()
+                Dim price = table.Columns.Cast(Of System.Windows.Forms.DataGridViewColumn)().Single(Function(c) CType(c.Tag, DevExpress.XtraGrid.Columns.GridColumn).FieldName = "FinalPriceHUF_Out")
+                ' both rows selected, the price of the second typed in
+                table.SelectAll()
+                table.Rows.Cast(Of System.Windows.Forms.DataGridViewRow)().Single(Function(r) CType(r.Tag, Worksheet_CostRows).ShortName = "row2").Cells(price.Index).Value = "150"
+            End Using
+            Using check = TestDatabase.NewObjectSpace(app)
+                Dim rows = check.GetObjectByKey(Of WorkSheet_Header)(sheet.Oid).Worksheet_CostRows.Cast(Of Worksheet_CostRows)().OrderBy(Function(r) r.ShortName).ToList()
+                Assert.Equal({300.0, 450.0}, rows.Select(Function(r) r.SumPriceHUF_Out))
+                Assert.Equal(270.0, rows(1).DifferentHUF)
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub OnlyAClosedWorkSheetIsOfferedForReopeningInTheManageList()
         Using app = TestDatabase.UpdatedApplication()
             Dim os = TestDatabase.NewObjectSpace(app)

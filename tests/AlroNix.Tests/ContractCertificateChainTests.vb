@@ -306,4 +306,19 @@ Public Class ContractCertificateChainTests
             End Try
         End Using
     End Sub
+
+    <Fact>
+    Public Sub ResetStorageForTest_KeepsOneStockRecordPerProductAndEmptiesThePDACollections()
+        Using app = LoggedOnApplication(), os = TestDatabase.NewObjectSpace(app)
+            Dim pda = os.CreateObject(Of StoragePDACollectionHeader)()
+            pda.StoragePDAParameters = os.CreateObject(Of StoragePDAParameters)()
+            pda.StoragePDAParameters.NumberGenerator = Generator(os, "P" & Guid.NewGuid().ToString("N").Substring(0, 8))
+            os.CommitChanges()
+        End Using
+        ResetStorageForTest_ReplacesTheStorageDocumentsWithFiveStorageInsOfTheDefaultCompanysStorage()
+        Using app = LoggedOnApplication(), check = TestDatabase.NewObjectSpace(app)
+            Assert.Empty(check.GetObjects(Of StoragePDACollectionHeader)(Nothing))
+            Assert.All(check.GetObjects(Of StorageComputed)(Nothing).GroupBy(Function(c) c.Products.Oid), Sub(g) Assert.Single(g))
+        End Using
+    End Sub
 End Class

@@ -426,4 +426,43 @@ Public Class CrmChainTests
             End Using
         End Using
     End Sub
+
+    ''' <summary>
+    ''' Received mails of the inbox list put to a CRM lead through its popup (OutlookEmailVC): a run that
+    ''' stops with its message (the estate target without an estate lead) leaves nothing behind, and the
+    ''' next run takes the mail selected then.
+    ''' </summary>
+    <Fact>
+    Public Sub AMailPutToALeadAfterAStoppedRunIsTheOneSelected()
+        Using app = TestDatabase.LoggedOnApplication()
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim user = os.GetObjectByKey(Of DevExpress.Persistent.BaseImpl.User)(os.GetKeyValue(SecuritySystem.CurrentUser))
+            user.Email = "admin@alronix.test"
+            Dim lead = os.CreateObject(Of CRM_Leads)()
+            lead.LastName = NewName()
+            Dim mails = {"anna", "bela"}.Select(Function(sender)
+                                                     Dim mail = os.CreateObject(Of AlroNix.Module.Win.OutlookEMailIn)()
+                                                     mail.SenderEmailAddress = sender & "@example.org"
+                                                     mail.ReceiverEmailAdress = user.Email
+                                                     Return mail
+                                                 End Function).ToArray()
+            os.CommitChanges()
+            Dim list = app.CreateListView(os, "OutlookEMailIn_ListView", True)
+            Dim window = Show(app, list)
+            Dim messages = TestDatabase.Dialogs.Messages.Count
+            For Each target In {AlroNix.Module.Win.eEmailTo.eCRMEstate, AlroNix.Module.Win.eEmailTo.eCRM}
+                list.SetSelection({mails(If(target = AlroNix.Module.Win.eEmailTo.eCRM, 1, 0))})
+                AcceptPopup(Of AlroNix.Module.Win.OutlookEmailVC)(app, window, "aEmailIn_To_CRMLeads",
+                    Sub(v)
+                        CType(v.CurrentObject, AlroNix.Module.Win.OutlookEmailIn_To_CRMLeads).EmailTo = target
+                        CType(v.CurrentObject, AlroNix.Module.Win.OutlookEmailIn_To_CRMLeads).CRM_Leads = v.ObjectSpace.GetObject(lead)
+                    End Sub)
+            Next
+            Assert.Contains("ingatlan", String.Join("|", TestDatabase.Dialogs.Messages.Skip(messages)))
+            Using check = TestDatabase.NewObjectSpace(app)
+                Assert.Equal(lead.Oid, check.FindObject(Of CRM_Leads_Activity)(CriteriaOperator.Parse("Email_Oid=?", mails(1).Oid.ToString())).CRM_Leads.Oid)
+                Assert.False(check.GetObjectByKey(Of AlroNix.Module.Win.OutlookEMailIn)(mails(0).Oid).Qualified)
+            End Using
+        End Using
+    End Sub
 End Class

@@ -141,4 +141,49 @@ Public Class EditorChainTests
             Assert.Equal("Steel", sheet.ActiveSheet.Cells(0, 0).Value)
         End Using
     End Sub
+
+    <Fact>
+    Public Sub ProjectsLastRowDeletedLeavesTheChartEmptyAtTheNextRefresh()
+        Using app = LoggedOnApplication(), os = TestDatabase.NewObjectSpace(app)
+            Dim row = os.CreateObject(Of ProjectRows)()
+            row.ProjectHeader = os.CreateObject(Of ProjectHeader)()
+            row.ProjectHeader.ProjectType = os.CreateObject(Of ProjectType)()
+            row.ProjectHeader.ProjectType.NumberGenerator = os.FindObject(Of NumberGenerator)(CriteriaOperator.Parse("NumberGeneratorGroups is not null"))
+            row.DateStart = New Date(2026, 12, 16)
+            row.DateEnd = New Date(2026, 12, 30)
+            os.CommitChanges()
+            Dim view = app.CreateDetailView(os, "ProjectHeader_DetailView", True, row.ProjectHeader)
+            Dim window = TestDatabase.Show(app, view)
+            WinViews.CreateViewControl(view, CType(app.ShowViewStrategy, WinShowViewStrategy))
+            Dim gantt As Object = CType(view.FindItem("G2antt").Control, AlroNix.Module.Win.G2anttUserControl).Controls.Cast(Of Object)().Single(Function(c) c.GetType().Name = "exg2antt")
+            gantt.Items.SelectItem(gantt.Items.FindItem(row.Oid.ToString(), 0)) = True
+            TestDatabase.Run(Of AlroNix.Module.Win.ProjectVC)(window, view, "aProjectDeleteRow")
+            TestDatabase.Run(Of AlroNix.Module.Win.ProjectVC)(window, view, "aProjectRefreshG2antt")
+            Assert.Equal(0, gantt.Items.FindItem(row.Oid.ToString(), 0))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub RichTextSaveAndCloseKeepsTheEditOpenWhenTheTemplateIsGone()
+        Using app = LoggedOnApplication()
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim template = os.CreateObject(Of ContractTemplate)()
+            template.DocumentBody = "{\rtf1 Terms\par}"
+            os.CommitChanges()
+            Dim window = TestDatabase.Show(app, app.CreateDetailView(os, "ContractTemplate_DetailView", True, template))
+            Dim opened As DevExpress.ExpressApp.View = Nothing
+            AddHandler window.GetController(Of AlroNix.Module.Win.RichTextViewVC)().Actions("aViewRichText").Executed, Sub(s, e) opened = e.ShowViewParameters.CreatedView
+            TestDatabase.Run(Of AlroNix.Module.Win.RichTextViewVC)(window, window.View, "aViewRichText")
+            Dim edit = TestDatabase.Show(app, opened)
+            ' the template deleted meanwhile by another user: the edited text stays on screen, not closed unsaved
+            Dim other = TestDatabase.NewObjectSpace(app)
+            other.Delete(other.GetObjectByKey(Of ContractTemplate)(template.Oid))
+            other.CommitChanges()
+            CType(opened.CurrentObject, AlroNix.Module.Win.RichTextView).RichText = "{\rtf1 New terms\par}"
+            Dim closed = False
+            AddHandler opened.Closed, Sub(s, e) closed = True
+            TestDatabase.Run(Of AlroNix.Module.Win.RichTextViewVC)(edit, opened, "aViewRichText_SaveAndClose")
+            Assert.False(closed)
+        End Using
+    End Sub
 End Class

@@ -78,6 +78,39 @@ Public Class HrProjectChainTests
     End Sub
 
     <Fact>
+    Public Sub PlanRowsEditedFromAPivotCellAreThoseOfTheShownPlanOnly()
+        Dim account As String = NewName()
+        Using app = TestDatabase.UpdatedApplication()
+            Dim os = TestDatabase.NewObjectSpace(app)
+            ' two plans, each with a row of the same account and month
+            Dim plans = Enumerable.Range(1, 2).Select(Function(i) os.CreateObject(Of ProjectPlan)()).ToList()
+            For Each plan In plans
+                Dim row = os.CreateObject(Of ProjectPlanRows)()
+                row.ProjectPlan = plan
+                row.AccountNumber = account
+                row.DateYear = 2033
+                row.DateMonth = 3
+                row.DebitAmountPlanHUF = 100
+            Next
+            os.CommitChanges()
+            ' the first plan's pivot, its row's total clicked, Edit Plan
+            Dim view = app.CreateDetailView(os, "ProjectPlan_DetailView", True, plans(0))
+            Show(app, view)
+            DevExpress.ExpressApp.Win.WinViews.CreateViewControl(view, CType(app.ShowViewStrategy, DevExpress.ExpressApp.Win.WinShowViewStrategy))
+            Dim rows = CType(view.FindItem("ProjectPlanRows"), DevExpress.ExpressApp.Editors.ListPropertyEditor).ListView
+            Dim table = CType(rows.Editor, DevExpress.ExpressApp.PivotGrid.Win.PivotGridListEditor).PivotGridControl.Controls.OfType(Of System.Windows.Forms.DataGridView)().Single()
+            Dim cell As New System.Windows.Forms.DataGridViewCellEventArgs(table.Columns.Count - 1, 0)
+            GetType(System.Windows.Forms.DataGridView).GetMethod("OnCellClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(table, {cell})
+            Dim edit = rows.Frame.GetController(Of AlroNix.Module.Win.ProjectPlanVC)().Actions("aProjectPlanEditPlan")
+            Dim shown As DevExpress.ExpressApp.View = Nothing
+            AddHandler edit.Executed, Sub(s, e) shown = e.ShowViewParameters.CreatedView
+            CType(edit, SimpleAction).DoExecute()
+            Dim listed = CType(shown, DevExpress.ExpressApp.ListView).CollectionSource.List.Cast(Of ProjectPlanRows)().ToList()
+            Assert.Equal({plans(0).Oid}, listed.Select(Function(r) r.ProjectPlan.Oid).ToArray())
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub TwoProjectPlansOfOneCompanyEachKeepTheirOwnFactRows()
         Dim name As String = NewName()
         Using app = TestDatabase.UpdatedApplication()

@@ -14,6 +14,22 @@ Public Class LogonTests
         End Using
     End Sub
 
+    ''' <summary>An update of the seeded database, run from a folder without the workbook, needs it not and adds no file data.</summary>
+    <Fact>
+    Public Sub UpdateOfASeededDatabaseNeedsNoWorkbookAndAddsNoFileData()
+        Using app = TestDatabase.UpdatedApplication()
+            Dim before = TestDatabase.NewObjectSpace(app).GetObjects(Of DevExpress.Persistent.BaseImpl.FileData)().Count
+            Dim current As String = Environment.CurrentDirectory
+            Environment.CurrentDirectory = IO.Directory.CreateDirectory(IO.Path.Combine(IO.Path.GetTempPath(), Guid.NewGuid().ToString("N"))).FullName
+            Try
+                Call New DatabaseUpdater(app).Update()
+            Finally
+                Environment.CurrentDirectory = current
+            End Try
+            Assert.Equal(before, TestDatabase.NewObjectSpace(app).GetObjects(Of DevExpress.Persistent.BaseImpl.FileData)().Count)
+        End Using
+    End Sub
+
     <Fact>
     Public Sub SysAdminLogsOnAndWrongPasswordIsRefused()
         TestDatabase.UpdatedApplication().Dispose()

@@ -50,4 +50,19 @@ Public Class MailDropChainTests
             IO.File.Delete(eml)
         End Try
     End Sub
+
+    ''' <summary>A reminder saved for 24:00, as its form lets the user, is written as an Outlook task due at the midnight ending its day.</summary>
+    <Fact>
+    Public Sub AReminderFor24HoursIsWrittenAsATaskDueAtTheEndOfItsDay()
+        Using app = TestDatabase.LoggedOnApplication()
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim reminder = os.CreateObject(Of AlroNix.Module.Win.OutlookReminder)()
+            reminder.DueDate = New DateTime(2027, 3, 1)
+            reminder.Hours = 24
+            Dim window = Show(app, app.CreateDetailView(os, "OutlookReminder_DetailView", True, reminder))
+            window.GetController(Of DevExpress.ExpressApp.SystemModule.ModificationsController)().SaveAction.DoExecute()
+            Dim task = CType(New Outlook.Application().GetNamespace("MAPI").GetItemFromID(reminder.TaskEntryID), Outlook.TaskItem)
+            Assert.Equal(New DateTime(2027, 3, 2), task.DueDate)
+        End Using
+    End Sub
 End Class

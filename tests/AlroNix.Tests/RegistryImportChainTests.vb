@@ -234,4 +234,24 @@ Public Class RegistryImportChainTests
             End Using
         End Using
     End Sub
+
+    ''' <summary>An items file imported again with a VAT code the import does not know stops with its message: the item does not keep the VAT of the import before.</summary>
+    <Fact>
+    Public Sub ATelecomItemOfAnUnknownVATCodeDoesNotKeepTheVATOfTheImportBefore()
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim os = TestDatabase.NewObjectSpace(app)
+            If os.FindObject(Of VAT)(CriteriaOperator.Parse("ShortName='27 %'")) Is Nothing Then NewVAT(os, "27 %", 0.27)
+            Dim header = os.CreateObject(Of SOLLADORImportHeader)()
+            header.CustomersFrom = os.CreateObject(Of CustomersFrom)()
+            header.FileInvoices = Fields(os, "invoices.csv", 1, {})
+            Dim view = app.CreateDetailView(os, "SOLLADORImportHeader_DetailView", True, header)
+            window.SetView(view)
+            DevExpress.ExpressApp.Win.WinViews.CreateViewControl(view, CType(app.ShowViewStrategy, DevExpress.ExpressApp.Win.WinShowViewStrategy))
+            Dim item = Function(code As String) Fields(os, "items.csv", 61, {New Dictionary(Of Integer, String) From {{0, "TEL"}, {13, code}}})
+            header.FileItems = item("W27")
+            Run(Of SOLLADORTelecomVC)(window, view, "aSOLLADORTelecomImports")
+            header.FileItems = item("W99")
+            Assert.Contains("FA k", Assert.ThrowsAny(Of Exception)(Sub() Run(Of SOLLADORTelecomVC)(window, view, "aSOLLADORTelecomImports")).Message)
+        End Using
+    End Sub
 End Class

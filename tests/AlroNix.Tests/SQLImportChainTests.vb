@@ -244,6 +244,165 @@ Public Class SQLImportChainTests
         End Using
     End Sub
 
+    ''' <summary>Runs the import twice over the days from..till for a new own company, with the partner of the source's number (if any); returns the company.</summary>
+    Private Shared Function ImportTwice(Of T As Customers)(ByVal app As XafApplication, ByVal window As Window, ByVal id As String, ByVal number As Integer, ByVal from As Date, ByVal till As Date) As CustomersFrom
+        Dim company As CustomersFrom
+        Using os = TestDatabase.NewObjectSpace(app)
+            If number > 0 Then os.CreateObject(Of T)().CustomerNumber = number.ToString()
+            company = os.CreateObject(Of CustomersFrom)()
+            company.Name = id & " " & number
+            os.CommitChanges()
+        End Using
+        For pass = 1 To 2
+            Import(app, window, id, Sub(r)
+                                        r.CustomersFrom = r.Session.GetObjectByKey(Of CustomersFrom)(company.Oid)
+                                        r.DateFrom = from
+                                        r.DateTo = till
+                                    End Sub)
+        Next
+        Return company
+    End Function
+
+    <Fact>
+    Public Sub LiquidAssetsComeFromSqlCassaOwnedByTheCompanyOfTheImportRecord()
+        Dim tag = Guid.NewGuid().ToString("N").Substring(0, 6)
+        Source("sql_Cassa",
+               "create table Cassa (Comment varchar(20), Deviza varchar(3), Tipus int, KöltségID int, Bankszámlaszám varchar(30), CégSzám int)",
+               "insert into Cassa values ('P" & tag & "', 'HUF', 0, 11, null, 1), ('B" & tag & "', 'HUF', 1, 11, '11773-" & tag & "', 1)",
+               "create table Költségek (ID int, Számlaszám varchar(10))",
+               "insert into Költségek values (11, '381')")
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim company As CustomersFrom
+            Using os = TestDatabase.NewObjectSpace(app)
+                ' two companies; the record's is stored after the other
+                os.CreateObject(Of CustomersFrom)().Name = "Other " & tag
+                company = os.CreateObject(Of CustomersFrom)()
+                company.Oid = New Guid("ffffffff" & Guid.NewGuid().ToString("N").Substring(8))
+                company.Name = "Cassa " & tag
+                os.CommitChanges()
+            End Using
+            Import(app, window, "Import_LiquidAssets", Sub(r) r.CustomersFrom = r.Session.GetObjectByKey(Of CustomersFrom)(company.Oid))
+            Assert.Empty(dialogs.Messages)
+            Using check = TestDatabase.NewObjectSpace(app)
+                For Each desk In {"P", "B"}
+                    Assert.Equal(company.Oid, check.FindObject(Of LiquidAssets)(CriteriaOperator.Parse("ShortName=?", desk & tag)).CustomerFrom.Oid)
+                Next
+                Assert.Equal(company.Oid, check.FindObject(Of CustomerBankAccounts)(CriteriaOperator.Parse("AccountNumber=?", "11773-" & tag)).Customers.Oid)
+            End Using
+            ' the import's connections to the source are closed (those the test made are dropped from their pool)
+            MySqlConnector.MySqlConnection.ClearAllPools()
+            Using c As New MySqlConnector.MySqlConnection("Server=127.0.0.1;User ID=root;Password=;Pooling=false")
+                c.Open()
+                Dim left As Object = Nothing
+                For i = 1 To 20
+                    left = New MySqlConnector.MySqlCommand("select count(*) from information_schema.processlist where db='sql_Cassa'", c).ExecuteScalar()
+                    If CLng(left) = 0 Then Exit For
+                    Threading.Thread.Sleep(100)
+                Next
+                Assert.Equal(0L, CLng(left))
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub OrdersOutOfTheDateRangeComeFromSqlMainOncePerDocumentWithTheirOwnRowsAlsoOnARerun()
+        Dim tag = Guid.NewGuid().ToString("N").Substring(0, 6)
+        Dim number = New Random().Next(100000, 999999)
+        ' order 1 of the supplier holds two documents; T1's line was closed late on the last day of the range
+        Source("sql_Main",
+               "create table Rendelés_Lezárt (Ügyfélszám int, RendSzám int, TömbSorszám varchar(20), Time datetime, Deviza varchar(3), Cikkszám varchar(20), ÁrS decimal(18,2), AES decimal(18,2), DÁrS decimal(18,2), DAES decimal(18,2), Rendelt decimal(18,2), Foglalt decimal(18,2), Megjött decimal(18,2))",
+               String.Format("insert into Rendelés_Lezárt values ({0}, 1, 'T1{1}', '{2:yyyy-MM-dd} 10:00', 'HUF', 'A{1}', 100, 0, 0, 0, 2, 0, 0), ({0}, 1, 'T2{1}', '{3:yyyy-MM-dd}', 'HUF', 'B{1}', 50, 0, 0, 0, 3, 0, 0)", number, tag, Today, Today.AddDays(-1)))
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim company = ImportTwice(Of CustomersOrder)(app, window, "Import_OrderOut", number, Today.AddDays(-1), Today)
+            Assert.Empty(dialogs.Messages)
+            Using check = TestDatabase.NewObjectSpace(app)
+                Dim headers = New XPCollection(Of OrderOutHeader)(check.Session, CriteriaOperator.Parse("CustomersFrom.Oid=?", company.Oid)).OrderBy(Function(h) h.DocumentNumber).ToList()
+                Assert.Equal({"T1" & tag, "T2" & tag}, headers.Select(Function(h) h.DocumentNumber))
+                Assert.Equal({200.0, 150.0}, headers.Select(Function(h) h.TotalNettoHUF))
+                Assert.Equal({2.0, 3.0}, headers.Select(Function(h) h.OrderOutRows.Single().QTT))
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub CashBankCompensationAndSpecTranImportsWithNoDeskPickedInTheirListsImportNothing()
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            For Each id In {"Import_GCassa", "Import_GLBank", "Import_GCompensation", "Import_SpecTran"}
+                Import(app, window, id)
+            Next
+            Assert.Empty(dialogs.Messages)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub CirculationOfAMonthImportedAgainFromSqlMainKeepsItsTotal()
+        Dim tag = Guid.NewGuid().ToString("N").Substring(0, 6)
+        Source("sql_Main",
+               "create table Számlaössz (Bizonylatszám varchar(20), TD datetime)",
+               String.Format("insert into Számlaössz values ('S1', '{0}-01-15')", Today.Year),
+               "create table Számla_Bevétel (Bizonylatszám varchar(20), RaktáriSzám int, Cikkszám varchar(20), Mennyiség decimal(18,2))",
+               "insert into Számla_Bevétel values ('S1', 1, 'C" & tag & "', 4), ('S1', 1, 'C" & tag & "', 1)",
+               "create table Raktár_Új (RaktáriSzám int, Raktár int)",
+               "insert into Raktár_Új values (1, 7)",
+               "create table Raktár_Tipus (Raktár int, Megnevezés varchar(40))",
+               "insert into Raktár_Tipus values (7, 'R" & tag & "')")
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Using os = TestDatabase.NewObjectSpace(app)
+                os.CreateObject(Of Storage)().ShortName = "R" & tag
+                os.CreateObject(Of Products)().ProductNumber = "C" & tag
+                os.CommitChanges()
+            End Using
+            ImportTwice(Of Customers)(app, window, "Import_Circulation", 0, New Date(Today.Year, 1, 1), New Date(Today.Year, 1, 31))
+            Assert.Empty(dialogs.Messages)
+            Using check = TestDatabase.NewObjectSpace(app)
+                Dim circulation = Assert.Single(New XPCollection(Of StorageOutCirculation)(check.Session, CriteriaOperator.Parse("Products.ProductNumber=?", "C" & tag)).Cast(Of StorageOutCirculation)())
+                Assert.Equal({5.0, 5.0}, {circulation.Month01, circulation.Total})
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub OrdersInImportedAgainFromSqlMainKeepTheirLines()
+        Dim number = New Random().Next(100000, 999999)
+        Source("sql_Main",
+               "create table Megbízás_Új (DátumA datetime, MegbSzám varchar(20), Ügyfélszám int, Deviza varchar(3), MegbMode int)",
+               String.Format("insert into Megbízás_Új values ('{0:yyyy-MM-dd}', 'M{1}', {1}, 'HUF', 1)", Today, number),
+               "create table Megbízás_Alkatrész (MegbSzám varchar(20), Cikkszám varchar(20), Megjegyzés varchar(40), DAE decimal(18,2), AE decimal(18,2), Ár decimal(18,2), Kiírt decimal(18,2), Áfahiv varchar(5), DÁr decimal(18,2))",
+               "insert into Megbízás_Alkatrész values ('M" & number & "', 'P" & number & "', 'line', 0, 0, 100, 2, null, 0)")
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            ' the line's product stands (the order's parameters of other tests give each line its product's VAT)
+            Using os = TestDatabase.NewObjectSpace(app)
+                os.CreateObject(Of Products)().ProductNumber = "P" & number
+                os.CommitChanges()
+            End Using
+            ImportTwice(Of Customers)(app, window, "Import_OrderIn", number, Today, Today)
+            Assert.Empty(dialogs.Messages)
+            Using check = TestDatabase.NewObjectSpace(app)
+                Dim header = check.FindObject(Of OrderInHeader)(CriteriaOperator.Parse("DocumentNumber=?", "M" & number))
+                Assert.Equal({"line"}, header.OrderInRows.Cast(Of OrderInRows)().Select(Function(r) r.Description))
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub OffersComeFromSqlCassaAlsoWhenOneHasNoValidityDate()
+        Dim tag = Guid.NewGuid().ToString("N").Substring(0, 6)
+        Source("sql_Cassa",
+               "create table IktatóRendszer (ID int, IktatóSzám varchar(20), ÜgyfélszámFrom int, ÜgyfélszámTo int, IktatóTipus int)",
+               "insert into IktatóRendszer values (1, 'I1" & tag & "', null, null, 3), (2, 'I2" & tag & "', null, null, 3)",
+               "create table Iktatás_Mark (ID int, ID_IktatóRendszer int, Mark01 varchar(40), Mark02 varchar(20), Mark03 varchar(20), Mark04 varchar(20), Mark05 varchar(40), Mark06 varchar(40), Mark07 varchar(20), Mark08 varchar(40), Mark09 varchar(40), Mark10 varchar(20), Mark11 varchar(20))",
+               "insert into Iktatás_Mark values (1, 1, null, null, null, null, 'Alfa', null, null, null, null, null, null), (2, 2, null, '2024-05-31', null, null, 'Béta', null, null, null, null, null, null)")
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim company = ImportTwice(Of Customers)(app, window, "Import_Offers", 0, Today, Today)
+            Assert.Empty(dialogs.Messages)
+            Using check = TestDatabase.NewObjectSpace(app)
+                Dim offers = New XPCollection(Of OfferAskIn)(check.Session, CriteriaOperator.Parse("CustomersFrom.Oid=?", company.Oid)).OrderBy(Function(o) o.DocumentNumber).ToList()
+                Assert.Equal({"Alfa", "Béta"}, offers.Select(Function(o) o.CustomersName))
+                Assert.Equal(New Date(2024, 5, 31), offers(1).DateValid)
+            End Using
+        End Using
+    End Sub
+
     ''' <summary>A customer with its receivable account of the year in its GL parameters.</summary>
     Private Shared Function Customer(ByVal os As XPObjectSpace, ByVal name As String, ByVal account As String) As Customers
         Dim c = os.CreateObject(Of Customers)()

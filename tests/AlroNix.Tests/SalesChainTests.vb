@@ -435,4 +435,23 @@ Public Class SalesChainTests
             End Using
         End Using
     End Sub
+
+    ''' <summary>An invoice of a customer without an invoice e-mail address is still mailed: the mail opens with its PDF for the user to address (the Win InvoiceVC).</summary>
+    <Fact>
+    Public Sub AnInvoiceOfACustomerWithoutInvoiceAddressOpensItsMailWithItsPDF()
+        Using app = LoggedOnApplication()
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim invoice = os.CreateObject(Of InvoiceHeader)()
+            invoice.CurrencyName = os.FindObject(Of CurrencyName)(CriteriaOperator.Parse("ShortName='HUF'"))
+            invoice.DocumentNumber = NewName()
+            invoice.InvoiceType = os.CreateObject(Of InvoiceType)()
+            invoice.InvoiceType.ReportData = New DevExpress.Persistent.BaseImpl.ReportData(os.Session) With {.Name = invoice.DocumentNumber}
+            invoice.Customers = os.CreateObject(Of Customers)()
+            os.CommitChanges()
+            Press(Of AlroNix.Module.Win.InvoiceVC)(Selected(app, "InvoiceHeader_ListView", invoice), "aGeneratePDFandSendDefaultMailClient_Invoice")
+            Assert.Empty(dialogs.Messages)
+            Dim outlook = If(Environment.GetEnvironmentVariable("ALRONIX_OUTLOOK_DIR"), IO.Path.Combine(IO.Path.GetTempPath(), "AlroNixOutlook"))
+            Assert.Contains(IO.Directory.GetFiles(outlook, "*.eml"), Function(f) IO.File.ReadAllText(f).Contains(invoice.DocumentNumber & ".pdf"))
+        End Using
+    End Sub
 End Class

@@ -128,6 +128,33 @@ Public Class StockChainTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub GanttChain_ACustomersReportCorrectedOnTheSameDayKeepsTheNewQuantity()
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim row = os.CreateObject(Of ProductsGantRows)()
+            row.ProductsGant = os.CreateObject(Of ProductsGant)()
+            row.Customers = os.CreateObject(Of Customers)()
+            row.Customers.FullName = NewName("K")
+            row.Products = NewProducts(os, 1)(0)
+            os.CommitChanges()
+            Dim view = app.CreateDetailView(os, "ProductsGant_DetailView", True, row.ProductsGant)
+            window.SetView(view)
+            DevExpress.ExpressApp.Win.WinViews.CreateViewControl(view, CType(app.ShowViewStrategy, DevExpress.ExpressApp.Win.WinShowViewStrategy))
+            Dim gantt As Object = CType(CType(view.FindItem("G2antt"), DevExpress.ExpressApp.Editors.ViewItem).Control, System.Windows.Forms.Control).Controls.Cast(Of Object)().Single(Function(c) c.GetType().Name = "exg2antt")
+            gantt.Items.SelectItem(gantt.Items.FindItem(row.Oid.ToString(), 0)) = True
+            ' 5 reported, then corrected to 8 on the report's line
+            For Each qtt In {5.0, 8.0}
+                Accept(Of AlroNix.Module.Win.ProductsGant_VC)(window, "aProductsGant_CreateCustomersReport",
+                    Sub(v) CType(v, DevExpress.ExpressApp.ListView).CollectionSource.List.Cast(Of ProductsGantCustomersReport)().OrderByDescending(Function(r) r.QTT).First().QTT = qtt)
+            Next
+            Using check = TestDatabase.NewObjectSpace(app)
+                Assert.Equal(8.0, check.FindObject(Of ProductsGantCustomersReport)(CriteriaOperator.Parse("Customers.Oid=?", row.Customers.Oid)).QTT)
+                Assert.Equal("8", check.FindObject(Of ProductsGantRowsBar)(CriteriaOperator.Parse("ProductsGantRows.Oid=? AND BarType=2", row.Oid)).Caption)
+            End Using
+        End Using
+    End Sub
+
     ''' <summary>A final production storage in of the quantity at the unit price into the storage, made days ago.</summary>
     Private Shared Sub TakenIn(ByVal os As XPObjectSpace, ByVal storage As Storage, ByVal product As Products, ByVal qtt As Double, ByVal price As Double, ByVal daysAgo As Integer)
         Dim header = os.CreateObject(Of StorageInHeader)()

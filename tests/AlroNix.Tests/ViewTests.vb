@@ -71,4 +71,22 @@ Public Class ViewTests
             Assert.Equal({"Print Preview"}, TestDatabase.Dialogs.Messages)
         End Using
     End Sub
+
+    <Fact>
+    Public Sub ARecordOfAClassLockedBeforeEditOpensWithoutALockErrorAfterTheWindowShowedAnotherList()
+        Using app = LoggedOnApplication(), os = TestDatabase.NewObjectSpace(app), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            CType(app.Model.BOModel.GetNode(GetType(CurrencyName).FullName), IModelClassAllowSort).LockObjectBeforeEdit = True
+            Dim currency = os.CreateObject(Of CurrencyName)()
+            currency.ShortName = "L" & Guid.NewGuid().ToString("N").Substring(0, 8)
+            os.CommitChanges()
+            window.SetView(app.CreateListView(os, GetType(Contacts), True)) ' another list first, then the currencies
+            Dim list = app.CreateListView(os, GetType(CurrencyName), True)
+            window.SetView(list)
+            list.CurrentObject = currency
+            TestDatabase.Dialogs.Messages.Clear()
+            window.GetController(Of DevExpress.ExpressApp.Win.SystemModule.OpenObjectController)().OpenObjectAction.DoExecute()
+            Assert.Empty(TestDatabase.Dialogs.Messages)
+            Assert.Single(os.GetObjects(Of LockingObject)(CriteriaOperator.Parse("ObjectKey = ?", currency.Oid.ToString())))
+        End Using
+    End Sub
 End Class
