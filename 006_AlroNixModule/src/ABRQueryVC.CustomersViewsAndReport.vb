@@ -97,7 +97,7 @@ Partial Public Class ABRQueryVC
         Dim _ABRQueryRowsDetail As ABRQueryRowsDetail = TryCast(View.SelectedObjects(0), ABRQueryRowsDetail)
 
         If _ABRQueryRowsDetail Is Nothing Then Return
-        ViewAttachments.vi(os, Frame, _ABRQueryRowsDetail.CustomersFrom, _ABRQueryRowsDetail.Customers, _ABRQueryRowsDetail.ConnectInfo, "", Nothing)
+        ViewAttachments.ViewAttachments(os, Frame, _ABRQueryRowsDetail.CustomersFrom, _ABRQueryRowsDetail.Customers, _ABRQueryRowsDetail.ConnectInfo, "", Nothing)
 
     End Sub
 
@@ -109,7 +109,7 @@ Partial Public Class ABRQueryVC
 
         Dim _ABRQueryRowsDetail As ABRQueryRowsDetail = TryCast(View.SelectedObjects(0), ABRQueryRowsDetail)
         If _ABRQueryRowsDetail Is Nothing Then Return
-        ViewRegistry.vh(os, Application, e, _ABRQueryRowsDetail.CustomersFrom, _ABRQueryRowsDetail.Customers, _ABRQueryRowsDetail.ConnectInfo)
+        ViewRegistry.ViewRegistry(os, Application, e, _ABRQueryRowsDetail.CustomersFrom, _ABRQueryRowsDetail.Customers, _ABRQueryRowsDetail.ConnectInfo)
 
     End Sub
 

@@ -104,6 +104,6 @@ Public Class AssetsHandlingCPBVC
         Dim viewCustomers2 As Customers = obj.Customers
 
         Dim ss As String = obj.ConnectInfo
-        ViewAttachments.vi(DirectCast(View.ObjectSpace, XPObjectSpace), Frame, viewCustomers, viewCustomers2, ss, "", Nothing)
+        ViewAttachments.ViewAttachments(DirectCast(View.ObjectSpace, XPObjectSpace), Frame, viewCustomers, viewCustomers2, ss, "", Nothing)
     End Sub
 End Class

@@ -24,7 +24,7 @@ Partial Public Class AssetsPCIVC
       _Customers = _AssetsPCIRows.Customers
       Dim _ConnectInfo As String
       _ConnectInfo = _AssetsPCIRows.ConnectInfo
-      ViewAttachments.vi(CType(View.ObjectSpace, XPObjectSpace), Frame, _CustomersFrom, _Customers, _ConnectInfo, "", Nothing)
+      ViewAttachments.ViewAttachments(CType(View.ObjectSpace, XPObjectSpace), Frame, _CustomersFrom, _Customers, _ConnectInfo, "", Nothing)
     Else
       Throw New UserFriendlyException("Nincs kiválasztott elem.")
     End If

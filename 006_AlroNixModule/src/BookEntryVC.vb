@@ -1450,7 +1450,7 @@ Partial Public Class BookEntryVC
         Dim cust As Customers = regh.Customers
         Dim docno As String = regh.DocumentNumber
 
-        ViewAttachments.vi(View.ObjectSpace, Frame, cf, cust, docno, "", Nothing)
+        ViewAttachments.ViewAttachments(View.ObjectSpace, Frame, cf, cust, docno, "", Nothing)
     End Sub
 
     Private Sub aViewRegistry_BEP_Execute(ByVal sender As Object, ByVal e As DevExpress.ExpressApp.Actions.SimpleActionExecuteEventArgs) Handles aViewRegistry_BEP.Execute
@@ -1459,7 +1459,7 @@ Partial Public Class BookEntryVC
         Dim cust As Customers = regh.Customers
         Dim docno As String = regh.DocumentNumber
 
-        ViewRegistry.vh(View.ObjectSpace, Application, e, cf, cust, docno)
+        ViewRegistry.ViewRegistry(View.ObjectSpace, Application, e, cf, cust, docno)
     End Sub
 
     ''' <summary>
@@ -1580,7 +1580,7 @@ Partial Public Class BookEntryVC
                 Dim cust As Customers = bc.RegistryHeader.Customers
                 Dim docno As String = bc.RegistryHeader.DocumentNumber
 
-                ViewRegistry.vh(View.ObjectSpace, Application, e, cf, cust, docno)
+                ViewRegistry.ViewRegistry(View.ObjectSpace, Application, e, cf, cust, docno)
             End If
         End If
     End Sub

@@ -264,7 +264,7 @@ Public Class CertificateOfContractVC
         If mCertificateofContractRows IsNot Nothing Then
             If mCertificateofContractRows.ContractRows IsNot Nothing Then
                 If mCertificateofContractRows.ContractRows.RegistryRowsFinancialControlling IsNot Nothing Then
-                    ViewRegistry.vh(CType(View.ObjectSpace, XPObjectSpace), Application, e, mCertificateofContractRows.ContractRows.RegistryRowsFinancialControlling.RegistryHeader.CustomersFrom, mCertificateofContractRows.ContractRows.RegistryRowsFinancialControlling.RegistryHeader.Customers, mCertificateofContractRows.ContractRows.RegistryRowsFinancialControlling.RegistryHeader.DocumentNumber)
+                    ViewRegistry.ViewRegistry(CType(View.ObjectSpace, XPObjectSpace), Application, e, mCertificateofContractRows.ContractRows.RegistryRowsFinancialControlling.RegistryHeader.CustomersFrom, mCertificateofContractRows.ContractRows.RegistryRowsFinancialControlling.RegistryHeader.Customers, mCertificateofContractRows.ContractRows.RegistryRowsFinancialControlling.RegistryHeader.DocumentNumber)
                 End If
             End If
         End If
@@ -280,7 +280,7 @@ Public Class CertificateOfContractVC
         If mCertificateofContractRows IsNot Nothing Then
             If mCertificateofContractRows.ContractRows IsNot Nothing Then
                 If mCertificateofContractRows.ContractRows.RegistryRowsFinancialControlling IsNot Nothing Then
-                    ViewAttachments.vi(CType(View.ObjectSpace, XPObjectSpace), Frame, mCertificateofContractRows.ContractRows.RegistryRowsFinancialControlling.RegistryHeader.CustomersFrom, mCertificateofContractRows.ContractRows.RegistryRowsFinancialControlling.RegistryHeader.Customers, mCertificateofContractRows.ContractRows.RegistryRowsFinancialControlling.RegistryHeader.DocumentNumber, "", Nothing)
+                    ViewAttachments.ViewAttachments(CType(View.ObjectSpace, XPObjectSpace), Frame, mCertificateofContractRows.ContractRows.RegistryRowsFinancialControlling.RegistryHeader.CustomersFrom, mCertificateofContractRows.ContractRows.RegistryRowsFinancialControlling.RegistryHeader.Customers, mCertificateofContractRows.ContractRows.RegistryRowsFinancialControlling.RegistryHeader.DocumentNumber, "", Nothing)
                 End If
             End If
         End If

@@ -373,7 +373,7 @@ ErrorCatch:
 
     Private Sub aOpenRegistryInvoiceFromContractRows_Execute(ByVal sender As Object, ByVal e As DevExpress.ExpressApp.Actions.SimpleActionExecuteEventArgs) Handles aOpenRegistryInvoiceFromContractRows.Execute
 
-        ' If the row has no linked registry row, every failing line is skipped and vi receives
+        ' If the row has no linked registry row, every failing line is skipped and ViewAttachments receives
         ' Nothing for the missing values.
         On Error Resume Next
 
@@ -382,13 +382,13 @@ ErrorCatch:
         Dim aCustomers As Customers = aContractRows.RegistryRowsFinancialControlling.RegistryHeader.Customers
         Dim aDocumentNumber As String = aContractRows.RegistryRowsFinancialControlling.RegistryHeader.DocumentNumber
 
-        ViewAttachments.vi(Me.View.ObjectSpace, Frame, aCustomersFrom, aCustomers, aDocumentNumber, "", Nothing)
+        ViewAttachments.ViewAttachments(Me.View.ObjectSpace, Frame, aCustomersFrom, aCustomers, aDocumentNumber, "", Nothing)
 
     End Sub
 
     Private Sub aOpenInvoiceFromContractRows_Execute(ByVal sender As Object, ByVal e As DevExpress.ExpressApp.Actions.SimpleActionExecuteEventArgs) Handles aOpenInvoiceFromContractRows.Execute
 
-        ' If the row has no linked invoice row, the failing lines are skipped and vi receives
+        ' If the row has no linked invoice row, the failing lines are skipped and ViewAttachments receives
         ' Nothing for the missing values.
         On Error Resume Next
 
@@ -398,7 +398,7 @@ ErrorCatch:
         Dim aDocumentNumber As String = aContractRows.InvoiceRows.InvoiceHeader.DocumentNumber
         Dim aDocumentNumberProforma As String = aContractRows.InvoiceRows.InvoiceHeader.DocumentNumberProforma
 
-        ViewAttachments.vi(Me.View.ObjectSpace, Frame, aCustomersFrom, aCustomers, aDocumentNumber, aDocumentNumberProforma, Nothing)
+        ViewAttachments.ViewAttachments(Me.View.ObjectSpace, Frame, aCustomersFrom, aCustomers, aDocumentNumber, aDocumentNumberProforma, Nothing)
 
     End Sub
 

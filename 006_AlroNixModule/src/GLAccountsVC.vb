@@ -941,9 +941,9 @@ Public Class GLAccountsVC
                 ' those of the imported registry header.
                 If _GLAccount.DocumentFile Is Nothing Then
                     If Not _GLAccount.ImportedInvoice Is Nothing Then
-                        ViewAttachments.vi(_objectspace, Me.Frame, _GLAccount.ImportedInvoice.CustomersFrom, _GLAccount.ImportedInvoice.Customers, _GLAccount.ImportedInvoice.DocumentNumber, "", Nothing)
+                        ViewAttachments.ViewAttachments(_objectspace, Me.Frame, _GLAccount.ImportedInvoice.CustomersFrom, _GLAccount.ImportedInvoice.Customers, _GLAccount.ImportedInvoice.DocumentNumber, "", Nothing)
                     ElseIf Not _GLAccount.ImportedRegistryHeader Is Nothing Then
-                        ViewAttachments.vi(_objectspace, Me.Frame, _GLAccount.ImportedRegistryHeader.CustomersFrom, _GLAccount.ImportedRegistryHeader.Customers, _GLAccount.ImportedRegistryHeader.DocumentNumber, "", Nothing)
+                        ViewAttachments.ViewAttachments(_objectspace, Me.Frame, _GLAccount.ImportedRegistryHeader.CustomersFrom, _GLAccount.ImportedRegistryHeader.Customers, _GLAccount.ImportedRegistryHeader.DocumentNumber, "", Nothing)
                     Else
                         Throw New Exception("*Nincs dokumentum !")
                     End If

@@ -169,7 +169,7 @@ Partial Public Class GLBaseVC
                                     End If
                                     'csatolás
                                     If resInvoiceHeader.PDF_Copy Is Nothing Then
-                                        ViewAttachments.vi(os, Frame, resInvoiceHeader.CustomersFrom, resInvoiceHeader.Customers, resInvoiceHeader.DocumentNumber, "", Nothing)
+                                        ViewAttachments.ViewAttachments(os, Frame, resInvoiceHeader.CustomersFrom, resInvoiceHeader.Customers, resInvoiceHeader.DocumentNumber, "", Nothing)
                                     End If
                                 End If
                             End If

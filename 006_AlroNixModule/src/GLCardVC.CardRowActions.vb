@@ -40,7 +40,7 @@ Partial Public Class GLCardVC
         CustomersFrom = xRow.CustomersForm
         Customers = xRow.Customers
         ConnectionInfo = xRow.ConnectionInfo
-        ViewAttachments.vi(CType(View.ObjectSpace, XPObjectSpace), Me.Frame, CustomersFrom, Customers, ConnectionInfo, "", Nothing)
+        ViewAttachments.ViewAttachments(CType(View.ObjectSpace, XPObjectSpace), Me.Frame, CustomersFrom, Customers, ConnectionInfo, "", Nothing)
     End Sub
 
     Private Sub aViewRegistry_Cards_Execute(ByVal sender As Object, ByVal e As DevExpress.ExpressApp.Actions.SimpleActionExecuteEventArgs) Handles aViewRegistry_Cards.Execute
@@ -53,7 +53,7 @@ Partial Public Class GLCardVC
         CustomersFrom = xRow.CustomersForm
         Customers = xRow.Customers
         ConnectionInfo = xRow.ConnectionInfo
-        ViewRegistry.vh(CType(View.ObjectSpace, XPObjectSpace), Me.Application, e, CustomersFrom, Customers, ConnectionInfo)
+        ViewRegistry.ViewRegistry(CType(View.ObjectSpace, XPObjectSpace), Me.Application, e, CustomersFrom, Customers, ConnectionInfo)
     End Sub
 
     Private Sub aGLCardsChangeParam_CustomizePopupWindowParams(ByVal sender As System.Object, ByVal e As DevExpress.ExpressApp.Actions.CustomizePopupWindowParamsEventArgs) Handles aGLCardsChangeParam.CustomizePopupWindowParams

@@ -166,7 +166,7 @@ Partial Public Class GLCardVC
         Dim os As XPObjectSpace = TryCast(View.ObjectSpace, XPObjectSpace)
         Dim currentObject As GLCardsRowsPCI = TryCast(View.SelectedObjects(0), GLCardsRowsPCI)
 
-        ViewAttachments.vi(os, Frame, currentObject.GLCardsHeader.CustomersFrom, currentObject.Customers, currentObject.ConnectInfo, "", Nothing)
+        ViewAttachments.ViewAttachments(os, Frame, currentObject.GLCardsHeader.CustomersFrom, currentObject.Customers, currentObject.ConnectInfo, "", Nothing)
     End Sub
 
     Private Sub aPCICheckDetail_GLCardsRowsPCI_Execute(ByVal sender As Object, ByVal e As DevExpress.ExpressApp.Actions.SimpleActionExecuteEventArgs) Handles aPCICheckDetail_GLCardsRowsPCI.Execute

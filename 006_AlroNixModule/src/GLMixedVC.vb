@@ -658,14 +658,14 @@ Public Class GLMixedVC
         Dim Customers1 As Customers = GLRows1.Customer
         Dim ConectInfo1 As String = GLRows1.ConnectInfo
 
-        ViewAttachments.vi(View.ObjectSpace, Frame, CustomersFrom1, Customers1, ConectInfo1, "", Nothing)
+        ViewAttachments.ViewAttachments(View.ObjectSpace, Frame, CustomersFrom1, Customers1, ConectInfo1, "", Nothing)
     End Sub
     Private Sub aViewRegistry_RateDiff_GLRows_Execute(ByVal sender As Object, ByVal e As SimpleActionExecuteEventArgs) Handles aViewRegistry_RateDiff_GLRows.Execute
         Dim GLRows1 As GLRows = TryCast(View.SelectedObjects(0), GLRows)
         Dim CustomersFrom1 As CustomersFrom = GLRows1.GLHeader.CustomersFrom
         Dim Customers1 As Customers = GLRows1.Customer
         Dim ConectInfo1 As String = GLRows1.ConnectInfo
-        ViewRegistry.vh(View.ObjectSpace, Application, e, CustomersFrom1, Customers1, ConectInfo1)
+        ViewRegistry.ViewRegistry(View.ObjectSpace, Application, e, CustomersFrom1, Customers1, ConectInfo1)
     End Sub
     ''' <summary>
     ''' The clone copies dates, currency name and notes, but not CustomersFrom, numbers or the

@@ -1892,7 +1892,7 @@ Partial Public Class GLRowsVC
         Dim _Customers As Customers = _GLReportRows.Customers
         Dim _ConnectInfo As String = _GLReportRows.ConnectInfo
 
-        ViewAttachments.vi(CType(Me.View.ObjectSpace, XPObjectSpace), Me.Frame, _CustomersFrom, _Customers, _ConnectInfo, "", Nothing)
+        ViewAttachments.ViewAttachments(CType(Me.View.ObjectSpace, XPObjectSpace), Me.Frame, _CustomersFrom, _Customers, _ConnectInfo, "", Nothing)
 
     End Sub
 
@@ -1906,7 +1906,7 @@ Partial Public Class GLRowsVC
 
         ' The registry is found by the same company, customer and ConnectInfo triple as
         ' attachments.
-        ViewRegistry.vh(CType(Me.View.ObjectSpace, XPObjectSpace), Application, e, _CustomersFrom, _Customers, _ConnectInfo)
+        ViewRegistry.ViewRegistry(CType(Me.View.ObjectSpace, XPObjectSpace), Application, e, _CustomersFrom, _Customers, _ConnectInfo)
 
     End Sub
 

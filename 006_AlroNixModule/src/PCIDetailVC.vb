@@ -43,7 +43,7 @@ Partial Public Class PCIDetailVC
         Dim os As XPObjectSpace = TryCast(Me.View.ObjectSpace, XPObjectSpace)
         Dim currentgl As PCIDetail = TryCast(Me.View.SelectedObjects(0), PCIDetail)
         If (currentgl IsNot Nothing) Then
-            ViewAttachments.vi(os, Me.Frame, currentgl.CustomersFrom, currentgl.Customers _
+            ViewAttachments.ViewAttachments(os, Me.Frame, currentgl.CustomersFrom, currentgl.Customers _
                                , currentgl.ConnectInfo, "", Nothing)
         End If
 
@@ -53,7 +53,7 @@ Partial Public Class PCIDetailVC
         Dim os As XPObjectSpace = TryCast(Me.View.ObjectSpace, XPObjectSpace)
         Dim currentgl As PCIDetail = TryCast(Me.View.SelectedObjects(0), PCIDetail)
         If (currentgl IsNot Nothing) Then
-            ViewRegistry.vh(os, Me.Application, e, currentgl.CustomersFrom, currentgl.Customers _
+            ViewRegistry.ViewRegistry(os, Me.Application, e, currentgl.CustomersFrom, currentgl.Customers _
                             , currentgl.ConnectInfo)
         End If
 

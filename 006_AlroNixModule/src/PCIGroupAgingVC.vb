@@ -446,7 +446,7 @@ Partial Public Class PCIGroupAgingVC
         Dim obj As PCIGroupAging = TryCast(View.SelectedObjects(0), PCIGroupAging)
 
         If Not obj Is Nothing Then
-            ViewAttachments.vi(os, Frame, obj.CustomersFrom, obj.Customers, obj.ConnectInfo, "", Nothing)
+            ViewAttachments.ViewAttachments(os, Frame, obj.CustomersFrom, obj.Customers, obj.ConnectInfo, "", Nothing)
         End If
 
     End Sub
@@ -458,7 +458,7 @@ Partial Public Class PCIGroupAgingVC
         Dim obj As PCIGroupAging = TryCast(View.SelectedObjects(0), PCIGroupAging)
 
         If Not obj Is Nothing Then
-            ViewRegistry.vh(os, Application, e, obj.CustomersFrom, obj.Customers, obj.ConnectInfo)
+            ViewRegistry.ViewRegistry(os, Application, e, obj.CustomersFrom, obj.Customers, obj.ConnectInfo)
         End If
 
     End Sub

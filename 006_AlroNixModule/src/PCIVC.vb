@@ -728,7 +728,7 @@ Partial Public Class PCIVC
         Dim objectSpaceLV As XPObjectSpace = TryCast(Me.View.ObjectSpace, XPObjectSpace)
         Dim row As PCIGroup = TryCast(Me.View.SelectedObjects(0), PCIGroup)
         If Not row Is Nothing Then
-            ViewRegistry.vh(objectSpaceLV, Me.Application, e, row.CustomersFrom, row.Customers, row.ConnectInfo)
+            ViewRegistry.ViewRegistry(objectSpaceLV, Me.Application, e, row.CustomersFrom, row.Customers, row.ConnectInfo)
         End If
     End Sub
 
@@ -736,7 +736,7 @@ Partial Public Class PCIVC
         Dim objectSpaceLV As XPObjectSpace = TryCast(Me.View.ObjectSpace, XPObjectSpace)
         Dim row As PCIGroup = TryCast(Me.View.SelectedObjects(0), PCIGroup)
         If Not row Is Nothing Then
-            ViewAttachments.vi(objectSpaceLV, Me.Frame, row.CustomersFrom, row.Customers, row.ConnectInfo, "", Nothing)
+            ViewAttachments.ViewAttachments(objectSpaceLV, Me.Frame, row.CustomersFrom, row.Customers, row.ConnectInfo, "", Nothing)
         End If
     End Sub
 

@@ -147,13 +147,13 @@ Public Class RRFCQueryVC
 
         ' Attachments are found by the customer source, customer and document number of the row's
         ' registry header.
-        ViewAttachments.vi(CType(View.ObjectSpace, XPObjectSpace), Frame, a_mv_currentRRFCQueryRows.RegistryHeader.CustomersFrom, a_mv_currentRRFCQueryRows.RegistryHeader.Customers, a_mv_currentRRFCQueryRows.RegistryHeader.DocumentNumber, "", Nothing)
+        ViewAttachments.ViewAttachments(CType(View.ObjectSpace, XPObjectSpace), Frame, a_mv_currentRRFCQueryRows.RegistryHeader.CustomersFrom, a_mv_currentRRFCQueryRows.RegistryHeader.Customers, a_mv_currentRRFCQueryRows.RegistryHeader.DocumentNumber, "", Nothing)
     End Sub
 
     Private Sub aViewRegistry_RRFC_Execute(sender As Object, e As SimpleActionExecuteEventArgs) Handles aViewRegistry_RRFC.Execute
         Dim a_mv_currentRRFCQueryRows As RRFCQueryRows = (TryCast(View.SelectedObjects(0), RRFCQueryRows))
 
-        ViewRegistry.vh(CType(View.ObjectSpace, XPObjectSpace), Application, e, a_mv_currentRRFCQueryRows.RegistryHeader.CustomersFrom, a_mv_currentRRFCQueryRows.RegistryHeader.Customers, a_mv_currentRRFCQueryRows.RegistryHeader.DocumentNumber)
+        ViewRegistry.ViewRegistry(CType(View.ObjectSpace, XPObjectSpace), Application, e, a_mv_currentRRFCQueryRows.RegistryHeader.CustomersFrom, a_mv_currentRRFCQueryRows.RegistryHeader.Customers, a_mv_currentRRFCQueryRows.RegistryHeader.DocumentNumber)
     End Sub
 
 #Region "Event"

@@ -295,7 +295,7 @@ Public Class RateDiffVC
         tmpC = tmpRateDiffView.Customers
         tmpConnectInfo = tmpRateDiffView.ConnectInfo
         ' The registry is opened for the row's own company, partner and ConnectInfo.
-        ViewRegistry.vh(View.ObjectSpace, Application, e, tmpCF, tmpC, tmpConnectInfo)
+        ViewRegistry.ViewRegistry(View.ObjectSpace, Application, e, tmpCF, tmpC, tmpConnectInfo)
 
     End Sub
 
@@ -310,7 +310,7 @@ Public Class RateDiffVC
         tmpConnectInfo = tmpRateDiffView.ConnectInfo
         ' Attachments are filtered by the same own company, partner and ConnectInfo as the
         ' selected row.
-        ViewAttachments.vi(View.ObjectSpace, Frame, tmpCF, tmpC, tmpConnectInfo, "", Nothing)
+        ViewAttachments.ViewAttachments(View.ObjectSpace, Frame, tmpCF, tmpC, tmpConnectInfo, "", Nothing)
     End Sub
 
 End Class

@@ -358,10 +358,10 @@ Partial Public Class StorageDateVC
         Dim os As XPObjectSpace = TryCast(Me.View.ObjectSpace, XPObjectSpace)
         Dim _StorageDateClearingPrice As StorageDateClearingPrice = TryCast(Me.View.SelectedObjects(0), StorageDateClearingPrice)
         If _StorageDateClearingPrice.DeliveryNoteInRRFC IsNot Nothing Then
-            ViewAttachments.vi(os, Frame, _StorageDateClearingPrice.DeliveryNoteInRRFC.RegistryRowsFinancialControlling.RegistryHeader.CustomersFrom, _StorageDateClearingPrice.DeliveryNoteInRRFC.RegistryRowsFinancialControlling.RegistryHeader.Customers, _StorageDateClearingPrice.DeliveryNoteInRRFC.RegistryRowsFinancialControlling.RegistryHeader.DocumentNumber, "", Nothing)
+            ViewAttachments.ViewAttachments(os, Frame, _StorageDateClearingPrice.DeliveryNoteInRRFC.RegistryRowsFinancialControlling.RegistryHeader.CustomersFrom, _StorageDateClearingPrice.DeliveryNoteInRRFC.RegistryRowsFinancialControlling.RegistryHeader.Customers, _StorageDateClearingPrice.DeliveryNoteInRRFC.RegistryRowsFinancialControlling.RegistryHeader.DocumentNumber, "", Nothing)
         End If
         If _StorageDateClearingPrice.InvoiceRows IsNot Nothing Then
-            ViewAttachments.vi(os, Frame, _StorageDateClearingPrice.InvoiceRows.InvoiceHeader.CustomersFrom, _StorageDateClearingPrice.InvoiceRows.InvoiceHeader.Customers, _StorageDateClearingPrice.InvoiceRows.InvoiceHeader.DocumentNumber, "", Nothing)
+            ViewAttachments.ViewAttachments(os, Frame, _StorageDateClearingPrice.InvoiceRows.InvoiceHeader.CustomersFrom, _StorageDateClearingPrice.InvoiceRows.InvoiceHeader.Customers, _StorageDateClearingPrice.InvoiceRows.InvoiceHeader.DocumentNumber, "", Nothing)
         End If
     End Sub
     ''' <summary>

@@ -30,7 +30,7 @@ Partial Public Class VATReportVC
         _CustomersFrom = currentObject.VATReport.CustomersFrom
         _Customers = currentObject.Customers
         _DocumentNumber = currentObject.DocumentNumber
-        ViewAttachments.vi(DirectCast(View.ObjectSpace, XPObjectSpace), Frame, _CustomersFrom, _Customers, _DocumentNumber, "", Nothing)
+        ViewAttachments.ViewAttachments(DirectCast(View.ObjectSpace, XPObjectSpace), Frame, _CustomersFrom, _Customers, _DocumentNumber, "", Nothing)
     End Sub
 
     Private Sub aViewRegistry_VATNoPay_Execute(ByVal sender As Object, ByVal e As SimpleActionExecuteEventArgs) Handles aViewRegistry_VATNoPay.Execute
@@ -41,7 +41,7 @@ Partial Public Class VATReportVC
         _CustomersFrom = currentObject.VATReport.CustomersFrom
         _Customers = currentObject.Customers
         _DocumentNumber = currentObject.DocumentNumber
-        ViewRegistry.vh(DirectCast(View.ObjectSpace, XPObjectSpace), Application, e, _CustomersFrom, _Customers, _DocumentNumber)
+        ViewRegistry.ViewRegistry(DirectCast(View.ObjectSpace, XPObjectSpace), Application, e, _CustomersFrom, _Customers, _DocumentNumber)
     End Sub
 
     Private Sub aViewRegistry_VAT_Execute(ByVal sender As Object, ByVal e As SimpleActionExecuteEventArgs) Handles aViewRegistry_VAT.Execute
@@ -52,7 +52,7 @@ Partial Public Class VATReportVC
         _CustomersFrom = currentObject.VATReport.CustomersFrom
         _Customers = currentObject.Customers
         _DocumentNumber = currentObject.DocumentNumber
-        ViewRegistry.vh(DirectCast(View.ObjectSpace, XPObjectSpace), Application, e, _CustomersFrom, _Customers, _DocumentNumber)
+        ViewRegistry.ViewRegistry(DirectCast(View.ObjectSpace, XPObjectSpace), Application, e, _CustomersFrom, _Customers, _DocumentNumber)
     End Sub
 
     Private Sub aVATReportPrint_Execute(ByVal sender As Object, ByVal e As SimpleActionExecuteEventArgs) Handles aVATReportPrint.Execute
@@ -79,7 +79,7 @@ Partial Public Class VATReportVC
         _CustomersFrom = currentObject.VATReport.CustomersFrom
         _Customers = currentObject.Customers
         _DocumentNumber = currentObject.DocumentNumber
-        ViewAttachments.vi(DirectCast(View.ObjectSpace, XPObjectSpace), Frame, _CustomersFrom, _Customers, _DocumentNumber, "", Nothing)
+        ViewAttachments.ViewAttachments(DirectCast(View.ObjectSpace, XPObjectSpace), Frame, _CustomersFrom, _Customers, _DocumentNumber, "", Nothing)
     End Sub
 
     Private Sub aVATClose_Execute(ByVal sender As Object, ByVal e As SimpleActionExecuteEventArgs) Handles aVATClose.Execute
@@ -222,7 +222,7 @@ Partial Public Class VATReportVC
         _CustomersFrom = currentObject.VATCompare.CustomersFrom
         _Customers = currentObject.Customers
         _DocumentNumber = currentObject.DocumentNumber
-        ViewAttachments.vi(DirectCast(View.ObjectSpace, XPObjectSpace), Frame, _CustomersFrom, _Customers, _DocumentNumber, "", Nothing)
+        ViewAttachments.ViewAttachments(DirectCast(View.ObjectSpace, XPObjectSpace), Frame, _CustomersFrom, _Customers, _DocumentNumber, "", Nothing)
     End Sub
 
 End Class

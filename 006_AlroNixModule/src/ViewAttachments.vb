@@ -24,7 +24,7 @@ Public Module ViewAttachments
     ''' Opens the stored registry document for a partner document if one exists. Otherwise it
     ''' previews the invoice report. A GLMixed document is opened in addition when one is given.
     ''' </summary>
-    Public Sub vi(ByVal _ObjectSpace As XPObjectSpace, ByVal _Frame As Frame, ByVal _CustomersFrom As CustomersFrom, _
+    Public Sub ViewAttachments(ByVal _ObjectSpace As XPObjectSpace, ByVal _Frame As Frame, ByVal _CustomersFrom As CustomersFrom, _
                   ByVal _Customers As Customers, ByVal _DocumentNumber As String, _
                   Optional ByVal _DocumentNumberProforma As String = "", _
                   Optional ByVal _GLMixed As GLMixed = Nothing)

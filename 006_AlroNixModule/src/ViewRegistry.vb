@@ -22,7 +22,7 @@ Public Module ViewRegistry
     ''' Opens the registry document detail for a partner document. When none matches, CreatedView
     ''' stays unset and no view is shown.
     ''' </summary>
-    Public Sub vh(ByVal _ObjectSpace As XPObjectSpace, ByVal Application As XafApplication, ByVal e As DevExpress.ExpressApp.Actions.SimpleActionExecuteEventArgs, ByVal _CustomersFrom As CustomersFrom, ByVal _Customers As Customers, ByVal _DocumentNumber As String)
+    Public Sub ViewRegistry(ByVal _ObjectSpace As XPObjectSpace, ByVal Application As XafApplication, ByVal e As DevExpress.ExpressApp.Actions.SimpleActionExecuteEventArgs, ByVal _CustomersFrom As CustomersFrom, ByVal _Customers As Customers, ByVal _DocumentNumber As String)
         Dim _onew As XPObjectSpace = CType(Application.CreateObjectSpace, XPObjectSpace)
         Dim _RegistryHeader As RegistryHeader = _ObjectSpace.FindObject(Of RegistryHeader) _
             ((CriteriaOperator.Parse("CustomersFrom=? and Customers=? and DocumentNumber=?", _CustomersFrom, _Customers, _DocumentNumber)))

@@ -739,7 +739,7 @@ Public Class BankVC
         Dim Customers As Customers = oi.RegistryHeader.Customers
         Dim DocumentNumber As String = oi.RegistryHeader.DocumentNumber
 
-        ViewAttachments.vi(CType(Me.View.ObjectSpace, DevExpress.ExpressApp.Xpo.XPObjectSpace), Me.Frame, CustomersFrom, Customers, DocumentNumber, "", Nothing)
+        ViewAttachments.ViewAttachments(CType(Me.View.ObjectSpace, DevExpress.ExpressApp.Xpo.XPObjectSpace), Me.Frame, CustomersFrom, Customers, DocumentNumber, "", Nothing)
 
     End Sub
     ''' <summary>

@@ -291,7 +291,7 @@ Partial Public Class GLReportRowsVC
         Dim mCustomers As Customers = mObject.Customers
         Dim mConnectInfo As String = mObject.ConnectInfo
 
-        ViewRegistry.vh(CType(View.ObjectSpace, XPObjectSpace), Application, e, mCustomersFrom, mCustomers, mConnectInfo)
+        ViewRegistry.ViewRegistry(CType(View.ObjectSpace, XPObjectSpace), Application, e, mCustomersFrom, mCustomers, mConnectInfo)
 
     End Sub
 #End Region
@@ -309,7 +309,7 @@ Partial Public Class GLReportRowsVC
             mGLMixed = TryCast(mObject.GLRows.GLHeader, GLMixed)
         End If
 
-        ViewAttachments.vi(CType(View.ObjectSpace, XPObjectSpace), Frame, mCustomersFrom, mCustomers, mConnectInfo, "", mGLMixed)
+        ViewAttachments.ViewAttachments(CType(View.ObjectSpace, XPObjectSpace), Frame, mCustomersFrom, mCustomers, mConnectInfo, "", mGLMixed)
     End Sub
 #End Region
 
@@ -672,7 +672,7 @@ Partial Public Class GLReportRowsVC
         Dim mCustomers As Customers = mObject.GLReportRows.Customers
         Dim mConnectInfo As String = mObject.GLReportRows.ConnectInfo
 
-        ViewRegistry.vh(CType(View.ObjectSpace, XPObjectSpace), Application, e, mCustomersFrom, mCustomers, mConnectInfo)
+        ViewRegistry.ViewRegistry(CType(View.ObjectSpace, XPObjectSpace), Application, e, mCustomersFrom, mCustomers, mConnectInfo)
     End Sub
 
 #End Region
@@ -687,7 +687,7 @@ Partial Public Class GLReportRowsVC
         If mObject.GLReportRows.GLRows IsNot Nothing Then
             mGLMixed = TryCast(mObject.GLReportRows.GLRows.GLHeader, GLMixed)
         End If
-        ViewAttachments.vi(CType(View.ObjectSpace, XPObjectSpace), Frame, mCustomersFrom, mCustomers, mConnectInfo, "", mGLMixed)
+        ViewAttachments.ViewAttachments(CType(View.ObjectSpace, XPObjectSpace), Frame, mCustomersFrom, mCustomers, mConnectInfo, "", mGLMixed)
     End Sub
 
 #End Region
