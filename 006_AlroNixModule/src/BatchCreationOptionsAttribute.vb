@@ -6,8 +6,8 @@ Imports DevExpress.Xpo
 Imports DevExpress.Data.Filtering
 Imports DevExpress.ExpressApp.DC
 ''' <summary>
-''' Applies once per class and is inherited by subclasses. Both values stay zero until one of the vk
-''' overloads sets them.
+''' Applies once per class and is inherited by subclasses. Both values stay zero unless one of the constructors with
+''' arguments sets them.
 ''' </summary>
 <AttributeUsage(AttributeTargets.Class, AllowMultiple:=False, Inherited:=True)> _
 Public Class BatchCreationOptionsAttribute
@@ -16,13 +16,13 @@ Public Class BatchCreationOptionsAttribute
     Private _commitInterval As Long
     Public Sub New()
     End Sub
-    Public Sub vk(ByVal objectsCount As Long)
+    Public Sub New(ByVal objectsCount As Long)
         _objectsCount = objectsCount
     End Sub
     ''' <summary>
-    ''' This overload also sets the commit interval. The one-argument form leaves it unchanged.
+    ''' This overload also sets the commit interval. The one-argument form leaves it zero.
     ''' </summary>
-    Public Sub vk(ByVal objectsCount As Long, ByVal commitInterval As Integer)
+    Public Sub New(ByVal objectsCount As Long, ByVal commitInterval As Integer)
         _objectsCount = objectsCount
         _commitInterval = commitInterval
     End Sub
