@@ -322,7 +322,7 @@ Public Class InvoiceCreditNote_VC
                                     .Description = _CreditNoteRows.Description
                                     .CustomsTariffs = _CreditNoteRows.FromInvoiceRows.CustomsTariffs
                                     .Controlling = _CreditNoteRows.FromInvoiceRows.Controlling
-                                    .aaw = _CreditNoteRows.FromInvoiceRows
+                                    .InvoiceRows = _CreditNoteRows.FromInvoiceRows
                                 End With
                                 ' ToInvoiceRows is read when the storage rows are built below, so
                                 ' this invoice loop must run before the storage loop.

@@ -517,12 +517,12 @@ Public Class InvoiceHeader
 
 	Private _InvoiceHeader As InvoiceHeader
 	<NonCloneable()>
-	Public Property aav As InvoiceHeader
+	Public Property InvoiceHeader As InvoiceHeader
 		Get
 			Return _InvoiceHeader
 		End Get
 		Set(ByVal value As InvoiceHeader)
-			SetPropertyValue("aav", _InvoiceHeader, value)
+			SetPropertyValue("InvoiceHeader", _InvoiceHeader, value)
 		End Set
 	End Property
 	Private _LateChargesCountMode As LateChargesCountMode

@@ -253,7 +253,7 @@ Partial Public Class InvoiceRowVC
 
     ''' <summary>
     ''' Deletes the rows selected in the nested list. For a correction row (type not 0), the row
-    ''' that references the same aaw row is also deleted: type 1 for eNew, type 2 for
+    ''' that references the same corrected row is also deleted: type 1 for eNew, type 2 for
     ''' eOriginalMinus.
     ''' </summary>
     Private Sub aToTableD_Invoice_Execute(ByVal sender As Object, ByVal e As DevExpress.ExpressApp.Actions.SimpleActionExecuteEventArgs) Handles aToTableD_Invoice.Execute
@@ -269,11 +269,11 @@ Partial Public Class InvoiceRowVC
                 Dim _InvoiceRowBase As InvoiceRows = Nothing
                 If rowObj.InvoiceRowCorrigendumType = eInvoiceRowCorrigendumType.eNew Then
                     _InvoiceRowBase = os.FindObject(Of InvoiceRows)( _
-                      CriteriaOperator.Parse("InvoiceRowCorrigendumType=1 AND InvoiceRows.Oid=?", CType(rowObj, InvoiceRows).aaw.Oid))
+                      CriteriaOperator.Parse("InvoiceRowCorrigendumType=1 AND InvoiceRows.Oid=?", CType(rowObj, InvoiceRows).InvoiceRows.Oid))
                 End If
                 If rowObj.InvoiceRowCorrigendumType = eInvoiceRowCorrigendumType.eOriginalMinus Then
                     _InvoiceRowBase = os.FindObject(Of InvoiceRows)( _
-                      CriteriaOperator.Parse("InvoiceRowCorrigendumType=2 AND InvoiceRows.Oid=?", CType(rowObj, InvoiceRows).aaw.Oid))
+                      CriteriaOperator.Parse("InvoiceRowCorrigendumType=2 AND InvoiceRows.Oid=?", CType(rowObj, InvoiceRows).InvoiceRows.Oid))
                 End If
                 _InvoiceRowBase.Delete()
 

@@ -126,7 +126,7 @@ Public Class InvoiceRows
             ' created in that object space, not in this object's session.
             Dim xInvoiceRows = _p_ObjectSpace.CreateObject(Of InvoiceRows)()
             Me.InvoiceHeader = _p_InvoiceHeader
-            Me.aaw = _p_InvoiceRows
+            Me.InvoiceRows = _p_InvoiceRows
             Me.ShortName = _p_InvoiceRows.ShortName
             Me.Description = _p_InvoiceRows.Description
             Me.ListPriceHUF = _p_InvoiceRows.ListPriceHUF
@@ -174,7 +174,7 @@ Public Class InvoiceRows
             Me.Save()
 
             xInvoiceRows.InvoiceHeader = _p_InvoiceHeader
-            xInvoiceRows.aaw = _p_InvoiceRows
+            xInvoiceRows.InvoiceRows = _p_InvoiceRows
             xInvoiceRows.ShortName = _p_InvoiceRows.ShortName
             xInvoiceRows.Description = _p_InvoiceRows.Description
             ' The corrected line takes list prices, quantity and VAT from the header's row_
@@ -206,7 +206,7 @@ Public Class InvoiceRows
             xInvoiceRows.Save()
         Else
             Me.InvoiceHeader = _p_InvoiceHeader
-            Me.aaw = _p_InvoiceRows
+            Me.InvoiceRows = _p_InvoiceRows
             Me.ShortName = _p_InvoiceHeader.row_ShortName
             Me.Description = _p_InvoiceHeader.row_Description
             Me.ListPriceHUF = _p_InvoiceHeader.row_ListPriceHUF
@@ -798,7 +798,7 @@ Public Class InvoiceRows
     End Property
 
     Private _InvoiceRows As InvoiceRows
-    Public Property aaw() As InvoiceRows
+    Public Property InvoiceRows() As InvoiceRows
         Get
             Return _InvoiceRows
         End Get

@@ -53,8 +53,8 @@ Partial Public Class InvoiceVC
         newInvoiceHeader.IsEditable = True
         newInvoiceHeader.IsProforma = False
         newInvoiceHeader.IsStorno = False
-        ' aav points the new header at the source invoice, in the new space.
-        newInvoiceHeader.aav = os.GetObject(iHeader)
+        ' InvoiceHeader points the new header at the source invoice, in the new space.
+        newInvoiceHeader.InvoiceHeader = os.GetObject(iHeader)
 
         e.ShowViewParameters.CreatedView = Application.CreateDetailView(os, "InvoiceHeader_DetailView_Corrigendum", True, newInvoiceHeader)
     End Sub

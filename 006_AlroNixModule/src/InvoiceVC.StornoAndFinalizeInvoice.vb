@@ -125,7 +125,7 @@ Partial Public Class InvoiceVC
             End If
             iR1.InvoiceHeader = iH1
             iR1.ChartOfAccounts = pIR.ChartOfAccounts
-            iR1.aaw = pIR.aaw
+            iR1.InvoiceRows = pIR.InvoiceRows
 
             iR1.InvoiceRowsAdvance = pIR.InvoiceRowsAdvance
             iR1.OrderInRowsOther = pIR.OrderInRowsOther
@@ -178,7 +178,7 @@ Partial Public Class InvoiceVC
         On Error GoTo L1
 
         ' For a corrigendum the sign of the net value decides the date. Rows of 2 × 1000 and 1 ×
-        ' -500 give 1500, so the execution date is taken from aav.
+        ' -500 give 1500, so the execution date is taken from the source invoice.
         If _View.Id = "InvoiceHeader_DetailView_Corrigendum" Then
             Dim priceCorrigendum As Double = 0
             For Each pIR As InvoiceRows In _p_InvoiceHeader.InvoiceRows
@@ -190,7 +190,7 @@ Partial Public Class InvoiceVC
 
             Next
             If priceCorrigendum > 0 Then
-                _p_InvoiceHeader.DateExecution = _p_InvoiceHeader.aav.DateExecution
+                _p_InvoiceHeader.DateExecution = _p_InvoiceHeader.InvoiceHeader.DateExecution
             ElseIf priceCorrigendum < 0 Then
 
             End If
@@ -216,10 +216,10 @@ Partial Public Class InvoiceVC
         ' equal.
         _p_InvoiceHeader.ConnectInfo = _p_InvoiceHeader.InvoiceType.NumberGenerator.GetNewNumber(_p_InvoiceHeader.InvoiceType.NumberGenerator, "", "")
         _p_InvoiceHeader.DocumentNumber = _p_InvoiceHeader.ConnectInfo
-        ' A corrigendum keeps its own DocumentNumber but points ConnectInfo at aav's number. That
+        ' A corrigendum keeps its own DocumentNumber but points ConnectInfo at the source invoice's number. That
         ' value is also what is passed on at the end of this method.
         If _p_InvoiceHeader.IsCorrigendum Then
-            _p_InvoiceHeader.ConnectInfo = _p_InvoiceHeader.aav.DocumentNumber
+            _p_InvoiceHeader.ConnectInfo = _p_InvoiceHeader.InvoiceHeader.DocumentNumber
         End If
 
         _p_InvoiceHeader.DateCreated = GetSQLTime(TryCast(View.ObjectSpace, XPObjectSpace).Session)

@@ -151,12 +151,12 @@ Public Class OfferAnswerOut
     End Property
     Private _HRPerson_Responsible As HRPerson
 
-    Public Property aat() As OfferAnswerOut
+    Public Property OfferAnswerOut() As OfferAnswerOut
         Get
             Return _OfferAnswerOut
         End Get
         Set(ByVal value As OfferAnswerOut)
-            SetPropertyValue("aat", _OfferAnswerOut, value)
+            SetPropertyValue("OfferAnswerOut", _OfferAnswerOut, value)
         End Set
     End Property
     Private _OfferAnswerOut As OfferAnswerOut

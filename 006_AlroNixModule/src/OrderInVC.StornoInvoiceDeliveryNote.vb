@@ -284,7 +284,7 @@ L0:
                         _InvoiceRows.DeliveryNoteOutRows.QTT_Will = _InvoiceRows.DeliveryNoteOutRows.QTT_Will + _InvoiceRows.QTT
                     End If
                     .ChartOfAccounts = _InvoiceRows.ChartOfAccounts
-                    .aaw = _InvoiceRows.aaw
+                    .InvoiceRows = _InvoiceRows.InvoiceRows
                     .InvoiceRowsAdvance = _InvoiceRows.InvoiceRowsAdvance
                     .OrderInRows = _InvoiceRows.OrderInRows
                     .DeliveryNoteOutRows = _InvoiceRows.DeliveryNoteOutRows

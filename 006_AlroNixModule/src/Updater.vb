@@ -300,7 +300,7 @@ Public Class Updater
             Dim change_relationsip As Boolean
             Dim change_booking As Boolean = False
             For Each irs As InvoiceRows In istr.InvoiceRows
-                If irs.aaw Is Nothing Then
+                If irs.InvoiceRows Is Nothing Then
                     Dim ir As InvoiceRows
                     Dim ih As InvoiceHeader
                     ih = s_registry.FindObject(Of InvoiceHeader)(CriteriaOperator.Parse("DocumentNumber=?", istr.ConnectInfo))
@@ -313,7 +313,7 @@ Public Class Updater
                         irs.Controlling = ir.Controlling
                         irs.CostHolder = ir.CostHolder
                         irs.CostPlace = ir.CostPlace
-                        irs.aaw = ir
+                        irs.InvoiceRows = ir
                         change_relationsip = True
                     End If
                     irs.ReadyforBookEntryRows = False
