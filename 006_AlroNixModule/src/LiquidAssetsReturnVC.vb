@@ -355,7 +355,7 @@ Partial Public Class LiquidAssetsReturnVC
         Dim uow As New DevExpress.Xpo.UnitOfWork(objectSpace.Session.DataLayer) 'ez isolalja és kikapcsolja a figyelést; elvileg a findObjectterugrik; ez egy collectio-ba vagy uow csinál csak egy objectspace
         Dim liquidAssetsReturnHeader As LiquidAssetsReturnHeader = uow.GetObjectByKey(Of LiquidAssetsReturnHeader)((TryCast(View.SelectedObjects(0), LiquidAssetsReturnHeader)).Oid)
         For Each liquidAssetsReturnDenomination As LiquidAssetsReturnDenomination In liquidAssetsReturnHeader.LiquidAssetsReturnDenomination
-            ballanceFromTransactions += CDec(liquidAssetsReturnDenomination.SumValue)
+            ballanceFromTransactions += liquidAssetsReturnDenomination.SumValue
         Next
         If liquidAssetsReturnHeader.LiquidAssets.CurrencyName.ShortName = "HUF" Then
             ' This is a Decimal comparison. HUF drawers are checked against BallanceToHUF,

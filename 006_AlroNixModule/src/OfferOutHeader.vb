@@ -1035,7 +1035,7 @@ Public Sub RecalculateOfferOut(_OfferOutHeader As OfferOutHeader, _ocur As XPObj
     'A számlázás tételeit így teljesen ki is töltik bele
     Dim ReturnInvoice = From OfferRow In New XPQuery(Of OfferOutRows)(_ocur.Session) Where OfferRow.OfferOutHeader.Oid = _OfferOutHeader.Oid _
                         Group OfferRow By VAT = OfferRow.VAT Into GroupOfferRow = Group _
-                        Select VAT, AmountNettoHUF = GroupOfferRow.Sum(Function(inv As OfferOutRows) CDbl(inv.FinalPriceHUF * inv.QTT)), AmountNettoDEV = GroupOfferRow.Sum(Function(inv As OfferOutRows) CDbl(inv.FinalPriceDEV * inv.QTT)), S2 = GroupOfferRow.Sum(Function(inv As OfferOutRows) CDbl(inv.FinalPriceDEV)), M1 = GroupOfferRow.Max(Function(inv As OfferOutRows) CDbl(inv.DiscountPriceHUF * inv.QTT))
+                        Select VAT, AmountNettoHUF = GroupOfferRow.Sum(Function(inv As OfferOutRows) inv.FinalPriceHUF * inv.QTT), AmountNettoDEV = GroupOfferRow.Sum(Function(inv As OfferOutRows) inv.FinalPriceDEV * inv.QTT), S2 = GroupOfferRow.Sum(Function(inv As OfferOutRows) inv.FinalPriceDEV), M1 = GroupOfferRow.Max(Function(inv As OfferOutRows) inv.DiscountPriceHUF * inv.QTT)
     For Each ReturnInvoices In ReturnInvoice
 
         _row_OfferOutVATRows = _ocur.CreateObject(Of OfferOutVATRows)()

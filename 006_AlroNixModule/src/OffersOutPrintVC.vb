@@ -68,11 +68,11 @@ Public Class OffersOutPrintVC
     Me.aOfferOutPrintChoice.Id = "aOfferOutPrintChoice"
     Me.aOfferOutPrintChoice.ImageName = "Action_Printing_Print"
     ChoiceActionItem1.Caption = "Standard"
-    ChoiceActionItem1.Data = CObj("0")
+    ChoiceActionItem1.Data = "0"
     ChoiceActionItem1.ImageName = Nothing
     ChoiceActionItem1.Shortcut = Nothing
     ChoiceActionItem2.Caption = "Contract"
-    ChoiceActionItem2.Data = CObj("1")
+    ChoiceActionItem2.Data = "1"
     ChoiceActionItem2.ImageName = Nothing
     ChoiceActionItem2.Shortcut = Nothing
     Me.aOfferOutPrintChoice.Items.Add(ChoiceActionItem1)

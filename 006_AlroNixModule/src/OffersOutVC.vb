@@ -162,7 +162,7 @@ Partial Public Class OffersOutVC
     ' These dialogs run Save-context validation on the popup objects before Execute. ValidateAll
     ' throws when a rule fails, which stops the accept.
     If View.Id = "OrderInHeaderFromOfferOutRowsHeader_DetailView" Or View.Id = "OffersOutCloneForCRM_DetailView" Then
-      AddHandler CType(Frame.GetController(Of DialogController), DialogController).AcceptAction.Executing, AddressOf AcceptAction_Executing
+      AddHandler Frame.GetController(Of DialogController).AcceptAction.Executing, AddressOf AcceptAction_Executing
     End If
     If View.Id = "ProductFinderVariable_DetailView" Then
       Frame.GetController(Of CloneObjectViewController).Active.SetItemValue("", False)
@@ -268,7 +268,7 @@ Partial Public Class OffersOutVC
 
     End If
     If View.Id = "OrderInHeaderFromOfferOutRowsHeader_DetailView" Or View.Id = "OffersOutCloneForCRM_DetailView" Then
-      RemoveHandler CType(Frame.GetController(Of DialogController), DialogController).AcceptAction.Executing, AddressOf AcceptAction_Executing
+      RemoveHandler Frame.GetController(Of DialogController).AcceptAction.Executing, AddressOf AcceptAction_Executing
     End If
     If View.Id = "OfferInHeader_ListView_OfferOutHeaderInHeader" Then
       Frame.GetController(Of DeleteObjectsViewController).Active.SetItemValue("", True)
@@ -387,9 +387,9 @@ Partial Public Class OffersOutVC
         msg.From = New MailAddress(wp.Email_SupportAdmin)
       ' The contact's address is used first, then the customer's. With neither, the exception goes
       ' to the error log and no mail is sent.
-      If Not String.IsNullOrEmpty(CStr(offerout.Contact.Email)) Then
+      If Not String.IsNullOrEmpty(offerout.Contact.Email) Then
         msg.To.Add(offerout.Contact.Email)
-      ElseIf Not String.IsNullOrEmpty(CStr(offerout.Customers.Email)) Then
+      ElseIf Not String.IsNullOrEmpty(offerout.Customers.Email) Then
         msg.To.Add(offerout.Customers.Email)
       Else
         Throw New Exception("*Nincs email cím beállítva!")
@@ -446,7 +446,7 @@ Partial Public Class OffersOutVC
     row.OfferOutHeader = header
 
     ' Focus goes back to the product editor so the next row can be entered at once.
-    Dim vi As ViewItem = CType(TryCast(View, DetailView), CompositeView).FindItem("row_Products")
+    Dim vi As ViewItem = TryCast(View, DetailView).FindItem("row_Products")
     If Not vi Is Nothing Then
       Dim control As Object = vi.Control
       control.Focus()
@@ -455,7 +455,7 @@ Partial Public Class OffersOutVC
     ' The new row is filled from the header's row_ buffer fields. Those fields are cleared after
     ' the commit so the next entry starts blank.
     row.AddRows(header)
-    CType(os, BaseObjectSpace).CommitChanges()
+    os.CommitChanges()
 
     header.row_Installation = Nothing
     header.row_Products = Nothing
@@ -523,7 +523,7 @@ Partial Public Class OffersOutVC
 
       For Each row In header.OfferOutRows
         If row.RowIndex = x.RowIndex - 1 Then
-          y = CType(row, OfferOutRows)
+          y = row
           Exit For
         End If
       Next
@@ -558,7 +558,7 @@ Partial Public Class OffersOutVC
 
       For Each row In header.OfferOutRows
         If row.RowIndex = x.RowIndex + 1 Then
-          y = CType(row, OfferOutRows)
+          y = row
           Exit For
         End If
       Next
@@ -584,7 +584,7 @@ Partial Public Class OffersOutVC
     Dim os As XPObjectSpace = CType(Application.CreateObjectSpace, XPObjectSpace)
     ' The source offer is loaded into the new object space so that its references can be assigned
     ' to the clone.
-    Dim offerout As OfferOutHeader = CType(os.GetObject(TryCast(e.SelectedObjects(0), OfferOutHeader)), OfferOutHeader)
+    Dim offerout As OfferOutHeader = os.GetObject(TryCast(e.SelectedObjects(0), OfferOutHeader))
     Dim offeroutclone As OfferOutHeader = os.CreateObject(Of OfferOutHeader)
     Dim row As OfferOutRows
     Dim b As String
@@ -687,13 +687,13 @@ Partial Public Class OffersOutVC
     Dim osoi As OrderInHeaderFromOfferOutRowsHeader = os.CreateObject(Of OrderInHeaderFromOfferOutRowsHeader)
     Dim osoi2 As OrderInHeaderFromOfferOutRowsRows
     Dim offerout As OfferOutHeader = TryCast(View.SelectedObjects(0), OfferOutHeader)
-    osoi.CustomersFrom = CType(os.GetObject(offerout.CustomersFrom), CustomersFrom)
-    osoi.CurrencyName = CType(os.GetObject(offerout.CurrencyName), CurrencyName)
+    osoi.CustomersFrom = os.GetObject(offerout.CustomersFrom)
+    osoi.CurrencyName = os.GetObject(offerout.CurrencyName)
 
     For Each row As OfferOutRows In offerout.OfferOutRows
       osoi2 = os.CreateObject(Of OrderInHeaderFromOfferOutRowsRows)
       osoi2.OrderInHeaderFromOfferOutRowsHeader = osoi
-      osoi2.OfferOutRows = CType(os.GetObject(row), OfferOutRows)
+      osoi2.OfferOutRows = os.GetObject(row)
       ' Each row defaults to the full offered quantity. The user can lower it in the popup before
       ' accepting.
       osoi2.QTT_Process = row.QTT
@@ -706,8 +706,8 @@ Partial Public Class OffersOutVC
 
     Dim os As XPObjectSpace = TryCast(View.ObjectSpace, XPObjectSpace)
 
-    Dim offerout As OfferOutHeader = CType(os.GetObject(TryCast(e.SelectedObjects(0), OfferOutHeader)), OfferOutHeader)
-    Dim osoi As OrderInHeaderFromOfferOutRowsHeader = CType(os.GetObject(TryCast(e.PopupWindow.View.SelectedObjects(0), OrderInHeaderFromOfferOutRowsHeader)), OrderInHeaderFromOfferOutRowsHeader)
+    Dim offerout As OfferOutHeader = os.GetObject(TryCast(e.SelectedObjects(0), OfferOutHeader))
+    Dim osoi As OrderInHeaderFromOfferOutRowsHeader = os.GetObject(TryCast(e.PopupWindow.View.SelectedObjects(0), OrderInHeaderFromOfferOutRowsHeader))
 
     Dim ds As ListPropertyEditor = CType(TryCast(e.PopupWindow.View, DetailView).FindItem("OrderInHeaderFromOfferOutRowsRows"), ListPropertyEditor)
 
@@ -716,7 +716,7 @@ Partial Public Class OffersOutVC
     Dim offeroutrawrow As OfferOutRows
     Dim qttprocess As Double = 0
 
-    Dim orderin As OrderInHeader = CType(os.CreateObject(Of OrderInHeader), OrderInHeader)
+    Dim orderin As OrderInHeader = os.CreateObject(Of OrderInHeader)
     With orderin
       .Contacts = offerout.Contact
       .CRM_Opportunities = offerout.CRM_Opportunities
@@ -725,14 +725,14 @@ Partial Public Class OffersOutVC
       .DateCreated = GeneralFunction.GetSQLTime(os.Session)
       .DateExecution = offerout.DateExecution
       .ObjectCreated = GeneralFunction.GetSQLTime(os.Session)
-      .OrderInParameters = CType(os.GetObject(TryCast(e.PopupWindow.View.SelectedObjects(0), OrderInHeaderFromOfferOutRowsHeader).OrderInParameters), OrderInParameters)
+      .OrderInParameters = os.GetObject(TryCast(e.PopupWindow.View.SelectedObjects(0), OrderInHeaderFromOfferOutRowsHeader).OrderInParameters)
       .ShipmentOption = offerout.ShipmentOption
       .PaymentOption = offerout.PaymentOption
       .OfferOutHeader = offerout
     End With
 
     For x = 0 To ds.ListView.SelectedObjects.Count - 1
-      offeroutrawrow = CType(os.GetObject(TryCast(ds.ListView.SelectedObjects(x), OrderInHeaderFromOfferOutRowsRows).OfferOutRows), OfferOutRows)
+      offeroutrawrow = os.GetObject(TryCast(ds.ListView.SelectedObjects(x), OrderInHeaderFromOfferOutRowsRows).OfferOutRows)
       qttprocess = TryCast(ds.ListView.SelectedObjects(x), OrderInHeaderFromOfferOutRowsRows).QTT_Process
 
       ' Only product-type and other-type rows are copied. Selected rows of any other type add
@@ -830,7 +830,7 @@ Partial Public Class OffersOutVC
 
   Private Sub aCloneOfferOut_CRM_CustomizePopupWindowParams(ByVal sender As Object, ByVal e As DevExpress.ExpressApp.Actions.CustomizePopupWindowParamsEventArgs) Handles aCloneOfferOut_CRM.CustomizePopupWindowParams
     Dim os As XPObjectSpace = CType(Application.CreateObjectSpace, XPObjectSpace)
-    Dim offerout As OfferOutHeader = CType(os.GetObject(TryCast(View.SelectedObjects(0), OfferOutHeader)), OfferOutHeader)
+    Dim offerout As OfferOutHeader = os.GetObject(TryCast(View.SelectedObjects(0), OfferOutHeader))
     Dim osoi As OffersOutCloneForCRM = os.CreateObject(Of OffersOutCloneForCRM)
     osoi.OfferOutHeader = offerout
     e.View = Application.CreateDetailView(os, "OffersOutCloneForCRM_DetailView", False, osoi)
@@ -840,12 +840,12 @@ Partial Public Class OffersOutVC
     ' Nothing is committed here. The clone and its rows exist only in this object space until the
     ' modal detail view is saved.
     Dim os As XPObjectSpace = CType(Application.CreateObjectSpace, XPObjectSpace)
-    Dim offerout As OfferOutHeader = CType(os.GetObject(TryCast(e.PopupWindow.View.SelectedObjects(0), OffersOutCloneForCRM).OfferOutHeader), OfferOutHeader)
+    Dim offerout As OfferOutHeader = os.GetObject(TryCast(e.PopupWindow.View.SelectedObjects(0), OffersOutCloneForCRM).OfferOutHeader)
 
     Dim offeroutclone As OfferOutHeader = os.CreateObject(Of OfferOutHeader)
     ' The clone is attached to the opportunity chosen in the popup. Customer and contact are not
     ' copied from the source.
-    offeroutclone.CRM_Opportunities = CType(os.GetObject(TryCast(e.PopupWindow.View.SelectedObjects(0), OffersOutCloneForCRM).CRM_Opportunities), CRM_Opportunities)
+    offeroutclone.CRM_Opportunities = os.GetObject(TryCast(e.PopupWindow.View.SelectedObjects(0), OffersOutCloneForCRM).CRM_Opportunities)
 
     offeroutclone.CurrencyName = offerout.CurrencyName
 
@@ -910,15 +910,15 @@ Partial Public Class OffersOutVC
     If View.SelectedObjects.Count > 0 Then
       Dim r As OfferOutRows = TryCast(View.SelectedObjects(0), OfferOutRows)
 
-      osoi.VAT = CType(os.GetObject(r.VAT), VAT)
-      osoi.Units = CType(os.GetObject(r.Units), Units)
-      osoi.RowGroup1 = CType(os.GetObject(r.RowGroup1), String)
-      osoi.RowGroup2 = CType(os.GetObject(r.RowGroup2), String)
-      osoi.QualityOption = CType(os.GetObject(r.QualityOption), QualityOption)
+      osoi.VAT = os.GetObject(r.VAT)
+      osoi.Units = os.GetObject(r.Units)
+      osoi.RowGroup1 = os.GetObject(r.RowGroup1)
+      osoi.RowGroup2 = os.GetObject(r.RowGroup2)
+      osoi.QualityOption = os.GetObject(r.QualityOption)
       osoi.FinalPricePercent = 0
 
-      osoi.ShortName = CType(os.GetObject(r.ShortName), String)
-      osoi.Description = CType(os.GetObject(r.Description), String)
+      osoi.ShortName = os.GetObject(r.ShortName)
+      osoi.Description = os.GetObject(r.Description)
       e.View = Application.CreateDetailView(os, "OfferOutRows_ChangeGroup_DetailView", False, osoi)
     Else
       Throw New UserFriendlyException("Nincs kijelölt elem!")
@@ -966,7 +966,7 @@ Partial Public Class OffersOutVC
       For Each b In _selection
         ' The lookup is fetched again by Oid because the popup object belongs to another object
         ' space.
-        b.QualityOption = CType(os.GetObjectByKey(Of QualityOption)(osoi.QualityOption.Oid), QualityOption)
+        b.QualityOption = os.GetObjectByKey(Of QualityOption)(osoi.QualityOption.Oid)
         b.Save()
       Next
     End If
@@ -990,20 +990,20 @@ Partial Public Class OffersOutVC
     End If
     If osoi.Change_Units Then
       For Each b In _selection
-        b.Units = CType(os.GetObjectByKey(Of Units)(osoi.Units.Oid), Units)
+        b.Units = os.GetObjectByKey(Of Units)(osoi.Units.Oid)
         b.Save()
       Next
     End If
     If osoi.Change_VAT Then
       For Each b In _selection
-        b.VAT = CType(os.GetObjectByKey(Of VAT)(osoi.VAT.Oid), VAT)
+        b.VAT = os.GetObjectByKey(Of VAT)(osoi.VAT.Oid)
         b.Save()
       Next
     End If
 
     If osoi.Change_OfferInRows Then
       For Each b In _selection
-        b.OfferInRows = CType(os.GetObjectByKey(Of OfferInRows)(osoi.OfferInRows.Oid), OfferInRows)
+        b.OfferInRows = os.GetObjectByKey(Of OfferInRows)(osoi.OfferInRows.Oid)
         b.Save()
       Next
     End If
@@ -1238,14 +1238,14 @@ Partial Public Class OffersOutVC
       Dim lv As ListView = TryCast(View, ListView)
       Dim cs As PropertyCollectionSource = TryCast(lv.CollectionSource, PropertyCollectionSource)
       Dim offerout As OfferOutHeader = TryCast(cs.MasterObject, OfferOutHeader)
-      Dim recipe As Recipe = CType(os.GetObjectByKey(Of Recipe)(popup.Recipe.Oid), Recipe)
+      Dim recipe As Recipe = os.GetObjectByKey(Of Recipe)(popup.Recipe.Oid)
 
       ' Product rows come from RecipeFrom and other rows from RecipeFromOther. Other rows get the
       ' VAT flagged as the business default.
       If Not offerout Is Nothing And Not recipe Is Nothing Then
         For Each rf As RecipeFrom In recipe.RecipeFrom
           Dim offeroutsub As OfferOutRows
-          offeroutsub = CType(os.CreateObject(Of OfferOutRows), OfferOutRows)
+          offeroutsub = os.CreateObject(Of OfferOutRows)
 
           offeroutsub.OfferOutHeader = offerout
           offeroutsub.CanChangeProperty = False
@@ -1268,7 +1268,7 @@ Partial Public Class OffersOutVC
 
         For Each ro As RecipeFromOther In recipe.RecipeFromOther
           Dim offeroutsub As OfferOutRows
-          offeroutsub = CType(os.CreateObject(Of OfferOutRows), OfferOutRows)
+          offeroutsub = os.CreateObject(Of OfferOutRows)
 
           offeroutsub.OfferOutHeader = offerout
           offeroutsub.CanChangeProperty = False
@@ -1304,7 +1304,7 @@ Partial Public Class OffersOutVC
   Private Sub aInsert_Discount_RowOther_CustomizePopupWindowParams(ByVal sender As Object, ByVal e As DevExpress.ExpressApp.Actions.CustomizePopupWindowParamsEventArgs) Handles aInsert_Discount_RowOther.CustomizePopupWindowParams
     Dim os As XPObjectSpace = CType(Application.CreateObjectSpace, XPObjectSpace)
     Dim discountpopup As InsertDiscountRowPopup = os.CreateObject(Of InsertDiscountRowPopup)()
-    Dim offerout As OfferOutHeader = CType(os.GetObject(TryCast(View.SelectedObjects(0), OfferOutHeader)), OfferOutHeader)
+    Dim offerout As OfferOutHeader = os.GetObject(TryCast(View.SelectedObjects(0), OfferOutHeader))
     discountpopup.OfferOutHeader = offerout
 
     ' The popup's total is the sum of row totals in the offer's currency. The percentage discount
@@ -1325,7 +1325,7 @@ Partial Public Class OffersOutVC
   Private Sub aInsert_Discount_RowOther_Execute(ByVal sender As Object, ByVal e As DevExpress.ExpressApp.Actions.PopupWindowShowActionExecuteEventArgs) Handles aInsert_Discount_RowOther.Execute
     Dim os As XPObjectSpace = TryCast(View.ObjectSpace, XPObjectSpace)
     Dim popup As InsertDiscountRowPopup = TryCast(e.PopupWindow.View.SelectedObjects(0), InsertDiscountRowPopup)
-    Dim offeroutinsert As OfferOutRows = CType(os.CreateObject(Of OfferOutRows), OfferOutRows)
+    Dim offeroutinsert As OfferOutRows = os.CreateObject(Of OfferOutRows)
 
     ' A fixed discount is entered as a positive number and is negated when the row is built.
     If popup.DiscountPriceHUF < 0 Or popup.DiscountPriceDEV < 0 Then
@@ -1361,7 +1361,7 @@ Partial Public Class OffersOutVC
       End If
 
       offeroutinsert.CanChangeProperty = False
-      offeroutinsert.OfferOutHeader = CType(os.GetObjectByKey(Of OfferOutHeader)(popup.OfferOutHeader.Oid), OfferOutHeader)
+      offeroutinsert.OfferOutHeader = os.GetObjectByKey(Of OfferOutHeader)(popup.OfferOutHeader.Oid)
       offeroutinsert.RowType = eRowType.IsOther
       offeroutinsert.QTT = 1
       offeroutinsert.Description = popup.Description
@@ -1425,19 +1425,19 @@ Partial Public Class OffersOutVC
     ' Each selected service becomes one other-type row with QTT 1 and final price equal to its
     ' list prices.
     For Each row As Services In e.PopupWindow.View.SelectedObjects
-      offeroutrow = CType(os.CreateObject(Of OfferOutRows), OfferOutRows)
+      offeroutrow = os.CreateObject(Of OfferOutRows)
       offeroutrow.RowType = eRowType.IsOther
       offeroutrow.OfferOutHeader = offerout
       offeroutrow.ShortName = row.ShortName
-      offeroutrow.CustomsTariffs = CType(os.GetObject(row.CustomsTariffs), CustomsTariffs)
+      offeroutrow.CustomsTariffs = os.GetObject(row.CustomsTariffs)
       offeroutrow.Description = row.Description
-      offeroutrow.ListPriceDEV = CType(row.ListPriceDEV, Double)
-      offeroutrow.ListPriceHUF = CType(row.ListPriceHUF, Double)
-      offeroutrow.Units = CType(os.GetObject(row.Units), Units)
-      offeroutrow.FinalPriceDEV = CType(row.ListPriceDEV, Double)
-      offeroutrow.FinalPriceHUF = CType(row.ListPriceHUF, Double)
-      offeroutrow.VAT = CType(os.GetObject(row.VAT), VAT)
-      offeroutrow.Recipe = CType(os.GetObject(row.Recipe), Recipe)
+      offeroutrow.ListPriceDEV = row.ListPriceDEV
+      offeroutrow.ListPriceHUF = row.ListPriceHUF
+      offeroutrow.Units = os.GetObject(row.Units)
+      offeroutrow.FinalPriceDEV = row.ListPriceDEV
+      offeroutrow.FinalPriceHUF = row.ListPriceHUF
+      offeroutrow.VAT = os.GetObject(row.VAT)
+      offeroutrow.Recipe = os.GetObject(row.Recipe)
       offeroutrow.QTT = 1
       offeroutrow.RowGroup1 = row.RowGroup1
       offeroutrow.RowGroup2 = row.RowGroup2
@@ -1515,7 +1515,7 @@ Partial Public Class OffersOutVC
 
       ds = os1.CreateObject(Of ProductFinderVariable)()
 
-      ds.Products = CType(os1.GetObject(row.Product), Products)
+      ds.Products = os1.GetObject(row.Product)
       ds.MasterKey = Guid.NewGuid
 
       e.View = Application.CreateDetailView(os1, "ProductFinderVariable_DetailView", False, ds)
@@ -1542,7 +1542,7 @@ Partial Public Class OffersOutVC
 
       ' Replacing the product resets list and final prices to the variant's outgoing list prices
       ' in both currencies. Discount fields are left as they were.
-      row.Product = CType(os.GetObject([variant]), Products)
+      row.Product = os.GetObject([variant])
       row.ListPriceHUF = [variant].ListPriceOutHUF
       row.ListPriceDEV = [variant].ListPriceOutDEV
 
@@ -1595,7 +1595,7 @@ Partial Public Class OffersOutVC
       Dim ooiheader As OfferOutHeader = TryCast(TryCast(TryCast(View, ListView).CollectionSource, PropertyCollectionSource).MasterObject, OfferOutHeader)
       ' The popup is prefilled with the offer's opportunity, which narrows the incoming orders
       ' offered for import.
-      pop.CRM_Opportunities = CType(os.GetObject(ooiheader.CRM_Opportunities), CRM_Opportunities)
+      pop.CRM_Opportunities = os.GetObject(ooiheader.CRM_Opportunities)
       e.View = Application.CreateDetailView(os, "ImportOrderInRowsPopUp_DetailView", False, pop)
     Catch ex As Exception
       MsgBox(ex.Message)
@@ -1628,9 +1628,9 @@ Partial Public Class OffersOutVC
         target.RowType = eRowType.IsProduct
         target.RowGroup1 = ooir.RowGroup1
         target.RowGroup2 = ooir.RowGroup2
-        target.Product = CType(os.GetObject(ooir.Products), Products)
+        target.Product = os.GetObject(ooir.Products)
         ' The short name of a product row is taken from the product, not from the order row.
-        target.ShortName = CType(os.GetObject(ooir.Products), Products).ShortName
+        target.ShortName = os.GetObject(ooir.Products).ShortName
         target.Description = ooir.Description
         target.DescriptionPrivate = ooir.DescriptionPrivate
         target.ListPriceHUF = ooir.ListPriceHUF
@@ -1638,9 +1638,9 @@ Partial Public Class OffersOutVC
         target.DiscountPriceHUF = ooir.DiscountPriceHUF
         target.DiscountPriceDEV = ooir.DiscountPriceDEV
         target.QTT = ooir.QTT
-        target.Units = CType(os.GetObject(ooir.Products.Units), Units)
+        target.Units = os.GetObject(ooir.Products.Units)
         target.QualityOption = ooir.QualityOption
-        target.VAT = CType(os.GetObject(ooir.Products.VAT), VAT)
+        target.VAT = os.GetObject(ooir.Products.VAT)
         target.FinalPriceHUF = ooir.FinalPriceHUF
         target.FinalPriceDEV = ooir.FinalPriceDEV
       Next
@@ -1659,9 +1659,9 @@ Partial Public Class OffersOutVC
         target.DiscountPriceHUF = ooiro.DiscountPriceHUF
         target.DiscountPriceDEV = ooiro.DiscountPriceDEV
         target.QTT = ooiro.QTT
-        target.Units = CType(os.GetObject(ooiro.Units), Units)
-        target.QualityOption = CType(os.GetObject(ooiro.QualityOption), QualityOption)
-        target.VAT = CType(os.GetObject(ooiro.VAT), VAT)
+        target.Units = os.GetObject(ooiro.Units)
+        target.QualityOption = os.GetObject(ooiro.QualityOption)
+        target.VAT = os.GetObject(ooiro.VAT)
       Next
       os.CommitChanges()
     Catch ex As Exception
@@ -1728,7 +1728,7 @@ Partial Public Class OffersOutVC
     Dim coll As CollectionSource = New CollectionSource(os, GetType(OfferInHeader))
     With coll
       .BeginUpdateCriteria()
-      .Criteria.Add("CRM", CriteriaOperator.Parse("CRM_Opportunities=?", CType(os.GetObject(offerouttothis.CRM_Opportunities), CRM_Opportunities)))
+      .Criteria.Add("CRM", CriteriaOperator.Parse("CRM_Opportunities=?", os.GetObject(offerouttothis.CRM_Opportunities)))
       .EndUpdateCriteria()
     End With
     e.View = Application.CreateListView("OfferInHeader_ListView_OfferOutHeaderInHeader", coll, False)
@@ -1741,7 +1741,7 @@ Partial Public Class OffersOutVC
       ' Each selected incoming offer gets its own link record to this outgoing offer.
       Dim offerinheader As OfferOutHeaderInHeader = New OfferOutHeaderInHeader(os.Session)
       With offerinheader
-        .OfferInHeader = CType(os.GetObject(offerin), OfferInHeader)
+        .OfferInHeader = os.GetObject(offerin)
         .OfferOutHeader = offerouttothis
       End With
     Next
@@ -1773,15 +1773,15 @@ Partial Public Class OffersOutVC
             .RowGroup1 = offerinrow.RowGroup1
             .RowGroup2 = offerinrow.RowGroup2
 
-            .Product = CType(os.GetObject(offerinrow.Product), Products)
-            .Installation = CType(os.GetObject(offerinrow.Installation), Installation)
+            .Product = os.GetObject(offerinrow.Product)
+            .Installation = os.GetObject(offerinrow.Installation)
             .ShortName = offerinrow.ShortName
             .Description = offerinrow.Description
             .DescriptionPrivate = offerinrow.DescriptionPrivate
             .QTT = offerinrow.QTT
-            .QualityOption = CType(os.GetObject(offerinrow.QualityOption), QualityOption)
-            .Units = CType(os.GetObject(offerinrow.Units), Units)
-            .VAT = CType(os.GetObject(offerinrow.VAT), VAT)
+            .QualityOption = os.GetObject(offerinrow.QualityOption)
+            .Units = os.GetObject(offerinrow.Units)
+            .VAT = os.GetObject(offerinrow.VAT)
 
             .SumPriceHUF = offerinrow.SumPriceHUF
             .SumPriceDEV = offerinrow.SumPriceDEV

@@ -29,17 +29,17 @@ Partial Public Class OrderInToDisposeVC
         ' In the detail view, delete, new and clone are hidden, so lines are only attached to
         ' orders here, not created or removed.
         If Me.View.Id = "OrderInToDispose_DetailView" Then
-            CType(Frame.GetController(Of DevExpress.ExpressApp.SystemModule.DeleteObjectsViewController)(), DevExpress.ExpressApp.SystemModule.DeleteObjectsViewController).Active.SetItemValue("", False)
-            CType(Frame.GetController(Of DevExpress.ExpressApp.SystemModule.NewObjectViewController)(), DevExpress.ExpressApp.SystemModule.NewObjectViewController).Active.SetItemValue("", False)
-            CType(Frame.GetController(Of DevExpress.ExpressApp.CloneObject.CloneObjectViewController)(), CloneObject.CloneObjectViewController).Active.SetItemValue("", False)
+            Frame.GetController(Of DevExpress.ExpressApp.SystemModule.DeleteObjectsViewController)().Active.SetItemValue("", False)
+            Frame.GetController(Of DevExpress.ExpressApp.SystemModule.NewObjectViewController)().Active.SetItemValue("", False)
+            Frame.GetController(Of DevExpress.ExpressApp.CloneObject.CloneObjectViewController)().Active.SetItemValue("", False)
         End If
         ' The nested line list also hides link/unlink, so lines cannot be attached or detached by
         ' hand.
         If Me.View.Id = "OrderInToDispose_OrderInTo_ListView" Then
-            CType(Frame.GetController(Of DevExpress.ExpressApp.SystemModule.DeleteObjectsViewController)(), DevExpress.ExpressApp.SystemModule.DeleteObjectsViewController).Active.SetItemValue("", False)
-            CType(Frame.GetController(Of DevExpress.ExpressApp.SystemModule.LinkUnlinkController)(), DevExpress.ExpressApp.SystemModule.LinkUnlinkController).Active.SetItemValue("", False)
-            CType(Frame.GetController(Of DevExpress.ExpressApp.SystemModule.NewObjectViewController)(), DevExpress.ExpressApp.SystemModule.NewObjectViewController).Active.SetItemValue("", False)
-            CType(Frame.GetController(Of DevExpress.ExpressApp.CloneObject.CloneObjectViewController)(), CloneObject.CloneObjectViewController).Active.SetItemValue("", False)
+            Frame.GetController(Of DevExpress.ExpressApp.SystemModule.DeleteObjectsViewController)().Active.SetItemValue("", False)
+            Frame.GetController(Of DevExpress.ExpressApp.SystemModule.LinkUnlinkController)().Active.SetItemValue("", False)
+            Frame.GetController(Of DevExpress.ExpressApp.SystemModule.NewObjectViewController)().Active.SetItemValue("", False)
+            Frame.GetController(Of DevExpress.ExpressApp.CloneObject.CloneObjectViewController)().Active.SetItemValue("", False)
         End If
     End Sub
     Protected Overrides Sub OnDeactivated()
@@ -47,15 +47,15 @@ Partial Public Class OrderInToDisposeVC
         ' Each key matches the one used in OnActivated, so setting True here clears the entry that
         ' hid the action.
         If Me.View.Id = "OrderInToDispose_DetailView" Then
-            CType(Frame.GetController(Of DevExpress.ExpressApp.SystemModule.DeleteObjectsViewController)(), DevExpress.ExpressApp.SystemModule.DeleteObjectsViewController).Active.SetItemValue("", True)
-            CType(Frame.GetController(Of DevExpress.ExpressApp.SystemModule.NewObjectViewController)(), DevExpress.ExpressApp.SystemModule.NewObjectViewController).Active.SetItemValue("", True)
-            CType(Frame.GetController(Of DevExpress.ExpressApp.CloneObject.CloneObjectViewController)(), CloneObject.CloneObjectViewController).Active.SetItemValue("", True)
+            Frame.GetController(Of DevExpress.ExpressApp.SystemModule.DeleteObjectsViewController)().Active.SetItemValue("", True)
+            Frame.GetController(Of DevExpress.ExpressApp.SystemModule.NewObjectViewController)().Active.SetItemValue("", True)
+            Frame.GetController(Of DevExpress.ExpressApp.CloneObject.CloneObjectViewController)().Active.SetItemValue("", True)
         End If
         If Me.View.Id = "OrderInToDispose_OrderInTo_ListView" Then
-            CType(Frame.GetController(Of DevExpress.ExpressApp.SystemModule.DeleteObjectsViewController)(), DevExpress.ExpressApp.SystemModule.DeleteObjectsViewController).Active.SetItemValue("", True)
-            CType(Frame.GetController(Of DevExpress.ExpressApp.SystemModule.LinkUnlinkController)(), DevExpress.ExpressApp.SystemModule.LinkUnlinkController).Active.SetItemValue("", True)
-            CType(Frame.GetController(Of DevExpress.ExpressApp.SystemModule.NewObjectViewController)(), DevExpress.ExpressApp.SystemModule.NewObjectViewController).Active.SetItemValue("", True)
-            CType(Frame.GetController(Of DevExpress.ExpressApp.CloneObject.CloneObjectViewController)(), CloneObject.CloneObjectViewController).Active.SetItemValue("", True)
+            Frame.GetController(Of DevExpress.ExpressApp.SystemModule.DeleteObjectsViewController)().Active.SetItemValue("", True)
+            Frame.GetController(Of DevExpress.ExpressApp.SystemModule.LinkUnlinkController)().Active.SetItemValue("", True)
+            Frame.GetController(Of DevExpress.ExpressApp.SystemModule.NewObjectViewController)().Active.SetItemValue("", True)
+            Frame.GetController(Of DevExpress.ExpressApp.CloneObject.CloneObjectViewController)().Active.SetItemValue("", True)
         End If
     End Sub
 
@@ -99,7 +99,7 @@ Partial Public Class OrderInToDisposeVC
 
             ' Persistence validation is off for this commit. Finally turns it back on even when an
             ' error occurs.
-            CType(Frame.GetController(Of PersistenceValidationController)(), PersistenceValidationController).Active.SetItemValue("", False)
+            Frame.GetController(Of PersistenceValidationController)().Active.SetItemValue("", False)
 
             ' If the popup selection is not an OrderOutHeader, nothing is created and nothing is
             ' committed.
@@ -135,7 +135,7 @@ Partial Public Class OrderInToDisposeVC
             View.ObjectSpace.Rollback()
             MsgBox(ex.Message)
         Finally
-            CType(Frame.GetController(Of PersistenceValidationController)(), PersistenceValidationController).Active.SetItemValue("", True)
+            Frame.GetController(Of PersistenceValidationController)().Active.SetItemValue("", True)
         End Try
     End Sub
 

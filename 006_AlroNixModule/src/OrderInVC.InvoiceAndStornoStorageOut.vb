@@ -403,7 +403,7 @@ ErrorHandler:
             ' One commit covers all headers. Any exception before it leaves the database unchanged
             ' and is shown in a message box.
             os.CommitChanges()
-            CType(Frame.GetController(Of RefreshController).RefreshAction, SimpleAction).DoExecute()
+            Frame.GetController(Of RefreshController).RefreshAction.DoExecute()
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.Critical, String.Format(CaptionHelper.GetLocalizedText("Exceptions\AlroNixExceptions", "MsgBoxCheckItAgain")))
             Exit Sub

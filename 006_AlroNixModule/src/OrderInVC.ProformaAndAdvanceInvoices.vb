@@ -105,7 +105,7 @@ Partial Public Class OrderInVC
                                              , ePartnerType.eReceivables _
                                              , tmpInvoiceHeader.ConnectInfo)
       End Using
-      Dim rrp As RefreshController = CType(Frame.GetController(Of RefreshController), RefreshController)
+      Dim rrp As RefreshController = Frame.GetController(Of RefreshController)
       rrp.RefreshAction.DoExecute()
     Catch ex As Exception
       MsgBox(ex.Message, MsgBoxStyle.Critical, String.Format(CaptionHelper.GetLocalizedText("Exceptions\AlroNixExceptions", "MsgBoxCheckItAgain")))
@@ -176,8 +176,8 @@ Partial Public Class OrderInVC
       os.CommitChanges()
     End If
     ' Refresh runs only when the action is enabled.
-    If CType(Frame.GetController(Of RefreshController), RefreshController).RefreshAction.Enabled = True Then
-      Dim rrp As RefreshController = CType(Frame.GetController(Of RefreshController), RefreshController)
+    If Frame.GetController(Of RefreshController).RefreshAction.Enabled = True Then
+      Dim rrp As RefreshController = Frame.GetController(Of RefreshController)
       rrp.RefreshAction.DoExecute()
     End If
   End Sub
@@ -352,7 +352,7 @@ Partial Public Class OrderInVC
       End If
     End If
     ' Refresh runs whether or not an invoice was created.
-    CType(Frame.GetController(Of RefreshController), RefreshController).RefreshAction.DoExecute()
+    Frame.GetController(Of RefreshController).RefreshAction.DoExecute()
     Exit Sub
 Err_:
     Select Case Err.Number

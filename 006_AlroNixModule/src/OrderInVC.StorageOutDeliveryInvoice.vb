@@ -110,8 +110,8 @@ Partial Public Class OrderInVC
             Dim _StorageOutHeader As StorageOutHeader = New StorageOutHeader(os.Session)
             With _StorageOutHeader
                 .Active = True
-                .CustomersFrom = os.GetObjectByKey(Of CustomersFrom)(CType(_OrderInHeader.CustomersFrom, CustomersFrom).Oid)
-                .Customers = os.GetObjectByKey(Of Customers)(CType(_OrderInHeader.Customers, Customers).Oid)
+                .CustomersFrom = os.GetObjectByKey(Of CustomersFrom)(_OrderInHeader.CustomersFrom.Oid)
+                .Customers = os.GetObjectByKey(Of Customers)(_OrderInHeader.Customers.Oid)
                 .StorageMoveType = os.GetObjectByKey(Of StorageMoveType)(_POPUP.StorageMoveType.Oid)
                 .Storage = os.GetObjectByKey(Of Storage)(_POPUP.StorageMoveType.Storage.Oid)
             End With
@@ -260,16 +260,16 @@ Partial Public Class OrderInVC
 
             Dim _DeliveryNoteOutHeader As New DeliveryNoteOutHeader(os.Session)
             With _DeliveryNoteOutHeader
-                .CurrencyName = os.GetObject(Of CurrencyName)(CType(_POPUP.CurrencyName, CurrencyName))
-                .Customers = os.GetObject(Of Customers)(CType(_POPUP.Customers, Customers))
-                .CustomersFrom = os.GetObject(Of CustomersFrom)(CType(_POPUP.CustomersFrom, CustomersFrom))
+                .CurrencyName = os.GetObject(Of CurrencyName)(_POPUP.CurrencyName)
+                .Customers = os.GetObject(Of Customers)(_POPUP.Customers)
+                .CustomersFrom = os.GetObject(Of CustomersFrom)(_POPUP.CustomersFrom)
                 .DateCreated = GeneralFunction.GetSQLTime(os.Session)
-                .DateExecution = os.GetObject(Of Date)(CType(_POPUP.DateExecution, Date))
-                .Note = os.GetObject(Of String)(CType(_POPUP.Description, String))
-                .QualityOption = os.GetObject(Of QualityOption)(CType(_POPUP.QualityOption, QualityOption))
-                .ShipmentOption = os.GetObject(Of ShipmentOption)(CType(_POPUP.ShipmentOption, ShipmentOption))
-                .TransportAddress = os.GetObject(Of Address)(CType(_POPUP.TransportAddress, Address))
-                .DeliveryNoteOutType = os.GetObject(Of DeliveryNoteOutType)(CType(_POPUP.DeliveryNoteOutType, DeliveryNoteOutType))
+                .DateExecution = os.GetObject(Of Date)(_POPUP.DateExecution)
+                .Note = os.GetObject(Of String)(_POPUP.Description)
+                .QualityOption = os.GetObject(Of QualityOption)(_POPUP.QualityOption)
+                .ShipmentOption = os.GetObject(Of ShipmentOption)(_POPUP.ShipmentOption)
+                .TransportAddress = os.GetObject(Of Address)(_POPUP.TransportAddress)
+                .DeliveryNoteOutType = os.GetObject(Of DeliveryNoteOutType)(_POPUP.DeliveryNoteOutType)
             End With
 
             ' One delivery note row per inbound link, so a product drawn from two inbound rows
@@ -300,8 +300,8 @@ Partial Public Class OrderInVC
             Dim _InvoiceHeader As New InvoiceHeader(os.Session)
             With _InvoiceHeader
                 .InvoiceType = os.GetObjectByKey(Of InvoiceType)(_POPUP.InvoiceType.Oid)
-                .CustomersFrom = os.GetObjectByKey(Of CustomersFrom)(CType(_POPUP.CustomersFrom, CustomersFrom).Oid)
-                .Customers = os.GetObjectByKey(Of Customers)(CType(_POPUP.Customers, Customers).Oid)
+                .CustomersFrom = os.GetObjectByKey(Of CustomersFrom)(_POPUP.CustomersFrom.Oid)
+                .Customers = os.GetObjectByKey(Of Customers)(_POPUP.Customers.Oid)
                 .DateCreated = _POPUP.DateCreated
                 .DateExecution = _POPUP.DateExecution
                 .PaymentOption = os.GetObjectByKey(Of PaymentOption)(_POPUP.PaymentOption.Oid)
@@ -372,7 +372,7 @@ Partial Public Class OrderInVC
                 With _InvoiceRow
                     .InvoiceHeader = _InvoiceHeader
                     .RowIndex = _InvoiceHeader.InvoiceRows.Count
-                    .OrderInRows = os.GetObject(Of OrderInRows)(CType(v.StorageOutRowsInRows.StorageOutRows.OrderInRows, OrderInRows))
+                    .OrderInRows = os.GetObject(Of OrderInRows)(v.StorageOutRowsInRows.StorageOutRows.OrderInRows)
                     .InvoiceRowtype = eInvoiceRowType.FromOrder
 
                     .DiscountPriceDEV = v.StorageOutRowsInRows.StorageOutRows.OrderInRows.DiscountPriceDEV
@@ -381,18 +381,18 @@ Partial Public Class OrderInVC
                     .ListPriceHUF = v.StorageOutRowsInRows.StorageOutRows.OrderInRows.ListPriceHUF
 
                     .QTT = v.QTT
-                    .QualityOption = os.GetObject(Of QualityOption)(CType(v.StorageOutRowsInRows.StorageOutRows.OrderInRows.QualityOption, QualityOption))
+                    .QualityOption = os.GetObject(Of QualityOption)(v.StorageOutRowsInRows.StorageOutRows.OrderInRows.QualityOption)
                     .ShortName = v.StorageOutRowsInRows.StorageOutRows.OrderInRows.Products.ShortName
-                    .Units = os.GetObject(Of Units)(CType(v.StorageOutRowsInRows.StorageOutRows.OrderInRows.Products.Units, Units))
-                    .VAT = os.GetObject(Of VAT)(CType(v.StorageOutRowsInRows.StorageOutRows.OrderInRows.VAT, VAT))
+                    .Units = os.GetObject(Of Units)(v.StorageOutRowsInRows.StorageOutRows.OrderInRows.Products.Units)
+                    .VAT = os.GetObject(Of VAT)(v.StorageOutRowsInRows.StorageOutRows.OrderInRows.VAT)
                     .Description = v.StorageOutRowsInRows.StorageOutRows.OrderInRows.Description
-                    .CustomsTariffs = os.GetObject(Of CustomsTariffs)(CType(v.StorageOutRowsInRows.StorageOutRows.OrderInRows.Products.CustomsTariff, CustomsTariffs))
-                    .DeliveryNoteOutRows = os.GetObject(Of DeliveryNoteOutRows)(CType(v, DeliveryNoteOutRows))
+                    .CustomsTariffs = os.GetObject(Of CustomsTariffs)(v.StorageOutRowsInRows.StorageOutRows.OrderInRows.Products.CustomsTariff)
+                    .DeliveryNoteOutRows = os.GetObject(Of DeliveryNoteOutRows)(v)
                 End With
                 QTT = v.QTT
                 v.QTT_Invoiced += QTT
                 v.QTT_Will = 0
-                _OrderInRows_Old = os.GetObject(Of OrderInRows)(CType(v.StorageOutRowsInRows.StorageOutRows.OrderInRows, OrderInRows))
+                _OrderInRows_Old = os.GetObject(Of OrderInRows)(v.StorageOutRowsInRows.StorageOutRows.OrderInRows)
                 _OrderInRows_Old.QTT_Invoiced += QTT
             Next
 

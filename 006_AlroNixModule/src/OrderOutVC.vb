@@ -221,7 +221,7 @@ Partial Public Class OrderOutVC
 
         Dim Rows As OrderOutRows = osp.CreateObject(Of OrderOutRows)()
         Dim GridPropertyEditor As DevExpress.ExpressApp.Editors.ViewItem
-        GridPropertyEditor = CType(CType(Me.View, DevExpress.ExpressApp.DetailView).FindItem("@OrderOutHeader.OrderOutRows"), DevExpress.ExpressApp.Editors.ViewItem)
+        GridPropertyEditor = CType(Me.View, DevExpress.ExpressApp.DetailView).FindItem("@OrderOutHeader.OrderOutRows")
 
 
         ' The correction target is the row selected in the grid. If none is selected, it is the
@@ -250,7 +250,7 @@ Partial Public Class OrderOutVC
             GeneralFunction.ThrowNewException("A mennyiség értéke nem lehet nulla!")
         Else
             Dim ViewItem As DevExpress.ExpressApp.Editors.ViewItem
-            ViewItem = CType(CType(Me.View, DevExpress.ExpressApp.DetailView).FindItem("row_Products"), DevExpress.ExpressApp.Editors.ViewItem)
+            ViewItem = CType(Me.View, DevExpress.ExpressApp.DetailView).FindItem("row_Products")
             If ViewItem IsNot Nothing Then
                 Dim obj As Object = ViewItem.Control
                 ' Late-bound call on Object. The control type of the editor is not known here.
@@ -589,16 +589,16 @@ Partial Public Class OrderOutVC
                 DeliveryNoteInRowsLoc.ListPriceDEV = aa.OrderOutRows.ListPriceDEV
                 ' DiscountPrice is DiscountPercent/100 × list price, rounded to 4 decimals,
                 ' midpoint away from zero. Example: 10% of 33.33333 gives 3.3333.
-                DeliveryNoteInRowsLoc.DiscountPriceHUF = Math.Round(CDbl(aa.OrderOutRows.DiscountPercent / 100) * CDbl(aa.OrderOutRows.ListPriceHUF), 4, MidpointRounding.AwayFromZero)
-                DeliveryNoteInRowsLoc.DiscountPriceDEV = Math.Round(CDbl(aa.OrderOutRows.DiscountPercent / 100) * CDbl(aa.OrderOutRows.ListPriceDEV), 4, MidpointRounding.AwayFromZero)
+                DeliveryNoteInRowsLoc.DiscountPriceHUF = Math.Round(aa.OrderOutRows.DiscountPercent / 100 * aa.OrderOutRows.ListPriceHUF, 4, MidpointRounding.AwayFromZero)
+                DeliveryNoteInRowsLoc.DiscountPriceDEV = Math.Round(aa.OrderOutRows.DiscountPercent / 100 * aa.OrderOutRows.ListPriceDEV, 4, MidpointRounding.AwayFromZero)
                 ' Note rows are numbered from 0 in grid selection order. Order rows are numbered
                 ' from 1.
                 DeliveryNoteInRowsLoc.RowIndex = ix
                 ' For IsPrice note types the list price becomes the net price. Example: list 1000
                 ' with 15% discount has DiscountPrice 150, so ListPrice becomes 850.
                 If DeliveryNoteInHeaderLoc.DeliveryNoteInType.IsPrice = True Then
-                    DeliveryNoteInRowsLoc.ListPriceHUF = CDbl(aa.OrderOutRows.ListPriceHUF - DeliveryNoteInRowsLoc.DiscountPriceHUF)
-                    DeliveryNoteInRowsLoc.ListPriceDEV = CDbl(aa.OrderOutRows.ListPriceDEV - DeliveryNoteInRowsLoc.DiscountPriceDEV)
+                    DeliveryNoteInRowsLoc.ListPriceHUF = aa.OrderOutRows.ListPriceHUF - DeliveryNoteInRowsLoc.DiscountPriceHUF
+                    DeliveryNoteInRowsLoc.ListPriceDEV = aa.OrderOutRows.ListPriceDEV - DeliveryNoteInRowsLoc.DiscountPriceDEV
                 End If
                 DeliveryNoteInRowsLoc.Save()
             Next
@@ -897,12 +897,12 @@ Partial Public Class OrderOutVC
                 DeliveryNoteInRowsLoc.Units = aa.OrderOutRows.Products.Units
                 DeliveryNoteInRowsLoc.ListPriceHUF = aa.OrderOutRows.ListPriceHUF
                 DeliveryNoteInRowsLoc.ListPriceDEV = aa.OrderOutRows.ListPriceDEV
-                DeliveryNoteInRowsLoc.DiscountPriceHUF = Math.Round(CDbl(aa.OrderOutRows.DiscountPercent / 100) * CDbl(aa.OrderOutRows.ListPriceHUF), 4, MidpointRounding.AwayFromZero)
-                DeliveryNoteInRowsLoc.DiscountPriceDEV = Math.Round(CDbl(aa.OrderOutRows.DiscountPercent / 100) * CDbl(aa.OrderOutRows.ListPriceDEV), 4, MidpointRounding.AwayFromZero)
+                DeliveryNoteInRowsLoc.DiscountPriceHUF = Math.Round(aa.OrderOutRows.DiscountPercent / 100 * aa.OrderOutRows.ListPriceHUF, 4, MidpointRounding.AwayFromZero)
+                DeliveryNoteInRowsLoc.DiscountPriceDEV = Math.Round(aa.OrderOutRows.DiscountPercent / 100 * aa.OrderOutRows.ListPriceDEV, 4, MidpointRounding.AwayFromZero)
                 DeliveryNoteInRowsLoc.RowIndex = ix
                 If DeliveryNoteInHeaderLoc.DeliveryNoteInType.IsPrice = True Then
-                    DeliveryNoteInRowsLoc.ListPriceHUF = CDbl(aa.OrderOutRows.ListPriceHUF - DeliveryNoteInRowsLoc.DiscountPriceHUF)
-                    DeliveryNoteInRowsLoc.ListPriceDEV = CDbl(aa.OrderOutRows.ListPriceDEV - DeliveryNoteInRowsLoc.DiscountPriceDEV)
+                    DeliveryNoteInRowsLoc.ListPriceHUF = aa.OrderOutRows.ListPriceHUF - DeliveryNoteInRowsLoc.DiscountPriceHUF
+                    DeliveryNoteInRowsLoc.ListPriceDEV = aa.OrderOutRows.ListPriceDEV - DeliveryNoteInRowsLoc.DiscountPriceDEV
                 End If
                 DeliveryNoteInRowsLoc.Save()
             Next

@@ -83,7 +83,7 @@ Partial Public Class PricingActionVC
 
     Private Sub aSetPricingActionGroups_CustomizePopupWindowParams(ByVal sender As Object, ByVal e As CustomizePopupWindowParamsEventArgs) Handles aSetPricingActionGroups.CustomizePopupWindowParams
         Dim ObjectSpace As XPObjectSpace = CType(Application.CreateObjectSpace, XPObjectSpace)
-        Dim pObj As PricingActionRowsSet_PopUp = CType(ObjectSpace.CreateObject(Of PricingActionRowsSet_PopUp), PricingActionRowsSet_PopUp)
+        Dim pObj As PricingActionRowsSet_PopUp = ObjectSpace.CreateObject(Of PricingActionRowsSet_PopUp)
 
         e.View = Application.CreateDetailView(ObjectSpace, "PricingActionRowsSet_PopUp_DetailView", False, pObj)
     End Sub
@@ -100,7 +100,7 @@ Partial Public Class PricingActionVC
     Private Sub aSetPricingActionGroups_Execute(ByVal sender As Object, ByVal e As PopupWindowShowActionExecuteEventArgs) Handles aSetPricingActionGroups.Execute
         Try
             Dim ObjectSpace As XPObjectSpace = CType(View.ObjectSpace, XPObjectSpace)
-            Dim _PricingActionRowsSet As PricingActionRowsSet_PopUp = TryCast(CType(e.PopupWindow, Frame).View.SelectedObjects(0), PricingActionRowsSet_PopUp)
+            Dim _PricingActionRowsSet As PricingActionRowsSet_PopUp = TryCast(e.PopupWindow.View.SelectedObjects(0), PricingActionRowsSet_PopUp)
             If _PricingActionRowsSet Is Nothing Then Throw New System.Exception("*Nem várt hiba történt, a folyamat megszakadt!")
 
 
