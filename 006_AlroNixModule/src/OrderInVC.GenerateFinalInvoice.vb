@@ -465,8 +465,6 @@ Partial Class OrderInVC
         ' Figyelem, az előleg sorokat nem lehet akárhogy kezelni
         ' Karbantartásnál csak az előleg összegét lehet módosítani - a számlafej módosításával
         ' az efölötti kezelés igencsak okosat igényel
-        ' KIV-148
-        ' - előleg számla törlődési problémájára javítás
 
         Dim objInvHead As InvoiceHeader
         Dim objInvRow As InvoiceRows
@@ -487,7 +485,7 @@ Partial Class OrderInVC
                     objInvoiceRow.InvoiceRowsAdvance = o_XPObjectSpace.GetObject(Of InvoiceRows)(objInvRow)
                     ' With a negative quantity and the advance row's list prices, the row counts
                     ' against the invoice. The discount prices are zeroed.
-                    objInvoiceRow.QTT = -1 ' eddig 0!!  KIV-148 -> -1, mivel az összeset beszámítju!
+                    objInvoiceRow.QTT = -1 ' mivel az összeset beszámítju!
                     objInvoiceRow.DiscountPriceDEV = 0
                     objInvoiceRow.DiscountPriceHUF = 0
                     objInvoiceRow.ListPriceDEV = o_XPObjectSpace.GetObject(Of Double)(objInvRow.ListPriceDEV)
