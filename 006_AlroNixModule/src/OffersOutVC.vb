@@ -360,8 +360,8 @@ Partial Public Class OffersOutVC
       ''''''''WEBALKALMAZÁS E-MAIL KÜLDÉS HTML KÜLDÉS''''''''''''''''
 
       Try
-        Dim cx As XPObjectSpace = CType(Application.CreateObjectSpace, XPObjectSpace)
-        Dim wp As WebParameters = cx.FindObject(Of WebParameters)(CriteriaOperator.Parse("1=1"))
+        Dim parametersSpace As XPObjectSpace = CType(Application.CreateObjectSpace, XPObjectSpace)
+        Dim wp As WebParameters = parametersSpace.FindObject(Of WebParameters)(CriteriaOperator.Parse("1=1"))
 
 
         If wp Is Nothing Then
@@ -425,9 +425,9 @@ Partial Public Class OffersOutVC
           ' The log gets its own UnitOfWork on the same data layer, so it is stored even if the
           ' offer's later commit fails.
           Dim uow As New UnitOfWork(os.Session.DataLayer)
-          Dim mj As New ErrorLog(uow)
-          mj.Description = ex.Message
-          mj.SubName = st.GetMethod.Name
+          Dim logEntry As New ErrorLog(uow)
+          logEntry.Description = ex.Message
+          logEntry.SubName = st.GetMethod.Name
           uow.CommitTransaction()
       End Try
 
@@ -587,19 +587,19 @@ Partial Public Class OffersOutVC
     Dim offerout As OfferOutHeader = os.GetObject(TryCast(e.SelectedObjects(0), OfferOutHeader))
     Dim offeroutclone As OfferOutHeader = os.CreateObject(Of OfferOutHeader)
     Dim row As OfferOutRows
-    Dim b As String
+    Dim baseNumber As String
 
     If Not String.IsNullOrEmpty(offerout.DocumentNumber) AndAlso offerout.DocumentNumber.Contains(" -> ") Then
 
       ' InStr is 1-based and String.Remove is 0-based, hence the -2 and +2. For "A-12 -> 1", InStr
       ' gives 6, and Remove(4, 5) drops " -> 1", leaving "A-12".
-      b = offerout.DocumentNumber.Remove(InStr(offerout.DocumentNumber, "->") - 2, offerout.DocumentNumber.Length - InStr(offerout.DocumentNumber, "->") + 2)
+      baseNumber = offerout.DocumentNumber.Remove(InStr(offerout.DocumentNumber, "->") - 2, offerout.DocumentNumber.Length - InStr(offerout.DocumentNumber, "->") + 2)
 
     Else
-      b = offerout.DocumentNumber
+      baseNumber = offerout.DocumentNumber
     End If
 
-    Dim offeroutnumbers As XPCollection(Of OfferOutHeader) = New XPCollection(Of OfferOutHeader)(os.Session, CriteriaOperator.Parse("DocumentNumber like ?", b + "%"))
+    Dim offeroutnumbers As XPCollection(Of OfferOutHeader) = New XPCollection(Of OfferOutHeader)(os.Session, CriteriaOperator.Parse("DocumentNumber like ?", baseNumber + "%"))
 
     offeroutclone.Contact = offerout.Contact
     offeroutclone.CRM_Opportunities = offerout.CRM_Opportunities
@@ -623,11 +623,11 @@ Partial Public Class OffersOutVC
     ' The count covers every offer whose number starts with the base. If only the original
     ' matches, the clone becomes "<number> -> 1". Otherwise it becomes "<base> -> <count>": with
     ' "A-12" and "A-12 -> 1" present, the clone is "A-12 -> 2".
-    If b <> "" AndAlso offeroutnumbers.Count > 0 Then
+    If baseNumber <> "" AndAlso offeroutnumbers.Count > 0 Then
       If offeroutnumbers.Count = 1 Then
         offeroutclone.DocumentNumber = offerout.DocumentNumber + " -> " + offeroutnumbers.Count.ToString
       Else
-        offeroutclone.DocumentNumber = b + " -> " + offeroutnumbers.Count.ToString
+        offeroutclone.DocumentNumber = baseNumber + " -> " + offeroutnumbers.Count.ToString
       End If
 
     End If
@@ -1673,9 +1673,9 @@ Partial Public Class OffersOutVC
   Private Sub aOfferOut_RecalculateDEV_CustomizePopupWindowParams(ByVal sender As Object, ByVal e As DevExpress.ExpressApp.Actions.CustomizePopupWindowParamsEventArgs) Handles aOfferOut_RecalculateDEV.CustomizePopupWindowParams
     Dim os As XPObjectSpace = CType(Application.CreateObjectSpace, XPObjectSpace)
     '''open popup window
-    Dim ff As OfferOutHeader = TryCast(View.SelectedObjects(0), OfferOutHeader)
+    Dim selectedOffer As OfferOutHeader = TryCast(View.SelectedObjects(0), OfferOutHeader)
     Dim obj As RecalcDEV = os.CreateObject(Of RecalcDEV)
-    Dim crcs As XPCollection(Of CurrencyRate) = New XPCollection(Of CurrencyRate)(os.Session, CriteriaOperator.Parse("CurrencyName.ShortName=? and IsMNB=True and GetDate(DateValid)<=?", ff.CurrencyName.ShortName, Now.Date))
+    Dim crcs As XPCollection(Of CurrencyRate) = New XPCollection(Of CurrencyRate)(os.Session, CriteriaOperator.Parse("CurrencyName.ShortName=? and IsMNB=True and GetDate(DateValid)<=?", selectedOffer.CurrencyName.ShortName, Now.Date))
     crcs.Sorting.Add(New SortProperty("DateValid", SortingDirection.Descending))
     If crcs.Count > 0 Then
       For Each crc As CurrencyRate In crcs
