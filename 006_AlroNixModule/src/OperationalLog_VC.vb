@@ -95,9 +95,9 @@ Public Class OperationalLog_VC
             Dim listCollectionSource As CollectionSource = DirectCast(TryCast(View, ListView).CollectionSource, CollectionSource)
             Dim Str As String = "WorkPlace.Oid in('"
             If loggedSubcontractor IsNot Nothing AndAlso loggedSubcontractor.SubcontractorCustomers.Count > 0 Then
-                For Each Obbj As SubcontractorCustomers In loggedSubcontractor.SubcontractorCustomers
-                    If Not Obbj.Workplace Is Nothing Then
-                        Str += Obbj.Workplace.Oid.ToString & "','"
+                For Each subcontractorCustomer As SubcontractorCustomers In loggedSubcontractor.SubcontractorCustomers
+                    If Not subcontractorCustomer.Workplace Is Nothing Then
+                        Str += subcontractorCustomer.Workplace.Oid.ToString & "','"
                     End If
                 Next
             Else
@@ -207,13 +207,13 @@ Public Class OperationalLog_VC
         Dim os As XPObjectSpace = DirectCast(Application.CreateObjectSpace, XPObjectSpace)
         Dim GLoggedUser As User = os.GetObjectByKey(Of User)(os.Session.GetKeyValue(SecuritySystem.CurrentUser))
 
-        Dim OBB As New Question(os.Session)
-        With OBB
+        Dim newQuestion As New Question(os.Session)
+        With newQuestion
             .AliasUser = GLoggedUser
         End With
 
         ' Opened as a root view, so the question is saved through its own object space.
-        e.ShowViewParameters.CreatedView = Application.CreateDetailView(os, "Question_DetailView_User", True, OBB)
+        e.ShowViewParameters.CreatedView = Application.CreateDetailView(os, "Question_DetailView_User", True, newQuestion)
 
     End Sub
 End Class
