@@ -350,10 +350,10 @@ ErrorHandler:
                             ' The whole issue is reversed, so a delivered row that was not selected stops it too.
                             If sori.QTT_To_DeliveryOut > 0 Then Throw New Exception("Probléma merült fel a következő kitárolásokkal:" & vbCrLf & sr.RowIndex.ToString & " " & sr.Products.ShortName & " " & sr.QTT.ToString & vbCrLf & "Kérem, ellenőrizze!")
                             Dim aru As StorageComputed = os.FindObject(Of StorageComputed)(CriteriaOperator.Parse("Storage=? AND Products=?", os.GetObject(sh.Storage), os.GetObject(sr.Products)))
-                            Dim os1 As XPCollection(Of StorageMoveEvents) = New XPCollection(Of StorageMoveEvents)(os.Session, CriteriaOperator.Parse("StorageInRows=? AND StorageOutRows=?", os.GetObject(sori.StorageInRows), os.GetObject(sr)))
-                            ' Newest first, so os1(0) is the latest movement for this
+                            Dim moveEvents As XPCollection(Of StorageMoveEvents) = New XPCollection(Of StorageMoveEvents)(os.Session, CriteriaOperator.Parse("StorageInRows=? AND StorageOutRows=?", os.GetObject(sori.StorageInRows), os.GetObject(sr)))
+                            ' Newest first, so moveEvents(0) is the latest movement for this
                             ' receipt/issue pair and supplies the running free quantity.
-                            os1.Sorting.Add(New SortProperty("ObjectCreated", DevExpress.Xpo.DB.SortingDirection.Descending))
+                            moveEvents.Sorting.Add(New SortProperty("ObjectCreated", DevExpress.Xpo.DB.SortingDirection.Descending))
                             ' The issued quantity goes back to free stock, e.g. 20 free + 5 issued
                             ' = 25.
                             aru.QTTFree += sori.QTT
@@ -387,7 +387,7 @@ ErrorHandler:
                                 .StorageInRows = os.GetObject(sori.StorageInRows)
                                 ' The log continues the free-quantity chain: before = last after,
                                 ' after = before + QTT, e.g. 12 + 5 = 17.
-                                .QTT_Free_Before = os1(0).QTT_Free_After
+                                .QTT_Free_Before = moveEvents(0).QTT_Free_After
                                 .QTT_Free_After = .QTT_Free_Before + .QTT
                                 .MoveEventsType = eMoveEventsType.StorageOutStorno
                                 ' The time is taken from the SQL server, not the client.
