@@ -417,8 +417,8 @@ Partial Public Class OrderInVC
         ' Assumes a detail view. If the editor is not found, focus is left where it was.
         Dim _PropertyEditor As ViewItem = TryCast(Me.View, DetailView).FindItem("row_Products")
         If Not _PropertyEditor Is Nothing Then
-            Dim asd = _PropertyEditor.Control
-            asd.Focus()
+            Dim editorControl = _PropertyEditor.Control
+            editorControl.Focus()
         End If
 
         ' The entry fields are cleared only after AddRows has used the header and the commit
