@@ -43,18 +43,18 @@ Partial Public Class OrderInVC
                 End If
             Next
             '=====================================
-            Dim zo As StorageOutHeader = os.FindObject(Of StorageOutHeader)(CriteriaOperator.Parse("Customers=? AND CustomersFrom=? AND StorageMoveType=? AND IsEditable=?", ooin.Customers, ooin.CustomersFrom, ooin.OrderInParameters.StorageMoveType, True))
-            If zo Is Nothing Then
-                zo = os.CreateObject(Of StorageOutHeader)()
-                zo.Customers = ooin.Customers
-                zo.CustomersFrom = ooin.CustomersFrom
-                zo.StorageMoveType = ooin.OrderInParameters.StorageMoveType
+            Dim outHeader As StorageOutHeader = os.FindObject(Of StorageOutHeader)(CriteriaOperator.Parse("Customers=? AND CustomersFrom=? AND StorageMoveType=? AND IsEditable=?", ooin.Customers, ooin.CustomersFrom, ooin.OrderInParameters.StorageMoveType, True))
+            If outHeader Is Nothing Then
+                outHeader = os.CreateObject(Of StorageOutHeader)()
+                outHeader.Customers = ooin.Customers
+                outHeader.CustomersFrom = ooin.CustomersFrom
+                outHeader.StorageMoveType = ooin.OrderInParameters.StorageMoveType
             End If
             For Each row_io_in As StorageInRows In lpe_inrows.ListView.CollectionSource.Collection
                 ' The storage of a new out document comes from the first receipt row in the popup
                 ' list.
-                If zo.Storage Is Nothing Then
-                    zo.Storage = os.GetObjectByKey(Of Storage)(row_io_in.StorageInHeader.Storage.Oid)
+                If outHeader.Storage Is Nothing Then
+                    outHeader.Storage = os.GetObjectByKey(Of Storage)(row_io_in.StorageInHeader.Storage.Oid)
                 End If
                 ' The second argument searches in-transaction, so an out row created for this
                 ' order row earlier in the loop is found and increased instead of duplicated.
@@ -69,8 +69,8 @@ Partial Public Class OrderInVC
                     c.QTTReservedOut += row_io_in.QTT_Will
                     If row_io_out Is Nothing Then
                         row_io_out = os.CreateObject(Of StorageOutRows)()
-                        row_io_out.StorageOutHeader = zo
-                        row_io_out.RowIndex = zo.StorageOutRows.Count
+                        row_io_out.StorageOutHeader = outHeader
+                        row_io_out.RowIndex = outHeader.StorageOutRows.Count
                         row_io_out.StorageComputed = c
                         row_io_out.OrderInRows = row_ii
                         row_io_out.QTT = row_io_in.QTT_Will
@@ -127,7 +127,7 @@ Partial Public Class OrderInVC
         Dim row_io_out_search As StorageOutRows
         Dim row_io_out_searchxpcol As XPCollection(Of StorageOutRows)
         Dim row_io_out_searchx As StorageOutRows
-        Dim zo As StorageOutHeader = Nothing
+        Dim outHeader As StorageOutHeader = Nothing
         Dim row_st As Storage = os_sd.GetObjectByKey(Of Storage)(TryCast(e.PopupWindow.View.SelectedObjects(0), Storage).Oid)
         Dim i_ii_process As Double = 0 'mennyit tárolok ki egy sorra
         Dim i_inrows_szabad As Double = 0 'mennyi volt szabad egy sorra
@@ -189,19 +189,19 @@ Partial Public Class OrderInVC
                                     ' header is reused.
                                     row_io_out_searchx = os_sd.FindObject(Of StorageOutRows)(CriteriaOperator.Parse("OrderInRows=? and StorageOutHeader.IsEditable=True and StorageOutHeader.IsStorno=False", row_ii_prev), True)
                                     If Not row_io_out_searchx Is Nothing Then
-                                        zo = row_io_out_searchx.StorageOutHeader
+                                        outHeader = row_io_out_searchx.StorageOutHeader
                                         is_exists_outrows = True
                                         Exit For
                                     End If
                                 Next
                                 If is_exists_outrows = False Then
-                                    zo = os_sd.CreateObject(Of StorageOutHeader)()
-                                    zo.StorageMoveType = row_ii.OrderInHeader.OrderInParameters.StorageMoveType
-                                    zo.Storage = row_st
-                                    zo.CustomersFrom = row_st.CustomersFrom
-                                    zo.Customers = row_ii.OrderInHeader.Customers
+                                    outHeader = os_sd.CreateObject(Of StorageOutHeader)()
+                                    outHeader.StorageMoveType = row_ii.OrderInHeader.OrderInParameters.StorageMoveType
+                                    outHeader.Storage = row_st
+                                    outHeader.CustomersFrom = row_st.CustomersFrom
+                                    outHeader.Customers = row_ii.OrderInHeader.Customers
                                 End If
-                                row_io_out.StorageOutHeader = zo
+                                row_io_out.StorageOutHeader = outHeader
                             End If
                             '-----------------------
                             i_ii_process = row_ii.QTT_Process
@@ -269,8 +269,8 @@ Partial Public Class OrderInVC
             ' Only os_sd is committed. The view's own object space is then refreshed so it shows
             ' the new values.
             os_sd.CommitChanges()
-            Dim ss1 As RefreshController = Frame.GetController(Of RefreshController)()
-            ss1.RefreshAction.DoExecute()
+            Dim viewRefreshController As RefreshController = Frame.GetController(Of RefreshController)()
+            viewRefreshController.RefreshAction.DoExecute()
         Catch ex As Exception
             Throw New Exception(ex.Message)
         Finally
