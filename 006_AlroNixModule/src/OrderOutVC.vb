@@ -288,21 +288,21 @@ Partial Public Class OrderOutVC
             ' collection order. Otherwise they are sorted ascending first, so indexes 2,0,1 become
             ' 2,3,1 (the zero sorts first and gets 1).
             If rOut.RowIndex = 0 Then
-                Dim bx As Boolean = True
-                For Each sau As OrderOutRows In hOut.OrderOutRows
-                    If sau.RowIndex <> 0 Then bx = False : Exit For
+                Dim allUnnumbered As Boolean = True
+                For Each orderRow As OrderOutRows In hOut.OrderOutRows
+                    If orderRow.RowIndex <> 0 Then allUnnumbered = False : Exit For
                 Next
-                If bx = True Then
+                If allUnnumbered = True Then
                     Dim ix As Long = 1
-                    For Each aa As OrderOutRows In hOut.OrderOutRows
-                        aa.RowIndex = ix
+                    For Each orderRow As OrderOutRows In hOut.OrderOutRows
+                        orderRow.RowIndex = ix
                         ix += 1
                     Next
                 Else
                     hOut.OrderOutRows.Sorting.Add(New SortProperty("RowIndex", DevExpress.Xpo.DB.SortingDirection.Ascending))
                     Dim ix As Long = 1
-                    For Each aa As OrderOutRows In hOut.OrderOutRows
-                        aa.RowIndex = ix
+                    For Each orderRow As OrderOutRows In hOut.OrderOutRows
+                        orderRow.RowIndex = ix
                         ix += 1
                     Next
                 End If
@@ -310,8 +310,8 @@ Partial Public Class OrderOutVC
                 ' Moving down assumes RowIndex runs 1..Count with no gaps. Row 2 of 4 swaps with
                 ' row 3. If no row holds RowIndex+1, nothing moves, but the commit still runs.
                 If rOut.RowIndex <> hOut.OrderOutRows.Count Then
-                    Dim aa As OrderOutRows = osp.FindObject(Of OrderOutRows)(CriteriaOperator.Parse("OrderOutHeader=? AND RowIndex=?", hOut, rOut.RowIndex + 1))
-                    If aa IsNot Nothing Then rOut.RowIndex += 1 : aa.RowIndex -= 1
+                    Dim nextRow As OrderOutRows = osp.FindObject(Of OrderOutRows)(CriteriaOperator.Parse("OrderOutHeader=? AND RowIndex=?", hOut, rOut.RowIndex + 1))
+                    If nextRow IsNot Nothing Then rOut.RowIndex += 1 : nextRow.RowIndex -= 1
                 Else
                     Throw New Exception("*A kiválasztott sor a legutolsó helyen van!")
                 End If
@@ -337,21 +337,21 @@ Partial Public Class OrderOutVC
             ' Same renumbering rule as aDown_OrderOut_Execute. A row with RowIndex 0 triggers
             ' renumbering only, with no move.
             If rOut.RowIndex = 0 Then
-                Dim bx As Boolean = True
-                For Each sau As OrderOutRows In hOut.OrderOutRows
-                    If sau.RowIndex <> 0 Then bx = False : Exit For
+                Dim allUnnumbered As Boolean = True
+                For Each orderRow As OrderOutRows In hOut.OrderOutRows
+                    If orderRow.RowIndex <> 0 Then allUnnumbered = False : Exit For
                 Next
-                If bx = True Then
+                If allUnnumbered = True Then
                     Dim ix As Long = 1
-                    For Each aa As OrderOutRows In hOut.OrderOutRows
-                        aa.RowIndex = ix
+                    For Each orderRow As OrderOutRows In hOut.OrderOutRows
+                        orderRow.RowIndex = ix
                         ix += 1
                     Next
                 Else
                     hOut.OrderOutRows.Sorting.Add(New SortProperty("RowIndex", DevExpress.Xpo.DB.SortingDirection.Ascending))
                     Dim ix As Long = 1
-                    For Each aa As OrderOutRows In hOut.OrderOutRows
-                        aa.RowIndex = ix
+                    For Each orderRow As OrderOutRows In hOut.OrderOutRows
+                        orderRow.RowIndex = ix
                         ix += 1
                     Next
                 End If
@@ -360,8 +360,8 @@ Partial Public Class OrderOutVC
                 ' thrown before any RowIndex changes, so the message box path leaves the order as
                 ' it was.
                 If rOut.RowIndex <> 1 Then
-                    Dim aa As OrderOutRows = osp.FindObject(Of OrderOutRows)(CriteriaOperator.Parse("OrderOutHeader=? AND RowIndex=?", hOut, rOut.RowIndex - 1))
-                    If aa IsNot Nothing Then rOut.RowIndex -= 1 : aa.RowIndex += 1
+                    Dim previousRow As OrderOutRows = osp.FindObject(Of OrderOutRows)(CriteriaOperator.Parse("OrderOutHeader=? AND RowIndex=?", hOut, rOut.RowIndex - 1))
+                    If previousRow IsNot Nothing Then rOut.RowIndex -= 1 : previousRow.RowIndex += 1
                 Else
                     Throw New Exception("*A kiválasztott sor a legelső helyen van!")
                 End If
@@ -388,26 +388,26 @@ Partial Public Class OrderOutVC
         ' set.
         If currentHeader.CurrencyName.ShortName = "HUF" Then
             currentHeader.TotalNettoHUF = 0
-            For Each aa As OrderOutRows In currentHeader.OrderOutRows
-                Dim zzs As Double = 0
+            For Each orderRow As OrderOutRows In currentHeader.OrderOutRows
+                Dim rowNetto As Double = 0
                 ' Worked example: 10 × 250 with 20% discount gives 2500 − 500 = 2000. A zero or
                 ' negative percent is ignored. No rounding is applied here, unlike the delivery
                 ' note prices.
-                zzs = aa.ListPriceHUF * aa.QTT
-                If aa.DiscountPercent > 0 Then
-                    zzs = zzs - (zzs) * (aa.DiscountPercent / 100)
+                rowNetto = orderRow.ListPriceHUF * orderRow.QTT
+                If orderRow.DiscountPercent > 0 Then
+                    rowNetto = rowNetto - (rowNetto) * (orderRow.DiscountPercent / 100)
                 End If
-                currentHeader.TotalNettoHUF = currentHeader.TotalNettoHUF + zzs
+                currentHeader.TotalNettoHUF = currentHeader.TotalNettoHUF + rowNetto
             Next
         Else
             currentHeader.TotalNettoDEV = 0
-            For Each aa As OrderOutRows In currentHeader.OrderOutRows
-                Dim zzs As Double = 0
-                zzs = aa.ListPriceDEV * aa.QTT
-                If aa.DiscountPercent > 0 Then
-                    zzs = zzs - (zzs) * (aa.DiscountPercent / 100)
+            For Each orderRow As OrderOutRows In currentHeader.OrderOutRows
+                Dim rowNetto As Double = 0
+                rowNetto = orderRow.ListPriceDEV * orderRow.QTT
+                If orderRow.DiscountPercent > 0 Then
+                    rowNetto = rowNetto - (rowNetto) * (orderRow.DiscountPercent / 100)
                 End If
-                currentHeader.TotalNettoDEV = currentHeader.TotalNettoDEV + zzs
+                currentHeader.TotalNettoDEV = currentHeader.TotalNettoDEV + rowNetto
             Next
         End If
 
@@ -472,14 +472,14 @@ Partial Public Class OrderOutVC
 
     Private Sub aOrderOutPrint_Execute(ByVal sender As Object, ByVal e As DevExpress.ExpressApp.Actions.SimpleActionExecuteEventArgs) Handles aOrderOutPrint.Execute
         If e.SelectedObjects.Count > 0 Then
-            Dim aa As OrderOutHeader = TryCast(e.SelectedObjects(0), OrderOutHeader)
-            If aa IsNot Nothing Then
-                Dim CustomersOrderDocumentsReportData As DevExpress.Persistent.BaseImpl.ReportData = aa.CustomersOrderDocuments.ReportData
-                If CustomersOrderDocumentsReportData IsNot Nothing Or aa Is Nothing Then
+            Dim selectedHeader As OrderOutHeader = TryCast(e.SelectedObjects(0), OrderOutHeader)
+            If selectedHeader IsNot Nothing Then
+                Dim CustomersOrderDocumentsReportData As DevExpress.Persistent.BaseImpl.ReportData = selectedHeader.CustomersOrderDocuments.ReportData
+                If CustomersOrderDocumentsReportData IsNot Nothing Or selectedHeader Is Nothing Then
                     Dim crit As New DevExpress.Data.Filtering.InOperator("OrderOutHeader", e.SelectedObjects)
                     ' The preview always covers only the first selected header, filtered by
                     ' OrderOutHeader=?. The report layout comes from the order's document type.
-                    Frame.GetController(Of DevExpress.ExpressApp.Reports.ReportServiceController).ShowPreview(CustomersOrderDocumentsReportData, CriteriaOperator.Parse("OrderOutHeader=?", aa), True)
+                    Frame.GetController(Of DevExpress.ExpressApp.Reports.ReportServiceController).ShowPreview(CustomersOrderDocumentsReportData, CriteriaOperator.Parse("OrderOutHeader=?", selectedHeader), True)
                 Else
                     GeneralFunction.ThrowNewException("Nincs meg a nyomtatvány!")
                 End If
@@ -566,39 +566,39 @@ Partial Public Class OrderOutVC
             For ix = 0 To GridPropertyEditor.ListView.SelectedObjects.Count - 1
                 Dim DeliveryNoteInRowsLoc As DeliveryNoteInRows = activeWindowObjectSpace.CreateObject(Of DeliveryNoteInRows)()
                 Dim QTT As Double = 0
-                Dim aa As DeliveryNoteInFromOrderOutRowsRows = activeWindowObjectSpace.GetObject(Of DeliveryNoteInFromOrderOutRowsRows)(TryCast(GridPropertyEditor.ListView.SelectedObjects(ix), DeliveryNoteInFromOrderOutRowsRows))
+                Dim selectedRow As DeliveryNoteInFromOrderOutRowsRows = activeWindowObjectSpace.GetObject(Of DeliveryNoteInFromOrderOutRowsRows)(TryCast(GridPropertyEditor.ListView.SelectedObjects(ix), DeliveryNoteInFromOrderOutRowsRows))
 
-                ' QTT is read from the popup's own object, not from aa. The user's edits to
-                ' QTT_Process exist only in the popup object space, which is not committed. aa is
+                ' QTT is read from the popup's own object, not from selectedRow. The user's edits to
+                ' QTT_Process exist only in the popup object space, which is not committed. selectedRow is
                 ' loaded into this object space and carries the stored value instead.
                 QTT = TryCast(GridPropertyEditor.ListView.SelectedObjects(ix), DeliveryNoteInFromOrderOutRowsRows).QTT_Process
 
                 DeliveryNoteInRowsLoc.DeliveryNoteInHeader = DeliveryNoteInHeaderLoc
-                DeliveryNoteInRowsLoc.OrderOutRows = aa.OrderOutRows
-                DeliveryNoteInRowsLoc.Products = aa.OrderOutRows.Products
+                DeliveryNoteInRowsLoc.OrderOutRows = selectedRow.OrderOutRows
+                DeliveryNoteInRowsLoc.Products = selectedRow.OrderOutRows.Products
                 ' If this check fails for any selected line, the whole run aborts. The exception
                 ' comes before CommitChanges, so nothing from this run is committed.
-                If QTT > aa.OrderOutRows.QTT - aa.QTT_DeliveryNoteIn Then Throw New Exception("*Nem volt ennyi megrendelve a tételből !")
+                If QTT > selectedRow.OrderOutRows.QTT - selectedRow.QTT_DeliveryNoteIn Then Throw New Exception("*Nem volt ennyi megrendelve a tételből !")
                 DeliveryNoteInRowsLoc.QTT = QTT
                 DeliveryNoteInRowsLoc.OrderOutRows.QTT_DeliveryNoteIn += QTT
-                DeliveryNoteInRowsLoc.controlled_DiscountPercent = aa.OrderOutRows.DiscountPercent
-                DeliveryNoteInRowsLoc.NoteRows = aa.OrderOutRows.NoteRows
-                DeliveryNoteInRowsLoc.VAT = aa.OrderOutRows.Products.VAT
-                DeliveryNoteInRowsLoc.Units = aa.OrderOutRows.Products.Units
-                DeliveryNoteInRowsLoc.ListPriceHUF = aa.OrderOutRows.ListPriceHUF
-                DeliveryNoteInRowsLoc.ListPriceDEV = aa.OrderOutRows.ListPriceDEV
+                DeliveryNoteInRowsLoc.controlled_DiscountPercent = selectedRow.OrderOutRows.DiscountPercent
+                DeliveryNoteInRowsLoc.NoteRows = selectedRow.OrderOutRows.NoteRows
+                DeliveryNoteInRowsLoc.VAT = selectedRow.OrderOutRows.Products.VAT
+                DeliveryNoteInRowsLoc.Units = selectedRow.OrderOutRows.Products.Units
+                DeliveryNoteInRowsLoc.ListPriceHUF = selectedRow.OrderOutRows.ListPriceHUF
+                DeliveryNoteInRowsLoc.ListPriceDEV = selectedRow.OrderOutRows.ListPriceDEV
                 ' DiscountPrice is DiscountPercent/100 × list price, rounded to 4 decimals,
                 ' midpoint away from zero. Example: 10% of 33.33333 gives 3.3333.
-                DeliveryNoteInRowsLoc.DiscountPriceHUF = Math.Round(aa.OrderOutRows.DiscountPercent / 100 * aa.OrderOutRows.ListPriceHUF, 4, MidpointRounding.AwayFromZero)
-                DeliveryNoteInRowsLoc.DiscountPriceDEV = Math.Round(aa.OrderOutRows.DiscountPercent / 100 * aa.OrderOutRows.ListPriceDEV, 4, MidpointRounding.AwayFromZero)
+                DeliveryNoteInRowsLoc.DiscountPriceHUF = Math.Round(selectedRow.OrderOutRows.DiscountPercent / 100 * selectedRow.OrderOutRows.ListPriceHUF, 4, MidpointRounding.AwayFromZero)
+                DeliveryNoteInRowsLoc.DiscountPriceDEV = Math.Round(selectedRow.OrderOutRows.DiscountPercent / 100 * selectedRow.OrderOutRows.ListPriceDEV, 4, MidpointRounding.AwayFromZero)
                 ' Note rows are numbered from 0 in grid selection order. Order rows are numbered
                 ' from 1.
                 DeliveryNoteInRowsLoc.RowIndex = ix
                 ' For IsPrice note types the list price becomes the net price. Example: list 1000
                 ' with 15% discount has DiscountPrice 150, so ListPrice becomes 850.
                 If DeliveryNoteInHeaderLoc.DeliveryNoteInType.IsPrice = True Then
-                    DeliveryNoteInRowsLoc.ListPriceHUF = aa.OrderOutRows.ListPriceHUF - DeliveryNoteInRowsLoc.DiscountPriceHUF
-                    DeliveryNoteInRowsLoc.ListPriceDEV = aa.OrderOutRows.ListPriceDEV - DeliveryNoteInRowsLoc.DiscountPriceDEV
+                    DeliveryNoteInRowsLoc.ListPriceHUF = selectedRow.OrderOutRows.ListPriceHUF - DeliveryNoteInRowsLoc.DiscountPriceHUF
+                    DeliveryNoteInRowsLoc.ListPriceDEV = selectedRow.OrderOutRows.ListPriceDEV - DeliveryNoteInRowsLoc.DiscountPriceDEV
                 End If
                 DeliveryNoteInRowsLoc.Save()
             Next
@@ -693,22 +693,22 @@ Partial Public Class OrderOutVC
             headermaster.Contacts = osp.GetObject(Of Contacts)(NewHeader.Contacts)
             headermaster.CurrencyName = osp.GetObject(Of CurrencyName)(oldHeader.CurrencyName)
 
-            For Each aa As OrderOutRows In oldHeader.OrderOutRows
+            For Each orderRow As OrderOutRows In oldHeader.OrderOutRows
                 ' Received quantities and aax are not copied, so the clone starts with nothing
                 ' received.
                 Dim s As OrderOutRows = osp.CreateObject(Of OrderOutRows)()
                 s.OrderOutHeader = headermaster
-                s.RowIndex = aa.RowIndex
-                s.ShipmentOption = aa.ShipmentOption
-                s.QualityOption = aa.QualityOption
-                s.UrgentOption = aa.UrgentOption
-                s.Products = aa.Products
-                s.QTT = aa.QTT
-                s.ListPriceHUF = aa.ListPriceHUF
-                s.ListPriceDEV = aa.ListPriceDEV
-                s.DiscountPercent = aa.DiscountPercent
-                s.NoteRows = aa.NoteRows
-                s.NoteRowsPrivate = aa.NoteRowsPrivate
+                s.RowIndex = orderRow.RowIndex
+                s.ShipmentOption = orderRow.ShipmentOption
+                s.QualityOption = orderRow.QualityOption
+                s.UrgentOption = orderRow.UrgentOption
+                s.Products = orderRow.Products
+                s.QTT = orderRow.QTT
+                s.ListPriceHUF = orderRow.ListPriceHUF
+                s.ListPriceDEV = orderRow.ListPriceDEV
+                s.DiscountPercent = orderRow.DiscountPercent
+                s.NoteRows = orderRow.NoteRows
+                s.NoteRowsPrivate = orderRow.NoteRowsPrivate
                 s.Save()
             Next
             headermaster.Save()
@@ -881,28 +881,28 @@ Partial Public Class OrderOutVC
             For ix = 0 To GridPropertyEditor.ListView.SelectedObjects.Count - 1
                 Dim DeliveryNoteInRowsLoc As DeliveryNoteInRows = activeWindowObjectSpace.CreateObject(Of DeliveryNoteInRows)()
                 Dim QTT As Double = 0
-                Dim aa As DeliveryNoteInFromOrderOutRowsRows = activeWindowObjectSpace.GetObject(Of DeliveryNoteInFromOrderOutRowsRows)(TryCast(GridPropertyEditor.ListView.SelectedObjects(ix), DeliveryNoteInFromOrderOutRowsRows))
+                Dim selectedRow As DeliveryNoteInFromOrderOutRowsRows = activeWindowObjectSpace.GetObject(Of DeliveryNoteInFromOrderOutRowsRows)(TryCast(GridPropertyEditor.ListView.SelectedObjects(ix), DeliveryNoteInFromOrderOutRowsRows))
 
                 QTT = TryCast(GridPropertyEditor.ListView.SelectedObjects(ix), DeliveryNoteInFromOrderOutRowsRows).QTT_Process
 
                 DeliveryNoteInRowsLoc.DeliveryNoteInHeader = DeliveryNoteInHeaderLoc
-                DeliveryNoteInRowsLoc.OrderOutRows = aa.OrderOutRows
-                DeliveryNoteInRowsLoc.Products = aa.OrderOutRows.Products
-                If QTT > aa.OrderOutRows.QTT - aa.QTT_DeliveryNoteIn Then Throw New Exception("*Nem volt ennyi megrendelve a tételből !")
+                DeliveryNoteInRowsLoc.OrderOutRows = selectedRow.OrderOutRows
+                DeliveryNoteInRowsLoc.Products = selectedRow.OrderOutRows.Products
+                If QTT > selectedRow.OrderOutRows.QTT - selectedRow.QTT_DeliveryNoteIn Then Throw New Exception("*Nem volt ennyi megrendelve a tételből !")
                 DeliveryNoteInRowsLoc.QTT = QTT
                 DeliveryNoteInRowsLoc.OrderOutRows.QTT_DeliveryNoteIn += QTT
-                DeliveryNoteInRowsLoc.controlled_DiscountPercent = aa.OrderOutRows.DiscountPercent
-                DeliveryNoteInRowsLoc.NoteRows = aa.OrderOutRows.NoteRows
-                DeliveryNoteInRowsLoc.VAT = aa.OrderOutRows.Products.VAT
-                DeliveryNoteInRowsLoc.Units = aa.OrderOutRows.Products.Units
-                DeliveryNoteInRowsLoc.ListPriceHUF = aa.OrderOutRows.ListPriceHUF
-                DeliveryNoteInRowsLoc.ListPriceDEV = aa.OrderOutRows.ListPriceDEV
-                DeliveryNoteInRowsLoc.DiscountPriceHUF = Math.Round(aa.OrderOutRows.DiscountPercent / 100 * aa.OrderOutRows.ListPriceHUF, 4, MidpointRounding.AwayFromZero)
-                DeliveryNoteInRowsLoc.DiscountPriceDEV = Math.Round(aa.OrderOutRows.DiscountPercent / 100 * aa.OrderOutRows.ListPriceDEV, 4, MidpointRounding.AwayFromZero)
+                DeliveryNoteInRowsLoc.controlled_DiscountPercent = selectedRow.OrderOutRows.DiscountPercent
+                DeliveryNoteInRowsLoc.NoteRows = selectedRow.OrderOutRows.NoteRows
+                DeliveryNoteInRowsLoc.VAT = selectedRow.OrderOutRows.Products.VAT
+                DeliveryNoteInRowsLoc.Units = selectedRow.OrderOutRows.Products.Units
+                DeliveryNoteInRowsLoc.ListPriceHUF = selectedRow.OrderOutRows.ListPriceHUF
+                DeliveryNoteInRowsLoc.ListPriceDEV = selectedRow.OrderOutRows.ListPriceDEV
+                DeliveryNoteInRowsLoc.DiscountPriceHUF = Math.Round(selectedRow.OrderOutRows.DiscountPercent / 100 * selectedRow.OrderOutRows.ListPriceHUF, 4, MidpointRounding.AwayFromZero)
+                DeliveryNoteInRowsLoc.DiscountPriceDEV = Math.Round(selectedRow.OrderOutRows.DiscountPercent / 100 * selectedRow.OrderOutRows.ListPriceDEV, 4, MidpointRounding.AwayFromZero)
                 DeliveryNoteInRowsLoc.RowIndex = ix
                 If DeliveryNoteInHeaderLoc.DeliveryNoteInType.IsPrice = True Then
-                    DeliveryNoteInRowsLoc.ListPriceHUF = aa.OrderOutRows.ListPriceHUF - DeliveryNoteInRowsLoc.DiscountPriceHUF
-                    DeliveryNoteInRowsLoc.ListPriceDEV = aa.OrderOutRows.ListPriceDEV - DeliveryNoteInRowsLoc.DiscountPriceDEV
+                    DeliveryNoteInRowsLoc.ListPriceHUF = selectedRow.OrderOutRows.ListPriceHUF - DeliveryNoteInRowsLoc.DiscountPriceHUF
+                    DeliveryNoteInRowsLoc.ListPriceDEV = selectedRow.OrderOutRows.ListPriceDEV - DeliveryNoteInRowsLoc.DiscountPriceDEV
                 End If
                 DeliveryNoteInRowsLoc.Save()
             Next
