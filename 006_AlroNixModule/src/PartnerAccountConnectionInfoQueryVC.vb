@@ -96,33 +96,33 @@ Partial Public Class PartnerAccountConnectionInfoQueryVC
         ' Reloads the selected header into the UnitOfWork by Oid so every generated row belongs to
         ' the same session as its header. A header must be selected; the Oid is read before the
         ' Nothing check.
-        Dim ws As PartnerAccountConnectionInfoQueryHeader = uow.GetObjectByKey(Of PartnerAccountConnectionInfoQueryHeader)((TryCast(View.SelectedObjects(0), PartnerAccountConnectionInfoQueryHeader)).Oid)
-        If ws Is Nothing Then
+        Dim queryHeader As PartnerAccountConnectionInfoQueryHeader = uow.GetObjectByKey(Of PartnerAccountConnectionInfoQueryHeader)((TryCast(View.SelectedObjects(0), PartnerAccountConnectionInfoQueryHeader)).Oid)
+        If queryHeader Is Nothing Then
             Return
         End If
         ' At least one own company is required because the CustomersFrom "in" clause below is
         ' always part of the criterion, whereas the partner filter is optional.
-        If ws.PartnerAccountConnectionInfoQuerySelectedCustomersFrom.Count <= 0 Then
+        If queryHeader.PartnerAccountConnectionInfoQuerySelectedCustomersFrom.Count <= 0 Then
             Throw (New Exception("*Legalább egy saját céget ki kell választani !"))
         End If
 
 
         ' The rows and partner totals of the previous run for this header are deleted first, so
         ' regenerating replaces the report instead of appending to it.
-        ws.Save()
+        queryHeader.Save()
         ' delete + reload
-        Dim xpV As XPCollection(Of PartnerAccountConnectionInfoQueryRows) = New XPCollection(Of PartnerAccountConnectionInfoQueryRows)(uow, CriteriaOperator.Parse("PartnerAccountConnectionInfoQueryHeader=?", ws), New SortProperty() {})
+        Dim xpV As XPCollection(Of PartnerAccountConnectionInfoQueryRows) = New XPCollection(Of PartnerAccountConnectionInfoQueryRows)(uow, CriteriaOperator.Parse("PartnerAccountConnectionInfoQueryHeader=?", queryHeader), New SortProperty() {})
         uow.Delete(xpV)
-        Dim xpPartner As XPCollection(Of PartnerAccountConnectionInfoQueryPartner) = New XPCollection(Of PartnerAccountConnectionInfoQueryPartner)(uow, CriteriaOperator.Parse("PartnerAccountConnectionInfoQueryHeader=?", ws), New SortProperty() {})
+        Dim xpPartner As XPCollection(Of PartnerAccountConnectionInfoQueryPartner) = New XPCollection(Of PartnerAccountConnectionInfoQueryPartner)(uow, CriteriaOperator.Parse("PartnerAccountConnectionInfoQueryHeader=?", queryHeader), New SortProperty() {})
         uow.Delete(xpPartner)
 
         ' kiírt ügyfélnevek
-        If ws.PartnerAccountConnectionInfoQuerySelectedCustomers.Count > 0 Then
+        If queryHeader.PartnerAccountConnectionInfoQuerySelectedCustomers.Count > 0 Then
             ' Builds a criterion such as "(Customers.Oid in ('a','b'))". cntCustomers is only a
             ' first-item flag for the comma, and it is reset below because the own-company list
             ' reuses it.
             strAnd = strAnd + " (Customers.Oid in ("
-            For Each row As PartnerAccountConnectionInfoQuerySelectedCustomers In ws.PartnerAccountConnectionInfoQuerySelectedCustomers
+            For Each row As PartnerAccountConnectionInfoQuerySelectedCustomers In queryHeader.PartnerAccountConnectionInfoQuerySelectedCustomers
                 If cntCustomers = 0 Then
                     strAnd = strAnd + "'" + row.Customers.Oid.ToString + "'"
                     cntCustomers += 1
@@ -136,7 +136,7 @@ Partial Public Class PartnerAccountConnectionInfoQueryVC
 
         ' SélfCustomers
         strCustomersFrom = strCustomersFrom + " (CustomersFrom.Oid in ("
-        For Each row As PartnerAccountConnectionInfoQuerySelectedCustomersFrom In ws.PartnerAccountConnectionInfoQuerySelectedCustomersFrom
+        For Each row As PartnerAccountConnectionInfoQuerySelectedCustomersFrom In queryHeader.PartnerAccountConnectionInfoQuerySelectedCustomersFrom
             If cntCustomers = 0 Then
                 strCustomersFrom = strCustomersFrom + "'" + row.CustomersFrom.Oid.ToString + "'"
                 cntCustomers += 1
@@ -151,9 +151,9 @@ Partial Public Class PartnerAccountConnectionInfoQueryVC
         ' clause is added only when partners were picked; otherwise every partner of the chosen
         ' own companies is read.
         If strAnd <> "" Then
-            xpAcc = New XPCollection(Of PCIDetail)(uow, CriteriaOperator.Parse(strCustomersFrom + " and GetDate(DateExecution) <=? and PartnerType=? and " + strAnd, ws.DateClose.Date, ws.PartnerType), New SortProperty() {})
+            xpAcc = New XPCollection(Of PCIDetail)(uow, CriteriaOperator.Parse(strCustomersFrom + " and GetDate(DateExecution) <=? and PartnerType=? and " + strAnd, queryHeader.DateClose.Date, queryHeader.PartnerType), New SortProperty() {})
         Else
-            xpAcc = New XPCollection(Of PCIDetail)(uow, CriteriaOperator.Parse(strCustomersFrom + " and GetDate(DateExecution) <=? and PartnerType=?", ws.DateClose.Date, ws.PartnerType), New SortProperty() {})
+            xpAcc = New XPCollection(Of PCIDetail)(uow, CriteriaOperator.Parse(strCustomersFrom + " and GetDate(DateExecution) <=? and PartnerType=?", queryHeader.DateClose.Date, queryHeader.PartnerType), New SortProperty() {})
         End If
 
 
@@ -163,12 +163,12 @@ Partial Public Class PartnerAccountConnectionInfoQueryVC
 
             Indx = Indx + 1
             Dim prj As New PartnerAccountConnectionInfoQueryRows(uow)
-            prj.PartnerAccountConnectionInfoQueryHeader = ws
+            prj.PartnerAccountConnectionInfoQueryHeader = queryHeader
 
             ' Items dated before DateOpen become detail opening rows marked ForDelete. They only
             ' feed the per-partner opening sum below and are deleted afterwards. Their currency
             ' falls back to the item's own currency when there is no account currency.
-            If itemAcc.DateExecution.Date < ws.DateOpen.Date Then
+            If itemAcc.DateExecution.Date < queryHeader.DateOpen.Date Then
                 prj.RowType = ePACIQRows.eOpen
                 prj.ForDelete = True
                 If itemAcc.CurrencyName_Account Is Nothing Then
@@ -200,7 +200,7 @@ Partial Public Class PartnerAccountConnectionInfoQueryVC
                             prj.DocumentNumber = itemAcc.DocumentNumber
 
                         Else
-                            If itemAcc.DateExecution_Account.Date < ws.DateOpen.Date Then
+                            If itemAcc.DateExecution_Account.Date < queryHeader.DateOpen.Date Then
                                 prj.RowType = ePACIQRows.eFinancialBefore
                                 prj.CurrencyName = itemAcc.CurrencyName_Account
                                 prj.DateExecution = itemAcc.DateExecution_Account
@@ -221,7 +221,7 @@ Partial Public Class PartnerAccountConnectionInfoQueryVC
 
             prj.CustomersFrom = itemAcc.CustomersFrom
             prj.Customers = itemAcc.Customers
-            prj.PartnerType = ws.PartnerType
+            prj.PartnerType = queryHeader.PartnerType
             prj.ConnectInfo = itemAcc.ConnectInfo
             prj.BallanceHUF = itemAcc.BallanceHUF
             prj.BallanceDEV = itemAcc.BallanceDEV
@@ -237,7 +237,7 @@ Partial Public Class PartnerAccountConnectionInfoQueryVC
         'end nyitó egyenleg
 
         ' xpV-ben ötön a nyitoegyenleg és a PCI !!!
-        Dim linqAcc = From _Open In ws.PartnerAccountConnectionInfoQueryRows Where _Open.RowType = ePACIQRows.eOpen And _Open.PartnerAccountConnectionInfoQueryHeader Is ws Group By _Open.CustomersFrom, _Open.Customers, _Open.PartnerType, _Open.CurrencyName Into g = Group Select CustomersFrom, PartnerType, Customers, CurrencyName, BallanceHUF = g.Sum(Function(inv) inv.BallanceHUF), BallanceDEV = g.Sum(Function(inv) inv.BallanceDEV)
+        Dim linqAcc = From _Open In queryHeader.PartnerAccountConnectionInfoQueryRows Where _Open.RowType = ePACIQRows.eOpen And _Open.PartnerAccountConnectionInfoQueryHeader Is queryHeader Group By _Open.CustomersFrom, _Open.Customers, _Open.PartnerType, _Open.CurrencyName Into g = Group Select CustomersFrom, PartnerType, Customers, CurrencyName, BallanceHUF = g.Sum(Function(inv) inv.BallanceHUF), BallanceDEV = g.Sum(Function(inv) inv.BallanceDEV)
 
 
         ' Groups the detail opening rows by own company, partner, partner type and currency into
@@ -247,7 +247,7 @@ Partial Public Class PartnerAccountConnectionInfoQueryVC
 
             Dim prj As New PartnerAccountConnectionInfoQueryRows(uow)
             prj.ForDelete = False
-            prj.PartnerAccountConnectionInfoQueryHeader = ws
+            prj.PartnerAccountConnectionInfoQueryHeader = queryHeader
             prj.CustomersFrom = rowAcc.CustomersFrom
             prj.Customers = rowAcc.Customers
             prj.PartnerType = rowAcc.PartnerType
@@ -259,14 +259,14 @@ Partial Public Class PartnerAccountConnectionInfoQueryVC
         Next
         uow.CommitChanges()
         ' delete nyitóegyenleg zárt számlák
-        xpV = New XPCollection(Of PartnerAccountConnectionInfoQueryRows)(uow, CriteriaOperator.Parse("PartnerAccountConnectionInfoQueryHeader=? and RowType=0 and ForDelete=True", ws), New SortProperty() {})
+        xpV = New XPCollection(Of PartnerAccountConnectionInfoQueryRows)(uow, CriteriaOperator.Parse("PartnerAccountConnectionInfoQueryHeader=? and RowType=0 and ForDelete=True", queryHeader), New SortProperty() {})
 
         ' Removes only the detail opening rows; the summed rows survive because their ForDelete is
         ' False. The literal 0 in the criterion has to stay equal to ePACIQRows.eOpen.
         uow.Delete(xpV)
         uow.CommitChanges()
         ' feltöltés számla sorok
-        Dim linqAcc2 = From _Open In ws.PartnerAccountConnectionInfoQueryRows Where _Open.RowType = ePACIQRows.eAccounts And _Open.PartnerAccountConnectionInfoQueryHeader Is ws Group By _Open.CustomersFrom, _Open.Customers, _Open.PartnerType, _Open.CurrencyName, _Open.ConnectInfo Into g = Group Select CustomersFrom, PartnerType, Customers, CurrencyName, ConnectInfo, DocumentNumber = g.Max(Function(inv) inv.DocumentNumber), DateExecution = g.Max(Function(inv) inv.DateExecution), DatePayment = g.Max(Function(inv) inv.DatePayment), BallanceHUF = g.Sum(Function(inv) inv.BallanceHUF), BallanceDEV = g.Sum(Function(inv) inv.BallanceDEV)
+        Dim linqAcc2 = From _Open In queryHeader.PartnerAccountConnectionInfoQueryRows Where _Open.RowType = ePACIQRows.eAccounts And _Open.PartnerAccountConnectionInfoQueryHeader Is queryHeader Group By _Open.CustomersFrom, _Open.Customers, _Open.PartnerType, _Open.CurrencyName, _Open.ConnectInfo Into g = Group Select CustomersFrom, PartnerType, Customers, CurrencyName, ConnectInfo, DocumentNumber = g.Max(Function(inv) inv.DocumentNumber), DateExecution = g.Max(Function(inv) inv.DateExecution), DatePayment = g.Max(Function(inv) inv.DatePayment), BallanceHUF = g.Sum(Function(inv) inv.BallanceHUF), BallanceDEV = g.Sum(Function(inv) inv.BallanceDEV)
 
         ' a kapcsolat ! hibákor !!
 
@@ -279,12 +279,12 @@ Partial Public Class PartnerAccountConnectionInfoQueryVC
             Dim ScInserAcc As Boolean = False
 
 
-            Select Case ws.InfoType
+            Select Case queryHeader.InfoType
                 Case eInfoType.eAll
                     ScInserAcc = True
             End Select
 
-            Select Case ws.InfoType
+            Select Case queryHeader.InfoType
                 Case eInfoType.eOpen
                     ' HUF is recognised by ShortName and judged on BallanceHUF rounded to whole
                     ' units; other currencies are judged on BallanceDEV rounded to 2 decimals.
@@ -301,7 +301,7 @@ Partial Public Class PartnerAccountConnectionInfoQueryVC
                     End If
             End Select
 
-            Select Case ws.InfoType
+            Select Case queryHeader.InfoType
                 Case eInfoType.eClose
                     If rowAcc2.CurrencyName.ShortName = "HUF" Then
                         If Math.Round(rowAcc2.BallanceHUF, 0, MidpointRounding.AwayFromZero) = 0 Then
@@ -317,7 +317,7 @@ Partial Public Class PartnerAccountConnectionInfoQueryVC
             If ScInserAcc = True Then
                 Dim prj As New PartnerAccountConnectionInfoQueryRows(uow)
                 prj.ForDelete = False
-                prj.PartnerAccountConnectionInfoQueryHeader = ws
+                prj.PartnerAccountConnectionInfoQueryHeader = queryHeader
                 prj.CustomersFrom = rowAcc2.CustomersFrom
                 prj.Customers = rowAcc2.Customers
                 prj.PartnerType = rowAcc2.PartnerType
@@ -333,14 +333,14 @@ Partial Public Class PartnerAccountConnectionInfoQueryVC
         Next
         uow.CommitChanges()
         ' delete zárt számla sorok
-        xpV = New XPCollection(Of PartnerAccountConnectionInfoQueryRows)(uow, CriteriaOperator.Parse("PartnerAccountConnectionInfoQueryHeader=? and RowType=1 and ForDelete=True", ws))
+        xpV = New XPCollection(Of PartnerAccountConnectionInfoQueryRows)(uow, CriteriaOperator.Parse("PartnerAccountConnectionInfoQueryHeader=? and RowType=1 and ForDelete=True", queryHeader))
 
         ' Removes the eAccounts detail rows, leaving only the filtered per-connection rows. The
         ' literal 1 has to stay equal to ePACIQRows.eAccounts.
         uow.Delete(xpV)
         uow.CommitChanges()
         ' partner
-        Dim linqPartner = From _Open In ws.PartnerAccountConnectionInfoQueryRows Where _Open.PartnerAccountConnectionInfoQueryHeader Is ws Group By _Open.CustomersFrom, _Open.Customers, _Open.PartnerType, _Open.CurrencyName Into g = Group Select CustomersFrom, PartnerType, Customers, CurrencyName, BallanceHUF = g.Sum(Function(inv) inv.BallanceHUF), BallanceDEV = g.Sum(Function(inv) inv.BallanceDEV)
+        Dim linqPartner = From _Open In queryHeader.PartnerAccountConnectionInfoQueryRows Where _Open.PartnerAccountConnectionInfoQueryHeader Is queryHeader Group By _Open.CustomersFrom, _Open.Customers, _Open.PartnerType, _Open.CurrencyName Into g = Group Select CustomersFrom, PartnerType, Customers, CurrencyName, BallanceHUF = g.Sum(Function(inv) inv.BallanceHUF), BallanceDEV = g.Sum(Function(inv) inv.BallanceDEV)
 
         ' The partner totals are summed over every row still on the header: the opening sums, the
         ' kept account rows and the financial rows. The same InfoType rule is then applied to each
@@ -353,12 +353,12 @@ Partial Public Class PartnerAccountConnectionInfoQueryVC
             Dim ScInserAcc As Boolean = False
 
 
-            Select Case ws.InfoType
+            Select Case queryHeader.InfoType
                 Case eInfoType.eAll
                     ScInserAcc = True
             End Select
 
-            Select Case ws.InfoType
+            Select Case queryHeader.InfoType
                 Case eInfoType.eOpen
                     If rowPartner.CurrencyName.ShortName = "HUF" Then
                         If Math.Round(rowPartner.BallanceHUF, 0, MidpointRounding.AwayFromZero) <> 0 Then
@@ -371,7 +371,7 @@ Partial Public Class PartnerAccountConnectionInfoQueryVC
                     End If
             End Select
 
-            Select Case ws.InfoType
+            Select Case queryHeader.InfoType
                 Case eInfoType.eClose
                     If rowPartner.CurrencyName.ShortName = "HUF" Then
                         If Math.Round(rowPartner.BallanceHUF, 0, MidpointRounding.AwayFromZero) = 0 Then
@@ -385,14 +385,14 @@ Partial Public Class PartnerAccountConnectionInfoQueryVC
             End Select
 
             If ScInserAcc = True Then
-                Dim Fea As New PartnerAccountConnectionInfoQueryPartner(uow)
-                Fea.PartnerAccountConnectionInfoQueryHeader = ws
-                Fea.CustomersFrom = rowPartner.CustomersFrom
-                Fea.Customers = rowPartner.Customers
-                Fea.PartnerType = rowPartner.PartnerType
-                Fea.CurrencyName_Account = rowPartner.CurrencyName
-                Fea.BallanceDEV = rowPartner.BallanceDEV
-                Fea.BallanceHUF = rowPartner.BallanceHUF
+                Dim partnerRow As New PartnerAccountConnectionInfoQueryPartner(uow)
+                partnerRow.PartnerAccountConnectionInfoQueryHeader = queryHeader
+                partnerRow.CustomersFrom = rowPartner.CustomersFrom
+                partnerRow.Customers = rowPartner.Customers
+                partnerRow.PartnerType = rowPartner.PartnerType
+                partnerRow.CurrencyName_Account = rowPartner.CurrencyName
+                partnerRow.BallanceDEV = rowPartner.BallanceDEV
+                partnerRow.BallanceHUF = rowPartner.BallanceHUF
             End If
         Next
         uow.CommitChanges()
@@ -403,8 +403,8 @@ Partial Public Class PartnerAccountConnectionInfoQueryVC
         ' For receivables only, fills net and VAT amounts from the invoice matched by own company,
         ' partner and document number. Both amounts are zeroed before summing, so a rerun does not
         ' double them. Rows with no matching invoice are left untouched.
-        RaiseEvent InitWork(1, 1, ws.PartnerAccountConnectionInfoQueryRows.Count)
-        For Each rowAcc As PartnerAccountConnectionInfoQueryRows In ws.PartnerAccountConnectionInfoQueryRows
+        RaiseEvent InitWork(1, 1, queryHeader.PartnerAccountConnectionInfoQueryRows.Count)
+        For Each rowAcc As PartnerAccountConnectionInfoQueryRows In queryHeader.PartnerAccountConnectionInfoQueryRows
             RaiseEvent DoWork()
 
 
@@ -455,8 +455,8 @@ Partial Public Class PartnerAccountConnectionInfoQueryVC
         ' The header is the master object of the nested list. Picked customers are reloaded by Oid
         ' into a fresh UnitOfWork. No existing link is checked, so picking the same customer again
         ' adds another selection row.
-        Dim hw As PartnerAccountConnectionInfoQueryHeader = TryCast((TryCast(View, ListView).CollectionSource), PropertyCollectionSource).MasterObject
-        If hw Is Nothing Then
+        Dim queryHeader As PartnerAccountConnectionInfoQueryHeader = TryCast((TryCast(View, ListView).CollectionSource), PropertyCollectionSource).MasterObject
+        If queryHeader Is Nothing Then
             Return
         End If
         If e.PopupWindow.View.SelectedObjects.Count > 0 Then
@@ -464,7 +464,7 @@ Partial Public Class PartnerAccountConnectionInfoQueryVC
 
                 Dim itemPr As PartnerAccountConnectionInfoQuerySelectedCustomers
                 itemPr = New PartnerAccountConnectionInfoQuerySelectedCustomers(uow)
-                itemPr.PartnerAccountConnectionInfoQueryHeader = uow.GetObjectByKey(Of PartnerAccountConnectionInfoQueryHeader)(hw.Oid)
+                itemPr.PartnerAccountConnectionInfoQueryHeader = uow.GetObjectByKey(Of PartnerAccountConnectionInfoQueryHeader)(queryHeader.Oid)
                 itemPr.Customers = uow.GetObjectByKey(Of Customers)(row.Oid)
             Next
             uow.CommitChanges()
@@ -494,8 +494,8 @@ Partial Public Class PartnerAccountConnectionInfoQueryVC
         Dim os As XPObjectSpace = TryCast(View.ObjectSpace, XPObjectSpace)
         Using uow As UnitOfWork = New UnitOfWork(os.Session.DataLayer)
 
-        Dim hw As PartnerAccountConnectionInfoQueryHeader = TryCast((TryCast(View, ListView).CollectionSource), PropertyCollectionSource).MasterObject
-        If hw Is Nothing Then
+        Dim queryHeader As PartnerAccountConnectionInfoQueryHeader = TryCast((TryCast(View, ListView).CollectionSource), PropertyCollectionSource).MasterObject
+        If queryHeader Is Nothing Then
             Return
         End If
         If e.PopupWindow.View.SelectedObjects.Count > 0 Then
@@ -503,7 +503,7 @@ Partial Public Class PartnerAccountConnectionInfoQueryVC
 
                 Dim itemPr As PartnerAccountConnectionInfoQuerySelectedCustomersFrom
                 itemPr = New PartnerAccountConnectionInfoQuerySelectedCustomersFrom(uow)
-                itemPr.PartnerAccountConnectionInfoQueryHeader = uow.GetObjectByKey(Of PartnerAccountConnectionInfoQueryHeader)(hw.Oid)
+                itemPr.PartnerAccountConnectionInfoQueryHeader = uow.GetObjectByKey(Of PartnerAccountConnectionInfoQueryHeader)(queryHeader.Oid)
                 itemPr.CustomersFrom = uow.GetObjectByKey(Of CustomersFrom)(row.Oid)
             Next
             uow.CommitChanges()
@@ -568,23 +568,23 @@ Partial Public Class PartnerAccountConnectionInfoQueryVC
         Dim ChartAc As ChartOfAccounts = Nothing
         Dim ChartAccRef As ChartOfAccounts = Nothing
         Dim ControllingRef As Controlling = Nothing
-        Dim wc As GLMixedNG
+        Dim mixedNG As GLMixedNG
         Dim CurrencyRate As Double = 1
 
 
         ' "1=1" takes whichever parameter record is found first; without one, nothing can be
         ' posted.
-        Dim wss As GLHeader_RateDiffParameter = os.FindObject(Of GLHeader_RateDiffParameter)(CriteriaOperator.Parse("1=1"))
-        If wss Is Nothing Then
+        Dim rateDiffParameter As GLHeader_RateDiffParameter = os.FindObject(Of GLHeader_RateDiffParameter)(CriteriaOperator.Parse("1=1"))
+        If rateDiffParameter Is Nothing Then
             Throw (New Exception("*Nincs beállítva az elengedési paraméter !"))
         End If
         ' The rounding win and loss accounts depend on the year of the posting date, and both must
         ' exist.
-        Dim accRoundingWin As ChartOfAccounts = wss.GetChartOfAccounts(pr.DateExecution.Year, eWinLoss.eRoundingWin)
-        Dim accRoundingLoss As ChartOfAccounts = wss.GetChartOfAccounts(pr.DateExecution.Year, eWinLoss.eRoundingLoss)
+        Dim accRoundingWin As ChartOfAccounts = rateDiffParameter.GetChartOfAccounts(pr.DateExecution.Year, eWinLoss.eRoundingWin)
+        Dim accRoundingLoss As ChartOfAccounts = rateDiffParameter.GetChartOfAccounts(pr.DateExecution.Year, eWinLoss.eRoundingLoss)
 
-        Dim ContRoundWin As Controlling = wss.Controlling_Rounding_Win
-        Dim ContRoundLoss As Controlling = wss.Controlling_Rounding_Loss
+        Dim ContRoundWin As Controlling = rateDiffParameter.Controlling_Rounding_Win
+        Dim ContRoundLoss As Controlling = rateDiffParameter.Controlling_Rounding_Loss
 
         If accRoundingLoss Is Nothing Or accRoundingWin Is Nothing Then
             Throw (New Exception("*Nincs beállítva az elengedési paraméter !"))
@@ -632,10 +632,10 @@ Partial Public Class PartnerAccountConnectionInfoQueryVC
         ' company's rounding number generator only when a generator record exists for that
         ' company.
         glw.CustomersFrom = CustomersFrom
-        wc = os.FindObject(Of GLMixedNG)(CriteriaOperator.Parse("CustomersFrom=?", glw.CustomersFrom), True)
-        If Not wc Is Nothing Then
+        mixedNG = os.FindObject(Of GLMixedNG)(CriteriaOperator.Parse("CustomersFrom=?", glw.CustomersFrom), True)
+        If Not mixedNG Is Nothing Then
             If glw.DocumentNumber = "" Then
-                glw.DocumentNumber = wc.NumberGenerator.GetNewNumber(wc.NumberGenerator_Rounding, "", "")
+                glw.DocumentNumber = mixedNG.NumberGenerator.GetNewNumber(mixedNG.NumberGenerator_Rounding, "", "")
             End If
         End If
         glw.DateExecution = pr.DateExecution
