@@ -894,8 +894,7 @@ Public Class BankImportHeaderSum
         Get
             ' The GLBank is queried from the database on every read. It is Nothing when no GLBank
             ' refers to this statement summary.
-            Dim myGLBank As GLBank = Session.FindObject(Of GLBank)(CriteriaOperator.Parse("BankImportHeaderSum.Oid=?", Oid))
-            Return myGLBank
+            Return Session.FindObject(Of GLBank)(CriteriaOperator.Parse("BankImportHeaderSum.Oid=?", Oid))
         End Get
     End Property
 
