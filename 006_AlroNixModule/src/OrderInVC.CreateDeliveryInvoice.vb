@@ -176,10 +176,10 @@ Partial Public Class OrderInVC
 
             Dim aORI_Invoice_Popup As ORI_Invoice_Popup = aOs.GetObject(Of ORI_Invoice_Popup)(TryCast(e.PopupWindow.View.SelectedObjects(0), ORI_Invoice_Popup))
 
-            ' The invoice is refused before anything is created when PayMode is not 0 and the
+            ' The invoice is refused before anything is created when PayMode is not InCash and the
             ' order needs approval that has not been granted. Because this uses And rather
             ' than AndAlso, SubjectToApproval always runs once the PayMode test passes.
-            If (aOs.GetObject(Of PaymentOption)(TryCast(e.PopupWindow.View.SelectedObjects(0), ORI_Invoice_Popup).PaymentOption).PayMode <> 0) _
+            If (aOs.GetObject(Of PaymentOption)(TryCast(e.PopupWindow.View.SelectedObjects(0), ORI_Invoice_Popup).PaymentOption).PayMode <> ePayMode.InCash) _
                 AndAlso (aOIH.SubjectToApproval(aOIH, aOs) And Not aOIH.PermissionAllowed) Then
                 MsgBox(String.Format(CaptionHelper.GetLocalizedText("Exceptions\AlroNixExceptions\OrderInHeader", "PermissionNotAllowedToCreateInvoice")), MsgBoxStyle.Exclamation, String.Format(CaptionHelper.GetLocalizedText("Exceptions\AlroNixExceptions", "MsgBoxCheckItAgain")))
 
