@@ -38,7 +38,7 @@ Partial Public Class DashboardViewerVC
         If View.Id = "Dashboard_DetailView" Then
             Dim objDashboard As Dashboard = TryCast(View.SelectedObjects(0), Dashboard)
             Dim _DetailView As DetailView = TryCast(MyBase.View, DetailView)
-            Dim _DashboardViewerItem As ViewItem = CType(_DetailView, CompositeView).FindItem("DashboardViewer")
+            Dim _DashboardViewerItem As ViewItem = _DetailView.FindItem("DashboardViewer")
             If _DashboardViewerItem IsNot Nothing Then
                 AddHandler _DashboardViewerItem.ControlCreated, AddressOf _DashboardViewer_ViewItem_ControlCreated
             End If

@@ -21,7 +21,7 @@ Partial Public Class HTMLEditorVC
         MyBase.OnViewControlsCreated()
         If View.ViewEditMode = ViewEditMode.Edit Then
             For Each htmlPropertyEditor As ASPxHtmlPropertyEditor In _
-                CType(View, CompositeView).GetItems(Of ASPxHtmlPropertyEditor)()
+                View.GetItems(Of ASPxHtmlPropertyEditor)()
                 If TypeOf htmlPropertyEditor.Control Is Table Then
                     Dim htmlEditor As ASPxHtmlEditor = CType(TryCast(htmlPropertyEditor.Control, Table).Rows(0).Cells(1).Controls(0), ASPxHtmlEditor)
                     If htmlEditor IsNot Nothing Then

@@ -46,10 +46,10 @@ Partial Public Class InstallationVC
 
             ' GetFileName drops any folders in the stored name, so the copy lands directly in the
             ' temp folder.
-            Dim m_fullpath As String = System.IO.Path.Combine(tmp, System.IO.Path.GetTempPath, System.IO.Path.GetFileName(CType(selObjs, InstallationDocumentations).File.FileName))
+            Dim m_fullpath As String = System.IO.Path.Combine(tmp, System.IO.Path.GetTempPath, System.IO.Path.GetFileName(selObjs.File.FileName))
             ' FileMode.Create overwrites an earlier copy that has the same file name.
             Dim saveKpiFileStream As New FileStream(m_fullpath, FileMode.Create, FileAccess.Write)
-            CType(selObjs, InstallationDocumentations).File.SaveToStream(saveKpiFileStream)
+            selObjs.File.SaveToStream(saveKpiFileStream)
             saveKpiFileStream.Close()
             If File.Exists(m_fullpath) Then
                 GeneralFunction.GLOBAL_DASHBOARD_XML_DashboardXmlFile = m_fullpath

@@ -47,7 +47,7 @@ namespace AlroNix.Module
                         // of other views. The root detail view (true) owns this space.
                         XPObjectSpace nonPersistentObjectSpace = (XPObjectSpace)Application.CreateObjectSpace();
                         NAVInvoiceReport navInvoiceReport = nonPersistentObjectSpace.CreateObject<NAVInvoiceReport>();
-                        ((DevExpress.ExpressApp.Actions.ActionBaseEventArgs)args).ShowViewParameters.CreatedView = Application.CreateDetailView(nonPersistentObjectSpace, "NAVInvoiceReport_DetailView", true, navInvoiceReport);
+                        args.ShowViewParameters.CreatedView = Application.CreateDetailView(nonPersistentObjectSpace, "NAVInvoiceReport_DetailView", true, navInvoiceReport);
                         break;
 
                     default:
