@@ -128,8 +128,7 @@ Partial Public Class WorkSheet_VC
         If _ReportData IsNot Nothing Then
             Dim _XafReport As XafReport = CType(_ReportData.LoadReport(os), XafReport)
 
-            Dim _ParameterCollection As DevExpress.XtraReports.Parameters.ParameterCollection = _XafReport.Parameters
-            For Each prt As DevExpress.XtraReports.Parameters.Parameter In _ParameterCollection
+            For Each prt As DevExpress.XtraReports.Parameters.Parameter In _XafReport.Parameters
                 ' Only the parameter named "Workplace" is filled. A SubcontractorCustomers row
                 ' must exist for this subcontractor and customer, otherwise its Workplace access
                 ' throws.
@@ -143,8 +142,7 @@ Partial Public Class WorkSheet_VC
                 End If
             Next
             ' This restricts the report to the one header just created.
-            Dim _Filter As String = "[Oid]='" & _WorkSheet_Header.Oid.ToString & "'"
-            _XafReport.FilterString = _Filter
+            _XafReport.FilterString = "[Oid]='" & _WorkSheet_Header.Oid.ToString & "'"
             ' GetTempPath ends with a separator. For example, document number "A-12" gives
             ' "<temp>\A-12_Munkalap.pdf". FileMode.Create overwrites an existing file of that
             ' name.

@@ -73,8 +73,7 @@ Friend NotInheritable Class Program
     ''' from being created.
     ''' </summary>
     Public Shared Sub winApplication_CreateCustomUserModelDifferenceStore(ByVal sender As Object, ByVal e As CreateCustomModelDifferenceStoreEventArgs)
-        Dim userDiffStore As UserStore = New UserStore(CType(sender, DevExpress.ExpressApp.Win.WinApplication))
-        e.Store = userDiffStore
+        e.Store = New UserStore(CType(sender, DevExpress.ExpressApp.Win.WinApplication))
         e.Handled = True
     End Sub
 #End Region

@@ -24,7 +24,6 @@ Public Class PushInfoClass
 
     Private Function GetIPv4Address() As String
         Dim szIP As String = ""
-        Dim szResult As String = String.Empty
         Dim szHostName As String = System.Net.Dns.GetHostName()
         Dim ipEntry As System.Net.IPHostEntry = System.Net.Dns.GetHostEntry(szHostName)
         Dim ipAddr As System.Net.IPAddress() = ipEntry.AddressList
@@ -38,7 +37,6 @@ Public Class PushInfoClass
                 End If
             End If
         Next
-        szResult = szIP
-        Return szResult
+        Return szIP
     End Function
 End Class

@@ -78,18 +78,15 @@ namespace AlroNix.Module.Controllers
             // starts from the off state.
             if (View.Id.Contains("BusinessDirectory"))
             {
-                ZoomListViewVC lwc1 = Frame.GetController<ZoomListViewVC>();
-                lwc1.aZoomListView.Active.SetItemValue("", false);
+                Frame.GetController<ZoomListViewVC>().aZoomListView.Active.SetItemValue("", false);
             }
             if (View.Id == "DBV_OfferOutRows_ListView")
             {
-                ZoomListViewVC lwc1 = Frame.GetController<ZoomListViewVC>();
-                lwc1.aZoomListView.Active.SetItemValue("", false);
+                Frame.GetController<ZoomListViewVC>().aZoomListView.Active.SetItemValue("", false);
             }
             if (View.Id == "DBV_OrderInRows_ListView")
             {
-                ZoomListViewVC lwc1 = Frame.GetController<ZoomListViewVC>();
-                lwc1.aZoomListView.Active.SetItemValue("", false);
+                Frame.GetController<ZoomListViewVC>().aZoomListView.Active.SetItemValue("", false);
             }
             base.OnDeactivated();
         }
