@@ -19,7 +19,7 @@ namespace AlroNix.Module
     public class CustomersOrderVC : ViewController
     {
         SimpleAction aOpenWindowsExplorer;
-        SimpleAction aCustomer_SysnBusinessDirectory;
+        SimpleAction aCustomer_SyncBusinessDirectory;
         private System.ComponentModel.IContainer components = null;
 
         public CustomersOrderVC()
@@ -31,11 +31,11 @@ namespace AlroNix.Module
             base.OnActivated();
             // Both actions are hidden first and then shown per view. Later writes under the same
             // empty key overwrite earlier ones, so this reset must come first.
-            Frame.GetController<CustomersOrderVC>().aCustomer_SysnBusinessDirectory.Active.SetItemValue("", false);
+            Frame.GetController<CustomersOrderVC>().aCustomer_SyncBusinessDirectory.Active.SetItemValue("", false);
             Frame.GetController<CustomersOrderVC>().aOpenWindowsExplorer.Active.SetItemValue("", false);
             if (View.Id == "DBV_OfferOutRows_ListView")
             {
-                Frame.GetController<CustomersOrderVC>().aCustomer_SysnBusinessDirectory.Active.SetItemValue("", true);
+                Frame.GetController<CustomersOrderVC>().aCustomer_SyncBusinessDirectory.Active.SetItemValue("", true);
             }
 
 
@@ -43,7 +43,7 @@ namespace AlroNix.Module
             // OfferOutHeader_ListView_Editable.
             if (View.Id.Contains("OfferOutHeader_ListView"))
             {
-                Frame.GetController<CustomersOrderVC>().aCustomer_SysnBusinessDirectory.Active.SetItemValue("", true);
+                Frame.GetController<CustomersOrderVC>().aCustomer_SyncBusinessDirectory.Active.SetItemValue("", true);
             }
 
 
@@ -127,7 +127,7 @@ namespace AlroNix.Module
         /// Builds the tree: a parentless "Ügyfelek" root, then a customer folder, then an offer
         /// folder. Any other view returns without changes.
         /// </summary>
-        private void aCustomer_SysnBusinessDirectory_Execute(object sender, SimpleActionExecuteEventArgs e)
+        private void aCustomer_SyncBusinessDirectory_Execute(object sender, SimpleActionExecuteEventArgs e)
         {
 
             XPObjectSpace os = (XPObjectSpace)View.ObjectSpace;
@@ -204,18 +204,18 @@ namespace AlroNix.Module
         private void InitializeComponent()
         {
             this.components = new System.ComponentModel.Container();
-            this.aCustomer_SysnBusinessDirectory = new DevExpress.ExpressApp.Actions.SimpleAction(this.components);
+            this.aCustomer_SyncBusinessDirectory = new DevExpress.ExpressApp.Actions.SimpleAction(this.components);
             this.aOpenWindowsExplorer = new DevExpress.ExpressApp.Actions.SimpleAction(this.components);
             // 
-            // aCustomer_SysnBusinessDirectory
+            // aCustomer_SyncBusinessDirectory
             // 
-            this.aCustomer_SysnBusinessDirectory.Caption = "aCustomer_SyncBusinessDirectory";
-            this.aCustomer_SysnBusinessDirectory.Category = "ObjectsCreation";
-            this.aCustomer_SysnBusinessDirectory.ConfirmationMessage = null;
-            this.aCustomer_SysnBusinessDirectory.Id = "aCustomer_SyncBusinessDirectory";
-            this.aCustomer_SysnBusinessDirectory.SelectionDependencyType = DevExpress.ExpressApp.Actions.SelectionDependencyType.RequireSingleObject;
-            this.aCustomer_SysnBusinessDirectory.ToolTip = null;
-            this.aCustomer_SysnBusinessDirectory.Execute += new DevExpress.ExpressApp.Actions.SimpleActionExecuteEventHandler(this.aCustomer_SysnBusinessDirectory_Execute);
+            this.aCustomer_SyncBusinessDirectory.Caption = "aCustomer_SyncBusinessDirectory";
+            this.aCustomer_SyncBusinessDirectory.Category = "ObjectsCreation";
+            this.aCustomer_SyncBusinessDirectory.ConfirmationMessage = null;
+            this.aCustomer_SyncBusinessDirectory.Id = "aCustomer_SyncBusinessDirectory";
+            this.aCustomer_SyncBusinessDirectory.SelectionDependencyType = DevExpress.ExpressApp.Actions.SelectionDependencyType.RequireSingleObject;
+            this.aCustomer_SyncBusinessDirectory.ToolTip = null;
+            this.aCustomer_SyncBusinessDirectory.Execute += new DevExpress.ExpressApp.Actions.SimpleActionExecuteEventHandler(this.aCustomer_SyncBusinessDirectory_Execute);
             // 
             // aOpenWindowsExplorer
             // 
@@ -229,7 +229,7 @@ namespace AlroNix.Module
             // 
             // CustomersOrderVC
             // 
-            this.Actions.Add(this.aCustomer_SysnBusinessDirectory);
+            this.Actions.Add(this.aCustomer_SyncBusinessDirectory);
             this.Actions.Add(this.aOpenWindowsExplorer);
         }
 

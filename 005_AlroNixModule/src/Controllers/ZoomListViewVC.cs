@@ -27,44 +27,44 @@ namespace AlroNix.Module.Controllers
             base.OnActivated();
             // The action is switched off first, then switched back on only for the listed views,
             // so it stays hidden everywhere else.
-            ZoomListViewVC lwc1 = Frame.GetController<ZoomListViewVC>();
-            lwc1.aZoomListView.Active.SetItemValue("", false);
+            ZoomListViewVC zoomListViewVC = Frame.GetController<ZoomListViewVC>();
+            zoomListViewVC.aZoomListView.Active.SetItemValue("", false);
             
             if (View.Id.Contains("BusinessDirectory"))
             {
                 // Any view whose id contains "BusinessDirectory" matches here, including the zoom
                 // view itself, which is switched off again below.
-                lwc1.aZoomListView.Active.SetItemValue("", true);
+                zoomListViewVC.aZoomListView.Active.SetItemValue("", true);
             }
             if (View.Id == "DBV_OfferOutRows_ListView")
             {
-                lwc1.aZoomListView.Active.SetItemValue("", true);
+                zoomListViewVC.aZoomListView.Active.SetItemValue("", true);
             }
             if (View.Id == "DBV_OrderInRows_ListView")
             {
-                lwc1.aZoomListView.Active.SetItemValue("", true);
+                zoomListViewVC.aZoomListView.Active.SetItemValue("", true);
             }
 
             // Inside the zoom window the zoom action and some directory actions are hidden, which
             // stops a zoom from opening inside another zoom.
             if (View.Id == "BusinessDirectory_ListView_Zoom")
             {
-                lwc1.aZoomListView.Active.SetItemValue("", false);
-                BusinessDirectory_VC lwc1_BusinessDirectory_VC =Frame.GetController<BusinessDirectory_VC>();
-                lwc1_BusinessDirectory_VC.aBusinessDirectory_SetRoleEnabled.Active.SetItemValue("", false);
-                lwc1_BusinessDirectory_VC.aBusinessDirectory_SetRoleDisabled.Active.SetItemValue("", false);
-                lwc1_BusinessDirectory_VC.aBusinessDirectory_NewDashboard.Active.SetItemValue("", false);
-                lwc1_BusinessDirectory_VC.aBusinessDirectory_OpenDashboardWithDesigner.Active.SetItemValue("", false);                
+                zoomListViewVC.aZoomListView.Active.SetItemValue("", false);
+                BusinessDirectory_VC businessDirectoryVC =Frame.GetController<BusinessDirectory_VC>();
+                businessDirectoryVC.aBusinessDirectory_SetRoleEnabled.Active.SetItemValue("", false);
+                businessDirectoryVC.aBusinessDirectory_SetRoleDisabled.Active.SetItemValue("", false);
+                businessDirectoryVC.aBusinessDirectory_NewDashboard.Active.SetItemValue("", false);
+                businessDirectoryVC.aBusinessDirectory_OpenDashboardWithDesigner.Active.SetItemValue("", false);                
             }
 
             if (View.Id == "Customers_Customers_BusinessDirectory_ListView")
             {
-                BusinessDirectory_VC lwc1_BusinessDirectory_VC = Frame.GetController<BusinessDirectory_VC>();
-                lwc1_BusinessDirectory_VC.aBusinessDirectory_SetRoleEnabled.Active.SetItemValue("", false);
-                lwc1_BusinessDirectory_VC.aBusinessDirectory_SetRoleDisabled.Active.SetItemValue("", false);
-                lwc1_BusinessDirectory_VC.aBusinessDirectory_NewDashboard.Active.SetItemValue("", false);
-                lwc1_BusinessDirectory_VC.aBusinessDirectory_OpenDashboardWithDesigner.Active.SetItemValue("", false);
-                lwc1_BusinessDirectory_VC.aBusinessDirectory_OpenDashboardWithViewer.Active.SetItemValue("", false);
+                BusinessDirectory_VC businessDirectoryVC = Frame.GetController<BusinessDirectory_VC>();
+                businessDirectoryVC.aBusinessDirectory_SetRoleEnabled.Active.SetItemValue("", false);
+                businessDirectoryVC.aBusinessDirectory_SetRoleDisabled.Active.SetItemValue("", false);
+                businessDirectoryVC.aBusinessDirectory_NewDashboard.Active.SetItemValue("", false);
+                businessDirectoryVC.aBusinessDirectory_OpenDashboardWithDesigner.Active.SetItemValue("", false);
+                businessDirectoryVC.aBusinessDirectory_OpenDashboardWithViewer.Active.SetItemValue("", false);
             }
 
         }
