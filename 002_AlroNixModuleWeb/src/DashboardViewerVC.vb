@@ -63,29 +63,29 @@ Partial Public Class DashboardViewerVC
         End If
     End Sub
     Private Sub _DashboardViewerPropertyEditor_ASPxDashboardViewer_ConfigureDataConnection(ByVal sender As Object, ByVal e As DevExpress.DataAccess.Sql.ConfigureDataConnectionEventArgs)
-        Dim objDashboad As Dashboard = TryCast(View.SelectedObjects(0), Dashboard)
-        If objDashboad IsNot Nothing Then
-            Select Case objDashboad.SQLType.ToString
+        Dim objDashboard As Dashboard = TryCast(View.SelectedObjects(0), Dashboard)
+        If objDashboard IsNot Nothing Then
+            Select Case objDashboard.SQLType.ToString
                 Case "MSSQL"
                     Dim _SQLConnectionParameters As DevExpress.DataAccess.ConnectionParameters.MsSqlConnectionParameters = New DevExpress.DataAccess.ConnectionParameters.MsSqlConnectionParameters()
-                    _SQLConnectionParameters.UserName = objDashboad.UserName
-                    _SQLConnectionParameters.Password = objDashboad.Password
-                    _SQLConnectionParameters.DatabaseName = objDashboad.Database
-                    _SQLConnectionParameters.ServerName = objDashboad.SQLServer
+                    _SQLConnectionParameters.UserName = objDashboard.UserName
+                    _SQLConnectionParameters.Password = objDashboard.Password
+                    _SQLConnectionParameters.DatabaseName = objDashboard.Database
+                    _SQLConnectionParameters.ServerName = objDashboard.SQLServer
                     e.ConnectionParameters = _SQLConnectionParameters
                 Case "MySQL"
                     Dim _SQLConnectionParameters As DevExpress.DataAccess.ConnectionParameters.MySqlConnectionParameters = New DevExpress.DataAccess.ConnectionParameters.MySqlConnectionParameters()
-                    _SQLConnectionParameters.UserName = objDashboad.UserName
-                    _SQLConnectionParameters.Password = objDashboad.Password
-                    _SQLConnectionParameters.DatabaseName = objDashboad.Database
-                    _SQLConnectionParameters.ServerName = objDashboad.SQLServer
+                    _SQLConnectionParameters.UserName = objDashboard.UserName
+                    _SQLConnectionParameters.Password = objDashboard.Password
+                    _SQLConnectionParameters.DatabaseName = objDashboard.Database
+                    _SQLConnectionParameters.ServerName = objDashboard.SQLServer
                     e.ConnectionParameters = _SQLConnectionParameters
                 Case "PostgerSQL"
                     Dim _SQLConnectionParameters As DevExpress.DataAccess.ConnectionParameters.PostgreSqlConnectionParameters = New DevExpress.DataAccess.ConnectionParameters.PostgreSqlConnectionParameters()
-                    _SQLConnectionParameters.UserName = objDashboad.UserName
-                    _SQLConnectionParameters.Password = objDashboad.Password
-                    _SQLConnectionParameters.DatabaseName = objDashboad.Database
-                    _SQLConnectionParameters.ServerName = objDashboad.SQLServer
+                    _SQLConnectionParameters.UserName = objDashboard.UserName
+                    _SQLConnectionParameters.Password = objDashboard.Password
+                    _SQLConnectionParameters.DatabaseName = objDashboard.Database
+                    _SQLConnectionParameters.ServerName = objDashboard.SQLServer
                     e.ConnectionParameters = _SQLConnectionParameters
             End Select
         End If

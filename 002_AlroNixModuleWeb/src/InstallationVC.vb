@@ -39,27 +39,27 @@ Partial Public Class InstallationVC
         Dim os As XPObjectSpace = TryCast(View.ObjectSpace, XPObjectSpace)
         ' The action needs a single selected object, so index 0 is the chosen record; any other
         ' type gives Nothing and nothing happens.
-        Dim selObjs As InstallationDocumentations = TryCast(View.SelectedObjects(0), InstallationDocumentations)
-        If Not selObjs Is Nothing Then
+        Dim selectedDocumentation As InstallationDocumentations = TryCast(View.SelectedObjects(0), InstallationDocumentations)
+        If Not selectedDocumentation Is Nothing Then
 
             Dim tmp As String = System.IO.Path.GetTempPath
 
             ' GetFileName drops any folders in the stored name, so the copy lands directly in the
             ' temp folder.
-            Dim m_fullpath As String = System.IO.Path.Combine(tmp, System.IO.Path.GetTempPath, System.IO.Path.GetFileName(selObjs.File.FileName))
+            Dim m_fullpath As String = System.IO.Path.Combine(tmp, System.IO.Path.GetTempPath, System.IO.Path.GetFileName(selectedDocumentation.File.FileName))
             ' FileMode.Create overwrites an earlier copy that has the same file name.
-            Dim saveKpiFileStream As New FileStream(m_fullpath, FileMode.Create, FileAccess.Write)
-            selObjs.File.SaveToStream(saveKpiFileStream)
-            saveKpiFileStream.Close()
+            Dim saveFileStream As New FileStream(m_fullpath, FileMode.Create, FileAccess.Write)
+            selectedDocumentation.File.SaveToStream(saveFileStream)
+            saveFileStream.Close()
             If File.Exists(m_fullpath) Then
                 GeneralFunction.GLOBAL_DASHBOARD_XML_DashboardXmlFile = m_fullpath
-                GeneralFunction.GLOBAL_DASHBOARD_XML_UserName = selObjs.XML_UserName
-                GeneralFunction.GLOBAL_DASHBOARD_XML_Password = selObjs.XML_Password
-                GeneralFunction.GLOBAL_DASHBOARD_XML_ServerName = selObjs.XML_ServerName
-                GeneralFunction.GLOBAL_DASHBOARD_XML_DatabaseName = selObjs.XML_DatabaseName
+                GeneralFunction.GLOBAL_DASHBOARD_XML_UserName = selectedDocumentation.XML_UserName
+                GeneralFunction.GLOBAL_DASHBOARD_XML_Password = selectedDocumentation.XML_Password
+                GeneralFunction.GLOBAL_DASHBOARD_XML_ServerName = selectedDocumentation.XML_ServerName
+                GeneralFunction.GLOBAL_DASHBOARD_XML_DatabaseName = selectedDocumentation.XML_DatabaseName
 
                 ' Any other XML_SqlType value leaves the previous SQL type setting unchanged.
-                Select Case selObjs.XML_SqlType
+                Select Case selectedDocumentation.XML_SqlType
                     Case eSQLType.MSSQL : GeneralFunction.GLOBAL_DASHBOARD_XML_SQLType = "MSSQL"
                     Case eSQLType.MYSQL : GeneralFunction.GLOBAL_DASHBOARD_XML_SQLType = "MYSQL"
                     Case eSQLType.PostgreSQL : GeneralFunction.GLOBAL_DASHBOARD_XML_SQLType = "PSQL"

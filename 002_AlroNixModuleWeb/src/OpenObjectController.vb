@@ -32,7 +32,7 @@ Partial Public Class OpenObjectController
     Private Sub View_Controlcreated(ByVal sender As Object, ByVal e As EventArgs)
         Dim _lve As ASPxGridListEditor = TryCast(View.Editor, ASPxGridListEditor)
         If (_lve IsNot Nothing) Then
-            AddHandler _lve.CustomCreateCellControl, AddressOf CCC
+            AddHandler _lve.CustomCreateCellControl, AddressOf Editor_CustomCreateCellControl
 
             Dim _Grid As ASPxGridView = _lve.Grid
             If _Grid IsNot Nothing Then
@@ -42,7 +42,7 @@ Partial Public Class OpenObjectController
     Private Sub GridView_PreRender(ByVal sender As Object, ByVal e As System.EventArgs)
         Beep()
     End Sub
-    Private Sub CCC(ByVal sender As Object, ByVal e As CustomCreateCellControlEventArgs)
+    Private Sub Editor_CustomCreateCellControl(ByVal sender As Object, ByVal e As CustomCreateCellControlEventArgs)
         Beep()
     End Sub
 End Class

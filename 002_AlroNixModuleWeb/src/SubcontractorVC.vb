@@ -46,8 +46,8 @@ Partial Public Class SubcontractorVC
             _EditAction.Active.SetItemValue("", False)
             ' The current user is loaded into this view's object space so the lookup compares
             ' objects from the same space.
-            Dim _Appliction As XPObjectSpace = TryCast(View.ObjectSpace, XPObjectSpace)
-            Dim _ContactFromUser As Contacts = _Appliction.FindObject(Of Contacts)(CriteriaOperator.Parse("User = ?", _Appliction.GetObject(SecuritySystem.CurrentUser)))
+            Dim _ObjectSpace As XPObjectSpace = TryCast(View.ObjectSpace, XPObjectSpace)
+            Dim _ContactFromUser As Contacts = _ObjectSpace.FindObject(Of Contacts)(CriteriaOperator.Parse("User = ?", _ObjectSpace.GetObject(SecuritySystem.CurrentUser)))
             If _ContactFromUser IsNot Nothing Then
                 If _ContactFromUser.Customers IsNot Nothing Then
                     ' Assigning under the fixed key "ByPartner" replaces the previous filter on
@@ -68,8 +68,8 @@ Partial Public Class SubcontractorVC
         If View.Id = "Contracts_ListView_Subcontractor" Then
             Dim _EditAction As ActionBase = Frame.GetController(Of ListViewController)().EditAction
             _EditAction.Active.SetItemValue("", False)
-            Dim _Appliction As XPObjectSpace = TryCast(View.ObjectSpace, XPObjectSpace)
-            Dim _ContactFromUser As Contacts = _Appliction.FindObject(Of Contacts)(CriteriaOperator.Parse("User = ?", _Appliction.GetObject(SecuritySystem.CurrentUser)))
+            Dim _ObjectSpace As XPObjectSpace = TryCast(View.ObjectSpace, XPObjectSpace)
+            Dim _ContactFromUser As Contacts = _ObjectSpace.FindObject(Of Contacts)(CriteriaOperator.Parse("User = ?", _ObjectSpace.GetObject(SecuritySystem.CurrentUser)))
             If _ContactFromUser IsNot Nothing Then
                 If _ContactFromUser.Customers IsNot Nothing Then
                     CType(View, ListView).CollectionSource.Criteria("ByPartner") = CriteriaOperator.Parse("Customers.Oid = ?", _ContactFromUser.Customers.Oid)
@@ -84,8 +84,8 @@ Partial Public Class SubcontractorVC
         If View.Id = "OfferInHeader_ListView_Subcontractor" Then
             Dim _EditAction As ActionBase = Frame.GetController(Of ListViewController)().EditAction
             _EditAction.Active.SetItemValue("", False)
-            Dim _Appliction As XPObjectSpace = TryCast(View.ObjectSpace, XPObjectSpace)
-            Dim _ContactFromUser As Contacts = _Appliction.FindObject(Of Contacts)(CriteriaOperator.Parse("User = ?", _Appliction.GetObject(SecuritySystem.CurrentUser)))
+            Dim _ObjectSpace As XPObjectSpace = TryCast(View.ObjectSpace, XPObjectSpace)
+            Dim _ContactFromUser As Contacts = _ObjectSpace.FindObject(Of Contacts)(CriteriaOperator.Parse("User = ?", _ObjectSpace.GetObject(SecuritySystem.CurrentUser)))
             If _ContactFromUser IsNot Nothing Then
                 If _ContactFromUser.Customers IsNot Nothing Then
                     CType(View, ListView).CollectionSource.Criteria("ByPartner") = CriteriaOperator.Parse("Customers.Oid = ?", _ContactFromUser.Customers.Oid)
@@ -100,8 +100,8 @@ Partial Public Class SubcontractorVC
         If View.Id = "RegistryHeader_ListView_Subcontractor" Then
             Dim _EditAction As ActionBase = Frame.GetController(Of ListViewController)().EditAction
             _EditAction.Active.SetItemValue("", False)
-            Dim _Appliction As XPObjectSpace = TryCast(View.ObjectSpace, XPObjectSpace)
-            Dim _ContactFromUser As Contacts = _Appliction.FindObject(Of Contacts)(CriteriaOperator.Parse("User = ?", _Appliction.GetObject(SecuritySystem.CurrentUser)))
+            Dim _ObjectSpace As XPObjectSpace = TryCast(View.ObjectSpace, XPObjectSpace)
+            Dim _ContactFromUser As Contacts = _ObjectSpace.FindObject(Of Contacts)(CriteriaOperator.Parse("User = ?", _ObjectSpace.GetObject(SecuritySystem.CurrentUser)))
             If _ContactFromUser IsNot Nothing Then
                 If _ContactFromUser.Customers IsNot Nothing Then
                     ' Both conditions must hold, so the list shows only the user's company records
@@ -170,8 +170,8 @@ Partial Public Class SubcontractorVC
     ''' duplicate entries.
     ''' </summary>
     Private Sub aSubcontractorNavigationDisable_CustomizePopupWindowParams(ByVal sender As Object, ByVal e As DevExpress.ExpressApp.Actions.CustomizePopupWindowParamsEventArgs) Handles aSubcontractorNavigationDisable.CustomizePopupWindowParams
-        Dim _Appliction As XPObjectSpace = CType(Application.CreateObjectSpace(), XPObjectSpace)
-        Using _uow As UnitOfWork = New UnitOfWork(_Appliction.Session.DataLayer)
+        Dim _ObjectSpace As XPObjectSpace = CType(Application.CreateObjectSpace(), XPObjectSpace)
+        Using _uow As UnitOfWork = New UnitOfWork(_ObjectSpace.Session.DataLayer)
         ' The cast throws InvalidCastException unless the security user key is a Guid.
         Dim _MasterKey As Guid = CType(SecuritySystem.CurrentUserId, Guid)
         Dim _xpCollection As XPCollection(Of ModelNavigation) = New XPCollection(Of ModelNavigation)(_uow, CriteriaOperator.Parse("MasterKey=?", _MasterKey))
@@ -185,7 +185,7 @@ Partial Public Class SubcontractorVC
                 Return
             End If
             ' A NavigationItemRole row for this role marks a navigation item as denied.
-            Dim _xpCollectionNavigationItemByUser As XPCollection(Of NavigationItemRole) = New XPCollection(Of NavigationItemRole)(_Appliction.Session, CriteriaOperator.Parse("SubcontractorRoles.Oid=?", _SubcontractorRoles.Oid))
+            Dim _xpCollectionNavigationItemByUser As XPCollection(Of NavigationItemRole) = New XPCollection(Of NavigationItemRole)(_ObjectSpace.Session, CriteriaOperator.Parse("SubcontractorRoles.Oid=?", _SubcontractorRoles.Oid))
             Dim _RootNavigationItems As IModelRootNavigationItems = CType(Application.Model, IModelApplicationNavigationItems).NavigationItems
             For Each _ModelNavigationItem As IModelNavigationItem In _RootNavigationItems.Items
                 RecursiveAddModelNavigation(_uow, _MasterKey, Nothing, _ModelNavigationItem)
@@ -193,7 +193,7 @@ Partial Public Class SubcontractorVC
             ' This commit lets the collection source below, which uses a different session on the
             ' same data layer, read the new rows.
             _uow.CommitChanges()
-            Dim _cs As CollectionSource = New CollectionSource(_Appliction, GetType(ModelNavigation))
+            Dim _cs As CollectionSource = New CollectionSource(_ObjectSpace, GetType(ModelNavigation))
             _cs.BeginUpdateCriteria()
             _cs.Criteria.Add("Filter1", CriteriaOperator.Parse("MasterKey=?", _MasterKey))
             _cs.EndUpdateCriteria()
@@ -222,22 +222,22 @@ Partial Public Class SubcontractorVC
     ''' that role and Id, so denying twice adds no duplicate.
     ''' </summary>
     Private Sub aSubcontractorNavigationDisable_Execute(ByVal sender As Object, ByVal e As DevExpress.ExpressApp.Actions.PopupWindowShowActionExecuteEventArgs) Handles aSubcontractorNavigationDisable.Execute
-        Dim _Appliction As IObjectSpace = View.ObjectSpace
+        Dim _ObjectSpace As IObjectSpace = View.ObjectSpace
         For Each _SubcontractorRoles As SubcontractorRoles In View.SelectedObjects
             For Each _ModelNavigation As ModelNavigation In e.PopupWindow.View.SelectedObjects
-                Dim _NavigationItemRole As NavigationItemRole = _Appliction.FindObject(Of NavigationItemRole)(CriteriaOperator.Parse("SubcontractorRoles.Oid=? and ChoiceActionItemId=?", _SubcontractorRoles.Oid, _ModelNavigation.Name))
+                Dim _NavigationItemRole As NavigationItemRole = _ObjectSpace.FindObject(Of NavigationItemRole)(CriteriaOperator.Parse("SubcontractorRoles.Oid=? and ChoiceActionItemId=?", _SubcontractorRoles.Oid, _ModelNavigation.Name))
                 If _NavigationItemRole Is Nothing Then
-                    _NavigationItemRole = _Appliction.CreateObject(Of NavigationItemRole)()
-                    _NavigationItemRole.SubcontractorRoles = _Appliction.GetObject(_SubcontractorRoles)
+                    _NavigationItemRole = _ObjectSpace.CreateObject(Of NavigationItemRole)()
+                    _NavigationItemRole.SubcontractorRoles = _ObjectSpace.GetObject(_SubcontractorRoles)
                     _NavigationItemRole.ChoiceActionItemId = _ModelNavigation.Name
                 End If
             Next
         Next
-        _Appliction.CommitChanges()
+        _ObjectSpace.CommitChanges()
     End Sub
     Private Sub aSubcontractorNavigationEnable_CustomizePopupWindowParams(ByVal sender As Object, ByVal e As DevExpress.ExpressApp.Actions.CustomizePopupWindowParamsEventArgs) Handles aSubcontractorNavigationEnable.CustomizePopupWindowParams
-        Dim _Appliction As XPObjectSpace = CType(Application.CreateObjectSpace(), XPObjectSpace)
-        Using _uow As UnitOfWork = New UnitOfWork(_Appliction.Session.DataLayer)
+        Dim _ObjectSpace As XPObjectSpace = CType(Application.CreateObjectSpace(), XPObjectSpace)
+        Using _uow As UnitOfWork = New UnitOfWork(_ObjectSpace.Session.DataLayer)
         Dim _MasterKey As Guid = CType(SecuritySystem.CurrentUserId, Guid)
         Dim _xpCollection As XPCollection(Of ModelNavigation) = New XPCollection(Of ModelNavigation)(_uow, CriteriaOperator.Parse("MasterKey=?", _MasterKey))
         _uow.Delete(_xpCollection)
@@ -247,13 +247,13 @@ Partial Public Class SubcontractorVC
             If _SubcontractorRoles Is Nothing Then
                 Return
             End If
-            Dim _xpCollectionNavigationItemByUser As XPCollection(Of NavigationItemRole) = New XPCollection(Of NavigationItemRole)(_Appliction.Session, CriteriaOperator.Parse("SubcontractorRoles.Oid=?", _SubcontractorRoles.Oid))
+            Dim _xpCollectionNavigationItemByUser As XPCollection(Of NavigationItemRole) = New XPCollection(Of NavigationItemRole)(_ObjectSpace.Session, CriteriaOperator.Parse("SubcontractorRoles.Oid=?", _SubcontractorRoles.Oid))
             Dim _RootNavigationItems As IModelRootNavigationItems = CType(Application.Model, IModelApplicationNavigationItems).NavigationItems
             For Each _ModelNavigationItem As IModelNavigationItem In _RootNavigationItems.Items
                 RecursiveAddModelNavigation(_uow, _MasterKey, Nothing, _ModelNavigationItem)
             Next
             _uow.CommitChanges()
-            Dim _cs As CollectionSource = New CollectionSource(_Appliction, GetType(ModelNavigation))
+            Dim _cs As CollectionSource = New CollectionSource(_ObjectSpace, GetType(ModelNavigation))
             _cs.BeginUpdateCriteria()
             _cs.Criteria.Add("Filter1", CriteriaOperator.Parse("MasterKey=?", _MasterKey))
             _cs.EndUpdateCriteria()
@@ -277,16 +277,16 @@ Partial Public Class SubcontractorVC
     ''' finds no row and changes nothing.
     ''' </summary>
     Private Sub aSubcontractorNavigationEnable_Execute(ByVal sender As Object, ByVal e As DevExpress.ExpressApp.Actions.PopupWindowShowActionExecuteEventArgs) Handles aSubcontractorNavigationEnable.Execute
-        Dim _Appliction As IObjectSpace = View.ObjectSpace
+        Dim _ObjectSpace As IObjectSpace = View.ObjectSpace
         For Each _SubcontractorRoles As SubcontractorRoles In View.SelectedObjects
             For Each _ModelNavigation As ModelNavigation In e.PopupWindow.View.SelectedObjects
-                Dim _NavigationItemRole As NavigationItemRole = _Appliction.FindObject(Of NavigationItemRole)(CriteriaOperator.Parse("SubcontractorRoles.Oid=? and ChoiceActionItemId=?", _SubcontractorRoles.Oid, _ModelNavigation.Name))
+                Dim _NavigationItemRole As NavigationItemRole = _ObjectSpace.FindObject(Of NavigationItemRole)(CriteriaOperator.Parse("SubcontractorRoles.Oid=? and ChoiceActionItemId=?", _SubcontractorRoles.Oid, _ModelNavigation.Name))
                 If _NavigationItemRole IsNot Nothing Then
-                    _Appliction.Delete(_NavigationItemRole)
+                    _ObjectSpace.Delete(_NavigationItemRole)
                 End If
             Next
         Next
-        _Appliction.CommitChanges()
+        _ObjectSpace.CommitChanges()
     End Sub
     ''' <summary>
     ''' Depth first: each node is created and committed before its children, which then reference it
