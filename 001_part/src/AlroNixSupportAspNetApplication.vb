@@ -186,10 +186,10 @@ Public Class AlroNixSupportAspNetApplication
         ' Looks up the contact linked to the signed-in user through the object space most recently
         ' created. GetObject loads the user into that same object space so the criteria compares
         ' objects from one space.
-        Dim _currentuser = Me._ocur.FindObject(Of Contacts)(CriteriaOperator.Parse("User = ?", Me._ocur.GetObject(SecuritySystem.CurrentUser)))
-        If _currentuser IsNot Nothing Then
+        Dim _contact = Me._ocur.FindObject(Of Contacts)(CriteriaOperator.Parse("User = ?", Me._ocur.GetObject(SecuritySystem.CurrentUser)))
+        If _contact IsNot Nothing Then
             ' A contact with no customer is refused just like a user with no contact at all.
-            If _currentuser.Customers Is Nothing Then
+            If _contact.Customers Is Nothing Then
                 MsgBox("Ön nem jogosult a rendszer használatára !")
                 ForceLogout()
             End If

@@ -337,11 +337,11 @@ Public Class AlroNixWindowsFormsApplication
   Protected Overrides Function CreateLogonWindowControllers() As List(Of Controller)
     Dim ControllersConnect As New CreateLogonWindowsControllerVC
 
-    Dim isplaylist = MyBase.CreateLogonWindowControllers()
+    Dim logonWindowControllers = MyBase.CreateLogonWindowControllers()
 
-    isplaylist.Add(ControllersConnect)
+    logonWindowControllers.Add(ControllersConnect)
 
-    Return isplaylist
+    Return logonWindowControllers
   End Function
 
   Protected Overrides Sub CreateDefaultObjectSpaceProvider(ByVal args As DevExpress.ExpressApp.CreateCustomObjectSpaceProviderEventArgs)
