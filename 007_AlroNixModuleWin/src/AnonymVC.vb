@@ -41,8 +41,8 @@ Partial Public Class AnonymVC
         Dim col As XPCollection(Of Organization) = New XPCollection(Of Organization)(unitOfWork)
 
         For Each org As Organization In col
-            Dim Zip1 As ZIPHU = ObjectSpace.FindObject(Of ZIPHU)(CriteriaOperator.Parse("ID=?", CType(Math.Round(Rnd() * 3570, 0, MidpointRounding.AwayFromZero), Double)))
-            Dim Zip2 As ZIPHU = ObjectSpace.FindObject(Of ZIPHU)(CriteriaOperator.Parse("ID=?", CType(Math.Round(Rnd() * 3570, 0, MidpointRounding.AwayFromZero), Double)))
+            Dim Zip1 As ZIPHU = ObjectSpace.FindObject(Of ZIPHU)(CriteriaOperator.Parse("ID=?", Math.Round(Rnd() * 3570, 0, MidpointRounding.AwayFromZero)))
+            Dim Zip2 As ZIPHU = ObjectSpace.FindObject(Of ZIPHU)(CriteriaOperator.Parse("ID=?", Math.Round(Rnd() * 3570, 0, MidpointRounding.AwayFromZero)))
 
             org.Name = String.Format("{0} {1}", If(Zip1 Is Nothing, "", Zip1.City), If(Zip2 Is Nothing, "", Zip2.City))
             org.FullName = org.Name

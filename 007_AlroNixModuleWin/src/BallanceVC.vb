@@ -177,16 +177,16 @@ Partial Public Class BallanceVC
         ' skipping columns C and F. For example, "01-09-123456" becomes "0109123456", giving
         ' A3="0", B3="1", D3="0", E3="9", G3="1" and so on to L3="6". Mid returns an empty string
         ' past the end, so a shorter number leaves the trailing cells blank.
-        _Worksheet.Cells("A3").SetValue(Mid(Replace(CType(_BallanceHeader.CustomersFrom, Customers).CompanyRegistrationNumber, "-", ""), 1, 1))
-        _Worksheet.Cells("B3").SetValue(Mid(Replace(CType(_BallanceHeader.CustomersFrom, Customers).CompanyRegistrationNumber, "-", ""), 2, 1))
-        _Worksheet.Cells("D3").SetValue(Mid(Replace(CType(_BallanceHeader.CustomersFrom, Customers).CompanyRegistrationNumber, "-", ""), 3, 1))
-        _Worksheet.Cells("E3").SetValue(Mid(Replace(CType(_BallanceHeader.CustomersFrom, Customers).CompanyRegistrationNumber, "-", ""), 4, 1))
-        _Worksheet.Cells("G3").SetValue(Mid(Replace(CType(_BallanceHeader.CustomersFrom, Customers).CompanyRegistrationNumber, "-", ""), 5, 1))
-        _Worksheet.Cells("H3").SetValue(Mid(Replace(CType(_BallanceHeader.CustomersFrom, Customers).CompanyRegistrationNumber, "-", ""), 6, 1))
-        _Worksheet.Cells("I3").SetValue(Mid(Replace(CType(_BallanceHeader.CustomersFrom, Customers).CompanyRegistrationNumber, "-", ""), 7, 1))
-        _Worksheet.Cells("J3").SetValue(Mid(Replace(CType(_BallanceHeader.CustomersFrom, Customers).CompanyRegistrationNumber, "-", ""), 8, 1))
-        _Worksheet.Cells("K3").SetValue(Mid(Replace(CType(_BallanceHeader.CustomersFrom, Customers).CompanyRegistrationNumber, "-", ""), 9, 1))
-        _Worksheet.Cells("L3").SetValue(Mid(Replace(CType(_BallanceHeader.CustomersFrom, Customers).CompanyRegistrationNumber, "-", ""), 10, 1))
+        _Worksheet.Cells("A3").SetValue(Mid(Replace(_BallanceHeader.CustomersFrom.CompanyRegistrationNumber, "-", ""), 1, 1))
+        _Worksheet.Cells("B3").SetValue(Mid(Replace(_BallanceHeader.CustomersFrom.CompanyRegistrationNumber, "-", ""), 2, 1))
+        _Worksheet.Cells("D3").SetValue(Mid(Replace(_BallanceHeader.CustomersFrom.CompanyRegistrationNumber, "-", ""), 3, 1))
+        _Worksheet.Cells("E3").SetValue(Mid(Replace(_BallanceHeader.CustomersFrom.CompanyRegistrationNumber, "-", ""), 4, 1))
+        _Worksheet.Cells("G3").SetValue(Mid(Replace(_BallanceHeader.CustomersFrom.CompanyRegistrationNumber, "-", ""), 5, 1))
+        _Worksheet.Cells("H3").SetValue(Mid(Replace(_BallanceHeader.CustomersFrom.CompanyRegistrationNumber, "-", ""), 6, 1))
+        _Worksheet.Cells("I3").SetValue(Mid(Replace(_BallanceHeader.CustomersFrom.CompanyRegistrationNumber, "-", ""), 7, 1))
+        _Worksheet.Cells("J3").SetValue(Mid(Replace(_BallanceHeader.CustomersFrom.CompanyRegistrationNumber, "-", ""), 8, 1))
+        _Worksheet.Cells("K3").SetValue(Mid(Replace(_BallanceHeader.CustomersFrom.CompanyRegistrationNumber, "-", ""), 9, 1))
+        _Worksheet.Cells("L3").SetValue(Mid(Replace(_BallanceHeader.CustomersFrom.CompanyRegistrationNumber, "-", ""), 10, 1))
 
         _Worksheet = _Workbook.Worksheets("Eszközök A")
         ' R11 gets the previous period's end date and T11 the current one, both formatted as
@@ -207,10 +207,10 @@ Partial Public Class BallanceVC
 
         ' CType throws InvalidCastException if CustomersFrom is not an Organization, or a Party or
         ' Customers in the lines around it.
-        _Worksheet.Cells("B14").SetValue(CType(_BallanceHeader.CustomersFrom, Organization).FullName)
+        _Worksheet.Cells("B14").SetValue(_BallanceHeader.CustomersFrom.FullName)
 
         ' The address is formatted as "zip. city, street".
-        _Worksheet.Cells("B15").SetValue(CType(_BallanceHeader.CustomersFrom, Party).Address1.ZipPostal & ". " & CType(_BallanceHeader.CustomersFrom, Party).Address1.City & ", " & CType(_BallanceHeader.CustomersFrom, Party).Address1.Street)
+        _Worksheet.Cells("B15").SetValue(_BallanceHeader.CustomersFrom.Address1.ZipPostal & ". " & _BallanceHeader.CustomersFrom.Address1.City & ", " & _BallanceHeader.CustomersFrom.Address1.Street)
 
         _Worksheet.Cells("B20").SetValue("Beszámolási idõszak:    " & Format(_BallanceHeader.TrialBalanceHeader.DateFrom.Date, "yyyy.MM.dd") & " - " & Format(_BallanceHeader.TrialBalanceHeader.DateTo.Date, "yyyy.MM.dd"))
         _Worksheet.Cells("B17").SetValue(Format(_BallanceHeader.TrialBalanceHeader.DateTo.Date, "yyyy.MM.dd") & "-i mérleg fordulónapi")

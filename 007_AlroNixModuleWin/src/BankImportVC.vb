@@ -441,7 +441,7 @@ Public Class BankImportVC
         _GLRows = _ObjectSpace.GetObject(TryCast(View.SelectedObjects(0), BankImportHeaderSumDetail))
         ' The popup object lives in another object space, so it is fetched into this one before
         ' its values are read.
-        _BankImportPopup = _ObjectSpace.GetObject(TryCast(DirectCast(e.PopupWindow, DevExpress.ExpressApp.Frame).View.SelectedObjects(0), BankImportPopup))
+        _BankImportPopup = _ObjectSpace.GetObject(TryCast(e.PopupWindow.View.SelectedObjects(0), BankImportPopup))
 
         _ChartOfAccounts = _ObjectSpace.GetObject(Of ChartOfAccounts)(_BankImportPopup.ChartOfAccounts)
 
@@ -636,7 +636,7 @@ Public Class BankImportVC
     ''' </summary>
     Private Sub aGLBankImportsDivideRows_Execute(sender As Object, e As PopupWindowShowActionExecuteEventArgs) Handles aGLBankImportsDivideRows.Execute
         Dim _ObjectSpace As XPObjectSpace = TryCast(View.ObjectSpace, XPObjectSpace)
-        Dim _CustObject As GLRowsDivideH = TryCast(DirectCast(e.PopupWindow, DevExpress.ExpressApp.Frame).View.SelectedObjects(0), GLRowsDivideH)
+        Dim _CustObject As GLRowsDivideH = TryCast(e.PopupWindow.View.SelectedObjects(0), GLRowsDivideH)
         Dim _GLRows As GLRows
         _GLRows = TryCast(View.SelectedObjects(0), GLRows)
         If _GLRows IsNot Nothing Then

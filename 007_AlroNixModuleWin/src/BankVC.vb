@@ -43,22 +43,22 @@ Public Class BankVC
 
         ' All SetItemValue calls use the same key. A later call for the same action overrides an
         ' earlier one within activation.
-        CType(Me.Frame.GetController(Of BankVC)().aViewAttachments_Bank, DevExpress.ExpressApp.Actions.ActionBase).Active.SetItemValue("", False)
-        CType(Me.Frame.GetController(Of BankVC)().aViewRegistry, DevExpress.ExpressApp.Actions.ActionBase).Active.SetItemValue("", False)
-        CType(Me.Frame.GetController(Of BankVC)().aViewPDCI_Bank, DevExpress.ExpressApp.Actions.ActionBase).Active.SetItemValue("", False)
-        CType(Me.Frame.GetController(Of BankVC)().aBankDivide, DevExpress.ExpressApp.Actions.ActionBase).Active.SetItemValue("", False)
+        Me.Frame.GetController(Of BankVC)().aViewAttachments_Bank.Active.SetItemValue("", False)
+        Me.Frame.GetController(Of BankVC)().aViewRegistry.Active.SetItemValue("", False)
+        Me.Frame.GetController(Of BankVC)().aViewPDCI_Bank.Active.SetItemValue("", False)
+        Me.Frame.GetController(Of BankVC)().aBankDivide.Active.SetItemValue("", False)
 
         ' Like matches every view id with this prefix, including both the Transfered and
         ' Not_Transfered list views.
         If Me.View.Id Like "RegistryBankTransfer_ListView*" Then
-            CType(Me.Frame.GetController(Of DevExpress.ExpressApp.SystemModule.DeleteObjectsViewController)(), DevExpress.ExpressApp.Controller).Active.SetItemValue("", False)
-            CType(Me.Frame.GetController(Of DevExpress.ExpressApp.SystemModule.DeleteObjectsViewController).DeleteAction, DevExpress.ExpressApp.Actions.ActionBase).Active.SetItemValue("", False)
-            CType(Me.Frame.GetController(Of DevExpress.ExpressApp.SystemModule.NewObjectViewController).NewObjectAction, DevExpress.ExpressApp.Actions.ActionBase).Active.SetItemValue("", False)
-            CType(Me.Frame.GetController(Of DevExpress.ExpressApp.SystemModule.LinkUnlinkController)(), DevExpress.ExpressApp.Controller).Active.SetItemValue("", False)
-            CType(Me.Frame.GetController(Of DevExpress.ExpressApp.SystemModule.ListViewProcessCurrentObjectController)(), DevExpress.ExpressApp.Controller).Active.SetItemValue("", False)
-            CType(Me.Frame.GetController(Of BankVC)().aViewAttachments_Bank, DevExpress.ExpressApp.Actions.ActionBase).Active.SetItemValue("", True)
-            CType(Me.Frame.GetController(Of BankVC)().aViewRegistry, DevExpress.ExpressApp.Actions.ActionBase).Active.SetItemValue("", True)
-            CType(Me.Frame.GetController(Of BankVC)().aViewPDCI_Bank, DevExpress.ExpressApp.Actions.ActionBase).Active.SetItemValue("", True)
+            Me.Frame.GetController(Of DevExpress.ExpressApp.SystemModule.DeleteObjectsViewController)().Active.SetItemValue("", False)
+            Me.Frame.GetController(Of DevExpress.ExpressApp.SystemModule.DeleteObjectsViewController).DeleteAction.Active.SetItemValue("", False)
+            Me.Frame.GetController(Of DevExpress.ExpressApp.SystemModule.NewObjectViewController).NewObjectAction.Active.SetItemValue("", False)
+            Me.Frame.GetController(Of DevExpress.ExpressApp.SystemModule.LinkUnlinkController)().Active.SetItemValue("", False)
+            Me.Frame.GetController(Of DevExpress.ExpressApp.SystemModule.ListViewProcessCurrentObjectController)().Active.SetItemValue("", False)
+            Me.Frame.GetController(Of BankVC)().aViewAttachments_Bank.Active.SetItemValue("", True)
+            Me.Frame.GetController(Of BankVC)().aViewRegistry.Active.SetItemValue("", True)
+            Me.Frame.GetController(Of BankVC)().aViewPDCI_Bank.Active.SetItemValue("", True)
             ' This handler must be removed in OnDeactivated under the same condition. Otherwise it
             ' is attached again on each activation.
             AddHandler View.SelectionChanged, AddressOf view_SelectionChanged
@@ -70,8 +70,8 @@ Public Class BankVC
             AddHandler Me.Frame.GetController(Of DevExpress.ExpressApp.SystemModule.DialogController).AcceptAction.Executing, AddressOf Me.AcceptAction_Executing
         End If
         If Me.View.Id = "RegistryBankTransfer_ListView_Not_Transfered" Then
-            CType(Me.Frame.GetController(Of BankVC)().aBankDivide, DevExpress.ExpressApp.Actions.ActionBase).Active.SetItemValue("", True)
-            CType(Me.Frame.GetController(Of BankVC)().aBankMerge, DevExpress.ExpressApp.Actions.ActionBase).Active.SetItemValue("", True)
+            Me.Frame.GetController(Of BankVC)().aBankDivide.Active.SetItemValue("", True)
+            Me.Frame.GetController(Of BankVC)().aBankMerge.Active.SetItemValue("", True)
         End If
         If Me.View.Id = "BankNoTransferPopup" Then
             AddHandler Me.Frame.GetController(Of DevExpress.ExpressApp.SystemModule.DialogController).AcceptAction.Executing, AddressOf Me.AcceptAction_Executing
@@ -85,7 +85,7 @@ Public Class BankVC
 
         MyBase.OnDeactivated()
         If Me.View.Id Like "RegistryBankTransfer_ListView*" Then
-            CType(Me.Frame.GetController(Of DevExpress.ExpressApp.SystemModule.DeleteObjectsViewController)(), DevExpress.ExpressApp.Controller).Active.SetItemValue("", True)
+            Me.Frame.GetController(Of DevExpress.ExpressApp.SystemModule.DeleteObjectsViewController)().Active.SetItemValue("", True)
             RemoveHandler View.SelectionChanged, AddressOf view_SelectionChanged
         End If
         If Me.View.Id = "GLBankDivide_DetailView" Then
@@ -97,10 +97,10 @@ Public Class BankVC
 
         ' This matches only the exact id, not the suffixed list views.
         If Me.View.Id = "RegistryBankTransfer_ListView" Then
-            CType(Me.Frame.GetController(Of BankVC)().aBankDivide, DevExpress.ExpressApp.Actions.ActionBase).Active.SetItemValue("", False)
-            CType(Me.Frame.GetController(Of DevExpress.ExpressApp.SystemModule.DeleteObjectsViewController).DeleteAction, DevExpress.ExpressApp.Actions.ActionBase).Active.SetItemValue("", True)
-            CType(Me.Frame.GetController(Of DevExpress.ExpressApp.SystemModule.NewObjectViewController).NewObjectAction, DevExpress.ExpressApp.Actions.ActionBase).Active.SetItemValue("", True)
-            CType(Me.Frame.GetController(Of DevExpress.ExpressApp.SystemModule.LinkUnlinkController)(), DevExpress.ExpressApp.Controller).Active.SetItemValue("", True)
+            Me.Frame.GetController(Of BankVC)().aBankDivide.Active.SetItemValue("", False)
+            Me.Frame.GetController(Of DevExpress.ExpressApp.SystemModule.DeleteObjectsViewController).DeleteAction.Active.SetItemValue("", True)
+            Me.Frame.GetController(Of DevExpress.ExpressApp.SystemModule.NewObjectViewController).NewObjectAction.Active.SetItemValue("", True)
+            Me.Frame.GetController(Of DevExpress.ExpressApp.SystemModule.LinkUnlinkController)().Active.SetItemValue("", True)
         End If
 
     End Sub
@@ -523,7 +523,7 @@ Public Class BankVC
         oOne = TryCast(_selection.Item(0), RegistryBankTransferView)
         For i As Integer = 1 To _selection.Count - 1
             ' Item(i) is an Object, so this access is late-bound.
-            If oOne.RegistryHeader.CustomersFrom.Oid <> CType(_selection.Item(i).RegistryHeader.CustomersFrom.Oid, Guid) Then
+            If oOne.RegistryHeader.CustomersFrom.Oid <> _selection.Item(i).RegistryHeader.CustomersFrom.Oid Then
                 Return False
             End If
         Next

@@ -276,7 +276,7 @@ Partial Public Class BusinessDirectory_VC
             Dim document As Document = _RichEditControl.Document
             document.BeginUpdate()
             For Each _Header As RTFDocumentsCreatorRows In _CurrObjSelected.RTFDocumentsCreatorRows
-                Dim _nested As Field = _Fields(CInt(intCtr))
+                Dim _nested As Field = _Fields(intCtr)
 
                 _nested.ShowCodes = True
 

@@ -172,7 +172,7 @@ Public Class CentralListViewVC
                 ' A stored column with no matching model node is recreated under the stored Id and
                 ' takes the stored field values.
                 If IsColumnExists = False Then
-                    Dim NewColumn As IModelColumn = View.Model.Columns.AddNode(Of IModelColumn)(CType(Column_Loop.Id, String))
+                    Dim NewColumn As IModelColumn = View.Model.Columns.AddNode(Of IModelColumn)(Column_Loop.Id)
                     TryCast(NewColumn, IModelColumnExtender).HideValueIfZero = Column_Loop.HideValueIfZero
                     TryCast(NewColumn, IModelColumnExtender).InLineCriteria = Column_Loop.InLineCriteria
                     TryCast(NewColumn, IModelColumnExtender).InLineEdit = Column_Loop.InLineEdit

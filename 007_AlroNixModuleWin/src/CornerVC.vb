@@ -332,7 +332,7 @@ Public Class CornerVC
 
                 ' This takes the first Excel property editor; the indexer throws if the view has
                 ' none.
-                viewItems = TryCast(dv, CompositeView).GetItems(Of ExcelPropertyEditor)()(0)
+                viewItems = dv.GetItems(Of ExcelPropertyEditor)()(0)
 
                 If viewItems IsNot Nothing Then
 

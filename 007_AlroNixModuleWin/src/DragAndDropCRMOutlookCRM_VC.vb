@@ -70,7 +70,7 @@ Public Class DragAndDropCRMOutlookCRM_VC
             ' The in-place editor opens on mouse up, so a press-and-move on a cell can start a
             ' drag instead of entering edit mode.
             _DoDragGridViewOutlookEMailIn.OptionsBehavior.EditorShowMode = DevExpress.Utils.EditorShowMode.MouseUp
-            _DoDragGridControlOutlookEMailIn = CType(_DoDragGridViewOutlookEMailIn, DevExpress.XtraGrid.Views.Base.BaseView).GridControl
+            _DoDragGridControlOutlookEMailIn = _DoDragGridViewOutlookEMailIn.GridControl
 
             AddHandler _DoDragGridViewOutlookEMailIn.MouseDown, AddressOf _DoDragGridViewOutlookEMailIn_MouseDown
             AddHandler _DoDragGridViewOutlookEMailIn.MouseMove, AddressOf _DoDragGridViewOutlookEMailIn_MouseMove
@@ -81,7 +81,7 @@ Public Class DragAndDropCRMOutlookCRM_VC
             Dim _ListView As DevExpress.ExpressApp.ListView = TryCast(View, DevExpress.ExpressApp.ListView)
             _DoDragGridViewOutlookEMailAttachments = TryCast(TryCast(_ListView.Editor, GridListEditor).GridView, DevExpress.XtraGrid.Views.Grid.GridView)
             _DoDragGridViewOutlookEMailAttachments.OptionsBehavior.EditorShowMode = DevExpress.Utils.EditorShowMode.MouseUp
-            _DoDragGridControlOutlookEMailAttachments = CType(_DoDragGridViewOutlookEMailAttachments, DevExpress.XtraGrid.Views.Base.BaseView).GridControl
+            _DoDragGridControlOutlookEMailAttachments = _DoDragGridViewOutlookEMailAttachments.GridControl
 
             AddHandler _DoDragGridViewOutlookEMailAttachments.MouseDown, AddressOf DoDragGridViewOutlookEMailAttachments_MouseDown_MouseDown
             AddHandler _DoDragGridViewOutlookEMailAttachments.MouseMove, AddressOf DoDragGridViewOutlookEMailAttachments_MouseDown_MouseMove
@@ -93,7 +93,7 @@ Public Class DragAndDropCRMOutlookCRM_VC
             Dim _ListView As DevExpress.ExpressApp.ListView = TryCast(View, DevExpress.ExpressApp.ListView)
 
             _ToDragGridViewCRM_Opportunities = TryCast(TryCast(_ListView.Editor, GridListEditor).GridView, DevExpress.XtraGrid.Views.Grid.GridView)
-            _ToDragGridControlCRM_Opportunities = CType(_ToDragGridViewCRM_Opportunities, DevExpress.XtraGrid.Views.Base.BaseView).GridControl
+            _ToDragGridControlCRM_Opportunities = _ToDragGridViewCRM_Opportunities.GridControl
 
             AddHandler _ToDragGridControlCRM_Opportunities.DragOver, AddressOf _ToDragGridControlCRM_Opportunities_DragOver
             AddHandler _ToDragGridControlCRM_Opportunities.DragDrop, AddressOf _ToDragGridControlCRM_Opportunities_DragDrop
@@ -112,7 +112,7 @@ Public Class DragAndDropCRMOutlookCRM_VC
             Dim _ListView As DevExpress.ExpressApp.ListView = TryCast(View, DevExpress.ExpressApp.ListView)
 
             _ToDragGridViewCRM_LeadsDocumentation = TryCast(TryCast(_ListView.Editor, GridListEditor).GridView, DevExpress.XtraGrid.Views.Grid.GridView)
-            _ToDragGridControlCRM_LeadsDocumentation = CType(_ToDragGridViewCRM_LeadsDocumentation, DevExpress.XtraGrid.Views.Base.BaseView).GridControl
+            _ToDragGridControlCRM_LeadsDocumentation = _ToDragGridViewCRM_LeadsDocumentation.GridControl
 
             AddHandler _ToDragGridControlCRM_LeadsDocumentation.DragOver, AddressOf ToDragGridControlControlCRM_LeadsDocumentation_DragOver
             AddHandler _ToDragGridControlCRM_LeadsDocumentation.DragDrop, AddressOf ToDragGridControlCRM_LeadsDocumentation_DragDrop

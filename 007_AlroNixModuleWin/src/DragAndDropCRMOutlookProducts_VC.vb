@@ -166,7 +166,7 @@ Public Class DragAndDropCRMOutlookProducts_VC
             ' Opening cell editors on mouse-up leaves the mouse-down free to begin a drag instead
             ' of entering edit mode.
             _DoDragGridViewOutlookEMailAttachments.OptionsBehavior.EditorShowMode = EditorShowMode.MouseUp
-            _DoDragGridControlOutlookEMailAttachments = DirectCast(_DoDragGridViewOutlookEMailAttachments, GridView).GridControl
+            _DoDragGridControlOutlookEMailAttachments = _DoDragGridViewOutlookEMailAttachments.GridControl
             AddHandler _DoDragGridViewOutlookEMailAttachments.MouseDown, AddressOf DoDragGridViewOutlookEMailAttachments_MouseDown_MouseDown
             AddHandler _DoDragGridViewOutlookEMailAttachments.MouseMove, AddressOf DoDragGridViewOutlookEMailAttachments_MouseDown_MouseMove
             ' Keeps _Selection equal to the attachments selected in this list, since that list is
@@ -177,7 +177,7 @@ Public Class DragAndDropCRMOutlookProducts_VC
         If View.Id = "Products_ListView_CRM_Outlook" Then
             Dim lv As DevExpress.ExpressApp.ListView = TryCast(View, DevExpress.ExpressApp.ListView)
             _ToDragGridViewProducts = TryCast(TryCast(lv.Editor, GridListEditor).GridView, GridView)
-            _ToDragGridControlProducts = DirectCast(_ToDragGridViewProducts, GridView).GridControl
+            _ToDragGridControlProducts = _ToDragGridViewProducts.GridControl
             AddHandler _ToDragGridControlProducts.DragOver, AddressOf ToDragGridControlProducts_DragOver
             AddHandler _ToDragGridControlProducts.DragDrop, AddressOf ToDragGridControlProducts_DragDrop
         End If
@@ -186,24 +186,24 @@ Public Class DragAndDropCRMOutlookProducts_VC
 
             ' Turns off the New, Clone and file-attachment controllers in this frame. Documents
             ' reach this list through the drop handlers.
-            DirectCast(Frame.GetController(Of DevExpress.ExpressApp.SystemModule.NewObjectViewController)(), DevExpress.ExpressApp.SystemModule.NewObjectViewController).Active.SetItemValue("", False)
-            DirectCast(Frame.GetController(Of DevExpress.ExpressApp.CloneObject.CloneObjectViewController)(), DevExpress.ExpressApp.CloneObject.CloneObjectViewController).Active.SetItemValue("", False)
-            DirectCast(Frame.GetController(Of DevExpress.ExpressApp.FileAttachments.Win.FileAttachmentListViewController)(), DevExpress.ExpressApp.FileAttachments.Win.FileAttachmentListViewController).Active.SetItemValue("", False)
+            Frame.GetController(Of DevExpress.ExpressApp.SystemModule.NewObjectViewController)().Active.SetItemValue("", False)
+            Frame.GetController(Of DevExpress.ExpressApp.CloneObject.CloneObjectViewController)().Active.SetItemValue("", False)
+            Frame.GetController(Of DevExpress.ExpressApp.FileAttachments.Win.FileAttachmentListViewController)().Active.SetItemValue("", False)
             Dim lv As DevExpress.ExpressApp.ListView = TryCast(View, DevExpress.ExpressApp.ListView)
             _ToDragGridViewProductsDocumentations = TryCast(TryCast(lv.Editor, GridListEditor).GridView, GridView)
-            _ToDragGridControlProductsDocumentations = DirectCast(_ToDragGridViewProductsDocumentations, GridView).GridControl
+            _ToDragGridControlProductsDocumentations = _ToDragGridViewProductsDocumentations.GridControl
             AddHandler _ToDragGridControlProductsDocumentations.DragOver, AddressOf ToDragGridControlProductsDocumentations_DragOver
             AddHandler _ToDragGridControlProductsDocumentations.DragDrop, AddressOf ToDragGridControlProductsDocumentations_DragDrop
         End If
 
         If View.Id = "Products_CustomersOrderPriority_ListView_CRM_Outlook" Then
             ' Same as for the documentation list, with Link and Unlink also switched off.
-            DirectCast(Frame.GetController(Of DevExpress.ExpressApp.SystemModule.NewObjectViewController)(), DevExpress.ExpressApp.SystemModule.NewObjectViewController).Active.SetItemValue("", False)
-            DirectCast(Frame.GetController(Of DevExpress.ExpressApp.CloneObject.CloneObjectViewController)(), DevExpress.ExpressApp.CloneObject.CloneObjectViewController).Active.SetItemValue("", False)
-            DirectCast(Frame.GetController(Of DevExpress.ExpressApp.SystemModule.LinkUnlinkController)(), DevExpress.ExpressApp.SystemModule.LinkUnlinkController).Active.SetItemValue("", False)
+            Frame.GetController(Of DevExpress.ExpressApp.SystemModule.NewObjectViewController)().Active.SetItemValue("", False)
+            Frame.GetController(Of DevExpress.ExpressApp.CloneObject.CloneObjectViewController)().Active.SetItemValue("", False)
+            Frame.GetController(Of DevExpress.ExpressApp.SystemModule.LinkUnlinkController)().Active.SetItemValue("", False)
             Dim lv As DevExpress.ExpressApp.ListView = TryCast(View, DevExpress.ExpressApp.ListView)
             _ToDragGridViewCustomersOrderPriority = TryCast(TryCast(lv.Editor, GridListEditor).GridView, GridView)
-            _ToDragGridControlCustomersOrderPriority = DirectCast(_ToDragGridViewCustomersOrderPriority, GridView).GridControl
+            _ToDragGridControlCustomersOrderPriority = _ToDragGridViewCustomersOrderPriority.GridControl
             AddHandler _ToDragGridControlCustomersOrderPriority.DragOver, AddressOf ToDragGridControlCustomersOrderPriority_DragOver
             AddHandler _ToDragGridControlCustomersOrderPriority.DragDrop, AddressOf ToDragGridControlCustomersOrderPrioritys_DragDrop
         End If
@@ -211,13 +211,13 @@ Public Class DragAndDropCRMOutlookProducts_VC
         If View.Id = "CustomersFileAttachment_ListView" Then
             ' New, Clone, Link/Unlink and the file-attachment controller are all switched off for
             ' this list.
-            DirectCast(Frame.GetController(Of DevExpress.ExpressApp.SystemModule.NewObjectViewController)(), DevExpress.ExpressApp.SystemModule.NewObjectViewController).Active.SetItemValue("", False)
-            DirectCast(Frame.GetController(Of DevExpress.ExpressApp.CloneObject.CloneObjectViewController)(), DevExpress.ExpressApp.CloneObject.CloneObjectViewController).Active.SetItemValue("", False)
-            DirectCast(Frame.GetController(Of DevExpress.ExpressApp.SystemModule.LinkUnlinkController)(), DevExpress.ExpressApp.SystemModule.LinkUnlinkController).Active.SetItemValue("", False)
-            DirectCast(Frame.GetController(Of DevExpress.ExpressApp.FileAttachments.Win.FileAttachmentListViewController)(), DevExpress.ExpressApp.FileAttachments.Win.FileAttachmentListViewController).Active.SetItemValue("", False)
+            Frame.GetController(Of DevExpress.ExpressApp.SystemModule.NewObjectViewController)().Active.SetItemValue("", False)
+            Frame.GetController(Of DevExpress.ExpressApp.CloneObject.CloneObjectViewController)().Active.SetItemValue("", False)
+            Frame.GetController(Of DevExpress.ExpressApp.SystemModule.LinkUnlinkController)().Active.SetItemValue("", False)
+            Frame.GetController(Of DevExpress.ExpressApp.FileAttachments.Win.FileAttachmentListViewController)().Active.SetItemValue("", False)
             Dim lv As DevExpress.ExpressApp.ListView = TryCast(View, DevExpress.ExpressApp.ListView)
             _ToDragGridViewCustomersFileAttachment = TryCast(TryCast(lv.Editor, GridListEditor).GridView, GridView)
-            _ToDragGridControlCustomersFileAttachment = DirectCast(_ToDragGridViewCustomersFileAttachment, GridView).GridControl
+            _ToDragGridControlCustomersFileAttachment = _ToDragGridViewCustomersFileAttachment.GridControl
             AddHandler _ToDragGridControlCustomersFileAttachment.DragOver, AddressOf ToDragGridControlCustomersFileAttachment_DragOver
             AddHandler _ToDragGridControlCustomersFileAttachment.DragDrop, AddressOf ToDragGridControlCustomersFileAttachment_DragDrop
         End If
@@ -257,7 +257,7 @@ Public Class DragAndDropCRMOutlookProducts_VC
                 ' The payload is the live _Selection list of selected attachments. DoDragDrop
                 ' blocks until the drop completes or is cancelled, and clearing downHitInfo
                 ' afterwards keeps the next mouse move from starting a second drag.
-                DirectCast(View, GridView).GridControl.DoDragDrop(_Selection, DragDropEffects.All)
+                View.GridControl.DoDragDrop(_Selection, DragDropEffects.All)
                 downHitInfo = Nothing
             End If
         End If

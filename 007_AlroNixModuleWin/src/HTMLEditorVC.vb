@@ -45,7 +45,7 @@ Public Class HTMLEditorVC
         MyBase.OnActivated()
         ' Subscribes on every activation. OnDeactivated removes the same handlers, so
         ' subscriptions do not pile up when the controller is reactivated.
-        For Each htmlEditor As HtmlPropertyEditor In CType(View, CompositeView).GetItems(Of HtmlPropertyEditor)()
+        For Each htmlEditor As HtmlPropertyEditor In View.GetItems(Of HtmlPropertyEditor)()
             AddHandler htmlEditor.CustomizeHtmlHeader, AddressOf HTMLEditor_CustomizeHtmlHeader
         Next htmlEditor
     End Sub
@@ -53,7 +53,7 @@ Public Class HTMLEditorVC
         MyBase.OnDeactivated()
         ' Unsubscribing only reaches the editors the view still returns, which should be the ones
         ' subscribed at activation.
-        For Each htmlEditor As HtmlPropertyEditor In CType(View, CompositeView).GetItems(Of HtmlPropertyEditor)()
+        For Each htmlEditor As HtmlPropertyEditor In View.GetItems(Of HtmlPropertyEditor)()
             RemoveHandler htmlEditor.CustomizeHtmlHeader, AddressOf HTMLEditor_CustomizeHtmlHeader
         Next htmlEditor
     End Sub

@@ -628,7 +628,7 @@ Public Class ImmovablesCostRecordExcelVC
   ''' </summary>
   Private Sub aImportCostRecords_Execute(ByVal sender As Object, ByVal e As SimpleActionExecuteEventArgs) Handles aImportCostRecords.Execute
     Dim _objectspace As XPObjectSpace = TryCast(View.ObjectSpace, XPObjectSpace)
-    Dim _unitOfWork As UnitOfWork = New UnitOfWork((DirectCast(_objectspace.Session.DataLayer, IDataLayer)))
+    Dim _unitOfWork As UnitOfWork = New UnitOfWork(_objectspace.Session.DataLayer)
 
     Dim _connectionString As String
     Dim _counter As Long = 0
@@ -799,7 +799,7 @@ Public Class ImmovablesCostRecordExcelVC
   ''' </summary>
   Private Sub aTempLikor_Execute(ByVal sender As Object, ByVal e As SimpleActionExecuteEventArgs) Handles aTempLikor.Execute
     Dim _objectspace As XPObjectSpace = TryCast(View.ObjectSpace, XPObjectSpace)
-    Dim _unitOfWork As UnitOfWork = New UnitOfWork((DirectCast(_objectspace.Session.DataLayer, IDataLayer)))
+    Dim _unitOfWork As UnitOfWork = New UnitOfWork(_objectspace.Session.DataLayer)
 
     Dim _connectionString As String
     Dim _immo As New ArrayList

@@ -77,7 +77,7 @@ Public Class InLineEditVC
     End Sub
     Protected Overrides Sub OnViewControlsCreated()
         MyBase.OnViewControlsCreated()
-        Dim lvView As DevExpress.ExpressApp.ListView = CType(View, DevExpress.ExpressApp.ListView)
+        Dim lvView As DevExpress.ExpressApp.ListView = View
         _GridListEditor = TryCast(lvView.Editor, DevExpress.ExpressApp.Win.Editors.GridListEditor)
         If _GridListEditor IsNot Nothing Then
             _GridListEditor.AllowEdit = True
@@ -215,7 +215,7 @@ Public Class InLineEditVC
                 ' PropertyCollectionSource whose MasterObject is the header. IsEditable is read
                 ' only when the columns are set up, so a later change of state does not relock or
                 ' unlock them.
-                Dim _Header As InvoiceHeader = CType(CType(View, DevExpress.ExpressApp.ListView).CollectionSource, DevExpress.ExpressApp.PropertyCollectionSource).MasterObject
+                Dim _Header As InvoiceHeader = CType(View.CollectionSource, DevExpress.ExpressApp.PropertyCollectionSource).MasterObject
                 If _Header.IsEditable Then
                     Select Case name
                         Case "ShortName", "InvoicePeriod", "CustomsTariffs", "Description", "Units", "Controlling"
@@ -224,7 +224,7 @@ Public Class InLineEditVC
                 End If
 
             Case "OrderInHeader_OrderInRowsOther_ListView"
-                Dim _Header As OrderInHeader = CType(CType(View, DevExpress.ExpressApp.ListView).CollectionSource, DevExpress.ExpressApp.PropertyCollectionSource).MasterObject
+                Dim _Header As OrderInHeader = CType(View.CollectionSource, DevExpress.ExpressApp.PropertyCollectionSource).MasterObject
                 If _Header.IsEditable Then
                     Select Case name
                         Case "QTT", "Description"
@@ -244,7 +244,7 @@ Public Class InLineEditVC
 
                 End If
             Case "OfferInHeader_OfferInRows_ListView"
-                Dim _Header As OfferInHeader = CType(CType(View, DevExpress.ExpressApp.ListView).CollectionSource, DevExpress.ExpressApp.PropertyCollectionSource).MasterObject
+                Dim _Header As OfferInHeader = CType(View.CollectionSource, DevExpress.ExpressApp.PropertyCollectionSource).MasterObject
                 If _Header.IsEditable Then
                     Select Case name
                         Case "QTT"
@@ -262,7 +262,7 @@ Public Class InLineEditVC
 
                 End If
             Case "OfferOutHeader_OfferOutRows_ListView"
-                Dim _Header As OfferOutHeader = CType(CType(View, DevExpress.ExpressApp.ListView).CollectionSource, DevExpress.ExpressApp.PropertyCollectionSource).MasterObject
+                Dim _Header As OfferOutHeader = CType(View.CollectionSource, DevExpress.ExpressApp.PropertyCollectionSource).MasterObject
                 Dim _CritOp = DevExpress.Data.Filtering.CriteriaOperator.Parse("")
                 If _Header.IsEditable Then
                     Select Case name
@@ -282,7 +282,7 @@ Public Class InLineEditVC
                 End If
 
             Case "OrderOutHeader_OrderOutRows_ListView"
-                Dim _Header As OrderOutHeader = CType(CType(View, DevExpress.ExpressApp.ListView).CollectionSource, DevExpress.ExpressApp.PropertyCollectionSource).MasterObject
+                Dim _Header As OrderOutHeader = CType(View.CollectionSource, DevExpress.ExpressApp.PropertyCollectionSource).MasterObject
                 If _Header.IsEditable Then
                     Select Case name
                         Case "Products"
@@ -291,7 +291,7 @@ Public Class InLineEditVC
                 End If
 
             Case "ContractRows_ListView_Invoice_Not_MileStone"
-                Dim _PropertyCollectionSource As DevExpress.ExpressApp.PropertyCollectionSource = TryCast(CType(View, DevExpress.ExpressApp.ListView).CollectionSource, DevExpress.ExpressApp.PropertyCollectionSource)
+                Dim _PropertyCollectionSource As DevExpress.ExpressApp.PropertyCollectionSource = TryCast(View.CollectionSource, DevExpress.ExpressApp.PropertyCollectionSource)
                 Select Case name
                     Case "NettoPriceHUF", "NettoPriceDEV", "ShortName", "Description", "InvoicePeriod", "Controlling", "PaymentOption", "VAT", "CurrencyRate", "QTT", "DateExecution"
                         EnableInlineEdit(gridColumn)
@@ -425,7 +425,7 @@ Public Class InLineEditVC
                 End Select
 
             Case "DeliveryNoteInHeader_DeliveryNoteInrows_ListView"
-                Dim _Header As DeliveryNoteInHeader = CType(CType(View, DevExpress.ExpressApp.ListView).CollectionSource, DevExpress.ExpressApp.PropertyCollectionSource).MasterObject
+                Dim _Header As DeliveryNoteInHeader = CType(View.CollectionSource, DevExpress.ExpressApp.PropertyCollectionSource).MasterObject
                 If _Header.IsEditable Then
                     Select Case name
                         Case "QTT", "NoteRows"
@@ -521,7 +521,7 @@ Public Class InLineEditVC
                     ' TryCast yields Nothing for any object space other than XPObjectSpace.
                     ' CommitChanges then raises a NullReferenceException, which the Catch below
                     ' reports.
-                    CType(TryCast(.ObjectSpace, DevExpress.ExpressApp.Xpo.XPObjectSpace), DevExpress.ExpressApp.BaseObjectSpace).CommitChanges()
+                    TryCast(.ObjectSpace, DevExpress.ExpressApp.Xpo.XPObjectSpace).CommitChanges()
                     Frame.GetController(Of DevExpress.ExpressApp.Validation.PersistenceValidationController).Active.SetItemValue("", True)
                     ' Refresh reloads the objects after the commit, so values the save changed
                     ' show in the grid.
@@ -529,9 +529,9 @@ Public Class InLineEditVC
                 End With
             ElseIf Not Frame Is Nothing Then
                 Frame.GetController(Of DevExpress.ExpressApp.Validation.PersistenceValidationController).Active.SetItemValue("", False)
-                CType(TryCast(CType(View, DevExpress.ExpressApp.CompositeView).ObjectSpace, DevExpress.ExpressApp.Xpo.XPObjectSpace), DevExpress.ExpressApp.BaseObjectSpace).CommitChanges()
+                TryCast(View.ObjectSpace, DevExpress.ExpressApp.Xpo.XPObjectSpace).CommitChanges()
                 Frame.GetController(Of DevExpress.ExpressApp.Validation.PersistenceValidationController).Active.SetItemValue("", True)
-                CType(View, DevExpress.ExpressApp.CompositeView).ObjectSpace.Refresh()
+                View.ObjectSpace.Refresh()
             End If
         Catch ex As Exception
             ' Any failure while saving ends up here. The user sees the message in a box, and the
@@ -605,12 +605,12 @@ Public Class InLineEditVC
             If Not _NestedFrame Is Nothing Then
                 Frame.GetController(Of DevExpress.ExpressApp.Validation.PersistenceValidationController).Active.SetItemValue("", False)
                 With _NestedFrame.View
-                    CType(TryCast(.ObjectSpace, DevExpress.ExpressApp.Xpo.XPObjectSpace), DevExpress.ExpressApp.BaseObjectSpace).CommitChanges()
+                    TryCast(.ObjectSpace, DevExpress.ExpressApp.Xpo.XPObjectSpace).CommitChanges()
                     Frame.GetController(Of DevExpress.ExpressApp.Validation.PersistenceValidationController).Active.SetItemValue("", True)
                 End With
             ElseIf Not Frame Is Nothing Then
                 Frame.GetController(Of DevExpress.ExpressApp.Validation.PersistenceValidationController).Active.SetItemValue("", False)
-                CType(TryCast(CType(View, DevExpress.ExpressApp.CompositeView).ObjectSpace, DevExpress.ExpressApp.Xpo.XPObjectSpace), DevExpress.ExpressApp.BaseObjectSpace).CommitChanges()
+                TryCast(View.ObjectSpace, DevExpress.ExpressApp.Xpo.XPObjectSpace).CommitChanges()
                 Frame.GetController(Of DevExpress.ExpressApp.Validation.PersistenceValidationController).Active.SetItemValue("", True)
 
             End If

@@ -441,7 +441,7 @@ Partial Public Class InventoryVC
                 _WaitFormClass.DoWork()
                 ' Each row is matched to stock by this inventory header and the Oid in column 0;
                 ' rows with no match keep their current column 9 value.
-                Dim _InventorySC As InventorySC = CType(_XPObjectSpace.FindObject(Of InventorySC)(CriteriaOperator.Parse("InventoryHeader=? AND Products.Oid=?", _InventoryHeader, _FpSpread.ActiveSheet.Cells(i, 0).Text)), InventorySC)
+                Dim _InventorySC As InventorySC = _XPObjectSpace.FindObject(Of InventorySC)(CriteriaOperator.Parse("InventoryHeader=? AND Products.Oid=?", _InventoryHeader, _FpSpread.ActiveSheet.Cells(i, 0).Text))
                 If _InventorySC IsNot Nothing Then
                     ' The unit name is upper-cased so the match ignores case; the quantity is
                     ' written as text in tonnes.

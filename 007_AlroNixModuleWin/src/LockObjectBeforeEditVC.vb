@@ -42,7 +42,7 @@ Public Class LockObjectBeforeEditVC
         MyBase.OnActivated()
         If TypeOf View Is ListView Then
             Dim LstView As ListView = TryCast(View, ListView)
-            Dim ObjectType As DevExpress.ExpressApp.Model.IModelClass = DirectCast(LstView.Model, DevExpress.ExpressApp.Model.IModelObjectView).ModelClass
+            Dim ObjectType As DevExpress.ExpressApp.Model.IModelClass = LstView.Model.ModelClass
             ' Only list views attach the handler, and it is attached to the frame's
             ' OpenObjectController each time the controller activates.
             AddHandler Me.Frame.GetController(Of OpenObjectController).CustomOpenObject, AddressOf ListView_CustomOpenObject
@@ -66,7 +66,7 @@ Public Class LockObjectBeforeEditVC
 
             ' Types without LockObjectBeforeEdit in their model node skip the lock and open
             ' normally.
-            If TryCast(Application.Model.BOModel.GetNode(CType(e.ObjectToOpen.GetType.FullName, String)), IModelClassAllowSort).LockObjectBeforeEdit Then
+            If TryCast(Application.Model.BOModel.GetNode(e.ObjectToOpen.GetType.FullName), IModelClassAllowSort).LockObjectBeforeEdit Then
                 Result = LockingModule.LockObject(uow, e.ObjectToOpen.GetType, SelectedObject.Oid.ToString, _User)
                 If Result = False Then
                     ' Setting Handled stops the default open, so a record the lock call
@@ -76,7 +76,7 @@ Public Class LockObjectBeforeEditVC
                     ' The model error string is a format pattern: {0} takes the lock holder's
                     ' full name and {1} takes the time the lock was created; throwing hands it
                     ' to the message box below.
-                    Throw New Exception(String.Format(TryCast(Application.Model.BOModel.GetNode(CType(e.ObjectToOpen.GetType.FullName, String)), IModelClassAllowSort).LockObjectBeforeEditErrorString, _LockingObject.User.FullName, _LockingObject.ObjectCreated))
+                    Throw New Exception(String.Format(TryCast(Application.Model.BOModel.GetNode(e.ObjectToOpen.GetType.FullName), IModelClassAllowSort).LockObjectBeforeEditErrorString, _LockingObject.User.FullName, _LockingObject.ObjectCreated))
 
                 End If
             End If

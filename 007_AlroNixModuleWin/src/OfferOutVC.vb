@@ -314,8 +314,8 @@ Public Class OfferOutVC
             ' CustomersFrom is cast to Customers to reach the VAT fields. Address1 is checked
             ' for Nothing below, and a missing address fills every address field with the
             ' fixed "Nincs beállítva" text.
-            _OfferOutRTF.Sajátcég_Adószám = CType(_OfferOutHeader.CustomersFrom, Customers).VATNumber
-            _OfferOutRTF.Sajátcég_Adószám_EU = CType(_OfferOutHeader.CustomersFrom, Customers).VATNumberEU
+            _OfferOutRTF.Sajátcég_Adószám = _OfferOutHeader.CustomersFrom.VATNumber
+            _OfferOutRTF.Sajátcég_Adószám_EU = _OfferOutHeader.CustomersFrom.VATNumberEU
 
             If _OfferOutHeader.CustomersFrom.Address1 IsNot Nothing Then
                 _OfferOutRTF.Sajátcég_Irányítószám = _OfferOutHeader.CustomersFrom.Address1.ZipPostal

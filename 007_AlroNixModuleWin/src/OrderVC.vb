@@ -81,7 +81,7 @@ Public Class OrderVC
         Dim i As Integer
         ' Loops over the editor's column count but indexes GridView.Columns, so both collections
         ' are taken to be in the same order and length.
-        For i = 0 To CType(_GridListEditor, WinColumnsListEditor).Columns.Count - 1
+        For i = 0 To _GridListEditor.Columns.Count - 1
             ' Like without wildcards works as an exact comparison with "QTT_Process".
             If _GridListEditor.GridView.Columns(i).FieldName Like "QTT_Process" Then
                 Continue For
@@ -102,9 +102,9 @@ Public Class OrderVC
     ''' </summary>
     Public Sub InitQTT_ProcessColumn()
         Dim i As Integer
-        For i = 0 To CType(_GridListEditor, WinColumnsListEditor).Columns.Count - 1
+        For i = 0 To _GridListEditor.Columns.Count - 1
 
-            Dim aColumn As DevExpress.ExpressApp.Editors.ColumnWrapper = CType(_GridListEditor, WinColumnsListEditor).Columns(i)
+            Dim aColumn As DevExpress.ExpressApp.Editors.ColumnWrapper = _GridListEditor.Columns(i)
             If aColumn.PropertyName = "QTT_Process" Then
                 With _GridListEditor.GridView.Columns("QTT_Process")
                     .OptionsColumn.AllowEdit = True

@@ -533,7 +533,7 @@ Public Class OutlookEmailVC
 
             Dim os As XPObjectSpace
             os = TryCast(View.ObjectSpace, XPObjectSpace)
-            Dim objOutlookEmailIn_To_CRMLeads = TryCast((CType(e.PopupWindow, DevExpress.ExpressApp.Frame)).View.SelectedObjects.Item(0), OutlookEmailIn_To_CRMLeads)
+            Dim objOutlookEmailIn_To_CRMLeads = TryCast(e.PopupWindow.View.SelectedObjects.Item(0), OutlookEmailIn_To_CRMLeads)
             Dim _CurrentOutLook As OutlookEMailIn
 
 

@@ -32,7 +32,7 @@ Partial Public Class ProductFinderVC
         ' auto filter row is empty.
         If Me.View.Id = "ProductFinder_ProductSelect_ListView" Then
             currentView = Me.View
-            AddHandler CType(currentView, View).ControlsCreated, AddressOf AutoFilterRowController_ControlsCreated
+            AddHandler currentView.ControlsCreated, AddressOf AutoFilterRowController_ControlsCreated
         End If
         If Me.View.Id = "ProductFinder_DetailView" Then
             ' Turns off the Refresh action on the finder's detail view. The key "" identifies this
@@ -71,7 +71,7 @@ Partial Public Class ProductFinderVC
             Next
             If _GridListEditor_Select IsNot Nothing Then
                 ' Columns created later get the same delayed auto filter setting.
-                AddHandler CType(_GridListEditor_Select, WinColumnsListEditor).ColumnCreated, AddressOf Products_ListView_ColumnCreated
+                AddHandler _GridListEditor_Select.ColumnCreated, AddressOf Products_ListView_ColumnCreated
                 AddHandler _GridListEditor_Select.GridView.ColumnFilterChanged, AddressOf GridView_ColumnFilterChanged
                 AddHandler _GridListEditor_Select.GridView.CellValueChanged, AddressOf ProductFinder_ProductSelect_ListView_CellValueChanged
                 AddHandler _GridListEditor_Select.GridView.RowClick, AddressOf ProductFinder_ProductSelect_RowClick
@@ -130,7 +130,7 @@ Partial Public Class ProductFinderVC
         AEditCell.AutoReset = False
     End Sub
     Private Sub ProductFinder_ProductSelect_ListView_CellValueChanged(ByVal sender As Object, ByVal e As DevExpress.XtraGrid.Views.Base.CellValueChangedEventArgs)
-        Dim os As XPObjectSpace = TryCast(CType(Me.View, DevExpress.ExpressApp.CompositeView).ObjectSpace, XPObjectSpace)
+        Dim os As XPObjectSpace = TryCast(Me.View.ObjectSpace, XPObjectSpace)
         If e.Column.FieldName = "QTT_Will" Then
             ' A separate object space, so this commit saves only the ProductSelected change and
             ' not pending edits of the finder view.

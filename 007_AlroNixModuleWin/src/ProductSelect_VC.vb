@@ -65,7 +65,7 @@ Partial Public Class ProductSelect_VC
         ' After a quantity is entered, focus returns to the product number column on the row
         ' handle that Edit_QTT_Will_Cell tests for, ready for the next search.
         If _GridListEditor_Select.GridView.FocusedColumn Is _GridListEditor_Select.GridView.Columns("QTT_Will") Then
-            _GridListEditor_Select.GridView.FocusedColumn = _GridListEditor_Select.GridView.GetVisibleColumn(CType(_GridListEditor_Select, DevExpress.ExpressApp.Editors.ColumnsListEditor).FindColumn("Products.ProductNumber").VisibleIndex)
+            _GridListEditor_Select.GridView.FocusedColumn = _GridListEditor_Select.GridView.GetVisibleColumn(_GridListEditor_Select.FindColumn("Products.ProductNumber").VisibleIndex)
             _GridListEditor_Select.GridView.FocusedRowHandle = -2147483646
             _GridListEditor_Select.GridView.ShowEditor()
             If _GridListEditor_Select.GridView.ActiveEditor IsNot Nothing Then

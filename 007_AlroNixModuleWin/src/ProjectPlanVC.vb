@@ -116,14 +116,14 @@ Public Class ProjectPlanVC
         MyBase.OnActivated()
         ' The empty key hides the fact action for every view, and the call further down reuses
         ' that same key to show it again on the two pivot views only.
-        CType(Frame.GetController(Of ProjectPlanVC), ProjectPlanVC).aProjectPlanViewFactPivot.Active.SetItemValue("", False)
+        Frame.GetController(Of ProjectPlanVC).aProjectPlanViewFactPivot.Active.SetItemValue("", False)
         ' These handlers are added on activation and removed on deactivation, and both lists must
         ' stay paired.
         AddHandler DoWork, AddressOf _WaitFormClass.DoWork
         AddHandler InitWork, AddressOf _WaitFormClass.Initwork
         AddHandler FinalWork, AddressOf _WaitFormClass.FinalWork
         If Me.View.Id = "ProjectPlan_ProjectPlanRows_ListView_Pivot" Or Me.View.Id = "ProjectPlan_ProjectPlanRows_ListView_Pivot_Controlling" Then
-            CType(Frame.GetController(Of ProjectPlanVC), ProjectPlanVC).aProjectPlanViewFactPivot.Active.SetItemValue("", True)
+            Frame.GetController(Of ProjectPlanVC).aProjectPlanViewFactPivot.Active.SetItemValue("", True)
         End If
     End Sub
     Protected Overrides Sub OnDeactivated()

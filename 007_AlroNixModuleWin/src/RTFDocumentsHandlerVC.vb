@@ -49,7 +49,7 @@ Public Class RTFDocumentsHandlerVC
 
 
             Dim DV As DevExpress.ExpressApp.DetailView = TryCast(Me.View, DevExpress.ExpressApp.DetailView)
-            Dim RichEditContolVI As DevExpress.ExpressApp.Editors.ViewItem = DirectCast(DV, DevExpress.ExpressApp.DetailView).FindItem("DocumentBody")
+            Dim RichEditContolVI As DevExpress.ExpressApp.Editors.ViewItem = DV.FindItem("DocumentBody")
             If RichEditContolVI IsNot Nothing Then
                 AddHandler RichEditContolVI.ControlCreated, AddressOf RichEditContolViewItem_ControlCreated
             End If

@@ -298,7 +298,7 @@ HibaVan:
         Dim ListView As DevExpress.ExpressApp.ListView = listPropertyEditor.ListView
         Dim gridListEditor As GridListEditor = TryCast(ListView.Editor, GridListEditor)
         ' The list is sorted by RowIndex so each header row appears directly above its item rows.
-        Dim Simplecc As ColumnWrapper = CType(gridListEditor, ColumnsListEditor).FindColumn("RowIndex")
+        Dim Simplecc As ColumnWrapper = gridListEditor.FindColumn("RowIndex")
         Simplecc.SortIndex = 0
         Simplecc.SortOrder = DevExpress.Data.ColumnSortOrder.Ascending
         gridListEditor.GridView.BestFitColumns()

@@ -46,7 +46,7 @@ Public Class SplitterVC
         ' Only in this mode is the list view's control a split container. In other modes the
         ' cast below would fail, so no handler is attached.
         If View.Model.MasterDetailMode = DevExpress.ExpressApp.MasterDetailMode.ListViewAndDetailView Then
-            AddHandler CType(View, DevExpress.ExpressApp.View).ControlsCreated, AddressOf View_ControlCreated
+            AddHandler View.ControlsCreated, AddressOf View_ControlCreated
         End If
     End Sub
     Protected Overrides Sub OnViewControlsCreated()
@@ -58,7 +58,7 @@ Public Class SplitterVC
     Private Sub View_ControlCreated(ByVal sender As Object, ByVal e As System.EventArgs)
 
         ' The list view's control is the split container holding the list and detail panels.
-        Dim Splitter As SplitContainer = CType(CType(View, ListView).Control, SplitContainer)
+        Dim Splitter As SplitContainer = CType(View.Control, SplitContainer)
         ' With no fixed panel, both panels take part in resizing, so the position set next is
         ' not tied to one side.
         Splitter.FixedPanel = DevExpress.XtraEditors.SplitFixedPanel.None

@@ -951,7 +951,7 @@ Partial Public Class VATReportVC
         ' unrounded until they are written.
         For Each _VATReportGroup As VATReportGroup In _VATReport.VATReportGroup
             For i As Integer = 0 To _NAVCodes.Count - 1
-                Dim _Item As VATReportNAVCodes_Structure = CType(_NAVCodes(i), VATReportNAVCodes_Structure)
+                Dim _Item As VATReportNAVCodes_Structure = _NAVCodes(i)
                 If _Item.VATCode = _VATReportGroup.VAT.XML65AFieldIDBaseValueIn Then
                     _Item.VATValue += _VATReportGroup.AmountVATInBase
                     ' The item is read out of the ArrayList, changed and stored back at index i.
@@ -961,49 +961,49 @@ Partial Public Class VATReportVC
                 End If
             Next
             For i As Integer = 0 To _NAVCodes.Count - 1
-                Dim _Item As VATReportNAVCodes_Structure = CType(_NAVCodes(i), VATReportNAVCodes_Structure)
+                Dim _Item As VATReportNAVCodes_Structure = _NAVCodes(i)
                 If _Item.VATCode = _VATReportGroup.VAT.XML65AFieldIDBaseValueOut Then
                     _Item.VATValue += _VATReportGroup.AmountVATOutBase
                     _NAVCodes(i) = _Item
                 End If
             Next
             For i As Integer = 0 To _NAVCodes.Count - 1
-                Dim _Item As VATReportNAVCodes_Structure = CType(_NAVCodes(i), VATReportNAVCodes_Structure)
+                Dim _Item As VATReportNAVCodes_Structure = _NAVCodes(i)
                 If _Item.VATCode = _VATReportGroup.VAT.XML65AFieldIDValueIn Then
                     _Item.VATValue += _VATReportGroup.AmountVATIn
                     _NAVCodes(i) = _Item
                 End If
             Next
             For i As Integer = 0 To _NAVCodes.Count - 1
-                Dim _Item As VATReportNAVCodes_Structure = CType(_NAVCodes(i), VATReportNAVCodes_Structure)
+                Dim _Item As VATReportNAVCodes_Structure = _NAVCodes(i)
                 If _Item.VATCode = _VATReportGroup.VAT.XML65AFieldIDValueOut Then
                     _Item.VATValue += _VATReportGroup.AmountVATOut
                     _NAVCodes(i) = _Item
                 End If
             Next
             For i As Integer = 0 To _NAVCodes.Count - 1
-                Dim _Item As VATReportNAVCodes_Structure = CType(_NAVCodes(i), VATReportNAVCodes_Structure)
+                Dim _Item As VATReportNAVCodes_Structure = _NAVCodes(i)
                 If _Item.VATCode = _VATReportGroup.VAT.XML65AFieldIDBaseValueInSum Then
                     _Item.VATValue += _VATReportGroup.AmountVATInBase
                     _NAVCodes(i) = _Item
                 End If
             Next
             For i As Integer = 0 To _NAVCodes.Count - 1
-                Dim _Item As VATReportNAVCodes_Structure = CType(_NAVCodes(i), VATReportNAVCodes_Structure)
+                Dim _Item As VATReportNAVCodes_Structure = _NAVCodes(i)
                 If _Item.VATCode = _VATReportGroup.VAT.XML65AFieldIDBaseValueOutSum Then
                     _Item.VATValue += _VATReportGroup.AmountVATOutBase
                     _NAVCodes(i) = _Item
                 End If
             Next
             For i As Integer = 0 To _NAVCodes.Count - 1
-                Dim _Item As VATReportNAVCodes_Structure = CType(_NAVCodes(i), VATReportNAVCodes_Structure)
+                Dim _Item As VATReportNAVCodes_Structure = _NAVCodes(i)
                 If _Item.VATCode = _VATReportGroup.VAT.XML65AFieldIDValueInSum Then
                     _Item.VATValue += _VATReportGroup.AmountVATIn
                     _NAVCodes(i) = _Item
                 End If
             Next
             For i As Integer = 0 To _NAVCodes.Count - 1
-                Dim _Item As VATReportNAVCodes_Structure = CType(_NAVCodes(i), VATReportNAVCodes_Structure)
+                Dim _Item As VATReportNAVCodes_Structure = _NAVCodes(i)
                 If _Item.VATCode = _VATReportGroup.VAT.XML65AFieldIDValueOutSum Then
                     _Item.VATValue += _VATReportGroup.AmountVATOut
                     _NAVCodes(i) = _Item

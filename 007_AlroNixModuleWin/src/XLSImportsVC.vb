@@ -1575,7 +1575,7 @@ Partial Public Class XLSImportsVC
                                 ' tag with three parts or fewer keeps only its first part as the
                                 ' group. A last part shorter than two characters makes Remove
                                 ' throw, which ends the whole import with nothing committed.
-                                Dim _Floors As Floors = NewObjectSpace.FindObject(Of Floors)(CriteriaOperator.Parse("ImmovablesGroups=? AND UniqueTag=?", _ImmovablesGroups, CType(_UniqueTagArray(_UniqueTagArray.Length - 1), String).Remove(2, CType(_UniqueTagArray(_UniqueTagArray.Length - 1), String).Length - 2)))
+                                Dim _Floors As Floors = NewObjectSpace.FindObject(Of Floors)(CriteriaOperator.Parse("ImmovablesGroups=? AND UniqueTag=?", _ImmovablesGroups, _UniqueTagArray(_UniqueTagArray.Length - 1).Remove(2, _UniqueTagArray(_UniqueTagArray.Length - 1).Length - 2)))
 
                                 _UniqueObject = New UniqueObjects(NewObjectSpace.Session)
 
@@ -1650,7 +1650,7 @@ Partial Public Class XLSImportsVC
                                 ' part. For example, "A-B-205" gives group "A-B" and floor "2",
                                 ' and "A-205" gives group "A". An empty last part, as in a tag
                                 ' ending in "-", makes Remove throw.
-                                Dim _Floors As Floors = NewObjectSpace.FindObject(Of Floors)(CriteriaOperator.Parse("ImmovablesGroups=? AND UniqueTag=?", _ImmovablesGroups, CType(_UniqueTagArray(_UniqueTagArray.Length - 1), String).Remove(1, CType(_UniqueTagArray(_UniqueTagArray.Length - 1), String).Length - 1)))
+                                Dim _Floors As Floors = NewObjectSpace.FindObject(Of Floors)(CriteriaOperator.Parse("ImmovablesGroups=? AND UniqueTag=?", _ImmovablesGroups, _UniqueTagArray(_UniqueTagArray.Length - 1).Remove(1, _UniqueTagArray(_UniqueTagArray.Length - 1).Length - 1)))
 
                                 _UniqueObject = New UniqueObjects(NewObjectSpace.Session)
 
@@ -1703,7 +1703,7 @@ Partial Public Class XLSImportsVC
                                 ' Garages use the container rule. The group is every part except
                                 ' the last, and the floor is the first character of the last part.
                                 ' For example, "G-1-012" gives group "G-1" and floor "0".
-                                Dim _Floors As Floors = NewObjectSpace.FindObject(Of Floors)(CriteriaOperator.Parse("ImmovablesGroups=? AND UniqueTag=?", _ImmovablesGroups, CType(_UniqueTagArray(_UniqueTagArray.Length - 1), String).Remove(1, CType(_UniqueTagArray(_UniqueTagArray.Length - 1), String).Length - 1)))
+                                Dim _Floors As Floors = NewObjectSpace.FindObject(Of Floors)(CriteriaOperator.Parse("ImmovablesGroups=? AND UniqueTag=?", _ImmovablesGroups, _UniqueTagArray(_UniqueTagArray.Length - 1).Remove(1, _UniqueTagArray(_UniqueTagArray.Length - 1).Length - 1)))
 
                                 _UniqueObject = New UniqueObjects(NewObjectSpace.Session)
 
@@ -1759,7 +1759,7 @@ Partial Public Class XLSImportsVC
                                 ' Offices take the group and stairway like apartments, but the
                                 ' floor like containers, from one character. For example,
                                 ' "A-B-L1-205" gives group "A-B", stairway "L1" and floor "2".
-                                Dim _Floors As Floors = NewObjectSpace.FindObject(Of Floors)(CriteriaOperator.Parse("ImmovablesGroups=? AND UniqueTag=?", _ImmovablesGroups, CType(_UniqueTagArray(_UniqueTagArray.Length - 1), String).Remove(1, CType(_UniqueTagArray(_UniqueTagArray.Length - 1), String).Length - 1)))
+                                Dim _Floors As Floors = NewObjectSpace.FindObject(Of Floors)(CriteriaOperator.Parse("ImmovablesGroups=? AND UniqueTag=?", _ImmovablesGroups, _UniqueTagArray(_UniqueTagArray.Length - 1).Remove(1, _UniqueTagArray(_UniqueTagArray.Length - 1).Length - 1)))
 
                                 _UniqueObject = New UniqueObjects(NewObjectSpace.Session)
 
