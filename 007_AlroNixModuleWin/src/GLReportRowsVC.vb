@@ -567,7 +567,7 @@ Partial Public Class GLReportRowsVC
                 e.View = Application.CreateDetailView(mObjectSpace, "GLRowsDivideH_DetailView_ConnectionDivide", False, mGLReportRowsDivide)
             Else
                 mGLReportRowsDivide.GLRows_Oid = mGLRows.Oid
-                mGLReportRowsDivide.row_PartnerType = CType(-1, ePartnerType)
+                mGLReportRowsDivide.row_PartnerType = ePartnerType.eNotSet
                 e.View = Application.CreateDetailView(mObjectSpace, "GLRowsDivideH_DetailView", False, mGLReportRowsDivide)
             End If
         End If
