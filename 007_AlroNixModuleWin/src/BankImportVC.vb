@@ -208,7 +208,7 @@ Public Class BankImportVC
         ' Kivonatok agregata létrejön	
         Dim _Stream As New MemoryStream()
         Dim inStream As StreamReader
-        Dim strTest As String
+        Dim strLine As String
         Dim _LineCount As Integer
         Dim tmpXPCollection As XPCollection
 
@@ -261,7 +261,7 @@ Public Class BankImportVC
         ' rewound and read with a fresh reader, because the first reader has already buffered the
         ' data.
         Do Until inStream.Peek() = -1
-            strTest = inStream.ReadLine()
+            strLine = inStream.ReadLine()
             _LineCount = _LineCount + 1
         Loop
         _Stream.Position = 0
@@ -271,25 +271,25 @@ Public Class BankImportVC
 
         Do Until inStream.Peek() = -1
             _WaitFormClass.DoWork()
-            strTest = inStream.ReadLine()
+            strLine = inStream.ReadLine()
             ' A line starting with "11" opens a new statement sum and its GLBank. Every following
             ' "12" line attaches to the most recent one, so a statement's lines must come after
             ' its "11" line.
-            If Left(strTest, 2) = "11" Then
+            If Left(strLine, 2) = "11" Then
                 _NewBankImportHeaderSum = New BankImportHeaderSum(_Session)
                 _nGLBank = New GLBank(_Session)
                 _NewBankImportHeaderSum.BankImportHeader = _NewBankImportHeader
                 ' The date is assembled from fixed columns as year.month.day and parsed with the
                 ' current culture's rules. A blank or malformed field throws and stops the import.
-                _NewBankImportHeaderSum.DateOpen = Convert.ToDateTime(strTest.Substring(85, 4) + "." + strTest.Substring(89, 2) + "." + strTest.Substring(91, 2))
-                _NewBankImportHeaderSum.DateClose = Convert.ToDateTime(strTest.Substring(93, 4) + "." + strTest.Substring(97, 2) + "." + strTest.Substring(99, 2))
-                _NewBankImportHeaderSum.AccountNumber = strTest.Substring(10, 24)
-                _NewBankImportHeaderSum.CurrencyName = _Session.FindObject(Of CurrencyName)(CriteriaOperator.Parse("ShortName=?", strTest.Substring(34, 3)))
+                _NewBankImportHeaderSum.DateOpen = Convert.ToDateTime(strLine.Substring(85, 4) + "." + strLine.Substring(89, 2) + "." + strLine.Substring(91, 2))
+                _NewBankImportHeaderSum.DateClose = Convert.ToDateTime(strLine.Substring(93, 4) + "." + strLine.Substring(97, 2) + "." + strLine.Substring(99, 2))
+                _NewBankImportHeaderSum.AccountNumber = strLine.Substring(10, 24)
+                _NewBankImportHeaderSum.CurrencyName = _Session.FindObject(Of CurrencyName)(CriteriaOperator.Parse("ShortName=?", strLine.Substring(34, 3)))
                 ' An amount is an integer field plus a two-digit fraction. For example,
                 ' "00000000000012345" and "67" give 12345 + 67/100 = 12345.67.
-                _NewBankImportHeaderSum.AmountOpen = Convert.ToDouble(strTest.Substring(101, 17)) + Convert.ToDouble(strTest.Substring(118, 2)) / 100
-                _NewBankImportHeaderSum.AmountClose = Convert.ToDouble(strTest.Substring(120, 17)) + Convert.ToDouble(strTest.Substring(137, 2)) / 100
-                _NewBankImportHeaderSum.DocumentNumber = strTest.Substring(2, 8).Trim
+                _NewBankImportHeaderSum.AmountOpen = Convert.ToDouble(strLine.Substring(101, 17)) + Convert.ToDouble(strLine.Substring(118, 2)) / 100
+                _NewBankImportHeaderSum.AmountClose = Convert.ToDouble(strLine.Substring(120, 17)) + Convert.ToDouble(strLine.Substring(137, 2)) / 100
+                _NewBankImportHeaderSum.DocumentNumber = strLine.Substring(2, 8).Trim
 
                 ' BankInformation stores account numbers as three groups of eight characters. So
                 ' "111111112222222233333333" is looked up as "11111111-22222222-33333333".
@@ -326,22 +326,22 @@ Public Class BankImportVC
 
             ' A line starting with "12" becomes a transaction detail of the current header and
             ' statement sum.
-            If Left(strTest, 2) = "12" Then
+            If Left(strLine, 2) = "12" Then
                 _NewBankImportHeaderSumDetail = New BankImportHeaderSumDetail(_Session)
                 _NewBankImportHeaderSumDetail.BankImportHeader = _NewBankImportHeader
                 _NewBankImportHeaderSumDetail.BankImportHeaderSum = _NewBankImportHeaderSum
                 ' The note is four 35-character fields, each trimmed and joined with single
                 ' spaces.
-                _NewBankImportHeaderSumDetail.NoteRow = strTest.Substring(356, 35).Trim + " " + strTest.Substring(391, 35).Trim + " " + strTest.Substring(426, 35).Trim + " " + strTest.Substring(461, 35).Trim
+                _NewBankImportHeaderSumDetail.NoteRow = strLine.Substring(356, 35).Trim + " " + strLine.Substring(391, 35).Trim + " " + strLine.Substring(426, 35).Trim + " " + strLine.Substring(461, 35).Trim
                 Try
                     ' The last two digits are hundredths. If the field is blank or not numeric,
                     ' the Try swallows the error and the amount keeps its default value.
-                    _NewBankImportHeaderSumDetail.CreditAmount = Convert.ToDouble(strTest.Substring(851, 14)) + Convert.ToDouble(strTest.Substring(865, 2) / 100)
+                    _NewBankImportHeaderSumDetail.CreditAmount = Convert.ToDouble(strLine.Substring(851, 14)) + Convert.ToDouble(strLine.Substring(865, 2) / 100)
                 Catch ex As System.Exception
 
                 End Try
                 Try
-                    _NewBankImportHeaderSumDetail.DebitAmount = Convert.ToDouble(strTest.Substring(902, 14)) + Convert.ToDouble(strTest.Substring(916, 2) / 100)
+                    _NewBankImportHeaderSumDetail.DebitAmount = Convert.ToDouble(strLine.Substring(902, 14)) + Convert.ToDouble(strLine.Substring(916, 2) / 100)
                 Catch ex As System.Exception
 
                 End Try
@@ -349,12 +349,12 @@ Public Class BankImportVC
                 ' A non-zero credit takes the partner name and account from the first block of
                 ' columns. Otherwise the second block is used.
                 If _NewBankImportHeaderSumDetail.CreditAmount <> 0 Then
-                    _NewBankImportHeaderSumDetail.PartnerString = strTest.Substring(182, 35).Trim + " " + strTest.Substring(218, 35).Trim + " " + strTest.Substring(252, 35).Trim + " " + strTest.Substring(287, 35).Trim
-                    _NewBankImportHeaderSumDetail.AccountNumber = strTest.Substring(322, 34).Trim
+                    _NewBankImportHeaderSumDetail.PartnerString = strLine.Substring(182, 35).Trim + " " + strLine.Substring(218, 35).Trim + " " + strLine.Substring(252, 35).Trim + " " + strLine.Substring(287, 35).Trim
+                    _NewBankImportHeaderSumDetail.AccountNumber = strLine.Substring(322, 34).Trim
 
                 Else
-                    _NewBankImportHeaderSumDetail.PartnerString = strTest.Substring(636, 35).Trim + " " + strTest.Substring(671, 35).Trim + " " + strTest.Substring(706, 35).Trim + " " + strTest.Substring(741, 35).Trim
-                    _NewBankImportHeaderSumDetail.AccountNumber = strTest.Substring(776, 34).Trim
+                    _NewBankImportHeaderSumDetail.PartnerString = strLine.Substring(636, 35).Trim + " " + strLine.Substring(671, 35).Trim + " " + strLine.Substring(706, 35).Trim + " " + strLine.Substring(741, 35).Trim
+                    _NewBankImportHeaderSumDetail.AccountNumber = strLine.Substring(776, 34).Trim
                 End If
                 ' IsNumeric is False for an empty string, so blank accounts skip formatting. A
                 ' numeric account is padded on the right with zeros to 24 digits, so

@@ -370,12 +370,12 @@ Public Class BankVC
     ''' </summary>
     Private Function ANSITo852(ByVal S As String) As String
         Dim strOutput As String = ""
-        Dim lout, i As Integer
+        Dim strLength, i As Integer
         Dim c As String
 
-        lout = Len(S)
+        strLength = Len(S)
 
-        For i = 1 To lout
+        For i = 1 To strLength
             c = Mid(S, i, 1)
 
             Select Case c

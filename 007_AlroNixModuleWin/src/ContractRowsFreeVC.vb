@@ -95,9 +95,9 @@ Public Class ContractRowsFreeVC
     ''' The editor is cancelled for the selected row when it has a controlling registry row or a
     ''' certificate row.
     ''' </summary>
-    Sub _GridView_ShowingEditor(ByVal ender As Object, ByVal e As CancelEventArgs)
+    Sub _GridView_ShowingEditor(ByVal sender As Object, ByVal e As CancelEventArgs)
         Dim os As XPObjectSpace = CType(View.ObjectSpace, XPObjectSpace)
-        Dim cr As ContractRows = TryCast(CType(ender, ColumnView).GetFocusedRow(), ContractRows)
+        Dim cr As ContractRows = TryCast(CType(sender, ColumnView).GetFocusedRow(), ContractRows)
         If cr IsNot Nothing AndAlso (cr.RegistryRowsFinancialControlling IsNot Nothing Or cr.CertificateofContractRows IsNot Nothing) Then
             e.Cancel = True
         End If

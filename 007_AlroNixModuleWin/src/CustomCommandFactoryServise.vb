@@ -89,13 +89,13 @@ Public Class SaveCommand
 
     Public Overrides Sub Execute()
         ' Expects the view's first selected object to be an OpenSpreadDocument_Popup.
-        Dim xx As OpenSpreadDocument_Popup = TryCast(View.SelectedObjects(0), OpenSpreadDocument_Popup)
-        Dim directory As BusinessDirectory = xx.BusinessDirectory
+        Dim spreadDocumentPopup As OpenSpreadDocument_Popup = TryCast(View.SelectedObjects(0), OpenSpreadDocument_Popup)
+        Dim directory As BusinessDirectory = spreadDocumentPopup.BusinessDirectory
         Dim objSpace As XPObjectSpace = TryCast(View.ObjectSpace, XPObjectSpace)
 
         ' Every save of a file with this name uses the same temp path, so each save overwrites
         ' the previous temp file.
-        Dim tempFileName As String = Path.Combine(Path.GetTempPath(), xx.BusinessDirectory.FileData.FileName)
+        Dim tempFileName As String = Path.Combine(Path.GetTempPath(), spreadDocumentPopup.BusinessDirectory.FileData.FileName)
 
         Dim originalOpenStream As Stream = New FileStream(tempFileName, FileMode.Create)
 
@@ -109,7 +109,7 @@ Public Class SaveCommand
         Dim sr As New IO.StreamReader(fs)
 
         fs.Seek(0, SeekOrigin.Begin)
-        xx.BusinessDirectory.FileData.LoadFromStream(xx.BusinessDirectory.FileData.FileName, fs)
+        spreadDocumentPopup.BusinessDirectory.FileData.LoadFromStream(spreadDocumentPopup.BusinessDirectory.FileData.FileName, fs)
         fs.Close()
 
         ' Until this commit the new file content exists only in the object space.

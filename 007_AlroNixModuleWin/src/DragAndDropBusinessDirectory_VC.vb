@@ -467,8 +467,8 @@ Public Class DragAndDropBusinessDirectory_VC
 							' Kiértékel a kód mindig úgy, hogy egy Outlook filedata Drag/Drop elem beágyazás és csak egy elemmel működik. Ha egyszerre több Outlok elemet akarunk beküldeni akkor nem működik a Drag/Drop.
 							_WaitFormClass.Initwork(0, 1, 1)
 							_WaitFormClass.DoWork()
-							Dim _Test As New StringBuilder("")
-							_Test.Append(Path.GetTempPath())
+							Dim _TempFilePath As New StringBuilder("")
+							_TempFilePath.Append(Path.GetTempPath())
 							' The name is read from offset 76 of the descriptor bytes, in the
 							' system ANSI code page, up to the first zero byte, and is then put
 							' after the temp path. Only this first name is read, so only
@@ -479,7 +479,7 @@ Public Class DragAndDropBusinessDirectory_VC
 							Do While (_File(j) <> 0)
 								j += 1
 							Loop
-							_Test.Append(Encoding.Default.GetString(_File, 76, j - 76))
+							_TempFilePath.Append(Encoding.Default.GetString(_File, 76, j - 76))
 							' Only the first selected Outlook item is examined here, and it is
 							' read as a mail.
 							Dim oDragDropItem = _outlookActiveExplorer.Selection(1)
@@ -488,9 +488,9 @@ Public Class DragAndDropBusinessDirectory_VC
 							For Each olookattachment As Outlook.Attachment In odragDropEmail.Attachments
 								' Megnézzük, hogy az attachment neve megegyezik-e az olook_path-bó levágott nével.
 								' Mivel a systemok elég bambák, ezért multi számú fájlok / attachmentek kezelése során mindig az olookból leadarabolt fájlból értelmezi a dokumentumok számát.
-								' Tehát ha eldarabolata a _Test.ToString-et akkor a program ugy tekinti, hogy csak egy fájl dísztelenkedik az Outlookos mailje backporchjén...
+								' Tehát ha eldarabolata a _TempFilePath.ToString-et akkor a program ugy tekinti, hogy csak egy fájl dísztelenkedik az Outlookos mailje backporchjén...
 								' holott ez nem igaz, hiszen pl. háromfájl van...
-								If olookattachment.FileName = Path.GetFileName(_Test.ToString()) Then
+								If olookattachment.FileName = Path.GetFileName(_TempFilePath.ToString()) Then
 									olookattachment.SaveAsFile(Path.GetTempPath + olookattachment.FileName)
 									' If we succeed
 									If File.Exists(Path.GetTempPath + olookattachment.FileName) Then

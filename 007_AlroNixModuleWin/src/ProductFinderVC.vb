@@ -290,9 +290,9 @@ Partial Public Class ProductFinderVC
                             End If
                         End If
                     End If
-                    Dim nie As ListPropertyEditor = TryCast(d.FindItem("StorageOutCirculation"), ListPropertyEditor)
-                    If nie IsNot Nothing Then
-                        Dim storageList As ListView = nie.ListView
+                    Dim storageOutCirculationEditor As ListPropertyEditor = TryCast(d.FindItem("StorageOutCirculation"), ListPropertyEditor)
+                    If storageOutCirculationEditor IsNot Nothing Then
+                        Dim storageList As ListView = storageOutCirculationEditor.ListView
                         If storageList IsNot Nothing Then
                             Dim nos2 As XPObjectSpace = TryCast(storageList.ObjectSpace, XPObjectSpace)
                             storageList.CollectionSource.ResetCollection()

@@ -88,13 +88,13 @@ Public Class RTFDocumentsHandlerVC
             ' this order must be kept.
             For Each fi As Field In Fields
 
-                Dim mor As New RTFDocumentsCreatorRows(os.Session)
+                Dim creatorRow As New RTFDocumentsCreatorRows(os.Session)
 
-                With mor
+                With creatorRow
                     .RTFDocumentsCreatorHeader = hf
                     .InfoString = SubDoc.GetText(fi.CodeRange)
                 End With
-                hf.RTFDocumentsCreatorRows.Add(mor)
+                hf.RTFDocumentsCreatorRows.Add(creatorRow)
             Next
             ' Extension is added at export, e.g. "Offer" with docx becomes "Offer.docx".
             hf.FileName = RTFD_F.ShortName
@@ -141,13 +141,13 @@ Public Class RTFDocumentsHandlerVC
                 fi.ShowCodes = True
 
                 Dim temp As String = SubDoc.GetText(fi.CodeRange)
-                Dim fir As String = obj.ValueString
+                Dim fieldValue As String = obj.ValueString
 
                 ' Take the start before deleting, since the field's range no longer exists
                 ' afterwards.
-                Dim asd As DocumentPosition = fi.Range.Start
+                Dim fieldStart As DocumentPosition = fi.Range.Start
                 SubDoc.Delete(fi.Range)
-                SubDoc.InsertText(asd, fir)
+                SubDoc.InsertText(fieldStart, fieldValue)
             Next
 
             SubDoc.EndUpdate()
@@ -228,9 +228,9 @@ Public Class RTFDocumentsHandlerVC
     End Sub
     Private Sub RichEditContolViewItem_ControlCreated(ByVal sender As Object, ByVal e As EventArgs)
 
-        Dim Iproba As Object = TryCast(sender, DevExpress.ExpressApp.Editors.ViewItem).Control
-        Dim Iproba2 As RichEditUserControl = TryCast(Iproba, RichEditUserControl)
-        Me._RichEditControl = TryCast(Iproba, RichEditUserControl).RichEditControl
+        Dim viewItemControl As Object = TryCast(sender, DevExpress.ExpressApp.Editors.ViewItem).Control
+        Dim userControl As RichEditUserControl = TryCast(viewItemControl, RichEditUserControl)
+        Me._RichEditControl = TryCast(viewItemControl, RichEditUserControl).RichEditControl
     End Sub
 
     ''' <summary>

@@ -593,14 +593,14 @@ Partial Public Class SQLImportsVC
             _SQLDataReader = _SQLCommand.ExecuteReader(CommandBehavior.SingleResult)
 
             _WaitFormClass.Initwork(1, 1, _Maximum)
-            Dim qq As InvoiceHeader
+            Dim existingHeader As InvoiceHeader
             Dim _SQLDataReader_1 As SqlDataReader
             _SQLConnection_1.Open()
             Do While _SQLDataReader.Read
                 _WaitFormClass.DoWork()
                 ' A header is looked up by document number within the selected CustomersFrom, so
                 ' equal numbers from different sources stay apart.
-                qq = uow.FindObject(Of InvoiceHeader)(CriteriaOperator.Parse("DocumentNumber=? and CustomersFrom.Oid=?", _SQLDataReader("Bizonylatszám"), im.CustomersFrom.Oid))
+                existingHeader = uow.FindObject(Of InvoiceHeader)(CriteriaOperator.Parse("DocumentNumber=? and CustomersFrom.Oid=?", _SQLDataReader("Bizonylatszám"), im.CustomersFrom.Oid))
 
                 strSQL = "select * from Számla"
                 strSQL &= " Where Bizonylatszám=@Bizonylatszam"

@@ -88,8 +88,8 @@ Public Class TrialBalanceVC
         End If
         If e.Column.FieldName = "ShortNameFormatted" Then
             ' The first space-separated token is taken as the account code.
-            Dim zx = LTrim(RTrim(CStr(e.CellValue)))
-            Dim result() As String = Split(zx, " ")
+            Dim cellText = LTrim(RTrim(CStr(e.CellValue)))
+            Dim result() As String = Split(cellText, " ")
             ' Codes of up to 2 characters are bold, e.g. "12 Fixed assets" gives "12" → bold, "401
             ' Suppliers" gives "401" → normal.
             If Len(result(0)) <= 2 Then

@@ -72,10 +72,10 @@ Partial Public Class ZIPHUVC
         Dim ZIPArr As New ArrayList
         Dim CityArr As New ArrayList
         Dim CountyArr As New ArrayList
-        Dim aaa10 As New OpenFileDialog
-        aaa10.Filter = "XLS file (.xls)|*.xls|XLSX file (.xlsx)|*.xlsx|All Files (*.*)|*.*"
-        If aaa10.ShowDialog = DialogResult.OK Then
-            Dim FileName As String = aaa10.FileName
+        Dim fileDialog As New OpenFileDialog
+        fileDialog.Filter = "XLS file (.xls)|*.xls|XLSX file (.xlsx)|*.xlsx|All Files (*.*)|*.*"
+        If fileDialog.ShowDialog = DialogResult.OK Then
+            Dim FileName As String = fileDialog.FileName
             Dim cnstr1 As String = "Provider=Microsoft.ACE.OLEDB.12.0;"
             cnstr1 = cnstr1 & "Data Source=" & FileName.ToString & ";"
             cnstr1 = cnstr1 & "Extended Properties=""Excel 12.0 Xml;HDR=YES;"""
