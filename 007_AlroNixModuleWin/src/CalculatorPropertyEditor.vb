@@ -18,8 +18,7 @@ Public Class CalculatorPropertyEditor
 
     Protected Overrides Function CreateControlCore() As Object
 
-        Dim C As CalcEdit = New CalcEdit
-        Return C
+        Return New CalcEdit
     End Function
 
 End Class

@@ -211,8 +211,7 @@ Partial Public Class CustomRoleEditorVC
                             ' Every occurrence of "AlroNix.Module." is removed, not only a
                             ' leading one, so types under that namespace are stored by their
                             ' short name.
-                            Dim tmp As String = Replace(ChildNode2.Attributes.ItemOf("objectType").Value.ToString, "AlroNix.Module.", "")
-                            rec.ObjectType = (tmp)
+                            rec.ObjectType = Replace(ChildNode2.Attributes.ItemOf("objectType").Value.ToString, "AlroNix.Module.", "")
                         End If
                         ' A modifier other than Allow or Deny leaves the right unchanged. When
                         ' one access appears twice in a node, the later item wins.

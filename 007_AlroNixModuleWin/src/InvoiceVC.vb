@@ -162,8 +162,7 @@ Public Class InvoiceVC
 
                 Dim _Report As XafReport = CType(_ReportData.LoadReport(objectSpace), XafReport)
                 '//Filter
-                Dim _FilterString As String = "[InvoiceHeader.Oid]='" & _InvoiceHeader.Oid.ToString & "'"
-                _Report.FilterString = _FilterString
+                _Report.FilterString = "[InvoiceHeader.Oid]='" & _InvoiceHeader.Oid.ToString & "'"
                 '//Streammé írni
                 Dim _path As String = System.IO.Path.GetTempPath()
                 ' The document number goes through CorrectFileName before it becomes a file name.

@@ -414,8 +414,7 @@ Public Class OfferOutVC
         ' before the color table is edited.
         _RichEditControl.Document.InsertText(_RichEditControl.Document.CaretPosition, "orderrows")
         _RichEditControl.EndUpdate()
-        Dim _ReturnFromGrid As String = _RichEditControl.Document.RtfText
-        _OfferOutHeader.DocumentBody = _ReturnFromGrid
+        _OfferOutHeader.DocumentBody = _RichEditControl.Document.RtfText
 
         Dim InsertString As String
         'logika :

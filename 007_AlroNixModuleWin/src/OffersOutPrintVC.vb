@@ -152,8 +152,7 @@ Public Class OffersOutPrintVC
 
                     Dim report As XafReport = ReportData.LoadReport(objectspace)
                     ' Narrows the report data to this one offer by its key.
-                    Dim filter As String = "[OfferOutHeader.Oid]='" & Offersheader.Oid.ToString & "'"
-                    report.FilterString = filter
+                    report.FilterString = "[OfferOutHeader.Oid]='" & Offersheader.Oid.ToString & "'"
                     Dim str As New FileStream(path, FileMode.Create)
                     report.ExportToPdf(str)
                     ' The export stream must be closed before the same path is reopened for

@@ -223,8 +223,7 @@ Public Class SendMailVC
 
             ' The filter limits the report to rows of the selected opportunity. It compares
             ' against the Oid's text form in quotes.
-            Dim szurofeltetel As String = "[CRMEstate_Opportunity.Oid]='" & obj.Oid.ToString & "'"
-            _XafReport.FilterString = szurofeltetel
+            _XafReport.FilterString = "[CRMEstate_Opportunity.Oid]='" & obj.Oid.ToString & "'"
 
             Dim fileName As String = Path.GetTempPath & "Ügyvédi segédlet.pdf"
             Dim fs As FileStream = New FileStream(fileName, FileMode.Create)
