@@ -132,7 +132,7 @@ Public Class ABRQueryRows
       ' Rounding happens before SetPropertyValue, so the change comparison sees the rounded
       ' value. Assigning 10.004 over a stored 10.00 counts as no change and raises no
       ' notification. Every amount setter below follows the same rule.
-      SetPropertyValue("BallanceHUF", _BallanceHUF, Math.Round(CDbl(value), 2, MidpointRounding.AwayFromZero))
+      SetPropertyValue("BallanceHUF", _BallanceHUF, Math.Round(value, 2, MidpointRounding.AwayFromZero))
     End Set
   End Property
 
@@ -142,7 +142,7 @@ Public Class ABRQueryRows
       Return _BallanceDEV
     End Get
     Set(value As Double)
-      SetPropertyValue("BallanceDEV", _BallanceDEV, Math.Round(CDbl(value), 2, MidpointRounding.AwayFromZero))
+      SetPropertyValue("BallanceDEV", _BallanceDEV, Math.Round(value, 2, MidpointRounding.AwayFromZero))
     End Set
   End Property
 
@@ -156,7 +156,7 @@ Public Class ABRQueryRows
       Return _D00_OpenLiquidHUF
     End Get
     Set(value As Double)
-      SetPropertyValue("D00_OpenLiquidHUF", _D00_OpenLiquidHUF, Math.Round(CDbl(value), 2, MidpointRounding.AwayFromZero))
+      SetPropertyValue("D00_OpenLiquidHUF", _D00_OpenLiquidHUF, Math.Round(value, 2, MidpointRounding.AwayFromZero))
     End Set
   End Property
 
@@ -166,7 +166,7 @@ Public Class ABRQueryRows
       Return _D00_OpenLiquidDEV
     End Get
     Set(value As Double)
-      SetPropertyValue("D00_OpenLiquidDEV", _D00_OpenLiquidDEV, Math.Round(CDbl(value), 2, MidpointRounding.AwayFromZero))
+      SetPropertyValue("D00_OpenLiquidDEV", _D00_OpenLiquidDEV, Math.Round(value, 2, MidpointRounding.AwayFromZero))
     End Set
   End Property
 
@@ -181,7 +181,7 @@ Public Class ABRQueryRows
       Return _D01_NotExpiredHUF
     End Get
     Set(value As Double)
-      SetPropertyValue("D01_NotExpiredHUF", _D01_NotExpiredHUF, Math.Round(CDbl(value), 2, MidpointRounding.AwayFromZero))
+      SetPropertyValue("D01_NotExpiredHUF", _D01_NotExpiredHUF, Math.Round(value, 2, MidpointRounding.AwayFromZero))
     End Set
   End Property
 
@@ -191,7 +191,7 @@ Public Class ABRQueryRows
       Return _D01_NotExpiredDEV
     End Get
     Set(value As Double)
-      SetPropertyValue("D01_NotExpiredDEV", _D01_NotExpiredDEV, Math.Round(CDbl(value), 2, MidpointRounding.AwayFromZero))
+      SetPropertyValue("D01_NotExpiredDEV", _D01_NotExpiredDEV, Math.Round(value, 2, MidpointRounding.AwayFromZero))
     End Set
   End Property
 
@@ -202,7 +202,7 @@ Public Class ABRQueryRows
       Return _D02_001_015HUF
     End Get
     Set(value As Double)
-      SetPropertyValue("D02_001_015HUF", _D02_001_015HUF, Math.Round(CDbl(value), 2, MidpointRounding.AwayFromZero))
+      SetPropertyValue("D02_001_015HUF", _D02_001_015HUF, Math.Round(value, 2, MidpointRounding.AwayFromZero))
     End Set
   End Property
 
@@ -212,7 +212,7 @@ Public Class ABRQueryRows
       Return _D02_001_015DEV
     End Get
     Set(value As Double)
-      SetPropertyValue("D02_001_015DEV", _D02_001_015DEV, Math.Round(CDbl(value), 2, MidpointRounding.AwayFromZero))
+      SetPropertyValue("D02_001_015DEV", _D02_001_015DEV, Math.Round(value, 2, MidpointRounding.AwayFromZero))
     End Set
   End Property
 
@@ -223,7 +223,7 @@ Public Class ABRQueryRows
       Return _D03_016_030HUF
     End Get
     Set(value As Double)
-      SetPropertyValue("D03_016_030HUF", _D03_016_030HUF, Math.Round(CDbl(value), 2, MidpointRounding.AwayFromZero))
+      SetPropertyValue("D03_016_030HUF", _D03_016_030HUF, Math.Round(value, 2, MidpointRounding.AwayFromZero))
     End Set
   End Property
 
@@ -233,7 +233,7 @@ Public Class ABRQueryRows
       Return _D03_016_030DEV
     End Get
     Set(value As Double)
-      SetPropertyValue("D03_016_030DEV", _D03_016_030DEV, Math.Round(CDbl(value), 2, MidpointRounding.AwayFromZero))
+      SetPropertyValue("D03_016_030DEV", _D03_016_030DEV, Math.Round(value, 2, MidpointRounding.AwayFromZero))
     End Set
   End Property
 
@@ -243,7 +243,7 @@ Public Class ABRQueryRows
       Return _D04_031_060HUF
     End Get
     Set(value As Double)
-      SetPropertyValue("D04_031_060HUF", _D04_031_060HUF, Math.Round(CDbl(value), 2, MidpointRounding.AwayFromZero))
+      SetPropertyValue("D04_031_060HUF", _D04_031_060HUF, Math.Round(value, 2, MidpointRounding.AwayFromZero))
     End Set
   End Property
 
@@ -253,7 +253,7 @@ Public Class ABRQueryRows
       Return _D04_031_060DEV
     End Get
     Set(value As Double)
-      SetPropertyValue("D04_031_060DEV", _D04_031_060DEV, Math.Round(CDbl(value), 2, MidpointRounding.AwayFromZero))
+      SetPropertyValue("D04_031_060DEV", _D04_031_060DEV, Math.Round(value, 2, MidpointRounding.AwayFromZero))
     End Set
   End Property
 
@@ -264,7 +264,7 @@ Public Class ABRQueryRows
       Return _D05_061_090HUF
     End Get
     Set(value As Double)
-      SetPropertyValue("D05_061_090HUF", _D05_061_090HUF, Math.Round(CDbl(value), 2, MidpointRounding.AwayFromZero))
+      SetPropertyValue("D05_061_090HUF", _D05_061_090HUF, Math.Round(value, 2, MidpointRounding.AwayFromZero))
     End Set
   End Property
 
@@ -274,7 +274,7 @@ Public Class ABRQueryRows
       Return _D05_061_090DEV
     End Get
     Set(value As Double)
-      SetPropertyValue("D05_061_090DEV", _D05_061_090DEV, Math.Round(CDbl(value), 2, MidpointRounding.AwayFromZero))
+      SetPropertyValue("D05_061_090DEV", _D05_061_090DEV, Math.Round(value, 2, MidpointRounding.AwayFromZero))
     End Set
   End Property
 
@@ -284,7 +284,7 @@ Public Class ABRQueryRows
       Return _D06_091_150HUF
     End Get
     Set(value As Double)
-      SetPropertyValue("D06_091_150HUF", _D06_091_150HUF, Math.Round(CDbl(value), 2, MidpointRounding.AwayFromZero))
+      SetPropertyValue("D06_091_150HUF", _D06_091_150HUF, Math.Round(value, 2, MidpointRounding.AwayFromZero))
     End Set
   End Property
 
@@ -294,7 +294,7 @@ Public Class ABRQueryRows
       Return _D06_091_150DEV
     End Get
     Set(value As Double)
-      SetPropertyValue("D06_091_150DEV", _D06_091_150DEV, Math.Round(CDbl(value), 2, MidpointRounding.AwayFromZero))
+      SetPropertyValue("D06_091_150DEV", _D06_091_150DEV, Math.Round(value, 2, MidpointRounding.AwayFromZero))
     End Set
   End Property
 
@@ -305,7 +305,7 @@ Public Class ABRQueryRows
       Return _D07_151_365HUF
     End Get
     Set(value As Double)
-      SetPropertyValue("D07_151_365HUF", _D07_151_365HUF, Math.Round(CDbl(value), 2, MidpointRounding.AwayFromZero))
+      SetPropertyValue("D07_151_365HUF", _D07_151_365HUF, Math.Round(value, 2, MidpointRounding.AwayFromZero))
     End Set
   End Property
 
@@ -315,7 +315,7 @@ Public Class ABRQueryRows
       Return _D07_151_365DEV
     End Get
     Set(value As Double)
-      SetPropertyValue("D07_151_365DEV", _D07_151_365DEV, Math.Round(CDbl(value), 2, MidpointRounding.AwayFromZero))
+      SetPropertyValue("D07_151_365DEV", _D07_151_365DEV, Math.Round(value, 2, MidpointRounding.AwayFromZero))
     End Set
   End Property
 
@@ -330,7 +330,7 @@ Public Class ABRQueryRows
       Return _D08_OverOneYearHUF
     End Get
     Set(value As Double)
-      SetPropertyValue("D08_OverOneYearHUF", _D08_OverOneYearHUF, Math.Round(CDbl(value), 2, MidpointRounding.AwayFromZero))
+      SetPropertyValue("D08_OverOneYearHUF", _D08_OverOneYearHUF, Math.Round(value, 2, MidpointRounding.AwayFromZero))
     End Set
   End Property
 
@@ -340,7 +340,7 @@ Public Class ABRQueryRows
       Return _D08_OverOneYearDEV
     End Get
     Set(value As Double)
-      SetPropertyValue("D08_OverOneYearDEV", _D08_OverOneYearDEV, Math.Round(CDbl(value), 2, MidpointRounding.AwayFromZero))
+      SetPropertyValue("D08_OverOneYearDEV", _D08_OverOneYearDEV, Math.Round(value, 2, MidpointRounding.AwayFromZero))
     End Set
   End Property
 
@@ -531,7 +531,7 @@ Public Class ABRQueryRowsDetail
     Set(value As Double)
       ' The same rounding rule as on the summary row applies here, with the same binary caveat.
       ' For example, 0.125 rounds to 0.13, but 1.005 rounds to 1.00.
-      SetPropertyValue("AmountHUF", _AmountHUF, Math.Round(CDbl(value), 2, MidpointRounding.AwayFromZero))
+      SetPropertyValue("AmountHUF", _AmountHUF, Math.Round(value, 2, MidpointRounding.AwayFromZero))
     End Set
   End Property
 
@@ -541,7 +541,7 @@ Public Class ABRQueryRowsDetail
       Return _AmountDEV
     End Get
     Set(value As Double)
-      SetPropertyValue("AmountDEV", _AmountDEV, Math.Round(CDbl(value), 2, MidpointRounding.AwayFromZero))
+      SetPropertyValue("AmountDEV", _AmountDEV, Math.Round(value, 2, MidpointRounding.AwayFromZero))
     End Set
   End Property
 
@@ -555,7 +555,7 @@ Public Class ABRQueryRowsDetail
       Return _BallanceHUF
     End Get
     Set(value As Double)
-      SetPropertyValue("BallanceHUF", _BallanceHUF, Math.Round(CDbl(value), 2, MidpointRounding.AwayFromZero))
+      SetPropertyValue("BallanceHUF", _BallanceHUF, Math.Round(value, 2, MidpointRounding.AwayFromZero))
     End Set
   End Property
 
@@ -565,7 +565,7 @@ Public Class ABRQueryRowsDetail
       Return _BallanceDEV
     End Get
     Set(value As Double)
-      SetPropertyValue("BallanceDEV", _BallanceDEV, Math.Round(CDbl(value), 2, MidpointRounding.AwayFromZero))
+      SetPropertyValue("BallanceDEV", _BallanceDEV, Math.Round(value, 2, MidpointRounding.AwayFromZero))
     End Set
   End Property
 
@@ -575,7 +575,7 @@ Public Class ABRQueryRowsDetail
       Return _D00_OpenLiquidHUF
     End Get
     Set(value As Double)
-      SetPropertyValue("D00_OpenLiquidHUF", _D00_OpenLiquidHUF, Math.Round(CDbl(value), 2, MidpointRounding.AwayFromZero))
+      SetPropertyValue("D00_OpenLiquidHUF", _D00_OpenLiquidHUF, Math.Round(value, 2, MidpointRounding.AwayFromZero))
     End Set
   End Property
 
@@ -585,7 +585,7 @@ Public Class ABRQueryRowsDetail
       Return _D00_OpenLiquidDEV
     End Get
     Set(value As Double)
-      SetPropertyValue("D00_OpenLiquidDEV", _D00_OpenLiquidDEV, Math.Round(CDbl(value), 2, MidpointRounding.AwayFromZero))
+      SetPropertyValue("D00_OpenLiquidDEV", _D00_OpenLiquidDEV, Math.Round(value, 2, MidpointRounding.AwayFromZero))
     End Set
   End Property
 
@@ -595,7 +595,7 @@ Public Class ABRQueryRowsDetail
       Return _D01_NotExpiredHUF
     End Get
     Set(value As Double)
-      SetPropertyValue("D01_NotExpiredHUF", _D01_NotExpiredHUF, Math.Round(CDbl(value), 2, MidpointRounding.AwayFromZero))
+      SetPropertyValue("D01_NotExpiredHUF", _D01_NotExpiredHUF, Math.Round(value, 2, MidpointRounding.AwayFromZero))
     End Set
   End Property
 
@@ -605,7 +605,7 @@ Public Class ABRQueryRowsDetail
       Return _D01_NotExpiredDEV
     End Get
     Set(value As Double)
-      SetPropertyValue("D01_NotExpiredDEV", _D01_NotExpiredDEV, Math.Round(CDbl(value), 2, MidpointRounding.AwayFromZero))
+      SetPropertyValue("D01_NotExpiredDEV", _D01_NotExpiredDEV, Math.Round(value, 2, MidpointRounding.AwayFromZero))
     End Set
   End Property
 
@@ -615,7 +615,7 @@ Public Class ABRQueryRowsDetail
       Return _D02_001_015HUF
     End Get
     Set(value As Double)
-      SetPropertyValue("D02_001_015HUF", _D02_001_015HUF, Math.Round(CDbl(value), 2, MidpointRounding.AwayFromZero))
+      SetPropertyValue("D02_001_015HUF", _D02_001_015HUF, Math.Round(value, 2, MidpointRounding.AwayFromZero))
     End Set
   End Property
 
@@ -625,7 +625,7 @@ Public Class ABRQueryRowsDetail
       Return _D02_001_015DEV
     End Get
     Set(value As Double)
-      SetPropertyValue("D02_001_015DEV", _D02_001_015DEV, Math.Round(CDbl(value), 2, MidpointRounding.AwayFromZero))
+      SetPropertyValue("D02_001_015DEV", _D02_001_015DEV, Math.Round(value, 2, MidpointRounding.AwayFromZero))
     End Set
   End Property
 
@@ -635,7 +635,7 @@ Public Class ABRQueryRowsDetail
       Return _D03_016_030HUF
     End Get
     Set(value As Double)
-      SetPropertyValue("D03_016_030HUF", _D03_016_030HUF, Math.Round(CDbl(value), 2, MidpointRounding.AwayFromZero))
+      SetPropertyValue("D03_016_030HUF", _D03_016_030HUF, Math.Round(value, 2, MidpointRounding.AwayFromZero))
     End Set
   End Property
 
@@ -645,7 +645,7 @@ Public Class ABRQueryRowsDetail
       Return _D03_016_030DEV
     End Get
     Set(value As Double)
-      SetPropertyValue("D03_016_030DEV", _D03_016_030DEV, Math.Round(CDbl(value), 2, MidpointRounding.AwayFromZero))
+      SetPropertyValue("D03_016_030DEV", _D03_016_030DEV, Math.Round(value, 2, MidpointRounding.AwayFromZero))
     End Set
   End Property
 
@@ -655,7 +655,7 @@ Public Class ABRQueryRowsDetail
       Return _D04_031_060HUF
     End Get
     Set(value As Double)
-      SetPropertyValue("D04_031_060HUF", _D04_031_060HUF, Math.Round(CDbl(value), 2, MidpointRounding.AwayFromZero))
+      SetPropertyValue("D04_031_060HUF", _D04_031_060HUF, Math.Round(value, 2, MidpointRounding.AwayFromZero))
     End Set
   End Property
 
@@ -665,7 +665,7 @@ Public Class ABRQueryRowsDetail
       Return _D04_031_060DEV
     End Get
     Set(value As Double)
-      SetPropertyValue("D04_031_060DEV", _D04_031_060DEV, Math.Round(CDbl(value), 2, MidpointRounding.AwayFromZero))
+      SetPropertyValue("D04_031_060DEV", _D04_031_060DEV, Math.Round(value, 2, MidpointRounding.AwayFromZero))
     End Set
   End Property
 
@@ -675,7 +675,7 @@ Public Class ABRQueryRowsDetail
       Return _D05_061_090HUF
     End Get
     Set(value As Double)
-      SetPropertyValue("D05_061_090HUF", _D05_061_090HUF, Math.Round(CDbl(value), 2, MidpointRounding.AwayFromZero))
+      SetPropertyValue("D05_061_090HUF", _D05_061_090HUF, Math.Round(value, 2, MidpointRounding.AwayFromZero))
     End Set
   End Property
 
@@ -685,7 +685,7 @@ Public Class ABRQueryRowsDetail
       Return _D05_061_090DEV
     End Get
     Set(value As Double)
-      SetPropertyValue("D05_061_090DEV", _D05_061_090DEV, Math.Round(CDbl(value), 2, MidpointRounding.AwayFromZero))
+      SetPropertyValue("D05_061_090DEV", _D05_061_090DEV, Math.Round(value, 2, MidpointRounding.AwayFromZero))
     End Set
   End Property
 
@@ -695,7 +695,7 @@ Public Class ABRQueryRowsDetail
       Return _D06_091_150HUF
     End Get
     Set(value As Double)
-      SetPropertyValue("D06_091_150HUF", _D06_091_150HUF, Math.Round(CDbl(value), 2, MidpointRounding.AwayFromZero))
+      SetPropertyValue("D06_091_150HUF", _D06_091_150HUF, Math.Round(value, 2, MidpointRounding.AwayFromZero))
     End Set
   End Property
 
@@ -705,7 +705,7 @@ Public Class ABRQueryRowsDetail
       Return _D06_091_150DEV
     End Get
     Set(value As Double)
-      SetPropertyValue("D06_091_150DEV", _D06_091_150DEV, Math.Round(CDbl(value), 2, MidpointRounding.AwayFromZero))
+      SetPropertyValue("D06_091_150DEV", _D06_091_150DEV, Math.Round(value, 2, MidpointRounding.AwayFromZero))
     End Set
   End Property
 
@@ -715,7 +715,7 @@ Public Class ABRQueryRowsDetail
       Return _D07_151_365HUF
     End Get
     Set(value As Double)
-      SetPropertyValue("D07_151_365HUF", _D07_151_365HUF, Math.Round(CDbl(value), 2, MidpointRounding.AwayFromZero))
+      SetPropertyValue("D07_151_365HUF", _D07_151_365HUF, Math.Round(value, 2, MidpointRounding.AwayFromZero))
     End Set
   End Property
 
@@ -725,7 +725,7 @@ Public Class ABRQueryRowsDetail
       Return _D07_151_365DEV
     End Get
     Set(value As Double)
-      SetPropertyValue("D07_151_365DEV", _D07_151_365DEV, Math.Round(CDbl(value), 2, MidpointRounding.AwayFromZero))
+      SetPropertyValue("D07_151_365DEV", _D07_151_365DEV, Math.Round(value, 2, MidpointRounding.AwayFromZero))
     End Set
   End Property
 
@@ -735,7 +735,7 @@ Public Class ABRQueryRowsDetail
       Return _D08_OverOneYearHUF
     End Get
     Set(value As Double)
-      SetPropertyValue("D08_OverOneYearHUF", _D08_OverOneYearHUF, Math.Round(CDbl(value), 2, MidpointRounding.AwayFromZero))
+      SetPropertyValue("D08_OverOneYearHUF", _D08_OverOneYearHUF, Math.Round(value, 2, MidpointRounding.AwayFromZero))
     End Set
   End Property
 
@@ -745,7 +745,7 @@ Public Class ABRQueryRowsDetail
       Return _D08_OverOneYearDEV
     End Get
     Set(value As Double)
-      SetPropertyValue("D08_OverOneYearDEV", _D08_OverOneYearDEV, Math.Round(CDbl(value), 2, MidpointRounding.AwayFromZero))
+      SetPropertyValue("D08_OverOneYearDEV", _D08_OverOneYearDEV, Math.Round(value, 2, MidpointRounding.AwayFromZero))
     End Set
   End Property
 #End Region

@@ -41,7 +41,7 @@ Partial Public Class APCSheetVC
             Dim _APCSheetByTerritorial As APCSheetByTerritorial = _objectSpace.GetObject(TryCast(View.SelectedObjects(0), APCSheetByTerritorial))
             If _APCSheetByTerritorial Is Nothing Then Throw New Exception("*Nincs kijelölve egyetlen sor sem!")
 
-            Dim _APCSheetByTerritorialPopUpPopUp As APCSheetByTerritorial_InvolvedIN_PopUp = TryCast(CType(e.PopupWindow, Frame).View.SelectedObjects(0), APCSheetByTerritorial_InvolvedIN_PopUp)
+            Dim _APCSheetByTerritorialPopUpPopUp As APCSheetByTerritorial_InvolvedIN_PopUp = TryCast(e.PopupWindow.View.SelectedObjects(0), APCSheetByTerritorial_InvolvedIN_PopUp)
             If _APCSheetByTerritorialPopUpPopUp Is Nothing Then Throw New Exception("*Váratlan hiba történt, a folyamat megszakadt!")
 
             ' A product must be chosen in the popup, because every summary below is keyed by it.
@@ -52,14 +52,14 @@ Partial Public Class APCSheetVC
             Dim _APCSheetByTerritorialCollectionInvolved As New XPCollection(Of APCSheetByTerritorial)(_objectSpace.Session, CriteriaOperator.Parse("APCSheetHeader=? AND Involved=True", _APCSheetHeaderMaster))
             'Change data footer
             _APCSheetByTerritorial.Involved = True
-            _APCSheetByTerritorial.Products = _objectSpace.GetObject(CType(_APCSheetByTerritorialPopUpPopUp.ProductsFunding.Products, Products))
+            _APCSheetByTerritorial.Products = _objectSpace.GetObject(_APCSheetByTerritorialPopUpPopUp.ProductsFunding.Products)
             ' The involved rows get their own sequence, appended at the end. With three rows
             ' already involved, this one becomes row 4. The uninvolved rows are renumbered
             ' separately below.
             _APCSheetByTerritorial.RowIndex = _APCSheetByTerritorialCollectionInvolved.Count + 1
 
             'APCSheetPresentation
-            Dim _APCSheetPresentation As APCSheetPresentation = _objectSpace.FindObject(Of APCSheetPresentation)(CriteriaOperator.Parse("APCSheetHeader=? AND Products=?", _APCSheetHeaderMaster, _objectSpace.GetObject(CType(_APCSheetByTerritorialPopUpPopUp.ProductsFunding.Products, Products))))
+            Dim _APCSheetPresentation As APCSheetPresentation = _objectSpace.FindObject(Of APCSheetPresentation)(CriteriaOperator.Parse("APCSheetHeader=? AND Products=?", _APCSheetHeaderMaster, _objectSpace.GetObject(_APCSheetByTerritorialPopUpPopUp.ProductsFunding.Products)))
             If _APCSheetPresentation IsNot Nothing Then
                 _APCSheetPresentation.Area += _APCSheetByTerritorial.Area
             Else
@@ -73,7 +73,7 @@ Partial Public Class APCSheetVC
                     ' The year comes from the database server's clock, not the client's, and the
                     ' presentation is dated to the following year.
                     .PresentationYear = GeneralFunction.GetSQLTime(_objectSpace.Session).Year + 1
-                    .Products = _objectSpace.GetObject(CType(_APCSheetByTerritorialPopUpPopUp.ProductsFunding.Products, Products))
+                    .Products = _objectSpace.GetObject(_APCSheetByTerritorialPopUpPopUp.ProductsFunding.Products)
                 End With
             End If
 
@@ -297,7 +297,7 @@ Partial Public Class APCSheetVC
             Dim _APCSheetByProductsCollectionSource As New CollectionSource(_ObjectSpace, GetType(APCSheetByProducts))
             With _APCSheetByProductsCollectionSource
                 .BeginUpdateCriteria()
-                .Criteria.Add("Criteria", CriteriaOperator.Parse("APCSheetHeader=?", _ObjectSpace.GetObject(CType(_APCSheetHeader, APCSheetHeader))))
+                .Criteria.Add("Criteria", CriteriaOperator.Parse("APCSheetHeader=?", _ObjectSpace.GetObject(_APCSheetHeader)))
                 .EndUpdateCriteria()
             End With
             e.View = Application.CreateListView("ProductsFunding_ListView", _APCSheetByProductsCollectionSource, False)
@@ -311,14 +311,14 @@ Partial Public Class APCSheetVC
         Try
             Dim _objectSpace As XPObjectSpace = TryCast(View.ObjectSpace, XPObjectSpace)
             Dim _APCSheetHeader As APCSheetHeader = TryCast(View.SelectedObjects(0), APCSheetHeader)
-            Dim _APCSheetByProducts As APCSheetByProducts = TryCast(CType(e.PopupWindow, Frame).View.SelectedObjects(0), APCSheetByProducts)
+            Dim _APCSheetByProducts As APCSheetByProducts = TryCast(e.PopupWindow.View.SelectedObjects(0), APCSheetByProducts)
             Dim _RDReviewSheet As ReportData = _APCSheetHeader.APCParameters.ReportDataReviewSheet
             If _RDReviewSheet Is Nothing Then Throw New Exception("*Nincs beállítva nyomtatvány!" & vbNewLine _
             & "A folyamat megszakadt!")
 
             ' The review report is filtered to the Oids of the parcels in financing with the
             ' chosen product.
-            Dim _APCSheetByTerritorialCollectionInvolved As New XPCollection(Of APCSheetByTerritorial)(_objectSpace.Session, CriteriaOperator.Parse("APCSheetHeader=? AND Products=? AND Involved=True", _APCSheetHeader, _objectSpace.GetObject(CType(_APCSheetByProducts.Products, Products))))
+            Dim _APCSheetByTerritorialCollectionInvolved As New XPCollection(Of APCSheetByTerritorial)(_objectSpace.Session, CriteriaOperator.Parse("APCSheetHeader=? AND Products=? AND Involved=True", _APCSheetHeader, _objectSpace.GetObject(_APCSheetByProducts.Products)))
             Dim _arrayList As New ArrayList
             For Each _APCSheetByTerritorial As APCSheetByTerritorial In _APCSheetByTerritorialCollectionInvolved
                 _arrayList.Add(_APCSheetByTerritorial.Oid)

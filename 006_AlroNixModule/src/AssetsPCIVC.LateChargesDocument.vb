@@ -95,8 +95,8 @@ Partial Public Class AssetsPCIVC
 
         If headerid Is Nothing Then Exit Sub
 
-        If CType(e.PopupWindow, Frame).View.SelectedObjects.Count > 0 Then
-            For Each customers In CType(e.PopupWindow, Frame).View.SelectedObjects
+        If e.PopupWindow.View.SelectedObjects.Count > 0 Then
+            For Each customers In e.PopupWindow.View.SelectedObjects
                 newCustomersFrom = New AssetsPCICustomersFrom(ns2)
                 ' XPO objects cannot be assigned across sessions, so the header and the
                 ' customer group are reloaded by key into ns2.
@@ -138,7 +138,7 @@ Partial Public Class AssetsPCIVC
         os = Application.CreateObjectSpace
         ' The popup object supplies DateCreated. It is used as the creation, execution and
         ' payment date, and its year picks the accounts.
-        psng = TryCast(CType(e.PopupWindow, Frame).View.SelectedObjects(0), LateChargesPopup)
+        psng = TryCast(e.PopupWindow.View.SelectedObjects(0), LateChargesPopup)
         os1 = New UnitOfWork(os.Session.DataLayer)
 
         RaiseEvent InitWork(1, 1, View.SelectedObjects.Count)

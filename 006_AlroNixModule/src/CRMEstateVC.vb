@@ -256,7 +256,7 @@ Partial Public Class CRMEstateVC
     End Sub
     Private Sub aCreateImmovablesReservation_Execute(sender As Object, e As DevExpress.ExpressApp.Actions.PopupWindowShowActionExecuteEventArgs) Handles aCreateImmovablesReservation.Execute
         Dim xx As XPObjectSpace = TryCast(View.ObjectSpace, XPObjectSpace)
-        Dim xx_Popup As CRMEstate_Leads_Immovables_Reservation_Popup = TryCast(CType(e.PopupWindow, DevExpress.ExpressApp.Frame).View.SelectedObjects(0), CRMEstate_Leads_Immovables_Reservation_Popup)
+        Dim xx_Popup As CRMEstate_Leads_Immovables_Reservation_Popup = TryCast(e.PopupWindow.View.SelectedObjects(0), CRMEstate_Leads_Immovables_Reservation_Popup)
         Dim immo_res As CRMEstate_Leads_Immovables_Reservation = DirectCast(xx.CreateObject(GetType(CRMEstate_Leads_Immovables_Reservation)), CRMEstate_Leads_Immovables_Reservation)
 
         Dim xxx As CRMEstate_Leads_Immovables_Reservation
@@ -765,7 +765,7 @@ Partial Public Class CRMEstateVC
         Try
             Dim xpos As XPObjectSpace = DirectCast(View.ObjectSpace, XPObjectSpace)
             Dim cri_leads As CRMEstate_Opportunity = TryCast(View.SelectedObjects(0), CRMEstate_Opportunity)
-            Dim xxx As ContractTemplate = TryCast(CType(e.PopupWindow, DevExpress.ExpressApp.Frame).View.SelectedObjects(0), ContractTemplate)
+            Dim xxx As ContractTemplate = TryCast(e.PopupWindow.View.SelectedObjects(0), ContractTemplate)
             Dim lpe = DirectCast(TryCast(View, DevExpress.ExpressApp.DetailView).FindItem("CRMEstate_Opportunity_Immovables"), Editors.ListPropertyEditor)
             Dim months As Long
             Dim contract_header As Contracts
@@ -864,7 +864,7 @@ Partial Public Class CRMEstateVC
             ' above 2,147,483,647 throws an OverflowException, which the Catch below shows as a
             ' message.
             Dim xs1, xs2 As Integer
-            Dim xxx As ContractTemplate = xpos.GetObjectByKey(Of ContractTemplate)(TryCast(CType(e.PopupWindow, DevExpress.ExpressApp.Frame).View.SelectedObjects(0), ContractTemplate).Oid)
+            Dim xxx As ContractTemplate = xpos.GetObjectByKey(Of ContractTemplate)(TryCast(e.PopupWindow.View.SelectedObjects(0), ContractTemplate).Oid)
 
             ' This first loop only validates. No contract is created until every selected
             ' immovable passes, so a failure leaves nothing half built.

@@ -224,7 +224,7 @@ Partial Public Class ContractProduct_VC
         obj_ConProdRows.ContractProductHeader = obj_CurObj
         ' The view must be a DetailView; any other view gives Nothing here. Focus moves to the
         ' product editor, ready for the next entry.
-        Dim row_Products As ViewItem = CType(TryCast(View, DetailView), CompositeView).FindItem("row_Products")
+        Dim row_Products As ViewItem = TryCast(View, DetailView).FindItem("row_Products")
         If row_Products IsNot Nothing Then
             Dim _focus = row_Products.Control
             _focus.Focus()
@@ -269,7 +269,7 @@ Partial Public Class ContractProduct_VC
     Private Sub aTotableD_ConProd_Payabels_Execute(sender As Object, e As SimpleActionExecuteEventArgs) Handles aTotableD_ConProd_Payabels.Execute
         Dim os As XPObjectSpace = View.ObjectSpace
         Dim obj_CurObj As ContractProductHeader = View.SelectedObjects(0)
-        Dim obj_ListPropertyEditor As ListPropertyEditor = CType(TryCast(View, DetailView), CompositeView).FindItem("ContractProductRows")
+        Dim obj_ListPropertyEditor As ListPropertyEditor = TryCast(View, DetailView).FindItem("ContractProductRows")
         For Each obj_SelectedObj As ContractProductRows In obj_ListPropertyEditor.ListView.SelectedObjects
             Dim obj_ConProdRowsEvent As ContractProductRowsEvent = os.CreateObject(Of ContractProductRowsEvent)()
             obj_ConProdRowsEvent.ContractProductRowsIn = obj_SelectedObj
@@ -287,7 +287,7 @@ Partial Public Class ContractProduct_VC
     Private Sub aBackToRowEdit_ConProd_Payabels_Execute(sender As Object, e As SimpleActionExecuteEventArgs) Handles aBackToRowEdit_ConProd_Payabels.Execute
         Dim os As XPObjectSpace = TryCast(View.ObjectSpace, XPObjectSpace)
         Dim obj_CurObj As ContractProductHeader = View.SelectedObjects(0)
-        Dim obj_ListPropertyEditor As ListPropertyEditor = CType(TryCast(View, DetailView), CompositeView).FindItem("ContractProductRows")
+        Dim obj_ListPropertyEditor As ListPropertyEditor = TryCast(View, DetailView).FindItem("ContractProductRows")
         If obj_ListPropertyEditor.ListView.SelectedObjects.Count > 0 Then
             Dim obj_SelectedRow As ContractProductRows = obj_ListPropertyEditor.ListView.SelectedObjects(0)
             obj_CurObj.row_Products = obj_SelectedRow.Products
@@ -312,7 +312,7 @@ Partial Public Class ContractProduct_VC
         ' The purchased row is fetched again into this view's object space so that the QTT_Out
         ' change is saved by its CommitChanges.
         Dim obj_Contracts As ContractProductRows = os.FindObject(Of ContractProductRows)(CriteriaOperator.Parse("Oid=?", obj_CurObj.row_ContractProductRows.Oid))
-        Dim obj_ListPropertyEditor As ListPropertyEditor = CType(TryCast(View, DetailView), CompositeView).FindItem("ContractProductRows")
+        Dim obj_ListPropertyEditor As ListPropertyEditor = TryCast(View, DetailView).FindItem("ContractProductRows")
 
         Dim obj_ConProdRowsCollection As XPCollection = obj_ListPropertyEditor.ListView.ObjectSpace.CreateCollection(GetType(ContractProductRows), CriteriaOperator.Parse("ContractProductHeader=?", obj_CurObj))
         Dim obj_SelectedRow As ContractProductRows
@@ -365,7 +365,7 @@ Partial Public Class ContractProduct_VC
             Dim obj_ConProdRowsInOut As ContractProductRowsInOut = os.CreateObject(Of ContractProductRowsInOut)()
             Dim obj_ConProdRowsEvent As ContractProductRowsEvent = os.CreateObject(Of ContractProductRowsEvent)()
 
-            Dim row_Products As ViewItem = CType(TryCast(View, DetailView), CompositeView).FindItem("row_Products")
+            Dim row_Products As ViewItem = TryCast(View, DetailView).FindItem("row_Products")
             If row_Products IsNot Nothing Then
                 Dim _focus = row_Products.Control
                 If _focus IsNot Nothing Then
@@ -416,7 +416,7 @@ Partial Public Class ContractProduct_VC
     Private Sub aBackToRowEdit_ConProd_Receivables_Execute(sender As Object, e As SimpleActionExecuteEventArgs) Handles aBackToRowEdit_ConProd_Receivables.Execute
         Dim os As XPObjectSpace = TryCast(View.ObjectSpace, XPObjectSpace)
         Dim obj_CurObj As ContractProductHeader = View.SelectedObjects(0)
-        Dim obj_ListPropertyEditor As ListPropertyEditor = CType(TryCast(View, DetailView), CompositeView).FindItem("ContractProductRows")
+        Dim obj_ListPropertyEditor As ListPropertyEditor = TryCast(View, DetailView).FindItem("ContractProductRows")
         If obj_ListPropertyEditor.ListView.SelectedObjects.Count > 0 Then
             Dim obj_SelectedRow As ContractProductRows = obj_ListPropertyEditor.ListView.SelectedObjects(0)
             obj_CurObj.row_Products = obj_SelectedRow.Products
@@ -593,7 +593,7 @@ Partial Public Class ContractProduct_VC
     ''' the selected sold row are added to it by hand.
     ''' </summary>
     Private Sub aTotableD_ConProd_Receivables_CustomizePopupWindowParams(sender As Object, e As CustomizePopupWindowParamsEventArgs) Handles aTotableD_ConProd_Receivables.CustomizePopupWindowParams
-        Dim obj_ListPropertyEditor As ListPropertyEditor = CType(TryCast(View, DetailView), CompositeView).FindItem("ContractProductRows")
+        Dim obj_ListPropertyEditor As ListPropertyEditor = TryCast(View, DetailView).FindItem("ContractProductRows")
 
         If obj_ListPropertyEditor.ListView.SelectedObjects.Count > 0 Then
             Dim os2 As XPObjectSpace = Application.CreateObjectSpace
@@ -628,7 +628,7 @@ Partial Public Class ContractProduct_VC
         If e.PopupWindow.View.SelectedObjects.Count > 0 Then
             Dim os As XPObjectSpace = View.ObjectSpace
             Dim obj_CurObj As ContractProductHeader = TryCast(View.SelectedObjects(0), ContractProductHeader)
-            Dim obj_ListPropertyEditor As ListPropertyEditor = CType(TryCast(View, DetailView), CompositeView).FindItem("ContractProductRows")
+            Dim obj_ListPropertyEditor As ListPropertyEditor = TryCast(View, DetailView).FindItem("ContractProductRows")
 
             Dim obj_SelectedRow As ContractProductRows = obj_ListPropertyEditor.ListView.SelectedObjects(0)
 

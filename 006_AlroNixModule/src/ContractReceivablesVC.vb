@@ -165,7 +165,7 @@ Partial Public Class ContractReceivablesVC
 
         ' Validation is off while part-built headers are committed one by one, and back on after
         ' the last commit.
-        CType(Frame.GetController(Of Validation.PersistenceValidationController), Controller).Active.SetItemValue("", False)
+        Frame.GetController(Of Validation.PersistenceValidationController).Active.SetItemValue("", False)
         _InvoiceHeaderCreated.Clear()
 
 
@@ -342,7 +342,7 @@ Partial Public Class ContractReceivablesVC
         _noselect = False
         ' Previews every header made in this run.
         PrintSelectedInvoices()
-        CType(Frame.GetController(Of Validation.PersistenceValidationController), Controller).Active.SetItemValue("", True)
+        Frame.GetController(Of Validation.PersistenceValidationController).Active.SetItemValue("", True)
         Exit Sub
 
 ErrHand:
@@ -352,7 +352,7 @@ ErrHand:
         If (Err.Number()) = 13 Then
             Resume Next
         End If
-        CType(Frame.GetController(Of Validation.PersistenceValidationController), Controller).Active.SetItemValue("", True)
+        Frame.GetController(Of Validation.PersistenceValidationController).Active.SetItemValue("", True)
         Err.Raise(Err.Number, Err.Source, Err.Description)
 
     End Sub

@@ -241,7 +241,7 @@ Partial Public Class ContractRowsVC
                 End If
                 ' The list is refreshed whether or not the edit was applied, but only when the
                 ' refresh action is enabled.
-                If CType(Frame.GetController(Of RefreshController).RefreshAction, SimpleAction).Enabled = True Then
+                If Frame.GetController(Of RefreshController).RefreshAction.Enabled = True Then
                     Frame.GetController(Of RefreshController).RefreshAction.DoExecute()
                 End If
 

@@ -126,7 +126,7 @@ Partial Public Class ContractsVC
             cs = CType(lv.CollectionSource, PropertyCollectionSource)
             ' csChangE is Nothing when the master object is not yet set or is not a Contracts. In
             ' that case the technical-template lockdown is skipped at activation.
-            Dim csChangE As Contracts = TryCast(TryCast(TryCast(TryCast(View, ListView), ListView).CollectionSource, PropertyCollectionSource).MasterObject, Contracts)
+            Dim csChangE As Contracts = TryCast(TryCast(TryCast(View, ListView).CollectionSource, PropertyCollectionSource).MasterObject, Contracts)
             If csChangE IsNot Nothing Then
                 If csChangE.ContractTemplate IsNot Nothing Then
                     ' For technical templates, opening rows is also blocked through

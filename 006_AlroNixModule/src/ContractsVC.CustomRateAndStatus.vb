@@ -213,7 +213,7 @@ Partial Public Class ContractsVC
             newinvoice.CurrencyName = _selectionXP(i).CurrencyName
 
             Do
-                InvRow = CType(dataos.CreateObject(Of InvoiceRows)(), InvoiceRows)
+                InvRow = dataos.CreateObject(Of InvoiceRows)()
                 InvRow.Description = _selectionXP(i).Description
                 InvRow.QTT = _selectionXP(i).QTT
                 InvRow.QualityOption = _selectionXP(i).QualityOption

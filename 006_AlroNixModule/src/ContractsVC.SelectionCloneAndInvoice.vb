@@ -416,7 +416,7 @@ Partial Public Class ContractsVC
                 ' 12.5 × 385.123 = 4814.0375 becomes 4814.04. HUF rows keep their stored HUF
                 ' price.
                 If WholeLandanexInvoiceHeader.CurrencyName.ShortName <> "HUF" Then
-                    inv.ListPriceHUF = Math.Round(SelectedObjectsAdvance(i).NettoPriceDEV * CType(aModel, ContractsRowsToInvoice).CurrencyRate, 2, MidpointRounding.AwayFromZero)
+                    inv.ListPriceHUF = Math.Round(SelectedObjectsAdvance(i).NettoPriceDEV * aModel.CurrencyRate, 2, MidpointRounding.AwayFromZero)
                 Else
                     inv.ListPriceHUF = SelectedObjectsAdvance(i).NettoPriceHUF
                 End If
@@ -438,8 +438,8 @@ Partial Public Class ContractsVC
                 ' Parties are compared by reference (Is), so rows match only when they point at
                 ' the same persistent object in this session. Equal names on different objects
                 ' still start a new header.
-                egyezik = (CType(SelectedObjectsAdvance(i - 1).Contracts.CustomersFrom Is SelectedObjectsAdvance(i).Contracts.CustomersFrom, Boolean) And CType(SelectedObjectsAdvance(i - 1).Contracts.Customers Is SelectedObjectsAdvance(i).Contracts.Customers, Boolean))
-            Loop While egyezik And CType(SelectedObjectsAdvance(i - 1).DateExecution.Date = SelectedObjectsAdvance(i).DateExecution.Date, Boolean) And CType(SelectedObjectsAdvance(i - 1).CurrencyName Is SelectedObjectsAdvance(i).CurrencyName, Boolean) And CType(SelectedObjectsAdvance(i - 1).PaymentOption Is SelectedObjectsAdvance(i).PaymentOption, Boolean)
+                egyezik = (SelectedObjectsAdvance(i - 1).Contracts.CustomersFrom Is SelectedObjectsAdvance(i).Contracts.CustomersFrom And SelectedObjectsAdvance(i - 1).Contracts.Customers Is SelectedObjectsAdvance(i).Contracts.Customers)
+            Loop While egyezik And SelectedObjectsAdvance(i - 1).DateExecution.Date = SelectedObjectsAdvance(i).DateExecution.Date And SelectedObjectsAdvance(i - 1).CurrencyName Is SelectedObjectsAdvance(i).CurrencyName And SelectedObjectsAdvance(i - 1).PaymentOption Is SelectedObjectsAdvance(i).PaymentOption
 
 
             WholeLandanexInvoiceHeader.Save()

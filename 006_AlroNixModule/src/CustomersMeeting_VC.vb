@@ -23,14 +23,14 @@ Partial Public Class CustomersMeeting_VC
         ' In a meeting's attachment list, link/unlink and clone are switched off.
         ' OnDeactivated switches them back on with the same empty key.
         If View.Id = "CustomersMeeting_CustomersMeetingDocuments_ListView" Then
-            CType(Frame.GetController(Of DevExpress.ExpressApp.SystemModule.LinkUnlinkController), DevExpress.ExpressApp.SystemModule.LinkUnlinkController).Active.SetItemValue("", False)
-            CType(Frame.GetController(Of DevExpress.ExpressApp.CloneObject.CloneObjectViewController), DevExpress.ExpressApp.CloneObject.CloneObjectViewController).Active.SetItemValue("", False)
+            Frame.GetController(Of DevExpress.ExpressApp.SystemModule.LinkUnlinkController).Active.SetItemValue("", False)
+            Frame.GetController(Of DevExpress.ExpressApp.CloneObject.CloneObjectViewController).Active.SetItemValue("", False)
         End If
 
         ' The support list shows only meetings of the customer that the current user's contact
         ' belongs to.
         If View.Id = "CustomersMeeting_ListView_Support" Then
-            CType(Frame.GetController(Of DevExpress.ExpressApp.CloneObject.CloneObjectViewController), DevExpress.ExpressApp.CloneObject.CloneObjectViewController).Active.SetItemValue("", False)
+            Frame.GetController(Of DevExpress.ExpressApp.CloneObject.CloneObjectViewController).Active.SetItemValue("", False)
             Dim os As XPObjectSpace = TryCast(View.ObjectSpace, XPObjectSpace)
 
             Dim CurrentUser As User = TryCast(SecuritySystem.CurrentUser, User)
@@ -53,7 +53,7 @@ Partial Public Class CustomersMeeting_VC
         ' current user's customer. For example, two contacts build "UserCreated.Oid
         ' in('<oid1>','<oid2>')".
         If View.Id = "CustomersMeeting_ListView_Subcontractor" Then
-            CType(Frame.GetController(Of DevExpress.ExpressApp.CloneObject.CloneObjectViewController), DevExpress.ExpressApp.CloneObject.CloneObjectViewController).Active.SetItemValue("", False)
+            Frame.GetController(Of DevExpress.ExpressApp.CloneObject.CloneObjectViewController).Active.SetItemValue("", False)
             Dim os As XPObjectSpace = TryCast(View.ObjectSpace, XPObjectSpace)
 
             Dim CurrentUser As User = TryCast(SecuritySystem.CurrentUser, User)
@@ -77,7 +77,7 @@ Partial Public Class CustomersMeeting_VC
         End If
 
         If View.Id = "CustomersMeeting_DetailView_Subcontractor" Then
-            CType(Frame.GetController(Of DevExpress.ExpressApp.CloneObject.CloneObjectViewController), DevExpress.ExpressApp.CloneObject.CloneObjectViewController).Active.SetItemValue("", False)
+            Frame.GetController(Of DevExpress.ExpressApp.CloneObject.CloneObjectViewController).Active.SetItemValue("", False)
         End If
 
         ' Locks an existing meeting opened after its creation day. The creation date is
@@ -120,20 +120,20 @@ Partial Public Class CustomersMeeting_VC
         ' Switches back on the controllers disabled in OnActivated for the same view IDs, so
         ' later views in this frame have them again.
         If View.Id = "CustomersMeeting_CustomersMeetingDocuments_ListView" Then
-            CType(Frame.GetController(Of DevExpress.ExpressApp.SystemModule.LinkUnlinkController), DevExpress.ExpressApp.SystemModule.LinkUnlinkController).Active.SetItemValue("", True)
-            CType(Frame.GetController(Of DevExpress.ExpressApp.CloneObject.CloneObjectViewController), DevExpress.ExpressApp.CloneObject.CloneObjectViewController).Active.SetItemValue("", True)
+            Frame.GetController(Of DevExpress.ExpressApp.SystemModule.LinkUnlinkController).Active.SetItemValue("", True)
+            Frame.GetController(Of DevExpress.ExpressApp.CloneObject.CloneObjectViewController).Active.SetItemValue("", True)
         End If
 
         If View.Id = "CustomersMeeting_ListView_Support" Then
-            CType(Frame.GetController(Of DevExpress.ExpressApp.CloneObject.CloneObjectViewController), DevExpress.ExpressApp.CloneObject.CloneObjectViewController).Active.SetItemValue("", True)
+            Frame.GetController(Of DevExpress.ExpressApp.CloneObject.CloneObjectViewController).Active.SetItemValue("", True)
         End If
 
         If View.Id = "CustomersMeeting_ListView_Subcontractor" Then
-            CType(Frame.GetController(Of DevExpress.ExpressApp.CloneObject.CloneObjectViewController), DevExpress.ExpressApp.CloneObject.CloneObjectViewController).Active.SetItemValue("", True)
+            Frame.GetController(Of DevExpress.ExpressApp.CloneObject.CloneObjectViewController).Active.SetItemValue("", True)
         End If
 
         If View.Id = "CustomersMeeting_DetailView_Subcontractor" Then
-            CType(Frame.GetController(Of DevExpress.ExpressApp.CloneObject.CloneObjectViewController), DevExpress.ExpressApp.CloneObject.CloneObjectViewController).Active.SetItemValue("", True)
+            Frame.GetController(Of DevExpress.ExpressApp.CloneObject.CloneObjectViewController).Active.SetItemValue("", True)
         End If
     End Sub
 

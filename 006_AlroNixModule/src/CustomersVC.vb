@@ -655,7 +655,7 @@ Public Class CustomersVC
     Private Sub aCustomersFileAttachment_ChangeGroup_Execute(sender As Object, e As PopupWindowShowActionExecuteEventArgs) Handles aCustomersFileAttachment_ChangeGroup.Execute
         Try
             Dim _ObjectSpace As XPObjectSpace = CType(View.ObjectSpace, XPObjectSpace)
-            Dim _ChangeFileAttachment_PopUp As ChangeFileAttachment_PopUp = TryCast(CType(e.PopupWindow, Frame).View.SelectedObjects(0), ChangeFileAttachment_PopUp)
+            Dim _ChangeFileAttachment_PopUp As ChangeFileAttachment_PopUp = TryCast(e.PopupWindow.View.SelectedObjects(0), ChangeFileAttachment_PopUp)
 
             For Each _Obj As CustomersFileAttachment In View.SelectedObjects
                 If _ChangeFileAttachment_PopUp.ChangeStatus Then
@@ -716,7 +716,7 @@ Public Class CustomersVC
             Frame.GetController(Of PersistenceValidationController).Active.SetItemValue("", False)
 
             Dim _ObjectSpace As XPObjectSpace = CType(Application.CreateObjectSpace(), XPObjectSpace)
-            Dim _CustomersMergePopup As CustomersMergePopup = CType(CType(e.PopupWindow, Frame).View.SelectedObjects(0), CustomersMergePopup)
+            Dim _CustomersMergePopup As CustomersMergePopup = CType(e.PopupWindow.View.SelectedObjects(0), CustomersMergePopup)
 
             For Each _Obj As Customers In _CustomersMergePopup.Customers
 
@@ -946,7 +946,7 @@ Public Class CustomersVC
             Dim _SupplierMarkInfo As String = ""
 
             RaiseEvent InitWork(1, 1, View.SelectedObjects.Count)
-            For Each _Customers_Selected In CType(e.PopupWindow, Frame).View.SelectedObjects
+            For Each _Customers_Selected In e.PopupWindow.View.SelectedObjects
                 ' The popup lists objects from another object space; GetObject brings each one
                 ' into the view's space before it is read.
                 _Customers_Selected = _ObjectSpace.GetObject(Of Customers)(_Customers_Selected)
@@ -1129,7 +1129,7 @@ Public Class CustomersVC
     ''' </summary>
     Private Sub aCustomers_ChangeCustomers_Execute(sender As Object, e As PopupWindowShowActionExecuteEventArgs) Handles aCustomers_ChangeCustomers.Execute
         Dim _ObjectSpace As XPObjectSpace = TryCast(View.ObjectSpace, XPObjectSpace)
-        Dim _Customers_Change_PopUP As Customers_Change_PopUP = CType(_ObjectSpace.GetObject(CType(CType(e.PopupWindow, Frame).View.SelectedObjects(0), Object)), Customers_Change_PopUP)
+        Dim _Customers_Change_PopUP As Customers_Change_PopUP = CType(_ObjectSpace.GetObject(e.PopupWindow.View.SelectedObjects(0)), Customers_Change_PopUP)
 
         RaiseEvent InitWork(1, 1, View.SelectedObjects.Count)
         For Each _Customers As Customers In View.SelectedObjects
