@@ -241,16 +241,16 @@ Partial Public Class APCSheetVC
             _APCSheetHeader.EconomyAreaOwner = 0
             ' OwnerState 0 counts as owned area, and 1 or 2 count as rented area. Rows with any
             ' other state are in neither total.
-            Dim _ErGdMAgTERueletekcollectionOwner As New XPCollection(Of APCSheetByTerritorial)(_objectSpace.Session, CriteriaOperator.Parse("APCSheetHeader=? AND OwnerState=0", _APCSheetHeader))
-            If _ErGdMAgTERueletekcollectionOwner.Count > 0 Then
-                For Each _APCSheetByTerritorial As APCSheetByTerritorial In _ErGdMAgTERueletekcollectionOwner
+            Dim _APCSheetByTerritorialCollectionOwner As New XPCollection(Of APCSheetByTerritorial)(_objectSpace.Session, CriteriaOperator.Parse("APCSheetHeader=? AND OwnerState=0", _APCSheetHeader))
+            If _APCSheetByTerritorialCollectionOwner.Count > 0 Then
+                For Each _APCSheetByTerritorial As APCSheetByTerritorial In _APCSheetByTerritorialCollectionOwner
                     _APCSheetHeader.EconomyAreaOwner += _APCSheetByTerritorial.Area
                 Next _APCSheetByTerritorial
             End If
             _APCSheetHeader.EconomyAreaRent = 0
-            Dim _ErGdMAgTERueletekcollectionRent As New XPCollection(Of APCSheetByTerritorial)(_objectSpace.Session, CriteriaOperator.Parse("APCSheetHeader=? AND (OwnerState=1 OR OwnerState=2)", _APCSheetHeader))
-            If _ErGdMAgTERueletekcollectionRent.Count > 0 Then
-                For Each _APCSheetByTerritorial As APCSheetByTerritorial In _ErGdMAgTERueletekcollectionRent
+            Dim _APCSheetByTerritorialCollectionRent As New XPCollection(Of APCSheetByTerritorial)(_objectSpace.Session, CriteriaOperator.Parse("APCSheetHeader=? AND (OwnerState=1 OR OwnerState=2)", _APCSheetHeader))
+            If _APCSheetByTerritorialCollectionRent.Count > 0 Then
+                For Each _APCSheetByTerritorial As APCSheetByTerritorial In _APCSheetByTerritorialCollectionRent
                     _APCSheetHeader.EconomyAreaRent += _APCSheetByTerritorial.Area
                 Next _APCSheetByTerritorial
             End If

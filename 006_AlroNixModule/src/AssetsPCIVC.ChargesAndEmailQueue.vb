@@ -203,9 +203,9 @@ Partial Public Class AssetsPCIVC
             csRead.EndUpdateCriteria()
             csRead.Sorting.Clear()
             csRead.Sorting.Add(New SortProperty("Customers", DevExpress.Xpo.DB.SortingDirection.Descending))
-            Dim norTerCrea As New EMailSendQueueHeader(os.Session)
-            norTerCrea.EmailSendQueueParameters = xpcAssetsHandlingParam(0).EMailSendQueueParameters
-            norTerCrea.ShortName = "Kinnlévőség kezelés automatikius e-mail"
+            Dim emailQueueHeader As New EMailSendQueueHeader(os.Session)
+            emailQueueHeader.EmailSendQueueParameters = xpcAssetsHandlingParam(0).EMailSendQueueParameters
+            emailQueueHeader.ShortName = "Kinnlévőség kezelés automatikius e-mail"
             ' The header is saved before the loop. If a later row throws, the header stays stored
             ' even though the rows are not committed at 272.
             os.CommitChanges()
@@ -248,7 +248,7 @@ Partial Public Class AssetsPCIVC
 
                     If IO.File.Exists(strFileName) Then
                         Dim newEMailSendQueueRow As New EMailSendQueueRows(os.Session)
-                        newEMailSendQueueRow.EMailSendQueueHeader = norTerCrea
+                        newEMailSendQueueRow.EMailSendQueueHeader = emailQueueHeader
 
                         ' A contact marked as responsible for the customer takes precedence over
                         ' the customer's own e-mail address.
@@ -259,8 +259,8 @@ Partial Public Class AssetsPCIVC
                             newEMailSendQueueRow.EMailTo = currentItem.Customers.Email
                         End If
 
-                        newEMailSendQueueRow.EMailFrom = norTerCrea.EmailSendQueueParameters.EMailFrom
-                        newEMailSendQueueRow.Subject = norTerCrea.EmailSendQueueParameters.Subject
+                        newEMailSendQueueRow.EMailFrom = emailQueueHeader.EmailSendQueueParameters.EMailFrom
+                        newEMailSendQueueRow.Subject = emailQueueHeader.EmailSendQueueParameters.Subject
                         Dim BalanceOSSZ As Double = 0
                         ' The total covers every listed row of the pair wherever it stands, not
                         ' just the consecutive run. For example, rows of 1000, 2500 and 500 give
@@ -274,7 +274,7 @@ Partial Public Class AssetsPCIVC
 
                         ' The parameter template gets the customer name as {0}, the header's
                         ' creation value as {1} and the summed balance as {2}.
-                        newEMailSendQueueRow.HTMLBody = String.Format(norTerCrea.EmailSendQueueParameters.HTMLBody, currentItem.Customers.FullName, norTerCrea.ObjectCreated, BalanceOSSZ)
+                        newEMailSendQueueRow.HTMLBody = String.Format(emailQueueHeader.EmailSendQueueParameters.HTMLBody, currentItem.Customers.FullName, emailQueueHeader.ObjectCreated, BalanceOSSZ)
 
                         BalanceOSSZ = 0
                         newEMailSendQueueRow.FileAttachments1 = New DevExpress.Persistent.BaseImpl.FileData(os.Session)
@@ -296,7 +296,7 @@ Partial Public Class AssetsPCIVC
                 Else
                     ' Points this row at the e-mail created last for the header, which is the one
                     ' built for the previous row of the same pair.
-                    currentItem.EMailSendQueueRows = norTerCrea.EMailSendQueueRows(norTerCrea.EMailSendQueueRows.Count - 1)
+                    currentItem.EMailSendQueueRows = emailQueueHeader.EMailSendQueueRows(emailQueueHeader.EMailSendQueueRows.Count - 1)
                     RaiseEvent DoWork()
                 End If
                 strCustomers = currentItem.Customers.Oid.ToString
@@ -308,7 +308,7 @@ Partial Public Class AssetsPCIVC
             Next
             os.CommitChanges()
             Dim l_xpObjectSpace As XPObjectSpace = CType(Application.CreateObjectSpace, XPObjectSpace)
-            e.ShowViewParameters.CreatedView = Application.CreateDetailView(l_xpObjectSpace, "EMailSendQueueHeader_DetailView", False, l_xpObjectSpace.GetObject(Of EMailSendQueueHeader)(norTerCrea))
+            e.ShowViewParameters.CreatedView = Application.CreateDetailView(l_xpObjectSpace, "EMailSendQueueHeader_DetailView", False, l_xpObjectSpace.GetObject(Of EMailSendQueueHeader)(emailQueueHeader))
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.Critical, String.Format(CaptionHelper.GetLocalizedText("Exceptions\AlroNixExceptions", "MsgBoxCheckItAgain")))
         Finally

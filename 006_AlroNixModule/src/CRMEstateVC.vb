@@ -172,8 +172,8 @@ Partial Public Class CRMEstateVC
     Private Sub aCreateOpportunitySold_Execute(sender As Object, e As DevExpress.ExpressApp.Actions.SimpleActionExecuteEventArgs) Handles aCreateOpportunitySold.Execute
         Try
             Dim os As XPObjectSpace = TryCast(View.ObjectSpace, XPObjectSpace)
-            Dim xx As CRMEstate_Leads = TryCast(View.SelectedObjects(0), CRMEstate_Leads)
-            Dim xxx As CRMEstate_Opportunity = Nothing
+            Dim lead As CRMEstate_Leads = TryCast(View.SelectedObjects(0), CRMEstate_Leads)
+            Dim opportunity As CRMEstate_Opportunity = Nothing
             Dim nincs_ilyen As Boolean = False
             Dim strStorno As String = ""
             Dim lpe = DirectCast(TryCast(View, DevExpress.ExpressApp.DetailView).FindItem("CRMEstate_Leads_Immovables"), Editors.ListPropertyEditor)
@@ -186,25 +186,25 @@ Partial Public Class CRMEstateVC
             ' the previous one. Consecutive items with the same Oid share one opportunity.
             For Each obj As CRMEstate_Leads_Immovables In lpe.ListView.SelectedObjects
                 If old_cri Is Nothing Then
-                    xxx = os.CreateObject(Of CRMEstate_Opportunity)
-                    xxx.OpportunityType = eOpportunityType.eSold
-                    xxx.CRMEstate_Leads = xx
-                    xxx.HRPerson = xx.HRPerson
-                    xxx.ObjectCreated = GeneralFunction.GetSQLTime(os.Session)
+                    opportunity = os.CreateObject(Of CRMEstate_Opportunity)
+                    opportunity.OpportunityType = eOpportunityType.eSold
+                    opportunity.CRMEstate_Leads = lead
+                    opportunity.HRPerson = lead.HRPerson
+                    opportunity.ObjectCreated = GeneralFunction.GetSQLTime(os.Session)
                     old_cri = obj
                 Else
                     If old_cri.Oid <> obj.Oid Then
-                        xxx = os.CreateObject(Of CRMEstate_Opportunity)
-                        xxx.OpportunityType = eOpportunityType.eSold
-                        xxx.CRMEstate_Leads = xx
-                        xxx.HRPerson = xx.HRPerson
-                        xxx.ObjectCreated = GeneralFunction.GetSQLTime(os.Session)
+                        opportunity = os.CreateObject(Of CRMEstate_Opportunity)
+                        opportunity.OpportunityType = eOpportunityType.eSold
+                        opportunity.CRMEstate_Leads = lead
+                        opportunity.HRPerson = lead.HRPerson
+                        opportunity.ObjectCreated = GeneralFunction.GetSQLTime(os.Session)
                         old_cri = obj
                     End If
                 End If
-                Dim xxxx As CRMEstate_Opportunity_Immovables = os.CreateObject(Of CRMEstate_Opportunity_Immovables)
-                xxxx.CRMEstate_Opportunity = xxx
-                xxxx.CRMEstate_Leads_Immovables = obj
+                Dim opportunity_immovable As CRMEstate_Opportunity_Immovables = os.CreateObject(Of CRMEstate_Opportunity_Immovables)
+                opportunity_immovable.CRMEstate_Opportunity = opportunity
+                opportunity_immovable.CRMEstate_Leads_Immovables = obj
             Next
             os.CommitChanges()
             View.Refresh()
@@ -222,47 +222,47 @@ Partial Public Class CRMEstateVC
             Dim os As XPObjectSpace = TryCast(View.ObjectSpace, XPObjectSpace)
             Dim lpe = DirectCast(CType(View, DevExpress.ExpressApp.DetailView).FindItem("CRMEstate_Leads_Immovables"), Editors.ListPropertyEditor)
             If lpe.ListView.SelectedObjects.Count = 0 Then Throw New Exception("*A foglaláshoz ki kell választani ingatlant!")
-            Dim xcri As CRMEstate_Leads_Immovables = CType(lpe.ListView.SelectedObjects(0), CRMEstate_Leads_Immovables)
+            Dim lead_immovable As CRMEstate_Leads_Immovables = CType(lpe.ListView.SelectedObjects(0), CRMEstate_Leads_Immovables)
 
-            Dim xxx As CRMEstate_Leads_Immovables_Reservation_Popup = os_Popup.CreateObject(Of CRMEstate_Leads_Immovables_Reservation_Popup)
+            Dim reservation_popup As CRMEstate_Leads_Immovables_Reservation_Popup = os_Popup.CreateObject(Of CRMEstate_Leads_Immovables_Reservation_Popup)
 
             ' Reservations are gathered for the immovable itself, whichever lead they belong to.
-            Dim xpc As DevExpress.Xpo.XPCollection = os_Popup.CreateCollection(GetType(CRMEstate_Leads_Immovables_Reservation), CriteriaOperator.Parse("CRMEstate_Leads_Immovables.Immovables=?", os_Popup.GetObject(xcri.Immovables)))
-            xxx.CRMEstate_Leads_Immovables = os_Popup.GetObject(xcri)
+            Dim xpc As DevExpress.Xpo.XPCollection = os_Popup.CreateCollection(GetType(CRMEstate_Leads_Immovables_Reservation), CriteriaOperator.Parse("CRMEstate_Leads_Immovables.Immovables=?", os_Popup.GetObject(lead_immovable.Immovables)))
+            reservation_popup.CRMEstate_Leads_Immovables = os_Popup.GetObject(lead_immovable)
             If xpc.Count > 0 Then
                 Dim sorting As SortingCollection = New SortingCollection()
                 sorting.Add(New SortProperty("DateFrom", DevExpress.Xpo.DB.SortingDirection.Ascending))
                 xpc.Sorting = sorting
                 For Each xpo As CRMEstate_Leads_Immovables_Reservation In xpc
-                    xxx.CollectionOfReservation.Add(xpo)
+                    reservation_popup.CollectionOfReservation.Add(xpo)
                 Next
                 ' After sorting by DateFrom, the last element is the latest-starting reservation,
                 ' and the proposal starts where it ends. Example: if it ends at noon on day 4, the
                 ' proposal runs from noon on day 4 to noon on day 7 (72 hours).
                 Dim project As CRMEstate_Leads_Immovables_Reservation = CType(xpc(xpc.Count - 1), CRMEstate_Leads_Immovables_Reservation)
-                xxx.DateFrom = project.DateTo
-                xxx.DateTo = xxx.DateFrom.AddHours(72)
+                reservation_popup.DateFrom = project.DateTo
+                reservation_popup.DateTo = reservation_popup.DateFrom.AddHours(72)
             Else
                 ' With no earlier reservation, the proposal starts at the time from GetSQLTime and
                 ' lasts 72 hours.
-                xxx.DateFrom = GeneralFunction.GetSQLTime(os_Popup.Session)
-                xxx.DateTo = xxx.DateFrom.AddHours(72)
+                reservation_popup.DateFrom = GeneralFunction.GetSQLTime(os_Popup.Session)
+                reservation_popup.DateTo = reservation_popup.DateFrom.AddHours(72)
             End If
 
-            e.View = Application.CreateDetailView(os_Popup, "CRMEstate_Leads_Immovables_Reservation_Popup_DetailView", False, xxx)
+            e.View = Application.CreateDetailView(os_Popup, "CRMEstate_Leads_Immovables_Reservation_Popup_DetailView", False, reservation_popup)
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.Critical, String.Format(CaptionHelper.GetLocalizedText("Exceptions\AlroNixExceptions", "MsgBoxCheckItAgain")))
         End Try
     End Sub
     Private Sub aCreateImmovablesReservation_Execute(sender As Object, e As DevExpress.ExpressApp.Actions.PopupWindowShowActionExecuteEventArgs) Handles aCreateImmovablesReservation.Execute
-        Dim xx As XPObjectSpace = TryCast(View.ObjectSpace, XPObjectSpace)
-        Dim xx_Popup As CRMEstate_Leads_Immovables_Reservation_Popup = TryCast(e.PopupWindow.View.SelectedObjects(0), CRMEstate_Leads_Immovables_Reservation_Popup)
-        Dim immo_res As CRMEstate_Leads_Immovables_Reservation = DirectCast(xx.CreateObject(GetType(CRMEstate_Leads_Immovables_Reservation)), CRMEstate_Leads_Immovables_Reservation)
+        Dim os As XPObjectSpace = TryCast(View.ObjectSpace, XPObjectSpace)
+        Dim reservation_popup As CRMEstate_Leads_Immovables_Reservation_Popup = TryCast(e.PopupWindow.View.SelectedObjects(0), CRMEstate_Leads_Immovables_Reservation_Popup)
+        Dim immo_res As CRMEstate_Leads_Immovables_Reservation = DirectCast(os.CreateObject(GetType(CRMEstate_Leads_Immovables_Reservation)), CRMEstate_Leads_Immovables_Reservation)
 
-        Dim xxx As CRMEstate_Leads_Immovables_Reservation
-        Dim dt2 As DateTime = xx_Popup.DateTo
-        Dim dt1 As DateTime = xx_Popup.DateFrom
-        Dim xxy As CRMEstate_Leads_Immovables = xx_Popup.CRMEstate_Leads_Immovables
+        Dim last_reservation As CRMEstate_Leads_Immovables_Reservation
+        Dim dt2 As DateTime = reservation_popup.DateTo
+        Dim dt1 As DateTime = reservation_popup.DateFrom
+        Dim lead_immovable As CRMEstate_Leads_Immovables = reservation_popup.CRMEstate_Leads_Immovables
 
         ' Both ends are moved to 12:00 of their day. Reservations therefore always change over at
         ' noon, and the overlap check works on whole days.
@@ -270,14 +270,14 @@ Partial Public Class CRMEstateVC
         Dim dt1_new As DateTime = New DateTime(dt1.Year, dt1.Month, dt1.Day, 12, 0, 0)
         Dim mehet As Boolean = True
         ' The overlap check runs against the reservations in this lead immovable's own collection.
-        If xxy.CRMEstate_Leads_Immovables_Reservation.Count > 0 Then
-            xxx = xxy.CRMEstate_Leads_Immovables_Reservation(xxy.CRMEstate_Leads_Immovables_Reservation.Count - 1)
+        If lead_immovable.CRMEstate_Leads_Immovables_Reservation.Count > 0 Then
+            last_reservation = lead_immovable.CRMEstate_Leads_Immovables_Reservation(lead_immovable.CRMEstate_Leads_Immovables_Reservation.Count - 1)
             immo_res.DateFrom = dt1_new
             immo_res.DateTo = dt2_new
-            immo_res.CRMEstate_Leads_Immovables = xx.GetObject(xxy)
-            immo_res.ObjectCreated = GeneralFunction.GetSQLTime(xx.Session)
-            immo_res.UserCreated = CType(xx.GetObject(SecuritySystem.CurrentUser), DevExpress.Persistent.BaseImpl.User)
-            For Each foglalas_eleje As CRMEstate_Leads_Immovables_Reservation In xxy.CRMEstate_Leads_Immovables_Reservation
+            immo_res.CRMEstate_Leads_Immovables = os.GetObject(lead_immovable)
+            immo_res.ObjectCreated = GeneralFunction.GetSQLTime(os.Session)
+            immo_res.UserCreated = CType(os.GetObject(SecuritySystem.CurrentUser), DevExpress.Persistent.BaseImpl.User)
+            For Each foglalas_eleje As CRMEstate_Leads_Immovables_Reservation In lead_immovable.CRMEstate_Leads_Immovables_Reservation
                 ' Two reservations overlap when each starts before the other ends. Touching ends
                 ' pass: an existing reservation ending at noon on day 4 and a new one starting at
                 ' noon on day 4 do not clash.
@@ -288,41 +288,41 @@ Partial Public Class CRMEstateVC
             ' This is thrown before Save and CommitChanges, and the refused reservation is taken out
             ' of the view's object space, so a later save of the lead does not store it.
             If Not mehet Then
-                xx.Delete(immo_res)
+                os.Delete(immo_res)
                 Throw New Exception("*Hibás foglalási időtartamot adott meg, valószínű van már foglalás erre az intervallumra!")
             End If
             immo_res.Save()
-            xx.CommitChanges()
+            os.CommitChanges()
             ' The event is raised after the commit, so handlers receive a reservation that is
             ' already persisted.
             RaiseEvent CreateReservationReminder(immo_res)
         Else
             immo_res.DateFrom = dt1_new
             immo_res.DateTo = dt2_new
-            immo_res.CRMEstate_Leads_Immovables = xx.GetObject(xxy)
-            immo_res.ObjectCreated = GeneralFunction.GetSQLTime(xx.Session)
-            immo_res.UserCreated = CType(xx.GetObject(SecuritySystem.CurrentUser), DevExpress.Persistent.BaseImpl.User)
+            immo_res.CRMEstate_Leads_Immovables = os.GetObject(lead_immovable)
+            immo_res.ObjectCreated = GeneralFunction.GetSQLTime(os.Session)
+            immo_res.UserCreated = CType(os.GetObject(SecuritySystem.CurrentUser), DevExpress.Persistent.BaseImpl.User)
             immo_res.Save()
-            xx.CommitChanges()
+            os.CommitChanges()
             RaiseEvent CreateReservationReminder(immo_res)
         End If
         ' The follow-up task goes to the HRPerson linked to the current user. It is saved by a
         ' second commit, so a failure here leaves the reservation already stored.
-        Dim xx_hr As New HRPersonTasks(xx.Session)
-        With xx_hr
-            .AlertPeriod = xx.GetObject(xx_Popup.AlertPeriod)
-            .HRPerson = xx.FindObject(Of HRPerson)(CriteriaOperator.Parse("User=?", xx.GetObject(TryCast(SecuritySystem.CurrentUser, DevExpress.Persistent.BaseImpl.User))))
-            .Subject = xxy.Immovables.DisplayName
+        Dim hr_task As New HRPersonTasks(os.Session)
+        With hr_task
+            .AlertPeriod = os.GetObject(reservation_popup.AlertPeriod)
+            .HRPerson = os.FindObject(Of HRPerson)(CriteriaOperator.Parse("User=?", os.GetObject(TryCast(SecuritySystem.CurrentUser, DevExpress.Persistent.BaseImpl.User))))
+            .Subject = lead_immovable.Immovables.DisplayName
             ' The task uses the popup dates as entered, not the noon-adjusted ones.
-            .StartDate = xx_Popup.DateFrom
-            .DueDate = xx_Popup.DateTo
+            .StartDate = reservation_popup.DateFrom
+            .DueDate = reservation_popup.DateTo
         End With
-        xx.CommitChanges()
+        os.CommitChanges()
     End Sub
     Private Sub aCreateOpportunityRent_Execute(sender As System.Object, e As DevExpress.ExpressApp.Actions.SimpleActionExecuteEventArgs) Handles aCreateOpportunityRent.Execute
         Dim os As XPObjectSpace = TryCast(View.ObjectSpace, XPObjectSpace)
-        Dim xx As CRMEstate_Leads = TryCast(View.SelectedObjects(0), CRMEstate_Leads)
-        Dim xxx As CRMEstate_Opportunity
+        Dim lead As CRMEstate_Leads = TryCast(View.SelectedObjects(0), CRMEstate_Leads)
+        Dim opportunity As CRMEstate_Opportunity
         Dim lis As CRMEstate_Leads_Immovables
         Dim nincs_ilyen As Boolean = False
         Dim strStorno As String = ""
@@ -335,17 +335,17 @@ Partial Public Class CRMEstateVC
             Exit For
         Next
         If nincs_ilyen Then
-            xxx = os.CreateObject(Of CRMEstate_Opportunity)
-            xxx.OpportunityType = eOpportunityType.eRent
-            xxx.CRMEstate_Leads = xx
-            xxx.HRPerson = xx.HRPerson
-            xxx.ObjectCreated = GeneralFunction.GetSQLTime(os.Session)
-            xxx.Save()
+            opportunity = os.CreateObject(Of CRMEstate_Opportunity)
+            opportunity.OpportunityType = eOpportunityType.eRent
+            opportunity.CRMEstate_Leads = lead
+            opportunity.HRPerson = lead.HRPerson
+            opportunity.ObjectCreated = GeneralFunction.GetSQLTime(os.Session)
+            opportunity.Save()
             For Each obj As CRMEstate_Leads_Immovables In lpe.ListView.SelectedObjects
-                Dim xxxx As CRMEstate_Opportunity_Immovables = os.CreateObject(Of CRMEstate_Opportunity_Immovables)
-                xxxx.CRMEstate_Opportunity = xxx
-                xxxx.CRMEstate_Leads_Immovables = obj
-                xxxx.Save()
+                Dim opportunity_immovable As CRMEstate_Opportunity_Immovables = os.CreateObject(Of CRMEstate_Opportunity_Immovables)
+                opportunity_immovable.CRMEstate_Opportunity = opportunity
+                opportunity_immovable.CRMEstate_Leads_Immovables = obj
+                opportunity_immovable.Save()
             Next
             os.CommitChanges()
             View.Refresh()
@@ -365,18 +365,18 @@ Partial Public Class CRMEstateVC
             Dim LV As ListView = TryCast(View, ListView)
             Dim PCS As PropertyCollectionSource = TryCast(LV.CollectionSource, PropertyCollectionSource)
             Dim new_obj As CRMEstate_Opportunity_AdvanceMoney
-            Dim xx As CRMEstate_Opportunity_Immovables = TryCast(PCS.MasterObject, CRMEstate_Opportunity_Immovables)
+            Dim opportunity_immovable As CRMEstate_Opportunity_Immovables = TryCast(PCS.MasterObject, CRMEstate_Opportunity_Immovables)
             new_obj = os_new.CreateObject(Of CRMEstate_Opportunity_AdvanceMoney)
             ' Parameters are looked up by immovable group only. The price-list selection also
             ' filters by owner company.
-            Dim xxx As ImmovablesGroupsParameters = os_new.FindObject(Of ImmovablesGroupsParameters)(CriteriaOperator.Parse("ImmovablesGroups=?", os_new.GetObjectByKey(Of ImmovablesGroups)(xx.CRMEstate_Leads_Immovables.Immovables.ImmovableGroups.Oid)))
-            If xxx Is Nothing Then Throw New Exception("*Nincs ingatlan csoport paraméter a " & xx.CRMEstate_Leads_Immovables.Immovables.ImmovableGroups.ShortName & " céghez!")
+            Dim group_parameters As ImmovablesGroupsParameters = os_new.FindObject(Of ImmovablesGroupsParameters)(CriteriaOperator.Parse("ImmovablesGroups=?", os_new.GetObjectByKey(Of ImmovablesGroups)(opportunity_immovable.CRMEstate_Leads_Immovables.Immovables.ImmovableGroups.Oid)))
+            If group_parameters Is Nothing Then Throw New Exception("*Nincs ingatlan csoport paraméter a " & opportunity_immovable.CRMEstate_Leads_Immovables.Immovables.ImmovableGroups.ShortName & " céghez!")
             ' An immovable whose advance money was already finalised (CanForSale False) cannot get
             ' another one.
-            If Not xx.CRMEstate_Leads_Immovables.Immovables.CanForSale Then Throw New Exception("*A kijelölt ingatlan (" & xx.CRMEstate_Leads_Immovables.Immovables.UniqueObjects.Name & ") már nincs eladható státuszban!")
-            new_obj.CRMEstate_Opportunity_Immovables = os_new.GetObject(xx)
+            If Not opportunity_immovable.CRMEstate_Leads_Immovables.Immovables.CanForSale Then Throw New Exception("*A kijelölt ingatlan (" & opportunity_immovable.CRMEstate_Leads_Immovables.Immovables.UniqueObjects.Name & ") már nincs eladható státuszban!")
+            new_obj.CRMEstate_Opportunity_Immovables = os_new.GetObject(opportunity_immovable)
             new_obj.DateCreated = GeneralFunction.GetSQLTime(os.Session)
-            new_obj.PaymentOption = xxx.PaymentOption
+            new_obj.PaymentOption = group_parameters.PaymentOption
             e.ShowViewParameters.CreatedView = Application.CreateDetailView(os_new, new_obj, True)
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.Critical, String.Format(CaptionHelper.GetLocalizedText("Exceptions\AlroNixExceptions", "MsgBoxCheckItAgain")))
@@ -493,39 +493,39 @@ Partial Public Class CRMEstateVC
         Dim pcs As PropertyCollectionSource = TryCast(lv.CollectionSource, PropertyCollectionSource)
         Dim m As CRMEstate_Leads = TryCast(pcs.MasterObject, CRMEstate_Leads)
         Dim immo As CRMEstate_Leads_Immovables
-        For Each xx As ImmovablesPriceListRowsA In View.SelectedObjects
+        For Each price_row As ImmovablesPriceListRowsA In View.SelectedObjects
             ' A lead gets each immovable only once. A price-list row already attached to this lead
             ' is skipped without a message.
-            Dim xxx As CRMEstate_Leads_Immovables = os.FindObject(Of CRMEstate_Leads_Immovables)(CriteriaOperator.Parse("Immovables=? AND CRMEstate_Leads=?", xx.Apartments, m))
-            If xxx Is Nothing Then
+            Dim lead_immovable As CRMEstate_Leads_Immovables = os.FindObject(Of CRMEstate_Leads_Immovables)(CriteriaOperator.Parse("Immovables=? AND CRMEstate_Leads=?", price_row.Apartments, m))
+            If lead_immovable Is Nothing Then
                 immo = os.CreateObject(Of CRMEstate_Leads_Immovables)
                 immo.CRMEstate_Leads = m
                 ' VAT comes from the group parameters of the owner company. Without them, the VAT
                 ' marked DefaultForBusinnes is used.
-                Dim xpo As ImmovablesGroupsParameters = os.FindObject(Of ImmovablesGroupsParameters)(CriteriaOperator.Parse("ImmovablesGroups=? AND CustomersFrom.Oid=?", xx.Apartments.ImmovableGroups, xx.Apartments.CustomersOwner.Oid))
+                Dim xpo As ImmovablesGroupsParameters = os.FindObject(Of ImmovablesGroupsParameters)(CriteriaOperator.Parse("ImmovablesGroups=? AND CustomersFrom.Oid=?", price_row.Apartments.ImmovableGroups, price_row.Apartments.CustomersOwner.Oid))
                 If Not xpo Is Nothing Then
                     immo.VAT = xpo.VAT
                 Else
                     immo.VAT = os.FindObject(Of VAT)(CriteriaOperator.Parse("DefaultForBusinnes='True'"))
                 End If
-                immo.Immovables = xx.Apartments
+                immo.Immovables = price_row.Apartments
                 immo.AreaPriceDivide = 30 ' Default 30% 
-                immo.AreaListPriceBruttoDEV = xx.AreaListPriceBruttoDEV
-                immo.AreaListPriceBruttoDEVRent = xx.AreaListPriceBruttoDEVRent
-                immo.AreaListPriceBruttoHUF = xx.AreaListPriceBruttoHUF
-                immo.AreaListPriceBruttoHUFRent = xx.AreaListPriceBruttoHUFRent
-                immo.AreaListPriceNettoDEV = xx.AreaListPriceNettoDEV
-                immo.AreaListPriceNettoDEVRent = xx.AreaListPriceNettoDEVRent
-                immo.AreaListPriceNettoHUF = xx.AreaListPriceNettoHUF
-                immo.AreaListPriceNettoHUFRent = xx.AreaListPriceNettoHUFRent
-                immo.ListPriceBruttoDEV = xx.ListPriceBruttoDEV
-                immo.ListPriceBruttoDEVRent = xx.ListPriceBruttoDEVRent
-                immo.ListPriceBruttoHUF = xx.ListPriceBruttoHUF
-                immo.ListPriceBruttoHUFRent = xx.ListPriceBruttoHUFRent
-                immo.ListPriceNettoDEV = xx.ListPriceNettoDEV
-                immo.ListPriceNettoDEVRent = xx.ListPriceNettoDEVRent
-                immo.ListPriceNettoHUF = xx.ListPriceNettoHUF
-                immo.ListPriceNettoHUFRent = xx.ListPriceNettoHUFRent
+                immo.AreaListPriceBruttoDEV = price_row.AreaListPriceBruttoDEV
+                immo.AreaListPriceBruttoDEVRent = price_row.AreaListPriceBruttoDEVRent
+                immo.AreaListPriceBruttoHUF = price_row.AreaListPriceBruttoHUF
+                immo.AreaListPriceBruttoHUFRent = price_row.AreaListPriceBruttoHUFRent
+                immo.AreaListPriceNettoDEV = price_row.AreaListPriceNettoDEV
+                immo.AreaListPriceNettoDEVRent = price_row.AreaListPriceNettoDEVRent
+                immo.AreaListPriceNettoHUF = price_row.AreaListPriceNettoHUF
+                immo.AreaListPriceNettoHUFRent = price_row.AreaListPriceNettoHUFRent
+                immo.ListPriceBruttoDEV = price_row.ListPriceBruttoDEV
+                immo.ListPriceBruttoDEVRent = price_row.ListPriceBruttoDEVRent
+                immo.ListPriceBruttoHUF = price_row.ListPriceBruttoHUF
+                immo.ListPriceBruttoHUFRent = price_row.ListPriceBruttoHUFRent
+                immo.ListPriceNettoDEV = price_row.ListPriceNettoDEV
+                immo.ListPriceNettoDEVRent = price_row.ListPriceNettoDEVRent
+                immo.ListPriceNettoHUF = price_row.ListPriceNettoHUF
+                immo.ListPriceNettoHUFRent = price_row.ListPriceNettoHUFRent
 
                 If Not immo.Immovables Is Nothing Then
                     If TypeOf immo.Immovables Is Apartments Then
@@ -568,12 +568,12 @@ Partial Public Class CRMEstateVC
         Dim pcs As PropertyCollectionSource = TryCast(lv.CollectionSource, PropertyCollectionSource)
         Dim m As CRMEstate_Leads = TryCast(pcs.MasterObject, CRMEstate_Leads)
         Dim immo As CRMEstate_Leads_Immovables
-        For Each xx As ImmovablesPriceListRowsO In View.SelectedObjects
-            Dim xxx As CRMEstate_Leads_Immovables = os.FindObject(Of CRMEstate_Leads_Immovables)(CriteriaOperator.Parse("Immovables=? AND CRMEstate_Leads=?", xx.Offices, m))
-            If xxx Is Nothing Then
+        For Each price_row As ImmovablesPriceListRowsO In View.SelectedObjects
+            Dim lead_immovable As CRMEstate_Leads_Immovables = os.FindObject(Of CRMEstate_Leads_Immovables)(CriteriaOperator.Parse("Immovables=? AND CRMEstate_Leads=?", price_row.Offices, m))
+            If lead_immovable Is Nothing Then
                 immo = os.CreateObject(Of CRMEstate_Leads_Immovables)
                 immo.CRMEstate_Leads = m
-                Dim xpo As ImmovablesGroupsParameters = os.FindObject(Of ImmovablesGroupsParameters)(CriteriaOperator.Parse("ImmovablesGroups=? AND CustomersFrom.Oid=?", xx.Offices.ImmovableGroups, xx.Offices.CustomersOwner.Oid))
+                Dim xpo As ImmovablesGroupsParameters = os.FindObject(Of ImmovablesGroupsParameters)(CriteriaOperator.Parse("ImmovablesGroups=? AND CustomersFrom.Oid=?", price_row.Offices.ImmovableGroups, price_row.Offices.CustomersOwner.Oid))
                 If Not xpo Is Nothing Then
                     immo.VAT = xpo.VAT
                 Else
@@ -581,23 +581,23 @@ Partial Public Class CRMEstateVC
                 End If
                 ' Here only list prices are copied. Neither AreaPriceDivide nor a parcel split is
                 ' set.
-                immo.Immovables = xx.Offices
-                immo.AreaListPriceBruttoDEV = xx.AreaListPriceBruttoDEV
-                immo.AreaListPriceBruttoDEVRent = xx.AreaListPriceBruttoDEVRent
-                immo.AreaListPriceBruttoHUF = xx.AreaListPriceBruttoHUF
-                immo.AreaListPriceBruttoHUFRent = xx.AreaListPriceBruttoHUFRent
-                immo.AreaListPriceNettoDEV = xx.AreaListPriceNettoDEV
-                immo.AreaListPriceNettoDEVRent = xx.AreaListPriceNettoDEVRent
-                immo.AreaListPriceNettoHUF = xx.AreaListPriceNettoHUF
-                immo.AreaListPriceNettoHUFRent = xx.AreaListPriceNettoHUFRent
-                immo.ListPriceBruttoDEV = xx.ListPriceBruttoDEV
-                immo.ListPriceBruttoDEVRent = xx.ListPriceBruttoDEVRent
-                immo.ListPriceBruttoHUF = xx.ListPriceBruttoHUF
-                immo.ListPriceBruttoHUFRent = xx.ListPriceBruttoHUFRent
-                immo.ListPriceNettoDEV = xx.ListPriceNettoDEV
-                immo.ListPriceNettoDEVRent = xx.ListPriceNettoDEVRent
-                immo.ListPriceNettoHUF = xx.ListPriceNettoHUF
-                immo.ListPriceNettoHUFRent = xx.ListPriceNettoHUFRent
+                immo.Immovables = price_row.Offices
+                immo.AreaListPriceBruttoDEV = price_row.AreaListPriceBruttoDEV
+                immo.AreaListPriceBruttoDEVRent = price_row.AreaListPriceBruttoDEVRent
+                immo.AreaListPriceBruttoHUF = price_row.AreaListPriceBruttoHUF
+                immo.AreaListPriceBruttoHUFRent = price_row.AreaListPriceBruttoHUFRent
+                immo.AreaListPriceNettoDEV = price_row.AreaListPriceNettoDEV
+                immo.AreaListPriceNettoDEVRent = price_row.AreaListPriceNettoDEVRent
+                immo.AreaListPriceNettoHUF = price_row.AreaListPriceNettoHUF
+                immo.AreaListPriceNettoHUFRent = price_row.AreaListPriceNettoHUFRent
+                immo.ListPriceBruttoDEV = price_row.ListPriceBruttoDEV
+                immo.ListPriceBruttoDEVRent = price_row.ListPriceBruttoDEVRent
+                immo.ListPriceBruttoHUF = price_row.ListPriceBruttoHUF
+                immo.ListPriceBruttoHUFRent = price_row.ListPriceBruttoHUFRent
+                immo.ListPriceNettoDEV = price_row.ListPriceNettoDEV
+                immo.ListPriceNettoDEVRent = price_row.ListPriceNettoDEVRent
+                immo.ListPriceNettoHUF = price_row.ListPriceNettoHUF
+                immo.ListPriceNettoHUFRent = price_row.ListPriceNettoHUFRent
                 immo.Save()
             End If
         Next
@@ -610,13 +610,13 @@ Partial Public Class CRMEstateVC
         Dim pcs As PropertyCollectionSource = TryCast(lv.CollectionSource, PropertyCollectionSource)
         Dim m As CRMEstate_Leads = TryCast(pcs.MasterObject, CRMEstate_Leads)
         Dim immo As CRMEstate_Leads_Immovables
-        For Each xx As ImmovablesPriceListRowsG In View.SelectedObjects
-            Dim xxx As CRMEstate_Leads_Immovables = os.FindObject(Of CRMEstate_Leads_Immovables)(CriteriaOperator.Parse("Immovables=? AND CRMEstate_Leads=?", xx.Garages, m))
+        For Each price_row As ImmovablesPriceListRowsG In View.SelectedObjects
+            Dim lead_immovable As CRMEstate_Leads_Immovables = os.FindObject(Of CRMEstate_Leads_Immovables)(CriteriaOperator.Parse("Immovables=? AND CRMEstate_Leads=?", price_row.Garages, m))
 
-            If xxx Is Nothing Then
+            If lead_immovable Is Nothing Then
                 immo = os.CreateObject(Of CRMEstate_Leads_Immovables)
                 immo.CRMEstate_Leads = m
-                Dim xpo As ImmovablesGroupsParameters = os.FindObject(Of ImmovablesGroupsParameters)(CriteriaOperator.Parse("ImmovablesGroups=? AND CustomersFrom.Oid=?", xx.Garages.ImmovableGroups, xx.Garages.CustomersOwner.Oid))
+                Dim xpo As ImmovablesGroupsParameters = os.FindObject(Of ImmovablesGroupsParameters)(CriteriaOperator.Parse("ImmovablesGroups=? AND CustomersFrom.Oid=?", price_row.Garages.ImmovableGroups, price_row.Garages.CustomersOwner.Oid))
                 If Not xpo Is Nothing Then
                     immo.VAT = xpo.VAT
                 Else
@@ -624,16 +624,16 @@ Partial Public Class CRMEstateVC
                 End If
                 ' Garages carry no area prices, so only whole list prices are copied.
                 ' AreaPriceDivide is set, but no split is computed here.
-                immo.Immovables = xx.Garages
+                immo.Immovables = price_row.Garages
                 immo.AreaPriceDivide = 30 ' Default 30% 
-                immo.ListPriceBruttoDEV = xx.ListPriceBruttoDEV
-                immo.ListPriceBruttoDEVRent = xx.ListPriceBruttoDEVRent
-                immo.ListPriceBruttoHUF = xx.ListPriceBruttoHUF
-                immo.ListPriceBruttoHUFRent = xx.ListPriceBruttoHUFRent
-                immo.ListPriceNettoDEV = xx.ListPriceNettoDEV
-                immo.ListPriceNettoDEVRent = xx.ListPriceNettoDEVRent
-                immo.ListPriceNettoHUF = xx.ListPriceNettoHUF
-                immo.ListPriceNettoHUFRent = xx.ListPriceNettoHUFRent
+                immo.ListPriceBruttoDEV = price_row.ListPriceBruttoDEV
+                immo.ListPriceBruttoDEVRent = price_row.ListPriceBruttoDEVRent
+                immo.ListPriceBruttoHUF = price_row.ListPriceBruttoHUF
+                immo.ListPriceBruttoHUFRent = price_row.ListPriceBruttoHUFRent
+                immo.ListPriceNettoDEV = price_row.ListPriceNettoDEV
+                immo.ListPriceNettoDEVRent = price_row.ListPriceNettoDEVRent
+                immo.ListPriceNettoHUF = price_row.ListPriceNettoHUF
+                immo.ListPriceNettoHUFRent = price_row.ListPriceNettoHUFRent
                 immo.Save()
             End If
         Next
@@ -646,27 +646,27 @@ Partial Public Class CRMEstateVC
         Dim pcs As PropertyCollectionSource = TryCast(lv.CollectionSource, PropertyCollectionSource)
         Dim m As CRMEstate_Leads = TryCast(pcs.MasterObject, CRMEstate_Leads)
         Dim immo As CRMEstate_Leads_Immovables
-        For Each xx As ImmovablesPriceListRowsC In View.SelectedObjects
-            Dim xxx As CRMEstate_Leads_Immovables = os.FindObject(Of CRMEstate_Leads_Immovables)(CriteriaOperator.Parse("Immovables=? AND CRMEstate_Leads=?", xx.Container, m))
-            If xxx Is Nothing Then
+        For Each price_row As ImmovablesPriceListRowsC In View.SelectedObjects
+            Dim lead_immovable As CRMEstate_Leads_Immovables = os.FindObject(Of CRMEstate_Leads_Immovables)(CriteriaOperator.Parse("Immovables=? AND CRMEstate_Leads=?", price_row.Container, m))
+            If lead_immovable Is Nothing Then
                 immo = os.CreateObject(Of CRMEstate_Leads_Immovables)
                 immo.CRMEstate_Leads = m
-                Dim xpo As ImmovablesGroupsParameters = os.FindObject(Of ImmovablesGroupsParameters)(CriteriaOperator.Parse("ImmovablesGroups=? AND CustomersFrom.Oid=?", xx.Container.ImmovableGroups, xx.Container.CustomersOwner.Oid))
+                Dim xpo As ImmovablesGroupsParameters = os.FindObject(Of ImmovablesGroupsParameters)(CriteriaOperator.Parse("ImmovablesGroups=? AND CustomersFrom.Oid=?", price_row.Container.ImmovableGroups, price_row.Container.CustomersOwner.Oid))
                 If Not xpo Is Nothing Then
                     immo.VAT = xpo.VAT
                 Else
                     immo.VAT = os.FindObject(Of VAT)(CriteriaOperator.Parse("DefaultForBusinnes='True'"))
                 End If
-                immo.Immovables = xx.Container
+                immo.Immovables = price_row.Container
                 immo.AreaPriceDivide = 30 ' Default 30% 
-                immo.ListPriceBruttoDEV = xx.ListPriceBruttoDEV
-                immo.ListPriceBruttoDEVRent = xx.ListPriceBruttoDEVRent
-                immo.ListPriceBruttoHUF = xx.ListPriceBruttoHUF
-                immo.ListPriceBruttoHUFRent = xx.ListPriceBruttoHUFRent
-                immo.ListPriceNettoDEV = xx.ListPriceNettoDEV
-                immo.ListPriceNettoDEVRent = xx.ListPriceNettoDEVRent
-                immo.ListPriceNettoHUF = xx.ListPriceNettoHUF
-                immo.ListPriceNettoHUFRent = xx.ListPriceNettoHUFRent
+                immo.ListPriceBruttoDEV = price_row.ListPriceBruttoDEV
+                immo.ListPriceBruttoDEVRent = price_row.ListPriceBruttoDEVRent
+                immo.ListPriceBruttoHUF = price_row.ListPriceBruttoHUF
+                immo.ListPriceBruttoHUFRent = price_row.ListPriceBruttoHUFRent
+                immo.ListPriceNettoDEV = price_row.ListPriceNettoDEV
+                immo.ListPriceNettoDEVRent = price_row.ListPriceNettoDEVRent
+                immo.ListPriceNettoHUF = price_row.ListPriceNettoHUF
+                immo.ListPriceNettoHUFRent = price_row.ListPriceNettoHUFRent
                 immo.Save()
             End If
         Next
@@ -701,11 +701,11 @@ Partial Public Class CRMEstateVC
     Private Sub aCreateNewCRMEstate_Opportunity_Payment_Forecast_Execute(sender As System.Object, e As DevExpress.ExpressApp.Actions.SimpleActionExecuteEventArgs) Handles aCreateNewCRMEstate_Opportunity_Payment_Forecast.Execute
         Try
             Dim os_new As XPObjectSpace = Application.CreateObjectSpace
-            Dim xcri As CRMEstate_Opportunity_Immovables = TryCast(TryCast(View, ListView).CollectionSource, PropertyCollectionSource).MasterObject
-            If xcri Is Nothing Then Throw New Exception("*Nincs kiválasztva ingatlan!")
+            Dim opportunity_immovable As CRMEstate_Opportunity_Immovables = TryCast(TryCast(View, ListView).CollectionSource, PropertyCollectionSource).MasterObject
+            If opportunity_immovable Is Nothing Then Throw New Exception("*Nincs kiválasztva ingatlan!")
             ' This reads through the new object space, so only forecast rows already in the
             ' database count. Unsaved rows in the list's object space are ignored.
-            Dim xpc As XPCollection(Of CRMEstate_Opportunity_Payment_Forecast) = New XPCollection(Of CRMEstate_Opportunity_Payment_Forecast)(os_new.Session, CriteriaOperator.Parse("CRMEstate_Opportunity_Immovables=?", os_new.GetObjectByKey(Of CRMEstate_Opportunity_Immovables)(xcri.Oid)))
+            Dim xpc As XPCollection(Of CRMEstate_Opportunity_Payment_Forecast) = New XPCollection(Of CRMEstate_Opportunity_Payment_Forecast)(os_new.Session, CriteriaOperator.Parse("CRMEstate_Opportunity_Immovables=?", os_new.GetObjectByKey(Of CRMEstate_Opportunity_Immovables)(opportunity_immovable.Oid)))
             ' Example: existing rows of 30% and 40% give 70, so the new row is proposed at 30%
             ' with RowIndex 3. At 100 or more, no row may be added.
             Dim perc = 0.0
@@ -714,16 +714,16 @@ Partial Public Class CRMEstateVC
             Next
             If perc >= 100 Then Throw New Exception("*Nem lehet újabb fizetési ütemezést felvinni mert a teljes összegre készült már ütemezés!")
             Dim nwo As CRMEstate_Opportunity_Payment_Forecast = os_new.CreateObject(Of CRMEstate_Opportunity_Payment_Forecast)
-            nwo.CRMEstate_Opportunity_Immovables = os_new.GetObjectByKey(Of CRMEstate_Opportunity_Immovables)(xcri.Oid)
+            nwo.CRMEstate_Opportunity_Immovables = os_new.GetObjectByKey(Of CRMEstate_Opportunity_Immovables)(opportunity_immovable.Oid)
             nwo.CurrencyName = os_new.FindObject(Of CurrencyName)(CriteriaOperator.Parse("ShortName='HUF'"))
-            Dim xpo1 As ImmovablesGroupsParameters = os_new.FindObject(Of ImmovablesGroupsParameters)(CriteriaOperator.Parse("ImmovablesGroups=?", os_new.GetObjectByKey(Of ImmovablesGroups)(xcri.CRMEstate_Leads_Immovables.Immovables.ImmovableGroups.Oid)))
+            Dim xpo1 As ImmovablesGroupsParameters = os_new.FindObject(Of ImmovablesGroupsParameters)(CriteriaOperator.Parse("ImmovablesGroups=?", os_new.GetObjectByKey(Of ImmovablesGroups)(opportunity_immovable.CRMEstate_Leads_Immovables.Immovables.ImmovableGroups.Oid)))
             If xpo1 IsNot Nothing Then
                 nwo.CustomersFrom = xpo1.CustomersFrom
             End If
             nwo.DateExecution = GeneralFunction.GetSQLTime(os_new.Session)
             nwo.RowIndex = xpc.Count + 1
             ' The amount is always the full gross list price; the percentage decides the share.
-            nwo.SumPriceBruttoHUF = xcri.CRMEstate_Leads_Immovables.ListPriceBruttoHUF
+            nwo.SumPriceBruttoHUF = opportunity_immovable.CRMEstate_Leads_Immovables.ListPriceBruttoHUF
             nwo.SumPricePercent = 100 - perc
             e.ShowViewParameters.CreatedView = Application.CreateDetailView(os_new, "CRMEstate_Opportunity_Payment_Forecast_DetailView", True, nwo)
         Catch ex As Exception
@@ -765,41 +765,41 @@ Partial Public Class CRMEstateVC
         Try
             Dim xpos As XPObjectSpace = DirectCast(View.ObjectSpace, XPObjectSpace)
             Dim cri_leads As CRMEstate_Opportunity = TryCast(View.SelectedObjects(0), CRMEstate_Opportunity)
-            Dim xxx As ContractTemplate = TryCast(e.PopupWindow.View.SelectedObjects(0), ContractTemplate)
+            Dim contract_template As ContractTemplate = TryCast(e.PopupWindow.View.SelectedObjects(0), ContractTemplate)
             Dim lpe = DirectCast(TryCast(View, DevExpress.ExpressApp.DetailView).FindItem("CRMEstate_Opportunity_Immovables"), Editors.ListPropertyEditor)
             Dim months As Long
             Dim contract_header As Contracts
             Dim contract_rows As ContractRows
             For Each obj As CRMEstate_Opportunity_Immovables In lpe.ListView.SelectedObjects
-                For Each xxo As CRMEstate_Opportunity_Rent In obj.CRMEstate_Opportunity_Rent
+                For Each rent As CRMEstate_Opportunity_Rent In obj.CRMEstate_Opportunity_Rent
                     Dim xpo As ImmovablesGroupsParameters = xpos.FindObject(Of ImmovablesGroupsParameters)(CriteriaOperator.Parse("ImmovablesGroups=?", obj.CRMEstate_Leads_Immovables.Immovables.ImmovableGroups))
                     If xpo Is Nothing Then
                         Throw New Exception("*Nincs beállítva paraméter a(z) " & obj.CRMEstate_Leads_Immovables.Immovables.ImmovableGroups.ShortName & " ingatlancsoporthoz!" & vbCrLf & "Kérem ellenőrizze!")
                     End If
-                    For Each xxo1 As CRMEstate_Opportunity_Customers In obj.CRMEstate_Opportunity_Customers
+                    For Each opportunity_customer As CRMEstate_Opportunity_Customers In obj.CRMEstate_Opportunity_Customers
                         ' There is one header per customer and opportunity immovable. An existing
                         ' header is reused and gets further rows.
-                        contract_header = xpos.FindObject(Of Contracts)(CriteriaOperator.Parse("Customers=? AND CRMEstate_Opportunity_Immovables=?", xxo1.Customers, obj))
+                        contract_header = xpos.FindObject(Of Contracts)(CriteriaOperator.Parse("Customers=? AND CRMEstate_Opportunity_Immovables=?", opportunity_customer.Customers, obj))
                         If contract_header Is Nothing Then
                             contract_header = xpos.CreateObject(Of Contracts)
                             contract_header.State = State.Ready
-                            contract_header.DocumentNumber = xxx.NumberGenerator.GetNewNumber(xxx.NumberGenerator, "", "")
-                            contract_header.CustomersFrom = xxo.CustomersFrom
-                            contract_header.Customers = xxo1.Customers
+                            contract_header.DocumentNumber = contract_template.NumberGenerator.GetNewNumber(contract_template.NumberGenerator, "", "")
+                            contract_header.CustomersFrom = rent.CustomersFrom
+                            contract_header.Customers = opportunity_customer.Customers
                             contract_header.DateCreated = GeneralFunction.GetSQLTime(xpos.Session)
                             contract_header.ShortName = obj.CRMEstate_Leads_Immovables.Immovables.UniqueObjects.Name & " Bérleti szerződés"
                             contract_header.CRMEstate_Opportunity_Immovables = obj
                             contract_header.UniqueObjects = obj.CRMEstate_Leads_Immovables.Immovables.UniqueObjects
-                            contract_header.DateExecution = xxo.DateStart
-                            contract_header.DateExpectClose = xxo.DateStop
-                            contract_header.ContractTemplate = xpos.GetObjectByKey(Of ContractTemplate)(xxx.Oid)
+                            contract_header.DateExecution = rent.DateStart
+                            contract_header.DateExpectClose = rent.DateStop
+                            contract_header.ContractTemplate = xpos.GetObjectByKey(Of ContractTemplate)(contract_template.Oid)
                             contract_header.HRResponsible = cri_leads.HRPerson
-                            contract_header.CurrencyName = xxo.CurrencyName
-                            contract_header.CurrencyName_Invoice = xxo.CurrencyName
+                            contract_header.CurrencyName = rent.CurrencyName
+                            contract_header.CurrencyName_Invoice = rent.CurrencyName
                             contract_header.JobNumberObjects = xpo.ImmovablesGroups.JobNumberObjects
                             ' DateDiff by month counts calendar month boundaries and ignores days.
                             ' Example: a start on 15 January and a stop on 10 July give 6.
-                            months = DateDiff(DateInterval.Month, xxo.DateStart, xxo.DateStop)
+                            months = DateDiff(DateInterval.Month, rent.DateStart, rent.DateStop)
                         End If
                         ' One fixed row is made per month after the start, dated on DayOfExecution
                         ' of that month. Example: six months from 15 January with day 5 give rows
@@ -808,25 +808,25 @@ Partial Public Class CRMEstateVC
                         For i As Long = 1 To months
                             contract_rows = xpos.CreateObject(Of ContractRows)
                             contract_rows.Contracts = contract_header
-                            contract_rows.DateExecution = CDate(xxo.DateStart.AddMonths(CInt(i)).Year & "/" _
-                                                                & xxo.DateStart.AddMonths(CInt(i)).Month & "/" & CInt(xxo.DayOfExecution))
+                            contract_rows.DateExecution = CDate(rent.DateStart.AddMonths(CInt(i)).Year & "/" _
+                                                                & rent.DateStart.AddMonths(CInt(i)).Month & "/" & CInt(rent.DayOfExecution))
                             contract_rows.ContractRowsType = eContractRowsType.eFix
                             contract_rows.Controlling = xpo.Controlling_Rent
                             contract_rows.CostHolder = xpo.CostHolder
                             contract_rows.CostPlace = xpo.CostPlace
-                            contract_rows.CurrencyName = xxo.CurrencyName
+                            contract_rows.CurrencyName = rent.CurrencyName
                             contract_rows.ShortName = "Bértleti díj " & obj.CRMEstate_Leads_Immovables.Immovables.UniqueObjects.Name
                             contract_rows.UniqueObjects = obj.CRMEstate_Leads_Immovables.Immovables.UniqueObjects
                             contract_rows.JobNumberObjects = obj.CRMEstate_Leads_Immovables.Immovables.ImmovableGroups.JobNumberObjects
-                            contract_rows.NettoPriceDEV = xxo.AmountNettoDEV
-                            contract_rows.NettoPriceHUF = xxo.AmountNettoHUF
+                            contract_rows.NettoPriceDEV = rent.AmountNettoDEV
+                            contract_rows.NettoPriceHUF = rent.AmountNettoHUF
                             contract_rows.PaymentOption = xpo.PaymentOption
                             contract_rows.QTT = 1
                             contract_rows.Units = xpos.FindObject(Of Units)(CriteriaOperator.Parse("ShortName LIKE '%DB%'"))
                             contract_rows.VAT = xpo.VAT
                             contract_rows.UniqueObjects = obj.CRMEstate_Leads_Immovables.Immovables.UniqueObjects
                             ' Links the rent entry to the header built from it.
-                            xxo.Contracts = contract_header
+                            rent.Contracts = contract_header
                         Next
                     Next
                 Next
@@ -864,7 +864,7 @@ Partial Public Class CRMEstateVC
             ' above 2,147,483,647 throws an OverflowException, which the Catch below shows as a
             ' message.
             Dim xs1, xs2 As Integer
-            Dim xxx As ContractTemplate = xpos.GetObjectByKey(Of ContractTemplate)(TryCast(e.PopupWindow.View.SelectedObjects(0), ContractTemplate).Oid)
+            Dim contract_template As ContractTemplate = xpos.GetObjectByKey(Of ContractTemplate)(TryCast(e.PopupWindow.View.SelectedObjects(0), ContractTemplate).Oid)
 
             ' This first loop only validates. No contract is created until every selected
             ' immovable passes, so a failure leaves nothing half built.
@@ -907,21 +907,21 @@ Partial Public Class CRMEstateVC
             For Each obj As CRMEstate_Opportunity_Immovables In lpe.ListView.SelectedObjects
                 For Each xo_pf1 As CRMEstate_Opportunity_Payment_Forecast In obj.CRMEstate_Opportunity_Payment_Forecast
                     xpo_adv = xo_pf1.CRMEstate_Opportunity_Immovables.CRMEstate_Opportunity_AdvanceMoney(0)
-                    Dim xxxx As ImmovablesGroupsParameters = xpos.FindObject(Of ImmovablesGroupsParameters)(CriteriaOperator.Parse("ImmovablesGroups=?", obj.CRMEstate_Leads_Immovables.Immovables.ImmovableGroups))
-                    If xxxx Is Nothing Then Throw New Exception("*Nincs beállítva paraméter a(z) " & obj.CRMEstate_Leads_Immovables.Immovables.ImmovableGroups.ShortName & " ingatlancsoporthoz!" & vbCrLf & "Kérem ellenőrizze!")
-                    For Each xxo1 As CRMEstate_Opportunity_Customers In obj.CRMEstate_Opportunity_Customers
+                    Dim group_parameters As ImmovablesGroupsParameters = xpos.FindObject(Of ImmovablesGroupsParameters)(CriteriaOperator.Parse("ImmovablesGroups=?", obj.CRMEstate_Leads_Immovables.Immovables.ImmovableGroups))
+                    If group_parameters Is Nothing Then Throw New Exception("*Nincs beállítva paraméter a(z) " & obj.CRMEstate_Leads_Immovables.Immovables.ImmovableGroups.ShortName & " ingatlancsoporthoz!" & vbCrLf & "Kérem ellenőrizze!")
+                    For Each opportunity_customer As CRMEstate_Opportunity_Customers In obj.CRMEstate_Opportunity_Customers
                         ' There is one header per immovable and customer. An existing header is
                         ' reused, so running the action again adds rows to it rather than creating
                         ' a second header.
-                        contract_header = xpos.FindObject(Of Contracts)(CriteriaOperator.Parse("CRMEstate_Opportunity_Immovables=? AND Customers=?", obj, xxo1.Customers))
+                        contract_header = xpos.FindObject(Of Contracts)(CriteriaOperator.Parse("CRMEstate_Opportunity_Immovables=? AND Customers=?", obj, opportunity_customer.Customers))
                         If contract_header Is Nothing Then
                             contract_header = xpos.CreateObject(Of Contracts)
-                            contract_header.ContractTemplate = xxx
+                            contract_header.ContractTemplate = contract_template
                             contract_header.State = State.Ready
-                            contract_header.DocumentNumber = xxx.NumberGenerator.GetNewNumber(xxx.NumberGenerator, "", "")
+                            contract_header.DocumentNumber = contract_template.NumberGenerator.GetNewNumber(contract_template.NumberGenerator, "", "")
                             contract_header.CRMEstate_Opportunity_Immovables = obj
                             contract_header.CustomersFrom = obj.CRMEstate_Opportunity_AdvanceMoney(0).CustomersFrom
-                            contract_header.Customers = xxo1.Customers
+                            contract_header.Customers = opportunity_customer.Customers
                             contract_header.ShortName = obj.CRMEstate_Leads_Immovables.Immovables.UniqueObjects.Name & " adásvételi szerződés"
                             contract_header.CurrencyName = xpo_adv.CurrencyName
                             contract_header.CurrencyName_Invoice = xpo_adv.CurrencyName
@@ -934,18 +934,18 @@ Partial Public Class CRMEstateVC
                         contract_rows.JobNumberObjects = obj.CRMEstate_Leads_Immovables.Immovables.ImmovableGroups.JobNumberObjects
                         contract_rows.DateExecution = GeneralFunction.GetSQLTime(xpos.Session)
                         contract_rows.ContractRowsType = eContractRowsType.eAdvance
-                        contract_rows.Controlling = xxxx.Controlling_Final
-                        contract_rows.CostHolder = xxxx.CostHolder
-                        contract_rows.CostPlace = xxxx.CostPlace
+                        contract_rows.Controlling = group_parameters.Controlling_Final
+                        contract_rows.CostHolder = group_parameters.CostHolder
+                        contract_rows.CostPlace = group_parameters.CostPlace
                         ' Each payment forecast row is shared out among the customers by
                         ' RightQuota. Example: a forecast row of 10,000,000 HUF net with quotas
                         ' 33, 33 and 34 gives rows of 3,300,000, 3,300,000 and 3,400,000. Rounding
                         ' is done per row, so the parts can differ from the forecast amount by a
                         ' few forints.
-                        contract_rows.NettoPriceHUF = Math.Round(xo_pf1.SumPriceNettoHUF * (xxo1.RightQuota / 100), 0, MidpointRounding.AwayFromZero)
-                        contract_rows.VAT = xxxx.VAT
+                        contract_rows.NettoPriceHUF = Math.Round(xo_pf1.SumPriceNettoHUF * (opportunity_customer.RightQuota / 100), 0, MidpointRounding.AwayFromZero)
+                        contract_rows.VAT = group_parameters.VAT
                         contract_rows.UniqueObjects = obj.CRMEstate_Leads_Immovables.Immovables.UniqueObjects
-                        contract_rows.PaymentOption = xxxx.PaymentOption
+                        contract_rows.PaymentOption = group_parameters.PaymentOption
                         contract_rows.ShortName = obj.CRMEstate_Leads_Immovables.Immovables.UniqueObjects.Name & " előleg"
                     Next
                 Next

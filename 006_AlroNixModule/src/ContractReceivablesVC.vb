@@ -366,15 +366,15 @@ ErrHand:
         'Nyomtatási form hozzákapcsolása
         If _InvoiceHeaderCreated.Count > 0 Then
             Dim isHUF As Boolean
-            Dim sy As InvoiceHeader = (TryCast(_InvoiceHeaderCreated(0), InvoiceHeader))
-            _currency = sy.CurrencyName
-            If sy IsNot Nothing Then
-                _InvoiceType = sy.InvoiceType
+            Dim invoiceHeader As InvoiceHeader = (TryCast(_InvoiceHeaderCreated(0), InvoiceHeader))
+            _currency = invoiceHeader.CurrencyName
+            If invoiceHeader IsNot Nothing Then
+                _InvoiceType = invoiceHeader.InvoiceType
                 Dim _reportdata As ReportData = _InvoiceType.ReportData
                 Dim _reportdata_DEV = _InvoiceType.ReportData_DEV
                 Dim _reportdata_DEV_EU = _InvoiceType.ReportData_DEV_EU
                 ' A type without ReportData previews nothing.
-                If _reportdata IsNot Nothing Or sy Is Nothing Then
+                If _reportdata IsNot Nothing Or invoiceHeader Is Nothing Then
                     ' Filters the report to the headers in _InvoiceHeaderCreated.
                     Dim theInOperator = New InOperator("InvoiceHeader", _InvoiceHeaderCreated)
                     ' HUF invoices use ReportData; every other currency uses ReportData_DEV.
