@@ -122,8 +122,7 @@ Public Class APCSheetByTerritorial_New_PopUp
     <Browsable(False)>
     Public ReadOnly Property TerritorialProducts As XPCollection(Of ProductsFunding)
         Get
-            Dim tmpList As XPCollection(Of ProductsFunding) = New XPCollection(Of ProductsFunding)(Session)
-            Return tmpList
+            Return New XPCollection(Of ProductsFunding)(Session)
         End Get
     End Property
 End Class

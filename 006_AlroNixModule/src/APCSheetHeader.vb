@@ -925,8 +925,7 @@ Public Class APCSheetHeader
 			' A new collection is built on every read, and it lists every contact that has a crop
 			' protection registration number. The property is private and not browsable, so it is
 			' reached only through the DataSourceProperty on CropProtectionSpecialist.
-			Dim returnValue As XPCollection(Of Contacts) = New XPCollection(Of Contacts)(Session, CriteriaOperator.Parse("IsNull(CropProtectionRegistrationNumber)=False"))
-			Return returnValue
+			Return New XPCollection(Of Contacts)(Session, CriteriaOperator.Parse("IsNull(CropProtectionRegistrationNumber)=False"))
 		End Get
 	End Property
 

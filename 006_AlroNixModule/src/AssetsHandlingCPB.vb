@@ -104,8 +104,7 @@ Public Class AssetsHandlingCPB
             ' Each read builds a new collection, so it reflects the database at that moment.
             ' Changes made to one returned instance are not seen through another.
             Dim f As String = "Customers=?"
-            Dim col As XPCollection(Of AssetsHandlingCPBActivity) = New XPCollection(Of AssetsHandlingCPBActivity)(Session, CriteriaOperator.Parse(f, Customers))
-            Return col
+            Return New XPCollection(Of AssetsHandlingCPBActivity)(Session, CriteriaOperator.Parse(f, Customers))
         End Get
     End Property
 #End Region
@@ -119,16 +118,14 @@ Public Class AssetsHandlingCPB
             ' be strictly over 1000: for example, 1500 is listed and 1000 is not.
             Dim f As String = " IsNull(InvoiceHeader)=False And PartnerType = 0 And InvoiceHeader.PaymentOption.PayMode in ('InTransfer','InContinuous') And GetDate(InvoiceHeader.DatePayment) < GetDate(?) and (GetDate(InvoiceHeader.DatePayment) < GetDate(DateLastConnected) OR IsNull(DateLastConnected)=True) and AmountHUF_Account>1000  And InvoiceHeader.IsStorno=False and Customers=?"
             ' "Today" comes from GetSQLTime, so it follows the database server's date.
-            Dim col As XPCollection(Of PCIGroup) = New XPCollection(Of PCIGroup)(Session, CriteriaOperator.Parse(f, GetSQLTime(Session), Customers))
-            Return col
+            Return New XPCollection(Of PCIGroup)(Session, CriteriaOperator.Parse(f, GetSQLTime(Session), Customers))
         End Get
     End Property
 
     Public ReadOnly Property AssetsHandling() As XPCollection(Of AssetsHandling)
         Get
             Dim f As String = "Customers=?"
-            Dim col As XPCollection(Of AssetsHandling) = New XPCollection(Of AssetsHandling)(Session, CriteriaOperator.Parse(f, Customers))
-            Return col
+            Return New XPCollection(Of AssetsHandling)(Session, CriteriaOperator.Parse(f, Customers))
         End Get
     End Property
 

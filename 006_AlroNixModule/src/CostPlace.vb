@@ -43,8 +43,7 @@ Public Class CostPlace
             ' Leaves this record and its descendants out so none of them can be chosen as its parent.
             Dim ids As New System.Collections.Generic.List(Of Object)()
             JobNumberObjects.AddDescendantOids(Me, ids)
-            Dim ListOfCostPlace As XPCollection(Of CostPlace) = New XPCollection(Of CostPlace)(Session, New NotOperator(New InOperator("Oid", ids)))
-            Return ListOfCostPlace
+            Return New XPCollection(Of CostPlace)(Session, New NotOperator(New InOperator("Oid", ids)))
         End Get
 
     End Property
