@@ -75,10 +75,10 @@ Public Class AssetsHandlingCPBVC
                 oVIew = lp.ListView
 
                 If oVIew IsNot Nothing Then
-                    Dim bj As AssetsHandlingCPBActivity
+                    Dim activity As AssetsHandlingCPBActivity
 
-                    For Each bj In oVIew.SelectedObjects
-                        _objectList.Add(_objectSpace.GetObject(Of AssetsHandlingCPBActivity)(bj))
+                    For Each activity In oVIew.SelectedObjects
+                        _objectList.Add(_objectSpace.GetObject(Of AssetsHandlingCPBActivity)(activity))
                     Next
                     _objectSpace.Delete(_objectList)
 

@@ -748,7 +748,7 @@ Partial Public Class CRMEstateVC
     Private Sub aCreateContractRent_CustomizePopupWindowParams(sender As System.Object, e As DevExpress.ExpressApp.Actions.CustomizePopupWindowParamsEventArgs) Handles aCreateContractRent.CustomizePopupWindowParams
         Try
             Dim os_new As XPObjectSpace = Application.CreateObjectSpace
-            Dim cri_leads As CRMEstate_Opportunity = TryCast(View.SelectedObjects(0), CRMEstate_Opportunity)
+            Dim opportunity As CRMEstate_Opportunity = TryCast(View.SelectedObjects(0), CRMEstate_Opportunity)
             Dim cs_contracts As New CollectionSource(os_new, GetType(ContractTemplate))
             cs_contracts.BeginUpdateCriteria()
             cs_contracts.Criteria.Add("Criteria", CriteriaOperator.Parse("IsImmovables='True'"))
@@ -764,7 +764,7 @@ Partial Public Class CRMEstateVC
     Private Sub aCreateContractRent_Execute(sender As System.Object, e As DevExpress.ExpressApp.Actions.PopupWindowShowActionExecuteEventArgs) Handles aCreateContractRent.Execute
         Try
             Dim xpos As XPObjectSpace = DirectCast(View.ObjectSpace, XPObjectSpace)
-            Dim cri_leads As CRMEstate_Opportunity = TryCast(View.SelectedObjects(0), CRMEstate_Opportunity)
+            Dim opportunity As CRMEstate_Opportunity = TryCast(View.SelectedObjects(0), CRMEstate_Opportunity)
             Dim contract_template As ContractTemplate = TryCast(e.PopupWindow.View.SelectedObjects(0), ContractTemplate)
             Dim lpe = DirectCast(TryCast(View, DevExpress.ExpressApp.DetailView).FindItem("CRMEstate_Opportunity_Immovables"), Editors.ListPropertyEditor)
             Dim months As Long
@@ -793,7 +793,7 @@ Partial Public Class CRMEstateVC
                             contract_header.DateExecution = rent.DateStart
                             contract_header.DateExpectClose = rent.DateStop
                             contract_header.ContractTemplate = xpos.GetObjectByKey(Of ContractTemplate)(contract_template.Oid)
-                            contract_header.HRResponsible = cri_leads.HRPerson
+                            contract_header.HRResponsible = opportunity.HRPerson
                             contract_header.CurrencyName = rent.CurrencyName
                             contract_header.CurrencyName_Invoice = rent.CurrencyName
                             contract_header.JobNumberObjects = xpo.ImmovablesGroups.JobNumberObjects
@@ -839,7 +839,7 @@ Partial Public Class CRMEstateVC
     Private Sub aCreateContractSold_CustomizePopupWindowParams(sender As System.Object, e As DevExpress.ExpressApp.Actions.CustomizePopupWindowParamsEventArgs) Handles aCreateContractSold.CustomizePopupWindowParams
         Try
             Dim os_new As XPObjectSpace = Application.CreateObjectSpace
-            Dim cri_leads As CRMEstate_Opportunity = TryCast(View.SelectedObjects(0), CRMEstate_Opportunity)
+            Dim opportunity As CRMEstate_Opportunity = TryCast(View.SelectedObjects(0), CRMEstate_Opportunity)
 
             Dim cs_contracts As New CollectionSource(os_new, GetType(ContractTemplate))
             cs_contracts.BeginUpdateCriteria()
@@ -855,7 +855,7 @@ Partial Public Class CRMEstateVC
     Private Sub aCreateContractSold_Execute(sender As System.Object, e As DevExpress.ExpressApp.Actions.PopupWindowShowActionExecuteEventArgs) Handles aCreateContractSold.Execute
         Try
             Dim xpos As XPObjectSpace = DirectCast(View.ObjectSpace, XPObjectSpace)
-            Dim cri_leads As CRMEstate_Opportunity = TryCast(View.SelectedObjects(0), CRMEstate_Opportunity)
+            Dim opportunity As CRMEstate_Opportunity = TryCast(View.SelectedObjects(0), CRMEstate_Opportunity)
             Dim lpe = DirectCast(CType(View, DevExpress.ExpressApp.DetailView).FindItem("CRMEstate_Opportunity_Immovables"), Editors.ListPropertyEditor)
             Dim contract_header As Contracts
             Dim contract_rows As ContractRows

@@ -134,10 +134,10 @@ Partial Public Class ContactsVC
                 End If
                 ' Swaps FirstName and LastName, so running it twice restores the original order.
                 If _Contacts_ChangeGroup_PopUp.ReOrderFirstNameLastName Then
-                    Dim _U As String = _Contact.LastName
-                    Dim _K As String = _Contact.FirstName
-                    _Contact.FirstName = _U
-                    _Contact.LastName = _K
+                    Dim _LastName As String = _Contact.LastName
+                    Dim _FirstName As String = _Contact.FirstName
+                    _Contact.FirstName = _LastName
+                    _Contact.LastName = _FirstName
                 End If
                 If _Contacts_ChangeGroup_PopUp.Change_FullNameOrder Then
                     _Contact.FullNameOrder = _Contacts_ChangeGroup_PopUp.FullNameOrder
