@@ -103,7 +103,6 @@ Public Class AssetsHandlingCPBVC
         Dim viewCustomers As CustomersFrom = obj.CustomersFrom
         Dim viewCustomers2 As Customers = obj.Customers
 
-        Dim ss As String = obj.ConnectInfo
-        ViewAttachments.ViewAttachments(DirectCast(View.ObjectSpace, XPObjectSpace), Frame, viewCustomers, viewCustomers2, ss, "", Nothing)
+        ViewAttachments.ViewAttachments(DirectCast(View.ObjectSpace, XPObjectSpace), Frame, viewCustomers, viewCustomers2, obj.ConnectInfo, "", Nothing)
     End Sub
 End Class
