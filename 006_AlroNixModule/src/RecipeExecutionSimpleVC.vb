@@ -116,7 +116,7 @@ Public Class RecipeExecutionSimpleVC
         ' execution object.
         Dim _CurrentObjectSpace As XPObjectSpace = TryCast(View.ObjectSpace, XPObjectSpace)
         ' The unit of work shares the data layer but not the session with the object spaces.
-        Dim _UnitOfWork As UnitOfWork = New UnitOfWork(CType(_ObjectSpace.Session, Session).DataLayer)
+        Dim _UnitOfWork As UnitOfWork = New UnitOfWork(_ObjectSpace.Session.DataLayer)
         Dim _User As User = _ObjectSpace.GetObject(Of User)(TryCast(SecuritySystem.CurrentUser, User))
         Try
             '---CheckData
@@ -132,7 +132,7 @@ Public Class RecipeExecutionSimpleVC
                 Dim _LockingObject As LockingObject = _ObjectSpace.FindObject(Of LockingObject)(CriteriaOperator.Parse("TableName=?", GetType(StorageComputed).Name & "--"))
                 Dim _Msg As String = CaptionHelper.GetLocalizedText("Exceptions\AlroNixExceptions\StorageComputed", "CanNotStorageInByLocking")
                 Dim _MsgBoxError As String = CaptionHelper.GetLocalizedText("Exceptions\AlroNixExceptions", "MsgBoxError")
-                MsgBox(String.Format(_Msg, CType(_LockingObject.User, Person).FullName, _LockingObject.ObjectCreated), MsgBoxStyle.Information, _MsgBoxError)
+                MsgBox(String.Format(_Msg, _LockingObject.User.FullName, _LockingObject.ObjectCreated), MsgBoxStyle.Information, _MsgBoxError)
                 ' Exit Sub inside Try still passes through Finally, so UnLockObject runs on this
                 ' path too.
                 Exit Sub
@@ -489,7 +489,7 @@ Public Class RecipeExecutionSimpleVC
         'ObjectSpace
         Dim _ObjectSpace As XPObjectSpace = CType(Application.CreateObjectSpace(), XPObjectSpace)
         Dim _CurrentObjectSpace As XPObjectSpace = TryCast(View.ObjectSpace, XPObjectSpace)
-        Dim _UnitOfWork As UnitOfWork = New UnitOfWork(CType(_ObjectSpace.Session, Session).DataLayer)
+        Dim _UnitOfWork As UnitOfWork = New UnitOfWork(_ObjectSpace.Session.DataLayer)
         Dim _User As User = _ObjectSpace.GetObject(Of User)(TryCast(SecuritySystem.CurrentUser, User))
         Try
             '---CheckData
@@ -503,7 +503,7 @@ Public Class RecipeExecutionSimpleVC
                 Dim _LockingObject As LockingObject = _ObjectSpace.FindObject(Of LockingObject)(CriteriaOperator.Parse("TableName=?", GetType(StorageComputed).Name & "--"))
                 Dim _Msg As String = CaptionHelper.GetLocalizedText("Exceptions\AlroNixExceptions\StorageComputed", "CanNotStorageInByLocking")
                 Dim _MsgBoxError As String = CaptionHelper.GetLocalizedText("Exceptions\AlroNixExceptions", "MsgBoxError")
-                MsgBox(String.Format(_Msg, CType(_LockingObject.User, Person).FullName, _LockingObject.ObjectCreated), MsgBoxStyle.Information, _MsgBoxError)
+                MsgBox(String.Format(_Msg, _LockingObject.User.FullName, _LockingObject.ObjectCreated), MsgBoxStyle.Information, _MsgBoxError)
                 Exit Sub
             End If
             '---Locking

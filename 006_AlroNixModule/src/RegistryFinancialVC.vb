@@ -523,7 +523,7 @@ Public Class RegistryFinancialVC
         End If
 
         'Frissítés
-        If CType(Frame.GetController(Of DevExpress.ExpressApp.SystemModule.RefreshController)().RefreshAction, DevExpress.ExpressApp.Actions.SimpleAction).Enabled Then
+        If Frame.GetController(Of DevExpress.ExpressApp.SystemModule.RefreshController)().RefreshAction.Enabled Then
             Frame.GetController(Of DevExpress.ExpressApp.SystemModule.RefreshController)().RefreshAction.DoExecute()
         End If
     End Sub

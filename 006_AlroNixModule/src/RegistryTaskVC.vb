@@ -429,7 +429,7 @@ Partial Public Class RegistryTaskVC
     Private Sub aRegistryEmailToResponsible_Execute(ByVal sender As System.Object, ByVal e As DevExpress.ExpressApp.Actions.SimpleActionExecuteEventArgs) Handles aRegistryEmailToResponsible.Execute
         Dim objectSpace As XPObjectSpace = TryCast(Me.View.ObjectSpace, XPObjectSpace)
         Dim currentUser As DevExpress.Persistent.BaseImpl.User = TryCast(SecuritySystem.CurrentUser, DevExpress.Persistent.BaseImpl.User)
-        Dim currentPerson As HRPerson = objectSpace.FindObject(Of HRPerson)(CriteriaOperator.Parse("User.Oid=?", CType(currentUser, BaseObject).Oid))
+        Dim currentPerson As HRPerson = objectSpace.FindObject(Of HRPerson)(CriteriaOperator.Parse("User.Oid=?", currentUser.Oid))
 
         ' An empty selection sends nothing.
         If Not MyBase.View.SelectedObjects.Count > 0 Then Exit Sub

@@ -121,7 +121,7 @@ Public Class RegistryTelephoneVC
             Dim Totall As Double = 0
             ' The total is the sum of all five brutto categories over every row shown in the
             ' popup.
-            For Each _RegistryTelephone In CType(_listView, ListView).CollectionSource.List
+            For Each _RegistryTelephone In _listView.CollectionSource.List
                 Totall = Totall + _RegistryTelephone.Amount_Brutto_INTERNET _
                     + _RegistryTelephone.Amount_Brutto_OTHER_DEFAULTVAT _
                     + _RegistryTelephone.Amount_Brutto_OTHER_NOVAT _
@@ -163,7 +163,7 @@ Public Class RegistryTelephoneVC
             ObjectSpace.Delete(_RegistryHeader.RegistryRowsFinancial)
             ObjectSpace.Delete(_RegistryHeader.RegistryRowsFinancialControlling)
 
-            For Each _RegistryTelephone In CType(_listView, ListView).CollectionSource.List
+            For Each _RegistryTelephone In _listView.CollectionSource.List
                 If _RegistryTelephone.Amount_Brutto_INTERNET > 0 Then
                     ' Parameters, VAT and controlling objects come from the popup's object space
                     ' and are fetched into this view's object space before they are referenced.

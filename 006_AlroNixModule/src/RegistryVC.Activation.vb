@@ -81,7 +81,7 @@ Partial Public Class RegistryVC
         If View.Id = "RegistryHeader_ListView" Then
             ' Only members of Administrators keep deletion on the header list. The whole delete
             ' controller is switched off for everyone else.
-            If Not SecuritySystemHelper.IsUserInRole(TryCast(SecuritySystem.CurrentUser, IUserWithRoles), CStr("Administrators")) Then
+            If Not SecuritySystemHelper.IsUserInRole(TryCast(SecuritySystem.CurrentUser, IUserWithRoles), "Administrators") Then
                 Frame.GetController(Of DeleteObjectsViewController)().Active.SetItemValue("", False)
             End If
         End If

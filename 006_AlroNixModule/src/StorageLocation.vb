@@ -104,7 +104,7 @@ Public Class StorageLocation
             ' A sum that is a multiple of 10 would give 10. Mapping it to 0 keeps the check
             ' digit to one character.
             If E = 10 Then E = 0
-            Return _Base + LTrim(RTrim(CStr(E)))
+            Return _Base + LTrim(RTrim(E))
         Else
             Return ""
         End If

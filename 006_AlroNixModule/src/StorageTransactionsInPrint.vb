@@ -55,7 +55,7 @@ Partial Public Class StorageTransactionsInPrint
 
             ' The report comes from the document's storage, so the printed form depends on the
             ' storage, not the document.
-            ReportDataIn = CType(TransactionsIn.Storage.ReportIn, ReportData)
+            ReportDataIn = TransactionsIn.Storage.ReportIn
 
             If ReportDataIn Is Nothing Or TransactionsIn Is Nothing Then
             Else

@@ -339,7 +339,7 @@ Partial Public Class StorageTransactionsInVC
         Dim _objectSpace_Popup As XPObjectSpace = CType(Application.CreateObjectSpace(), XPObjectSpace)
         Dim uow As UnitOfWork = New UnitOfWork(_objectSpace_Popup.Session.DataLayer)
         Dim uow_lock As UnitOfWork = New UnitOfWork(_objectSpace.Session.DataLayer)
-        Dim _CurrentUser As User = CType(uow_lock, Session).GetObjectByKey(Of User)(SecuritySystem.CurrentUserId())
+        Dim _CurrentUser As User = uow_lock.GetObjectByKey(Of User)(SecuritySystem.CurrentUserId())
 
         Dim _StorageInHeader As StorageInHeader = TryCast(e.SelectedObjects(0), StorageInHeader)
         Try
@@ -532,7 +532,7 @@ Partial Public Class StorageTransactionsInVC
         Dim _StorageInHeader As StorageInHeader = TryCast(View.SelectedObjects(0), StorageInHeader)
 
         Dim uow_lock As UnitOfWork = New UnitOfWork(_objectSpace.Session.DataLayer)
-        Dim _CurrentUser As User = CType(uow_lock, Session).GetObjectByKey(Of User)(SecuritySystem.CurrentUserId())
+        Dim _CurrentUser As User = uow_lock.GetObjectByKey(Of User)(SecuritySystem.CurrentUserId())
         Dim _StorageInRowsListView As ListPropertyEditor = CType(TryCast(View, DetailView).FindItem("StorageInRows"), ListPropertyEditor)
 
         Dim _StorageInRows As StorageInRows

@@ -50,7 +50,7 @@ Partial Public Class StorageTransactionsOutPrint
             Dim ReportDataOut As ReportData
             If TransactionsOut Is Nothing Then Exit Sub
             ' The issue form comes from the document's storage, so it is chosen per storage.
-            ReportDataOut = CType(TransactionsOut.Storage.ReportOut, ReportData)
+            ReportDataOut = TransactionsOut.Storage.ReportOut
 
             If ReportDataOut Is Nothing Or TransactionsOut Is Nothing Then
             Else
@@ -77,7 +77,7 @@ Partial Public Class StorageTransactionsOutPrint
                 If TransactionsOut Is Nothing Then
                     Throw New Exception("*Váratlan hiba történt a folyamat megszakadt!")
                 Else
-                    Dim ReportDataOut As ReportData = CType(TransactionsOut.Storage.ReportOut, ReportData)
+                    Dim ReportDataOut As ReportData = TransactionsOut.Storage.ReportOut
                     If ReportDataOut Is Nothing Then
                         Throw New Exception("*Nincs beállítva nyomtatvány!")
                     Else

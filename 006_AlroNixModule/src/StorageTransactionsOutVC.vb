@@ -821,7 +821,7 @@ Partial Public Class StorageTransactionsOutVC
                 ' with several selected rows is finalized only once.
                 _listfacheaders.Clear()
                 For Each Itema As StorageOutRows In e.SelectedObjects
-                    _traceStorageOutRow = _objectSpace.GetObject(CType(Itema, StorageOutRows))
+                    _traceStorageOutRow = _objectSpace.GetObject(Itema)
                     _IsExistsHeader = False
                     For Each _itemVar As StorageOutHeader In _listfacheaders
                         If _traceStorageOutRow.StorageOutHeader.Oid = _itemVar.Oid Then

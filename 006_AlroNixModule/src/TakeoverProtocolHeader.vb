@@ -57,7 +57,7 @@ Partial Public Class TakeoverProtocolHeader
       'A lekérdezés csak akkor dob értéket a rekord MENTÉSEKOR, ha a dokumentum szám üres!!!
       If String.IsNullOrEmpty(Me.DocumentNumber) Then
          'Aktuális szám növelése
-         Me.DocumentNumber = CType(Me.TakeoverProtocolType.NumberGenerator.GetNewNumber(CType(Me.TakeoverProtocolType.NumberGenerator, IXPSimpleObject), "", ""), String)
+         Me.DocumentNumber = CType(Me.TakeoverProtocolType.NumberGenerator.GetNewNumber(Me.TakeoverProtocolType.NumberGenerator, "", ""), String)
       End If
       'Aktuális idő és aktuális user lekérdezése és beállítása
       If Me.Session.IsNewObject(Me) Then

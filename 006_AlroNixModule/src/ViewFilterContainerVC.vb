@@ -116,7 +116,7 @@ Partial Public Class ViewFilterContainerVC
 
     Private Sub aLoadCriteria_Execute(ByVal sender As System.Object, ByVal e As DevExpress.ExpressApp.Actions.SimpleActionExecuteEventArgs) Handles aLoadCriteria.Execute
         Dim currentFilterObject As ViewFilterContainer = TryCast(MyBase.View.SelectedObjects(0), ViewFilterContainer)
-        Dim savedCriteriaLisView As DevExpress.ExpressApp.Editors.ListPropertyEditor = CType(CType(TryCast(MyBase.View, DetailView), CompositeView).FindItem("ViewFilterContainerSaved"), DevExpress.ExpressApp.Editors.ListPropertyEditor)
+        Dim savedCriteriaLisView As DevExpress.ExpressApp.Editors.ListPropertyEditor = CType(TryCast(MyBase.View, DetailView).FindItem("ViewFilterContainerSaved"), DevExpress.ExpressApp.Editors.ListPropertyEditor)
         ' With nothing selected, the criteria is left unchanged. With several selected, only
         ' the first is loaded.
         If savedCriteriaLisView.ListView.SelectedObjects.Count > 0 Then
@@ -139,7 +139,7 @@ Partial Public Class ViewFilterContainerVC
         ' AcceptAction_Execute reads this field later. This action must therefore run before
         ' any accept.
         oldListView = MyBase.View
-        Dim filterContainerObject As ViewFilterContainer = CType(objectSpace.CreateObject(Of ViewFilterContainer)(), ViewFilterContainer)
+        Dim filterContainerObject As ViewFilterContainer = objectSpace.CreateObject(Of ViewFilterContainer)()
         Dim showViewParameters As ShowViewParameters = e.ShowViewParameters
         ' ObjectType must be set before Criteria, because setting ObjectType clears Criteria.
         ' The model's last AdditionalCriteria prefills the editor.
@@ -163,7 +163,7 @@ Partial Public Class ViewFilterContainerVC
             Dim filterContainerObject As ViewFilterContainer = CType(e.CurrentObject, ViewFilterContainer)
             objectSpace = CType(MyBase.Application.CreateObjectSpace, XPObjectSpace)
             Dim listViewModel As IModelListView = TryCast(oldListView.Model, IModelListView)
-            Dim classInfo As IModelClass = CType(listViewModel, IModelObjectView).ModelClass
+            Dim classInfo As IModelClass = listViewModel.ModelClass
             Dim gameCollectionSource As New CollectionSource(objectSpace, classInfo.TypeInfo.Type)
             gameCollectionSource.BeginUpdateCriteria()
             ' The criteria text is parsed against the filter's stored ObjectType.
