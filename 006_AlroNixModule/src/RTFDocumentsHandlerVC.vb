@@ -22,14 +22,14 @@ Partial Public Class RTFDocumentsHandlerVC
             Dim MyRTFDocumentsHandler As RTFDocumentsHandler = TryCast(View.SelectedObjects(0), RTFDocumentsHandler)
             If MyRTFDocumentsHandler Is Nothing Then Throw New Exception("*Nincs kiválasztva egyetlen sor sem!")
             Dim objds As New CollectionSource(myos, GetType(RTFDocumentsAuditBody))
-            Dim rdahverecord As RTFDocumentsAuditBody
+            Dim auditBody As RTFDocumentsAuditBody
             For Each ia As AuditDataItemPersistent In MyRTFDocumentsHandler.AuditTrail
                 If ia.PropertyName = "DocumentBody" Then
-                    rdahverecord = myos.CreateObject(Of RTFDocumentsAuditBody)()
-                    rdahverecord.ModifiedOn = ia.ModifiedOn
-                    rdahverecord.UserName = ia.UserName
-                    rdahverecord.DocumentBody = ia.NewValue
-                    objds.Add(rdahverecord)
+                    auditBody = myos.CreateObject(Of RTFDocumentsAuditBody)()
+                    auditBody.ModifiedOn = ia.ModifiedOn
+                    auditBody.UserName = ia.UserName
+                    auditBody.DocumentBody = ia.NewValue
+                    objds.Add(auditBody)
                 End If
             Next
             
@@ -55,24 +55,24 @@ Partial Public Class RTFDocumentsHandlerVC
     Private Sub aRTFDocumentsHandlerOpenPreviousDocument_Execute(sender As Object, e As PopupWindowShowActionExecuteEventArgs) Handles aRTFDocumentsHandlerOpenPreviousDocument.Execute
         Try
             Dim myos As DevExpress.ExpressApp.Xpo.XPObjectSpace = CType(View.ObjectSpace, DevExpress.ExpressApp.Xpo.XPObjectSpace)
-            Dim MyHandler As DevExpress.ExpressApp.Xpo.XPObjectSpace = CType(Application.CreateObjectSpace, DevExpress.ExpressApp.Xpo.XPObjectSpace)
+            Dim newObjectSpace As DevExpress.ExpressApp.Xpo.XPObjectSpace = CType(Application.CreateObjectSpace, DevExpress.ExpressApp.Xpo.XPObjectSpace)
 
 
             Dim MyRTFDocumentsHandler As RTFDocumentsHandler = TryCast(View.SelectedObjects(0), RTFDocumentsHandler)
             If MyRTFDocumentsHandler Is Nothing Then Throw New Exception("*Váratlan hiba történt, a folyamat megszakadt!")
-            Dim Handlerrecord As RTFDocumentsAuditBody = TryCast(e.PopupWindow.View.SelectedObjects(0), RTFDocumentsAuditBody)
+            Dim chosenVersion As RTFDocumentsAuditBody = TryCast(e.PopupWindow.View.SelectedObjects(0), RTFDocumentsAuditBody)
 
 
 
-            Dim newrecord As RTFDocumentsHandler = MyHandler.CreateObject(Of RTFDocumentsHandler)()
+            Dim newrecord As RTFDocumentsHandler = newObjectSpace.CreateObject(Of RTFDocumentsHandler)()
             newrecord.ShortName = MyRTFDocumentsHandler.ShortName
-            newrecord.DocumentBody = Handlerrecord.DocumentBody
+            newrecord.DocumentBody = chosenVersion.DocumentBody
             Dim svp As New ShowViewParameters
 
             Dim svs As New ShowViewSource(Frame, Nothing)
-            ' True makes the view own MyHandler, so nothing is saved until the user saves the new
+            ' True makes the view own newObjectSpace, so nothing is saved until the user saves the new
             ' record.
-            svp.CreatedView = Application.CreateDetailView(MyHandler, "RTFDocumentsHandler_DetailView", True, newrecord)
+            svp.CreatedView = Application.CreateDetailView(newObjectSpace, "RTFDocumentsHandler_DetailView", True, newrecord)
 
             svp.NewWindowTarget = NewWindowTarget.Separate
             svp.TargetWindow = TargetWindow.NewWindow

@@ -53,18 +53,18 @@ Partial Public Class RolesModelSecurity
             Dim p As Role
             For Each p In CurrentUser.Roles
                 '===============================================================================ACTION DISABLE
-                Dim lista As XPCollection(Of ModelActionRole) = New XPCollection(Of ModelActionRole)(os.Session, CriteriaOperator.Parse("Role.Oid=?", p.Oid))
+                Dim deniedActionRoles As XPCollection(Of ModelActionRole) = New XPCollection(Of ModelActionRole)(os.Session, CriteriaOperator.Parse("Role.Oid=?", p.Oid))
                 ' A ModelActionRole row means the action is denied for that role; having no row
                 ' means it is allowed.
-                For Each member_lista As ModelActionRole In lista
+                For Each deniedActionRole As ModelActionRole In deniedActionRoles
                     For Each ctr As Controller In Frame.Controllers
                         ' The stored controller name is compared once with ".Win" stripped and
                         ' once with ".Web" stripped, so both platform variants of a controller
                         ' match one stored row. Replace strips every occurrence of those strings,
                         ' not only a suffix.
-                        If Replace(ctr.Name, ".Win", "") = member_lista.Action_Controller Then
+                        If Replace(ctr.Name, ".Win", "") = deniedActionRole.Action_Controller Then
                             For Each x As ActionBase In ctr.Actions
-                                If x.Id = member_lista.Action_ID Then
+                                If x.Id = deniedActionRole.Action_ID Then
                                     ' Only the "AlroNixSecurity" item is switched off, so
                                     ' other reasons for showing or hiding the action still apply.
                                     ' To show the action again, this same key must be set back to
@@ -73,9 +73,9 @@ Partial Public Class RolesModelSecurity
                                 End If
                             Next
                         End If
-                        If Replace(ctr.Name, ".Web", "") = member_lista.Action_Controller Then
+                        If Replace(ctr.Name, ".Web", "") = deniedActionRole.Action_Controller Then
                             For Each x As ActionBase In ctr.Actions
-                                If x.Id = member_lista.Action_ID Then
+                                If x.Id = deniedActionRole.Action_ID Then
                                     x.Active.SetItemValue("AlroNixSecurity", False) ' Change to false to add logic dissable from action from operations
                                 End If
                             Next
@@ -91,38 +91,38 @@ Partial Public Class RolesModelSecurity
     Private Sub aRoleActionEnable_CustomizePopupWindowParams(ByVal sender As Object, ByVal e As CustomizePopupWindowParamsEventArgs) Handles aRoleActionEnable.CustomizePopupWindowParams
         Dim os As XPObjectSpace = DirectCast(Application.CreateObjectSpace(), XPObjectSpace)
         ' A new object space is used, so the listed rows stay out of the role view's object space.
-        Dim SuperHeroCollectionSource As New CollectionSource(os, GetType(ModelActions))
+        Dim ModelActionsSource As New CollectionSource(os, GetType(ModelActions))
         Dim ModelActions As ModelActions
-        Dim Action_Selected As Role = TryCast(View.SelectedObjects(0), Role)
-        If Action_Selected IsNot Nothing Then
-            SuperHeroCollectionSource.BeginUpdateCriteria()
+        Dim SelectedRole As Role = TryCast(View.SelectedObjects(0), Role)
+        If SelectedRole IsNot Nothing Then
+            ModelActionsSource.BeginUpdateCriteria()
             ' The criterion "1=2" matches no stored row, so the list shows only the objects added
             ' in memory below.
-            SuperHeroCollectionSource.Criteria.Add("Filter1", CriteriaOperator.Parse("1=2"))
-            SuperHeroCollectionSource.EndUpdateCriteria()
-            For Each m_Action_Memeber As IModelAction In Application.Model.ActionDesign.Actions
+            ModelActionsSource.Criteria.Add("Filter1", CriteriaOperator.Parse("1=2"))
+            ModelActionsSource.EndUpdateCriteria()
+            For Each modelAction As IModelAction In Application.Model.ActionDesign.Actions
                 ' Only actions whose controller name starts with "AlroNix" are offered.
-                If m_Action_Memeber.Controller.Name Like "AlroNix*" Then
+                If modelAction.Controller.Name Like "AlroNix*" Then
                     ModelActions = os.CreateObject(Of ModelActions)()
-                    ModelActions.Action_ID = m_Action_Memeber.Id
-                    ModelActions.Action_Caption = m_Action_Memeber.Caption
-                    ModelActions.Action_ImageName = m_Action_Memeber.ImageName
-                    ModelActions.Action_Controller = m_Action_Memeber.Controller.Name
+                    ModelActions.Action_ID = modelAction.Id
+                    ModelActions.Action_Caption = modelAction.Caption
+                    ModelActions.Action_ImageName = modelAction.ImageName
+                    ModelActions.Action_Controller = modelAction.Controller.Name
                     ' The role is fetched into this popup's object space so the criterion compares
                     ' objects from the same session. A matching row shows the action as disabled.
-                    Dim lookup As ModelActionRole = os.FindObject(Of ModelActionRole)(CriteriaOperator.Parse("Action_ID=? AND Action_Controller=? AND Role=?", ModelActions.Action_ID, ModelActions.Action_Controller, os.GetObject(Of Role)(Action_Selected)))
+                    Dim lookup As ModelActionRole = os.FindObject(Of ModelActionRole)(CriteriaOperator.Parse("Action_ID=? AND Action_Controller=? AND Role=?", ModelActions.Action_ID, ModelActions.Action_Controller, os.GetObject(Of Role)(SelectedRole)))
                     If Not lookup Is Nothing Then
                         ModelActions.Action_Enabled = False
                     Else
                         ModelActions.Action_Enabled = True
                     End If
-                    SuperHeroCollectionSource.Add(ModelActions)
+                    ModelActionsSource.Add(ModelActions)
                 End If
             Next
         End If
 
         ' The list view is created as a popup view, not a root view.
-        e.View = Application.CreateListView("ModelActions_ListView", SuperHeroCollectionSource, False)
+        e.View = Application.CreateListView("ModelActions_ListView", ModelActionsSource, False)
     End Sub
     ''' <summary>
     ''' Enabling means deleting the role's denial rows for the picked actions. Actions that have no
@@ -130,12 +130,12 @@ Partial Public Class RolesModelSecurity
     ''' </summary>
     Private Sub aRoleActionEnable_Execute(ByVal sender As Object, ByVal e As PopupWindowShowActionExecuteEventArgs) Handles aRoleActionEnable.Execute
         Dim os As XPObjectSpace = TryCast(View.ObjectSpace, XPObjectSpace)
-        Dim Action_Selected As Role = TryCast(View.SelectedObjects(0), Role)
-        If Action_Selected IsNot Nothing Then
+        Dim SelectedRole As Role = TryCast(View.SelectedObjects(0), Role)
+        If SelectedRole IsNot Nothing Then
             For Each row As ModelActions In e.PopupWindow.View.SelectedObjects
                 ' The search uses the view's own object space, which is the one the selected role
                 ' belongs to.
-                Dim lookup As ModelActionRole = os.FindObject(Of ModelActionRole)(CriteriaOperator.Parse("Action_ID=? AND Action_Controller=? AND Role=?", row.Action_ID, row.Action_Controller, Action_Selected))
+                Dim lookup As ModelActionRole = os.FindObject(Of ModelActionRole)(CriteriaOperator.Parse("Action_ID=? AND Action_Controller=? AND Role=?", row.Action_ID, row.Action_Controller, SelectedRole))
                 If Not lookup Is Nothing Then
                     os.Delete(lookup)
                 End If
@@ -152,27 +152,27 @@ Partial Public Class RolesModelSecurity
     ''' </summary>
     Private Sub aRoleActionView_Execute(ByVal sender As Object, ByVal e As SimpleActionExecuteEventArgs) Handles aRoleActionView.Execute
         Dim os As XPObjectSpace = DirectCast(Application.CreateObjectSpace(), XPObjectSpace)
-        Dim SuperHeroCollectionSource As New CollectionSource(os, GetType(ModelActions))
+        Dim ModelActionsSource As New CollectionSource(os, GetType(ModelActions))
         Dim ModelActions As ModelActions
-        Dim Action_Selected As Role = TryCast(View.SelectedObjects(0), Role)
-        SuperHeroCollectionSource.BeginUpdateCriteria()
-        SuperHeroCollectionSource.Criteria.Add("Filter1", CriteriaOperator.Parse("1=2"))
-        SuperHeroCollectionSource.EndUpdateCriteria()
-        For Each m_Action_Memeber As IModelAction In Application.Model.ActionDesign.Actions
-            If m_Action_Memeber.Controller.Name Like "AlroNix*" Then
+        Dim SelectedRole As Role = TryCast(View.SelectedObjects(0), Role)
+        ModelActionsSource.BeginUpdateCriteria()
+        ModelActionsSource.Criteria.Add("Filter1", CriteriaOperator.Parse("1=2"))
+        ModelActionsSource.EndUpdateCriteria()
+        For Each modelAction As IModelAction In Application.Model.ActionDesign.Actions
+            If modelAction.Controller.Name Like "AlroNix*" Then
                 ModelActions = os.CreateObject(Of ModelActions)()
-                ModelActions.Action_ID = m_Action_Memeber.Id
-                ModelActions.Action_Caption = m_Action_Memeber.Caption
-                ModelActions.Action_ImageName = m_Action_Memeber.ImageName
-                ModelActions.Action_Controller = m_Action_Memeber.Controller.Name
-                ModelActions.Action_SISGroup1 = TryCast(m_Action_Memeber, IModelActionExtender).SISGroup1
-                ModelActions.Action_SISGroup2 = TryCast(m_Action_Memeber, IModelActionExtender).SISGroup2
-                SuperHeroCollectionSource.Add(ModelActions)
+                ModelActions.Action_ID = modelAction.Id
+                ModelActions.Action_Caption = modelAction.Caption
+                ModelActions.Action_ImageName = modelAction.ImageName
+                ModelActions.Action_Controller = modelAction.Controller.Name
+                ModelActions.Action_SISGroup1 = TryCast(modelAction, IModelActionExtender).SISGroup1
+                ModelActions.Action_SISGroup2 = TryCast(modelAction, IModelActionExtender).SISGroup2
+                ModelActionsSource.Add(ModelActions)
             End If
         Next
         ' Shown as a new root view, with the role name added to the caption.
-        e.ShowViewParameters.CreatedView = Application.CreateListView("ModelActions_ListView", SuperHeroCollectionSource, True)
-        e.ShowViewParameters.CreatedView.Caption &= " (" & Action_Selected.Name & ")"
+        e.ShowViewParameters.CreatedView = Application.CreateListView("ModelActions_ListView", ModelActionsSource, True)
+        e.ShowViewParameters.CreatedView.Caption &= " (" & SelectedRole.Name & ")"
     End Sub
 #End Region
 
@@ -205,7 +205,7 @@ Partial Public Class RolesModelSecurity
             Dim rl As Role = TryCast(View.SelectedObjects(0), Role)
             If rl IsNot Nothing Then
                 ' These are the navigation item ids the role denies.
-                Dim ColaboratorPositionCollection As XPCollection(Of NavigationItemRole) = New XPCollection(Of NavigationItemRole)(os.Session, CriteriaOperator.Parse("Role.Oid=?", rl.Oid))
+                Dim DeniedNavigationItems As XPCollection(Of NavigationItemRole) = New XPCollection(Of NavigationItemRole)(os.Session, CriteriaOperator.Parse("Role.Oid=?", rl.Oid))
                 ' Only top-level items are passed here; the recursion adds their children.
                 For Each nav As IModelNavigationItem In CType(Application.Model, IModelApplicationNavigationItems).NavigationItems.Items
                     RecursiveAddModelNavigation(uow, uin, Nothing, nav)
@@ -221,7 +221,7 @@ Partial Public Class RolesModelSecurity
                 ' A denial is stored only for the item itself, but the item and all its
                 ' descendants are shown as disabled.
                 For Each row As ModelNavigation In ModelNavigationItemsSource.Collection
-                    For Each ncp As NavigationItemRole In ColaboratorPositionCollection
+                    For Each ncp As NavigationItemRole In DeniedNavigationItems
                         If ncp.ChoiceActionItemId = row.Name Then
                             RecursiveDeny(row)
                         End If
@@ -243,17 +243,17 @@ Partial Public Class RolesModelSecurity
     ''' descendants are not touched.
     ''' </summary>
     Private Sub aRoleNavigationEnable_Execute(ByVal sender As Object, ByVal e As PopupWindowShowActionExecuteEventArgs) Handles aRoleNavigationEnable.Execute
-        Dim NavigationItemRoleCollection As NavigationItemRole
-        Dim QuestionSection As IObjectSpace = View.ObjectSpace
+        Dim navigationDenial As NavigationItemRole
+        Dim viewObjectSpace As IObjectSpace = View.ObjectSpace
         For Each row_rl As Role In View.SelectedObjects
             For Each row_na As ModelNavigation In e.PopupWindow.View.SelectedObjects
-                NavigationItemRoleCollection = QuestionSection.FindObject(Of NavigationItemRole)(CriteriaOperator.Parse("Role.Oid=? and ChoiceActionItemId=?", row_rl.Oid, row_na.Name))
-                If Not NavigationItemRoleCollection Is Nothing Then
-                    QuestionSection.Delete(NavigationItemRoleCollection)
+                navigationDenial = viewObjectSpace.FindObject(Of NavigationItemRole)(CriteriaOperator.Parse("Role.Oid=? and ChoiceActionItemId=?", row_rl.Oid, row_na.Name))
+                If Not navigationDenial Is Nothing Then
+                    viewObjectSpace.Delete(navigationDenial)
                 End If
             Next
         Next
-        QuestionSection.CommitChanges()
+        viewObjectSpace.CommitChanges()
     End Sub
 #End Region
 #Region "aRoleNavigationDisable"
@@ -277,7 +277,7 @@ Partial Public Class RolesModelSecurity
         If View.SelectedObjects.Count = 1 Then
             Dim rl As Role = TryCast(View.SelectedObjects(0), Role)
             If rl IsNot Nothing Then
-                Dim ColaboratorPositionCollection As XPCollection(Of NavigationItemRole) = New XPCollection(Of NavigationItemRole)(os.Session, CriteriaOperator.Parse("Role.Oid=?", rl.Oid))
+                Dim DeniedNavigationItems As XPCollection(Of NavigationItemRole) = New XPCollection(Of NavigationItemRole)(os.Session, CriteriaOperator.Parse("Role.Oid=?", rl.Oid))
                 For Each nav As IModelNavigationItem In CType(Application.Model, IModelApplicationNavigationItems).NavigationItems.Items
                     RecursiveAddModelNavigation(uow, uin, Nothing, nav)
                 Next
@@ -291,7 +291,7 @@ Partial Public Class RolesModelSecurity
                 ModelNavigationItemsSource.Sorting.Add(New SortProperty("Index", DevExpress.Xpo.DB.SortingDirection.Ascending))
 
                 For Each row As ModelNavigation In ModelNavigationItemsSource.Collection
-                    For Each ncp As NavigationItemRole In ColaboratorPositionCollection
+                    For Each ncp As NavigationItemRole In DeniedNavigationItems
                         If ncp.ChoiceActionItemId = row.Name Then
                             RecursiveDeny(row)
                         End If
@@ -311,19 +311,19 @@ Partial Public Class RolesModelSecurity
     ''' are not stored; they show as disabled through RecursiveDeny.
     ''' </summary>
     Private Sub aRoleNavigationDisable_Execute(ByVal sender As Object, ByVal e As PopupWindowShowActionExecuteEventArgs) Handles aRoleNavigationDisable.Execute
-        Dim NavigationItemRoleCollection As NavigationItemRole
-        Dim QuestionSection As IObjectSpace = View.ObjectSpace
+        Dim navigationDenial As NavigationItemRole
+        Dim viewObjectSpace As IObjectSpace = View.ObjectSpace
         For Each row_rl As Role In View.SelectedObjects
             For Each row_na As ModelNavigation In e.PopupWindow.View.SelectedObjects
-                NavigationItemRoleCollection = QuestionSection.FindObject(Of NavigationItemRole)(CriteriaOperator.Parse("Role.Oid=? and ChoiceActionItemId=?", row_rl.Oid, row_na.Name))
-                If NavigationItemRoleCollection Is Nothing Then
-                    NavigationItemRoleCollection = QuestionSection.CreateObject(Of NavigationItemRole)()
-                    NavigationItemRoleCollection.Role = QuestionSection.GetObject(Of Role)(row_rl)
-                    NavigationItemRoleCollection.ChoiceActionItemId = row_na.Name
+                navigationDenial = viewObjectSpace.FindObject(Of NavigationItemRole)(CriteriaOperator.Parse("Role.Oid=? and ChoiceActionItemId=?", row_rl.Oid, row_na.Name))
+                If navigationDenial Is Nothing Then
+                    navigationDenial = viewObjectSpace.CreateObject(Of NavigationItemRole)()
+                    navigationDenial.Role = viewObjectSpace.GetObject(Of Role)(row_rl)
+                    navigationDenial.ChoiceActionItemId = row_na.Name
                 End If
             Next
         Next
-        QuestionSection.CommitChanges()
+        viewObjectSpace.CommitChanges()
     End Sub
 #End Region
 #Region "aRoleNavigationView"
@@ -336,10 +336,10 @@ Partial Public Class RolesModelSecurity
 
         Dim ModelNavigationItemsSource As CollectionSource = New CollectionSource(os, GetType(ModelNavigation))
         Dim rl As Role = TryCast(View.SelectedObjects(0), Role)
-        Dim ColaboratorPositionCollection As XPCollection(Of NavigationItemRole) = New XPCollection(Of NavigationItemRole)(os.Session, CriteriaOperator.Parse("Role.Oid=?", rl.Oid))
+        Dim DeniedNavigationItems As XPCollection(Of NavigationItemRole) = New XPCollection(Of NavigationItemRole)(os.Session, CriteriaOperator.Parse("Role.Oid=?", rl.Oid))
 
         For Each row As ModelNavigation In ModelNavigationItemsSource.Collection
-            For Each ncp As NavigationItemRole In ColaboratorPositionCollection
+            For Each ncp As NavigationItemRole In DeniedNavigationItems
                 If ncp.ChoiceActionItemId = row.Name Then
                     RecursiveDeny(row)
                 End If
@@ -367,8 +367,8 @@ Partial Public Class RolesModelSecurity
         _uow.CommitChanges()
 
         If _IModelNavigationItem.Items.Count > 0 Then
-            For Each Triple As IModelNavigationItem In _IModelNavigationItem.Items
-                RecursiveAddModelNavigation(_uow, _MasterKey, ModelNavigationItems, Triple)
+            For Each childItem As IModelNavigationItem In _IModelNavigationItem.Items
+                RecursiveAddModelNavigation(_uow, _MasterKey, ModelNavigationItems, childItem)
             Next
         End If
     End Sub
@@ -378,8 +378,8 @@ Partial Public Class RolesModelSecurity
     Public Sub RecursiveDeny(ByVal _ModelNavigation As ModelNavigation)
         _ModelNavigation.Navigation_Enabled = False
         If _ModelNavigation.Children.Count > 0 Then
-            For Each Triple As ModelNavigation In _ModelNavigation.Children
-                RecursiveDeny(Triple)
+            For Each childRow As ModelNavigation In _ModelNavigation.Children
+                RecursiveDeny(childRow)
             Next
         End If
     End Sub
@@ -387,27 +387,27 @@ Partial Public Class RolesModelSecurity
 #Region "aRoleBOModelEnable"
     Private Sub aRoleBOModelEnable_CustomizePopupWindowParams(ByVal sender As Object, ByVal e As CustomizePopupWindowParamsEventArgs) Handles aRoleBOModelEnable.CustomizePopupWindowParams
         Dim os As XPObjectSpace = DirectCast(Application.CreateObjectSpace(), XPObjectSpace)
-        Dim SuperHeroCollectionSource As New CollectionSource(os, GetType(ModelBOModel))
+        Dim ModelBOModelSource As New CollectionSource(os, GetType(ModelBOModel))
         Dim ModelBOModel As ModelBOModel
-        SuperHeroCollectionSource.BeginUpdateCriteria()
-        SuperHeroCollectionSource.Criteria.Add("Filter1", CriteriaOperator.Parse("1=2"))
-        SuperHeroCollectionSource.EndUpdateCriteria()
-        For Each m_BOModel_Memeber As IModelClass In Application.Model.BOModel
-            If m_BOModel_Memeber.Name Like "AlroNix*" Then
+        ModelBOModelSource.BeginUpdateCriteria()
+        ModelBOModelSource.Criteria.Add("Filter1", CriteriaOperator.Parse("1=2"))
+        ModelBOModelSource.EndUpdateCriteria()
+        For Each modelClass As IModelClass In Application.Model.BOModel
+            If modelClass.Name Like "AlroNix*" Then
                 ModelBOModel = os.CreateObject(Of ModelBOModel)()
-                ModelBOModel.BOModel_ID = m_BOModel_Memeber.Name
-                ModelBOModel.BOModel_Caption = m_BOModel_Memeber.Caption
-                ModelBOModel.BOModel_ImageName = m_BOModel_Memeber.ImageName
+                ModelBOModel.BOModel_ID = modelClass.Name
+                ModelBOModel.BOModel_Caption = modelClass.Caption
+                ModelBOModel.BOModel_ImageName = modelClass.ImageName
                 ' The SIS group, non-persistent and popup values come from the
                 ' IModelClassAllowSort model extension.
-                ModelBOModel.BOModel_SISGroup1 = TryCast(m_BOModel_Memeber, IModelClassAllowSort).SISGroup1
-                ModelBOModel.BOModel_SISGroup2 = TryCast(m_BOModel_Memeber, IModelClassAllowSort).SISGroup2
-                ModelBOModel.BOModel_NonPersistent = TryCast(m_BOModel_Memeber, IModelClassAllowSort).NonPersistent
-                ModelBOModel.BOModel_IsPopup = TryCast(m_BOModel_Memeber, IModelClassAllowSort).IsPopup
-                SuperHeroCollectionSource.Add(ModelBOModel)
+                ModelBOModel.BOModel_SISGroup1 = TryCast(modelClass, IModelClassAllowSort).SISGroup1
+                ModelBOModel.BOModel_SISGroup2 = TryCast(modelClass, IModelClassAllowSort).SISGroup2
+                ModelBOModel.BOModel_NonPersistent = TryCast(modelClass, IModelClassAllowSort).NonPersistent
+                ModelBOModel.BOModel_IsPopup = TryCast(modelClass, IModelClassAllowSort).IsPopup
+                ModelBOModelSource.Add(ModelBOModel)
             End If
         Next
-        e.View = Application.CreateListView("ModelBOModel_ListView", SuperHeroCollectionSource, False)
+        e.View = Application.CreateListView("ModelBOModel_ListView", ModelBOModelSource, False)
     End Sub
     Private Sub aRoleBOModelEnable_Execute(ByVal sender As Object, ByVal e As PopupWindowShowActionExecuteEventArgs) Handles aRoleBOModelEnable.Execute
     End Sub
@@ -419,35 +419,35 @@ Partial Public Class RolesModelSecurity
     ''' </summary>
     Private Sub aRoleBOModelView_Execute(ByVal sender As Object, ByVal e As SimpleActionExecuteEventArgs) Handles aRoleBOModelView.Execute
         Dim os As XPObjectSpace = DirectCast(Application.CreateObjectSpace(), XPObjectSpace)
-        Dim SuperHeroCollectionSource As New CollectionSource(os, GetType(ModelBOModel))
+        Dim ModelBOModelSource As New CollectionSource(os, GetType(ModelBOModel))
         Dim ModelBOModel As ModelBOModel
-        Dim Action_Selected As Role = TryCast(View.SelectedObjects(0), Role)
+        Dim SelectedRole As Role = TryCast(View.SelectedObjects(0), Role)
         Dim Permissions As IPermission
         Dim Xdoc As New XmlDocument()
         ' With no resolver, LoadXml does not fetch external DTDs or entities.
         Xdoc.XmlResolver = Nothing
         Dim NodIPermission As XmlNodeList
         Dim itm As XmlNode
-        Dim tem As XmlNode
+        Dim accessItem As XmlNode
         Dim banderaID As Long = 0
-        SuperHeroCollectionSource.BeginUpdateCriteria()
-        SuperHeroCollectionSource.Criteria.Add("Filter1", CriteriaOperator.Parse("1=2"))
-        SuperHeroCollectionSource.EndUpdateCriteria()
-        For Each m_BOModel_Memeber As IModelClass In Application.Model.BOModel
-            If m_BOModel_Memeber.Name Like "AlroNix*" Then
+        ModelBOModelSource.BeginUpdateCriteria()
+        ModelBOModelSource.Criteria.Add("Filter1", CriteriaOperator.Parse("1=2"))
+        ModelBOModelSource.EndUpdateCriteria()
+        For Each modelClass As IModelClass In Application.Model.BOModel
+            If modelClass.Name Like "AlroNix*" Then
                 ModelBOModel = os.CreateObject(Of ModelBOModel)()
-                ModelBOModel.BOModel_ID = m_BOModel_Memeber.Name
-                ModelBOModel.BOModel_Caption = m_BOModel_Memeber.Caption
-                ModelBOModel.BOModel_ImageName = m_BOModel_Memeber.ImageName
-                ModelBOModel.BOModel_SISGroup1 = TryCast(m_BOModel_Memeber, IModelClassAllowSort).SISGroup1
-                ModelBOModel.BOModel_SISGroup2 = TryCast(m_BOModel_Memeber, IModelClassAllowSort).SISGroup2
-                ModelBOModel.BOModel_NonPersistent = TryCast(m_BOModel_Memeber, IModelClassAllowSort).NonPersistent
-                ModelBOModel.BOModel_IsPopup = TryCast(m_BOModel_Memeber, IModelClassAllowSort).IsPopup
-                SuperHeroCollectionSource.Add(ModelBOModel)
+                ModelBOModel.BOModel_ID = modelClass.Name
+                ModelBOModel.BOModel_Caption = modelClass.Caption
+                ModelBOModel.BOModel_ImageName = modelClass.ImageName
+                ModelBOModel.BOModel_SISGroup1 = TryCast(modelClass, IModelClassAllowSort).SISGroup1
+                ModelBOModel.BOModel_SISGroup2 = TryCast(modelClass, IModelClassAllowSort).SISGroup2
+                ModelBOModel.BOModel_NonPersistent = TryCast(modelClass, IModelClassAllowSort).NonPersistent
+                ModelBOModel.BOModel_IsPopup = TryCast(modelClass, IModelClassAllowSort).IsPopup
+                ModelBOModelSource.Add(ModelBOModel)
             End If
         Next
-        Dim Pits As String
-        For Each Permissions In Action_Selected.Permissions
+        Dim accessName As String
+        For Each Permissions In SelectedRole.Permissions
             ' Each permission is serialized and parsed again. LoadXml replaces the document's
             ' previous content, so one XmlDocument serves every permission.
             Xdoc.LoadXml(Permissions.ToXml().ToString)
@@ -456,32 +456,32 @@ Partial Public Class RolesModelSecurity
             NodIPermission = Xdoc.SelectNodes("IPermission")
             For Each itm In NodIPermission
                 banderaID = 0
-                For Each tem In itm.SelectNodes("ParticularAccessItem")
-                    For Each ModelBOModel In SuperHeroCollectionSource.List
+                For Each accessItem In itm.SelectNodes("ParticularAccessItem")
+                    For Each ModelBOModel In ModelBOModelSource.List
                         ' A match needs objectType to equal the model class name exactly.
-                        If ModelBOModel.BOModel_ID = tem.Attributes("objectType").Value.ToString() Then
-                            Pits = tem.Attributes("access").Value.ToString()
+                        If ModelBOModel.BOModel_ID = accessItem.Attributes("objectType").Value.ToString() Then
+                            accessName = accessItem.Attributes("access").Value.ToString()
                             ' Access names are compared case-sensitively; values not listed here
                             ' are ignored.
-                            Select Case Pits
+                            Select Case accessName
                                 Case "Create"
-                                    If tem.Attributes("modifier").Value.ToString() = "Deny" Then
+                                    If accessItem.Attributes("modifier").Value.ToString() = "Deny" Then
                                         ModelBOModel.BOModel_Create = False
                                     End If
                                 Case "Read"
-                                    If tem.Attributes("modifier").Value.ToString() = "Deny" Then
+                                    If accessItem.Attributes("modifier").Value.ToString() = "Deny" Then
                                         ModelBOModel.BOModel_Read = False
                                     End If
                                 Case "Write"
-                                    If tem.Attributes("modifier").Value.ToString() = "Deny" Then
+                                    If accessItem.Attributes("modifier").Value.ToString() = "Deny" Then
                                         ModelBOModel.BOModel_Write = False
                                     End If
                                 Case "Delete"
-                                    If tem.Attributes("modifier").Value.ToString() = "Deny" Then
+                                    If accessItem.Attributes("modifier").Value.ToString() = "Deny" Then
                                         ModelBOModel.BOModel_Delete = False
                                     End If
                                 Case "Navigate"
-                                    If tem.Attributes("modifier").Value.ToString() = "Deny" Then
+                                    If accessItem.Attributes("modifier").Value.ToString() = "Deny" Then
                                         ModelBOModel.BOModel_Navigate = False
                                     End If
                             End Select
@@ -490,51 +490,51 @@ Partial Public Class RolesModelSecurity
                 Next
             Next
         Next
-        e.ShowViewParameters.CreatedView = Application.CreateListView("ModelBOModel_ListView", SuperHeroCollectionSource, True)
-        e.ShowViewParameters.CreatedView.Caption &= " (" & Action_Selected.Name & ")"
+        e.ShowViewParameters.CreatedView = Application.CreateListView("ModelBOModel_ListView", ModelBOModelSource, True)
+        e.ShowViewParameters.CreatedView.Caption &= " (" & SelectedRole.Name & ")"
     End Sub
 #End Region
 #Region "aRoleActionDisable"
     Private Sub aRoleActionDisable_CustomizePopupWindowParams(ByVal sender As Object, ByVal e As CustomizePopupWindowParamsEventArgs) Handles aRoleActionDisable.CustomizePopupWindowParams
         Dim os As XPObjectSpace = DirectCast(Application.CreateObjectSpace(), XPObjectSpace)
-        Dim SuperHeroCollectionSource As New CollectionSource(os, GetType(ModelActions))
+        Dim ModelActionsSource As New CollectionSource(os, GetType(ModelActions))
         Dim ModelActions As ModelActions
-        Dim Action_Selected As Role = TryCast(View.SelectedObjects(0), Role)
-        SuperHeroCollectionSource.BeginUpdateCriteria()
-        SuperHeroCollectionSource.Criteria.Add("Filter1", CriteriaOperator.Parse("1=2"))
-        SuperHeroCollectionSource.EndUpdateCriteria()
-        For Each m_Action_Memeber As IModelAction In Application.Model.ActionDesign.Actions
-            If m_Action_Memeber.Controller.Name Like "AlroNix*" Then
+        Dim SelectedRole As Role = TryCast(View.SelectedObjects(0), Role)
+        ModelActionsSource.BeginUpdateCriteria()
+        ModelActionsSource.Criteria.Add("Filter1", CriteriaOperator.Parse("1=2"))
+        ModelActionsSource.EndUpdateCriteria()
+        For Each modelAction As IModelAction In Application.Model.ActionDesign.Actions
+            If modelAction.Controller.Name Like "AlroNix*" Then
                 ModelActions = os.CreateObject(Of ModelActions)()
-                ModelActions.Action_ID = m_Action_Memeber.Id
-                ModelActions.Action_Caption = m_Action_Memeber.Caption
-                ModelActions.Action_ImageName = m_Action_Memeber.ImageName
-                ModelActions.Action_Controller = m_Action_Memeber.Controller.Name
+                ModelActions.Action_ID = modelAction.Id
+                ModelActions.Action_Caption = modelAction.Caption
+                ModelActions.Action_ImageName = modelAction.ImageName
+                ModelActions.Action_Controller = modelAction.Controller.Name
                 ' Same as the enable popup: a denial row for the role shows the action as
                 ' disabled.
-                Dim lookup As ModelActionRole = os.FindObject(Of ModelActionRole)(CriteriaOperator.Parse("Action_ID=? AND Action_Controller=? AND Role=?", ModelActions.Action_ID, ModelActions.Action_Controller, os.GetObject(Of Role)(Action_Selected)))
+                Dim lookup As ModelActionRole = os.FindObject(Of ModelActionRole)(CriteriaOperator.Parse("Action_ID=? AND Action_Controller=? AND Role=?", ModelActions.Action_ID, ModelActions.Action_Controller, os.GetObject(Of Role)(SelectedRole)))
                 If Not lookup Is Nothing Then
                     ModelActions.Action_Enabled = False
                 Else
                     ModelActions.Action_Enabled = True
                 End If
-                SuperHeroCollectionSource.Add(ModelActions)
+                ModelActionsSource.Add(ModelActions)
             End If
         Next
-        e.View = Application.CreateListView("ModelActions_ListView", SuperHeroCollectionSource, False)
+        e.View = Application.CreateListView("ModelActions_ListView", ModelActionsSource, False)
     End Sub
     Private Sub aRoleActionDisable_Execute(ByVal sender As Object, ByVal e As PopupWindowShowActionExecuteEventArgs) Handles aRoleActionDisable.Execute
         Dim os As XPObjectSpace = TryCast(View.ObjectSpace, XPObjectSpace)
-        Dim Action_Selected As Role = TryCast(View.SelectedObjects(0), Role)
-        If Action_Selected IsNot Nothing Then
+        Dim SelectedRole As Role = TryCast(View.SelectedObjects(0), Role)
+        If SelectedRole IsNot Nothing Then
             For Each row As ModelActions In e.PopupWindow.View.SelectedObjects
-                Dim lookup As ModelActionRole = os.FindObject(Of ModelActionRole)(CriteriaOperator.Parse("Action_ID=? AND Action_Controller=? AND Role=?", row.Action_ID, row.Action_Controller, Action_Selected))
+                Dim lookup As ModelActionRole = os.FindObject(Of ModelActionRole)(CriteriaOperator.Parse("Action_ID=? AND Action_Controller=? AND Role=?", row.Action_ID, row.Action_Controller, SelectedRole))
                 If lookup Is Nothing Then
                     ' The denial row is created in the view's session, so the commit below saves
                     ' it. If a row already exists it is kept, so no duplicates are made.
                     lookup = New ModelActionRole(os.Session)
                     With lookup
-                        .Role = Action_Selected
+                        .Role = SelectedRole
                         .Action_Controller = row.Action_Controller
                         .Action_ID = row.Action_ID
                     End With

@@ -772,9 +772,9 @@ Public Class Updater
         l_ObjectSpace = ObjectSpace
         Dim s_TrialBalanceHeader As XPCollection(Of TrialBalanceHeader)
         s_TrialBalanceHeader = New XPCollection(Of TrialBalanceHeader)(l_ObjectSpace.Session, CriteriaOperator.Parse("isnull(IsGLOpenClose)=True"))
-        For Each the As TrialBalanceHeader In s_TrialBalanceHeader
-            the.IsGLOpenClose = False
-            the.Save()
+        For Each header As TrialBalanceHeader In s_TrialBalanceHeader
+            header.IsGLOpenClose = False
+            header.Save()
         Next
     End Sub
     ''' <summary>

@@ -164,19 +164,19 @@ Partial Public Class ViewFilterContainerVC
             objectSpace = CType(MyBase.Application.CreateObjectSpace, XPObjectSpace)
             Dim listViewModel As IModelListView = TryCast(oldListView.Model, IModelListView)
             Dim classInfo As IModelClass = listViewModel.ModelClass
-            Dim gameCollectionSource As New CollectionSource(objectSpace, classInfo.TypeInfo.Type)
-            gameCollectionSource.BeginUpdateCriteria()
+            Dim filteredCollectionSource As New CollectionSource(objectSpace, classInfo.TypeInfo.Type)
+            filteredCollectionSource.BeginUpdateCriteria()
             ' The criteria text is parsed against the filter's stored ObjectType.
             ' Begin/EndUpdateCriteria makes the source reload once, not once per change.
-            gameCollectionSource.Criteria("ByViewFilterObject") = CriteriaEditorHelper.GetCriteriaOperator(filterContainerObject.Criteria, filterContainerObject.ObjectType, objectSpace)
-            gameCollectionSource.EndUpdateCriteria()
+            filteredCollectionSource.Criteria("ByViewFilterObject") = CriteriaEditorHelper.GetCriteriaOperator(filterContainerObject.Criteria, filterContainerObject.ObjectType, objectSpace)
+            filteredCollectionSource.EndUpdateCriteria()
             ' Storing the criteria in the model makes the next filter prompt for this list
             ' start from it.
             CType(oldListView.Model, IModelListViewExtender).AdditionalCriteria = filterContainerObject.Criteria
 
             ' The new list view reuses the old view's Id, so it gets the same model settings,
             ' including RequireCriteriaBeforeView.
-            e.ShowViewParameters.CreatedView = MyBase.Application.CreateListView(oldListView.Id, gameCollectionSource, True)
+            e.ShowViewParameters.CreatedView = MyBase.Application.CreateListView(oldListView.Id, filteredCollectionSource, True)
             e.ShowViewParameters.TargetWindow = TargetWindow.Current
 
         Catch ex As Exception
