@@ -1554,8 +1554,7 @@ Public Class RegistryHeader
                 Else
                     ' This returns Nothing when there is no type or the type has no workflow.
                     ' Otherwise it returns every step of that workflow.
-                    Dim t_CollectionResults As New XPCollection(Of WorkflowSystemSteps)(Session, CriteriaOperator.Parse("WorkflowSystem=?", Me.RegistryType.WorkflowSystem))
-                    Return t_CollectionResults
+                    Return New XPCollection(Of WorkflowSystemSteps)(Session, CriteriaOperator.Parse("WorkflowSystem=?", Me.RegistryType.WorkflowSystem))
                 End If
             End If
         End Get

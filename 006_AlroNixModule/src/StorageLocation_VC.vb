@@ -45,8 +45,7 @@ Public Class StorageLocation_VC
             Next
             ' Restricts the report to the selected locations by Oid.
             Dim inOp As New InOperator("Oid", Aoids)
-            Dim t = Frame.GetController(Of ReportServiceController)()
-            t.ShowPreview(rd, inOp, True)
+            Frame.GetController(Of ReportServiceController)().ShowPreview(rd, inOp, True)
         Catch ex As Exception
             MsgBox(ex.Message)
         End Try

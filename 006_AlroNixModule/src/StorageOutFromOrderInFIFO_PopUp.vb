@@ -52,8 +52,7 @@ Public Class StorageOutFromOrderInFIFO_PopUp
             If Not Products Is Nothing Then
                 ' The product goes in as a query parameter rather than being pasted into the
                 ' criterion text.
-                Dim theReturn = New XPCollection(Of StorageInRows)(Session, CriteriaOperator.Parse("Products=?", Products))
-                Return theReturn
+                Return New XPCollection(Of StorageInRows)(Session, CriteriaOperator.Parse("Products=?", Products))
             End If
 
             Return Nothing

@@ -209,8 +209,7 @@ Partial Public Class TakeoverProtocolHeader
       Get
          ' Offers installations not linked to any protocol row, plus virtual ones even when
          ' already linked. A new collection is built on every read.
-         Dim mycol As New XPCollection(Of Installation)(Session, CriteriaOperator.Parse("isnull(TakeoverProtocolRows)=True or (InstallationType.IsVirtual=True)"))
-         Return mycol
+         Return New XPCollection(Of Installation)(Session, CriteriaOperator.Parse("isnull(TakeoverProtocolRows)=True or (InstallationType.IsVirtual=True)"))
       End Get
    End Property
 #End Region

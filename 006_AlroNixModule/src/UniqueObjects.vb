@@ -87,8 +87,7 @@ Public Class UniqueObjects
             ' Leaves out this object and its descendants, so none of them can be picked as its parent.
             Dim ids As New System.Collections.Generic.List(Of Object)()
             JobNumberObjects.AddDescendantOids(Me, ids)
-            Dim cs As New XPCollection(Of UniqueObjects)(Session, New NotOperator(New InOperator("Oid", ids)))
-            Return cs
+            Return New XPCollection(Of UniqueObjects)(Session, New NotOperator(New InOperator("Oid", ids)))
         End Get
     End Property
 End Class
