@@ -169,7 +169,7 @@ Partial Public Class RegistryVC
             Dim currentObject As RegistryHeader = TryCast(View.SelectedObjects(0), RegistryHeader)
             If currentObject Is Nothing Then
                 Throw New Exception("*Nincs kiválasztva egyetlen sor sem!")
-            ElseIf Not currentObject.RegistryType.RegistryMainType = 0 Then
+            ElseIf Not currentObject.RegistryType.RegistryMainType = eRegistryMainType.eAccount Then
                 Throw New Exception("*A kiválasztott iktatás nem számla típus!")
             ElseIf currentObject.RegistryRowsFinancialControlling.Count = 0 Then
                 Throw New Exception("*Nem lehet sablonként használni olyan iktatást, melyenek számaligazolás része üres!")
