@@ -594,8 +594,8 @@ Partial Public Class StorageDateVC
     End Sub
     Private Sub aStorageDateClearingPrice_GeneterateDate2Date_CustomizePopupWindowParams(sender As Object, e As CustomizePopupWindowParamsEventArgs) Handles aStorageDateClearingPrice_GeneterateDate2Date.CustomizePopupWindowParams
         Dim os As XPObjectSpace = Me.Application.CreateObjectSpace()
-        Dim _My As StorageDateClearingPrice_GeneterateDate2Date_PopUp = New StorageDateClearingPrice_GeneterateDate2Date_PopUp(os.Session)
-        e.View = Application.CreateDetailView(os, "StorageDateClearingPrice_GeneterateDate2Date_PopUp_DetailView", False, _My)
+        Dim _PopupObject As StorageDateClearingPrice_GeneterateDate2Date_PopUp = New StorageDateClearingPrice_GeneterateDate2Date_PopUp(os.Session)
+        e.View = Application.CreateDetailView(os, "StorageDateClearingPrice_GeneterateDate2Date_PopUp_DetailView", False, _PopupObject)
     End Sub
 
     ''' <summary>
@@ -689,8 +689,8 @@ Partial Public Class StorageDateVC
 
     Private Sub aStorageDateClearingPrice_SetSIRPrice_CustomizePopupWindowParams(sender As Object, e As CustomizePopupWindowParamsEventArgs) Handles aStorageDateClearingPrice_SetSIRPrice.CustomizePopupWindowParams
         Dim os As XPObjectSpace = Me.Application.CreateObjectSpace()
-        Dim _My As SetSIRPrice_PopUp = New SetSIRPrice_PopUp(os.Session)
-        e.View = Application.CreateDetailView(os, "SetSIRPrice_PopUp_DetailView", False, _My)
+        Dim _PopupObject As SetSIRPrice_PopUp = New SetSIRPrice_PopUp(os.Session)
+        e.View = Application.CreateDetailView(os, "SetSIRPrice_PopUp_DetailView", False, _PopupObject)
     End Sub
 
     ''' <summary>
@@ -713,8 +713,8 @@ Partial Public Class StorageDateVC
     End Sub
     Private Sub aSetBonusHUF_CustomizePopupWindowParams(sender As Object, e As CustomizePopupWindowParamsEventArgs) Handles aSetBonusHUF.CustomizePopupWindowParams
         Dim os As XPObjectSpace = Me.Application.CreateObjectSpace()
-        Dim _My As DeliveryNoteInRRFC_Popup = os.CreateObject(Of DeliveryNoteInRRFC_Popup)()
-        e.View = Application.CreateDetailView(os, "DeliveryNoteInRRFC_Popup_DetailView", False, _My)
+        Dim _PopupObject As DeliveryNoteInRRFC_Popup = os.CreateObject(Of DeliveryNoteInRRFC_Popup)()
+        e.View = Application.CreateDetailView(os, "DeliveryNoteInRRFC_Popup_DetailView", False, _PopupObject)
     End Sub
 
     ''' <summary>

@@ -103,9 +103,9 @@ Public Class StorageMoveEventsVC
         ' StorageComputed supplies Storage and Products directly, so the same recalculation runs
         ' with the same progress events.
         RaiseEvent InitWork(1, 1, View.SelectedObjects.Count)
-        For Each sme As StorageComputed In View.SelectedObjects
+        For Each _StorageComputed As StorageComputed In View.SelectedObjects
             RaiseEvent DoWork()
-            RecalcStorageMoveEvents(uow, sme.Storage, sme.Products)
+            RecalcStorageMoveEvents(uow, _StorageComputed.Storage, _StorageComputed.Products)
         Next
         End Using
         RaiseEvent FinalWork()

@@ -93,9 +93,9 @@ Partial Public Class TextCollection_VC
                 For Each item As String In tmpGroups
                     ' These TextCollection rows exist only to display the texts in the temporary
                     ' object space; nothing here commits that space.
-                    Dim sz As New TextCollection(tmpObjectSpace.Session)
-                    sz.RowGroup = item
-                    tmpCollectionSource.Add(sz)
+                    Dim groupRow As New TextCollection(tmpObjectSpace.Session)
+                    groupRow.RowGroup = item
+                    tmpCollectionSource.Add(groupRow)
                 Next
             End If
             e.View = Application.CreateListView("TextCollection_ListView", tmpCollectionSource, True)
@@ -110,11 +110,11 @@ Partial Public Class TextCollection_VC
         Try
             ' Expects the current view's first selected object to be a ChangeFileAttachment_PopUp.
             ' Another type or an empty selection throws, and the Catch reports it.
-            Dim poz As ChangeFileAttachment_PopUp = TryCast(View.SelectedObjects(0), ChangeFileAttachment_PopUp)
+            Dim attachmentPopup As ChangeFileAttachment_PopUp = TryCast(View.SelectedObjects(0), ChangeFileAttachment_PopUp)
             ' Only the first row chosen in the picker is used; the flag is set together with the
             ' new group value.
-            poz.RowGroup1 = TryCast(e.PopupWindow.View.SelectedObjects(0), TextCollection).RowGroup
-            poz.ChangeRowGroup1 = True
+            attachmentPopup.RowGroup1 = TryCast(e.PopupWindow.View.SelectedObjects(0), TextCollection).RowGroup
+            attachmentPopup.ChangeRowGroup1 = True
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.Critical, String.Format(CaptionHelper.GetLocalizedText("Exceptions\AlroNixExceptions", "MsgBoxCheckItAgain")))
         End Try
@@ -181,9 +181,9 @@ Partial Public Class TextCollection_VC
 
             If tmpGroups IsNot Nothing Then
                 For Each item As String In tmpGroups
-                    Dim sz As New TextCollection(tmpObjectSpace.Session)
-                    sz.RowGroup = item
-                    tmpCollectionSource.Add(sz)
+                    Dim groupRow As New TextCollection(tmpObjectSpace.Session)
+                    groupRow.RowGroup = item
+                    tmpCollectionSource.Add(groupRow)
                 Next
             End If
             e.View = Application.CreateListView("TextCollection_ListView", tmpCollectionSource, True)
@@ -194,10 +194,10 @@ Partial Public Class TextCollection_VC
 
     Private Sub aTextCollection_CreateCollection_RW2_Execute(sender As Object, e As PopupWindowShowActionExecuteEventArgs) Handles aTextCollection_CreateCollection_RW2.Execute
         Try
-            Dim poz As ChangeFileAttachment_PopUp = TryCast(View.SelectedObjects(0), ChangeFileAttachment_PopUp)
+            Dim attachmentPopup As ChangeFileAttachment_PopUp = TryCast(View.SelectedObjects(0), ChangeFileAttachment_PopUp)
             ' Only the first chosen row is used; the flag is set together with RowGroup2.
-            poz.RowGroup2 = TryCast(e.PopupWindow.View.SelectedObjects(0), TextCollection).RowGroup
-            poz.ChangeRowGroup2 = True
+            attachmentPopup.RowGroup2 = TryCast(e.PopupWindow.View.SelectedObjects(0), TextCollection).RowGroup
+            attachmentPopup.ChangeRowGroup2 = True
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.Critical, String.Format(CaptionHelper.GetLocalizedText("Exceptions\AlroNixExceptions", "MsgBoxCheckItAgain")))
         End Try
@@ -232,9 +232,9 @@ Partial Public Class TextCollection_VC
                 End If
             Next
             For Each item As String In tmpGroups
-                Dim sz As New TextCollection(tmpObjectSpace.Session)
-                sz.RowGroup = item
-                tmpCollectionSource.Add(sz)
+                Dim groupRow As New TextCollection(tmpObjectSpace.Session)
+                groupRow.RowGroup = item
+                tmpCollectionSource.Add(groupRow)
             Next
             e.View = Application.CreateListView("TextCollection_ListView", tmpCollectionSource, True)
         Catch ex As Exception
@@ -285,9 +285,9 @@ Partial Public Class TextCollection_VC
                 End If
             Next
             For Each item As String In tmpGroups
-                Dim sz As New TextCollection(tmpObjectSpace.Session)
-                sz.RowGroup = item
-                tmpCollectionSource.Add(sz)
+                Dim groupRow As New TextCollection(tmpObjectSpace.Session)
+                groupRow.RowGroup = item
+                tmpCollectionSource.Add(groupRow)
             Next
             e.View = Application.CreateListView("TextCollection_ListView", tmpCollectionSource, True)
         Catch ex As Exception

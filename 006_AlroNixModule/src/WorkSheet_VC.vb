@@ -587,8 +587,8 @@ Partial Public Class WorkSheet_VC
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.OkOnly, Nothing)
         Finally
-            Dim _x As WorkSheet_Header = TryCast(View.SelectedObjects(0), WorkSheet_Header)
-            _x.row_WorkRowType = _eWorkRowType_ACT
+            Dim _SelectedHeader As WorkSheet_Header = TryCast(View.SelectedObjects(0), WorkSheet_Header)
+            _SelectedHeader.row_WorkRowType = _eWorkRowType_ACT
             ' Runs in Finally, so focus returns to the first input field after a failed add as
             ' well.
             Dim objFound As ViewItem = TryCast(View, DetailView).FindItem("row_RowGroup1")
@@ -605,13 +605,13 @@ Partial Public Class WorkSheet_VC
             If _WorkSheet_Header Is Nothing Then Throw New Exception("*Váratlan hiba történt, a folyamat megszakadt!")
 
             Dim _ObjectList_Delete As ArrayList = New ArrayList()
-            Dim _x As ListPropertyEditor = TryCast(View, DetailView).FindItem("WorkSheet_Rows")
-            If _x Is Nothing Then Throw New Exception("*Váratlan hiba történt, a folyamat megszakadt!")
+            Dim _RowsEditor As ListPropertyEditor = TryCast(View, DetailView).FindItem("WorkSheet_Rows")
+            If _RowsEditor Is Nothing Then Throw New Exception("*Váratlan hiba történt, a folyamat megszakadt!")
             ' Deletion works on the rows selected in the nested WorkSheet_Rows list of this detail
             ' view, not on the header selection.
-            If _x.ListView.SelectedObjects.Count = 0 Then Throw New Exception("*Nincs kijelölve egyetlen sor sem!")
+            If _RowsEditor.ListView.SelectedObjects.Count = 0 Then Throw New Exception("*Nincs kijelölve egyetlen sor sem!")
 
-            For Each _Item In _x.ListView.SelectedObjects
+            For Each _Item In _RowsEditor.ListView.SelectedObjects
                 Dim _WorkSheet_Rows_Item As WorkSheet_Rows = CType(_Item, WorkSheet_Rows)
                 '   A módosítási lista sorrend
                 For Each _WorkSheet_Rows As WorkSheet_Rows In _WorkSheet_Header.WorkSheet_Rows
@@ -1007,9 +1007,9 @@ Partial Public Class WorkSheet_VC
                 Next
                 If _ujekell = False Then Throw New Exception("*Nincs olyan költségsor, amelyről nem készült volna számla!")
 
-                Dim _x As ListPropertyEditor = TryCast(View, DetailView).FindItem("Worksheet_CostRows")
-                If _x Is Nothing Then Throw New Exception("*Váratlan hiba történt, a folyamat megszakadt!")
-                If _x.ListView.SelectedObjects.Count = 0 Then Throw New Exception("*Nincs kijelölve egyetlen sor sem!")
+                Dim _CostRowsEditor As ListPropertyEditor = TryCast(View, DetailView).FindItem("Worksheet_CostRows")
+                If _CostRowsEditor Is Nothing Then Throw New Exception("*Váratlan hiba történt, a folyamat megszakadt!")
+                If _CostRowsEditor.ListView.SelectedObjects.Count = 0 Then Throw New Exception("*Nincs kijelölve egyetlen sor sem!")
                 'Kicsit frissititek
 
 
@@ -1042,7 +1042,7 @@ Partial Public Class WorkSheet_VC
                 ' copies their current name, address, VAT and bank data into the Saved_ fields of
                 ' the invoice header as a snapshot.
                 SetInvoiceSaveProperties(_InvoiceHeader)
-                For Each _Worksheet_CostRows As Worksheet_CostRows In _x.ListView.SelectedObjects
+                For Each _Worksheet_CostRows As Worksheet_CostRows In _CostRowsEditor.ListView.SelectedObjects
                     ' Looks up the selected row by Oid in this object space, so that the new
                     ' invoice row link is made on the object that is committed.
                     Dim _Worksheet_CostRows2 As Worksheet_CostRows = _OS.FindObject(Of Worksheet_CostRows)(CriteriaOperator.Parse("Oid=?", _Worksheet_CostRows.Oid))
@@ -1343,9 +1343,9 @@ Partial Public Class WorkSheet_VC
             Dim _collectionSource_AddHRPerson As New CollectionSource(_OS, GetType(WorkSheet_Header_AddHRPerson_PopUp))
             Dim _all_HRPerson As New XPCollection(Of HRPerson)(_OS.Session)
             For Each _HRPerson As HRPerson In _all_HRPerson
-                Dim _x As WorkSheet_Header_AddHRPerson_PopUp = _OS.CreateObject(Of WorkSheet_Header_AddHRPerson_PopUp)()
-                _x.HRPerson = _HRPerson
-                _collectionSource_AddHRPerson.Add(_x)
+                Dim _AddHRPersonPopUp As WorkSheet_Header_AddHRPerson_PopUp = _OS.CreateObject(Of WorkSheet_Header_AddHRPerson_PopUp)()
+                _AddHRPersonPopUp.HRPerson = _HRPerson
+                _collectionSource_AddHRPerson.Add(_AddHRPersonPopUp)
             Next
             e.View = Application.CreateListView("WorkSheet_Header_AddHRPerson_PopUp_ListView", _collectionSource_AddHRPerson, False)
         Catch ex As Exception
