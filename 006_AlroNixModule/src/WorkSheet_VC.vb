@@ -593,8 +593,7 @@ Partial Public Class WorkSheet_VC
             ' well.
             Dim objFound As ViewItem = TryCast(View, DetailView).FindItem("row_RowGroup1")
             If (Not objFound Is Nothing) Then
-                Dim _c = objFound.Control
-                _c.Focus()
+                objFound.Control.Focus()
             End If
         End Try
     End Sub
