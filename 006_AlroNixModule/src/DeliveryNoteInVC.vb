@@ -518,7 +518,7 @@ Partial Public Class DeliveryNoteInVC
                 Dim LocalMessage = CaptionHelper.GetLocalizedText("Exceptions\AlroNixExceptions\StorageComputed", "CanNotStorageInByLocking")
                 Dim LocalMessageHeader = CaptionHelper.GetLocalizedText("Exceptions\AlroNixExceptions", "MsgBoxError")
 
-                MsgBox(String.Format(LocalMessage, CType(LO.User, Person).FullName, LO.ObjectCreated), MsgBoxStyle.Information, LocalMessageHeader)
+                MsgBox(String.Format(LocalMessage, LO.User.FullName, LO.ObjectCreated), MsgBoxStyle.Information, LocalMessageHeader)
                 Exit Sub
             End If
 
@@ -733,7 +733,7 @@ Partial Public Class DeliveryNoteInVC
                 Dim LocalMessage = CaptionHelper.GetLocalizedText("Exceptions\AlroNixExceptions\StorageComputed", "CanNotStorageInByLocking")
                 Dim LocalMessageHeader = CaptionHelper.GetLocalizedText("Exceptions\AlroNixExceptions", "MsgBoxError")
 
-                MsgBox(String.Format(LocalMessage, CType(LO.User, Person).FullName, LO.ObjectCreated), MsgBoxStyle.Information, LocalMessageHeader)
+                MsgBox(String.Format(LocalMessage, LO.User.FullName, LO.ObjectCreated), MsgBoxStyle.Information, LocalMessageHeader)
                 Exit Sub
             End If
 

@@ -103,7 +103,7 @@ Public Class EMailSendQueueVC
                                 .Body = qItem.HTMLBody
                                 If qItem.FileAttachments1 IsNot Nothing Then
                                     Dim st As MemoryStream = New MemoryStream()
-                                    qItem.FileAttachments1.SaveToStream(CType(st, Stream))
+                                    qItem.FileAttachments1.SaveToStream(st)
                                     ' The stream is rewound after writing; otherwise the
                                     ' attachment would be read from the end and come out empty.
                                     st.Seek(0L, SeekOrigin.Begin)
@@ -115,7 +115,7 @@ Public Class EMailSendQueueVC
 
                                 If qItem.FileAttachments2 IsNot Nothing Then
                                     Dim st As MemoryStream = New MemoryStream()
-                                    qItem.FileAttachments2.SaveToStream(CType(st, Stream))
+                                    qItem.FileAttachments2.SaveToStream(st)
                                     st.Seek(0L, SeekOrigin.Begin)
                                     Dim att2 As Attachment = New Attachment(st, qItem.FileAttachments2.FileName, "application/pdf")
                                     .Attachments.Add(att2)
@@ -123,7 +123,7 @@ Public Class EMailSendQueueVC
 
                                 If qItem.FileAttachments3 IsNot Nothing Then
                                     Dim st As MemoryStream = New MemoryStream()
-                                    qItem.FileAttachments3.SaveToStream(CType(st, Stream))
+                                    qItem.FileAttachments3.SaveToStream(st)
                                     st.Seek(0L, SeekOrigin.Begin)
                                     Dim att3 As Attachment = New Attachment(st, qItem.FileAttachments3.FileName, "application/pdf")
                                     .Attachments.Add(att3)
@@ -131,7 +131,7 @@ Public Class EMailSendQueueVC
 
                                 For Each attItem In qItem.EMailSendQueueRows_FileAttachment
                                     Dim st As MemoryStream = New MemoryStream()
-                                    attItem.FileAttachments.SaveToStream(CType(st, Stream))
+                                    attItem.FileAttachments.SaveToStream(st)
                                     st.Seek(0L, SeekOrigin.Begin)
                                     Dim att As Attachment = New Attachment(st, attItem.FileAttachments.FileName, "application/pdf")
                                     .Attachments.Add(att)

@@ -628,7 +628,7 @@ Public Class GLAccountsVC
         ' only its partner type.
         If Not _GLAccounts Is Nothing Then _NewGLAccounts.PartnerType = _GLAccounts.PartnerType
         e.ShowViewParameters.CreatedView = Application.CreateDetailView(_objectspace_demo, _
-        CType(TryCast(Me.View.Model, IModelDetailView), IModelView).Id, True, _NewGLAccounts)
+        TryCast(Me.View.Model, IModelDetailView).Id, True, _NewGLAccounts)
         e.ShowViewParameters.TargetWindow = TargetWindow.Current
 
     End Sub

@@ -401,7 +401,7 @@ Partial Public Class GLBankVC
                     If Not String.IsNullOrEmpty(xAction_.FocusItem) Then
                         Dim item As ViewItem = TryCast(Me.View, DetailView).FindItem(xAction_.FocusItem)
                         If item IsNot Nothing Then
-                            CType(item.Control, Object).Focus()
+                            item.Control.Focus()
                         End If
                     End If
                 End If

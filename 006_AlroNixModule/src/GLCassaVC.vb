@@ -563,7 +563,7 @@ Partial Public Class GLCassaVC
         If View.SelectedObjects.Count > 0 Then
             Dim _GLCassa As GLCassa = TryCast(e.SelectedObjects(0), GLCassa)
             Dim _ObjectSpace As XPObjectSpace = TryCast(View.ObjectSpace, XPObjectSpace)
-            Dim auditEntryCollection As XPCollection(Of AuditDataItemPersistent) = AuditedObjectWeakReference.GetAuditTrail(_ObjectSpace.Session, CObj(_GLCassa))
+            Dim auditEntryCollection As XPCollection(Of AuditDataItemPersistent) = AuditedObjectWeakReference.GetAuditTrail(_ObjectSpace.Session, _GLCassa)
 
             If _GLCassa Is Nothing Then Exit Sub
             If _GLCassa.GLRows.Count <= 0 Then Throw New Exception(String.Format(CaptionHelper.GetLocalizedText("Exceptions\AlroNixExceptions\GLCassa", "NoGLRows")))
@@ -907,7 +907,7 @@ Partial Public Class GLCassaVC
         Dim _gla As GLHeader = _GLCassa
         If _GLCassa Is Nothing Then Exit Sub
         For Each _PCIGroup In e.PopupWindow.View.SelectedObjects
-            pPCIG = CType(_ObjectSpace.GetObject(Of PCIGroup)(_PCIGroup), PCIGroup)
+            pPCIG = _ObjectSpace.GetObject(Of PCIGroup)(_PCIGroup)
             Dim _GLRows As GLRows = _ObjectSpace.CreateObject(Of GLRows)()
             Dim newguid As Guid = Guid.NewGuid
             Dim tct = eCashType.ePartner

@@ -360,10 +360,10 @@ Partial Public Class GLCompensationVC
             For __index = 0 To selection.Count - 1
                 __currGLRows = TryCast(selection(__index), GLRows)
                 If __currGLRows.PartnerType = ePartnerType.ePayabels Or __currGLRows.PartnerType = ePartnerType.eReceivables Then
-                    __CustomersFrom = CType(__currObj.CustomersFrom, CustomersFrom)
-                    __Customers = CType(__currGLRows.Customer, Customers)
-                    __ConnectInfo = CStr(__currGLRows.ConnectInfo)
-                    __PartnerType = CType(__currGLRows.PartnerType, ePartnerType)
+                    __CustomersFrom = __currObj.CustomersFrom
+                    __Customers = __currGLRows.Customer
+                    __ConnectInfo = __currGLRows.ConnectInfo
+                    __PartnerType = __currGLRows.PartnerType
                 End If
                 __currGLRows.Delete()
                 ' Each row is committed before its recalculation because ReconfigurePCI reads
@@ -452,10 +452,10 @@ Partial Public Class GLCompensationVC
                 Dim __PartnerType As ePartnerType
                 Dim __ConnectInfo As String
                 If __currGLRows.PartnerType = ePartnerType.ePayabels Or __currGLRows.PartnerType = ePartnerType.eReceivables Then
-                    __CustomersFrom = CType(__CurrobjGLCompensation.CustomersFrom, CustomersFrom)
-                    __Customers = CType(__currGLRows.Customer, Customers)
-                    __ConnectInfo = CStr(__currGLRows.ConnectInfo)
-                    __PartnerType = CType(__currGLRows.PartnerType, ePartnerType)
+                    __CustomersFrom = __CurrobjGLCompensation.CustomersFrom
+                    __Customers = __currGLRows.Customer
+                    __ConnectInfo = __currGLRows.ConnectInfo
+                    __PartnerType = __currGLRows.PartnerType
                 End If
                 __currGLRows.Delete()
                 __ObjSpace.CommitChanges()
@@ -487,7 +487,7 @@ Partial Public Class GLCompensationVC
     Public Sub PrintCompensationDocument(ByVal _GLCompensation As GLCompensation, ByVal _ocur As XPObjectSpace)
 
         If _GLCompensation IsNot Nothing Then
-            Dim __GLHeader As GLHeader = CType(_GLCompensation, GLHeader)
+            Dim __GLHeader As GLHeader = _GLCompensation
             Dim __currRepData As ReportData
             __currRepData = _GLCompensation.LiquidAssets_Main.ReportData
             If (__currRepData IsNot Nothing) Or (_GLCompensation Is Nothing) Then

@@ -131,10 +131,10 @@ Partial Public Class GLOpenCloseVC
                     ' For example, debit 1,000 and credit 300 give a row of 700 from 492 to the
                     ' account. A zero or credit net falls to the Else branch, so a zero balance
                     ' still gets a row of 0.
-                    If CDbl(TrialBalance.DebitAmountHUF) - CDbl(TrialBalance.CreditAmountHUF) > 0 Then
+                    If TrialBalance.DebitAmountHUF - TrialBalance.CreditAmountHUF > 0 Then
                         NewGLRows.DebitChartOfAccounts = PartnerAccountNumber_492
                         NewGLRows.CreditChartOfAccounts = TrialBalance.ChartOfAccounts
-                        NewGLRows.AmountHUF = Math.Abs(CDbl(TrialBalance.DebitAmountHUF) - CDbl(TrialBalance.CreditAmountHUF))
+                        NewGLRows.AmountHUF = Math.Abs(TrialBalance.DebitAmountHUF - TrialBalance.CreditAmountHUF)
                         ' The header's DateExecution year equals AccountYearClose (set above), so
                         ' the liquid asset is looked up in the closing year for the same customer.
                         Dim Liquid As LiquidAssetsYear = ObjectSpace1.FindObject(Of LiquidAssetsYear)(CriteriaOperator.Parse("AccountYear=? and ChartOfAccounts=? and LiquidAssets.CustomerFrom.Oid=?", NewGLRows.GLHeader.DateExecution.Year, NewGLRows.CreditChartOfAccounts, GLOC.CustomersFrom.Oid))
@@ -160,7 +160,7 @@ Partial Public Class GLOpenCloseVC
                     Else
                         NewGLRows.CreditChartOfAccounts = PartnerAccountNumber_492
                         NewGLRows.DebitChartOfAccounts = TrialBalance.ChartOfAccounts
-                        NewGLRows.AmountHUF = Math.Abs(CDbl(TrialBalance.DebitAmountHUF) - CDbl(TrialBalance.CreditAmountHUF))
+                        NewGLRows.AmountHUF = Math.Abs(TrialBalance.DebitAmountHUF - TrialBalance.CreditAmountHUF)
 
                         Dim Liquid As LiquidAssetsYear = ObjectSpace1.FindObject(Of LiquidAssetsYear)(CriteriaOperator.Parse("AccountYear=? and ChartOfAccounts=? and LiquidAssets.CustomerFrom.Oid=?", NewGLRows.GLHeader.DateExecution.Year, NewGLRows.DebitChartOfAccounts, GLOC.CustomersFrom.Oid))
                         If Liquid IsNot Nothing Then
@@ -280,15 +280,15 @@ Partial Public Class GLOpenCloseVC
                     Dim NewGLRows As GLRows = ObjectSpace1.CreateObject(Of GLRows)()
                     NewGLRows.GLHeader = GLOC.GLMixed_AfterClose_SheetProfit
                     NewGLRows.GLRowsGUID = Guid.NewGuid
-                    If CDbl(TrialBalance.DebitAmountHUF) - CDbl(TrialBalance.CreditAmountHUF) > 0 Then
+                    If TrialBalance.DebitAmountHUF - TrialBalance.CreditAmountHUF > 0 Then
                         NewGLRows.DebitChartOfAccounts = CostAccount
                         NewGLRows.CreditChartOfAccounts = TrialBalance.ChartOfAccounts
-                        NewGLRows.AmountHUF = Math.Abs(CDbl(TrialBalance.DebitAmountHUF) - CDbl(TrialBalance.CreditAmountHUF))
+                        NewGLRows.AmountHUF = Math.Abs(TrialBalance.DebitAmountHUF - TrialBalance.CreditAmountHUF)
                         AccountEredmeny = AccountEredmeny + NewGLRows.AmountHUF
                     Else
                         NewGLRows.CreditChartOfAccounts = CostAccount
                         NewGLRows.DebitChartOfAccounts = TrialBalance.ChartOfAccounts
-                        NewGLRows.AmountHUF = Math.Abs(CDbl(TrialBalance.DebitAmountHUF) - CDbl(TrialBalance.CreditAmountHUF))
+                        NewGLRows.AmountHUF = Math.Abs(TrialBalance.DebitAmountHUF - TrialBalance.CreditAmountHUF)
                         AccountEredmeny = AccountEredmeny - NewGLRows.AmountHUF
                     End If
 
@@ -335,15 +335,15 @@ Partial Public Class GLOpenCloseVC
                     Dim NewGLRows As GLRows = ObjectSpace1.CreateObject(Of GLRows)()
                     NewGLRows.GLHeader = GLOC.GLMixed_AfterClose_SheetProfit
                     NewGLRows.GLRowsGUID = Guid.NewGuid
-                    If CDbl(TrialBalance.DebitAmountHUF) - CDbl(TrialBalance.CreditAmountHUF) > 0 Then
+                    If TrialBalance.DebitAmountHUF - TrialBalance.CreditAmountHUF > 0 Then
                         NewGLRows.DebitChartOfAccounts = AfterEredmenyAccount
                         NewGLRows.CreditChartOfAccounts = TrialBalance.ChartOfAccounts
-                        NewGLRows.AmountHUF = Math.Abs(CDbl(TrialBalance.DebitAmountHUF) - CDbl(TrialBalance.CreditAmountHUF))
+                        NewGLRows.AmountHUF = Math.Abs(TrialBalance.DebitAmountHUF - TrialBalance.CreditAmountHUF)
 
                     Else
                         NewGLRows.CreditChartOfAccounts = AfterEredmenyAccount
                         NewGLRows.DebitChartOfAccounts = TrialBalance.ChartOfAccounts
-                        NewGLRows.AmountHUF = Math.Abs(CDbl(TrialBalance.DebitAmountHUF) - CDbl(TrialBalance.CreditAmountHUF))
+                        NewGLRows.AmountHUF = Math.Abs(TrialBalance.DebitAmountHUF - TrialBalance.CreditAmountHUF)
                     End If
 
                     NewGLRows.DateExecution = New DateTime(CInt(GLOC.AccountYearClose), 12, 31)
@@ -610,7 +610,7 @@ Partial Public Class GLOpenCloseVC
     Private Sub aRepairBadGLRows_Execute(ByVal sender As Object, ByVal e As DevExpress.ExpressApp.Actions.SimpleActionExecuteEventArgs) Handles aRepairBadGLRows.Execute
         Try
             GLOBAL_HAS_Audit = False
-            CType(Frame.GetController(Of DevExpress.ExpressApp.Validation.PersistenceValidationController)(), DevExpress.ExpressApp.Validation.PersistenceValidationController).Active.SetItemValue("", True)
+            Frame.GetController(Of DevExpress.ExpressApp.Validation.PersistenceValidationController)().Active.SetItemValue("", True)
 
             Dim GLOC As GLOpenCloseHeader = TryCast(View.SelectedObjects(0), GLOpenCloseHeader)
             Dim ObjectSpace1 As XPObjectSpace = DirectCast(Application.CreateObjectSpace(), XPObjectSpace)
@@ -656,7 +656,7 @@ Partial Public Class GLOpenCloseVC
         Finally
             GLOBAL_HAS_Audit = True
             RaiseEvent FinalWork()
-            CType(Frame.GetController(Of DevExpress.ExpressApp.Validation.PersistenceValidationController)(), DevExpress.ExpressApp.Validation.PersistenceValidationController).Active.SetItemValue("", True)
+            Frame.GetController(Of DevExpress.ExpressApp.Validation.PersistenceValidationController)().Active.SetItemValue("", True)
         End Try
 
     End Sub

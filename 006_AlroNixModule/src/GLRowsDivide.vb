@@ -80,9 +80,9 @@ Public Class GLRowsDivideH
             ' If the source row is missing, the result is minus the summed AmountDEV of the
             ' children.
             If Not rAct Is Nothing Then
-                AmountDiffDEV = CDbl(CDec(rAct.AmountDEV) - nAct)
+                AmountDiffDEV = CDec(rAct.AmountDEV) - nAct
             Else
-                AmountDiffDEV = CDbl(-nAct)
+                AmountDiffDEV = -nAct
             End If
         End Get
     End Property

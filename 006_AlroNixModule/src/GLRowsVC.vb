@@ -1005,7 +1005,7 @@ Partial Public Class GLRowsVC
         If TypeOf Me.View Is DetailView Then
             ' Reloads the view so the new rows appear. The detail view is refreshed only while its
             ' RefreshAction is enabled.
-            If DirectCast(Me.Frame.GetController(Of DevExpress.ExpressApp.SystemModule.RefreshController).RefreshAction, SimpleAction).Enabled Then
+            If Me.Frame.GetController(Of DevExpress.ExpressApp.SystemModule.RefreshController).RefreshAction.Enabled Then
                 Frame.GetController(Of DevExpress.ExpressApp.SystemModule.RefreshController).RefreshAction.DoExecute()
             End If
         ElseIf TypeOf Me.View Is ListView Then

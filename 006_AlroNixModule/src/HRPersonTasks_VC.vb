@@ -59,7 +59,7 @@ Partial Public Class HRPersonTasks_VC
 
             ' Only model views whose ID starts with "@@" are offered; in Like, @ is literal and *
             ' matches the rest.
-            For Each currView In TryCast(View.Model, IModelView).Application.Views
+            For Each currView In View.Model.Application.Views
                 If currView.Id Like "@@*" Then
                     Dim pItem As HRPErsonTask_ViewList_PopUp = XOS.CreateObject(Of HRPErsonTask_ViewList_PopUp)
                     pItem.IDName = currView.Id

@@ -55,7 +55,7 @@ Partial Public Class HRPerson_VC
         ' The popup parameters live in their own object space, so they are never committed with
         ' the view's objects.
         Dim os = CType(Application.CreateObjectSpace, XPObjectSpace)
-        Dim contractOS = CType(os.CreateObject(Of ContractRowsCloneView), ContractRowsCloneView)
+        Dim contractOS = os.CreateObject(Of ContractRowsCloneView)
         contractOS.DayOfExecution = eDayOfMonth.e1
         contractOS.ActionFrequency = eActionFrequency.eMonthly
         contractOS.DayOfExecutionInWeek = eDayOfWeek.eMonday

@@ -325,17 +325,17 @@ Partial Public Class ImmovablesCostRecordExcelVC
                     If Not ICRE.ImmovablesCostRecord.ImmovablesCostRecordGroup.Controlling Is Nothing Then
                         ' The group's references belong to the view's object space. They are
                         ' fetched again by Oid into the popup's space before being assigned.
-                        ICRCR.Controlling = os.GetObjectByKey(Of Controlling)(DirectCast(ICRE.ImmovablesCostRecord.ImmovablesCostRecordGroup.Controlling, BaseObject).Oid)
+                        ICRCR.Controlling = os.GetObjectByKey(Of Controlling)(ICRE.ImmovablesCostRecord.ImmovablesCostRecordGroup.Controlling.Oid)
                     End If
                     If Not ICRE.ImmovablesCostRecord.ImmovablesCostRecordGroup.CostHolder Is Nothing Then
-                        ICRCR.CostHolder = os.GetObjectByKey(Of CostHolder)(DirectCast(ICRE.ImmovablesCostRecord.ImmovablesCostRecordGroup.CostHolder, BaseObject).Oid)
+                        ICRCR.CostHolder = os.GetObjectByKey(Of CostHolder)(ICRE.ImmovablesCostRecord.ImmovablesCostRecordGroup.CostHolder.Oid)
                     End If
                     If Not ICRE.ImmovablesCostRecord.ImmovablesCostRecordGroup.CostPlace Is Nothing Then
-                        ICRCR.CostPlace = os.GetObjectByKey(Of CostPlace)(DirectCast(ICRE.ImmovablesCostRecord.ImmovablesCostRecordGroup.CostPlace, BaseObject).Oid)
+                        ICRCR.CostPlace = os.GetObjectByKey(Of CostPlace)(ICRE.ImmovablesCostRecord.ImmovablesCostRecordGroup.CostPlace.Oid)
                     End If
                     ' Immovables is dereferenced without a Nothing check.
                     If Not ICRE.ImmovablesCostRecord.Immovables.UniqueObjects Is Nothing Then
-                        ICRCR.UniqueObjects = os.GetObjectByKey(Of UniqueObjects)(DirectCast(ICRE.ImmovablesCostRecord.Immovables.UniqueObjects, BaseObject).Oid)
+                        ICRCR.UniqueObjects = os.GetObjectByKey(Of UniqueObjects)(ICRE.ImmovablesCostRecord.Immovables.UniqueObjects.Oid)
                     End If
                     ' True opens the popup as a root view.
                     e.View = Application.CreateDetailView(os, "ImmovablesCostRecordContactRow_DetailView", True, ICRCR)
@@ -369,10 +369,10 @@ Partial Public Class ImmovablesCostRecordExcelVC
 
                 ' Values the user chose in the popup are fetched again by Oid into this object
                 ' space, and any that are empty are skipped.
-                If Not ICRCR.Controlling Is Nothing Then newcr.Controlling = os.GetObjectByKey(Of Controlling)(CType(ICRCR.Controlling, BaseObject).Oid)
-                If Not ICRCR.CostHolder Is Nothing Then newcr.CostHolder = os.GetObjectByKey(Of CostHolder)(CType(ICRCR.CostHolder, BaseObject).Oid)
-                If Not ICRCR.CostPlace Is Nothing Then newcr.CostPlace = os.GetObjectByKey(Of CostPlace)(CType(ICRCR.CostPlace, BaseObject).Oid)
-                If Not ICRCR.JobNumberObjects Is Nothing Then newcr.JobNumberObjects = os.GetObjectByKey(Of JobNumberObjects)(CType(ICRCR.JobNumberObjects, BaseObject).Oid)
+                If Not ICRCR.Controlling Is Nothing Then newcr.Controlling = os.GetObjectByKey(Of Controlling)(ICRCR.Controlling.Oid)
+                If Not ICRCR.CostHolder Is Nothing Then newcr.CostHolder = os.GetObjectByKey(Of CostHolder)(ICRCR.CostHolder.Oid)
+                If Not ICRCR.CostPlace Is Nothing Then newcr.CostPlace = os.GetObjectByKey(Of CostPlace)(ICRCR.CostPlace.Oid)
+                If Not ICRCR.JobNumberObjects Is Nothing Then newcr.JobNumberObjects = os.GetObjectByKey(Of JobNumberObjects)(ICRCR.JobNumberObjects.Oid)
                 If Not ICRCR.PaymentOption Is Nothing Then newcr.PaymentOption = os.GetObjectByKey(Of PaymentOption)(ICRCR.PaymentOption.Oid)
 
                 newcr.CurrencyName = cn

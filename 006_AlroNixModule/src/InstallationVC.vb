@@ -86,7 +86,7 @@ Public Class InstallationVC
     Private Sub aInstallation_ChangeGroups_Execute(sender As Object, e As PopupWindowShowActionExecuteEventArgs) Handles aInstallation_ChangeGroups.Execute
         Try
             Dim ObjectSpace As XPObjectSpace = DirectCast(View.ObjectSpace, XPObjectSpace)
-            Dim DetObj As Installation_ChangeGroups_PopUp = TryCast(CType(e.PopupWindow, DevExpress.ExpressApp.Frame).View.SelectedObjects(0), Installation_ChangeGroups_PopUp)
+            Dim DetObj As Installation_ChangeGroups_PopUp = TryCast(e.PopupWindow.View.SelectedObjects(0), Installation_ChangeGroups_PopUp)
 
             If DetObj Is Nothing Then Throw New Exception("*Váratlan hiba történt, a folyamat megszakadt!")
 

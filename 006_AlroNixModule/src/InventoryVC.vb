@@ -350,7 +350,7 @@ Public Class InventoryVC
             Dim _XPObjectSpace As XPObjectSpace = CType(View.ObjectSpace, XPObjectSpace)
             ' The popup shows one detail object, so the first selected object is the filled-in
             ' parameters.
-            Dim xec_CreateInventoryHeader_PopUp As CreateInventoryHeader_PopUp = TryCast(CType(e.PopupWindow, DevExpress.ExpressApp.Frame).View.SelectedObjects(0), CreateInventoryHeader_PopUp)
+            Dim xec_CreateInventoryHeader_PopUp As CreateInventoryHeader_PopUp = TryCast(e.PopupWindow.View.SelectedObjects(0), CreateInventoryHeader_PopUp)
 
             Dim xec_InventoryHeader As InventoryHeader = _XPObjectSpace.CreateObject(Of InventoryHeader)()
             With xec_InventoryHeader

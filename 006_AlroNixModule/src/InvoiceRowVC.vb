@@ -209,7 +209,7 @@ Partial Public Class InvoiceRowVC
             If _tpv IsNot Nothing Then
                 Dim c As Object = _tpv.Control
                 If Not IsNothing(c) Then
-                    CObj(c).Focus()
+                    c.Focus()
                 End If
             End If
 
@@ -269,11 +269,11 @@ Partial Public Class InvoiceRowVC
                 Dim _InvoiceRowBase As InvoiceRows = Nothing
                 If rowObj.InvoiceRowCorrigendumType = eInvoiceRowCorrigendumType.eNew Then
                     _InvoiceRowBase = os.FindObject(Of InvoiceRows)( _
-                      CriteriaOperator.Parse("InvoiceRowCorrigendumType=1 AND InvoiceRows.Oid=?", CType(rowObj, InvoiceRows).InvoiceRows.Oid))
+                      CriteriaOperator.Parse("InvoiceRowCorrigendumType=1 AND InvoiceRows.Oid=?", rowObj.InvoiceRows.Oid))
                 End If
                 If rowObj.InvoiceRowCorrigendumType = eInvoiceRowCorrigendumType.eOriginalMinus Then
                     _InvoiceRowBase = os.FindObject(Of InvoiceRows)( _
-                      CriteriaOperator.Parse("InvoiceRowCorrigendumType=2 AND InvoiceRows.Oid=?", CType(rowObj, InvoiceRows).InvoiceRows.Oid))
+                      CriteriaOperator.Parse("InvoiceRowCorrigendumType=2 AND InvoiceRows.Oid=?", rowObj.InvoiceRows.Oid))
                 End If
                 _InvoiceRowBase.Delete()
 

@@ -302,7 +302,7 @@ L1:
 
 
         ' Pending edits are saved first so the proforma is built from stored values.
-        If CType(Frame.GetController(Of ModificationsController).SaveAction, SimpleAction).Enabled Then Frame.GetController(Of ModificationsController).SaveAction.DoExecute()
+        If Frame.GetController(Of ModificationsController).SaveAction.Enabled Then Frame.GetController(Of ModificationsController).SaveAction.DoExecute()
 
         On Error GoTo L0
         Dim numberGnr As NumberGenerator
