@@ -560,8 +560,7 @@ Public Class DeliveryNoteInHeader
             sCritOederOrder = sCritOederOrder & " and OrderOutHeader.CustomersOrder.Oid=? and QTT_DeliveryNoteIn<QTT"
             ' A new collection is built on every read, so the lookup reflects the current
             ' partners each time it is opened.
-            Dim result As New XPCollection(Of OrderOutRows)(Session, CriteriaOperator.Parse(sCritOederOrder, CustomersFrom.Oid, Customers.Oid))
-            Return result
+            Return New XPCollection(Of OrderOutRows)(Session, CriteriaOperator.Parse(sCritOederOrder, CustomersFrom.Oid, Customers.Oid))
         End Get
     End Property
 

@@ -135,8 +135,7 @@ Public Partial Class GLRowsDivideVC
                 dataSource.Criteria("4") = CriteriaOperator.Parse("(BallanceHUF<>0 or BallanceDEV<>0)")
                 dataSource.Criteria("5") = CriteriaOperator.Parse("(CurrencyName_Account.ShortName=? or CurrencyName_Account.ShortName='HUF')", row.GLRowsBase.LiquidAssets.CurrencyName.ShortName)
                 dataSource.EndUpdateCriteria()
-                Dim collectionListView As ListView = Application.CreateListView("PCIGroup_ListView_Find", dataSource, True)
-                e.View = collectionListView
+                e.View = Application.CreateListView("PCIGroup_ListView_Find", dataSource, True)
             Else
                 ' Without a customer, only partner type and CustomersFrom are filtered, so zero
                 ' balances are listed too.
@@ -145,8 +144,7 @@ Public Partial Class GLRowsDivideVC
                 dataSource.Criteria("1") = CriteriaOperator.Parse("PartnerType=?", row.row_PartnerType)
                 dataSource.Criteria("2") = CriteriaOperator.Parse("CustomersFrom.Oid=?", row.GLRowsBase.GLHeader.CustomersFrom.Oid)
                 dataSource.EndUpdateCriteria()
-                Dim collectionListView As ListView = Application.CreateListView("PCIGroup_ListView_Find", dataSource, True)
-                e.View = collectionListView
+                e.View = Application.CreateListView("PCIGroup_ListView_Find", dataSource, True)
             End If
         Else
 

@@ -221,8 +221,7 @@ Public Module GeneralFunction
     Public Function GetSQLTime(session As Session) As DateTime
         Try
             Dim sqlTextStringFunction As CriteriaOperator = New FunctionOperator(FunctionOperatorType.Now)
-            Dim result As DateTime = CDate(session.Evaluate(Of XPObjectType)(sqlTextStringFunction, Nothing))
-            Return result
+            Return CDate(session.Evaluate(Of XPObjectType)(sqlTextStringFunction, Nothing))
         Catch
             Return Now
         End Try
@@ -370,8 +369,7 @@ Public Module GeneralFunction
 
 
     Function FirstDayOfYear(ByVal y As DateTime) As DateTime
-        Dim d2 As New DateTime(y.Year, 1, 1)
-        Return (d2)
+        Return New DateTime(y.Year, 1, 1)
     End Function
     ''' <summary>
     ''' Replaces each of / ' : , &gt; &lt; with an underscore and copies every other character

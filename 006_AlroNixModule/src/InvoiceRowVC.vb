@@ -443,8 +443,7 @@ Partial Public Class InvoiceRowVC
 
         Dim _nobject As InvoiceRows_Changer_Popup = os.CreateObject(Of InvoiceRows_Changer_Popup)()
         _noselect = True
-        Dim newView As DetailView = Me.Application.CreateDetailView(os, "InvoiceRows_Changer_Popup_DetailView", False, _nobject)
-        e.View = newView
+        e.View = Me.Application.CreateDetailView(os, "InvoiceRows_Changer_Popup_DetailView", False, _nobject)
 
 
     End Sub

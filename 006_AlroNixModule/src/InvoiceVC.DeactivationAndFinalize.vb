@@ -252,13 +252,11 @@ Partial Public Class InvoiceVC
         Dim arl As New ArrayList
         Dim sh As New ArrayList
         For Each item As InvoiceHeader In View.SelectedObjects
-            Dim InRows As New InOperator("InvoiceRows", item.InvoiceRows)
-            Contractrowsnull.Filter = InRows
+            Contractrowsnull.Filter = New InOperator("InvoiceRows", item.InvoiceRows)
             For Each row As ContractRows In Contractrowsnull
                 arl.Add(row)
             Next
-            Dim InRows2 As New InOperator("InvoiceRows", item.InvoiceRows)
-            Worksheet_CostRowsnull.Filter = InRows2
+            Worksheet_CostRowsnull.Filter = New InOperator("InvoiceRows", item.InvoiceRows)
             For Each row As Worksheet_CostRows In Worksheet_CostRowsnull
                 sh.Add(row)
             Next

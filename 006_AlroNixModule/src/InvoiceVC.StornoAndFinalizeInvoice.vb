@@ -139,8 +139,7 @@ Partial Public Class InvoiceVC
 
         Dim crInard As ArrayList = New ArrayList
         ' Matches contract rows that point at any row of the original invoice.
-        Dim crInvoiceRowsOperand As InOperator = New InOperator("InvoiceRows", _p_InvoiceHeader.InvoiceRows)
-        xp_Invoice_Rows_Search.Filter = crInvoiceRowsOperand
+        xp_Invoice_Rows_Search.Filter = New InOperator("InvoiceRows", _p_InvoiceHeader.InvoiceRows)
         ' Copied into a plain list first, so clearing InvoiceRows in the next loop does not change
         ' the collection being enumerated.
         For Each crInvoiceRows1 In xp_Invoice_Rows_Search
