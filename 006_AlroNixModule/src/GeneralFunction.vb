@@ -504,7 +504,7 @@ Public Module GeneralFunction
             ' Outgoing rows on MoveType 6 headers that have a document number and are no longer
             ' editable, linked to this row. Their QTT sum becomes QTT_Overstor.
             Dim _Result_QTT_Overstor_Will = From _StorageOutRowsInRows In New DevExpress.Xpo.XPQuery(Of StorageOutRowsInRows)(_uow)
-                                            Where _StorageOutRowsInRows.StorageOutRows.StorageOutHeader.StorageMoveType.MoveType = 6 And
+                                            Where _StorageOutRowsInRows.StorageOutRows.StorageOutHeader.StorageMoveType.MoveType = eMoveType.InventoryTransfer And
                                                     _StorageOutRowsInRows.StorageOutRows.StorageOutHeader.IsEditable = False And Not String.IsNullOrEmpty(_StorageOutRowsInRows.StorageOutRows.StorageOutHeader.DocumentNumber) And _StorageOutRowsInRows.StorageOutRows.StorageOutHeader IsNot Nothing And
                                                     _StorageOutRowsInRows.StorageInRows.Oid = _PossibleStorageTransferRows.Oid
                                             Group By _Grouped_StorageInRows = _StorageOutRowsInRows.StorageInRows.Oid Into g = Group
@@ -523,7 +523,7 @@ Public Module GeneralFunction
             ' Same links, but on headers that are still editable. QTT_Will is summed into
             ' QTT_Overstor_Will.
             Dim _Result_QTT_Overstor_ElfogHalasztva = From _StorageOutRowsInRows In New DevExpress.Xpo.XPQuery(Of StorageOutRowsInRows)(_uow)
-                                                      Where _StorageOutRowsInRows.StorageOutRows.StorageOutHeader.StorageMoveType.MoveType = 6 And
+                                                      Where _StorageOutRowsInRows.StorageOutRows.StorageOutHeader.StorageMoveType.MoveType = eMoveType.InventoryTransfer And
                                                     _StorageOutRowsInRows.StorageOutRows.StorageOutHeader.IsEditable = True And Not String.IsNullOrEmpty(_StorageOutRowsInRows.StorageOutRows.StorageOutHeader.DocumentNumber) And _StorageOutRowsInRows.StorageOutRows.StorageOutHeader IsNot Nothing And
                                                     _StorageOutRowsInRows.StorageInRows.Oid = _PossibleStorageTransferRows.Oid
                                                       Group By _Grouped_StorageInRows = _StorageOutRowsInRows.StorageInRows.Oid Into g = Group
@@ -542,7 +542,7 @@ Public Module GeneralFunction
             ' MoveType 6 headers. Their QTT sum becomes QTT_Overstored.
             Dim _Result_QTT_Overstored = From _StorageInRows In New DevExpress.Xpo.XPQuery(Of StorageInRows)(_uow)
                                          Where _StorageInRows.StorageInHeader IsNot Nothing And Not String.IsNullOrEmpty(_StorageInRows.StorageInHeader.DocumentNumber) AndAlso
-                                               _StorageInRows.StorageInHeader.StorageMoveType.MoveType = 6 And
+                                               _StorageInRows.StorageInHeader.StorageMoveType.MoveType = eMoveType.InventoryTransfer And
                                                _StorageInRows.StorageInHeader.IsEditable = False And
                                                _StorageInRows.StorageInRowsFrom.Oid = _PossibleStorageTransferRows.Oid
                                          Group By _Grouped_StorageInRows = _StorageInRows.StorageInRowsFrom.Oid Into g = Group
@@ -560,7 +560,7 @@ Public Module GeneralFunction
             ' QTT_Overstored_Will.
             Dim _Result_QTT_Overstored_ElfogHalasztva = From _StorageInRows In New DevExpress.Xpo.XPQuery(Of StorageInRows)(_uow)
                                                         Where _StorageInRows.StorageInHeader IsNot Nothing And Not String.IsNullOrEmpty(_StorageInRows.StorageInHeader.DocumentNumber) AndAlso
-                                               _StorageInRows.StorageInHeader.StorageMoveType.MoveType = 6 And
+                                               _StorageInRows.StorageInHeader.StorageMoveType.MoveType = eMoveType.InventoryTransfer And
                                                _StorageInRows.StorageInHeader.IsEditable = True And
                                                _StorageInRows.StorageInRowsFrom.Oid = _PossibleStorageTransferRows.Oid
                                                         Group By _Grouped_StorageInRows = _StorageInRows.StorageInRowsFrom.Oid Into g = Group

@@ -265,7 +265,7 @@ Partial Public Class InvoiceRowVC
 
         Dim opv As ListPropertyEditor = CType(TryCast(View, DetailView).FindItem("InvoiceRows"), ListPropertyEditor)
         For Each rowObj In opv.ListView.SelectedObjects
-            If CInt(rowObj.InvoiceRowCorrigendumType) <> 0 Then
+            If rowObj.InvoiceRowCorrigendumType <> eInvoiceRowCorrigendumType.eNormal Then
                 Dim _InvoiceRowBase As InvoiceRows = Nothing
                 If rowObj.InvoiceRowCorrigendumType = eInvoiceRowCorrigendumType.eNew Then
                     _InvoiceRowBase = os.FindObject(Of InvoiceRows)( _
