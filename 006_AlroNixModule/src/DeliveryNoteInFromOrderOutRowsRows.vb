@@ -63,7 +63,7 @@ Partial Public Class DeliveryNoteInFromOrderOutRowsRows
     Public ReadOnly Property QTT_DeliveryNoteIn() As Double
         Get
             Dim deliveryNoteInRows As New XPQuery(Of DeliveryNoteInRows)(Me.Session)
-            Dim tempReturnValue As Double = 0
+            Dim qttSum As Double = 0
             ' Every matched row shares one OrderOutRows, so grouping gives at most one group, and
             ' no match leaves 0. For example, rows with QTT 2, 3 and 5 give 10.
             Dim sums = From _DNIR In deliveryNoteInRows
@@ -71,9 +71,9 @@ Partial Public Class DeliveryNoteInFromOrderOutRowsRows
                        Group _DNIR By _DNIR.OrderOutRows Into g = Group
                        Select New With {.QTT_Sum = g.Sum(Function(inv) inv.QTT)}
             For Each item In sums
-                tempReturnValue = item.QTT_Sum
+                qttSum = item.QTT_Sum
             Next
-            Return tempReturnValue
+            Return qttSum
         End Get
     End Property
 #End Region

@@ -649,8 +649,8 @@ Partial Public Class GLBankVC
                 xGLRows.Delete()
                 os.CommitChanges()
 
-                Dim xpUOW04 As New UnitOfWork(os.Session.DataLayer)
-                ReconfigurePCI(xpUOW04, xCustomersFrom, _
+                Dim pciUow As New UnitOfWork(os.Session.DataLayer)
+                ReconfigurePCI(pciUow, xCustomersFrom, _
                                        xCustomers, xPartnerType, xConnectInfo)
             Next
 
@@ -748,8 +748,8 @@ Partial Public Class GLBankVC
                 xGLRows.Delete()
                 os.CommitChanges()
 
-                Dim xpUOW04 As New UnitOfWork(os.Session.DataLayer)
-                ReconfigurePCI(xpUOW04, xCustomersFrom, _
+                Dim pciUow As New UnitOfWork(os.Session.DataLayer)
+                ReconfigurePCI(pciUow, xCustomersFrom, _
                                        xCustomers, xPartnerType, xConnectInfo)
 
             Next

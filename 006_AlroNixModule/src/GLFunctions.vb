@@ -76,30 +76,30 @@ Public Module GLFunctions
 
             ' Details are deleted before groups because details reference their group. PartnerType
             ' is written as the enum's numeric value, and ConnectInfo with doubled quotes.
-            Dim zzz As String = ""
+            Dim sqlText As String = ""
             Select Case GeneralFunction.GLOBAL_SQLType
                 Case eSQLType.PostgreSQL
-                    zzz = "delete from ""PCIDetail"" where ""CustomersFrom""='" & _CustomersFrom.Oid.ToString & "' and"
-                    zzz &= " ""Customers""='" & _Customers.Oid.ToString & "' and"
-                    zzz &= " ""PartnerType""=" & _PartnerType & " and"
-                    zzz &= " ""ConnectInfo""='" & Replace(_ConnectInfo, "'", "''") & "'"
-                    _uow.ExecuteNonQuery(zzz)
-                    zzz = "delete from ""PCIGroup"" where ""CustomersFrom""='" & _CustomersFrom.Oid.ToString & "' and"
-                    zzz &= " ""Customers""='" & _Customers.Oid.ToString & "' and"
-                    zzz &= " ""PartnerType""=" & _PartnerType & " and"
-                    zzz &= " ""ConnectInfo""='" & Replace(_ConnectInfo, "'", "''") & "'"
-                    _uow.ExecuteNonQuery(zzz)
+                    sqlText = "delete from ""PCIDetail"" where ""CustomersFrom""='" & _CustomersFrom.Oid.ToString & "' and"
+                    sqlText &= " ""Customers""='" & _Customers.Oid.ToString & "' and"
+                    sqlText &= " ""PartnerType""=" & _PartnerType & " and"
+                    sqlText &= " ""ConnectInfo""='" & Replace(_ConnectInfo, "'", "''") & "'"
+                    _uow.ExecuteNonQuery(sqlText)
+                    sqlText = "delete from ""PCIGroup"" where ""CustomersFrom""='" & _CustomersFrom.Oid.ToString & "' and"
+                    sqlText &= " ""Customers""='" & _Customers.Oid.ToString & "' and"
+                    sqlText &= " ""PartnerType""=" & _PartnerType & " and"
+                    sqlText &= " ""ConnectInfo""='" & Replace(_ConnectInfo, "'", "''") & "'"
+                    _uow.ExecuteNonQuery(sqlText)
                 Case Else
-                    zzz = "delete from PCIDetail where CustomersFrom='" & _CustomersFrom.Oid.ToString & "' and"
-                    zzz &= " Customers='" & _Customers.Oid.ToString & "' and"
-                    zzz &= " PartnerType=" & _PartnerType & " and"
-                    zzz &= " ConnectInfo='" & Replace(_ConnectInfo, "'", "''") & "'"
-                    _uow.ExecuteNonQuery(zzz)
-                    zzz = "delete from PCIGroup where CustomersFrom='" & _CustomersFrom.Oid.ToString & "' and"
-                    zzz &= " Customers='" & _Customers.Oid.ToString & "' and"
-                    zzz &= " PartnerType=" & _PartnerType & " and"
-                    zzz &= " ConnectInfo='" & Replace(_ConnectInfo, "'", "''") & "'"
-                    _uow.ExecuteNonQuery(zzz)
+                    sqlText = "delete from PCIDetail where CustomersFrom='" & _CustomersFrom.Oid.ToString & "' and"
+                    sqlText &= " Customers='" & _Customers.Oid.ToString & "' and"
+                    sqlText &= " PartnerType=" & _PartnerType & " and"
+                    sqlText &= " ConnectInfo='" & Replace(_ConnectInfo, "'", "''") & "'"
+                    _uow.ExecuteNonQuery(sqlText)
+                    sqlText = "delete from PCIGroup where CustomersFrom='" & _CustomersFrom.Oid.ToString & "' and"
+                    sqlText &= " Customers='" & _Customers.Oid.ToString & "' and"
+                    sqlText &= " PartnerType=" & _PartnerType & " and"
+                    sqlText &= " ConnectInfo='" & Replace(_ConnectInfo, "'", "''") & "'"
+                    _uow.ExecuteNonQuery(sqlText)
             End Select
             _uow.CommitChanges()
             ' The loop above leaves xPCIGroup pointing at the last group it visited, and the

@@ -191,22 +191,22 @@ Public Module GeneralFunction
     ByVal AlignChar As String, ByVal MaxLen As Integer) As String
         Dim lr As Long
         Dim lidx As Long
-        Dim ltemp As String = ""
-        Dim ltemp1 As String = ""
+        Dim padding As String = ""
+        Dim padded As String = ""
 
         If AlignChar = "" Then AlignChar = " "
         If MaxLen > Len(s) Then
             lr = MaxLen - Len(s)
             For lidx = 1 To lr
-                ltemp += AlignChar
+                padding += AlignChar
             Next
             Select Case Direction
                 Case eDirection.Left
-                    ltemp1 = ltemp & s
+                    padded = padding & s
                 Case eDirection.Right
-                    ltemp1 = s & ltemp
+                    padded = s & padding
             End Select
-            Return ltemp1
+            Return padded
         Else
             ' This branch is reached when s is at least MaxLen long. MaxLen must not be negative,
             ' since Mid$ rejects a negative length.

@@ -1452,17 +1452,17 @@ Public Class InvoiceHeader
 		Dim vatGroups = From invoice In New XPQuery(Of InvoiceRows)(_ocur.Session) Where invoice.InvoiceHeader.Oid = _InvoiceHeader.Oid Group invoice By invoice.VAT Into g = Group _
 			Select VAT, AmountNettoHUF = g.Sum(Function(inv) (inv.ListPriceHUF - inv.DiscountPriceHUF) * inv.QTT), AmountNettoDEV = g.Sum(Function(inv) (inv.ListPriceDEV - inv.DiscountPriceDEV) * inv.QTT), _
 			S2 = g.Sum(Function(inv) inv.ListPriceDEV), M1 = g.Max(Function(inv) inv.DiscountPriceHUF * inv.QTT)
-		For Each bb In vatGroups
+		For Each vatGroup In vatGroups
 			invlines = _ocur.CreateObject(Of InvoiceVATRows)()
 			invlines.InvoiceHeader = _InvoiceHeader
-			invlines.VAT = bb.VAT
-			invlines.AmountNettoHUF = bb.AmountNettoHUF
+			invlines.VAT = vatGroup.VAT
+			invlines.AmountNettoHUF = vatGroup.AmountNettoHUF
 			invlines.AmountVATHUF = 0
-			If bb.VAT IsNot Nothing Then
+			If vatGroup.VAT IsNot Nothing Then
 				' KeyValue is used directly as a multiplier on the netto, so a rate is held as
 				' a fraction. The HUF VAT comes from the unrounded netto sum and is rounded to
 				' whole forint: a netto of 1000.6 at 0.27 gives 270.162, so 270.
-				invlines.AmountVATHUF = Math.Round(bb.VAT.KeyValue * invlines.AmountNettoHUF, 0, MidpointRounding.AwayFromZero)
+				invlines.AmountVATHUF = Math.Round(vatGroup.VAT.KeyValue * invlines.AmountNettoHUF, 0, MidpointRounding.AwayFromZero)
 			End If
 			' Brutto is the netto rounded to whole forint plus the already rounded VAT. It
 			' must be computed before the next line overwrites the netto: a netto of 1000.6
@@ -1473,10 +1473,10 @@ Public Class InvoiceHeader
 			' On the currency side the netto is rounded to 2 decimals first and the VAT is
 			' taken from that rounded value. Brutto is therefore always exactly netto plus
 			' VAT.
-			invlines.AmountNettoDEV = Math.Round(bb.AmountNettoDEV, 2, MidpointRounding.AwayFromZero)
+			invlines.AmountNettoDEV = Math.Round(vatGroup.AmountNettoDEV, 2, MidpointRounding.AwayFromZero)
 			invlines.AmountVATDEV = 0
-			If bb.VAT IsNot Nothing Then
-				invlines.AmountVATDEV = Math.Round(bb.VAT.KeyValue * invlines.AmountNettoDEV, 2, MidpointRounding.AwayFromZero)
+			If vatGroup.VAT IsNot Nothing Then
+				invlines.AmountVATDEV = Math.Round(vatGroup.VAT.KeyValue * invlines.AmountNettoDEV, 2, MidpointRounding.AwayFromZero)
 			End If
 
 			invlines.AmountBruttoDEV = invlines.AmountNettoDEV + invlines.AmountVATDEV

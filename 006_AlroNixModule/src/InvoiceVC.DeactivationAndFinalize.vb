@@ -249,16 +249,16 @@ Partial Public Class InvoiceVC
         ' sees only the rows linked to that header's invoice rows.
         Dim Contractrowsnull As New XPCollection(Of ContractRows)(os.Session, (CriteriaOperator.Parse("IsNull(InvoiceRows)=false")))
         Dim Worksheet_CostRowsnull As New XPCollection(Of Worksheet_CostRows)(os.Session, (CriteriaOperator.Parse("IsNull(InvoiceRows)=false")))
-        Dim arl As New ArrayList
-        Dim sh As New ArrayList
+        Dim linkedContractRows As New ArrayList
+        Dim linkedWorksheetCostRows As New ArrayList
         For Each item As InvoiceHeader In View.SelectedObjects
             Contractrowsnull.Filter = New InOperator("InvoiceRows", item.InvoiceRows)
             For Each row As ContractRows In Contractrowsnull
-                arl.Add(row)
+                linkedContractRows.Add(row)
             Next
             Worksheet_CostRowsnull.Filter = New InOperator("InvoiceRows", item.InvoiceRows)
             For Each row As Worksheet_CostRows In Worksheet_CostRowsnull
-                sh.Add(row)
+                linkedWorksheetCostRows.Add(row)
             Next
             For Each r In item.InvoiceRows
                 If r.OrderInRows IsNot Nothing Then
@@ -276,10 +276,10 @@ Partial Public Class InvoiceVC
         Next
         ' Unlinking waits until every selected header has been scanned, so the filtered
         ' collections are not changed while they are being enumerated.
-        For Each row As ContractRows In arl
+        For Each row As ContractRows In linkedContractRows
             row.InvoiceRows = Nothing
         Next
-        For Each row As Worksheet_CostRows In sh
+        For Each row As Worksheet_CostRows In linkedWorksheetCostRows
             row.InvoiceRows = Nothing
         Next
         ' These changes are committed here, before the delete itself runs, so they are saved
