@@ -20,28 +20,28 @@ Public Class DeliveryNoteOutRows
         MyBase.OnSaving()
 
         If Not Me.StorageOutRowsInRows Is Nothing Then
-            Dim sadr As Long = 0
+            Dim adrFactor As Long = 0
             If Not Me.StorageOutRowsInRows.StorageOutRows Is Nothing Then
                 If Not Me.StorageOutRowsInRows.StorageOutRows.Products Is Nothing Then
                     ' Points per unit of quantity are 0 when not set, 50 for unit I, 3 for unit II
                     ' and 1 for unit III. Any other value leaves the factor at 0.
                     Select Case Me.StorageOutRowsInRows.StorageOutRows.Products.ADRPackingUnit
                         Case eADRPackingUnit.eNotSet
-                            sadr = 0
+                            adrFactor = 0
                         Case eADRPackingUnit.eUnit_I
-                            sadr = 50
+                            adrFactor = 50
                         Case eADRPackingUnit.eUnit_II
-                            sadr = 3
+                            adrFactor = 3
                         Case eADRPackingUnit.eUnit_III
-                            sadr = 1
+                            adrFactor = 1
                     End Select
                     ' Quantities in the unit with short name "to" are multiplied by 1000. For
                     ' example, unit II with QTT 2.5 gives 3 × 2.5 × 1000 = 7500, while any other
                     ' unit gives 7.5.
                     If Me.StorageOutRowsInRows.StorageOutRows.Products.Units.ShortName = "to" Then
-                        Me.ADRNumber = (sadr * Me.QTT) * 1000
+                        Me.ADRNumber = (adrFactor * Me.QTT) * 1000
                     Else
-                        Me.ADRNumber = sadr * Me.QTT
+                        Me.ADRNumber = adrFactor * Me.QTT
                     End If
                 End If
             End If

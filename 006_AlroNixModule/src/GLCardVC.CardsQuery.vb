@@ -12,7 +12,7 @@ Partial Public Class GLCardVC
         ' header commit together. Only the first selected object is used.
         Dim hd = uow.GetObjectByKey(Of GLCardsHeader)(TryCast(Me.View.SelectedObjects(0), GLCardsHeader).Oid)
         Dim i As Long = 0
-        Dim stri As String
+        Dim rowCriteria As String
         Dim grRow As GLRows
         Dim grc As GLCardsRows
         ' Opening balances start on 1 January of the year of DateFrom and run up to the day before
@@ -23,16 +23,16 @@ Partial Public Class GLCardVC
         ' The old card rows are removed only when the unit of work is committed.
         uow.Delete(cXPcGDeleted)
 
-        stri = "GLHeader.CustomersFrom=? and (GLHeader.DateExecution >=? and GLHeader.DateExecution<?) "
-        stri = stri & " and (AmountHUF<>0) and GLHeader.IsEditable=False"
+        rowCriteria = "GLHeader.CustomersFrom=? and (GLHeader.DateExecution >=? and GLHeader.DateExecution<?) "
+        rowCriteria = rowCriteria & " and (AmountHUF<>0) and GLHeader.IsEditable=False"
         ' Entries touching account 492 are left out unless IsClose is set on the header. Account
         ' 491 is handled the same way with IsOpen.
-        If hd.IsClose = False Then stri = stri & " and (DebitChartOfAccounts.AccountNumber !='492' and CreditChartOfAccounts.AccountNumber != '492')"
-        If hd.IsOpen = False Then stri = stri & " and (DebitChartOfAccounts.AccountNumber !='491' and CreditChartOfAccounts.AccountNumber != '491')"
-        stri = stri & " and (DebitChartOfAccounts.AccountNumber = ? or CreditChartOfAccounts.AccountNumber = ?)"
+        If hd.IsClose = False Then rowCriteria = rowCriteria & " and (DebitChartOfAccounts.AccountNumber !='492' and CreditChartOfAccounts.AccountNumber != '492')"
+        If hd.IsOpen = False Then rowCriteria = rowCriteria & " and (DebitChartOfAccounts.AccountNumber !='491' and CreditChartOfAccounts.AccountNumber != '491')"
+        rowCriteria = rowCriteria & " and (DebitChartOfAccounts.AccountNumber = ? or CreditChartOfAccounts.AccountNumber = ?)"
         ' DateTo at 00:00 plus 1440 minutes is the start of the next day, so entries posted during
         ' the last day are included.
-        Dim col_GLRows As New DevExpress.Xpo.XPCollection(uow, GetType(GLRows), CriteriaOperator.Parse(stri, hd.CustomersFrom, hd.DateFrom, DateAdd(DateInterval.Minute, 1440, hd.DateTo.Date), hd.ChartOfAccount.AccountNumber, hd.ChartOfAccount.AccountNumber))
+        Dim col_GLRows As New DevExpress.Xpo.XPCollection(uow, GetType(GLRows), CriteriaOperator.Parse(rowCriteria, hd.CustomersFrom, hd.DateFrom, DateAdd(DateInterval.Minute, 1440, hd.DateTo.Date), hd.ChartOfAccount.AccountNumber, hd.ChartOfAccount.AccountNumber))
         col_GLRows.Sorting.Clear()
         ' Rows are sorted by day only, with time dropped. The later keys order entries within a
         ' day. This changes each row's running balance but not the final one.

@@ -765,15 +765,15 @@ Public Class GLMixedVC
     End Sub
     Private Sub aSetDateGLMixed_Execute(ByVal sender As Object, ByVal e As SimpleActionExecuteEventArgs) Handles aSetDateGLMixed.Execute
         Dim os1 As XPObjectSpace = TryCast(View.ObjectSpace, XPObjectSpace)
-        Dim pktr1 As GLMixed = TryCast(View.SelectedObjects(0), GLMixed)
+        Dim mixedHeader As GLMixed = TryCast(View.SelectedObjects(0), GLMixed)
         Dim glr1 As GLRows
-        If pktr1 IsNot Nothing Then
+        If mixedHeader IsNot Nothing Then
             ' Row dates follow the header only while the document is editable. Nothing is
             ' committed here.
-            If pktr1.IsEditable = True Then
+            If mixedHeader.IsEditable = True Then
 
-                For Each glr1 In pktr1.GLRows
-                    glr1.DateExecution = pktr1.DateExecution
+                For Each glr1 In mixedHeader.GLRows
+                    glr1.DateExecution = mixedHeader.DateExecution
                 Next
             End If
         End If

@@ -37,14 +37,14 @@ Partial Public Class GLRowsVC
     ''' </summary>
     Protected Overrides Sub OnActivated()
 
-        Dim uow As XPObjectSpace = TryCast(Me.View.ObjectSpace, XPObjectSpace)
+        Dim os As XPObjectSpace = TryCast(Me.View.ObjectSpace, XPObjectSpace)
         Dim _UserActual As User
 
-        If uow IsNot Nothing Then
+        If os IsNot Nothing Then
 
             ' _UserActual comes from this view's object space. It stays Nothing when that object
             ' space is not an XPObjectSpace.
-            _UserActual = uow.GetObjectByKey(Of DevExpress.Persistent.BaseImpl.User)(uow.GetKeyValue(SecuritySystem.CurrentUser))
+            _UserActual = os.GetObjectByKey(Of DevExpress.Persistent.BaseImpl.User)(os.GetKeyValue(SecuritySystem.CurrentUser))
 
         End If
 
@@ -2152,7 +2152,7 @@ Partial Public Class GLRowsVC
 
     Private Sub aSelectCustomersFrom_DTR_CustomizePopupWindowParams(ByVal sender As Object, ByVal e As DevExpress.ExpressApp.Actions.CustomizePopupWindowParamsEventArgs) Handles aSelectCustomersFrom_DTR.CustomizePopupWindowParams
 
-        Dim uow As XPObjectSpace = TryCast(Me.View.ObjectSpace, XPObjectSpace)
+        Dim os As XPObjectSpace = TryCast(Me.View.ObjectSpace, XPObjectSpace)
         Dim ObjectSpace As XPObjectSpace = TryCast(Application.CreateObjectSpace(), XPObjectSpace)
         Dim _CollectionSource = New CollectionSource(ObjectSpace, GetType(CustomersFrom))
         ' The picker lists every company in a new object space. Nothing in that object space is
@@ -2205,7 +2205,7 @@ Partial Public Class GLRowsVC
 
     Private Sub aSelectChartOfAccounts_DTR_CustomizePopupWindowParams(ByVal sender As Object, ByVal e As DevExpress.ExpressApp.Actions.CustomizePopupWindowParamsEventArgs) Handles aSelectChartOfAccounts_DTR.CustomizePopupWindowParams
 
-        Dim uow As XPObjectSpace = TryCast(Me.View.ObjectSpace, XPObjectSpace)
+        Dim os As XPObjectSpace = TryCast(Me.View.ObjectSpace, XPObjectSpace)
         Dim ObjectSpace As XPObjectSpace = TryCast(Application.CreateObjectSpace(), XPObjectSpace)
         Dim _CollectionSource = New CollectionSource(ObjectSpace, GetType(ChartOfAccounts))
 
