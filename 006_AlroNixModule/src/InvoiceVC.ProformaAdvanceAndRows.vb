@@ -233,7 +233,7 @@ ahiba:      If Err.Number = 91 Then Resume Next
         Dim irProforma As InvoiceRows
         Dim irAdvance As InvoiceRows
 
-        '#725572: Nagy nyomorék okok miatt előfordult, hogy nem lett generálva az azonosító, mert elfelejtődött az előlgel generáló mező:
+        'Nagy nyomorék okok miatt előfordult, hogy nem lett generálva az azonosító, mert elfelejtődött az előlgel generáló mező:
         If myProformaInvoiceHeader.InvoiceType.NumberGeneratorProforma IsNot Nothing Then
             With myProformaInvoiceHeader.InvoiceType.NumberGeneratorProforma
                 myProformaInvoiceHeader.DocumentNumberProforma = .GetNewNumber(myProformaInvoiceHeader.InvoiceType.NumberGeneratorProforma, "", "")
