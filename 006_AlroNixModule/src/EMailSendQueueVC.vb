@@ -109,32 +109,28 @@ Public Class EMailSendQueueVC
                                     st.Seek(0L, SeekOrigin.Begin)
                                     ' The content type is always application/pdf here, whatever
                                     ' the file name is.
-                                    Dim att1 As Attachment = New Attachment(st, qItem.FileAttachments1.FileName, "application/pdf")
-                                    .Attachments.Add(att1)
+                                    .Attachments.Add(New Attachment(st, qItem.FileAttachments1.FileName, "application/pdf"))
                                 End If
 
                                 If qItem.FileAttachments2 IsNot Nothing Then
                                     Dim st As MemoryStream = New MemoryStream()
                                     qItem.FileAttachments2.SaveToStream(st)
                                     st.Seek(0L, SeekOrigin.Begin)
-                                    Dim att2 As Attachment = New Attachment(st, qItem.FileAttachments2.FileName, "application/pdf")
-                                    .Attachments.Add(att2)
+                                    .Attachments.Add(New Attachment(st, qItem.FileAttachments2.FileName, "application/pdf"))
                                 End If
 
                                 If qItem.FileAttachments3 IsNot Nothing Then
                                     Dim st As MemoryStream = New MemoryStream()
                                     qItem.FileAttachments3.SaveToStream(st)
                                     st.Seek(0L, SeekOrigin.Begin)
-                                    Dim att3 As Attachment = New Attachment(st, qItem.FileAttachments3.FileName, "application/pdf")
-                                    .Attachments.Add(att3)
+                                    .Attachments.Add(New Attachment(st, qItem.FileAttachments3.FileName, "application/pdf"))
                                 End If
 
                                 For Each attItem In qItem.EMailSendQueueRows_FileAttachment
                                     Dim st As MemoryStream = New MemoryStream()
                                     attItem.FileAttachments.SaveToStream(st)
                                     st.Seek(0L, SeekOrigin.Begin)
-                                    Dim att As Attachment = New Attachment(st, attItem.FileAttachments.FileName, "application/pdf")
-                                    .Attachments.Add(att)
+                                    .Attachments.Add(New Attachment(st, attItem.FileAttachments.FileName, "application/pdf"))
                                 Next
                             End With
 

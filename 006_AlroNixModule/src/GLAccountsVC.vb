@@ -567,8 +567,7 @@ Public Class GLAccountsVC
                             Dim _detailView As DetailView = TryCast(Me.View, DetailView)
                             Dim viewItem As ViewItem = _detailView.FindItem(_myActionExtender.FocusItem)
                             If viewItem IsNot Nothing Then
-                                Dim _ctrlr As Object = viewItem.Control
-                                _ctrlr.Focus()
+                                viewItem.Control.Focus()
                             End If
                         End If
                     End If

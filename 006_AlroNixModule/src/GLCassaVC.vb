@@ -450,8 +450,7 @@ Partial Public Class GLCassaVC
                     If Not String.IsNullOrEmpty(_IExtender.FocusItem) Then
                         Dim item As ViewItem = TryCast(View, DetailView).FindItem(_IExtender.FocusItem)
                         If item IsNot Nothing Then
-                            Dim obj = item.Control
-                            obj.Focus()
+                            item.Control.Focus()
                         End If
                     End If
                 End If
