@@ -482,7 +482,7 @@ namespace exontrol.EXPRINTLib
             var gantt = (exontrol.EXG2ANTTLib.exg2antt)PrintExt;
             var c = gantt.Chart; bool range = DateTime.TryParse(Convert.ToString(c.StartPrintDate), out var start) & DateTime.TryParse(Convert.ToString(c.EndPrintDate), out var end);
             var bmp = new Bitmap(Math.Max(1, range ? gantt.ListWidth + ((end.Date - start.Date).Days + 1) * gantt.DayWidth : gantt.Width), Math.Max(gantt.Height, gantt.HeaderHeight + gantt.Items.Visible().Count() * gantt.RowHeight + 1));
-            using (var g = Graphics.FromImage(bmp)) { g.Clear(Color.White); gantt.Render(g, new Rectangle(Point.Empty, bmp.Size), range ? start.Date : (DateTime?)null); }
+            using (var g = Graphics.FromImage(bmp)) { g.Clear(Color.White); gantt.Render(g, new Rectangle(Point.Empty, bmp.Size), range ? start.Date : null); }
             using (var f = new Form { Text = "Print Preview", Width = 800, Height = 600, KeyPreview = true, AutoScroll = true })
             {
                 f.KeyDown += (s, e) => { if (e.KeyCode == Keys.Escape) f.Close(); };

@@ -441,7 +441,7 @@ namespace FarPoint.Win.Spread
                     {
                         var cell = s.Cells[c.Address.RowNumber - 1, c.Address.ColumnNumber - 1];
                         if (c.HasFormula) cell.Formula = c.FormulaA1;
-                        else if (!c.Value.IsBlank) cell.Value = c.Value.IsNumber ? (object)c.Value.GetNumber() : c.Value.IsDateTime ? (object)c.Value.GetDateTime() : c.Value.IsBoolean ? (object)c.Value.GetBoolean() : c.GetFormattedString();
+                        else if (!c.Value.IsBlank) cell.Value = c.Value.IsNumber ? c.Value.GetNumber() : c.Value.IsDateTime ? c.Value.GetDateTime() : c.Value.IsBoolean ? c.Value.GetBoolean() : c.GetFormattedString();
                         if (c.Style.Font.Bold) cell.Font = new Font(s.DefaultFont, FontStyle.Bold);
                     }
                     Sheets.Add(s);

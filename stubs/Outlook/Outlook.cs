@@ -58,7 +58,7 @@ namespace Microsoft.Office.Interop.Outlook
             Stores.Add(root);
             foreach (var n in new[] { "Inbox", "Sent Items", "Drafts", "Contacts", "Tasks", "Calendar", "Deleted Items", "Outbox" })
                 root.Folders.Add(new Folder(this, n));
-            Explorer = new Explorer(root.Folders[1] as MAPIFolder);
+            Explorer = new Explorer(root.Folders[1]);
             LoadInbox();
             LoadContacts();
         }

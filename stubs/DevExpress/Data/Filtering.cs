@@ -283,7 +283,7 @@ namespace DevExpress.Data.Filtering
                 case Aggregate.Max: return values.Count == 0 ? null : values.Aggregate((x, y) => CriteriaEvaluator.Compare(x, y) >= 0 ? x : y);
                 case Aggregate.Min: return values.Count == 0 ? null : values.Aggregate((x, y) => CriteriaEvaluator.Compare(x, y) <= 0 ? x : y);
                 case Aggregate.Sum: return values.Aggregate((object)0, (x, y) => CriteriaEvaluator.Arithmetic(BinaryOperatorType.Plus, x, y));
-                case Aggregate.Avg: return values.Count == 0 ? null : (object)(Convert.ToDouble(values.Aggregate((object)0, (x, y) => CriteriaEvaluator.Arithmetic(BinaryOperatorType.Plus, x, y))) / values.Count);
+                case Aggregate.Avg: return values.Count == 0 ? null : Convert.ToDouble(values.Aggregate((object)0, (x, y) => CriteriaEvaluator.Arithmetic(BinaryOperatorType.Plus, x, y))) / values.Count;
             }
             return null;
         }
@@ -321,7 +321,7 @@ namespace DevExpress.Data.Filtering
             for (int i = from; i < parts.Length - 1 && type != null; i++)
                 type = type.GetProperties().FirstOrDefault(x => string.Equals(x.Name, parts[i], StringComparison.OrdinalIgnoreCase))?.PropertyType;
             bool count = parts[parts.Length - 1].Equals("Count", StringComparison.OrdinalIgnoreCase);
-            return count && type != null && type != typeof(string) && typeof(IEnumerable).IsAssignableFrom(type) ? (object)0 : null;
+            return count && type != null && type != typeof(string) && typeof(IEnumerable).IsAssignableFrom(type) ? 0 : null;
         }
 
         public static object GetMember(object obj, string name)
@@ -436,7 +436,7 @@ namespace DevExpress.Data.Filtering
                 case FunctionOperatorType.UtcNow: return DateTime.UtcNow;
                 case FunctionOperatorType.Today: case FunctionOperatorType.LocalDateTimeToday: return DateTime.Today;
                 case FunctionOperatorType.CurrentUserId: return ExpressApp.SecuritySystem.CurrentUserId;
-                case FunctionOperatorType.IsNull: return a.Length >= 2 ? (a0 ?? a[1]) : (object)(a0 == null);
+                case FunctionOperatorType.IsNull: return a.Length >= 2 ? (a0 ?? a[1]) : a0 == null;
                 case FunctionOperatorType.IsNullOrEmpty: return a0 == null || a0.ToString().Length == 0;
                 case FunctionOperatorType.Iif:
                     for (int i = 0; i + 1 < a.Length; i += 2) if (ToBool(a[i])) return a[i + 1];
@@ -459,12 +459,12 @@ namespace DevExpress.Data.Filtering
                 case FunctionOperatorType.AddYears: return D(a0).AddYears(Convert.ToInt32(a[1]));
                 case FunctionOperatorType.AddHours: return D(a0).AddHours(Convert.ToDouble(a[1]));
                 case FunctionOperatorType.AddMinutes: return D(a0).AddMinutes(Convert.ToDouble(a[1]));
-                case FunctionOperatorType.DateDiffDay: return a[1] == null ? null : (object)(int)(D(a[1]).Date - D(a0).Date).TotalDays;
+                case FunctionOperatorType.DateDiffDay: return a[1] == null ? null : (int)(D(a[1]).Date - D(a0).Date).TotalDays;
                 case FunctionOperatorType.Round:
                     int digits = a.Length > 1 && a[1] != null ? Convert.ToInt32(a[1]) : 0;
                     if (a0 is double || a0 is float) return Math.Round(Convert.ToDouble(a0), digits, MidpointRounding.AwayFromZero);
                     return Math.Round(Convert.ToDecimal(a0), digits, MidpointRounding.AwayFromZero);
-                case FunctionOperatorType.Abs: return a0 is double ? (object)Math.Abs((double)a0) : Math.Abs(Convert.ToDecimal(a0));
+                case FunctionOperatorType.Abs: return a0 is double ? Math.Abs((double)a0) : Math.Abs(Convert.ToDecimal(a0));
                 case FunctionOperatorType.Floor: return Math.Floor(Convert.ToDecimal(a0));
                 case FunctionOperatorType.Ceiling: return Math.Ceiling(Convert.ToDecimal(a0));
                 case FunctionOperatorType.Len: return a0.ToString().Length;
@@ -538,7 +538,7 @@ namespace DevExpress.Data.Filtering
                     int comma = body.LastIndexOf(',');
                     string typeName = body.Substring(0, comma), valueName = body.Substring(comma + 1);
                     Type et = AppDomain.CurrentDomain.GetAssemblies().Select(a => { try { return a.GetType(typeName, false); } catch { return null; } }).FirstOrDefault(x => x != null && x.IsEnum);
-                    AddValue(et != null ? Enum.Parse(et, valueName) : (object)valueName); continue;
+                    AddValue(et != null ? Enum.Parse(et, valueName) : valueName); continue;
                 }
                 if (c == '#') { int j = s.IndexOf('#', i + 1); Add(s.Substring(i + 1, j - i - 1), 5); i = j + 1; continue; }
                 bool glued = i > 0 && !char.IsWhiteSpace(s[i - 1]) && tokens.Count > 0 && ((kinds[kinds.Count - 1] == 0 && !IsKeyword(tokens[tokens.Count - 1])) || (kinds[kinds.Count - 1] == 3 && tokens[tokens.Count - 1] == "]"));

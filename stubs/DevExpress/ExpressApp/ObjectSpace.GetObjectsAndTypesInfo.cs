@@ -17,7 +17,7 @@ namespace DevExpress.ExpressApp
     public abstract partial class BaseObjectSpace
     {
         /// <summary>Every stored object of the class.</summary>
-        public IList GetObjects(Type type) { return ((IObjectSpace)this).GetObjects(type, (CriteriaOperator)null); }
+        public IList GetObjects(Type type) { return ((IObjectSpace)this).GetObjects(type, null); }
         /// <summary>The type descriptions of the classes the object space holds.</summary>
         public DC.ITypesInfo TypesInfo { get { return XafTypesInfo.Instance; } }
     }

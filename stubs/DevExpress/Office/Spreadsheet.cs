@@ -328,7 +328,7 @@ namespace DevExpress.Spreadsheet
             if (f == null) return (CellValue)"#NAME?";
             var pars = args.Select(a => a is Range r ? new ParameterValue(r) : new ParameterValue(V(a))).ToList();
             var result = f.Evaluate(pars, new EvaluationContext(ws));
-            return result?.Range != null ? (object)result.Range : result?.Value ?? CellValue.Empty;
+            return result?.Range != null ? result.Range : result?.Value ?? CellValue.Empty;
         }
     }
 }

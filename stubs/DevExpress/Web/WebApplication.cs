@@ -469,7 +469,7 @@ namespace DevExpress.ExpressApp.Web
             if (view is ListView lv && lv.Editor == null)
             {
                 bool isEvent = typeof(DevExpress.Persistent.Base.General.IEvent).IsAssignableFrom(lv.ObjectTypeInfo?.Type);
-                lv.Editor = isEvent ? (DevExpress.ExpressApp.Editors.ListEditor)new DevExpress.ExpressApp.Scheduler.Web.ASPxSchedulerListEditor(lv.Model)
+                lv.Editor = isEvent ? new DevExpress.ExpressApp.Scheduler.Web.ASPxSchedulerListEditor(lv.Model)
                                     : new Editors.ASPx.ASPxGridListEditor(lv.Model);
                 lv.Editor.CreateControls();
             }

@@ -125,7 +125,7 @@ namespace DevExpress.ExpressApp.Win.Editors
         protected override object CreateControlCore()
         {
             RepositoryItem item = CreateRepositoryItem();
-            BaseEdit edit = item is RepositoryItemMemoEdit ? (BaseEdit)new LargeStringEdit() : new StringEdit();
+            BaseEdit edit = item is RepositoryItemMemoEdit ? new LargeStringEdit() : new StringEdit();
             return edit;
         }
         protected override RepositoryItem CreateRepositoryItem() { return new RepositoryItemStringEdit(); }

@@ -204,7 +204,7 @@ namespace DevExpress.ExpressApp.Win
                     {
                         var lpe = item as ListPropertyEditor;
                         var dpe = item as DetailPropertyEditor;
-                        View nested = lpe != null ? (View)lpe.ListView : dpe.DetailView;
+                        View nested = lpe != null ? lpe.ListView : dpe.DetailView;
                         if (nested == null) return;
                         Frame frame = lpe != null ? lpe.Frame : dpe.Frame;
                         strategy.Attach(frame);

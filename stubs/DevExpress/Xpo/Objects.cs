@@ -139,7 +139,7 @@ namespace DevExpress.Xpo
 
         public void SetMemberValue(string propertyName, object newValue)
         {
-            if (propertyName == "GCRecord") { gcRecord = newValue == null ? (int?)null : Convert.ToInt32(newValue); isDeleted = gcRecord != null; Session.MarkModified(this); return; }
+            if (propertyName == "GCRecord") { gcRecord = newValue == null ? null : Convert.ToInt32(newValue); isDeleted = gcRecord != null; Session.MarkModified(this); return; }
             var p = GetType().GetProperty(propertyName);
             if (p != null) { p.SetValue(this, newValue, null); return; }
             var f = GetType().GetField(propertyName);

@@ -116,7 +116,7 @@ namespace DevExpress.Xpo
             {
                 if (key is Guid) return key;
                 if (key is byte[] b && b.Length == 16) return new Guid(b);
-                Guid g; return Guid.TryParse(key.ToString(), out g) ? (object)g : null;
+                Guid g; return Guid.TryParse(key.ToString(), out g) ? g : null;
             }
             if (keyType == typeof(string)) return key.ToString();
             return Convert.ChangeType(key, keyType, CultureInfo.InvariantCulture);
@@ -328,7 +328,7 @@ namespace DevExpress.Xpo
         {
             object v;
             string rt = map.Root.TableName;
-            if (values.TryGetValue(V(rt, "GCRecord"), out v)) obj.gcRecord = v == null ? (int?)null : Convert.ToInt32(v);
+            if (values.TryGetValue(V(rt, "GCRecord"), out v)) obj.gcRecord = v == null ? null : Convert.ToInt32(v);
             obj.isDeleted = obj.gcRecord != null;
             if (values.TryGetValue(V(rt, "OptimisticLockField"), out v)) obj.lockField = v == null ? 0 : Convert.ToInt32(v);
             foreach (var mm in map.Members)
@@ -410,7 +410,7 @@ namespace DevExpress.Xpo
             if (v == null) return null;
             if (v is Guid g) return g.ToString("D");
             if (v is Enum) return Convert.ToInt32(v);
-            if (v is DateTime d) return d == DateTime.MinValue ? null : (object)d;
+            if (v is DateTime d) return d == DateTime.MinValue ? null : d;
             if (v is TimeSpan ts) return ts.TotalSeconds;
             if (v is char ch) return ch.ToString();
             if (v is string s && mm.Size > 0 && s.Length > mm.Size && mm.StoreType == typeof(string)) return s;

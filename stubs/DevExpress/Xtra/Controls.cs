@@ -194,7 +194,7 @@ namespace DevExpress.XtraTreeList.Nodes
             TreeList.RaiseCellValueChanged(this, column as TreeListColumn, value);
         }
         public string GetDisplayText(object column) { return Convert.ToString(GetValue(column)); }
-        private object Key(object column) { return column is TreeListColumn c ? (object)(c.FieldName ?? c.Caption ?? "") : column is int i && i < TreeList.Columns.Count ? TreeList.Columns[i].FieldName ?? "" : column ?? ""; }
+        private object Key(object column) { return column is TreeListColumn c ? c.FieldName ?? c.Caption ?? "" : column is int i && i < TreeList.Columns.Count ? TreeList.Columns[i].FieldName ?? "" : column ?? ""; }
         private bool IsFirst(object column) { return TreeList.Columns.Count == 0 || Equals(Key(column), Key(TreeList.Columns[0])); }
     }
 
@@ -385,9 +385,9 @@ namespace DevExpress.XtraPivotGrid
             var nums = values.Select(v => { try { return Convert.ToDecimal(v); } catch (Exception) { return 0m; } }).ToList();
             switch (d.SummaryType)
             {
-                case PivotSummaryType.Min: return nums.Count == 0 ? (object)null : nums.Min();
-                case PivotSummaryType.Max: return nums.Count == 0 ? (object)null : nums.Max();
-                case PivotSummaryType.Average: return nums.Count == 0 ? (object)null : nums.Average();
+                case PivotSummaryType.Min: return nums.Count == 0 ? null : nums.Min();
+                case PivotSummaryType.Max: return nums.Count == 0 ? null : nums.Max();
+                case PivotSummaryType.Average: return nums.Count == 0 ? null : nums.Average();
                 default: return nums.Sum();
             }
         }

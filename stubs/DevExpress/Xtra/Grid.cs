@@ -446,7 +446,7 @@ namespace DevExpress.XtraGrid.Views.Base
             DataGridView t = Table;
             if (t == null || GridControl.MainView != this) return;
             // rows shown anew while the table ends a cell's edit (a handler that saves and refreshes) would pull them from under it
-            if (changing && t.IsHandleCreated) { if (!deferred) { deferred = true; t.BeginInvoke((Action)(() => { deferred = false; if (!t.IsDisposed) Rebind(); })); } return; }
+            if (changing && t.IsHandleCreated) { if (!deferred) { deferred = true; t.BeginInvoke(() => { deferred = false; if (!t.IsDisposed) Rebind(); }); } return; }
             hideColumnEditor?.Invoke();
             var kept = t.SelectedRows.Cast<DataGridViewRow>().Select(r => r.Tag).Where(o => o != null).ToList();
             binding = true;
@@ -457,7 +457,7 @@ namespace DevExpress.XtraGrid.Views.Base
                 foreach (GridColumn c in Columns.Where(c => c.Visible).OrderBy(c => c.VisibleIndex < 0 ? int.MaxValue : c.VisibleIndex))
                 {
                     Type type = FieldType(c.FieldName);
-                    DataGridViewColumn dc = type == typeof(bool) ? new DataGridViewCheckBoxColumn() : typeof(Image).IsAssignableFrom(type) ? new DataGridViewImageColumn() : (DataGridViewColumn)new DataGridViewTextBoxColumn();
+                    DataGridViewColumn dc = type == typeof(bool) ? new DataGridViewCheckBoxColumn() : typeof(Image).IsAssignableFrom(type) ? new DataGridViewImageColumn() : new DataGridViewTextBoxColumn();
                     dc.Name = c.Name ?? c.FieldName; dc.HeaderText = c.Caption; dc.Width = Math.Max(5, c.Width); dc.Tag = c;
                     dc.ReadOnly = !OptionsBehavior.Editable || OptionsBehavior.ReadOnly || !c.OptionsColumn.AllowEdit || c.OptionsColumn.ReadOnly;
                     t.Columns.Add(dc);
