@@ -58,7 +58,7 @@ Public Module GeneralFunction
                 ' from an earlier profile. GLOBAL_SQLType is read later to choose the SQL dialect
                 ' for raw statements.
                 AlroNix.Module.GeneralFunction.GLOBAL_SQLUser = "root"
-                AlroNix.Module.GeneralFunction.GLOBAL_SQLPassword = "<password>"
+                AlroNix.Module.GeneralFunction.GLOBAL_SQLPassword = System.Configuration.ConfigurationManager.AppSettings("SQLPassword FR (MICROSERVER2008)")
                 AlroNix.Module.GeneralFunction.GLOBAL_SQLType = AlroNix.Module.eSQLType.MySQL
                 AlroNix.Module.GeneralFunction.GLOBAL_SQLServer = "db1.example"
                 AlroNix.Module.GeneralFunction.GLOBAL_SQLDatabase = "custdb1"
@@ -73,7 +73,7 @@ Public Module GeneralFunction
             ' with GLOBAL_SQLType.
             Case "MC LOCAL", "MC (LOCAL)"
                 AlroNix.Module.GeneralFunction.GLOBAL_SQLUser = "sa"
-                AlroNix.Module.GeneralFunction.GLOBAL_SQLPassword = "<password>"
+                AlroNix.Module.GeneralFunction.GLOBAL_SQLPassword = System.Configuration.ConfigurationManager.AppSettings("SQLPassword MC LOCAL")
                 AlroNix.Module.GeneralFunction.GLOBAL_SQLType = AlroNix.Module.eSQLType.MSSQL
                 AlroNix.Module.GeneralFunction.GLOBAL_SQLServer = "devpc.example\SQLExpress"
                 AlroNix.Module.GeneralFunction.GLOBAL_SQLDatabase = "MC"
@@ -83,7 +83,7 @@ Public Module GeneralFunction
 
             Case "MC OFFICE TEST"
                 AlroNix.Module.GeneralFunction.GLOBAL_SQLUser = "sa"
-                AlroNix.Module.GeneralFunction.GLOBAL_SQLPassword = "<password>"
+                AlroNix.Module.GeneralFunction.GLOBAL_SQLPassword = System.Configuration.ConfigurationManager.AppSettings("SQLPassword MC OFFICE TEST")
                 AlroNix.Module.GeneralFunction.GLOBAL_SQLType = AlroNix.Module.eSQLType.MSSQL
                 AlroNix.Module.GeneralFunction.GLOBAL_SQLServer = "192.168.6.9"
                 AlroNix.Module.GeneralFunction.GLOBAL_SQLDatabase = "ALRONIX_TEST"
@@ -94,7 +94,7 @@ Public Module GeneralFunction
 
             Case "MC REMOTE", "MC (REMOTE)", "MC"
                 AlroNix.Module.GeneralFunction.GLOBAL_SQLUser = "sa"
-                AlroNix.Module.GeneralFunction.GLOBAL_SQLPassword = "<password>"
+                AlroNix.Module.GeneralFunction.GLOBAL_SQLPassword = System.Configuration.ConfigurationManager.AppSettings("SQLPassword MC REMOTE")
                 AlroNix.Module.GeneralFunction.GLOBAL_SQLType = AlroNix.Module.eSQLType.MSSQL
                 AlroNix.Module.GeneralFunction.GLOBAL_SQLServer = "203.0.113.14"
                 AlroNix.Module.GeneralFunction.GLOBAL_SQLDatabase = "AlroNix"
@@ -104,7 +104,7 @@ Public Module GeneralFunction
 
             Case "SISTEST (LOCAL)", "SISTEST LOCAL"
                 AlroNix.Module.GeneralFunction.GLOBAL_SQLUser = "sa"
-                AlroNix.Module.GeneralFunction.GLOBAL_SQLPassword = "<password>"
+                AlroNix.Module.GeneralFunction.GLOBAL_SQLPassword = System.Configuration.ConfigurationManager.AppSettings("SQLPassword SISTEST (LOCAL)")
                 AlroNix.Module.GeneralFunction.GLOBAL_SQLType = AlroNix.Module.eSQLType.MSSQL
                 AlroNix.Module.GeneralFunction.GLOBAL_SQLServer = "devpc.example\SQLExpress"
                 AlroNix.Module.GeneralFunction.GLOBAL_SQLDatabase = "SISTEST"
@@ -114,7 +114,7 @@ Public Module GeneralFunction
 
             Case "PH (REMOTE)", "PH REMOTE", "PH"
                 AlroNix.Module.GeneralFunction.GLOBAL_SQLUser = "appuser"
-                AlroNix.Module.GeneralFunction.GLOBAL_SQLPassword = "<password>"
+                AlroNix.Module.GeneralFunction.GLOBAL_SQLPassword = System.Configuration.ConfigurationManager.AppSettings("SQLPassword PH (REMOTE)")
                 AlroNix.Module.GeneralFunction.GLOBAL_SQLType = AlroNix.Module.eSQLType.MSSQL
                 AlroNix.Module.GeneralFunction.GLOBAL_SQLServer = "office.example "
                 AlroNix.Module.GeneralFunction.GLOBAL_SQLDatabase = "AlroNix"
@@ -125,7 +125,7 @@ Public Module GeneralFunction
 
             Case "SISTEST"
                 AlroNix.Module.GeneralFunction.GLOBAL_SQLUser = "sa"
-                AlroNix.Module.GeneralFunction.GLOBAL_SQLPassword = "<password>"
+                AlroNix.Module.GeneralFunction.GLOBAL_SQLPassword = System.Configuration.ConfigurationManager.AppSettings("SQLPassword SISTEST")
                 AlroNix.Module.GeneralFunction.GLOBAL_SQLType = AlroNix.Module.eSQLType.MSSQL
                 AlroNix.Module.GeneralFunction.GLOBAL_SQLServer = "datacenter.example\SIS"
                 AlroNix.Module.GeneralFunction.GLOBAL_SQLDatabase = "SISTEST"
@@ -135,7 +135,7 @@ Public Module GeneralFunction
 
             Case "BRIMEZO (LOCAL)", "BRIMEZO LOCAL"
                 AlroNix.Module.GeneralFunction.GLOBAL_SQLUser = "root"
-                AlroNix.Module.GeneralFunction.GLOBAL_SQLPassword = "<password>"
+                AlroNix.Module.GeneralFunction.GLOBAL_SQLPassword = System.Configuration.ConfigurationManager.AppSettings("SQLPassword BRIMEZO (LOCAL)")
                 AlroNix.Module.GeneralFunction.GLOBAL_SQLType = AlroNix.Module.eSQLType.MySQL
                 AlroNix.Module.GeneralFunction.GLOBAL_SQLServer = "server2.example"
                 AlroNix.Module.GeneralFunction.GLOBAL_SQLDatabase = "custdb1"
@@ -145,7 +145,7 @@ Public Module GeneralFunction
 
             Case "BRIMEZO (REMOTE)", "BRIMEZO REMOTE", "FR"
                 AlroNix.Module.GeneralFunction.GLOBAL_SQLUser = "root"
-                AlroNix.Module.GeneralFunction.GLOBAL_SQLPassword = "<password>"
+                AlroNix.Module.GeneralFunction.GLOBAL_SQLPassword = System.Configuration.ConfigurationManager.AppSettings("SQLPassword BRIMEZO (REMOTE)")
                 AlroNix.Module.GeneralFunction.GLOBAL_SQLType = AlroNix.Module.eSQLType.MySQL
                 AlroNix.Module.GeneralFunction.GLOBAL_SQLServer = "203.0.113.109"
                 AlroNix.Module.GeneralFunction.GLOBAL_SQLDatabase = "custdb1"
@@ -156,7 +156,7 @@ Public Module GeneralFunction
 
             Case "JALVINIA (REMOTE)", "ELTEREN REMOTE", "BI"
                 AlroNix.Module.GeneralFunction.GLOBAL_SQLUser = "root"
-                AlroNix.Module.GeneralFunction.GLOBAL_SQLPassword = "<password>"
+                AlroNix.Module.GeneralFunction.GLOBAL_SQLPassword = System.Configuration.ConfigurationManager.AppSettings("SQLPassword JALVINIA (REMOTE)")
                 AlroNix.Module.GeneralFunction.GLOBAL_SQLType = AlroNix.Module.eSQLType.MySQL
                 AlroNix.Module.GeneralFunction.GLOBAL_SQLServer = "203.0.113.109"
                 AlroNix.Module.GeneralFunction.GLOBAL_SQLDatabase = "custdb2"
@@ -166,7 +166,7 @@ Public Module GeneralFunction
 
             Case "FR DB01"
                 AlroNix.Module.GeneralFunction.GLOBAL_SQLUser = "root"
-                AlroNix.Module.GeneralFunction.GLOBAL_SQLPassword = "<password>"
+                AlroNix.Module.GeneralFunction.GLOBAL_SQLPassword = System.Configuration.ConfigurationManager.AppSettings("SQLPassword FR DB01")
                 AlroNix.Module.GeneralFunction.GLOBAL_SQLType = AlroNix.Module.eSQLType.MySQL
                 AlroNix.Module.GeneralFunction.GLOBAL_SQLServer = "203.0.113.109"
                 AlroNix.Module.GeneralFunction.GLOBAL_SQLDatabase = "db01"
