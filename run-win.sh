@@ -9,6 +9,8 @@ cd "$(dirname "$0")"
 export MONO_IOMAP=all
 # the SQL Server address XLSImportsVC names is this machine's MariaDB (stubs/SqlClient)
 export ALRONIX_SQLCLIENT_SERVERS=${ALRONIX_SQLCLIENT_SERVERS:-192.168.1.143,1777=127.0.0.1}
+# the password XLSImportsVC's KSZ import logs on to that server with (as sa)
+export ALRONIX_KSZ_SQLPASSWORD=${ALRONIX_KSZ_SQLPASSWORD:-'<password>'}
 dotnet build AlroNix.sln -v q -nologo
 ./db.sh alronix
 if ! (exec 3<>/dev/tcp/127.0.0.1/8090) 2>/dev/null; then

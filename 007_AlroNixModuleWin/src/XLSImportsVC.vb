@@ -1384,7 +1384,7 @@ Partial Public Class XLSImportsVC
 
         Dim _InvoiceConnStr As String = " User ID=sa; "
 
-        _InvoiceConnStr += " Password=<password>;"
+        _InvoiceConnStr += " Password=" & Environment.GetEnvironmentVariable("ALRONIX_KSZ_SQLPASSWORD") & ";"
         _InvoiceConnStr += " Pooling=false;"
         _InvoiceConnStr += " Data Source=192.168.1.143,1777;"
         _InvoiceConnStr += " Initial Catalog=sql_Cassa"

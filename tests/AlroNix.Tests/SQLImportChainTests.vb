@@ -178,6 +178,8 @@ Public Class SQLImportChainTests
                "grant select on sql_Cassa.* to 'sa'@'localhost'")
         ' the server the import names is this machine's (as run-win.sh sets it)
         Environment.SetEnvironmentVariable("ALRONIX_SQLCLIENT_SERVERS", "192.168.1.143,1777=127.0.0.1")
+        ' and the password it logs on with (as run-win.sh sets it)
+        Environment.SetEnvironmentVariable("ALRONIX_KSZ_SQLPASSWORD", "<password>")
         ' the workbook the import names, c:\data\fetools\R20110101.xls, in the folder it starts in: an F- row names an invoice by ID, a P- row by number
         Dim folder = IO.Directory.CreateDirectory(IO.Path.Combine(IO.Path.GetTempPath(), name, "c:", "data", "fetools")).Parent.Parent.Parent.FullName
         Dim book As New DevExpress.Spreadsheet.Workbook()
