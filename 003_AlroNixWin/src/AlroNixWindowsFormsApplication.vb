@@ -99,7 +99,7 @@ Public Class AlroNixWindowsFormsApplication
     Dim sconn As String = ""
 
     Try
-      Dim v As String = "http://service.example/Chat/SecuritySSL.ashx?id=" & UCase(GeneralFunction.GLOBAL_Company)
+      Dim v As String = "http://service.example/Chat/SecuritySSL.ashx?id=" & Uri.EscapeDataString(UCase(GeneralFunction.GLOBAL_Company))
       Dim request As HttpWebRequest = TryCast(WebRequest.Create(v), HttpWebRequest)
       Using response As HttpWebResponse = TryCast(request.GetResponse(), HttpWebResponse)
         Using reader As StreamReader = New StreamReader(response.GetResponseStream())
@@ -122,7 +122,7 @@ Public Class AlroNixWindowsFormsApplication
     Dim ci As New GetInfoClass()
 
     Try
-      Dim v As String = "http://service.example/Chat/GetInfoSSL.ashx?id=" & UCase(GeneralFunction.GLOBAL_Company)
+      Dim v As String = "http://service.example/Chat/GetInfoSSL.ashx?id=" & Uri.EscapeDataString(UCase(GeneralFunction.GLOBAL_Company))
       Dim request As HttpWebRequest = TryCast(WebRequest.Create(v), HttpWebRequest)
       Using response As HttpWebResponse = TryCast(request.GetResponse(), HttpWebResponse)
         Using reader As StreamReader = New StreamReader(response.GetResponseStream())

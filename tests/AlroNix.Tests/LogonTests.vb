@@ -46,4 +46,15 @@ Public Class LogonTests
             Assert.Equal(AlroNix.Module.eSQLType.MySQL, AlroNix.Module.GLOBAL_SQLType)
         End Using
     End Sub
+
+    ''' <summary>A company id with an ampersand reaches the sign-in service whole, and its user logs on.</summary>
+    <Fact>
+    Public Sub CompanyWithAnAmpersandLogsOn()
+        TestDatabase.UpdatedApplication().Dispose()
+        TestDatabase.UseSignInService()
+        Using app As AlroNixWindowsFormsApplication = AlroNixWindowsFormsApplication.CreateApplication()
+            app.Setup()
+            Assert.True(app.Logon(New AlroNix.Module.ChangeLogon With {.UserName = "SysAdmin", .Password = "SysAdmin", .Company = "A&B Test"}))
+        End Using
+    End Sub
 End Class
