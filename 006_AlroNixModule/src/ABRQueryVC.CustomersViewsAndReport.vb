@@ -60,6 +60,10 @@ Partial Public Class ABRQueryVC
         End If
         ' With nothing picked in the popup, nothing is created or committed.
         If e.PopupWindow.View.SelectedObjects.Count > 0 Then
+            ' The unit of work loads the header by key, so a header not yet saved is saved first.
+            If os.Session.IsNewObject(masterobject) Then
+                os.CommitChanges()
+            End If
             For Each _obj As Object In e.PopupWindow.View.SelectedObjects
                 CustomerFrom = CType(_obj, CustomersFrom)
                 'Create a new DetailObject in the context of the DetailObjectSpace.

@@ -129,6 +129,28 @@ Public Class BalanceChainTests
     End Sub
 
     <Fact>
+    Public Sub CustomersFromPickedOnANewUnsavedQueryAreStoredWithTheQuery()
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim query = os.CreateObject(Of ABRQueryHeader)()
+            window.SetView(app.CreateDetailView(os, "ABRQueryHeader_DetailView", True, query))
+            ' a company made after the query was opened is not among its preselected ones
+            Dim other = TestDatabase.NewObjectSpace(app)
+            Dim group = other.CreateObject(Of CustomersFrom)()
+            group.FullName = "Q" & Guid.NewGuid().ToString("N").Substring(0, 8)
+            other.CommitChanges()
+            query.ShortName = group.FullName
+            Dim groups = CType(CType(window.View, DetailView).FindItem("ABRQueryCustomersFrom"), DevExpress.ExpressApp.Editors.ListPropertyEditor)
+            Assert.DoesNotContain(groups.ListView.CollectionSource.List.Cast(Of ABRQueryCustomersFrom)(), Function(r) r.CustomersFrom.Oid = group.Oid)
+            Assert.True(AcceptPopup(Of ABRQueryVC)(app, groups.Frame, "aSelectCustomersFromABR", Sub(v) CType(v, DevExpress.ExpressApp.ListView).SetSelection({v.ObjectSpace.GetObject(group)})))
+            Using check = TestDatabase.NewObjectSpace(app)
+                Dim picked = check.FindObject(Of ABRQueryCustomersFrom)(CriteriaOperator.Parse("CustomersFrom.Oid=?", group.Oid))
+                Assert.Equal(query.Oid, picked.ABRQueryHeader.Oid)
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub VATReportOfABookedInvoiceIsPrintedWithTheVATReportForm()
         Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
             Dim books = New R.Books(TestDatabase.NewObjectSpace(app))
