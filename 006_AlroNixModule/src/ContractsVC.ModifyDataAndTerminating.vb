@@ -33,7 +33,7 @@ Private Sub aModifyContractData_Execute(ByVal sender As Object, ByVal e As DevEx
             oContract.DateClosed = uo.DateClosed
         End If
         If uo.IsDateCreated Then
-            uo.DateCreated = uo.DateCreated
+            oContract.DateCreated = uo.DateCreated
         End If
         If uo.IsHRResponsible Then
             oContract.HRResponsible = os.GetObject(uo.HRResponsible)

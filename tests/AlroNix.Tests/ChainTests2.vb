@@ -221,6 +221,32 @@ Public Class ChainTests2
         End Using
     End Sub
 
+    <Fact>
+    Public Sub ModifyContractDataWithDateCreatedTickedSetsTheSelectedContractsCreationDate()
+        Using app = LoggedOnApplication()
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim contract = os.CreateObject(Of Contracts)()
+            contract.ContractTemplate = os.CreateObject(Of ContractTemplate)()
+            contract.ContractTemplate.IsTechnical = True
+            contract.ShortName = NewName()
+            contract.CustomersFrom = os.CreateObject(Of CustomersFrom)()
+            contract.Customers = os.CreateObject(Of Customers)()
+            os.CommitChanges()
+            Dim list = app.CreateListView(os, "Contracts_ListView_Technical", True)
+            Dim window = Show(app, list)
+            list.SetSelection({contract})
+            Assert.True(AcceptPopup(Of ContractsVC)(app, window, "aModifyContractData",
+                Sub(v)
+                    Dim data = CType(v.CurrentObject, ContractModifyData)
+                    data.IsDateCreated = True
+                    data.DateCreated = New Date(2031, 3, 4)
+                End Sub))
+            Using check = TestDatabase.NewObjectSpace(app)
+                Assert.Equal(New Date(2031, 3, 4), check.GetObjectByKey(Of Contracts)(contract.Oid).DateCreated)
+            End Using
+        End Using
+    End Sub
+
     ''' <summary>Rows of a new contract (own company, customer, template with an invoice type, payment option), a row a date, in HUF unless told otherwise.</summary>
     Private Shared Function ContractRowsOf(ByVal os As XPObjectSpace, ByVal dates As Date(), Optional ByVal currencies As CurrencyName() = Nothing) As List(Of ContractRows)
         Dim contract = os.CreateObject(Of Contracts)()
