@@ -1527,7 +1527,7 @@ Public Class InvoiceHeader
 	''' records a message in BookEntryErrorString and stops. GLAccounts must be set, since its
 	''' Oid is read.
 	''' </summary>
-	Public Sub BookEntryRemove(ByVal _p_InvoiceHeader As InvoiceHeader, ByVal _uow As UnitOfWork, Optional ByVal _WithCommit As Boolean = False)
+	Public Sub BookEntryRemove(ByVal _p_InvoiceHeader As InvoiceHeader, ByVal _uow As UnitOfWork, Optional ByVal _WithCommit As Boolean = False, Optional ByVal _KeepReady As Boolean = False)
 
 		Dim r As InvoiceRows
 		Dim r_vat As InvoiceVATRows
@@ -1562,14 +1562,14 @@ Public Class InvoiceHeader
 		_uow.Delete(_GLHeader)
 		_InvoiceHeader.GLAccounts = Nothing
 		_InvoiceHeader.ReadyforBookEntry = False
-		' Every line and VAT row is flagged not ready, so BookEntryCheck refuses a new booking
-		' until they are marked ready again.
+		' Unless _KeepReady is set, every line and VAT row is flagged not ready, so
+		' BookEntryCheck refuses a new booking until they are marked ready again.
 		For Each r In _InvoiceHeader.InvoiceRows
-			r.ReadyforBookEntryRows = False
+			If _KeepReady = False Then r.ReadyforBookEntryRows = False
 		Next
 
 		For Each r_vat In _InvoiceHeader.InvoiceVATRows
-			r_vat.ReadyforBookEntryRows = False
+			If _KeepReady = False Then r_vat.ReadyforBookEntryRows = False
 		Next
 		If _WithCommit Then
 			_uow.CommitChanges()
@@ -1631,9 +1631,9 @@ Public Class InvoiceHeader
 		Dim _Amount As Double = 0
 		Dim _Amount_VAT As Double = 0
 		' Removal must come before the check, because BookEntryCheck rejects an invoice that
-		' still has GLAccounts. The removal is not committed here.
+		' still has GLAccounts. The removal is not committed here, and the rows stay ready.
 		If _InvoiceHeader.GLAccounts IsNot Nothing Then
-			Me.BookEntryRemove(_InvoiceHeader, _uow)
+			Me.BookEntryRemove(_InvoiceHeader, _uow, False, True)
 		End If
 		If Me.BookEntryCheck(_p_BookEntryMode, _InvoiceHeader, _uow, _WithCommit) = False Then
 			Exit Sub

@@ -231,6 +231,36 @@ Public Class RegistryChainTests
     End Sub
 
     <Fact>
+    Public Sub BookedOutgoingInvoiceBookedAgainIsBookedAnew()
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim books = New Books(os)
+            Dim invoice = os.CreateObject(Of InvoiceHeader)()
+            invoice.CustomersFrom = books.Type.CustomersFrom
+            invoice.Customers = books.Supplier
+            invoice.DocumentNumber = books.Prefix
+            Dim row = os.CreateObject(Of InvoiceRows)()
+            row.InvoiceHeader = invoice
+            row.Controlling = books.Controlling(0)
+            row.ReadyforBookEntryRows = True
+            Dim vat = os.CreateObject(Of InvoiceVATRows)()
+            vat.InvoiceHeader = invoice
+            vat.VAT = books.VAT
+            vat.ReadyforBookEntryRows = True
+            os.CommitChanges()
+            ' booked, then booked again from the invoice booking list
+            For i = 1 To 2
+                RunOnList(Of BookEntryVC)(app, window, "InvoiceHeader_ListView_GLAccounts", GetType(InvoiceHeader), {invoice}, "aBookEntryReceiveables")
+                Using check = TestDatabase.NewObjectSpace(app)
+                    Dim booked = check.GetObjectByKey(Of InvoiceHeader)(invoice.Oid)
+                    Assert.NotNull(booked.GLAccounts)
+                    Assert.Equal(2, booked.GLAccounts.GLRows.Count)
+                End Using
+            Next
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub InvoiceWhoseRowsAreNotReadyIsNotBookedAndSaysWhy()
         Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
             Dim books = New Books(TestDatabase.NewObjectSpace(app))
