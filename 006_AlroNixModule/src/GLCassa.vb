@@ -659,12 +659,12 @@ Public Class GLCassa
         Dim _OutAmountHUF As Double = _p_CurrentOutAmountHUF
 
         ' Only rows whose header is no longer editable and falls in the same year and month as
-        ' this document are read. Of those, only rows belonging to _p_GLCassa itself are
+        ' this document are read. Of those, only cash document rows of _p_Customers are
         ' added.
         Dim _xPCollection As XPCollection(Of GLRows) = New XPCollection(Of GLRows)(_ocur.Session, CriteriaOperator.Parse("GetYear(GLHeader.DateExecution)=? and GetMonth(GLHeader.DateExecution)=? and GLHeader.IsEditable=False", _p_GLCassa.DateExecution.Year, _p_GLCassa.DateExecution.Month))
 
         For Each _GLRows As GLRows In _xPCollection
-            If TryCast(_GLRows.GLHeader, GLCassa) Is _p_GLCassa Then
+            If TypeOf _GLRows.GLHeader Is GLCassa AndAlso _GLRows.Customer Is _p_Customers Then
                 _InAmountHUF += _GLRows.InAmountHUF
                 _OutAmountHUF += _GLRows.OutAmountHUF
             End If

@@ -690,6 +690,23 @@ Public Class ChainTests
     End Sub
 
     <Fact>
+    Public Sub PartnersFinalizedCashOfTheMonthCountsTowardsItsCashLimit()
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim income As ChartOfAccounts = Nothing
+            Dim view = EditableCashDocument(app, window, eCashMoveType.eIn, income)
+            Dim partner = view.ObjectSpace.CreateObject(Of Customers)()
+            CType(view.CurrentObject, GLCassa).row_Customer = partner
+            AddCashRow(window, view, income, 1000000)
+            Run(Of GLCassaVC)(window, view, "aFinal_GLCassa")
+            ' a second document of the month takes 600,000 from the same partner: 1,600,000 in all
+            Dim second = EditableCashDocument(app, window, eCashMoveType.eIn, income)
+            Dim os = CType(second.ObjectSpace, XPObjectSpace)
+            Dim other = CType(second.CurrentObject, GLCassa)
+            Assert.False(other.CheckIfPartnerCashFlowsInMonthGreaterThan1500000(os, other, os.GetObject(partner), other.DateExecution, 600000, 0))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub CashRowOfAForintDeskPaidInEuroKeepsItsEuroAmount()
         Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
             Dim income As ChartOfAccounts = Nothing
