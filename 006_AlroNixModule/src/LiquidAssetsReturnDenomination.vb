@@ -103,8 +103,7 @@ Public Class LiquidAssetsReturnDenomination
                         SumValue = 2 * DenominationValue
                     Case "1"
                         SumValue = 1 * DenominationValue
-                    ' SumValue is a Long, so the product is rounded to a whole number: 7 of
-                    ' "20 cent" gives 1.4, stored as 1.
+                    ' Cent coins give fractional sums: 7 of "20 cent" gives 1.4.
                     Case "50 cent"
                         SumValue = 0.5 * DenominationValue
                     Case "20 cent"
@@ -124,15 +123,15 @@ Public Class LiquidAssetsReturnDenomination
     End Property
 
     ''' <summary>
-    ''' Whole units only; set directly by the Select in DenominationValue, or by any other
+    ''' Set directly by the Select in DenominationValue, or by any other
     ''' caller of this setter.
     ''' </summary>
-    Dim _SumValue As Long
-    Public Property SumValue() As Long
+    Dim _SumValue As Double
+    Public Property SumValue() As Double
         Get
             Return _SumValue
         End Get
-        Set(ByVal value As Long)
+        Set(ByVal value As Double)
             SetPropertyValue("SumValue", _SumValue, value)
         End Set
     End Property

@@ -142,6 +142,32 @@ Public Class LedgerReportChainTests
     End Sub
 
     <Fact>
+    Public Sub EuroCashReturnClosesWhenItsCentCoinsMakeUpTheBalance()
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim cassa = NewDesk(os, eLiquidAssetsType.NormalCheckout, "EUR")
+            cassa.ReportData_Return = New DevExpress.Persistent.BaseImpl.ReportData(os.Session) With {.Name = "Return " & cassa.ShortName, .DataTypeName = GetType(LiquidAssetsReturnRows).FullName}
+            Booked(os, cassa, Today, 10.7, 4280, Account(os, "9" & cassa.ShortName))
+            Dim header = os.CreateObject(Of LiquidAssetsReturnHeader)()
+            header.CustomersFrom = cassa.CustomerFrom
+            header.LiquidAssets = cassa
+            header.DateFrom = Today.AddDays(-7)
+            header.DateTo = Today
+            os.CommitChanges()
+            Dim view = app.CreateDetailView(os, "LiquidAssetsReturnHeader_DetailView_Cassa", True, header)
+            Run(Of LiquidAssetsReturnVC)(window, view, "aGetReturn_Cassa")
+            ' 10.70 counted as a 10 note, a 50 cent and a 20 cent coin.
+            For Each counted In {"10", "50 cent", "20 cent"}
+                header.LiquidAssetsReturnDenomination.Cast(Of LiquidAssetsReturnDenomination)().Single(Function(d) d.Denomination = counted).DenominationValue = 1
+            Next
+            Run(Of LiquidAssetsReturnVC)(window, view, "aGLCassaClose")
+            Using check = TestDatabase.NewObjectSpace(app)
+                Assert.NotNull(check.GetObjectByKey(Of LiquidAssetsReturnHeader)(header.Oid).GLClosingTime.DocumentFile)
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub FifoRatesRunTwiceTakeTheOutflowFromTheIncomingRowOnce()
         Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
             Dim os = TestDatabase.NewObjectSpace(app)
