@@ -113,7 +113,7 @@ Partial Public Class OrderInToDisposeVC
                         CurrentOrderOutRows.OrderOutHeader = os.GetObjectByKey(Of OrderOutHeader)(currentOrderOutHeader.Oid)
                         CurrentOrderOutRows.DiscountPercent = 0
                         CurrentOrderOutRows.ListPriceDEV = currentOrderIn.OrderInRows.Products.ListPriceInDEV
-                        CurrentOrderOutRows.ListPriceHUF = currentOrderIn.OrderInRows.Products.ListPriceInDEV
+                        CurrentOrderOutRows.ListPriceHUF = currentOrderIn.OrderInRows.Products.ListPriceInHUF
                         CurrentOrderOutRows.NoteRows = ""
                         CurrentOrderOutRows.NoteRowsPrivate = ""
                         CurrentOrderOutRows.Products = currentOrderIn.OrderInRows.Products

@@ -103,6 +103,38 @@ Public Class OrderChainTests
     End Sub
 
     <Fact>
+    Public Sub OrderInToDispose_ALineSetToAnOrderOutGetsItsProductsForintAndForeignListPrices()
+        Using app = LoggedOnApplication()
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim row = StoredRow(os, 3, 0)
+            row.Products.ListPriceInHUF = 400
+            row.Products.ListPriceInDEV = 1
+            row.Products.ShortName = Sales.NewName()
+            row.Products.ProductNumber = row.Products.ShortName
+            Dim line = os.CreateObject(Of OrderInTo)()
+            line.OrderInRows = row
+            line.QTT_To = 2
+            Dim order = os.CreateObject(Of OrderOutHeader)()
+            order.CustomersFrom = row.OrderInHeader.CustomersFrom
+            order.IsEditable = True
+            order.DocumentNumber = Sales.NewName()
+            Dim dispose = os.CreateObject(Of OrderInToDispose)()
+            dispose.CustomersFrom = row.OrderInHeader.CustomersFrom
+            os.CommitChanges()
+            Dim view = app.CreateDetailView(os, "OrderInToDispose_DetailView", True, dispose)
+            Dim window = Show(app, view)
+            DevExpress.ExpressApp.Win.WinViews.CreateViewControl(view, CType(app.ShowViewStrategy, DevExpress.ExpressApp.Win.WinShowViewStrategy))
+            Dim lines = CType(view.FindItem("OrderInTo"), DevExpress.ExpressApp.Editors.ListPropertyEditor).ListView
+            lines.SetSelection({lines.CollectionSource.List.Cast(Of OrderInTo)().Single(Function(l) l.Oid = line.Oid)})
+            AcceptPopup(Of OrderInToDisposeVC)(app, window, "aOrderToSetCustomerOrder", Sub(v) CType(v, DevExpress.ExpressApp.ListView).SetSelection({v.ObjectSpace.GetObject(order)}))
+            Using check = TestDatabase.NewObjectSpace(app)
+                Dim made = check.GetObjectByKey(Of OrderInTo)(line.Oid).OrderOutRows
+                Assert.Equal({1.0, 400.0, 800.0}, {made.ListPriceDEV, made.ListPriceHUF, made.SumPriceHUF})
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub OrderIn_TwoProductsPickedInTheFinderWithTheirQuantitiesBecomeTheOrdersRows()
         Using app = LoggedOnApplication()
             Dim os = TestDatabase.NewObjectSpace(app)
