@@ -22,6 +22,7 @@ Partial Public Class DeliveryNoteInFromOrderOutRowsHeader
 #Region "Field"
     Private _OrderOutHeader As OrderOutHeader
     Private _DeliveryNoteInType As DeliveryNoteInType
+    Private _DateCreated As DateTime
 #End Region
 #Region "Properties"
     ''' <summary>
@@ -58,6 +59,14 @@ Partial Public Class DeliveryNoteInFromOrderOutRowsHeader
         End Get
         Set(ByVal value As DeliveryNoteInType)
             SetPropertyValue(Of DeliveryNoteInType)("DeliveryNoteInType", _DeliveryNoteInType, value)
+        End Set
+    End Property
+    Public Property DateCreated() As DateTime
+        Get
+            Return _DateCreated
+        End Get
+        Set(ByVal value As DateTime)
+            SetPropertyValue(Of DateTime)("DateCreated", _DateCreated, value)
         End Set
     End Property
 #End Region

@@ -501,7 +501,7 @@ Partial Public Class OrderOutVC
             Dim QTT_SumLoc As Double = 0
 
             DeliveryNoteInFromOrderOutRowsHeaderLoc.OrderOutHeader = OrderOutHeaderLoc
-            DeliveryNoteInFromOrderOutRowsHeaderLoc.OrderOutHeader.DateCreated = GeneralFunction.GetSQLTime(osp.Session)
+            DeliveryNoteInFromOrderOutRowsHeaderLoc.DateCreated = GeneralFunction.GetSQLTime(osp.Session)
             ' Database-side sum of received QTT per order row, over all incoming note rows of this
             ' order.
             Dim Res = From _DNIR In New XPQuery(Of DeliveryNoteInRows)(osp.Session) _
@@ -820,7 +820,7 @@ Partial Public Class OrderOutVC
             Dim QTT_SumLoc As Double = 0
 
             DeliveryNoteInFromOrderOutRowsHeaderLoc.OrderOutHeader = OrderOutHeaderLoc
-            DeliveryNoteInFromOrderOutRowsHeaderLoc.OrderOutHeader.DateCreated = GeneralFunction.GetSQLTime(osp.Session)
+            DeliveryNoteInFromOrderOutRowsHeaderLoc.DateCreated = GeneralFunction.GetSQLTime(osp.Session)
             Dim Res = From _DNIR In New XPQuery(Of DeliveryNoteInRows)(osp.Session) _
                       Where _DNIR.OrderOutRows.OrderOutHeader Is OrderOutHeaderLoc _
                       Group By _DNIR.OrderOutRows Into g = Group _

@@ -35,6 +35,7 @@ Public Class OrderChainTests
             order.CurrencyName = os.FindObject(Of CurrencyName)(CriteriaOperator.Parse("ShortName='HUF'"))
             order.Contacts = os.CreateObject(Of Contacts)()
             order.Contacts.Customers = supplier
+            order.DateCreated = Today.AddDays(-3)
             Dim noteType = os.CreateObject(Of DeliveryNoteInType)()
             noteType.NumberGenerator = Generator(os, "DI" & name)
             noteType.IsPrice = False
@@ -92,6 +93,7 @@ Public Class OrderChainTests
             Next
             Assert.Contains(dialogs.Messages, Function(m) m.Contains("Nem volt ennyi megrendelve"))
             Dim noteSpace = TestDatabase.NewObjectSpace(app)
+            Assert.Equal(Today.AddDays(-3), noteSpace.GetObjectByKey(Of OrderOutHeader)(order.Oid).DateCreated)
             Dim note = New XPCollection(Of DeliveryNoteInHeader)(noteSpace.Session, CriteriaOperator.Parse("DeliveryNoteInType.Oid=?", noteType.Oid)).Single()
             Assert.Equal({4.0, 6.0}, note.DeliveryNoteInrows.Cast(Of DeliveryNoteInRows)().Select(Function(r) r.QTT).OrderBy(Function(q) q).ToArray())
             note.DocumentNumberIn = "SUP-" & name
