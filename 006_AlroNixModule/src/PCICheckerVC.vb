@@ -233,6 +233,7 @@ Public Class PCICheckerVC
                 strSQL = strSQL & " FROM PCIDetail t1 JOIN Organization t2 ON"
                 strSQL = strSQL & " t1.Customers = t2.Oid"
                 strSQL = strSQL & " WHERE t1.PartnerType=" & pciglchecked.PartnerType
+                strSQL = strSQL & " AND t1.CustomersFrom=@p0"
                 ' Same closing-date bound as the ledger query, so both balances cover the same
                 ' period.
                 strSQL = strSQL & " AND t1.DateExecution<'" & pciglchecked.DateClose.AddDays(1).Year.ToString & "-" & pciglchecked.DateClose.AddDays(1).Month.ToString & "-" & pciglchecked.DateClose.AddDays(1).Day.ToString & "'"
@@ -240,7 +241,7 @@ Public Class PCICheckerVC
                 strSQL = strSQL & " HAVING ROUND(SUM(t1.BallanceHUF),0) <> 0"
             Case eSQLType.PostgreSQL
         End Select
-        SelectedResult = uow.ExecuteQuery(strSQL)
+        SelectedResult = uow.ExecuteQuery(strSQL, New Object() {pciglchecked.CustomersFrom.Oid.ToString})
         If SelectedResult.ResultSet.Length > 0 Then
             RaiseEvent InitWork(1, 1, SelectedResult.ResultSet(0).Rows.Count())
             For Each rowSelectSQL In SelectedResult.ResultSet(0).Rows

@@ -88,6 +88,15 @@ Public Class BalanceChainTests
             Dim os = TestDatabase.NewObjectSpace(app)
             ' the checker reads the payables account of every partner parameter year: years other tests left without one go
             os.Delete(New XPCollection(Of CustomersGLParametersYear)(os.Session, CriteriaOperator.Parse("IsNull(ChartOfAccountsIn)")))
+            ' an open item of the same supplier with another company stays out of this company's balance
+            Dim item = os.FindObject(Of PCIDetail)(CriteriaOperator.Parse("Customers.Oid=?", books.Supplier.Oid))
+            Dim other = os.CreateObject(Of PCIDetail)()
+            other.CustomersFrom = os.CreateObject(Of CustomersFrom)()
+            other.Customers = item.Customers
+            other.PartnerType = item.PartnerType
+            other.ConnectInfo = item.ConnectInfo
+            other.DateExecution = item.DateExecution
+            other.BallanceHUF = 500
             Dim checker = os.CreateObject(Of PCIGLChecker)()
             checker.ShortName = books.Prefix
             checker.CustomersFrom = os.GetObject(books.Type.CustomersFrom)
