@@ -95,10 +95,10 @@ Partial Public Class OrderOutStockVC
                 aRow.StorageOutCirculation_PrevYear = session.FindObject(Of StorageOutCirculation)(XpoObjectInCriteriaProcessingHelper.ParseCriteria(session, "Products=? and YearExecution=?", baseObject.Products, Year(GeneralFunction.GetSQLTime(session)) - 1))
 
                 For Each aCustomersOrderPriority As AlroNix.Module.CustomersOrderPriority In aRow.Products.CustomersOrderPriority
-                    If aCustomersOrderPriority.RowIndex = 0 Then
+                    If aCustomersOrderPriority.RowIndex = 1 Then
                         aRow.CustomersOrderPriority1 = aCustomersOrderPriority
                     End If
-                    If aCustomersOrderPriority.RowIndex = 1 Then
+                    If aCustomersOrderPriority.RowIndex = 2 Then
                         aRow.CustomersOrderPriority2 = aCustomersOrderPriority
                     End If
                 Next

@@ -305,6 +305,12 @@ Public Class StockChainTests
                 circulation.Month01 = If(year = Today.Year, 12, 30)
                 circulation.Total = circulation.Month01
             Next
+            ' its first and second supplier priorities, numbered from 1 as the products' mass change numbers them
+            For Each index As Integer In {1, 2}
+                Dim priority = os.CreateObject(Of CustomersOrderPriority)()
+                priority.Products = product
+                priority.RowIndex = index
+            Next
             Dim header = os.CreateObject(Of OrderOutStockHeader)()
             header.ShortName = storage.ShortName
             header.OrderOutStockQueryType = eOrderOutStockQueryType.eStorageComputed
@@ -315,6 +321,7 @@ Public Class StockChainTests
             Using check = TestDatabase.NewObjectSpace(app)
                 Dim row = check.GetObjectByKey(Of OrderOutStockHeader)(header.Oid).OrderOutStockRows.Single()
                 Assert.Equal({12.0, 30.0}, {row.StorageOutCirculation_CurrentYear.Month01, row.StorageOutCirculation_PrevYear.Month01})
+                Assert.Equal({1L, 2L}, {row.CustomersOrderPriority1.RowIndex, row.CustomersOrderPriority2.RowIndex})
             End Using
             ' the header's rows list names each circulation by its total
             DevExpress.ExpressApp.Win.WinViews.CreateViewControl(window.View, CType(app.ShowViewStrategy, DevExpress.ExpressApp.Win.WinShowViewStrategy))
