@@ -135,7 +135,7 @@ Public Class PCIDetail
         Set(value As Double)
             SetPropertyValue("BallanceHUF", _BallanceHUF, value)
             ' Outside saving and loading, each assignment recomputes CurrencyRate. While the
-            ' session saves or loads objects, the rate is set to 1 instead.
+            ' session saves or loads objects, the stored rate is kept.
             If Not Session.IsObjectsSaving And Not Session.IsObjectsLoading Then
                 If Not Me.CurrencyName Is Nothing Then
                     ' For a forint currency the rate is left unchanged, whatever value it held
@@ -156,8 +156,6 @@ Public Class PCIDetail
                 Else
                     Me.CurrencyRate = 1
                 End If
-            Else
-                Me.CurrencyRate = 1
             End If
         End Set
     End Property

@@ -476,7 +476,9 @@ Public Class LedgerChainTests
             invoice.ConnectInfo = name
             invoice.CustomersFrom = os.CreateObject(Of CustomersFrom)()
             invoice.Customers = os.CreateObject(Of Customers)()
-            invoice.CurrencyName = os.FindObject(Of CurrencyName)(CriteriaOperator.Parse("ShortName='HUF'"))
+            invoice.CurrencyName = os.FindObject(Of CurrencyName)(CriteriaOperator.Parse("ShortName='EUR'"))
+            invoice.TotalBruttoDEV = 100
+            invoice.TotalBruttoHUF = 39000
             invoice.IsEditable = False
             ' The customer's item listed in the partner items, checked (rebuilt) from there.
             Dim item = os.CreateObject(Of PCIDetail)()
@@ -489,6 +491,8 @@ Public Class LedgerChainTests
             Using check = TestDatabase.NewObjectSpace(app)
                 Dim rebuilt = New XPCollection(Of PCIDetail)(check.Session, CriteriaOperator.Parse("Customers.Oid=? and ConnectInfo=?", invoice.Customers.Oid, name)).Single()
                 Assert.Equal(invoice.Oid, rebuilt.InvoiceHeader.Oid)
+                ' read back, the foreign item keeps its rate
+                Assert.Equal({100.0, 39000.0, 390.0}, {rebuilt.BallanceDEV, rebuilt.BallanceHUF, rebuilt.CurrencyRate})
             End Using
         End Using
     End Sub
