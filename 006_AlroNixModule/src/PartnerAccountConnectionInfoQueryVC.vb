@@ -266,7 +266,7 @@ Partial Public Class PartnerAccountConnectionInfoQueryVC
         uow.Delete(xpV)
         uow.CommitChanges()
         ' feltöltés számla sorok
-        Dim linqAcc2 = From _Open In queryHeader.PartnerAccountConnectionInfoQueryRows Where _Open.RowType = ePACIQRows.eAccounts And _Open.PartnerAccountConnectionInfoQueryHeader Is queryHeader Group By _Open.CustomersFrom, _Open.Customers, _Open.PartnerType, _Open.CurrencyName, _Open.ConnectInfo Into g = Group Select CustomersFrom, PartnerType, Customers, CurrencyName, ConnectInfo, DocumentNumber = g.Max(Function(inv) inv.DocumentNumber), DateExecution = g.Max(Function(inv) inv.DateExecution), DatePayment = g.Max(Function(inv) inv.DatePayment), BallanceHUF = g.Sum(Function(inv) inv.BallanceHUF), BallanceDEV = g.Sum(Function(inv) inv.BallanceDEV)
+        Dim linqAcc2 = From _Open In queryHeader.PartnerAccountConnectionInfoQueryRows Where _Open.RowType = ePACIQRows.eAccounts And _Open.PartnerAccountConnectionInfoQueryHeader Is queryHeader Group By _Open.CustomersFrom, _Open.Customers, _Open.PartnerType, _Open.CurrencyName, _Open.ConnectInfo Into g = Group Select CustomersFrom, PartnerType, Customers, CurrencyName, ConnectInfo, DocumentNumber = g.Max(Function(inv) inv.DocumentNumber), DateExecution = g.Max(Function(inv) inv.DateExecution), DatePayment = g.Max(Function(inv) inv.DatePayment), BallanceHUF = g.Sum(Function(inv) inv.BallanceHUF), BallanceDEV = g.Sum(Function(inv) inv.BallanceDEV), AmountHUF = g.Sum(Function(inv) inv.AmountHUF), AmountDEV = g.Sum(Function(inv) inv.AmountDEV)
 
         ' a kapcsolat ! hibákor !!
 
@@ -329,6 +329,8 @@ Partial Public Class PartnerAccountConnectionInfoQueryVC
                 prj.DateExecution = rowAcc2.DateExecution
                 prj.BallanceHUF = rowAcc2.BallanceHUF
                 prj.BallanceDEV = rowAcc2.BallanceDEV
+                prj.AmountHUF = rowAcc2.AmountHUF
+                prj.AmountDEV = rowAcc2.AmountDEV
             End If
         Next
         uow.CommitChanges()

@@ -226,6 +226,8 @@ Public Class RegistryChainTests
                 Dim open = New XPCollection(Of PartnerAccountConnectionInfoQueryRows)(check.Session, CriteriaOperator.Parse("PartnerAccountConnectionInfoQueryHeader.Oid=?", query.Oid)).Single()
                 Assert.Equal(books.Supplier.Oid, open.Customers.Oid)
                 Assert.Equal(12700.0, Math.Abs(open.BallanceHUF))
+                ' the invoice's own amount stays on its row (Create Rounding reads the rate from it)
+                Assert.Equal(12700.0, Math.Abs(open.AmountHUF))
             End Using
         End Using
     End Sub
