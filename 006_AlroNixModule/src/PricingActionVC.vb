@@ -41,6 +41,8 @@ Partial Public Class PricingActionVC
     ''' </summary>
     Private Sub aGeneratePricingAction_Execute(ByVal sender As Object, ByVal e As SimpleActionExecuteEventArgs) Handles aGeneratePricingAction.Execute
         Dim ObjSpace As XPObjectSpace = TryCast(View.ObjectSpace, XPObjectSpace)
+        ' The view's edits are saved first, so that uW reads a new header and its current criterion.
+        ObjSpace.CommitChanges()
         Using uW As UnitOfWork = New UnitOfWork(ObjSpace.Session.DataLayer)
 
         ' The header is loaded again by Oid into uW so that it shares a session with the new rows.

@@ -59,4 +59,23 @@ Public Class OfferFormChainTests
             Assert.Equal(800.0, offer.row_ListPriceHUF)
         End Using
     End Sub
+
+    <Fact>
+    Public Sub PricingActionGeneratedOnANewHeaderTakesTheProductsOfItsCriterion()
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim product = os.CreateObject(Of Products)()
+            product.ShortName = SalesChainTests.NewName()
+            product.ListPriceOutHUF = 1000
+            os.CommitChanges()
+            ' a new header, its criterion typed in and not saved yet
+            Dim header = os.CreateObject(Of PricingActionHeader)()
+            header.Criterion = "ShortName='" & product.ShortName & "'"
+            Run(Of PricingActionVC)(window, app.CreateDetailView(os, "PricingActionHeader_DetailView", True, header), "aGeneratePricingAction")
+            Using check = TestDatabase.NewObjectSpace(app)
+                Dim row = check.GetObjectByKey(Of PricingActionHeader)(header.Oid).PricingActionRows.Cast(Of PricingActionRows)().Single()
+                Assert.Equal(product.Oid, row.Products.Oid)
+            End Using
+        End Using
+    End Sub
 End Class
