@@ -342,14 +342,15 @@ Partial Public Class WorkSheet_VC
         ''    ''''''''''''''''''''''''''''''''''''''''
         '    Mindenféle alvállalkozó munkalapok  
         '    ''''''''''''''''''''''''''''''''''''''''
-        If View.Id = "WorkSheet_Header_ListView_Subcontractor" Or View.Id = "WorkSheet_Header_ListView_Subcontractor_Closed" Then
+        If View.Id = "WorkSheet_Header_ListView_Subcontractor" Or View.Id = "WorkSheet_Header_ListView_Subcontractor_Closed" Or View.Id = "WorkSheet_Header_ListView_Subcontractor_Ready" Then
             Frame.GetController(Of NewObjectViewController).Active.SetItemValue("", True)
             Frame.GetController(Of DeleteObjectsViewController).Active.SetItemValue("", True)
             Frame.GetController(Of LinkUnlinkController).Active.SetItemValue("", True)
             Frame.GetController(Of ListViewProcessCurrentObjectController).Active.SetItemValue("", True)
+            Frame.GetController(Of CloneObjectViewController).Active.SetItemValue("", True)
             Frame.GetController(Of WorkSheet_VC).aCloseWorkSheet_Subcontractor.Active.SetItemValue("", False)
             Frame.GetController(Of WorkSheet_VC).aOpenWorkSheet_Subcontractor.Active.SetItemValue("", False)
-            Frame.GetController(Of AuditTrailVC).aGetAuditTrail.Active.SetItemValue("", False)
+            Frame.GetController(Of AuditTrailVC).aGetAuditTrail.Active.SetItemValue("", True)
         End If
 
         ''    ''''''''''''''''''''''''''''''''''''''''

@@ -506,6 +506,21 @@ Public Class ChainTests2
         End Using
     End Sub
     <Fact>
+    Public Sub LeavingTheReadySubcontractorListGivesTheNextViewItsListControllersBack()
+        Using app = TestDatabase.UpdatedApplication()
+            Dim window = Show(app, app.CreateListView(TestDatabase.NewObjectSpace(app), "WorkSheet_Header_ListView_Subcontractor_Ready", True))
+            Assert.False(window.GetController(Of DevExpress.ExpressApp.SystemModule.NewObjectViewController)().Active)
+            window.SetView(app.CreateListView(TestDatabase.NewObjectSpace(app), GetType(Contacts), True))
+            ' the next view in the frame gets back what the list switched off under its key ""
+            For Each c As Controller In {CType(window.GetController(Of DevExpress.ExpressApp.SystemModule.NewObjectViewController)(), Controller), window.GetController(Of DevExpress.ExpressApp.SystemModule.DeleteObjectsViewController)(),
+                                         window.GetController(Of DevExpress.ExpressApp.SystemModule.LinkUnlinkController)(), window.GetController(Of DevExpress.ExpressApp.SystemModule.ListViewProcessCurrentObjectController)(),
+                                         window.GetController(Of DevExpress.ExpressApp.CloneObject.CloneObjectViewController)()}
+                Assert.True(c.Active(""), c.GetType().Name)
+            Next
+            Assert.True(window.GetController(Of AuditTrailVC)().Actions("aGetAuditTrail").Active)
+        End Using
+    End Sub
+    <Fact>
     Public Sub SupportQuestionGetsAReplyAWorkSheetAndIsClosed()
         Dim name As String = NewName()
         TestDatabase.UpdatedApplication().Dispose()
