@@ -521,16 +521,22 @@ Public Class InLineEditVC
                     ' TryCast yields Nothing for any object space other than XPObjectSpace.
                     ' CommitChanges then raises a NullReferenceException, which the Catch below
                     ' reports.
-                    TryCast(.ObjectSpace, DevExpress.ExpressApp.Xpo.XPObjectSpace).CommitChanges()
-                    Frame.GetController(Of DevExpress.ExpressApp.Validation.PersistenceValidationController).Active.SetItemValue("", True)
+                    Try
+                        TryCast(.ObjectSpace, DevExpress.ExpressApp.Xpo.XPObjectSpace).CommitChanges()
+                    Finally
+                        Frame.GetController(Of DevExpress.ExpressApp.Validation.PersistenceValidationController).Active.SetItemValue("", True)
+                    End Try
                     ' Refresh reloads the objects after the commit, so values the save changed
                     ' show in the grid.
                     .ObjectSpace.Refresh()
                 End With
             ElseIf Not Frame Is Nothing Then
                 Frame.GetController(Of DevExpress.ExpressApp.Validation.PersistenceValidationController).Active.SetItemValue("", False)
-                TryCast(View.ObjectSpace, DevExpress.ExpressApp.Xpo.XPObjectSpace).CommitChanges()
-                Frame.GetController(Of DevExpress.ExpressApp.Validation.PersistenceValidationController).Active.SetItemValue("", True)
+                Try
+                    TryCast(View.ObjectSpace, DevExpress.ExpressApp.Xpo.XPObjectSpace).CommitChanges()
+                Finally
+                    Frame.GetController(Of DevExpress.ExpressApp.Validation.PersistenceValidationController).Active.SetItemValue("", True)
+                End Try
                 View.ObjectSpace.Refresh()
             End If
         Catch ex As Exception
@@ -605,13 +611,19 @@ Public Class InLineEditVC
             If Not _NestedFrame Is Nothing Then
                 Frame.GetController(Of DevExpress.ExpressApp.Validation.PersistenceValidationController).Active.SetItemValue("", False)
                 With _NestedFrame.View
-                    TryCast(.ObjectSpace, DevExpress.ExpressApp.Xpo.XPObjectSpace).CommitChanges()
-                    Frame.GetController(Of DevExpress.ExpressApp.Validation.PersistenceValidationController).Active.SetItemValue("", True)
+                    Try
+                        TryCast(.ObjectSpace, DevExpress.ExpressApp.Xpo.XPObjectSpace).CommitChanges()
+                    Finally
+                        Frame.GetController(Of DevExpress.ExpressApp.Validation.PersistenceValidationController).Active.SetItemValue("", True)
+                    End Try
                 End With
             ElseIf Not Frame Is Nothing Then
                 Frame.GetController(Of DevExpress.ExpressApp.Validation.PersistenceValidationController).Active.SetItemValue("", False)
-                TryCast(View.ObjectSpace, DevExpress.ExpressApp.Xpo.XPObjectSpace).CommitChanges()
-                Frame.GetController(Of DevExpress.ExpressApp.Validation.PersistenceValidationController).Active.SetItemValue("", True)
+                Try
+                    TryCast(View.ObjectSpace, DevExpress.ExpressApp.Xpo.XPObjectSpace).CommitChanges()
+                Finally
+                    Frame.GetController(Of DevExpress.ExpressApp.Validation.PersistenceValidationController).Active.SetItemValue("", True)
+                End Try
 
             End If
         Catch ex As Exception

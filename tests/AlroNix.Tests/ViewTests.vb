@@ -89,4 +89,23 @@ Public Class ViewTests
             Assert.Single(os.GetObjects(Of LockingObject)(CriteriaOperator.Parse("ObjectKey = ?", currency.Oid.ToString())))
         End Using
     End Sub
+
+    <Fact>
+    Public Sub ACellSavedAtOnceWhoseSaveFailsLeavesTheSaveValidationOn()
+        Using app = LoggedOnApplication(), os = TestDatabase.NewObjectSpace(app), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim currency = os.CreateObject(Of CurrencyName)()
+            currency.ShortName = "V" & Guid.NewGuid().ToString("N").Substring(0, 8)
+            os.CommitChanges()
+            ' the short name's cell is saved as soon as it changes; a name too long for its column fails to save
+            Dim list = app.CreateListView(os, GetType(CurrencyName), True)
+            CType(list.Model.Columns("ShortName"), IModelColumnExtender).InLineEditAutoCommit = True
+            window.SetView(list)
+            DevExpress.ExpressApp.Win.WinViews.CreateViewControl(list, CType(app.ShowViewStrategy, DevExpress.ExpressApp.Win.WinShowViewStrategy))
+            Dim grid = CType(list.Editor, DevExpress.ExpressApp.Win.Editors.GridListEditor).GridView
+            TestDatabase.Dialogs.Messages.Clear()
+            grid.SetRowCellValue(Enumerable.Range(0, grid.RowCount).Single(Function(i) grid.GetRow(i) Is currency), "ShortName", New String("X"c, 300))
+            Assert.NotEmpty(TestDatabase.Dialogs.Messages)
+            Assert.True(window.GetController(Of DevExpress.ExpressApp.Validation.PersistenceValidationController)().Active)
+        End Using
+    End Sub
 End Class
