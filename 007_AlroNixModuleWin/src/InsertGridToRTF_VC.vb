@@ -20,9 +20,17 @@ Public Class InsertGridToRTF_VC
     Protected Overrides Sub OnViewControlsCreated()
         MyBase.OnViewControlsCreated()
         If View.Id = "CRMEstate_Leads_DetailView" Then
-
-
+            Dim _ViewItem As ViewItem = TryCast(View, DetailView).FindItem("DocumentBody")
+            If _ViewItem IsNot Nothing Then
+                AddHandler _ViewItem.ControlCreated, AddressOf RichEditContolViewItem_ControlCreated
+            End If
         End If
+    End Sub
+    ''' <summary>
+    ''' Keeps the DocumentBody item's rich edit control for the insert-at-caret action.
+    ''' </summary>
+    Private Sub RichEditContolViewItem_ControlCreated(ByVal sender As Object, ByVal e As EventArgs)
+        _RichEditControl = TryCast(TryCast(sender, ViewItem).Control, RichEditUserControl).RichEditControl
     End Sub
     ''' <summary>
     ''' Builds the offer in DocumentBody in this order: picks a document, joins split placeholders,

@@ -262,6 +262,31 @@ Public Class DocumentChainTests
     End Sub
 
     <Fact>
+    Public Sub LeadsGridInsertedAtTheCaretOfItsOfferDocument()
+        Using app = TestDatabase.UpdatedApplication()
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim lead = os.CreateObject(Of CRMEstate_Leads)()
+            lead.DocumentBody = "{\rtf1 Offer\par}"
+            Dim flat = os.CreateObject(Of Apartments)()
+            flat.ImmovableGroups = os.CreateObject(Of ImmovablesGroups)()
+            flat.UniqueTag = "A" & name
+            flat.Stairway = os.CreateObject(Of Stairways)()
+            flat.Floor = os.CreateObject(Of Floors)()
+            Dim chosen = os.CreateObject(Of CRMEstate_Leads_Immovables)()
+            chosen.CRMEstate_Leads = lead
+            chosen.Immovables = flat
+            os.CommitChanges()
+            Dim window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            window.SetView(app.CreateDetailView(os, "CRMEstate_Leads_DetailView", True, lead))
+            DevExpress.ExpressApp.Win.WinViews.CreateViewControl(window.View, CType(app.ShowViewStrategy, DevExpress.ExpressApp.Win.WinShowViewStrategy))
+            ' the lead's immovables grid goes in as a table where the caret stands
+            CType(window.GetController(Of InsertGridToRTF_VC)().Actions("aInsertGridToRTFCurrentPos"), SimpleAction).DoExecute()
+            Assert.Contains("\intbl", lead.DocumentBody)
+            Assert.Contains("Offer", lead.DocumentBody)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub GridCopiedAndInsertedIntoAnRTFDocumentOfTheDirectory()
         TestDatabase.UpdatedApplication().Dispose()
         TestDatabase.UseSignInService()
