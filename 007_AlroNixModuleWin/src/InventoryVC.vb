@@ -224,10 +224,10 @@ Partial Public Class InventoryVC
                     _InventoryHeader.ExcelFile.SaveToStream(fs)
                     If (TryCast(View, DetailView)).GetItems(Of ExcelPropertyEditor)()(0).ExcelUserControl IsNot Nothing Then
                         _FpSpread = (TryCast(View, DetailView)).GetItems(Of ExcelPropertyEditor)()(0).ExcelUserControl.FpSpreadControl
-                        ' The stream is closed only here, after the data is written, so OpenExcel
+                        ' The stream is closed only here, after the data is written, so Open
                         ' reads a flushed file.
                         fs.Close()
-                        _FpSpread.OpenExcel(_TempExcel)
+                        _FpSpread.Open(_TempExcel)
                     End If
                 End If
             End If

@@ -122,6 +122,32 @@ Public Class StorageChainTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub InventoryHeaderGivenItsParametersTakesTheirWorksheetIntoItsSheet()
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim strategy = CType(app.ShowViewStrategy, DevExpress.ExpressApp.Win.WinShowViewStrategy)
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim name As String = "I" & Guid.NewGuid().ToString("N").Substring(0, 9)
+            ' the parameters' worksheet typed in their sheet and saved
+            Dim parameters = os.CreateObject(Of InventoryParameters)()
+            parameters.Storage = os.CreateObject(Of Storage)()
+            parameters.CustomersFrom = os.CreateObject(Of CustomersFrom)()
+            parameters.NumberGenerator = Generator(os, name)
+            os.CommitChanges()
+            Dim view = app.CreateDetailView(os, "InventoryParameters_DetailView", True, parameters)
+            window.SetView(view)
+            DevExpress.ExpressApp.Win.WinViews.CreateViewControl(view, strategy)
+            CType(view.FindItem("ExcelProperty").Control, AlroNix.Module.Win.ExcelUserControl).FpSpreadControl.ActiveSheet.Cells(0, 0).Value = name
+            window.GetController(Of DevExpress.ExpressApp.SystemModule.ModificationsController)().SaveAction.DoExecute()
+            ' a new header given these parameters shows their worksheet
+            view = app.CreateDetailView(os, "InventoryHeader_DetailView", True, os.CreateObject(Of InventoryHeader)())
+            window.SetView(view)
+            DevExpress.ExpressApp.Win.WinViews.CreateViewControl(view, strategy)
+            CType(view.CurrentObject, InventoryHeader).InventoryParameters = parameters
+            Assert.Equal(name, CType(view.FindItem("ExcelProperty").Control, AlroNix.Module.Win.ExcelUserControl).FpSpreadControl.ActiveSheet.Cells(0, 0).Value)
+        End Using
+    End Sub
+
     ''' <summary>A recipe making one of the third product from 2 of the first and 0.5 of the second, and an execution of it in the given quantity, shown in its detail view.</summary>
     Private Shared Function RecipeExecution(ByVal app As XafApplication, ByVal storage As Storage, ByVal products As List(Of Products), ByVal qtt As Double) As DetailView
         Dim os = TestDatabase.NewObjectSpace(app)
