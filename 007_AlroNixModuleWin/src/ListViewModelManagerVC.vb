@@ -190,9 +190,13 @@ Public Class ListViewModelManagerVC
                 If _session.IsConnected Then
                     _session.BeginTransaction()
                     ' Finds the XmlUser for the chosen User, then the XmlStore that belongs to
-                    ' that XmlUser.
+                    ' that XmlUser. Without them a message says so and nothing is written.
                     Dim _XmlUser As XmlUser = _session.FindObject(Of XmlUser)(CriteriaOperator.Parse("User=?", _session.GetObjectByKey(Of User)(_ListViewCustomization.User.Oid)))
-                    Dim _XmlStore As XmlStore = _session.FindObject(Of XmlStore)(CriteriaOperator.Parse("User=?", _session.GetObjectByKey(Of XmlUser)(_XmlUser.Oid)))
+                    Dim _XmlStore As XmlStore = If(_XmlUser Is Nothing, Nothing, _session.FindObject(Of XmlStore)(CriteriaOperator.Parse("User=?", _session.GetObjectByKey(Of XmlUser)(_XmlUser.Oid))))
+                    If _XmlStore Is Nothing Then
+                        MsgBox("A kiválasztott felhasználónak nincs tárolt beállítása!")
+                        Exit Sub
+                    End If
 
                     ' The stored XML is written to a temp file with a UTF-8 BOM so it can be
                     ' loaded as an XmlDocument. This name has no "0" suffix, so it does not
@@ -263,7 +267,7 @@ Public Class ListViewModelManagerVC
 
     ''' <summary>
     ''' In central mode, accept is cancelled when no file is named or the file is missing, so
-    ''' Execute has a file to load. User mode passes unchecked.
+    ''' Execute has a file to load. In user mode, accept is cancelled when no user is chosen.
     ''' </summary>
     Private Sub ListViewCustomization_DetailView_AcceptAction_Executing(sender As Object, e As CancelEventArgs)
         Dim _ListViewCustomization As ListViewCustomization = TryCast(View.SelectedObjects(0), ListViewCustomization)
@@ -273,6 +277,9 @@ Public Class ListViewModelManagerVC
         ElseIf Not IO.File.Exists(_ListViewCustomization.XMLFileName) And _ListViewCustomization.eEditMode = eEditMode.eCentralXML Then
             e.Cancel = True
             MsgBox("A kiválasztott Model XML file nem létezik!")
+        ElseIf _ListViewCustomization.User Is Nothing And _ListViewCustomization.eEditMode = eEditMode.eUserXML Then
+            e.Cancel = True
+            MsgBox("Nincs kiválasztva felhasználó!")
         End If
     End Sub
 

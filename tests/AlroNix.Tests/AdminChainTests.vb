@@ -340,6 +340,30 @@ Public Class AdminChainTests
     End Sub
 
     <Fact>
+    Public Sub ListViewModelManagerInUserModeTellsWhenNoUserOrNoStoredModelOfTheUserIsThere()
+        Dim name As String = NewModelManager()
+        Dim target As String = NewModelManager() ' never logged on, so no model of the user is stored
+        Using app = LoggedOnApplication(name), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            CurrencyColumn(app, window)
+            Dim messages = TestDatabase.Dialogs.Messages.Count
+            For Each chosen In {Nothing, target}
+                Dim action = CType(window.GetController(Of AlroNix.Module.Win.ListViewModelManagerVC)().Actions("aManageListViewModel"), PopupWindowShowAction)
+                Dim dialog As New DevExpress.ExpressApp.SystemModule.DialogController()
+                Dim popup = app.CreateWindow(TemplateContext.PopupWindow, {dialog}, False)
+                popup.SetView(action.GetPopupWindowParams().View)
+                Dim c = CType(popup.View.CurrentObject, AlroNix.Module.Win.ListViewCustomization)
+                c.eEditMode = AlroNix.Module.Win.eEditMode.eUserXML
+                c.SQLType = eSQLType.MySQL
+                c.SQLServer = "127.0.0.1" : c.SQLUser = "root" : c.SQLPassword = "" : c.SQLDatabase = "alronix_test"
+                c.User = If(chosen Is Nothing, Nothing, popup.View.ObjectSpace.FindObject(Of User)(CriteriaOperator.Parse("UserName = ?", chosen)))
+                AddHandler dialog.AcceptAction.Execute, Sub(s, e) action.Accept(popup, dialog)
+                dialog.AcceptAction.DoExecute() ' OK of the popup
+            Next
+            Assert.Equal({"Nincs kiválasztva felhasználó!", "A kiválasztott felhasználónak nincs tárolt beállítása!"}, TestDatabase.Dialogs.Messages.Skip(messages))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub AColumnTheUserWidensInAListOfTheMainWindowComesBackAtTheUsersNextLogon()
         Dim name As String = NewModelManager()
         Using app = LoggedOnApplication(name), window As New Window(app, TemplateContext.ApplicationWindow, True), form As New DevExpress.ExpressApp.Win.MainForm(app, window)
