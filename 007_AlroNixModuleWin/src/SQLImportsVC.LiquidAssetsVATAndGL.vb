@@ -130,6 +130,19 @@ Partial Public Class SQLImportsVC
 
                     Dim _InCI As ChartOfAccounts = _UW.FindObject(Of ChartOfAccounts)(CriteriaOperator.Parse("AccountNumber=?", _sdr("InC")))
                     Dim _OutCI As ChartOfAccounts = _UW.FindObject(Of ChartOfAccounts)(CriteriaOperator.Parse("AccountNumber=?", _sdr("OutC")))
+                    ' The accounts are kept on the year rows: each found account is linked in the
+                    ' row of its own year, which is made when missing.
+                    Dim _Accounts As ChartOfAccounts() = {_InCI, _OutCI}
+                    For _i As Integer = 0 To 1
+                        If _Accounts(_i) Is Nothing Then Continue For
+                        Dim _GLY As CustomersGLParametersYear = _UW.FindObject(Of CustomersGLParametersYear)(PersistentCriteriaEvaluationBehavior.InTransaction, CriteriaOperator.Parse("CustomersGLParameters=? and AccountYear=?", _item, _Accounts(_i).AccountYear))
+                        If _GLY Is Nothing Then
+                            _GLY = New CustomersGLParametersYear(_UW)
+                            _GLY.AccountYear = _Accounts(_i).AccountYear
+                            _GLY.CustomersGLParameters = _item
+                        End If
+                        If _i = 0 Then _GLY.ChartOfAccountsIn = _Accounts(_i) Else _GLY.ChartOfAccountsOut = _Accounts(_i)
+                    Next
 
                     _item.Save()
                     ' A commit per row means a failure in a later row leaves all earlier rows

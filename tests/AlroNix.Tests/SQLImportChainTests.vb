@@ -66,6 +66,32 @@ Public Class SQLImportChainTests
         End Using
     End Sub
     <Fact>
+    Public Sub CustomerGLParametersComeFromSqlMainWithTheirCostAccountsOfTheYear()
+        Dim tag = Guid.NewGuid().ToString("N").Substring(0, 6)
+        Source("sql_Cassa",
+               "create table Költségek (ID int, Számlaszám varchar(10))",
+               "insert into Költségek values (11, 'I" & tag & "'), (12, 'O" & tag & "')")
+        Source("sql_Main",
+               "create table Ügyféltörzs_Mode (Leírás varchar(20), KöltségIDIn int, KöltségIDOut int, LastLevel int)",
+               "insert into Ügyféltörzs_Mode values ('G" & tag & "', 11, 12, 1)")
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Using os = TestDatabase.NewObjectSpace(app)
+                TestDatabase.Account(os, "I" & tag)
+                TestDatabase.Account(os, "O" & tag)
+                os.CommitChanges()
+            End Using
+            Import(app, window, "Import_CustomersGLParameters")
+            Import(app, window, "Import_CustomersGLParameters")
+            Assert.Empty(dialogs.Messages)
+            Using check = TestDatabase.NewObjectSpace(app)
+                Dim parameters = check.FindObject(Of CustomersGLParameters)(CriteriaOperator.Parse("ShortName=?", "G" & tag))
+                Assert.Equal({"I" & tag, "O" & tag}, {parameters.GetChartOfAccounts(Today.Year, eVATMode.eIn)?.AccountNumber, parameters.GetChartOfAccounts(Today.Year, eVATMode.eOut)?.AccountNumber})
+                Assert.Single(parameters.CustomersGLParametersYear)
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub ProductsComeFromSqlMainWithTheirGroupsUnitsTariffsAndSuppliers()
         Source("sql_Auto",
                "create table Auto_VSZ (ID int, Leírás varchar(40))",
