@@ -172,29 +172,34 @@ Partial Public Class APCSheetVC
             Create_APCSheetHeader_NEW(osSub, newHeader, sourceHeader)
 
             If sourceHeader.APCSheetByProducts.Count > 0 Then
-                ' Each row is fetched by its Oid into osSub before adding it. An XPO
-                ' collection only accepts objects from the same session as its owner, and
-                ' newHeader lives in osSub.
+                ' Each row is copied into a new row of osSub, so the source header keeps its
+                ' own rows. An XPO collection only accepts objects from the same session as its
+                ' owner, and newHeader lives in osSub, so references are fetched into osSub too.
                 For Each row As APCSheetByProducts In sourceHeader.APCSheetByProducts
-                    newHeader.APCSheetByProducts.Add(osSub.GetObjectByKey(Of APCSheetByProducts)(row.Oid))
+                    newHeader.APCSheetByProducts.Add(New APCSheetByProducts(osSub.Session) With {.ColleteralHatoHUF = row.ColleteralHatoHUF, .ContractQuantity = row.ContractQuantity, _
+                        .Contracts = osSub.GetObject(row.Contracts), .ContractsSignatureDate = row.ContractsSignatureDate, .FundingAmountAvailableHUF = row.FundingAmountAvailableHUF, _
+                        .FundingAmountHUF = row.FundingAmountHUF, .FundingAmountUsedHUF = row.FundingAmountUsedHUF, .FundingDate = row.FundingDate, .FundingHatoHUF = row.FundingHatoHUF, _
+                        .MaxContractQuantity = row.MaxContractQuantity, .ProductExpirationDate = row.ProductExpirationDate, .Products = osSub.GetObject(row.Products), _
+                        .RowIndex = row.RowIndex, .SumContractQuantity = row.SumContractQuantity})
                 Next
             End If
 
             If sourceHeader.APCSheetPresentation.Count > 0 Then
                 For Each row As APCSheetPresentation In sourceHeader.APCSheetPresentation
-                    newHeader.APCSheetPresentation.Add(osSub.GetObjectByKey(Of APCSheetPresentation)(row.Oid))
+                    newHeader.APCSheetPresentation.Add(New APCSheetPresentation(osSub.Session) With {.RowIndex = row.RowIndex, .Products = osSub.GetObject(row.Products), .PresentationYear = row.PresentationYear, .Area = row.Area})
                 Next
             End If
 
             If sourceHeader.APCSheetByTerritorial.Count > 0 Then
                 For Each row As APCSheetByTerritorial In sourceHeader.APCSheetByTerritorial
-                    newHeader.APCSheetByTerritorial.Add(osSub.GetObjectByKey(Of APCSheetByTerritorial)(row.Oid))
+                    newHeader.APCSheetByTerritorial.Add(New APCSheetByTerritorial(osSub.Session) With {.RowIndex = row.RowIndex, .Involved = row.Involved, .City = row.City, .LotNumber = row.LotNumber, _
+                        .BlockNumber = row.BlockNumber, .Area = row.Area, .Products = osSub.GetObject(row.Products), .OwnerState = row.OwnerState, .DueDateRent = row.DueDateRent})
                 Next
             End If
 
             If sourceHeader.APCSheetCreditClassificationAnimalRows.Count > 0 Then
                 For Each row As APCSheetCreditClassificationAnimalRows In sourceHeader.APCSheetCreditClassificationAnimalRows
-                    newHeader.APCSheetCreditClassificationAnimalRows.Add(osSub.GetObjectByKey(Of APCSheetCreditClassificationAnimalRows)(row.Oid))
+                    newHeader.APCSheetCreditClassificationAnimalRows.Add(New APCSheetCreditClassificationAnimalRows(osSub.Session) With {.RowIndex = row.RowIndex, .ShortName = row.ShortName, .QTT = row.QTT, .EstimatedWeight = row.EstimatedWeight})
                 Next
             End If
 

@@ -260,6 +260,33 @@ Public Class CrmSheetChainTests
         End Using
     End Sub
 
+    ''' <summary>A sheet cloned with its rows and the copy saved: the copy gets copies of the rows, the original keeps its own.</summary>
+    <Fact>
+    Public Sub ACloneOfASheetCopiesItsRowsAndTheOriginalKeepsThem()
+        Dim name As String = NewName()
+        Using app = TestDatabase.UpdatedApplication()
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim sheet = NewSheet(os, name)
+            Dim parcel As New APCSheetByTerritorial(os.Session) With {.APCSheetHeader = sheet, .LotNumber = "0123/4", .Area = 12.5}
+            Dim product As New APCSheetByProducts(os.Session) With {.APCSheetHeader = sheet, .ContractQuantity = 12.5}
+            os.CommitChanges()
+            Dim list = app.CreateListView(os, "APCSheetHeader_ListView", True)
+            list.SetSelection({sheet}.ToList())
+            Dim window = Show(app, list)
+            Dim opened As DevExpress.ExpressApp.View = Nothing
+            AddHandler window.GetController(Of APCSheetVC)().Actions("aCloneAPCSheet").Executed, Sub(s, e) opened = e.ShowViewParameters.CreatedView
+            Run(Of APCSheetVC)(window, list, "aCloneAPCSheet")
+            Dim copy = CType(opened.CurrentObject, APCSheetHeader)
+            opened.ObjectSpace.CommitChanges()
+            Using check = TestDatabase.NewObjectSpace(app)
+                Assert.Equal({parcel.Oid}, check.GetObjectByKey(Of APCSheetHeader)(sheet.Oid).APCSheetByTerritorial.Select(Function(p) p.Oid))
+                Assert.Equal({product.Oid}, check.GetObjectByKey(Of APCSheetHeader)(sheet.Oid).APCSheetByProducts.Select(Function(p) p.Oid))
+                Assert.Equal({"0123/4:12.5"}, check.GetObjectByKey(Of APCSheetHeader)(copy.Oid).APCSheetByTerritorial.Select(Function(p) p.LotNumber & ":" & p.Area))
+                Assert.Equal({12.5}, check.GetObjectByKey(Of APCSheetHeader)(copy.Oid).APCSheetByProducts.Select(Function(p) p.ContractQuantity))
+            End Using
+        End Using
+    End Sub
+
     <Fact>
     Public Sub ASheetWithoutItsOriginalDocumentIsNotSigned()
         Dim name As String = NewName()
