@@ -476,12 +476,14 @@ inv_err:    If Err.Number = 91 Then Resume Next
                         currentAdvance.ListPriceHUF = myObjectSpace.GetObject(currentAdvancePopup.AmountHUF)
                     End If
                 Else
-                    ' In foreign currency only ListPriceDEV is recalculated here.
+                    ' In foreign currency ListPriceDEV is recalculated and ListPriceHUF follows it
+                    ' at the invoice's rate.
                     If currentAdvance.VAT IsNot Nothing Then
                         currentAdvance.ListPriceDEV = Math.Round(currentAdvancePopup.AmountDEV / (100D + currentAdvance.VAT.KeyValuePercent) * 100D, 0, MidpointRounding.AwayFromZero)
                     Else
                         currentAdvance.ListPriceDEV = myObjectSpace.GetObject(currentAdvancePopup.AmountDEV)
                     End If
+                    currentAdvance.ListPriceHUF = currentAdvance.ListPriceDEV * currentInvoice.CurrencyRate
                 End If
             Next
             currentInvoice.Description = currentAdvancePopup.Description

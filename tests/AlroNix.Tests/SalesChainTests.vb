@@ -347,6 +347,49 @@ Public Class SalesChainTests
         End Using
     End Sub
 
+    ''' <summary>An advance proforma of 50 EUR net at 400 finalized for 127 EUR gross at 27% VAT: its row is 100 EUR and 40000 HUF net.</summary>
+    <Fact>
+    Public Sub AdvanceProformaFinalizedForAnotherForeignAmountTakesItsHUFPriceAtTheInvoiceRate()
+        Using app = LoggedOnApplication()
+            Dim name As String = NewName()
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim invoice = os.CreateObject(Of InvoiceHeader)()
+            invoice.Description = name
+            invoice.IsProforma = True
+            invoice.IsEditable = False
+            invoice.CurrencyName = os.FindObject(Of CurrencyName)(CriteriaOperator.Parse("ShortName='EUR'"))
+            invoice.CurrencyRate = 400
+            invoice.CustomersFrom = os.CreateObject(Of CustomersFrom)()
+            invoice.Customers = os.CreateObject(Of Customers)()
+            invoice.PaymentOption = os.CreateObject(Of PaymentOption)()
+            invoice.PaymentOption.PayMode = ePayMode.InCash
+            invoice.InvoiceType = os.CreateObject(Of InvoiceType)()
+            invoice.InvoiceType.InvoiceTypeBase = eInvoiceTypeBase.eAdvancePayment
+            invoice.InvoiceType.NumberGenerator = Generator(os, "AD" & name)
+            Dim row = os.CreateObject(Of InvoiceRows)()
+            row.InvoiceHeader = invoice
+            row.QTT = 1
+            row.ShortName = "Előleg"
+            row.Units = os.CreateObject(Of Units)()
+            row.VAT = os.CreateObject(Of VAT)()
+            row.VAT.KeyValue = 0.27
+            row.ListPriceDEV = 50
+            row.ListPriceHUF = 20000
+            os.CommitChanges()
+            Dim window = Selected(app, "InvoiceHeader_ListView_Proforma_Advanced", invoice)
+            TestDatabase.Previews(window)
+            Press(Of InvoiceVC)(window, "aFinalizeInvoiceAdvance", Sub(v)
+                                                                       CType(v.CurrentObject, InvoiceAdvancePopup).DateExecution = Date.Today
+                                                                       CType(v.CurrentObject, InvoiceAdvancePopup).AmountDEV = 127
+                                                                   End Sub)
+            Using check = TestDatabase.NewObjectSpace(app)
+                Dim finalized = check.GetObjectByKey(Of InvoiceRows)(row.Oid)
+                Assert.False(finalized.InvoiceHeader.IsProforma)
+                Assert.Equal({100.0, 40000.0}, {finalized.ListPriceDEV, finalized.ListPriceHUF})
+            End Using
+        End Using
+    End Sub
+
     <Fact>
     Public Sub DeliveredOrderRowInvoicedFromTheDeliveredRowsListBecomesAProformaOfTheQuantityTyped()
         Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
