@@ -160,7 +160,7 @@ Public Class RecipeExecutionSimpleVC
                 Else
                     For Each _item As StorageOutHeader In _StorageOutHeader_Collection
                         Dim _Exist As Boolean = False
-                        If _item.Storage.Oid <> _RecipeFrom.Storage.Oid Then
+                        If Not _StorageOutHeader_Collection.Cast(Of StorageOutHeader)().Any(Function(h) h.Storage.Oid = _RecipeFrom.Storage.Oid) Then
                             _Exist = True
                         End If
                         If _Exist Then
@@ -325,7 +325,7 @@ Public Class RecipeExecutionSimpleVC
                 Else
                     For Each _item As StorageInHeader In _StorageInHeader_Collection
                         Dim _Exist As Boolean = False
-                        If _item.Storage.Oid <> _RecipeTo.Storage.Oid Then
+                        If Not _StorageInHeader_Collection.Cast(Of StorageInHeader)().Any(Function(h) h.Storage.Oid = _RecipeTo.Storage.Oid) Then
                             _Exist = True
                         End If
                         If _Exist Then
@@ -526,7 +526,7 @@ Public Class RecipeExecutionSimpleVC
                 Else
                     For Each _item As StorageOutHeader In _StorageOutHeader_Collection
                         Dim _Exist As Boolean = False
-                        If _item.Storage.Oid <> _RecipeTo.Storage.Oid Then
+                        If Not _StorageOutHeader_Collection.Cast(Of StorageOutHeader)().Any(Function(h) h.Storage.Oid = _RecipeTo.Storage.Oid) Then
                             _Exist = True
                         End If
                         If _Exist Then
@@ -662,7 +662,7 @@ Public Class RecipeExecutionSimpleVC
                 Else
                     For Each _item As StorageInHeader In _StorageInHeader_Collection
                         Dim _Exist As Boolean = False
-                        If _item.Storage.Oid <> _RecipeFrom.Storage.Oid Then
+                        If Not _StorageInHeader_Collection.Cast(Of StorageInHeader)().Any(Function(h) h.Storage.Oid = _RecipeFrom.Storage.Oid) Then
                             _Exist = True
                         End If
                         If _Exist Then

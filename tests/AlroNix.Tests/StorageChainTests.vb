@@ -223,6 +223,30 @@ Public Class StorageChainTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub RecipeWithMaterialsOfTwoStoresIssuesEachMaterialOnce()
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim previewed = Previews(window)
+            Dim products As New List(Of Products), others As New List(Of Products)
+            Dim storage = StockedStorage(app, window, products)
+            Dim other = StockedStorage(app, window, others)
+            Dim view = RecipeExecution(app, storage, products, 1)
+            ' the recipe also takes 2 of the other store's first product and 0.5 of its second
+            Dim os = CType(view.ObjectSpace, XPObjectSpace)
+            For Each part In {Tuple.Create(0, 2.0), Tuple.Create(1, 0.5)}
+                Dim from = os.CreateObject(Of RecipeFrom)()
+                from.Recipe = CType(view.CurrentObject, RecipeExecutionSimple).Recipe
+                from.Products = os.GetObject(others(part.Item1))
+                from.Storage = os.GetObject(other)
+                from.QTT = part.Item2
+            Next
+            os.CommitChanges()
+            Accept(Of RecipeExecutionSimpleVC)(app, window, view, "aRecipeExecutionFrom", Sub(p) Return)
+            Assert.Empty(dialogs.Messages)
+            Assert.Equal({10.0, 3.0, 10.0, 3.0}, {FreeStock(app, storage, products(0)), FreeStock(app, storage, products(1)), FreeStock(app, other, others(0)), FreeStock(app, other, others(1))})
+        End Using
+    End Sub
+
     ''' <summary>The list the main window's navigation item opens.</summary>
     Friend Shared Function Navigated(ByVal app As XafApplication, ByVal id As String) As DevExpress.ExpressApp.ListView
         Dim list As DevExpress.ExpressApp.ListView = Nothing
