@@ -372,10 +372,11 @@ Partial Public Class RegistryVC
 
     ''' <summary>
     ''' Persistence validation is switched off so the new contract and row can be saved from this
-    ''' cost row. It is switched back on after each successful commit.
+    ''' cost row. It is switched back on after each successful commit, and when the action fails.
     ''' </summary>
     Private Sub aCreateTechnicalContractFromRegistry_Execute(ByVal sender As Object, ByVal e As DevExpress.ExpressApp.Actions.SimpleActionExecuteEventArgs) Handles aCreateTechnicalContractFromRegistry.Execute
         Frame.GetController(Of DevExpress.ExpressApp.Validation.PersistenceValidationController)().Active.SetItemValue("", False)
+        Try
         Dim l_currentOS As XPObjectSpace
         l_currentOS = TryCast(View.ObjectSpace, XPObjectSpace)
 
@@ -522,6 +523,10 @@ Partial Public Class RegistryVC
             Throw New Exception(l_mess)
 
         End If
+        Catch
+            Frame.GetController(Of DevExpress.ExpressApp.Validation.PersistenceValidationController)().Active.SetItemValue("", True)
+            Throw
+        End Try
 
     End Sub
 

@@ -323,6 +323,21 @@ Public Class RegistryChainTests
     End Sub
 
     <Fact>
+    Public Sub TechnicalContractFromACostRowWithoutControllingFailsAndLeavesTheSaveValidationOn()
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim books = New Books(TestDatabase.NewObjectSpace(app))
+            Dim registry = TypedInvoice(app, window, books, False)
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim row = os.CreateObject(Of RegistryRowsFinancialControlling)()
+            row.RegistryHeader = os.GetObjectByKey(Of RegistryHeader)(registry.Oid)
+            row.Amount = 1000
+            Dim view = app.CreateDetailView(os, "RegistryRowsFinancialControlling_DetailView", True, row)
+            Assert.ThrowsAny(Of NullReferenceException)(Sub() Run(Of RegistryVC)(window, view, "aCreateTechnicalContractFromRegistry"))
+            Assert.True(window.GetController(Of DevExpress.ExpressApp.Validation.PersistenceValidationController)().Active)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub InvoiceCertifiedFromItsTaskOnTheTechnicalContractIsBookedAtOnce()
         Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
             Dim books = New Books(TestDatabase.NewObjectSpace(app))
