@@ -388,10 +388,14 @@ ErrFin:
             Dim ArrayListAPCSheetPresentation As New ArrayList
             Dim ArrayListAPCSheetByTerritorial As New ArrayList
             ' Each selected product row is gathered in this object space, together with its
-            ' presentation row and every parcel of the same product. All three lists are then
-            ' deleted in one commit.
+            ' presentation row and every parcel of the same product, and its quantity is taken
+            ' off the header's totals. All three lists are then deleted in one commit.
             For Each APCSheetByProducts As APCSheetByProducts In View.SelectedObjects
                 ArrayListAPCSheetByProducts.Add(onew.GetObject(Of APCSheetByProducts)(APCSheetByProducts))
+                With APCSheetHeader
+                    .ManagementTerritorialArea = .ManagementTerritorialArea - APCSheetByProducts.ContractQuantity
+                    .TerritorialArea = .TerritorialArea - APCSheetByProducts.ContractQuantity
+                End With
                 ' FindObject returns a single presentation row per product, so only that one
                 ' is removed.
                 Dim APCSheetPresentation As APCSheetPresentation = onew.FindObject(Of APCSheetPresentation)(CriteriaOperator.Parse("APCSheetHeader=? AND Products=?", APCSheetHeader, onew.GetObject(Of Products)(APCSheetByProducts.Products)))
@@ -425,9 +429,9 @@ ErrFin:
                 Throw New Exception("*Váratlan hiba történt, a folyamat megszakadt!")
             End If
             Dim ArrayListAPCSheetByTerritorial As New ArrayList
-            ' Each selected parcel's area is taken off its product's presentation row and
-            ' product row. When several parcels of one product are selected, the reductions
-            ' add up on the same objects.
+            ' Each selected parcel's area is taken off its product's presentation row, its
+            ' product row and the header's totals. When several parcels of one product are
+            ' selected, the reductions add up on the same objects.
             For Each APCSheetByTerritorial As APCSheetByTerritorial In View.SelectedObjects
                 ArrayListAPCSheetByTerritorial.Add(onew.GetObject(Of APCSheetByTerritorial)(APCSheetByTerritorial))
                 Dim APCSheetPresentation As APCSheetPresentation = onew.FindObject(Of APCSheetPresentation)(CriteriaOperator.Parse("APCSheetHeader=? AND Products=?", APCSheetHeader, onew.GetObject(Of Products)(APCSheetByTerritorial.Products)))
@@ -457,6 +461,10 @@ ErrFin:
                             .ContractQuantity = .ContractQuantity - APCSheetByTerritorial.Area
                         End With
                     End If
+                    With APCSheetHeader
+                        .ManagementTerritorialArea = .ManagementTerritorialArea - APCSheetByTerritorial.Area
+                        .TerritorialArea = .TerritorialArea - APCSheetByTerritorial.Area
+                    End With
                 End If
             Next
 

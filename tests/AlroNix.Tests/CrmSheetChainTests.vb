@@ -91,6 +91,20 @@ Public Class CrmSheetChainTests
         Return app.CreateListView("APCSheetHeader_" & member & "_ListView", New PropertyCollectionSource(os, GetType(APCSheetHeader), sheet, info), False)
     End Function
 
+    ''' <summary>Adds parcels 0123/4 of 12.5 and 0456/1 of 7.5 of the sheet's funded product through the new-parcel action of the window's parcels list.</summary>
+    Private Shared Sub AddParcels(ByVal app As DevExpress.ExpressApp.XafApplication, ByVal window As DevExpress.ExpressApp.Frame, ByVal name As String)
+        For Each parcel In {Tuple.Create("0123/4", 12.5), Tuple.Create("0456/1", 7.5)}
+            TestDatabase.AcceptPopup(Of APCSheetVC)(app, window, "aAPCSheetByTerritorial_New",
+                Sub(v)
+                    Dim p = CType(v.CurrentObject, APCSheetByTerritorial_New_PopUp)
+                    p.City = "Szeged"
+                    p.LotNumber = parcel.Item1
+                    p.Area = parcel.Item2
+                    p.Products = v.ObjectSpace.FindObject(Of ProductsFunding)(CriteriaOperator.Parse("Products.ProductNumber=?", name))
+                End Sub)
+        Next
+    End Sub
+
     <Fact>
     Public Sub ParcelsOfASheetMakeItsProductRowAndAReviewSheetThatIsPrinted()
         Dim name As String = NewName()
@@ -98,16 +112,7 @@ Public Class CrmSheetChainTests
             Dim os = TestDatabase.NewObjectSpace(app)
             Dim sheet = NewSheet(os, name)
             Dim window = Show(app, Nested(app, os, sheet, "APCSheetByTerritorial"))
-            For Each parcel In {Tuple.Create("0123/4", 12.5), Tuple.Create("0456/1", 7.5)}
-                TestDatabase.AcceptPopup(Of APCSheetVC)(app, window, "aAPCSheetByTerritorial_New",
-                    Sub(v)
-                        Dim p = CType(v.CurrentObject, APCSheetByTerritorial_New_PopUp)
-                        p.City = "Szeged"
-                        p.LotNumber = parcel.Item1
-                        p.Area = parcel.Item2
-                        p.Products = v.ObjectSpace.FindObject(Of ProductsFunding)(CriteriaOperator.Parse("Products.ProductNumber=?", name))
-                    End Sub)
-            Next
+            AddParcels(app, window, name)
             os.Refresh()
             ' one product row holds both parcels' area, and so does the sheet
             Dim product = sheet.APCSheetByProducts.Single()
@@ -135,6 +140,30 @@ Public Class CrmSheetChainTests
             parcels.ListView.SetSelection({sheet.APCSheetByTerritorial.Single(Function(p) p.LotNumber = "0456/1")}.ToList())
             CType(parcels.Frame.GetController(Of APCSheetVC)().Actions("aAPCSheetByTerritorial_InvolvedOUT"), DevExpress.ExpressApp.Actions.SimpleAction).DoExecute()
             Assert.Contains(presentation.List.Cast(Of APCSheetPresentation)(), Function(p) p.Products Is Nothing AndAlso p.Area = 7.5)
+        End Using
+    End Sub
+
+    ''' <summary>Parcels added by the new-parcel action raise the sheet's areas; deleted, by themselves or with their product row, they lower them again.</summary>
+    <Fact>
+    Public Sub ParcelsDeletedFromASheetTakeTheirAreaOffItsTotals()
+        Dim name As String = NewName()
+        Using app = TestDatabase.UpdatedApplication()
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim sheet = NewSheet(os, name)
+            Dim parcels = Nested(app, os, sheet, "APCSheetByTerritorial")
+            Dim window = Show(app, parcels)
+            AddParcels(app, window, name)
+            os.Refresh()
+            parcels.SetSelection({sheet.APCSheetByTerritorial.Single(Function(p) p.LotNumber = "0456/1")}.ToList())
+            Run(Of APCSheetVC)(window, parcels, "aAPCSheetByTerritorial_Delete")
+            os.Refresh()
+            Assert.Equal({12.5, 12.5}, {sheet.TerritorialArea, sheet.ManagementTerritorialArea})
+            ' the product row deleted takes its last parcel with it
+            Dim products = Nested(app, os, sheet, "APCSheetByProducts")
+            products.SetSelection({sheet.APCSheetByProducts.Single()}.ToList())
+            Run(Of APCSheetVC)(window, products, "aAPCSheetByProducts_Delete")
+            os.Refresh()
+            Assert.Equal({0.0, 0.0}, {sheet.TerritorialArea, sheet.ManagementTerritorialArea})
         End Using
     End Sub
 
