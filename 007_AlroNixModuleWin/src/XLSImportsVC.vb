@@ -1114,12 +1114,6 @@ Partial Public Class XLSImportsVC
                 Reader = Command.ExecuteReader(System.Data.CommandBehavior.SingleResult)
 
                 While Reader.Read
-                    ' A new document and row object are created for every sheet row, before the
-                    ' duplicate check decides whether they are used.
-                    _GLAccounts = New GLAccounts(_UnitOfWork)
-                    _GLHeader = _GLAccounts
-                    _GLRows = New GLRows(_UnitOfWork)
-
                     _CustomersFrom = _UnitOfWork.FindObject(Of CustomersFrom)(CriteriaOperator.Parse("CustomerNumber=?", Reader("Sajátcég").ToString.Trim))
                     _Customer = _UnitOfWork.FindObject(Of Customers)(CriteriaOperator.Parse("CustomerNumber=?", Reader("Partner sorszáma").ToString.Trim))
                     ' The same fixed account lookup runs for every row. If it is not found, the
@@ -1138,6 +1132,10 @@ Partial Public Class XLSImportsVC
                     ' A row is skipped without a message if either company is not found or the row
                     ' was already imported. Only rows that pass this check are committed.
                     If Not _Customer Is Nothing And Not _CustomersFrom Is Nothing And _GLRows Is Nothing Then
+                        ' The document is created only for a row that is imported, so a skipped
+                        ' row leaves nothing in the unit of work for the next commit.
+                        _GLAccounts = New GLAccounts(_UnitOfWork)
+                        _GLHeader = _GLAccounts
                         _GLHeader.CustomersFrom = _CustomersFrom
                         _GLAccounts.Customers = _Customer
                         _GLHeader.row_ConnectInfo = Reader("Pontozási információ").ToString.Trim

@@ -69,6 +69,27 @@ Public Class OutsideTests
         End Using
     End Sub
 
+    ''' <summary>An opening balance row of an unknown partner is skipped and leaves no document or row behind in the next row's commit.</summary>
+    <Fact>
+    Public Sub XLSImportOfOpeningBalancesStoresOnlyTheDocumentsOfTheRowsItTakes()
+        Using app = TestDatabase.UpdatedApplication(), os = TestDatabase.NewObjectSpace(app)
+            os.CreateObject(Of CustomersFrom)().CustomerNumber = name & "-O"
+            os.CreateObject(Of Customers)().CustomerNumber = name & "-P"
+            os.CommitChanges()
+        End Using
+        Dim counts = Function()
+                         Using app = TestDatabase.UpdatedApplication(), os = TestDatabase.NewObjectSpace(app)
+                             Return {os.GetObjects(Of GLAccounts)().Count, os.GetObjects(Of GLRows)().Count}
+                         End Using
+                     End Function
+        Dim before = counts()
+        ImportSheet("Import_XLS_GLAccounts", "Folyószámla nyitó", {
+            New Object() {"Sajátcég", "Partner sorszáma", "Partner típusa", "Deviza", "Pontozási Információ", "Egyenleg HUF", "Egyenleg DEV", "Kiállítás dátuma", "Teljesítés dátuma", "Fizetési határidõ"},
+            New Object() {name & "-O", name & "-X", 0.0, "HUF", name & "-1", 1000.0, 0.0, "2026.01.15", "2026.01.15", "2026.02.15"},
+            New Object() {name & "-O", name & "-P", 0.0, "HUF", name & "-2", 2000.0, 0.0, "2026.01.15", "2026.01.15", "2026.02.15"}})
+        Assert.Equal({before(0) + 1, before(1) + 1}, counts())
+    End Sub
+
     <Fact>
     Public Sub NewCustomerMeetingSendsItsNoticeThroughTheSMTPSettings()
         Dim server As New Threading.Thread(Sub() SmtpService.Program.Main({folder, "2526"}))
