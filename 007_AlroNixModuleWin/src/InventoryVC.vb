@@ -416,6 +416,9 @@ Partial Public Class InventoryVC
         ' Changes are committed before the worksheet is written to the temp file and loaded into
         ' the spread.
         _XPObjectSpace.CommitChanges()
+        ' Neither the parameters nor the header may have a stored worksheet yet; the sheet is then
+        ' left as it is.
+        If _InventoryHeader Is Nothing OrElse _InventoryHeader.ExcelFile Is Nothing Then Exit Sub
 
         Dim _TempExcel As String = Path.GetTempPath + "InSpread.xls"
 

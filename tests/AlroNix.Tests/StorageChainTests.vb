@@ -148,6 +148,30 @@ Public Class StorageChainTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub InventoryHeaderWhoseParametersHaveNoWorksheetKeepsItsSheetOnLoadFromParameters()
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim name As String = "I" & Guid.NewGuid().ToString("N").Substring(0, 9)
+            Dim header = os.CreateObject(Of InventoryHeader)()
+            header.InventoryParameters = os.CreateObject(Of InventoryParameters)()
+            header.InventoryParameters.Storage = os.CreateObject(Of Storage)()
+            header.InventoryParameters.CustomersFrom = os.CreateObject(Of CustomersFrom)()
+            header.InventoryParameters.NumberGenerator = Generator(os, name)
+            header.InventoryCreator = os.CreateObject(Of HRPerson)()
+            header.InventoryCreator.LastName = name
+            header.InventoryInspector = header.InventoryCreator
+            os.CommitChanges()
+            Dim view = app.CreateDetailView(os, "InventoryHeader_DetailView", True, header)
+            window.SetView(view)
+            DevExpress.ExpressApp.Win.WinViews.CreateViewControl(view, CType(app.ShowViewStrategy, DevExpress.ExpressApp.Win.WinShowViewStrategy))
+            Dim sheet = CType(view.FindItem("ExcelProperty").Control, AlroNix.Module.Win.ExcelUserControl).FpSpreadControl.ActiveSheet
+            sheet.Cells(0, 0).Value = name
+            CType(window.GetController(Of AlroNix.Module.Win.InventoryVC)().Actions("aInventoryHeader_LoadSpreadFromParameters"), SimpleAction).DoExecute()
+            Assert.Equal(name, sheet.Cells(0, 0).Value)
+        End Using
+    End Sub
+
     ''' <summary>A recipe making one of the third product from 2 of the first and 0.5 of the second, and an execution of it in the given quantity, shown in its detail view.</summary>
     Private Shared Function RecipeExecution(ByVal app As XafApplication, ByVal storage As Storage, ByVal products As List(Of Products), ByVal qtt As Double) As DetailView
         Dim os = TestDatabase.NewObjectSpace(app)
