@@ -67,11 +67,13 @@ Public Class NavigationItemPermission
         ' item in the tree.
         Dim _NavigationItemRole_Collection As New XPCollection(Of NavigationItemRole)(ObjectSpace.Session, CriteriaOperator.Parse("1=1"))
 
-        ' Every stored ModelNavigation row is deleted and committed before the rebuild, so the
-        ' stored tree is replaced, not merged.
-        uow.Delete(New XPCollection(Of ModelNavigation)(uow))
+        ' For SysAdmin, who rebuilds them below, every stored ModelNavigation row is deleted and
+        ' committed before the rebuild, so the stored tree is replaced, not merged.
+        If (SecuritySystem.CurrentUserName) = "SysAdmin" Then
+            uow.Delete(New XPCollection(Of ModelNavigation)(uow))
 
-        uow.CommitChanges()
+            uow.CommitChanges()
+        End If
         For Each fi As ChoiceActionItem In _navigationController.ShowNavigationItemAction.Items
             RecursiveSetPermission(fi, _NavigationItemRole_Collection)
             ' Only the exact user name "SysAdmin" triggers the rebuild. Permission checks run for

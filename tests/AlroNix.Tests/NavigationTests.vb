@@ -19,7 +19,7 @@ Public Class NavigationTests
     End Sub
 
     <Fact>
-    Public Sub NavigationItemRoleHidesItsItemForAUserOfTheRole()
+    Public Sub NavigationItemRoleHidesItsItemForAUserOfTheRoleAndTheUsersNavigationKeepsTheStoredNavigationRecords()
         Using app = TestDatabase.UpdatedApplication(), os = app.CreateObjectSpace()
             Dim name As String = "Nav" & Guid.NewGuid().ToString("N").Substring(0, 8)
             Dim role = os.CreateObject(Of Role)()
@@ -34,9 +34,12 @@ Public Class NavigationTests
             Dim rule = os.CreateObject(Of NavigationItemRole)()
             rule.Role = role
             rule.ChoiceActionItemId = "GLCassa_ListView"
+            os.CreateObject(Of ModelNavigation)().Name = name
             os.CommitChanges()
             Assert.False(ItemShown(app, name, "GLCassa_ListView"))
             Assert.True(ItemShown(app, name & "x", "GLCassa_ListView"))
+            ' the navigation of users other than SysAdmin leaves the stored navigation records
+            Assert.NotNull(TestDatabase.NewObjectSpace(app).FindObject(Of ModelNavigation)(CriteriaOperator.Parse("Name = ?", name)))
         End Using
     End Sub
 
