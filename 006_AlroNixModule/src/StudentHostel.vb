@@ -7,6 +7,7 @@ Imports DevExpress.Persistent.Validation
 
 <DefaultClassOptions()> _
 <NavigationItem("RealEstateStocks")> _
+<RuleCriteria("StudentHostel-Apartments", DefaultContexts.Save, "UniqueTag = '*' Or IsNull(Apartments.UniqueObjects) = False", "Csak egyedi azonosítóval rendelkező lakás választható ki!", SkipNullOrEmptyValues:=False)> _
 Public Class StudentHostel
     Inherits Immovables
 

@@ -130,6 +130,31 @@ Public Class EstateChainTests
     End Sub
 
     <Fact>
+    Public Sub AHostelIsSavedUnderItsApartmentsNodeAndWithoutAnApartmentOrItsNodeTheSaveIsStoppedByTheCheck()
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim group = NewGroup(os, Tuple.Create(50.0, 1000.0, True))
+            Dim flat = os.GetObjects(Of Apartments)(CriteriaOperator.Parse("ImmovableGroups=?", group)).Single()
+            Dim hostel = os.CreateObject(Of StudentHostel)()
+            hostel.ImmovableGroups = group
+            hostel.UniqueTag = "07"
+            window.SetView(app.CreateDetailView(os, "StudentHostel_DetailView", True, hostel))
+            Dim save = window.GetController(Of DevExpress.ExpressApp.SystemModule.ModificationsController)().SaveAction
+            Assert.Throws(Of DevExpress.Persistent.Validation.ValidationException)(Sub() save.DoExecute())
+            ' an apartment saved with the tag "*" has no node
+            hostel.Apartments = os.CreateObject(Of Apartments)()
+            hostel.Apartments.ImmovableGroups = group
+            hostel.Apartments.Stairway = flat.Stairway
+            hostel.Apartments.Floor = flat.Floor
+            hostel.Apartments.UniqueTag = "*"
+            Assert.Throws(Of DevExpress.Persistent.Validation.ValidationException)(Sub() save.DoExecute())
+            hostel.Apartments = flat
+            save.DoExecute()
+            Assert.Equal(hostel.Apartments.UniqueObjects.ToString() & "-07", hostel.UniqueObjects.ToString())
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub AnOfficeSavesTheGrossPriceOfItsLocalitiesAreas()
         Using app = LoggedOnApplication()
             Dim os = TestDatabase.NewObjectSpace(app)
