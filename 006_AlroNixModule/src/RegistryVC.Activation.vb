@@ -217,7 +217,7 @@ Partial Public Class RegistryVC
             ' StepIndex 1.
             If Not currentObjectSpace.IsNewObject(currentHeader) Then
 
-                If currentHeader.CurrentWorkflowSystemSteps.StepIndex = 1 Then
+                If currentHeader.CurrentWorkflowSystemSteps IsNot Nothing AndAlso currentHeader.CurrentWorkflowSystemSteps.StepIndex = 1 Then
                     Frame.GetController(Of RegistryVC)().aDocumentSentBack.Active.SetItemValue("", True)
                 End If
 

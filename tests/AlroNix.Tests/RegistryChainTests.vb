@@ -299,6 +299,24 @@ Public Class RegistryChainTests
     End Sub
 
     <Fact>
+    Public Sub ARegistryEntryWhoseWorkflowHasNoFirstStepIsNotOfferedSendBack()
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim type = os.GetObject(New Books(TestDatabase.NewObjectSpace(app)).Type)
+            type.WorkflowSystem = os.CreateObject(Of WorkflowSystem)()
+            type.WorkflowSystem.ShortName = "W" & type.ShortName
+            ' a registry entry made for a GL document (not editable), as GLAccounts.CreateRegistry makes it
+            Dim header = os.CreateObject(Of RegistryHeader)()
+            header.CustomersFrom = type.CustomersFrom
+            header.IsEditable = False
+            header.RegistryType = type
+            os.CommitChanges()
+            window.SetView(app.CreateDetailView(os, "RegistryHeader_DetailView", True, header))
+            Assert.False(window.GetController(Of RegistryVC)().Actions("aDocumentSentBack").Active.ResultValue)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub ControllingRowOnTheTechnicalContractIsKeptWithinTheControllingLimit()
         Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
             Dim books = New Books(TestDatabase.NewObjectSpace(app))
