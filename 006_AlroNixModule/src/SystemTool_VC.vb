@@ -708,8 +708,9 @@ Partial Public Class SystemTool_VC
         '
         '-----------------------------
 
-        Dim _Actual_ObjectSpace As XPObjectSpace = CType(Application.CreateObjectSpace(), XPObjectSpace)
         Dim _Actual_SystemTool As SystemTool = TryCast(View.SelectedObjects(0), SystemTool)
+        ' The popup's object space is on the source database, whose workflows it lists.
+        Dim _Actual_ObjectSpace As XPObjectSpace = CType(New XPObjectSpaceProvider(GetConnectionString(0, _Actual_SystemTool), Nothing).CreateObjectSpace(), XPObjectSpace)
 
         Dim _XpoSession_From As New Session
 
@@ -738,9 +739,8 @@ Partial Public Class SystemTool_VC
                     With _Row_CopyWorkflowSystem_PopUp
                         ' Every listed workflow starts out selected for copying.
                         .NeedToCopy = True
-                        ' GetObject maps the source row into the application object space by its
-                        ' key. The popup therefore works on the application database's object, not
-                        ' on the source session.
+                        ' GetObject maps the source row by its key into the popup's object space,
+                        ' which is on the same source database.
                         .WorkflowSystem = _Actual_ObjectSpace.GetObject(Of WorkflowSystem)(row_WorkflowSystem)
                     End With
 
@@ -792,7 +792,7 @@ Partial Public Class SystemTool_VC
                                 .CustomersFrom = _uow_To.FindObject(Of CustomersFrom)(CriteriaOperator.Parse("IsDefault=True"))
                                 .PartnerType = row_CopyWorkflowSystem_PopUp.WorkflowSystem.PartnerType
                                 ' The copied values come from the popup row's WorkflowSystem,
-                                ' which lives in the application object space.
+                                ' which lives in the popup's object space on the source database.
                                 .ShortName = row_CopyWorkflowSystem_PopUp.WorkflowSystem.ShortName
                                 .Description = row_CopyWorkflowSystem_PopUp.WorkflowSystem.Description
                             End With

@@ -66,6 +66,41 @@ Public Class SQLImportChainTests
         End Using
     End Sub
     <Fact>
+    Public Sub WorkflowsListedFromTheSourceDatabaseAreCopiedIntoTheTargetWithTheirSteps()
+        Dim tag = Guid.NewGuid().ToString("N").Substring(0, 6)
+        Source("sql_workflow")
+        Using uow As New UnitOfWork(New Session With {.ConnectionString = DevExpress.Xpo.DB.MySqlConnectionProvider.GetConnectionString("127.0.0.1", "root", "", "sql_workflow")}.DataLayer)
+            ' a database of the program (the tables of its classes), with a workflow of two steps
+            uow.UpdateSchema(GetType(WorkflowSystem).Assembly.GetTypes())
+            Dim workflow As New WorkflowSystem(uow) With {.ShortName = "W" & tag}
+            For Each name In {"1", "2"}
+                Dim stepOf As New WorkflowSystemSteps(uow) With {.WorkflowSystem = workflow, .ShortName = name & tag}
+            Next
+            uow.CommitChanges()
+        End Using
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim tool = os.CreateObject(Of SystemTool)()
+            tool.SQLType_From = eSQLType.MySQL
+            tool.SQLServer_From = "127.0.0.1"
+            tool.SQLUser_From = "root"
+            tool.SQLDatabase_From = "sql_workflow"
+            tool.SQLType_To = eSQLType.MySQL
+            tool.SQLServer_To = "127.0.0.1"
+            tool.SQLUser_To = "root"
+            tool.SQLDatabase_To = "alronix_test"
+            os.CommitChanges()
+            window.SetView(app.CreateDetailView(os, "SystemTool_DetailView", True, tool))
+            Assert.True(AcceptPopup(Of AlroNix.Module.SystemTool_VC)(app, window, "aSystemTool_CopyWorkflowSystem"))
+            Using check = TestDatabase.NewObjectSpace(app)
+                Dim copy = check.FindObject(Of WorkflowSystem)(CriteriaOperator.Parse("ShortName=?", "W" & tag))
+                Assert.NotNull(copy)
+                Assert.Equal({"1" & tag, "2" & tag}, copy.WorkflowSystemSteps.Cast(Of WorkflowSystemSteps)().Select(Function(s) s.ShortName).OrderBy(Function(n) n))
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub CustomerGLParametersComeFromSqlMainWithTheirCostAccountsOfTheYear()
         Dim tag = Guid.NewGuid().ToString("N").Substring(0, 6)
         Source("sql_Cassa",
