@@ -106,6 +106,8 @@ namespace DevExpress.ExpressApp
                     CreateDefaultObjectSpaceProvider(args);
                     objectSpaceProvider = args.ObjectSpaceProvider;
                     if (objectSpaceProvider is IExportedTypesRegistration reg) reg.RegisterTypes(ExportedTypes);
+                    // objects and collections made without a session use the application's database
+                    if (objectSpaceProvider is DevExpress.ExpressApp.Xpo.XPObjectSpaceProvider xp) DevExpress.Xpo.Session.DefaultSession = new DevExpress.Xpo.Session(xp.DataLayer);
                 }
                 return objectSpaceProvider;
             }

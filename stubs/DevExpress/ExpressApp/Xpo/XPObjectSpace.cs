@@ -121,7 +121,7 @@ namespace DevExpress.ExpressApp.Xpo
 
         public IDataLayer DataLayer
         {
-            get { if (layer == null) { layer = new ThreadSafeDataLayer(ConnectionString); Session.DefaultSession = new Session(layer); } return layer; }
+            get { if (layer == null) layer = new ThreadSafeDataLayer(ConnectionString); return layer; }
         }
 
         public void RegisterTypes(IEnumerable<Type> types)
