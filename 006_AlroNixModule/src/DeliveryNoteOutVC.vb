@@ -343,7 +343,8 @@ Public Class DeliveryNoteOutVC
     ''' <summary>
     ''' Adds the quantity typed into the header's row_ fields as a note row. If a row for the same
     ''' storage line already exists, its quantity grows; otherwise a new row is appended. Example:
-    ''' existing QTT 5 plus entered 3 gives 8, and both QTT_To_DeliveryOut counters rise by 3.
+    ''' existing QTT 5 plus entered 3 gives 8, and both QTT_To_DeliveryOut counters rise by 3, as
+    ''' does the QTT_DeliveryNoted of the line's order row when it has one.
     ''' </summary>
     Private Sub aTotable_DeliveryNoteOut_Execute(sender As Object, e As SimpleActionExecuteEventArgs) Handles aTotable_DeliveryNoteOut.Execute
         Dim os = TryCast(View.ObjectSpace, XPObjectSpace)
@@ -375,10 +376,11 @@ Public Class DeliveryNoteOutVC
                 End If
                 delivNoteRow.QTT += selected_qtt
                 delivNoteRow.Note = selected_note
-                ' Both counters rise by the same amount. Row deletion subtracts the same quantity
-                ' from both.
+                ' Both counters and the order row's delivered quantity rise by the same amount.
+                ' Row deletion subtracts the same quantity from them.
                 delivNoteRow.StorageOutRowsInRows.QTT_To_DeliveryOut += selected_qtt
                 outRowInRows.StorageOutRows.QTT_To_DeliveryOut += selected_qtt
+                If outRowInRows.StorageOutRows.OrderInRows IsNot Nothing Then outRowInRows.StorageOutRows.OrderInRows.QTT_DeliveryNoted += selected_qtt
                 os.CommitChanges()
             Else
                 Throw New Exception("*A kiszállítani kívánt mennyiség meghaladja kitárolt mennyiséget!" & vbCrLf & vbCrLf & "Kérem ellenőrizze a beírt mennyiséget!")
@@ -400,7 +402,8 @@ Public Class DeliveryNoteOutVC
 
     ''' <summary>
     ''' Deletes the rows selected in the nested rows list. For each row, its quantity is first
-    ''' subtracted from both QTT_To_DeliveryOut counters, undoing what adding it had added.
+    ''' subtracted from both QTT_To_DeliveryOut counters and from the order row's QTT_DeliveryNoted
+    ''' (when the line has an order row), undoing what adding it had added.
     ''' </summary>
     Private Sub aTotableD_DeliveryNoteOut_Execute(sender As Object, e As SimpleActionExecuteEventArgs) Handles aTotableD_DeliveryNoteOut.Execute
         Dim os = TryCast(View.ObjectSpace, XPObjectSpace)
@@ -419,6 +422,7 @@ Public Class DeliveryNoteOutVC
                 outRowInRows = delivNoteRow.StorageOutRowsInRows
                 outRowInRows.StorageOutRows.QTT_To_DeliveryOut -= delivNoteRow.QTT
                 delivNoteRow.StorageOutRowsInRows.QTT_To_DeliveryOut -= delivNoteRow.QTT
+                If outRowInRows.StorageOutRows.OrderInRows IsNot Nothing Then outRowInRows.StorageOutRows.OrderInRows.QTT_DeliveryNoted -= delivNoteRow.QTT
 
 
                 ' Rows are collected and deleted together after the loop, so the selection being
@@ -460,7 +464,8 @@ Public Class DeliveryNoteOutVC
 
     ''' <summary>
     ''' Cancels a note: each row's quantity is subtracted from the QTT_To_DeliveryOut of its storage
-    ''' line and of that line's StorageOutRows. The note becomes read-only and IsStorno. A note already
+    ''' line and of that line's StorageOutRows, and from the QTT_DeliveryNoted of the line's order
+    ''' row when it has one. The note becomes read-only and IsStorno. A note already
     ''' cancelled is refused. Errors are shown in a message box, not rethrown. Any exception before
     ''' CommitChanges leaves the changes uncommitted.
     ''' </summary>
@@ -474,6 +479,7 @@ Public Class DeliveryNoteOutVC
             For Each delOutRow As DeliveryNoteOutRows In deliveryNOHdr.DeliveryNoteOutRows
                 delOutRow.StorageOutRowsInRows.StorageOutRows.QTT_To_DeliveryOut -= delOutRow.QTT
                 delOutRow.StorageOutRowsInRows.QTT_To_DeliveryOut -= delOutRow.QTT
+                If delOutRow.StorageOutRowsInRows.StorageOutRows.OrderInRows IsNot Nothing Then delOutRow.StorageOutRowsInRows.StorageOutRows.OrderInRows.QTT_DeliveryNoted -= delOutRow.QTT
             Next
             deliveryNOHdr.IsEditable = False
             deliveryNOHdr.IsStorno = True

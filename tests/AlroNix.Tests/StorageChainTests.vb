@@ -346,4 +346,60 @@ Public Class StorageChainTests
             End Using
         End Using
     End Sub
+
+    ''' <summary>The note made by DeliveredOrderRow, in the object space.</summary>
+    Private Shared Function DeliveryNote(ByVal os As XPObjectSpace, ByVal row As OrderInRows) As DeliveryNoteOutHeader
+        Return os.FindObject(Of DeliveryNoteOutRows)(CriteriaOperator.Parse("StorageOutRowsInRows.StorageOutRows.OrderInRows.Oid=?", row.Oid)).DeliveryNoteOutHeader
+    End Function
+
+    ''' <summary>The finalized notes list the navigation opens, with the note made by DeliveredOrderRow selected.</summary>
+    Private Shared Function FinalizedNotesSelecting(ByVal app As XafApplication, ByVal row As OrderInRows) As DevExpress.ExpressApp.ListView
+        Dim note = DeliveryNote(TestDatabase.NewObjectSpace(app), row)
+        Dim notes = Navigated(app, "DeliveryNoteOutHeader_ListView_NonEditable")
+        notes.SetSelection({notes.CollectionSource.List.Cast(Of DeliveryNoteOutHeader)().Single(Function(h) h.Oid = note.Oid)})
+        Return notes
+    End Function
+
+    ''' <summary>What the storage line of the order row, its storage out row and the order row count as delivered.</summary>
+    Private Shared Function Delivered(ByVal app As XafApplication, ByVal row As OrderInRows) As Double()
+        Using check = TestDatabase.NewObjectSpace(app)
+            Dim line = check.FindObject(Of StorageOutRowsInRows)(CriteriaOperator.Parse("StorageOutRows.OrderInRows.Oid=?", row.Oid))
+            Return {line.QTT_To_DeliveryOut, line.StorageOutRows.QTT_To_DeliveryOut, line.StorageOutRows.OrderInRows.QTT_DeliveryNoted}
+        End Using
+    End Function
+
+    <Fact>
+    Public Sub DeliveryNoteStornoInTheFinalizedNotesListTakesItsQuantityBackFromTheStorageLineAndTheOrderRow()
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Previews(window)
+            Dim row = DeliveredOrderRow(app, window)
+            Run(Of DeliveryNoteOutVC)(window, FinalizedNotesSelecting(app, row), "aStorno_DeliveryNoteOut")
+            Assert.Empty(dialogs.Messages)
+            Assert.True(DeliveryNote(TestDatabase.NewObjectSpace(app), row).IsStorno)
+            Assert.Equal({0.0, 0.0, 0.0}, Delivered(app, row))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub DeliveryNoteReopenedForEditKeepsTheOrderRowsDeliveredQuantityWithItsRowsAddedAndDeleted()
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Previews(window)
+            Dim row = DeliveredOrderRow(app, window)
+            Run(Of DeliveryNoteOutVC)(window, FinalizedNotesSelecting(app, row), "aBackToEdit_DeliveryNoteOut")
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim note = DeliveryNote(os, row)
+            Dim view = app.CreateDetailView(os, note)
+            window.SetView(view)
+            ' one more of the note's storage line typed in and added, then the note's row deleted
+            note.row_StorageOutRowsInRows = note.DeliveryNoteOutRows(0).StorageOutRowsInRows
+            note.row_QTT = 1
+            Run(Of DeliveryNoteOutVC)(window, view, "aTotable_DeliveryNoteOut")
+            Assert.Equal({4.0, 4.0, 4.0}, Delivered(app, row))
+            Dim rows = CType(view.FindItem("DeliveryNoteOutRows"), DevExpress.ExpressApp.Editors.ListPropertyEditor).ListView
+            rows.SetSelection({rows.CollectionSource.List(0)})
+            Run(Of DeliveryNoteOutVC)(window, view, "aTotableD_DeliveryNoteOut")
+            Assert.Empty(dialogs.Messages)
+            Assert.Equal({0.0, 0.0, 0.0}, Delivered(app, row))
+        End Using
+    End Sub
 End Class
