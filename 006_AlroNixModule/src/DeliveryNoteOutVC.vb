@@ -513,8 +513,9 @@ Public Class DeliveryNoteOutVC
     ''' The popup object lives in a new object space of its own; Execute copies each choice into the
     ''' view's object space by Oid. Defaults come from the first selected row. The type is
     ''' preselected only when exactly one type exists. Shipment and quality come from the order
-    ''' header, or else from the customer. The transport address is set only when the customer has
-    ''' Address2.
+    ''' header, or else from the storage out's customer when it has one. The transport address is set
+    ''' only when the order's customer has Address2. A transfer line has no order row (and its storage
+    ''' out no customer), so what is not set here is picked in the popup.
     ''' </summary>
     Private Sub aCreate_DeliveryNoteOutFromStorageORIR_CustomizePopupWindowParams(sender As Object, e As CustomizePopupWindowParamsEventArgs) Handles aCreate_DeliveryNoteOutFromStorageORIR.CustomizePopupWindowParams
         Dim os As XPObjectSpace = CType(Application.CreateObjectSpace(), XPObjectSpace)
@@ -526,18 +527,18 @@ Public Class DeliveryNoteOutVC
         End If
         dnOutVie.CustomersFrom = selSTOrows.StorageOutRows.StorageOutHeader.CustomersFrom
         dnOutVie.Customers = selSTOrows.StorageOutRows.StorageOutHeader.Customers
-        If Not selSTOrows.StorageOutRows.OrderInRows.OrderInHeader.ShipmentOption Is Nothing Then
+        If Not selSTOrows.StorageOutRows.OrderInRows Is Nothing AndAlso Not selSTOrows.StorageOutRows.OrderInRows.OrderInHeader.ShipmentOption Is Nothing Then
             dnOutVie.ShipmentOption = os.GetObject(selSTOrows.StorageOutRows.OrderInRows.OrderInHeader.ShipmentOption)
-        Else
+        ElseIf Not selSTOrows.StorageOutRows.StorageOutHeader.Customers Is Nothing Then
             dnOutVie.ShipmentOption = os.GetObject(selSTOrows.StorageOutRows.StorageOutHeader.Customers.ShipmentOption)
         End If
 
-        If Not selSTOrows.StorageOutRows.OrderInRows.OrderInHeader.QualityOption Is Nothing Then
+        If Not selSTOrows.StorageOutRows.OrderInRows Is Nothing AndAlso Not selSTOrows.StorageOutRows.OrderInRows.OrderInHeader.QualityOption Is Nothing Then
             dnOutVie.QualityOption = os.GetObject(selSTOrows.StorageOutRows.OrderInRows.OrderInHeader.QualityOption)
-        Else
+        ElseIf Not selSTOrows.StorageOutRows.StorageOutHeader.Customers Is Nothing Then
             dnOutVie.QualityOption = os.GetObject(selSTOrows.StorageOutRows.StorageOutHeader.Customers.QualityOption)
         End If
-        If Not selSTOrows.StorageOutRows.OrderInRows.OrderInHeader.Customers.Address2 Is Nothing Then
+        If Not selSTOrows.StorageOutRows.OrderInRows Is Nothing AndAlso Not selSTOrows.StorageOutRows.OrderInRows.OrderInHeader.Customers.Address2 Is Nothing Then
             dnOutVie.TransportAddress = os.GetObject(selSTOrows.StorageOutRows.OrderInRows.OrderInHeader.Customers.Address2)
         End If
 

@@ -318,17 +318,28 @@ Public Class StorageChainTests
         window.SetView(outRows)
         outRows.SetSelection(outRows.CollectionSource.List.Cast(Of StorageOutRows)().Where(Function(r) r.OrderInRows.Oid = row.Oid).ToList())
         Run(Of StorageTransactionsOutVC)(window, outRows, "aSOFinList_Order")
-        Dim stored = Navigated(app, "StorageOutRowsInRows_ListView_DeliveryNote_OrderIn")
+        DeliveredFromList(app, window, "StorageOutRowsInRows_ListView_DeliveryNote_OrderIn", Function(r) r.StorageOutRows.OrderInRows.Oid = row.Oid, 3, noteType, Sub(p) Return)
+        Return row
+    End Function
+
+    ''' <summary>
+    ''' In the navigation's list of storage lines, the quantity is typed to deliver on the line picked
+    ''' and the delivery note of the type made (aCreate_DeliveryNoteOutFromStorageORIR); fill sets the
+    ''' popup's other choices.
+    ''' </summary>
+    Private Shared Function DeliveredFromList(ByVal app As XafApplication, ByVal window As Window, ByVal id As String, ByVal pick As Func(Of StorageOutRowsInRows, Boolean), ByVal qtt As Double, ByVal noteType As DeliveryNoteOutType, ByVal fill As Action(Of DeliveryNoteOutfromStorageOutrowsInRowsPopup)) As StorageOutRowsInRows
+        Dim stored = Navigated(app, id)
         window.SetView(stored)
-        Dim line = stored.CollectionSource.List.Cast(Of StorageOutRowsInRows)().Single(Function(r) r.StorageOutRows.OrderInRows.Oid = row.Oid)
-        line.QTT_Will = 3
+        Dim line = stored.CollectionSource.List.Cast(Of StorageOutRowsInRows)().Single(pick)
+        line.QTT_Will = qtt
         stored.SetSelection({line})
         SalesChainTests.Press(Of DeliveryNoteOutVC)(window, "aCreate_DeliveryNoteOutFromStorageORIR", Sub(v)
                                                                                                       Dim popup = CType(v.CurrentObject, DeliveryNoteOutfromStorageOutrowsInRowsPopup)
                                                                                                       popup.DeliveryNoteOutType = v.ObjectSpace.GetObject(noteType)
                                                                                                       popup.CurrencyName = v.ObjectSpace.FindObject(Of CurrencyName)(CriteriaOperator.Parse("ShortName='HUF'"))
+                                                                                                      fill(popup)
                                                                                                   End Sub)
-        Return row
+        Return line
     End Function
 
     <Fact>
@@ -343,6 +354,53 @@ Public Class StorageChainTests
                 Assert.Equal(3.0, delivered.StorageOutRowsInRows.StorageOutRows.QTT_To_DeliveryOut)
                 Assert.False(delivered.DeliveryNoteOutHeader.IsEditable)
                 Assert.Equal(3.0, check.GetObjectByKey(Of OrderInRows)(row.Oid).QTT_DeliveryNoted)
+            End Using
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' 4 of the stocked storage's first product transferred to a second storage (typed and finalized);
+    ''' in the list of transferred storage lines they are typed to deliver and the delivery note made
+    ''' with the customer, shipment, quality and address picked in its popup.
+    ''' </summary>
+    <Fact>
+    Public Sub DeliveryNoteChain_TransferredStorageLineTypedToDeliverBecomesAFinalNote()
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Previews(window)
+            Dim products As New List(Of Products), others As New List(Of Products)
+            Dim storage = StockedStorage(app, window, products)
+            Dim other = StockedStorage(app, window, others)
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim out = os.CreateObject(Of StorageOutHeader)()
+            out.Storage = os.GetObject(storage)
+            out.StorageTo = os.GetObject(other)
+            out.CustomersFrom = out.Storage.CustomersFrom
+            out.StorageMoveType = MoveType(os, out.Storage, eMoveType.InventoryTransfer)
+            Dim noteType = os.CreateObject(Of DeliveryNoteOutType)()
+            noteType.NumberGenerator = Generator(os, "DN" & storage.ShortName)
+            Dim customer = os.CreateObject(Of Customers)()
+            customer.FullName = storage.ShortName
+            Dim shipment = os.CreateObject(Of ShipmentOption)(), quality = os.CreateObject(Of QualityOption)()
+            Dim address = os.CreateObject(Of DevExpress.Persistent.BaseImpl.Address)()
+            os.CommitChanges()
+            Dim view = app.CreateDetailView(os, out)
+            out.row_OutMode = eOutMode.eProducts
+            out.row_StorageComputed = os.FindObject(Of StorageComputed)(CriteriaOperator.Parse("Storage.Oid=? and Products.Oid=?", storage.Oid, products(0).Oid))
+            out.row_QTT_Will = 4
+            Run(Of StorageTransactionsOutVC)(window, view, "aToTable_StorageOut")
+            Run(Of StorageTransactionsOutVC)(window, view, "aFinalize_StorageOut")
+            Dim line = DeliveredFromList(app, window, "StorageOutRowsInRows_ListView_DeliveryNote_Transfer", Function(r) r.StorageOutRows.StorageOutHeader.Oid = out.Oid, 4, noteType,
+                Sub(p)
+                    p.Customers = p.Session.GetObjectByKey(Of Customers)(customer.Oid)
+                    p.ShipmentOption = p.Session.GetObjectByKey(Of ShipmentOption)(shipment.Oid)
+                    p.QualityOption = p.Session.GetObjectByKey(Of QualityOption)(quality.Oid)
+                    p.TransportAddress = p.Session.GetObjectByKey(Of DevExpress.Persistent.BaseImpl.Address)(address.Oid)
+                End Sub)
+            Assert.Empty(dialogs.Messages)
+            Using check = TestDatabase.NewObjectSpace(app)
+                Dim delivered = check.FindObject(Of DeliveryNoteOutRows)(CriteriaOperator.Parse("StorageOutRowsInRows.Oid=?", line.Oid))
+                Assert.Equal({4.0, 4.0}, {delivered.QTT, delivered.StorageOutRowsInRows.QTT_To_DeliveryOut})
+                Assert.Equal(customer.Oid, delivered.DeliveryNoteOutHeader.Customers.Oid)
             End Using
         End Using
     End Sub
