@@ -746,11 +746,11 @@ Partial Public Class FixedassetsCardVC
                     ' loop, which the collect-from-here-on logic needs.
                     _FixedAssetsCard.FixedAssetsCardPlanRows.Sorting.Add(New DevExpress.Xpo.SortProperty("RowIndex", DevExpress.Xpo.DB.SortingDirection.Ascending))
                     For Each _FixedAssetsCardPlanRows As FixedAssetsCardPlanRows In _FixedAssetsCard.FixedAssetsCardPlanRows
-                        ' Only a row spanning the whole period matches. The first generated row
-                        ' starts on the activation date, so it matches only when activation falls
-                        ' on the period's first day. If nothing matches, _RowIndex stays 0 and no
-                        ' row is collected.
-                        If _FixedAssetsCardPlanRows.DateFrom = _DateFrom And _FixedAssetsCardPlanRows.DateTo = _DateTo Then
+                        ' The row that ends at the period's end and starts within it matches, so
+                        ' the activation period's row, which starts on the activation date, is
+                        ' found too. If nothing matches, _RowIndex stays 0 and no row is
+                        ' collected.
+                        If _FixedAssetsCardPlanRows.DateFrom >= _DateFrom And _FixedAssetsCardPlanRows.DateTo = _DateTo Then
                             ' _RowIndex becomes the index of the row before the matching one,
                             ' which is the last row kept. Once it is nonzero, this row and every
                             ' later row go into ACollection for deletion.
@@ -772,10 +772,11 @@ Partial Public Class FixedassetsCardVC
                     Dim _FixedAssetsCardPlanRows_2 As New FixedAssetsCardPlanRows(_ocur.Session)
 
                     With _FixedAssetsCardPlanRows_2
-                        ' The partial row continues the day after the last kept row and ends the
-                        ' day before the execution date, so the execution day itself is outside
-                        ' it.
-                        .DateFrom = _FixedAssetsCardPlanRows_1.DateTo.AddDays(1)
+                        ' The partial row starts where the matching row started (after the
+                        ' activation row, that is the activation date, not the day after it) and
+                        ' ends the day before the execution date, so the execution day itself is
+                        ' outside it.
+                        .DateFrom = CType(ACollection(0), FixedAssetsCardPlanRows).DateFrom
                         .DateTo = _FixedAssetsTerminatePopup.DateExecution.AddDays(-1)
                         ' Both counts use DateDiff without +1, so each is one less than the
                         ' inclusive count. Example: a row from the 1st to the 10th of a 30-day
@@ -853,7 +854,7 @@ Partial Public Class FixedassetsCardVC
                     Dim _DateFrom As Date
                     Dim _DateTo As Date
                     ' Finds the calendar quarter that contains the execution date. The matching
-                    ' plan row has to span exactly that quarter.
+                    ' plan row has to end at that quarter's end and start within it.
                     If _FixedAssetsTerminatePopup.DateExecution >= New Date(_FixedAssetsTerminatePopup.DateExecution.Year, 1, 1) And _FixedAssetsTerminatePopup.DateExecution <= New Date(_FixedAssetsTerminatePopup.DateExecution.Year, 3, 31) Then
                         _DateFrom = New Date(_FixedAssetsTerminatePopup.DateExecution.Year, 1, 1)
                         _DateTo = New Date(_FixedAssetsTerminatePopup.DateExecution.Year, 3, 31)
@@ -875,7 +876,7 @@ Partial Public Class FixedassetsCardVC
                     Dim _RowIndex As Integer = 0
                     _FixedAssetsCard.FixedAssetsCardPlanRows.Sorting.Add(New DevExpress.Xpo.SortProperty("RowIndex", DevExpress.Xpo.DB.SortingDirection.Ascending))
                     For Each _FixedAssetsCardPlanRows As FixedAssetsCardPlanRows In _FixedAssetsCard.FixedAssetsCardPlanRows
-                        If _FixedAssetsCardPlanRows.DateFrom = _DateFrom And _FixedAssetsCardPlanRows.DateTo = _DateTo Then
+                        If _FixedAssetsCardPlanRows.DateFrom >= _DateFrom And _FixedAssetsCardPlanRows.DateTo = _DateTo Then
                             _RowIndex = _FixedAssetsCardPlanRows.RowIndex - 1
                         End If
                         If _RowIndex <> 0 Then
@@ -893,7 +894,7 @@ Partial Public Class FixedassetsCardVC
                     Dim _FixedAssetsCardPlanRows_2 As New FixedAssetsCardPlanRows(_ocur.Session)
 
                     With _FixedAssetsCardPlanRows_2
-                        .DateFrom = _FixedAssetsCardPlanRows_1.DateTo.AddDays(1)
+                        .DateFrom = CType(ACollection(0), FixedAssetsCardPlanRows).DateFrom
                         .DateTo = _FixedAssetsTerminatePopup.DateExecution.AddDays(-1)
                         ' Here _MonthDays is the quarter length minus one, counted from the
                         ' partial row's start.
@@ -966,7 +967,7 @@ Partial Public Class FixedassetsCardVC
                     Dim _RowIndex As Integer = 0
                     _FixedAssetsCard.FixedAssetsCardPlanRows.Sorting.Add(New DevExpress.Xpo.SortProperty("RowIndex", DevExpress.Xpo.DB.SortingDirection.Ascending))
                     For Each _FixedAssetsCardPlanRows As FixedAssetsCardPlanRows In _FixedAssetsCard.FixedAssetsCardPlanRows
-                        If _FixedAssetsCardPlanRows.DateFrom = _DateFrom And _FixedAssetsCardPlanRows.DateTo = _DateTo Then
+                        If _FixedAssetsCardPlanRows.DateFrom >= _DateFrom And _FixedAssetsCardPlanRows.DateTo = _DateTo Then
                             _RowIndex = _FixedAssetsCardPlanRows.RowIndex - 1
                         End If
                         If _RowIndex <> 0 Then
@@ -983,7 +984,7 @@ Partial Public Class FixedassetsCardVC
                     Dim _FixedAssetsCardPlanRows_2 As New FixedAssetsCardPlanRows(_ocur.Session)
 
                     With _FixedAssetsCardPlanRows_2
-                        .DateFrom = _FixedAssetsCardPlanRows_1.DateTo.AddDays(1)
+                        .DateFrom = CType(ACollection(0), FixedAssetsCardPlanRows).DateFrom
                         .DateTo = _FixedAssetsTerminatePopup.DateExecution.AddDays(-1)
                         ' This is the year length minus one, 364 or 365, which matches the
                         ' DateDiff counts without +1 below.

@@ -304,6 +304,19 @@ Public Class HrProjectChainTests
         Return cards
     End Function
 
+    ''' <summary>Activates the card on its detail view and, given a day, terminates it on that day; returns the view's controller.</summary>
+    Private Shared Function ActivatedCard(ByVal app As DevExpress.ExpressApp.XafApplication, ByVal os As XPObjectSpace, ByVal card As FixedAssetsCard, Optional ByVal terminated As Date? = Nothing) As FixedassetsCardVC
+        Dim vc = Show(app, app.CreateDetailView(os, card)).GetController(Of FixedassetsCardVC)()
+        CType(vc.Actions("aFixedAssetsCard_Activate"), SimpleAction).DoExecute()
+        If terminated.HasValue Then RunPopup(vc.Actions("aFixedAssetsCard_Terminate"), Sub(v) CType(v.CurrentObject, FixedAssetsTerminatePopup).DateExecution = terminated.Value)
+        Return vc
+    End Function
+
+    ''' <summary>The card's plan rows in RowIndex order.</summary>
+    Private Shared Function PlanRows(ByVal os As XPObjectSpace, ByVal card As FixedAssetsCard) As List(Of FixedAssetsCardPlanRows)
+        Return os.GetObjects(Of FixedAssetsCardPlanRows)(CriteriaOperator.Parse("FixedAssetsCard.Oid=?", card.Oid)).OrderBy(Function(r) r.RowIndex).ToList()
+    End Function
+
     <Fact>
     Public Sub FixedAssetsQueryGivesEachActiveCardsBalanceAtTheClosingDay()
         Dim name As String = NewName()
@@ -346,6 +359,25 @@ Public Class HrProjectChainTests
             ' 15 of April's 30 days of the monthly 12,000, then whole months
             Assert.Equal({6000.0, 12000.0}, plan.Skip(1).Take(2).Select(Function(r) r.DecrepationHUFACC))
             Assert.Equal(New Date(Today.Year - 1, 4, 30), plan(1).DateTo)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AssetActivatedMidMonthIsTerminatedInThatMonth()
+        Dim name As String = NewName()
+        Using app = TestDatabase.UpdatedApplication()
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim card = NewCards(os, name, New Date(Today.Year - 1, 4, 16), 1200000.0).Single()
+            os.CommitChanges()
+            ActivatedCard(app, os, card, New Date(Today.Year - 1, 4, 26))
+            Using check = TestDatabase.NewObjectSpace(app)
+                Dim plan = PlanRows(check, card)
+                ' the activation row, April up to the day before, the terminate row; the later months are gone
+                Assert.Equal({"eActivated", "eNormal", "eTerminate"}, plan.Select(Function(r) r.FixedAssetsCardPlanRowsType.ToString()))
+                Assert.Equal({New Date(Today.Year - 1, 4, 16), New Date(Today.Year - 1, 4, 25)}, {plan(1).DateFrom, plan(1).DateTo})
+                Assert.Equal(1200000.0, plan(2).BruttoHUFTerminal)
+                Assert.True(check.GetObjectByKey(Of FixedAssetsCard)(card.Oid).IsTerminal)
+            End Using
         End Using
     End Sub
 
