@@ -722,10 +722,10 @@ Partial Public Class FixedassetsCardVC
     End Sub
 
     ''' <summary>
-    ''' Ends the plan at the popup's execution date. It finds the row for the period containing that
-    ''' date and deletes it and all later rows. In their place it adds a partial row up to the day
-    ''' before the execution date and a terminate row holding the residual values. With no popup
-    ''' object nothing is built, and only an empty delete list is committed.
+    ''' Ends the plan at the popup's execution date. It finds the row for the period containing the
+    ''' day before that date, the last day held, and deletes it and all later rows. In their place
+    ''' it adds a partial row up to that day and a terminate row holding the residual values. With
+    ''' no popup object nothing is built, and only an empty delete list is committed.
     ''' </summary>
     Private Sub Terminate_FixedAssets(ByVal _ocur As XPObjectSpace,
                                       ByVal _FixedAssetsCard As FixedAssetsCard,
@@ -736,8 +736,8 @@ Partial Public Class FixedassetsCardVC
             Select Case _FixedAssetsCard.DCPAccounting.FixedAssetsPeriod
                 Case eFixedAssetsPeriod.eMonth
                     '' HAVI amortizáció
-                    Dim _DateFrom As Date = New Date(_FixedAssetsTerminatePopup.DateExecution.Year, _FixedAssetsTerminatePopup.DateExecution.Month, 1)
-                    Dim _DateTo As Date = New Date(_FixedAssetsTerminatePopup.DateExecution.Year, _FixedAssetsTerminatePopup.DateExecution.Month, 1)
+                    Dim _DateFrom As Date = New Date(_FixedAssetsTerminatePopup.DateExecution.AddDays(-1).Year, _FixedAssetsTerminatePopup.DateExecution.AddDays(-1).Month, 1)
+                    Dim _DateTo As Date = New Date(_FixedAssetsTerminatePopup.DateExecution.AddDays(-1).Year, _FixedAssetsTerminatePopup.DateExecution.AddDays(-1).Month, 1)
                     _DateTo = _DateTo.AddMonths(1)
                     _DateTo = _DateTo.AddDays(-1)
 
@@ -778,13 +778,12 @@ Partial Public Class FixedassetsCardVC
                         ' outside it.
                         .DateFrom = CType(ACollection(0), FixedAssetsCardPlanRows).DateFrom
                         .DateTo = _FixedAssetsTerminatePopup.DateExecution.AddDays(-1)
-                        ' Both counts use DateDiff without +1, so each is one less than the
-                        ' inclusive count. Example: a row from the 1st to the 10th of a 30-day
-                        ' month gives DayCount 9 and _MonthDays 29, so the charge is 20,000 * 9 /
-                        ' 29 = 6,207.
-                        Dim _MonthDays As Long = DateDiff(DateInterval.Day, .DateFrom, .DateFrom.AddMonths(1).AddDays(-1))
-                        .DayCountACC = DateDiff(DateInterval.Day, .DateFrom, .DateTo)
-                        .DayCountTAX = DateDiff(DateInterval.Day, .DateFrom, .DateTo)
+                        ' Both counts include the first and the last day. Example: a row from
+                        ' the 1st to the 10th of a 30-day month gives DayCount 10 and _MonthDays
+                        ' 30, so the charge is 20,000 * 10 / 30 = 6,667.
+                        Dim _MonthDays As Long = DateDiff(DateInterval.Day, .DateFrom, .DateFrom.AddMonths(1).AddDays(-1)) + 1
+                        .DayCountACC = DateDiff(DateInterval.Day, .DateFrom, .DateTo) + 1
+                        .DayCountTAX = DateDiff(DateInterval.Day, .DateFrom, .DateTo) + 1
 
                         .DecrepationHUFACC = Math.Round(_DecrepationHUFACC * .DayCountACC / _MonthDays, 0, MidpointRounding.AwayFromZero)
                         .DecrepationHUFTAX = Math.Round(_DecrepationHUFTAX * .DayCountTAX / _MonthDays, 0, MidpointRounding.AwayFromZero)
@@ -853,24 +852,25 @@ Partial Public Class FixedassetsCardVC
                     '' NEGYEDÉVES amortizáció
                     Dim _DateFrom As Date
                     Dim _DateTo As Date
-                    ' Finds the calendar quarter that contains the execution date. The matching
-                    ' plan row has to end at that quarter's end and start within it.
-                    If _FixedAssetsTerminatePopup.DateExecution >= New Date(_FixedAssetsTerminatePopup.DateExecution.Year, 1, 1) And _FixedAssetsTerminatePopup.DateExecution <= New Date(_FixedAssetsTerminatePopup.DateExecution.Year, 3, 31) Then
-                        _DateFrom = New Date(_FixedAssetsTerminatePopup.DateExecution.Year, 1, 1)
-                        _DateTo = New Date(_FixedAssetsTerminatePopup.DateExecution.Year, 3, 31)
+                    ' Finds the calendar quarter that contains the day before the execution
+                    ' date, the last day held. The matching plan row has to end at that
+                    ' quarter's end and start within it.
+                    If _FixedAssetsTerminatePopup.DateExecution.AddDays(-1) >= New Date(_FixedAssetsTerminatePopup.DateExecution.AddDays(-1).Year, 1, 1) And _FixedAssetsTerminatePopup.DateExecution.AddDays(-1) <= New Date(_FixedAssetsTerminatePopup.DateExecution.AddDays(-1).Year, 3, 31) Then
+                        _DateFrom = New Date(_FixedAssetsTerminatePopup.DateExecution.AddDays(-1).Year, 1, 1)
+                        _DateTo = New Date(_FixedAssetsTerminatePopup.DateExecution.AddDays(-1).Year, 3, 31)
                     End If
-                    If _FixedAssetsTerminatePopup.DateExecution >= New Date(_FixedAssetsTerminatePopup.DateExecution.Year, 4, 1) And _FixedAssetsTerminatePopup.DateExecution <= New Date(_FixedAssetsTerminatePopup.DateExecution.Year, 6, 30) Then
-                        _DateFrom = New Date(_FixedAssetsTerminatePopup.DateExecution.Year, 4, 1)
-                        _DateTo = New Date(_FixedAssetsTerminatePopup.DateExecution.Year, 6, 30)
+                    If _FixedAssetsTerminatePopup.DateExecution.AddDays(-1) >= New Date(_FixedAssetsTerminatePopup.DateExecution.AddDays(-1).Year, 4, 1) And _FixedAssetsTerminatePopup.DateExecution.AddDays(-1) <= New Date(_FixedAssetsTerminatePopup.DateExecution.AddDays(-1).Year, 6, 30) Then
+                        _DateFrom = New Date(_FixedAssetsTerminatePopup.DateExecution.AddDays(-1).Year, 4, 1)
+                        _DateTo = New Date(_FixedAssetsTerminatePopup.DateExecution.AddDays(-1).Year, 6, 30)
                     End If
 
-                    If _FixedAssetsTerminatePopup.DateExecution >= New Date(_FixedAssetsTerminatePopup.DateExecution.Year, 7, 1) And _FixedAssetsTerminatePopup.DateExecution <= New Date(_FixedAssetsTerminatePopup.DateExecution.Year, 9, 30) Then
-                        _DateFrom = New Date(_FixedAssetsTerminatePopup.DateExecution.Year, 7, 1)
-                        _DateTo = New Date(_FixedAssetsTerminatePopup.DateExecution.Year, 9, 30)
+                    If _FixedAssetsTerminatePopup.DateExecution.AddDays(-1) >= New Date(_FixedAssetsTerminatePopup.DateExecution.AddDays(-1).Year, 7, 1) And _FixedAssetsTerminatePopup.DateExecution.AddDays(-1) <= New Date(_FixedAssetsTerminatePopup.DateExecution.AddDays(-1).Year, 9, 30) Then
+                        _DateFrom = New Date(_FixedAssetsTerminatePopup.DateExecution.AddDays(-1).Year, 7, 1)
+                        _DateTo = New Date(_FixedAssetsTerminatePopup.DateExecution.AddDays(-1).Year, 9, 30)
                     End If
-                    If _FixedAssetsTerminatePopup.DateExecution >= New Date(_FixedAssetsTerminatePopup.DateExecution.Year, 10, 1) And _FixedAssetsTerminatePopup.DateExecution <= New Date(_FixedAssetsTerminatePopup.DateExecution.Year, 12, 31) Then
-                        _DateFrom = New Date(_FixedAssetsTerminatePopup.DateExecution.Year, 10, 1)
-                        _DateTo = New Date(_FixedAssetsTerminatePopup.DateExecution.Year, 12, 31)
+                    If _FixedAssetsTerminatePopup.DateExecution.AddDays(-1) >= New Date(_FixedAssetsTerminatePopup.DateExecution.AddDays(-1).Year, 10, 1) And _FixedAssetsTerminatePopup.DateExecution.AddDays(-1) <= New Date(_FixedAssetsTerminatePopup.DateExecution.AddDays(-1).Year, 12, 31) Then
+                        _DateFrom = New Date(_FixedAssetsTerminatePopup.DateExecution.AddDays(-1).Year, 10, 1)
+                        _DateTo = New Date(_FixedAssetsTerminatePopup.DateExecution.AddDays(-1).Year, 12, 31)
                     End If
 
                     Dim _RowIndex As Integer = 0
@@ -896,11 +896,11 @@ Partial Public Class FixedassetsCardVC
                     With _FixedAssetsCardPlanRows_2
                         .DateFrom = CType(ACollection(0), FixedAssetsCardPlanRows).DateFrom
                         .DateTo = _FixedAssetsTerminatePopup.DateExecution.AddDays(-1)
-                        ' Here _MonthDays is the quarter length minus one, counted from the
-                        ' partial row's start.
-                        Dim _MonthDays As Long = DateDiff(DateInterval.Day, .DateFrom, .DateFrom.AddMonths(3).AddDays(-1))
-                        .DayCountACC = DateDiff(DateInterval.Day, .DateFrom, .DateTo)
-                        .DayCountTAX = DateDiff(DateInterval.Day, .DateFrom, .DateTo)
+                        ' Here _MonthDays is the quarter length, counted from the partial row's
+                        ' start.
+                        Dim _MonthDays As Long = DateDiff(DateInterval.Day, .DateFrom, .DateFrom.AddMonths(3).AddDays(-1)) + 1
+                        .DayCountACC = DateDiff(DateInterval.Day, .DateFrom, .DateTo) + 1
+                        .DayCountTAX = DateDiff(DateInterval.Day, .DateFrom, .DateTo) + 1
 
                         .DecrepationHUFACC = Math.Round(_DecrepationHUFACC * .DayCountACC / _MonthDays, 0, MidpointRounding.AwayFromZero)
                         .DecrepationHUFTAX = Math.Round(_DecrepationHUFTAX * .DayCountTAX / _MonthDays, 0, MidpointRounding.AwayFromZero)
@@ -961,8 +961,8 @@ Partial Public Class FixedassetsCardVC
                     End With
                 Case eFixedAssetsPeriod.eYear
                     '' ÉVES amortizáció
-                    Dim _DateFrom As Date = New Date(_FixedAssetsTerminatePopup.DateExecution.Year, 1, 1)
-                    Dim _DateTo As Date = New Date(_FixedAssetsTerminatePopup.DateExecution.Year, 12, 31)
+                    Dim _DateFrom As Date = New Date(_FixedAssetsTerminatePopup.DateExecution.AddDays(-1).Year, 1, 1)
+                    Dim _DateTo As Date = New Date(_FixedAssetsTerminatePopup.DateExecution.AddDays(-1).Year, 12, 31)
 
                     Dim _RowIndex As Integer = 0
                     _FixedAssetsCard.FixedAssetsCardPlanRows.Sorting.Add(New DevExpress.Xpo.SortProperty("RowIndex", DevExpress.Xpo.DB.SortingDirection.Ascending))
@@ -986,11 +986,11 @@ Partial Public Class FixedassetsCardVC
                     With _FixedAssetsCardPlanRows_2
                         .DateFrom = CType(ACollection(0), FixedAssetsCardPlanRows).DateFrom
                         .DateTo = _FixedAssetsTerminatePopup.DateExecution.AddDays(-1)
-                        ' This is the year length minus one, 364 or 365, which matches the
-                        ' DateDiff counts without +1 below.
-                        Dim _MonthDays As Long = DateDiff(DateInterval.Day, New Date(.DateFrom.Year, 1, 1), New Date(.DateFrom.Year, 12, 31))
-                        .DayCountACC = DateDiff(DateInterval.Day, .DateFrom, .DateTo)
-                        .DayCountTAX = DateDiff(DateInterval.Day, .DateFrom, .DateTo)
+                        ' This is the year length, 365 or 366, counted like the day counts
+                        ' below with both ends included.
+                        Dim _MonthDays As Long = DateDiff(DateInterval.Day, New Date(.DateFrom.Year, 1, 1), New Date(.DateFrom.Year, 12, 31)) + 1
+                        .DayCountACC = DateDiff(DateInterval.Day, .DateFrom, .DateTo) + 1
+                        .DayCountTAX = DateDiff(DateInterval.Day, .DateFrom, .DateTo) + 1
 
                         .DecrepationHUFACC = Math.Round(_DecrepationHUFACC * .DayCountACC / _MonthDays, 0, MidpointRounding.AwayFromZero)
                         .DecrepationHUFTAX = Math.Round(_DecrepationHUFTAX * .DayCountTAX / _MonthDays, 0, MidpointRounding.AwayFromZero)
@@ -1128,7 +1128,7 @@ Partial Public Class FixedassetsCardVC
                 Loop Until _DateTo < _BegDate
 
                 ' Adding back the partial row's charge restores the balance it started from.
-                ' Example: a partial charge of 6,207 and netto 493,793 give 500,000.
+                ' Example: a partial charge of 6,667 and netto 493,333 give 500,000.
                 Dim _BallanceNettoHUFACC As Double = _FixedAssetsCardPlanRows_1.NettoHUFBallanceACC + _FixedAssetsCardPlanRows_1.DecrepationHUFACC
                 Dim _BallanceNettoHUFTAX As Double = _FixedAssetsCardPlanRows_1.NettoHUFBallanceTAX + _FixedAssetsCardPlanRows_1.DecrepationHUFTAX
                 Dim _BallanceBruttoHUF As Double = _FixedAssetsCardPlanRows_1.BruttoHUFBallance

@@ -382,6 +382,24 @@ Public Class HrProjectChainTests
     End Sub
 
     <Fact>
+    Public Sub AssetTerminatedMidMonthIsChargedTheDaysHeldOfThatMonth()
+        Dim name As String = NewName()
+        Using app = TestDatabase.UpdatedApplication()
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim cards = NewCards(os, name, New Date(Today.Year - 1, 4, 1), 1200000.0, 1200000.0, 1200000.0)
+            os.CommitChanges()
+            Dim terminals As New List(Of Double)
+            For Each day In {26, 2, 1}
+                Dim card = cards(terminals.Count)
+                ActivatedCard(app, os, card, New Date(Today.Year - 1, 6, day))
+                terminals.Add(PlanRows(os, card).Last().NettoHUFTerminalACC)
+            Next
+            ' April and May at 12,000 each, then June up to the day before: 25 of 30 days, 1 day, none
+            Assert.Equal({1166000.0, 1175600.0, 1176000.0}, terminals)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub YearOpenedAddsAYearlyRowOfTheRateOfTheGrossValue()
         Dim name As String = NewName()
         Using app = TestDatabase.UpdatedApplication()
