@@ -1135,7 +1135,9 @@ Partial Public Class FixedassetsCardVC
                 For i As Integer = 0 To _ACollection_NEW.Count - 1
                     Dim _FixedAssetsCardPlanRows As FixedAssetsCardPlanRows = TryCast(_ACollection_NEW(i), FixedAssetsCardPlanRows)
                     With _FixedAssetsCardPlanRows
-                        Dim _YearDayCount As Long = DateDiff(DateInterval.Day, .DateFrom, .DateTo) + 1
+                        ' As in activation, the divisor is the length of the row's calendar
+                        ' month, so a first row from a mid-month start is prorated.
+                        Dim _YearDayCount As Long = DateDiff(DateInterval.Day, New Date(.DateFrom.Year, .DateFrom.Month, 1), .DateTo) + 1
                         .DecrepationHUFACC = Math.Round(_DecrepationHUFACC * .DayCountACC / _YearDayCount, 0, MidpointRounding.AwayFromZero)
                         .DecrepationHUFTAX = Math.Round(_DecrepationHUFTAX * .DayCountTAX / _YearDayCount, 0, MidpointRounding.AwayFromZero)
                         .DayDecrepationACC = Math.Round(.DecrepationHUFACC / .DayCountACC, 2, MidpointRounding.AwayFromZero)
@@ -1201,12 +1203,12 @@ Partial Public Class FixedassetsCardVC
                 Dim _DateTo As DateTime = New Date(Now.Year, 12, 31)
                 Dim _RowIndex As Long = _FixedAssetsCardPlanRows_1.RowIndex
 
-                Dim _BegDate As Date = New Date(_DateFrom.Year, _DateFrom.Month, 1)
+                Dim _BegDate As Date = New Date(_DateFrom.Year, ((_DateFrom.Month - 1) \ 3) * 3 + 1, 1)
                 Dim _newdtfrom As Date = _DateFrom
 
-                ' The first new row ends three months after the start of the partial row's month.
-                ' That is a quarter end only when the partial row began in a quarter's first
-                ' month.
+                ' _BegDate is the first day of the partial row's calendar quarter, so the first
+                ' new row ends at that quarter's end, as in activation, even when the partial row
+                ' began in the quarter's second or third month.
                 Dim _EndDate As Date = New Date(_BegDate.Year, _BegDate.Month, 1)
                 _EndDate = _EndDate.AddMonths(3)
                 _EndDate = _EndDate.AddDays(-1)

@@ -400,6 +400,26 @@ Public Class HrProjectChainTests
     End Sub
 
     <Fact>
+    Public Sub AssetTerminatedInItsMidPeriodActivationPeriodIsRebuiltAsActivatedWhenTheTerminateIsReversed()
+        Dim name As String = NewName()
+        Using app = TestDatabase.UpdatedApplication()
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim monthly = NewCards(os, name, New Date(Today.Year - 1, 5, 16), 1200000.0).Single()
+            Dim quarterly = NewCards(os, name, New Date(Today.Year - 1, 5, 16), 1200000.0).Single()
+            quarterly.DCPAccounting.FixedAssetsPeriod = eFixedAssetsPeriod.eQuarter
+            os.CommitChanges()
+            Dim rebuilt As New List(Of List(Of FixedAssetsCardPlanRows))
+            For Each card In {monthly, quarterly}
+                CType(ActivatedCard(app, os, card, New Date(Today.Year - 1, 5, 26)).Actions("aFixedAssetsCard_Terminate_Storno"), SimpleAction).DoExecute()
+                rebuilt.Add(PlanRows(os, card).Skip(1).Take(2).ToList())
+            Next
+            ' 16 of May's 31 days of the monthly 12,000, then June's; the quarters end with June and September
+            Assert.Equal({6194.0, 12000.0}, rebuilt(0).Select(Function(r) r.DecrepationHUFACC))
+            Assert.Equal({New Date(Today.Year - 1, 6, 30), New Date(Today.Year - 1, 9, 30)}, rebuilt(1).Select(Function(r) r.DateTo))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub YearOpenedAddsAYearlyRowOfTheRateOfTheGrossValue()
         Dim name As String = NewName()
         Using app = TestDatabase.UpdatedApplication()
