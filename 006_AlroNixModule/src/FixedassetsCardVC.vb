@@ -551,7 +551,10 @@ Partial Public Class FixedassetsCardVC
                     For i As Integer = 1 To _FixedAssetsCardPlanRowsCollection_NEW.Count - 1
                         Dim _FixedAssetsCardPlanRows As FixedAssetsCardPlanRows = TryCast(_FixedAssetsCardPlanRowsCollection_NEW(i), FixedAssetsCardPlanRows)
                         With _FixedAssetsCardPlanRows
-                            Dim _YearDayCount As Long = DateDiff(DateInterval.Day, .DateFrom, .DateTo) + 1
+                            ' The divisor is the length of the calendar quarter the row ends with, so
+                            ' a first row from a mid-quarter start is prorated, as monthly and yearly
+                            ' rows are.
+                            Dim _YearDayCount As Long = DateDiff(DateInterval.Day, .DateTo.AddDays(1).AddMonths(-3), .DateTo) + 1
                             .DecrepationHUFACC = Math.Round(_DecrepationHUFACC * .DayCountACC / _YearDayCount, 0, MidpointRounding.AwayFromZero)
                             .DecrepationHUFTAX = Math.Round(_DecrepationHUFTAX * .DayCountTAX / _YearDayCount, 0, MidpointRounding.AwayFromZero)
                             .DayDecrepationACC = Math.Round(.DecrepationHUFACC / .DayCountACC, 2, MidpointRounding.AwayFromZero)
@@ -1243,7 +1246,10 @@ Partial Public Class FixedassetsCardVC
                 For i As Integer = 0 To _ACollection_NEW.Count - 1
                     Dim _FixedAssetsCardPlanRows As FixedAssetsCardPlanRows = TryCast(_ACollection_NEW(i), FixedAssetsCardPlanRows)
                     With _FixedAssetsCardPlanRows
-                        Dim _YearDayCount As Long = DateDiff(DateInterval.Day, .DateFrom, .DateTo) + 1
+                        ' The divisor is the length of the calendar quarter the row ends with, so
+                        ' a first row from a mid-quarter start is prorated, as monthly and yearly
+                        ' rows are.
+                        Dim _YearDayCount As Long = DateDiff(DateInterval.Day, .DateTo.AddDays(1).AddMonths(-3), .DateTo) + 1
                         .DecrepationHUFACC = Math.Round(_DecrepationHUFACC * .DayCountACC / _YearDayCount, 0, MidpointRounding.AwayFromZero)
                         .DecrepationHUFTAX = Math.Round(_DecrepationHUFTAX * .DayCountTAX / _YearDayCount, 0, MidpointRounding.AwayFromZero)
                         .DayDecrepationACC = Math.Round(.DecrepationHUFACC / .DayCountACC, 2, MidpointRounding.AwayFromZero)

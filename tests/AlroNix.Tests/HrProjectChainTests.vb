@@ -420,6 +420,24 @@ Public Class HrProjectChainTests
     End Sub
 
     <Fact>
+    Public Sub AssetActivatedMidQuarterDepreciatesTheDaysLeftOfThatQuarter()
+        Dim name As String = NewName()
+        Using app = TestDatabase.UpdatedApplication()
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim card = NewCards(os, name, New Date(Today.Year - 1, 5, 16), 1200000.0).Single()
+            card.DCPAccounting.FixedAssetsPeriod = eFixedAssetsPeriod.eQuarter
+            os.CommitChanges()
+            Dim vc = ActivatedCard(app, os, card)
+            Dim firstCharges As New List(Of Double) From {PlanRows(os, card)(1).DecrepationHUFACC}
+            RunPopup(vc.Actions("aFixedAssetsCard_Terminate"), Sub(v) CType(v.CurrentObject, FixedAssetsTerminatePopup).DateExecution = New Date(Today.Year - 1, 5, 26))
+            CType(vc.Actions("aFixedAssetsCard_Terminate_Storno"), SimpleAction).DoExecute()
+            firstCharges.Add(PlanRows(os, card)(1).DecrepationHUFACC)
+            ' 46 of the second quarter's 91 days of the quarterly 36,000, when activated and when rebuilt
+            Assert.Equal({18198.0, 18198.0}, firstCharges)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub YearOpenedAddsAYearlyRowOfTheRateOfTheGrossValue()
         Dim name As String = NewName()
         Using app = TestDatabase.UpdatedApplication()
