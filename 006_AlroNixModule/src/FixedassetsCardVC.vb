@@ -1347,7 +1347,7 @@ Partial Public Class FixedassetsCardVC
                 For i As Integer = 0 To _ACollection_NEW.Count - 1
                     Dim _FixedAssetsCardPlanRows As FixedAssetsCardPlanRows = TryCast(_ACollection_NEW(i), FixedAssetsCardPlanRows)
                     With _FixedAssetsCardPlanRows
-                        Dim _YearDayCount As Long = DateDiff(DateInterval.Day, New Date(.DateFrom.Year, 1, 1), New Date(.DateFrom.Year, 12, 31))
+                        Dim _YearDayCount As Long = DateDiff(DateInterval.Day, New Date(.DateFrom.Year, 1, 1), New Date(.DateFrom.Year, 12, 31)) + 1
                         .DecrepationHUFACC = Math.Round(_DecrepationHUFACC * .DayCountACC / _YearDayCount, 0, MidpointRounding.AwayFromZero)
                         .DecrepationHUFTAX = Math.Round(_DecrepationHUFTAX * .DayCountTAX / _YearDayCount, 0, MidpointRounding.AwayFromZero)
                         .DayDecrepationACC = Math.Round(.DecrepationHUFACC / .DayCountACC, 2, MidpointRounding.AwayFromZero)

@@ -460,6 +460,21 @@ Public Class HrProjectChainTests
     End Sub
 
     <Fact>
+    Public Sub YearlyRowsRebuiltWhenATerminationIsReversedTakeTheYearlyRate()
+        Dim name As String = NewName()
+        Using app = TestDatabase.UpdatedApplication()
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim card = NewCards(os, name, New Date(Today.Year - 1, 1, 1), 50000000.0).Single()
+            card.DCPAccounting.DecrepationPercent = 2
+            card.DCPAccounting.FixedAssetsPeriod = eFixedAssetsPeriod.eYear
+            os.CommitChanges()
+            CType(ActivatedCard(app, os, card, New Date(Today.Year - 1, 7, 1)).Actions("aFixedAssetsCard_Terminate_Storno"), SimpleAction).DoExecute()
+            ' last year's and this year's rows again at 2 % of 50,000,000 a year
+            Assert.Equal({1000000.0, 1000000.0}, PlanRows(os, card).Skip(1).Select(Function(r) r.DecrepationHUFACC))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub TakingBackTwoAssetsOfOneCostHolderListsBothAndFreesBoth()
         Dim name As String = NewName()
         Using app = TestDatabase.UpdatedApplication()
