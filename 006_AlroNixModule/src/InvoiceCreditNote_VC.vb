@@ -423,7 +423,7 @@ Public Class InvoiceCreditNote_VC
                     Next
                     __ObjectSpace.CommitChanges()
                     'Storno Riport ---------------------------
-                    Dim RepData As ReportData = _objectSpace.FindObject(Of ReportData)(DevExpress.Data.Filtering.CriteriaOperator.Parse("Oid=?", _newStorageInHeader.Storage.ReportIn.Oid), True)
+                    Dim RepData As ReportData = If(_newStorageInHeader.Storage.ReportIn Is Nothing, Nothing, _objectSpace.FindObject(Of ReportData)(DevExpress.Data.Filtering.CriteriaOperator.Parse("Oid=?", _newStorageInHeader.Storage.ReportIn.Oid), True))
 
                     ' A preview is shown only when the storage has an incoming report.
                     If RepData Is Nothing Or _newStorageInHeader Is Nothing Then

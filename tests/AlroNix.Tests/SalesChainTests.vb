@@ -131,21 +131,29 @@ Public Class SalesChainTests
         End Using
     End Function
 
+    ''' <summary>The credit note of the invoice made by the invoice list's Create Credit Note, shown in a window, taking the goods back into the storage by a credit-note move, and saved; returns the window.</summary>
+    Friend Shared Function SavedCreditNote(ByVal app As XafApplication, ByVal invoice As InvoiceHeader, ByVal storage As Storage) As Window
+        Dim note = CType(Press(Of InvoiceVC)(Selected(app, "InvoiceHeader_ListView", invoice), "aCreateInvoiceCreditNote"), DetailView)
+        Dim window = app.CreateWindow(TemplateContext.View, Nothing, False)
+        window.SetView(note)
+        Dim header = CType(note.CurrentObject, InvoiceCreditNoteHeader)
+        header.Storage = note.ObjectSpace.GetObject(storage)
+        header.StorageMoveType = note.ObjectSpace.CreateObject(Of StorageMoveType)()
+        header.StorageMoveType.Storage = header.Storage
+        header.StorageMoveType.MoveType = eMoveType.CreditNote
+        header.DateExecution = Today
+        window.GetController(Of DevExpress.ExpressApp.SystemModule.ModificationsController)().SaveAction.DoExecute()
+        Return window
+    End Function
+
     <Fact>
     Public Sub CreditNoteChain_TwoRowsOfAFinalInvoiceComeBackNegativeIntoTheStockAndTheInvoiceIsFactored()
         Using app = LoggedOnApplication()
             Dim storage As Storage = Nothing
             Dim invoice = FinalInvoice(TestDatabase.NewObjectSpace(app), storage)
-            Dim note = CType(Press(Of InvoiceVC)(Selected(app, "InvoiceHeader_ListView", invoice), "aCreateInvoiceCreditNote"), DetailView)
-            Dim window = app.CreateWindow(TemplateContext.View, Nothing, False)
-            window.SetView(note)
+            Dim window = SavedCreditNote(app, invoice, storage)
+            Dim note = CType(window.View, DetailView)
             Dim header = CType(note.CurrentObject, InvoiceCreditNoteHeader)
-            header.Storage = note.ObjectSpace.GetObject(storage)
-            header.StorageMoveType = note.ObjectSpace.CreateObject(Of StorageMoveType)()
-            header.StorageMoveType.Storage = header.Storage
-            header.StorageMoveType.MoveType = eMoveType.CreditNote
-            header.DateExecution = Today
-            window.GetController(Of DevExpress.ExpressApp.SystemModule.ModificationsController)().SaveAction.DoExecute()
             Dim rows = CType(note.FindItem("InvoiceCreditNoteRows"), DevExpress.ExpressApp.Editors.ListPropertyEditor).ListView.Frame
             ' Giving back more than was sold is refused: nothing is added.
             Dim giveBack = Function(first As Double, second As Double) New Action(Of View)(
@@ -198,6 +206,33 @@ Public Class SalesChainTests
                 Assert.Equal(invoice.DocumentNumber, factored.InvoiceFactoringRows.InvoiceFactoringHeader.DocumentNumber)
             End Using
             Assert.All(dialogs.Messages, Sub(m) Assert.Contains(invoice.DocumentNumber, m))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub CreditNoteOfAStorageWithoutAnIncomingReportPreviewsItsCreditInvoiceAndClosesTheView()
+        Using app = LoggedOnApplication()
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim storage As Storage = Nothing
+            Dim invoice = FinalInvoice(os, storage)
+            storage.ReportIn = Nothing
+            invoice.InvoiceType.ReportData = New DevExpress.Persistent.BaseImpl.ReportData(os.Session) With {.Name = "Invoice " & invoice.DocumentNumber}
+            os.CommitChanges()
+            Dim window = SavedCreditNote(app, invoice, storage)
+            Dim note = CType(window.View, DetailView)
+            Press(Of InvoiceCreditNote_VC)(CType(note.FindItem("InvoiceCreditNoteRows"), DevExpress.ExpressApp.Editors.ListPropertyEditor).ListView.Frame, "aInvoiceCreditNoteHeader_AddRows",
+                Sub(v)
+                    For Each row As InvoiceRows In CType(v, DevExpress.ExpressApp.ListView).CollectionSource.List
+                        row.QTT_Will = 1
+                    Next
+                End Sub)
+            Dim previewed = Previews(window)
+            Dim closed As Boolean = False
+            AddHandler note.Closed, Sub(s, e) closed = True
+            Press(Of InvoiceCreditNote_VC)(window, "aInvoiceCreditNoteHeader_Finalize")
+            Assert.Empty(dialogs.Messages)
+            Assert.StartsWith("[InvoiceHeader.Oid]", previewed.Single())
+            Assert.True(closed)
         End Using
     End Sub
 
