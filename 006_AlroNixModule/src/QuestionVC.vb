@@ -680,7 +680,9 @@ Partial Public Class QuestionVC
                     End If
                 End If
             End If
-            Users_Filtered.Add(ob)
+            If send Then
+                Users_Filtered.Add(ob)
+            End If
         Next
         For Each od In Users_Filtered
             coll.Add(od)

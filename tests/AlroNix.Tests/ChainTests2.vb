@@ -562,6 +562,32 @@ Public Class ChainTests2
         End Using
     End Sub
     <Fact>
+    Public Sub SetUserResponsiblePopupListsOnlySupportersAndUsersOfSubcontractors()
+        Using app = LoggedOnApplication()
+            Dim name As String = NewName()
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim supporter = os.CreateObject(Of DevExpress.Persistent.BaseImpl.User)()
+            supporter.UserName = name & "S"
+            supporter.Roles.Add(If(os.FindObject(Of DevExpress.Persistent.BaseImpl.Role)(CriteriaOperator.Parse("Name='Supporter'")), New DevExpress.Persistent.BaseImpl.Role(os.Session) With {.Name = "Supporter"}))
+            Dim contact = os.CreateObject(Of Contacts)()
+            contact.User = os.CreateObject(Of DevExpress.Persistent.BaseImpl.User)()
+            contact.User.UserName = name & "C"
+            contact.Customers = os.CreateObject(Of Customers)()
+            os.CreateObject(Of Subcontractor)().Customers = contact.Customers
+            os.CreateObject(Of DevExpress.Persistent.BaseImpl.User)().UserName = name & "O"
+            Dim question = os.CreateObject(Of Question)()
+            question.Subject = name
+            os.CommitChanges()
+            Dim list = app.CreateListView(os, "Question_ListView", True)
+            Dim action = CType(Show(app, list).GetController(Of QuestionVC)().Actions("aSetUserResponsibleQuestion"), PopupWindowShowAction)
+            list.SetSelection({question})
+            Dim users = CType(action.GetPopupWindowParams().View, DevExpress.ExpressApp.ListView).CollectionSource.List.Cast(Of DevExpress.Persistent.BaseImpl.User)().Select(Function(u) u.UserName).ToList()
+            Assert.Contains(name & "S", users)
+            Assert.Contains(name & "C", users)
+            Assert.DoesNotContain(name & "O", users)
+        End Using
+    End Sub
+    <Fact>
     Public Sub SupportQuestionSelectedInTheQuestionListGetsItsAnswerFromCreateAnswer()
         Using app = LoggedOnApplication()
             Dim os = TestDatabase.NewObjectSpace(app)
