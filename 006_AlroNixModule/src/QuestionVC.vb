@@ -762,7 +762,7 @@ Partial Public Class QuestionVC
         objWorkSheet_Header.WorkDescriptionOther = objectWorkSheetPopup.WorkDescriptionOther
         objWorkSheet_Header.WorkTravelKm = objectWorkSheetPopup.WorkTravelKm
         osMain.CommitChanges()
-        Dim rData As ReportData = osMain.FindObject(Of ReportData)(CriteriaOperator.Parse("Oid=?", objWorkSheet_Header.WorkSheetType.ReportData.Oid), True)
+        Dim rData As ReportData = If(objWorkSheet_Header.WorkSheetType.ReportData Is Nothing, Nothing, osMain.FindObject(Of ReportData)(CriteriaOperator.Parse("Oid=?", objWorkSheet_Header.WorkSheetType.ReportData.Oid), True))
         If rData IsNot Nothing Then
             Dim report As DevExpress.ExpressApp.Reports.XafReport = CType(rData.LoadReport(osMain), DevExpress.ExpressApp.Reports.XafReport)
             Dim paramss = report.Parameters

@@ -113,6 +113,36 @@ Public Class SiteTests
               End Sub)
     End Sub
 
+    <Fact>
+    Public Sub SubcontractorOpensAWorkSheetFromAQuestionWhoseWorkSheetTypeHasNoReport()
+        Dim tag As String = Guid.NewGuid().ToString("N").Substring(0, 8)
+        Dim question, workPlace, sheetType, from As String
+        Using app = TestDatabase.LoggedOnApplication(), os = TestDatabase.NewObjectSpace(app)
+            Dim subcontractor As Subcontractor = Nothing
+            Dim asked = os.CreateObject(Of Question)()
+            asked.Subject = tag
+            asked.UserResponsible = NewSubcontractor(os, tag, subcontractor)
+            asked.Customers = os.CreateObject(Of Customers)()
+            Dim place = os.CreateObject(Of WorkPlace)()
+            place.ShortName = "Place " & tag
+            place.CustomersFrom = os.CreateObject(Of CustomersFrom)()
+            Dim type = os.CreateObject(Of WorkSheetType)()
+            os.CommitChanges()
+            question = asked.Oid.ToString()
+            workPlace = place.Oid.ToString()
+            sheetType = type.Oid.ToString()
+            from = place.CustomersFrom.Oid.ToString()
+        End Using
+        WebTests.Serve("004_part", "AlroNix.Contractor.Web.dll", 8089,
+              Sub(url)
+                  Dim cookies = LogOn(url, "sub" & tag)
+                  Page(url & "?do=nav&item=Question_ListView_Subcontractor", cookies)
+                  Assert.Contains("f_WorkPlace", Page(url, cookies, "do=action&id=aOpenWorkSheet_Subcontractor_Question&sel=" & question))
+                  Assert.DoesNotContain("class=""error""", Page(url, cookies, "do=popupok&f_WorkPlace=" & workPlace & "&f_WorkSheetType=" & sheetType & "&f_CustomersFrom=" & from & "&f_Description=" & tag))
+                  Assert.Equal(eWorkSheetState.eOpened, Sheet("Description = ?", tag).WorkSheetState)
+              End Sub)
+    End Sub
+
     ''' <summary>The key of the navigation popup's row of an item, listed for the user who opened the popup.</summary>
     Private Shared Function NavigationRow(ByVal user As String, ByVal item As String) As String
         Using app = TestDatabase.UpdatedApplication(), os = TestDatabase.NewObjectSpace(app)
