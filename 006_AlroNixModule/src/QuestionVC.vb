@@ -712,6 +712,10 @@ Partial Public Class QuestionVC
         _noselect = False
     End Sub
 
+    Private Sub aSetUserResponsibleQuestion_Cancel(sender As Object, e As EventArgs) Handles aSetUserResponsibleQuestion.Cancel
+        _noselect = False
+    End Sub
+
     Protected Sub aOpenWorkSheet_Subcontractor_Question_CustomizePopupWindowParams(sender As Object, e As CustomizePopupWindowParamsEventArgs) Handles aOpenWorkSheet_Subcontractor_Question.CustomizePopupWindowParams
         Dim osMain As XPObjectSpace = TryCast(Me.View.ObjectSpace, XPObjectSpace)
         Dim os As XPObjectSpace = CType(Application.CreateObjectSpace(), XPObjectSpace)

@@ -561,14 +561,19 @@ Public Class ChainTests2
             End Using
         End Using
     End Sub
+    ''' <summary>A new user in the Supporter role.</summary>
+    Private Shared Function NewSupporter(ByVal os As XPObjectSpace) As DevExpress.Persistent.BaseImpl.User
+        Dim supporter = os.CreateObject(Of DevExpress.Persistent.BaseImpl.User)()
+        supporter.UserName = NewName()
+        supporter.Roles.Add(If(os.FindObject(Of DevExpress.Persistent.BaseImpl.Role)(CriteriaOperator.Parse("Name='Supporter'")), New DevExpress.Persistent.BaseImpl.Role(os.Session) With {.Name = "Supporter"}))
+        Return supporter
+    End Function
     <Fact>
     Public Sub SetUserResponsiblePopupListsOnlySupportersAndUsersOfSubcontractors()
         Using app = LoggedOnApplication()
             Dim name As String = NewName()
             Dim os = TestDatabase.NewObjectSpace(app)
-            Dim supporter = os.CreateObject(Of DevExpress.Persistent.BaseImpl.User)()
-            supporter.UserName = name & "S"
-            supporter.Roles.Add(If(os.FindObject(Of DevExpress.Persistent.BaseImpl.Role)(CriteriaOperator.Parse("Name='Supporter'")), New DevExpress.Persistent.BaseImpl.Role(os.Session) With {.Name = "Supporter"}))
+            Dim supporter = NewSupporter(os)
             Dim contact = os.CreateObject(Of Contacts)()
             contact.User = os.CreateObject(Of DevExpress.Persistent.BaseImpl.User)()
             contact.User.UserName = name & "C"
@@ -582,9 +587,39 @@ Public Class ChainTests2
             Dim action = CType(Show(app, list).GetController(Of QuestionVC)().Actions("aSetUserResponsibleQuestion"), PopupWindowShowAction)
             list.SetSelection({question})
             Dim users = CType(action.GetPopupWindowParams().View, DevExpress.ExpressApp.ListView).CollectionSource.List.Cast(Of DevExpress.Persistent.BaseImpl.User)().Select(Function(u) u.UserName).ToList()
-            Assert.Contains(name & "S", users)
+            Assert.Contains(supporter.UserName, users)
             Assert.Contains(name & "C", users)
             Assert.DoesNotContain(name & "O", users)
+        End Using
+    End Sub
+    <Fact>
+    Public Sub SetUserResponsibleAfterACancelledPopupGoesToTheQuestionSelectedSince()
+        Using app = LoggedOnApplication()
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim supporter = NewSupporter(os)
+            Dim first = os.CreateObject(Of Question)()
+            first.Subject = NewName()
+            first.Description = "The printer jams."
+            Dim second = os.CreateObject(Of Question)()
+            second.Subject = NewName()
+            second.Description = "The screen is dark."
+            os.CommitChanges()
+            Dim list = app.CreateListView(os, "Question_ListView", True)
+            Dim action = CType(Show(app, list).GetController(Of QuestionVC)().Actions("aSetUserResponsibleQuestion"), PopupWindowShowAction)
+            list.SetSelection({first})
+            action.GetPopupWindowParams()
+            action.DoCancel()
+            list.SetSelection({second})
+            Dim users = CType(action.GetPopupWindowParams().View, DevExpress.ExpressApp.ListView)
+            users.SetSelection(users.CollectionSource.List.Cast(Of DevExpress.Persistent.BaseImpl.User)().Where(Function(u) u.UserName = supporter.UserName).ToList())
+            Using popup = app.CreateWindow(TemplateContext.PopupWindow, Nothing, False)
+                popup.SetView(users)
+                action.DoExecute(popup)
+            End Using
+            Using check = TestDatabase.NewObjectSpace(app)
+                Assert.Equal(supporter.UserName, check.GetObjectByKey(Of Question)(second.Oid).UserResponsible?.UserName)
+                Assert.Null(check.GetObjectByKey(Of Question)(first.Oid).UserResponsible)
+            End Using
         End Using
     End Sub
     <Fact>
