@@ -370,7 +370,7 @@ Public Class InvoiceCreditNote_VC
                                 Dim _storageComputedIn As StorageComputed = __ObjectSpace.FindObject(Of StorageComputed)(DevExpress.Data.Filtering.CriteriaOperator.Parse("Products=? and Storage=?", .Products, _newStorageInHeader.Storage))
                                 If _storageComputedIn Is Nothing Then
                                     _storageComputedIn = __ObjectSpace.CreateObject(Of StorageComputed)()
-                                    _storageComputedIn.Storage = .Storage
+                                    _storageComputedIn.Storage = _newStorageInHeader.Storage
                                     _storageComputedIn.Products = .Products
                                     _storageComputedIn.QTTReservedIn = .QTT_Will
                                 Else

@@ -146,6 +146,16 @@ Public Class SalesChainTests
         Return window
     End Function
 
+    ''' <summary>Adds one of each row of the credit note's invoice to the credit note in the view, through its rows list's Add Rows popup.</summary>
+    Friend Shared Sub AddedBackOneOfEachRow(ByVal note As DetailView)
+        Press(Of InvoiceCreditNote_VC)(CType(note.FindItem("InvoiceCreditNoteRows"), DevExpress.ExpressApp.Editors.ListPropertyEditor).ListView.Frame, "aInvoiceCreditNoteHeader_AddRows",
+            Sub(v)
+                For Each row As InvoiceRows In CType(v, DevExpress.ExpressApp.ListView).CollectionSource.List
+                    row.QTT_Will = 1
+                Next
+            End Sub)
+    End Sub
+
     <Fact>
     Public Sub CreditNoteChain_TwoRowsOfAFinalInvoiceComeBackNegativeIntoTheStockAndTheInvoiceIsFactored()
         Using app = LoggedOnApplication()
@@ -220,12 +230,7 @@ Public Class SalesChainTests
             os.CommitChanges()
             Dim window = SavedCreditNote(app, invoice, storage)
             Dim note = CType(window.View, DetailView)
-            Press(Of InvoiceCreditNote_VC)(CType(note.FindItem("InvoiceCreditNoteRows"), DevExpress.ExpressApp.Editors.ListPropertyEditor).ListView.Frame, "aInvoiceCreditNoteHeader_AddRows",
-                Sub(v)
-                    For Each row As InvoiceRows In CType(v, DevExpress.ExpressApp.ListView).CollectionSource.List
-                        row.QTT_Will = 1
-                    Next
-                End Sub)
+            AddedBackOneOfEachRow(note)
             Dim previewed = Previews(window)
             Dim closed As Boolean = False
             AddHandler note.Closed, Sub(s, e) closed = True
@@ -233,6 +238,25 @@ Public Class SalesChainTests
             Assert.Empty(dialogs.Messages)
             Assert.StartsWith("[InvoiceHeader.Oid]", previewed.Single())
             Assert.True(closed)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub CreditNoteIntoAStorageNotYetHoldingItsProductsPutsThemThereFree()
+        Using app = LoggedOnApplication()
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim invoice = FinalInvoice(os, Nothing)
+            Dim other = os.CreateObject(Of Storage)()
+            other.ShortName = NewName()
+            other.NumberGeneratorIn = Generator(os, "SI" & other.ShortName)
+            os.CommitChanges()
+            Dim window = SavedCreditNote(app, invoice, other)
+            AddedBackOneOfEachRow(CType(window.View, DetailView))
+            Press(Of InvoiceCreditNote_VC)(window, "aInvoiceCreditNoteHeader_Finalize")
+            Assert.Empty(dialogs.Messages)
+            Using check = TestDatabase.NewObjectSpace(app)
+                Assert.Equal({1.0, 1.0}, New XPCollection(Of StorageComputed)(check.Session, CriteriaOperator.Parse("Storage.Oid=?", other.Oid)).Select(Function(c) c.QTTFree).ToArray())
+            End Using
         End Using
     End Sub
 
