@@ -43,7 +43,9 @@ Public Module GeneralFunction
     Public GLOBAL_DASHBOARD_XML_Password As String = ""
     Public GLOBAL_DASHBOARD_XML_SQLType As String = ""
     Public GLOBAL_ListViewReset As Boolean = False
-    Public GLOBAL_RegistryTask_Current_Oid As Guid
+    ' The task whose row lists were opened, per object space: a row's form opened from those lists
+    ' shares their object space, so each window and each user reads its own task.
+    Public GLOBAL_RegistryTask_Current_Oid As New System.Collections.Concurrent.ConcurrentDictionary(Of IObjectSpace, Guid)
     ''' <summary>
     ''' Fills the SQL globals for the profile named by GLOBAL_Company and returns its XPO connection
     ''' string. The key is upper-cased, so matching ignores case but not spaces. An unknown key

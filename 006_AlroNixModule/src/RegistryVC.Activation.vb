@@ -105,11 +105,11 @@ Partial Public Class RegistryVC
             Dim cs As PropertyCollectionSource = TryCast(lv.CollectionSource, PropertyCollectionSource)
 
             Dim currentTaskRow As RegistryTasks = TryCast(cs.MasterObject, RegistryTasks)
-            ' The task Oid is kept in a shared GeneralFunction member. The
+            ' The task Oid is kept in a GeneralFunction member under this view's object space. The
             ' RegistryRowsFinancialControlling, RegistryBankTransfer and RegistryRowsFinancial
-            ' detail views read it to default new rows, so one of the two task-row lists must have
-            ' opened earlier for those defaults to apply.
-            GLOBAL_RegistryTask_Current_Oid = currentTaskRow.Oid
+            ' detail views opened from the task's form share that object space and read it to
+            ' default new rows, so one of the two task-row lists must have opened there first.
+            GLOBAL_RegistryTask_Current_Oid(View.ObjectSpace) = currentTaskRow.Oid
 
             ' New and Delete stay available only while the task is at an eCheckVAT step and the
             ' header still has a gross amount left to assign. Either condition failing hides both.
@@ -131,7 +131,7 @@ Partial Public Class RegistryVC
             Dim cs As PropertyCollectionSource = TryCast(lv.CollectionSource, PropertyCollectionSource)
 
             Dim currentTaskRow As RegistryTasks = TryCast(cs.MasterObject, RegistryTasks)
-            GLOBAL_RegistryTask_Current_Oid = currentTaskRow.Oid
+            GLOBAL_RegistryTask_Current_Oid(View.ObjectSpace) = currentTaskRow.Oid
         End If
         If View.Id = "RegistryHeader_RegistryTasks_ListView" Then
             Frame.GetController(Of LinkUnlinkController)().Active.SetItemValue("", False)
@@ -269,13 +269,13 @@ Partial Public Class RegistryVC
             Frame.GetController(Of RegistryVC)().aGenerateCOC.Active.SetItemValue("", True)
             Frame.GetController(Of ShowAllContextsController)().Action.Active.SetItemValue("", True)
 
-            ' This applies only after a task has been recorded by a task-row list. Otherwise the
-            ' new row gets no header defaults.
-            If GLOBAL_RegistryTask_Current_Oid <> Nothing Then
+            ' This applies only where a task-row list has recorded a task for this object space
+            ' (the row is opened from a task's form). Otherwise the new row gets no header defaults.
+            If GLOBAL_RegistryTask_Current_Oid.ContainsKey(View.ObjectSpace) Then
 
                 Dim currentObjectSpace As XPObjectSpace = TryCast(View.ObjectSpace, XPObjectSpace)
                 Dim currentRegistryRowsFinancialControlling As RegistryRowsFinancialControlling = TryCast(View.SelectedObjects(0), RegistryRowsFinancialControlling)
-                Dim currentRegistryTasks As RegistryTasks = currentObjectSpace.FindObject(Of RegistryTasks)(CriteriaOperator.Parse("Oid=?", GeneralFunction.GLOBAL_RegistryTask_Current_Oid.ToString))
+                Dim currentRegistryTasks As RegistryTasks = currentObjectSpace.FindObject(Of RegistryTasks)(CriteriaOperator.Parse("Oid=?", GeneralFunction.GLOBAL_RegistryTask_Current_Oid(View.ObjectSpace).ToString))
                 Dim currentRegistryHeader As RegistryHeader = currentRegistryTasks.RegistryHeader
                 ' Defaults are filled in only for a row that is not yet saved, so reopening a
                 ' saved row never overwrites its values. For example, with NettoAmountRemaining =
@@ -310,10 +310,10 @@ Partial Public Class RegistryVC
         If View.Id = "RegistryBankTransfer_DetailView" Then
             ' Only a new bank transfer is attached to the current task's header. Existing ones
             ' keep their header.
-            If GLOBAL_RegistryTask_Current_Oid <> Nothing And Me.View.ObjectSpace.IsNewObject(Me.View.SelectedObjects(0)) Then
+            If GLOBAL_RegistryTask_Current_Oid.ContainsKey(Me.View.ObjectSpace) And Me.View.ObjectSpace.IsNewObject(Me.View.SelectedObjects(0)) Then
                 Dim currentObjectSpace As XPObjectSpace = TryCast(Me.View.ObjectSpace, XPObjectSpace)
                 Dim currentRegistryBankTransfer As RegistryBankTransfer = TryCast(Me.View.SelectedObjects(0), RegistryBankTransfer)
-                Dim currentRegistryTasks As RegistryTasks = currentObjectSpace.FindObject(Of RegistryTasks)(CriteriaOperator.Parse("Oid=?", GLOBAL_RegistryTask_Current_Oid))
+                Dim currentRegistryTasks As RegistryTasks = currentObjectSpace.FindObject(Of RegistryTasks)(CriteriaOperator.Parse("Oid=?", GLOBAL_RegistryTask_Current_Oid(Me.View.ObjectSpace)))
                 currentRegistryBankTransfer.RegistryHeader = currentRegistryTasks.RegistryHeader
             End If
         End If
@@ -321,7 +321,7 @@ Partial Public Class RegistryVC
 
             Dim currentObjectSpace As XPObjectSpace = TryCast(View.ObjectSpace, XPObjectSpace)
             Dim currentRegistryRowsFinancial As RegistryRowsFinancial = TryCast(View.SelectedObjects(0), RegistryRowsFinancial)
-            Dim currentRegistryTasks As RegistryTasks = currentObjectSpace.FindObject(Of RegistryTasks)(CriteriaOperator.Parse("Oid=?", GeneralFunction.GLOBAL_RegistryTask_Current_Oid.ToString))
+            Dim currentRegistryTasks As RegistryTasks = currentObjectSpace.FindObject(Of RegistryTasks)(CriteriaOperator.Parse("Oid=?", GeneralFunction.GLOBAL_RegistryTask_Current_Oid(View.ObjectSpace).ToString))
             Dim currentRegistryHeader As RegistryHeader = currentRegistryTasks.RegistryHeader
 
             ' A new financial row starts with the header's remaining gross amount and its VAT

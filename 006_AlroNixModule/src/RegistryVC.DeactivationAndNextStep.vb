@@ -37,11 +37,11 @@ Partial Public Class RegistryVC
             Frame.GetController(Of CloneObjectViewController).Active.SetItemValue("", True)
         End If
         If View.Id = "RegistryTasks_DetailView" Or View.Id = "RegistryTasks_RegistryRowsFinancialControlling_ListView" Then
-            ' The current task reference is cleared whenever a task view is left.
-            GLOBAL_RegistryTask_Current_Oid = Nothing
+            ' The task recorded for this view's object space is cleared whenever a task view is left.
+            GLOBAL_RegistryTask_Current_Oid.TryRemove(View.ObjectSpace, Nothing)
         End If
         If View.Id = "RegistryTasks_DetailView" Then
-            GLOBAL_RegistryTask_Current_Oid = Nothing
+            GLOBAL_RegistryTask_Current_Oid.TryRemove(View.ObjectSpace, Nothing)
             Frame.GetController(Of DeleteObjectsViewController).Active.SetItemValue("", True)
         End If
         ' Detaching here stops a deactivated controller from updating selection_RegistryVC.

@@ -436,6 +436,32 @@ Public Class RegistryChainTests
     End Sub
 
     <Fact>
+    Public Sub ANewControllingRowOnATasksFormTakesThatTasksInvoiceWhileAnotherTaskIsOpenInAnotherWindow()
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim books = New Books(TestDatabase.NewObjectSpace(app))
+            Dim forms As New List(Of Window)
+            Dim registries As New List(Of RegistryHeader)
+            For Each i In {0, 1}
+                Dim registry = TypedInvoice(app, window, books, False)
+                registry.DocumentNumber &= i
+                Assert.True(AcceptPopup(Of RegistryVC)(app, window, "aRegistryGotoNextStep"))
+                Dim os = TestDatabase.NewObjectSpace(app)
+                Dim task = os.FindObject(Of RegistryTasks)(CriteriaOperator.Parse("RegistryHeader.Oid=?", registry.Oid))
+                forms.Add(Show(app, app.CreateDetailView(os, "RegistryTasks_DetailView", True, task)))
+                DevExpress.ExpressApp.Win.WinViews.CreateViewControl(forms.Last().View, CType(app.ShowViewStrategy, DevExpress.ExpressApp.Win.WinShowViewStrategy))
+                registries.Add(registry)
+            Next
+            ' New on the first task's controlling rows, with the second task's form opened since
+            Dim rows = CType(CType(forms(0).View, DetailView).FindItem("RegistryRowsFinancialControlling"), DevExpress.ExpressApp.Editors.ListPropertyEditor).Frame
+            Dim shown As New ShowViewParameters()
+            rows.GetController(Of DevExpress.ExpressApp.SystemModule.NewObjectViewController)().[New](GetType(RegistryRowsFinancialControlling), shown)
+            Dim row = CType(Show(app, shown.CreatedView).View.CurrentObject, RegistryRowsFinancialControlling)
+            Assert.Equal(registries(0).Oid, row.RegistryHeader.Oid)
+            Assert.Equal(10000.0, row.Amount)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub AForeignCurrencyInvoiceExecutedOnASundayTakesTheCentralBankRateOfTheFridayBefore()
         Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
             Dim books = New Books(TestDatabase.NewObjectSpace(app))
