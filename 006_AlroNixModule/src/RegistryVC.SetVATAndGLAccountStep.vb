@@ -65,9 +65,9 @@ Partial Public Class RegistryVC
     End Sub
 
     ''' <summary>
-    ''' Works in its own UnitOfWork on the view's data layer and commits once after the loop. Popup
-    ''' values are reloaded in this session by Oid so new rows reference objects of the same
-    ''' session.
+    ''' Works in its own UnitOfWork on the view's data layer and commits each new financial row
+    ''' before its step check and once after the loop. Popup values are reloaded in this session by
+    ''' Oid so new rows reference objects of the same session.
     ''' </summary>
     Private Sub aRegistrySetVATandNextStep_Execute(ByVal sender As Object, ByVal e As DevExpress.ExpressApp.Actions.PopupWindowShowActionExecuteEventArgs) Handles aRegistrySetVATandNextStep.Execute
         Dim os As XPObjectSpace = TryCast(View.ObjectSpace, XPObjectSpace)
@@ -77,7 +77,7 @@ Partial Public Class RegistryVC
         Dim item As RegistryHeader
         Dim rrf As RegistryRowsFinancial
         Dim CookieReadOnly As Boolean = False
-        Dim currentXPSelectObject As RegistryRowsFinancialPopup = uow.GetObjectByKey(Of RegistryRowsFinancialPopup)((TryCast(e.PopupWindow.View.SelectedObjects(0), RegistryRowsFinancialPopup)).Oid)
+        Dim currentXPSelectObject As RegistryRowsFinancialPopup = TryCast(e.PopupWindow.View.SelectedObjects(0), RegistryRowsFinancialPopup)
 
         Dim hrpeson As HRPerson = uow.FindObject(Of HRPerson)(PersistentCriteriaEvaluationBehavior.InTransaction, CriteriaOperator.Parse("Oid=?", currentXPSelectObject.HRPerson.Oid))
 
@@ -108,8 +108,10 @@ Partial Public Class RegistryVC
                                 rrf.BruttoAmount = item.F_AmountBruttoHUF
                                 rrf.DateVAT = item.F_DateVAT
 
-                                ' The financial row is created before CheckNextStep is asked, so
-                                ' it is saved at commit even when the step does not advance.
+                                ' The financial row is saved before CheckNextStep is asked, as the
+                                ' remaining gross it checks counts saved rows only. It stays saved
+                                ' even when the step does not advance.
+                                uow.CommitChanges()
                                 If CheckNextStep(uow, item, workflowsystemsteps) Then
                                     ' The old task is completed and a NotStarted task for the
                                     ' chosen step goes to the chosen person. The header's current

@@ -462,6 +462,36 @@ Public Class RegistryChainTests
     End Sub
 
     <Fact>
+    Public Sub VATAndNextStepSetOnATaskAtItsVATStepGivesTheInvoiceItsVATRowAndMovesItOn()
+        Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
+            Dim books = New Books(TestDatabase.NewObjectSpace(app))
+            Dim os = TestDatabase.NewObjectSpace(app)
+            Dim header = os.CreateObject(Of RegistryHeader)()
+            header.RegistryType = os.GetObject(books.Type)
+            header.CurrentWorkflowSystemSteps = header.RegistryType.WorkflowSystem.WorkflowSystemSteps.Cast(Of WorkflowSystemSteps)().Single(Function(s) s.StepIndex = 1)
+            header.HRResponsible = os.CreateObject(Of HRPerson)()
+            header.F_AmountBruttoHUF = 12700
+            Dim task = os.CreateObject(Of RegistryTasks)()
+            task.RegistryHeader = header
+            os.CommitChanges()
+            Dim id = "RegistryTasks_ListView_Not_Completed_Full"
+            Dim list = app.CreateListView(id, app.CreateCollectionSource(os, GetType(RegistryTasks), id), True)
+            window.SetView(list)
+            list.SetSelection({task})
+            Assert.True(AcceptPopup(Of RegistryVC)(app, window, "aRegistrySetVATandNextStep", Sub(v) CType(v.CurrentObject, RegistryRowsFinancialPopup).VAT = v.ObjectSpace.GetObject(books.VAT)))
+            Using check = TestDatabase.NewObjectSpace(app)
+                Dim moved = check.GetObjectByKey(Of RegistryHeader)(header.Oid)
+                Assert.Equal(2, moved.CurrentWorkflowSystemSteps.StepIndex)
+                Dim row = moved.RegistryRowsFinancial.Cast(Of RegistryRowsFinancial)().Single()
+                Assert.Equal(books.VAT.Oid, row.VAT.Oid)
+                Assert.Equal(12700.0, row.BruttoAmount)
+                Dim newTask = check.FindObject(Of RegistryTasks)(CriteriaOperator.Parse("RegistryHeader.Oid=? and Status=?", header.Oid, DevExpress.Persistent.Base.General.TaskStatus.NotStarted))
+                Assert.Equal(header.HRResponsible.Oid, newTask.HRPerson.Oid)
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub AForeignCurrencyInvoiceExecutedOnASundayTakesTheCentralBankRateOfTheFridayBefore()
         Using app = LoggedOnApplication(), window = app.CreateWindow(TemplateContext.View, Nothing, False)
             Dim books = New Books(TestDatabase.NewObjectSpace(app))
