@@ -465,7 +465,7 @@ Public Class SalesChainTests
             os.CommitChanges()
             Dim rows = StorageChainTests.Navigated(app, "DeliveryNoteOutRows_ListView_Invoice")
             window.SetView(rows)
-            Dim delivered = rows.CollectionSource.List.Cast(Of DeliveryNoteOutRows)().Single(Function(r) r.StorageOutRowsInRows.StorageOutRows.OrderInRows.Oid = row.Oid)
+            Dim delivered = rows.CollectionSource.List.Cast(Of DeliveryNoteOutRows)().Single(Function(r) r.StorageOutRowsInRows.StorageOutRows.OrderInRows IsNot Nothing AndAlso r.StorageOutRowsInRows.StorageOutRows.OrderInRows.Oid = row.Oid)
             delivered.QTT_Will = 2
             rows.SetSelection({delivered})
             Press(Of DeliveryNoteOutVC)(window, "aCreate_InvoiceFromStorageORIR", Sub(v) CType(v.CurrentObject, ORI_Invoice_Popup).BankInformation = v.ObjectSpace.GetObject(bank))
@@ -485,7 +485,7 @@ Public Class SalesChainTests
             Dim row = StorageChainTests.DeliveredOrderRow(app, window)
             Dim rows = StorageChainTests.Navigated(app, "DeliveryNoteOutRows_ListView_Invoice")
             window.SetView(rows)
-            rows.CollectionSource.List.Cast(Of DeliveryNoteOutRows)().Single(Function(r) r.StorageOutRowsInRows.StorageOutRows.OrderInRows.Oid = row.Oid).QTT_Will = 2
+            rows.CollectionSource.List.Cast(Of DeliveryNoteOutRows)().Single(Function(r) r.StorageOutRowsInRows.StorageOutRows.OrderInRows IsNot Nothing AndAlso r.StorageOutRowsInRows.StorageOutRows.OrderInRows.Oid = row.Oid).QTT_Will = 2
             Dim toolbar As New DevExpress.ExpressApp.Win.FrameTemplate(CType(app.ShowViewStrategy, DevExpress.ExpressApp.Win.WinShowViewStrategy), window, False)
             CType(toolbar.VisibleActions().Single(Function(a) a.Id = "Save"), SimpleAction).DoExecute()
             Dim os = TestDatabase.NewObjectSpace(app)
